@@ -1,0 +1,14 @@
+Namespace DataLayer.Addendas
+    ''' <summary>
+    ''' Storage book name for this retailer's addenda.
+    ''' </summary>
+    Public Class CLS_AddendaDalvolioDAO
+        Public Const BookName As String = "eFact_AddendaDalvolio"
+        Public Sub New()
+
+        End Sub
+
+
+    End Class
+
+End Namespace

@@ -1,0 +1,12 @@
+Namespace DataLayer.Addendas
+    ''' <summary>
+    ''' Storage book name for this retailer's addenda.
+    ''' </summary>
+    Public Class CLS_AddendaSupernetoDAO
+        Public Const BookName As String = "eFact_AddendaSuperneto"
+        Public Sub New()
+
+        End Sub
+    End Class
+
+End Namespace

@@ -1,0 +1,13 @@
+Namespace DataLayer.Addendas
+
+    ''' <summary>
+    ''' Storage book name for this retailer's addenda.
+    ''' </summary>
+    Public Class CLS_AddendaWellarioDAO
+        Public Const BookName As String = "eFact_AddendaWellario"
+        Public Sub New()
+
+        End Sub
+    End Class
+
+End Namespace

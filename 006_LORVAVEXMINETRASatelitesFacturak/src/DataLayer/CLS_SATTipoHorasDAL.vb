@@ -1,0 +1,49 @@
+Imports System.Text
+Imports LORVAVEX.PROCNASA.DataAccess
+
+Namespace DataLayer
+    ''' <summary>
+    ''' Loads the overtime-type catalog without clearing the table, so existing rows stay.
+    ''' </summary>
+    Public Class CLS_SATTipoHorasDAL
+        Dim m_BookName As String = "SATTipoHoras"
+        Public Property ConnectionString As String
+        Public Sub New()
+            If LORVAVEX.PROCNASA.GLOBAL.CONFIG IsNot Nothing AndAlso Not String.IsNullOrEmpty(LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString) Then
+                ConnectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+            End If
+        End Sub
+
+        Private Shared Function SqlText(Value As Object) As String
+            ' Doubles quotes for a T-SQL literal. Nothing and DBNull become empty strings.
+            Return Convert.ToString(Value).Replace("'", "''")
+        End Function
+
+        Public Function VerifyData(TablaTipoHoras As DataTable) As Boolean
+            Dim SQL As New StringBuilder
+            If TablaTipoHoras IsNot Nothing AndAlso TablaTipoHoras.Rows.Count > 0 Then
+                With TablaTipoHoras
+                    For Each DRFila As DataRow In TablaTipoHoras.Rows
+                        ' Column 0 is Clave and column 1 Descripcion. A Clave already stored, or
+                        ' repeated earlier in the input, is skipped.
+                        SQL.AppendLine($"if not exists(select num_doc from {m_BookName} where Clave = '{SqlText(DRFila(0))}') ")
+                        SQL.AppendLine($"insert into {m_BookName}(Usuario, Clave, Descripcion)")
+                        SQL.AppendLine($"values('{SqlText(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)}', '{SqlText(DRFila(0))}', '{SqlText(DRFila(1))}')")
+                    Next
+                End With
+
+                ' New rows take cve_enc as their key.
+                SQL.AppendLine($"update {m_BookName} set num_doc = cve_enc where num_doc is null")
+                SQL.AppendLine("declare @NextFolio int")
+                SQL.AppendLine($"select @NextFolio = Max(num_doc) from {m_BookName} ")
+                ' The counter ends one past the highest key, e.g. 13 when the highest is 12.
+                SQL.AppendLine($"update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{m_BookName}'")
+            End If
+            SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
+            Return True
+        End Function
+        Public Function GetCatalogo() As DataTable
+            Return SqlHelper.ExecuteDatatable($"select {"Clave"} from {m_BookName} where num_doc > 0", ConnectionString)
+        End Function
+    End Class
+End Namespace

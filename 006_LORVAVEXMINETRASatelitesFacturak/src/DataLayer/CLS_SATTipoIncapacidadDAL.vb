@@ -1,0 +1,50 @@
+Imports System.Text
+Imports LORVAVEX.PROCNASA.DataAccess
+
+Namespace DataLayer
+    ''' <summary>
+    ''' Loads disability types. Rerunning with the same catalog adds no rows.
+    ''' </summary>
+    Public Class CLS_SATTipoIncapacidadDAL
+        Dim m_BookName As String = "SATTipoIncapacidad"
+        Public Property ConnectionString As String
+        Public Sub New()
+            If LORVAVEX.PROCNASA.GLOBAL.CONFIG IsNot Nothing AndAlso Not String.IsNullOrEmpty(LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString) Then
+                ConnectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+            End If
+        End Sub
+
+        Private Shared Function SqlText(Value As Object) As String
+            ' Doubles quotes for a T-SQL literal. Nothing and DBNull become empty strings.
+            Return Convert.ToString(Value).Replace("'", "''")
+        End Function
+
+        Public Function VerifyData(TablaTipoIncapacidad As DataTable) As Boolean
+            Dim SQL As New StringBuilder
+            If TablaTipoIncapacidad IsNot Nothing AndAlso TablaTipoIncapacidad.Rows.Count > 0 Then
+                With TablaTipoIncapacidad
+                    For Each DRFila As DataRow In TablaTipoIncapacidad.Rows
+                        ' Column 0 is Clave and column 1 Descripcion. Only keys not yet stored are
+                        ' inserted.
+                        SQL.AppendLine($"if not exists(select num_doc from {m_BookName} where Clave = '{SqlText(DRFila(0))}') ")
+                        SQL.AppendLine($"insert into {m_BookName}(Usuario, Clave, Descripcion)")
+                        SQL.AppendLine($"values('{SqlText(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)}', '{SqlText(DRFila(0))}', '{SqlText(DRFila(1))}')")
+                    Next
+                End With
+
+                ' Rows without num_doc receive cve_enc, which GetCatalogo later requires to be
+                ' above zero.
+                SQL.AppendLine($"update {m_BookName} set num_doc = cve_enc where num_doc is null")
+                SQL.AppendLine("declare @NextFolio int")
+                SQL.AppendLine($"select @NextFolio = Max(num_doc) from {m_BookName} ")
+                ' fol_act becomes the highest num_doc plus one, e.g. 5 gives 6.
+                SQL.AppendLine($"update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{m_BookName}'")
+            End If
+            SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
+            Return True
+        End Function
+        Public Function GetCatalogo() As DataTable
+            Return SqlHelper.ExecuteDatatable($"select {"Clave"} from {m_BookName} where num_doc > 0", ConnectionString)
+        End Function
+    End Class
+End Namespace

@@ -1,0 +1,51 @@
+Imports System.Text
+Imports LORVAVEX.PROCNASA.DataAccess
+
+Namespace DataLayer
+    ''' <summary>
+    ''' Workday-type catalog. Only missing keys are inserted, and existing rows are kept.
+    ''' </summary>
+    Public Class CLS_SATTipoJornadaDAL
+        Dim m_BookName As String = "SATTipoJornada"
+        Public Property ConnectionString As String
+        Public Sub New()
+            If LORVAVEX.PROCNASA.GLOBAL.CONFIG IsNot Nothing AndAlso Not String.IsNullOrEmpty(LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString) Then
+                ConnectionString = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+            End If
+        End Sub
+
+        Private Shared Function SqlText(Value As Object) As String
+            ' Doubles quotes for a T-SQL literal. Nothing and DBNull become empty strings.
+            Return Convert.ToString(Value).Replace("'", "''")
+        End Function
+
+        ''' <summary>
+        ''' A null or empty table adds no statements to the batch. The result is True either way.
+        ''' </summary>
+        Public Function VerifyData(TablaTipoJornada As DataTable) As Boolean
+            Dim SQL As New StringBuilder
+            If TablaTipoJornada IsNot Nothing AndAlso TablaTipoJornada.Rows.Count > 0 Then
+                With TablaTipoJornada
+                    For Each DRFila As DataRow In TablaTipoJornada.Rows
+                        ' Column 0 is Clave and column 1 Descripcion.
+                        SQL.AppendLine($"if not exists(select num_doc from {m_BookName} where Clave = '{SqlText(DRFila(0))}') ")
+                        SQL.AppendLine($"insert into {m_BookName}(Usuario, Clave, Descripcion)")
+                        SQL.AppendLine($"values('{SqlText(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)}', '{SqlText(DRFila(0))}', '{SqlText(DRFila(1))}')")
+                    Next
+                End With
+
+                SQL.AppendLine($"update {m_BookName} set num_doc = cve_enc where num_doc is null")
+                SQL.AppendLine("declare @NextFolio int")
+                SQL.AppendLine($"select @NextFolio = Max(num_doc) from {m_BookName} ")
+                ' The folio row is matched by des_bloq equal to the table name, e.g. a highest key
+                ' of 9 sets 10.
+                SQL.AppendLine($"update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{m_BookName}'")
+            End If
+            SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
+            Return True
+        End Function
+        Public Function GetCatalogo() As DataTable
+            Return SqlHelper.ExecuteDatatable($"select {"Clave"} from {m_BookName} where num_doc > 0", ConnectionString)
+        End Function
+    End Class
+End Namespace

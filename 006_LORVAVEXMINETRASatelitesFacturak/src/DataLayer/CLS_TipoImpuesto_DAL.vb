@@ -1,0 +1,20 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+Imports LORVAVEX.PROCNASA
+Imports LORVAVEX.PROCNASA.DataAccess
+
+Namespace DataLayer
+    Public Class CLS_TipoImpuesto_DAL
+        Public Const BookName As String = "eTipoImpuesto"
+
+        Public Property ConnectionString
+
+        Public Sub New()
+            ConnectionString = If([GLOBAL].CONFIG IsNot Nothing AndAlso
+                                  Not String.IsNullOrEmpty([GLOBAL].CONFIG.SystemConnectionString),
+                                  [GLOBAL].CONFIG.SystemConnectionString,
+                                  "")
+        End Sub
+
+    End Class
+End Namespace

@@ -1,0 +1,28 @@
+Namespace EntityObjects.Catalogos
+    Public Class CLS_SubTipoRem_Info
+        ' NUM_DOC
+        Public Shadows Class FieldName
+
+            ''' <summary>
+            ''' Id maps to NUM_DOC. Clave is a separate column and is not the row key here.
+            ''' </summary>
+            Public Const Id As String = "NUM_DOC"
+            ' CLAVE
+            Public Const Clave As String = "CLAVE"
+            ' DESCRIPCION
+            Public Const Descripcion As String = "DESCRIPCION"
+            ' INICIO_VIGENCIA
+            Public Const InicioVigencia As String = "INICIO_VIGENCIA"
+            ' FIN_VIGENCIA
+            Public Const FinVigencia As String = "FIN_VIGENCIA"
+        End Class
+        Public Property Id As Integer
+        Public Property Clave As String
+        Public Property Descripcion As String
+        ''' <summary>
+        ''' Both validity dates are plain Date values, so an unset one is 01/01/0001, never Nothing.
+        ''' </summary>
+        Public Property InicioVigencia As Date
+        Public Property FinVigencia As Date
+    End Class
+End Namespace

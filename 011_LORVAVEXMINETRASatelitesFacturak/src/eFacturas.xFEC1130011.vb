@@ -1,0 +1,4 @@
+Partial Public Class xFEC1130011
+
+    Inherits MINETRA.WinForms.eBookGeneralRibbonForm
+End Class

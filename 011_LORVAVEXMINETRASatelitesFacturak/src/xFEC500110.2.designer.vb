@@ -1,0 +1,4 @@
+Partial Class xFEC500110
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+
+End Class

@@ -1,0 +1,64 @@
+Partial Class xFEC500210
+    Inherits DevExpress.XtraEditors.XtraForm
+
+    Friend WithEvents LargeImage As DevExpress.Utils.ImageCollection
+    Friend WithEvents PanelControl1 As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents PanelControl2 As DevExpress.XtraEditors.PanelControl
+    Friend WithEvents BarManager1 As DevExpress.XtraBars.BarManager
+    Friend WithEvents Bar2 As DevExpress.XtraBars.Bar
+    Friend WithEvents Bar3 As DevExpress.XtraBars.Bar
+    Friend WithEvents barDockControlTop As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlBottom As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlLeft As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents barDockControlRight As DevExpress.XtraBars.BarDockControl
+    Friend WithEvents SmallImage As DevExpress.Utils.ImageCollection
+    Friend WithEvents bbtnNuevo As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents GridControl1 As DevExpress.XtraGrid.GridControl
+    Friend WithEvents GridView1 As DevExpress.XtraGrid.Views.Grid.GridView
+    Friend WithEvents NavBarControl1 As DevExpress.XtraNavBar.NavBarControl
+    Friend WithEvents NavBarGroup1 As DevExpress.XtraNavBar.NavBarGroup
+    Friend WithEvents bbtnEditar As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents bbtnCFD As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents bbtnImportOnQ As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents NavBarItem1 As DevExpress.XtraNavBar.NavBarItem
+    Friend WithEvents NavBarGroupControlContainer1 As DevExpress.XtraNavBar.NavBarGroupControlContainer
+    Friend WithEvents cmbOperacionType As DevExpress.XtraEditors.ComboBoxEdit
+    Friend WithEvents LabelControl1 As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents chkcmbSerie As DevExpress.XtraEditors.CheckedComboBoxEdit
+    Friend WithEvents LabelControl2 As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents btnConsultar As DevExpress.XtraEditors.SimpleButton
+    Friend WithEvents NavBarGroupControlContainer2 As DevExpress.XtraNavBar.NavBarGroupControlContainer
+    Friend WithEvents lblFoliosDisponibles As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents LabelControl3 As DevExpress.XtraEditors.LabelControl
+    Friend WithEvents NavBarGroup2 As DevExpress.XtraNavBar.NavBarGroup
+    Friend WithEvents GridColumnId As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnFecha As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnRfc As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnRazon As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnCiudad As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnEstado As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnExpedidoEn As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnSubtotal As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnIva As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents GridColumnTotal As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents RepositoryItemCheckEdit1 As DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit
+    Friend WithEvents GridColumnSerie As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents RepositoryItemProgressBar1 As DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
+    Friend WithEvents RepositoryItemProgressBar2 As DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
+    Friend WithEvents BarStaticItem1 As DevExpress.XtraBars.BarStaticItem
+    Friend WithEvents XtraProgressControl1 As LORVAVEX.MINETRA.WinForms.XtraProgressControl
+    Friend WithEvents BarStaticItem2 As DevExpress.XtraBars.BarStaticItem
+    Friend WithEvents sbpVersion As DevExpress.XtraBars.BarStaticItem
+    Friend WithEvents GridColumnUsuario As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents AddendaBarLargeButtonItem As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents PrintPreviewBarLargeButtonItem As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents Filtro As DevExpress.XtraBars.Bar
+    Friend WithEvents bbtnAutoFilter As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents GridColumnNoControl As DevExpress.XtraGrid.Columns.GridColumn
+    Friend WithEvents DeleteBarLargeButtonItem As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents BarLargeButtonItemPendientes As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents bbtnImportMicrosPOS As DevExpress.XtraBars.BarLargeButtonItem
+    Friend WithEvents DefaultLookAndFeel1 As DevExpress.LookAndFeel.DefaultLookAndFeel
+    Friend WithEvents bbtnImportNavision As DevExpress.XtraBars.BarLargeButtonItem
+
+End Class

@@ -1,0 +1,4 @@
+Partial Class xFEC670011
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+
+End Class

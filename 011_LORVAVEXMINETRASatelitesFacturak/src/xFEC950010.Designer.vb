@@ -1,0 +1,357 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class xFEC950010
+    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
+
+    'Form reemplaza a Dispose para limpiar la lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Requerido por el Diseñador de Windows Forms
+    Private components As System.ComponentModel.IContainer
+
+    'NOTA: el Diseñador de Windows Forms necesita el siguiente procedimiento
+    'Se puede modificar usando el Diseñador de Windows Forms.  
+    'No lo modifique con el editor de código.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim SuperToolTip1 As DevExpress.Utils.SuperToolTip = New DevExpress.Utils.SuperToolTip()
+        Dim ToolTipTitleItem1 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
+        Dim ToolTipItem1 As DevExpress.Utils.ToolTipItem = New DevExpress.Utils.ToolTipItem()
+        Dim ToolTipSeparatorItem1 As DevExpress.Utils.ToolTipSeparatorItem = New DevExpress.Utils.ToolTipSeparatorItem()
+        Dim ToolTipTitleItem2 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
+        Dim SuperToolTip2 As DevExpress.Utils.SuperToolTip = New DevExpress.Utils.SuperToolTip()
+        Dim ToolTipTitleItem3 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
+        Dim ToolTipItem2 As DevExpress.Utils.ToolTipItem = New DevExpress.Utils.ToolTipItem()
+        Dim ToolTipSeparatorItem2 As DevExpress.Utils.ToolTipSeparatorItem = New DevExpress.Utils.ToolTipSeparatorItem()
+        Dim ToolTipTitleItem4 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
+        Dim SuperToolTip3 As DevExpress.Utils.SuperToolTip = New DevExpress.Utils.SuperToolTip()
+        Dim ToolTipTitleItem5 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
+        Dim ToolTipItem3 As DevExpress.Utils.ToolTipItem = New DevExpress.Utils.ToolTipItem()
+        Dim ToolTipSeparatorItem3 As DevExpress.Utils.ToolTipSeparatorItem = New DevExpress.Utils.ToolTipSeparatorItem()
+        Dim ToolTipTitleItem6 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
+        Dim SuperToolTip4 As DevExpress.Utils.SuperToolTip = New DevExpress.Utils.SuperToolTip()
+        Dim ToolTipTitleItem7 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
+        Dim ToolTipItem4 As DevExpress.Utils.ToolTipItem = New DevExpress.Utils.ToolTipItem()
+        Dim ToolTipSeparatorItem4 As DevExpress.Utils.ToolTipSeparatorItem = New DevExpress.Utils.ToolTipSeparatorItem()
+        Dim ToolTipTitleItem8 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(xFEC950010))
+        Me.RibbonPage1 = New DevExpress.XtraBars.Ribbon.RibbonPage()
+        Me.RibbonPageGroup1 = New DevExpress.XtraBars.Ribbon.RibbonPageGroup()
+        Me.SaveBarButtonItem = New DevExpress.XtraBars.BarButtonItem()
+        Me.LayoutControl1 = New DevExpress.XtraLayout.LayoutControl()
+        Me.NumeroSerieTextEdit = New DevExpress.XtraEditors.TextEdit()
+        Me.SubModeloTextEdit = New DevExpress.XtraEditors.TextEdit()
+        Me.MarcaTextEdit = New DevExpress.XtraEditors.TextEdit()
+        Me.ModeloTextEdit = New DevExpress.XtraEditors.TextEdit()
+        Me.LayoutControlGroup1 = New DevExpress.XtraLayout.LayoutControlGroup()
+        Me.LayoutControlItem4 = New DevExpress.XtraLayout.LayoutControlItem()
+        Me.LayoutControlItem6 = New DevExpress.XtraLayout.LayoutControlItem()
+        Me.LayoutControlItem7 = New DevExpress.XtraLayout.LayoutControlItem()
+        Me.LayoutControlItem8 = New DevExpress.XtraLayout.LayoutControlItem()
+        Me.EmptySpaceItem2 = New DevExpress.XtraLayout.EmptySpaceItem()
+        Me.EmptySpaceItem5 = New DevExpress.XtraLayout.EmptySpaceItem()
+        Me.ImageCollection1 = New DevExpress.Utils.ImageCollection(Me.components)
+        CType(Me.RibbonControl, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.ClientPanel, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.ClientPanel.SuspendLayout()
+        CType(Me.GeneralSmallImageCollection, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.RepositoryItemProgressBar1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.LayoutControl1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.LayoutControl1.SuspendLayout()
+        CType(Me.NumeroSerieTextEdit.Properties, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.SubModeloTextEdit.Properties, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.MarcaTextEdit.Properties, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.ModeloTextEdit.Properties, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.LayoutControlGroup1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.LayoutControlItem4, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.LayoutControlItem6, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.LayoutControlItem7, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.LayoutControlItem8, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.EmptySpaceItem2, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.EmptySpaceItem5, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.ImageCollection1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'RibbonControl
+        '
+        Me.RibbonControl.ExpandCollapseItem.Id = 0
+        Me.RibbonControl.Items.AddRange(New DevExpress.XtraBars.BarItem() {Me.SaveBarButtonItem})
+        Me.RibbonControl.LargeImages = Me.ImageCollection1
+        Me.RibbonControl.MaxItemId = 10
+        Me.RibbonControl.Pages.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPage() {Me.RibbonPage1})
+        Me.RibbonControl.Size = New System.Drawing.Size(780, 131)
+        Me.RibbonControl.Toolbar.ShowCustomizeItem = False
+        '
+        'ClientPanel
+        '
+        Me.ClientPanel.Controls.Add(Me.LayoutControl1)
+        Me.ClientPanel.Location = New System.Drawing.Point(0, 131)
+        Me.ClientPanel.Size = New System.Drawing.Size(780, 417)
+        '
+        'GeneralSmallImageCollection
+        '
+        Me.GeneralSmallImageCollection.ImageStream = CType(resources.GetObject("GeneralSmallImageCollection.ImageStream"), DevExpress.Utils.ImageCollectionStreamer)
+        Me.GeneralSmallImageCollection.Images.SetKeyName(0, "exit_24_hot.png")
+        Me.GeneralSmallImageCollection.Images.SetKeyName(1, "user_32.png")
+        Me.GeneralSmallImageCollection.Images.SetKeyName(2, "win_32_hot.png")
+        Me.GeneralSmallImageCollection.Images.SetKeyName(3, "Help.png")
+        Me.GeneralSmallImageCollection.Images.SetKeyName(4, "1412975925_Revert.png")
+        '
+        'RibbonPage1
+        '
+        Me.RibbonPage1.Groups.AddRange(New DevExpress.XtraBars.Ribbon.RibbonPageGroup() {Me.RibbonPageGroup1})
+        Me.RibbonPage1.Name = "RibbonPage1"
+        Me.RibbonPage1.Text = "Herramientas"
+        '
+        'RibbonPageGroup1
+        '
+        Me.RibbonPageGroup1.ItemLinks.Add(Me.SaveBarButtonItem)
+        Me.RibbonPageGroup1.Name = "RibbonPageGroup1"
+        Me.RibbonPageGroup1.Text = "Opciones"
+        '
+        'SaveBarButtonItem
+        '
+        Me.SaveBarButtonItem.Caption = "Guardar"
+        Me.SaveBarButtonItem.Id = 9
+        Me.SaveBarButtonItem.LargeImageIndex = 1
+        Me.SaveBarButtonItem.Name = "SaveBarButtonItem"
+        '
+        'LayoutControl1
+        '
+        Me.LayoutControl1.Controls.Add(Me.NumeroSerieTextEdit)
+        Me.LayoutControl1.Controls.Add(Me.SubModeloTextEdit)
+        Me.LayoutControl1.Controls.Add(Me.MarcaTextEdit)
+        Me.LayoutControl1.Controls.Add(Me.ModeloTextEdit)
+        Me.LayoutControl1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.LayoutControl1.Location = New System.Drawing.Point(0, 0)
+        Me.LayoutControl1.Name = "LayoutControl1"
+        Me.LayoutControl1.OptionsCustomizationForm.DesignTimeCustomizationFormPositionAndSize = New System.Nullable(Of System.Drawing.Rectangle)(New System.Drawing.Rectangle(577, 338, 250, 350))
+        Me.LayoutControl1.OptionsView.UseDefaultDragAndDropRendering = False
+        Me.LayoutControl1.Root = Me.LayoutControlGroup1
+        Me.LayoutControl1.Size = New System.Drawing.Size(780, 417)
+        Me.LayoutControl1.TabIndex = 0
+        Me.LayoutControl1.Text = "LayoutControl1"
+        '
+        'NumeroSerieTextEdit
+        '
+        Me.NumeroSerieTextEdit.Location = New System.Drawing.Point(86, 84)
+        Me.NumeroSerieTextEdit.MenuManager = Me.RibbonControl
+        Me.NumeroSerieTextEdit.Name = "NumeroSerieTextEdit"
+        Me.NumeroSerieTextEdit.Properties.Mask.EditMask = ".{0,40}"
+        Me.NumeroSerieTextEdit.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.NumeroSerieTextEdit.Size = New System.Drawing.Size(373, 20)
+        Me.NumeroSerieTextEdit.StyleController = Me.LayoutControl1
+        ToolTipTitleItem1.Text = "Numero Serie"
+        ToolTipItem1.LeftIndent = 6
+        ToolTipItem1.Text = "Atributo opcional que indica el número de serie de la mercancía."
+        ToolTipTitleItem2.LeftIndent = 6
+        ToolTipTitleItem2.Text = "Desarrollos Ejemplo"
+        SuperToolTip1.Items.Add(ToolTipTitleItem1)
+        SuperToolTip1.Items.Add(ToolTipItem1)
+        SuperToolTip1.Items.Add(ToolTipSeparatorItem1)
+        SuperToolTip1.Items.Add(ToolTipTitleItem2)
+        Me.NumeroSerieTextEdit.SuperTip = SuperToolTip1
+        Me.NumeroSerieTextEdit.TabIndex = 11
+        '
+        'SubModeloTextEdit
+        '
+        Me.SubModeloTextEdit.Location = New System.Drawing.Point(86, 60)
+        Me.SubModeloTextEdit.MenuManager = Me.RibbonControl
+        Me.SubModeloTextEdit.Name = "SubModeloTextEdit"
+        Me.SubModeloTextEdit.Properties.Mask.EditMask = ".{0,50}"
+        Me.SubModeloTextEdit.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.SubModeloTextEdit.Size = New System.Drawing.Size(373, 20)
+        Me.SubModeloTextEdit.StyleController = Me.LayoutControl1
+        ToolTipTitleItem3.Text = "SubModelo"
+        ToolTipItem2.LeftIndent = 6
+        ToolTipItem2.Text = "Atributo opcional que indica el submodelo de la mercancía."
+        ToolTipTitleItem4.LeftIndent = 6
+        ToolTipTitleItem4.Text = "Desarrollos Ejemplo"
+        SuperToolTip2.Items.Add(ToolTipTitleItem3)
+        SuperToolTip2.Items.Add(ToolTipItem2)
+        SuperToolTip2.Items.Add(ToolTipSeparatorItem2)
+        SuperToolTip2.Items.Add(ToolTipTitleItem4)
+        Me.SubModeloTextEdit.SuperTip = SuperToolTip2
+        Me.SubModeloTextEdit.TabIndex = 10
+        '
+        'MarcaTextEdit
+        '
+        Me.MarcaTextEdit.Location = New System.Drawing.Point(86, 12)
+        Me.MarcaTextEdit.MenuManager = Me.RibbonControl
+        Me.MarcaTextEdit.Name = "MarcaTextEdit"
+        Me.MarcaTextEdit.Properties.Mask.EditMask = ".{0,35}"
+        Me.MarcaTextEdit.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.MarcaTextEdit.Size = New System.Drawing.Size(373, 20)
+        Me.MarcaTextEdit.StyleController = Me.LayoutControl1
+        ToolTipTitleItem5.Text = "Marca"
+        ToolTipItem3.LeftIndent = 6
+        ToolTipItem3.Text = "Atributo requerido que indica la marca de la mercancía."
+        ToolTipTitleItem6.LeftIndent = 6
+        ToolTipTitleItem6.Text = "Desarrollos Ejemplo"
+        SuperToolTip3.Items.Add(ToolTipTitleItem5)
+        SuperToolTip3.Items.Add(ToolTipItem3)
+        SuperToolTip3.Items.Add(ToolTipSeparatorItem3)
+        SuperToolTip3.Items.Add(ToolTipTitleItem6)
+        Me.MarcaTextEdit.SuperTip = SuperToolTip3
+        Me.MarcaTextEdit.TabIndex = 7
+        '
+        'ModeloTextEdit
+        '
+        Me.ModeloTextEdit.Location = New System.Drawing.Point(86, 36)
+        Me.ModeloTextEdit.MenuManager = Me.RibbonControl
+        Me.ModeloTextEdit.Name = "ModeloTextEdit"
+        Me.ModeloTextEdit.Properties.Mask.EditMask = ".{0,80}"
+        Me.ModeloTextEdit.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
+        Me.ModeloTextEdit.Size = New System.Drawing.Size(373, 20)
+        Me.ModeloTextEdit.StyleController = Me.LayoutControl1
+        ToolTipTitleItem7.Text = "Modelo"
+        ToolTipItem4.LeftIndent = 6
+        ToolTipItem4.Text = "Atributo opcional que indica el modelo de la mercancía."
+        ToolTipTitleItem8.LeftIndent = 6
+        ToolTipTitleItem8.Text = "Desarrollos Ejemplo"
+        SuperToolTip4.Items.Add(ToolTipTitleItem7)
+        SuperToolTip4.Items.Add(ToolTipItem4)
+        SuperToolTip4.Items.Add(ToolTipSeparatorItem4)
+        SuperToolTip4.Items.Add(ToolTipTitleItem8)
+        Me.ModeloTextEdit.SuperTip = SuperToolTip4
+        Me.ModeloTextEdit.TabIndex = 9
+        '
+        'LayoutControlGroup1
+        '
+        Me.LayoutControlGroup1.CustomizationFormText = "LayoutControlGroup1"
+        Me.LayoutControlGroup1.EnableIndentsWithoutBorders = DevExpress.Utils.DefaultBoolean.[True]
+        Me.LayoutControlGroup1.GroupBordersVisible = False
+        Me.LayoutControlGroup1.Items.AddRange(New DevExpress.XtraLayout.BaseLayoutItem() {Me.LayoutControlItem4, Me.LayoutControlItem6, Me.LayoutControlItem7, Me.LayoutControlItem8, Me.EmptySpaceItem2, Me.EmptySpaceItem5})
+        Me.LayoutControlGroup1.Location = New System.Drawing.Point(0, 0)
+        Me.LayoutControlGroup1.Name = "LayoutControlGroup1"
+        Me.LayoutControlGroup1.Size = New System.Drawing.Size(780, 417)
+        Me.LayoutControlGroup1.Text = "LayoutControlGroup1"
+        Me.LayoutControlGroup1.TextVisible = False
+        '
+        'LayoutControlItem4
+        '
+        Me.LayoutControlItem4.AppearanceItemCaption.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.LayoutControlItem4.AppearanceItemCaption.ForeColor = System.Drawing.Color.Red
+        Me.LayoutControlItem4.AppearanceItemCaption.Options.UseFont = True
+        Me.LayoutControlItem4.AppearanceItemCaption.Options.UseForeColor = True
+        Me.LayoutControlItem4.Control = Me.MarcaTextEdit
+        Me.LayoutControlItem4.CustomizationFormText = "LayoutControlItem4"
+        Me.LayoutControlItem4.Location = New System.Drawing.Point(0, 0)
+        Me.LayoutControlItem4.Name = "LayoutControlItem4"
+        Me.LayoutControlItem4.Size = New System.Drawing.Size(451, 24)
+        Me.LayoutControlItem4.Text = "Marca: "
+        Me.LayoutControlItem4.TextSize = New System.Drawing.Size(71, 13)
+        '
+        'LayoutControlItem6
+        '
+        Me.LayoutControlItem6.Control = Me.ModeloTextEdit
+        Me.LayoutControlItem6.CustomizationFormText = "LayoutControlItem6"
+        Me.LayoutControlItem6.Location = New System.Drawing.Point(0, 24)
+        Me.LayoutControlItem6.Name = "LayoutControlItem6"
+        Me.LayoutControlItem6.Size = New System.Drawing.Size(451, 24)
+        Me.LayoutControlItem6.Text = "Modelo: "
+        Me.LayoutControlItem6.TextSize = New System.Drawing.Size(71, 13)
+        '
+        'LayoutControlItem7
+        '
+        Me.LayoutControlItem7.Control = Me.SubModeloTextEdit
+        Me.LayoutControlItem7.CustomizationFormText = "LayoutControlItem7"
+        Me.LayoutControlItem7.Location = New System.Drawing.Point(0, 48)
+        Me.LayoutControlItem7.Name = "LayoutControlItem7"
+        Me.LayoutControlItem7.Size = New System.Drawing.Size(451, 24)
+        Me.LayoutControlItem7.Text = "SubModelo: "
+        Me.LayoutControlItem7.TextSize = New System.Drawing.Size(71, 13)
+        '
+        'LayoutControlItem8
+        '
+        Me.LayoutControlItem8.Control = Me.NumeroSerieTextEdit
+        Me.LayoutControlItem8.CustomizationFormText = "LayoutControlItem8"
+        Me.LayoutControlItem8.Location = New System.Drawing.Point(0, 72)
+        Me.LayoutControlItem8.Name = "LayoutControlItem8"
+        Me.LayoutControlItem8.Size = New System.Drawing.Size(451, 24)
+        Me.LayoutControlItem8.Text = "Numero Serie: "
+        Me.LayoutControlItem8.TextSize = New System.Drawing.Size(71, 13)
+        '
+        'EmptySpaceItem2
+        '
+        Me.EmptySpaceItem2.AllowHotTrack = False
+        Me.EmptySpaceItem2.CustomizationFormText = "EmptySpaceItem2"
+        Me.EmptySpaceItem2.Location = New System.Drawing.Point(0, 96)
+        Me.EmptySpaceItem2.Name = "EmptySpaceItem2"
+        Me.EmptySpaceItem2.Size = New System.Drawing.Size(451, 301)
+        Me.EmptySpaceItem2.Text = "EmptySpaceItem2"
+        Me.EmptySpaceItem2.TextSize = New System.Drawing.Size(0, 0)
+        '
+        'EmptySpaceItem5
+        '
+        Me.EmptySpaceItem5.AllowHotTrack = False
+        Me.EmptySpaceItem5.CustomizationFormText = "EmptySpaceItem5"
+        Me.EmptySpaceItem5.Location = New System.Drawing.Point(451, 0)
+        Me.EmptySpaceItem5.Name = "EmptySpaceItem5"
+        Me.EmptySpaceItem5.Size = New System.Drawing.Size(309, 397)
+        Me.EmptySpaceItem5.Text = "EmptySpaceItem5"
+        Me.EmptySpaceItem5.TextSize = New System.Drawing.Size(0, 0)
+        '
+        'ImageCollection1
+        '
+        Me.ImageCollection1.ImageSize = New System.Drawing.Size(32, 32)
+        Me.ImageCollection1.ImageStream = CType(resources.GetObject("ImageCollection1.ImageStream"), DevExpress.Utils.ImageCollectionStreamer)
+        Me.ImageCollection1.Images.SetKeyName(0, "Cancel.png")
+        Me.ImageCollection1.Images.SetKeyName(1, "Save.png")
+        '
+        'xFEC950010
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(780, 579)
+        Me.Name = "xFEC950010"
+        Me.Text = "Mercancia"
+        CType(Me.RibbonControl, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.ClientPanel, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ClientPanel.ResumeLayout(False)
+        CType(Me.GeneralSmallImageCollection, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.RepositoryItemProgressBar1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.LayoutControl1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.LayoutControl1.ResumeLayout(False)
+        CType(Me.NumeroSerieTextEdit.Properties, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.SubModeloTextEdit.Properties, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.MarcaTextEdit.Properties, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.ModeloTextEdit.Properties, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.LayoutControlGroup1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.LayoutControlItem4, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.LayoutControlItem6, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.LayoutControlItem7, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.LayoutControlItem8, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.EmptySpaceItem2, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.EmptySpaceItem5, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.ImageCollection1, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+    Friend WithEvents SaveBarButtonItem As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents RibbonPage1 As DevExpress.XtraBars.Ribbon.RibbonPage
+    Friend WithEvents RibbonPageGroup1 As DevExpress.XtraBars.Ribbon.RibbonPageGroup
+    Friend WithEvents LayoutControl1 As DevExpress.XtraLayout.LayoutControl
+    Friend WithEvents LayoutControlGroup1 As DevExpress.XtraLayout.LayoutControlGroup
+    Friend WithEvents NumeroSerieTextEdit As DevExpress.XtraEditors.TextEdit
+    Friend WithEvents SubModeloTextEdit As DevExpress.XtraEditors.TextEdit
+    Friend WithEvents MarcaTextEdit As DevExpress.XtraEditors.TextEdit
+    Friend WithEvents LayoutControlItem4 As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents LayoutControlItem6 As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents LayoutControlItem7 As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents LayoutControlItem8 As DevExpress.XtraLayout.LayoutControlItem
+    Friend WithEvents EmptySpaceItem2 As DevExpress.XtraLayout.EmptySpaceItem
+    Friend WithEvents EmptySpaceItem5 As DevExpress.XtraLayout.EmptySpaceItem
+    Friend WithEvents ImageCollection1 As DevExpress.Utils.ImageCollection
+    Friend WithEvents ModeloTextEdit As DevExpress.XtraEditors.TextEdit
+End Class

@@ -1,0 +1,52 @@
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces
+Imports LORVAVEX.PROCNASA.Funciones
+
+Namespace BusinessLayer.Interfaces
+#Region "Interfaz Grupo Dalmelio"
+Public Class CLS_IntefazGrupoDalmelioBAL
+    ''' <summary>
+    ''' Copies the stamped XML of an issued invoice from its series folder to OutputDirectory,
+    ''' renamed after the import TXT file. Series with BookId 0 or less are skipped with no error.
+    ''' </summary>
+    Public Shared Sub SaveFile_XML_InputDirectory(ByVal GenericSQLOperation As CLS_InterfaseGenericOperationInfo, ComprobanteInfo As CLS_ComprobanteInfo)
+        Try
+
+            Dim AddendaDirectory As String
+            Dim FileNamePDFXML As String
+
+            Dim Serie As CLS_SerieInfo = (New CLS_SerieBAL).GetSeriesBySerie(ComprobanteInfo.FolioSeries)
+
+            If Serie.BookId > 0 Then
+                ' Folder is the output path, "_", four-digit year, two-digit month (month 3 gives
+                ' 03), "\_" and the series.
+                AddendaDirectory = $"{mod_path_(gSystemConfig.OutputDirectory)}_{Format(Year(ComprobanteInfo.InvoiceDate), "00##")}{Format(Month(ComprobanteInfo.InvoiceDate), "0#")}\_{Serie.Serie}\"
+                FileNamePDFXML = $"{Serie.Serie.Trim}{ComprobanteInfo.FolioNumber}"
+
+                If Not IO.Directory.Exists(AddendaDirectory) Then
+                    Throw New System.Exception("el 'directorio de salida' de la interfase, no existe.")
+                End If
+
+                Dim FacturakFileName As String = GenericSQLOperation.FacturakFileNameTXT
+                ' Drops the last four characters, so "F001.txt" becomes "F001.xml". Names shorter
+                ' than four characters make Mid raise an error.
+                FacturakFileName = Mid(FacturakFileName, 1, FacturakFileName.Length - 4)
+                FacturakFileName &= ".xml"
+
+                Dim SourceFile As String = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.xml")
+
+                ' OutputDirectory is joined without a separator, so it must end with a backslash.
+                FileSystem.FileCopy(AddendaDirectory & SourceFile, gSystemConfig.OutputDirectory & FacturakFileName)
+            End If
+
+        Catch ex As System.Exception
+            Dim strMessage As String = $"CLS_IntefazGrupoDalmelioBAL.SaveFile_XML_InputDirectory: {ex.Message}"
+
+            Console.WriteLine(strMessage)
+            Throw New Exception(strMessage)
+        End Try
+    End Sub
+
+End Class
+#End Region
+End Namespace

@@ -1,0 +1,10 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+
+Namespace DataLayer.Addendas
+''' <summary>
+''' Only the book name for this customer's addenda is defined here.
+''' </summary>
+Public Class CLS_AddendaLiverpoolDAO
+    Public Const BookName As String = "eFact_AddendaLiverpool"
+End Class
+End Namespace

@@ -1,0 +1,10 @@
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+
+Namespace DataLayer.Addendas
+''' <summary>
+''' Only the book name for this customer's addenda is defined here.
+''' </summary>
+Public Class CLS_AddendaQualitasDAO
+    Public Const BookName As String = "eFact_AddendaQualitas"
+End Class
+End Namespace

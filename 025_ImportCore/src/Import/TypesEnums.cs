@@ -1,0 +1,24 @@
+using CFDlibSerializer.v1._0._0._2;
+using CFDlibSerializer.v1._0._0._2.ReadCfdUtls;
+
+namespace ImportCore.Import
+{
+    public class TypesEnums
+    {
+        /// <summary>
+        /// How import data is obtained.
+        /// </summary>
+        public enum TypeImport { WebService, Scrapping }
+
+        public class OrigenDatos
+        {
+            /// <summary>
+            /// Display names for each data source, shared as constants so callers compare identical
+            /// strings.
+            /// </summary>
+            public const string Facturak = "Clientes";
+            public const string ValidaNET = "Proveedores";
+            public const string ReciboNET = "Recibos de Nómina";
+        }
+    }
+}

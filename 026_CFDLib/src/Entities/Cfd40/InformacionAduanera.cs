@@ -1,0 +1,10 @@
+namespace CFDLib.Entities.Cfd40
+{
+    /// <summary>
+    /// Customs import document number for a concept.
+    /// </summary>
+    public class InformacionAduanera
+    {
+        public string NumeroPedimento { get; set; }
+    }
+}
