@@ -1,0 +1,94 @@
+' Helper of the LORVAVEX.MINETRA.CoreFoundation stand-in (no framework type): the eBook catalogue tables and the data calls
+' of the book classes. Statements without values go through PROCNASA's SqlHelper; statements carrying values use parameters.
+Imports System.Data.SqlClient
+
+Namespace LORVAVEX.MINETRA.CoreFoundation
+    Friend Module BookDb
+        Private ReadOnly Checked As New HashSet(Of String)
+
+        Friend Function Cs(connectionString As String) As String
+            If String.IsNullOrEmpty(connectionString) Then Return SystemConnectionString()
+            Return connectionString
+        End Function
+
+        Friend Function SystemConnectionString() As String
+            Return ""
+        End Function
+
+        Friend Function Table(sql As String, connectionString As String, ParamArray values() As Object) As DataTable
+            Using cn As New SqlConnection(Cs(connectionString)), cmd As SqlCommand = Prepare(sql, cn, values)
+                Dim dt As New DataTable
+                Using da As New SqlDataAdapter(cmd)
+                    da.Fill(dt)
+                End Using
+                Return dt
+            End Using
+        End Function
+
+        Friend Function Exec(sql As String, connectionString As String, ParamArray values() As Object) As Integer
+            Using cn As New SqlConnection(Cs(connectionString)), cmd As SqlCommand = Prepare(sql, cn, values)
+                cn.Open()
+                Return cmd.ExecuteNonQuery()
+            End Using
+        End Function
+
+        Friend Function Scalar(sql As String, connectionString As String, ParamArray values() As Object) As Object
+            Using cn As New SqlConnection(Cs(connectionString)), cmd As SqlCommand = Prepare(sql, cn, values)
+                cn.Open()
+                Return cmd.ExecuteScalar()
+            End Using
+        End Function
+
+        ' Values are bound in order to @p0, @p1, ...
+        Private Function Prepare(sql As String, cn As SqlConnection, values() As Object) As SqlCommand
+            Dim cmd As New SqlCommand(sql, cn)
+            For i = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
+            Next
+            Return cmd
+        End Function
+
+        Friend Function TableExists(name As String, connectionString As String) As Boolean
+            Return CInt(Scalar("select count(*) from INFORMATION_SCHEMA.TABLES where TABLE_NAME = @p0", connectionString, name)) > 0
+        End Function
+
+        Friend Function Columns(name As String, connectionString As String) As HashSet(Of String)
+            Dim r As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            For Each row As DataRow In Table("select COLUMN_NAME from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = @p0", connectionString, name).Rows
+                r.Add(CStr(row(0)))
+            Next
+            Return r
+        End Function
+
+        ' The framework's catalogue: books (dbCONF_BLOQ), their tables (dbMAESTRA), templates (dbCONF_DOC) and
+        ' template fields (dbDOC_CVE02), menus, ribbons, reports and helps.
+        Friend Sub EnsureCatalog(connectionString As String)
+            Dim c = Cs(connectionString)
+            SyncLock Checked
+                If Checked.Contains(c) Then Return
+            End SyncLock
+            Dim ddl() As String = {
+                "dbCONF_BLOQ|CVE_BLOQ int not null primary key, DES_BLOQ nvarchar(200), DESCRIPCION nvarchar(400), ESTATUS char(1), FOL_INI int, FOL_ACT int, CVE_DOC int, ENSAMBLADO nvarchar(200), USUARIO nvarchar(100), TIPO int",
+                "dbMAESTRA|CVE_BLOQ int not null, TAB_ENC nvarchar(100), TAB_DET nvarchar(100)",
+                "dbCONF_DOC|CVE_DOC int not null primary key, DESC_DOC nvarchar(200), VERSION nvarchar(50), PLANTILLAPADRE int",
+                "dbDOC_CVE02|ID_CVE02 int not null primary key, CVE_DOC int, TIPO_SEC char(1), CLAVE nvarchar(100), NOM_COL nvarchar(100), NOMBRE nvarchar(200), TIPO nvarchar(30), LONGITUD int, LETRA nvarchar(10), OBLIGATORIO int, SOLO_LECTURA int, COORD_X int, COORD_Y int, ANCHO int, TAB_INDEX int, TAB_ID int, VISIBLE int",
+                "dbTAB_EST|TAB_ID int not null primary key, DESCRIP nvarchar(200), CVE_BLOQ int, CAMPO_CLAVE nvarchar(100), CAMPO_DESC nvarchar(100)",
+                "dbMENU|ID_MENU int not null primary key, ENSAMBLADO nvarchar(200), CLAVE nvarchar(50), DESCRIPCION nvarchar(200), PADRE nvarchar(50), PROGRAMA nvarchar(400), PARAMETROS nvarchar(400), ORDEN int",
+                "dbCONF_REPORTES|ID_REPORTE int not null primary key, NOMBRE nvarchar(200), DESCRIPCION nvarchar(400), ENSAMBLADO nvarchar(200), CVE_BLOQ int, ARCHIVO nvarchar(400)",
+                "dbFILE_ATTACH|ID_ATTACH int not null primary key, PROGRAM_SEC nvarchar(100), ID_SEC int, FILE_NAME nvarchar(400), ATTACH_DATE datetime, FILE_DATA varbinary(max)"}
+            For Each d In ddl
+                Dim p = d.Split("|"c)
+                If Not TableExists(p(0), c) Then Exec(String.Format("create table {0} ({1})", p(0), p(1)), c)
+            Next
+            SyncLock Checked
+                Checked.Add(c)
+            End SyncLock
+        End Sub
+
+        ' Next key of a catalogue table (the framework numbers its own rows).
+        Friend Function NextId(tableName As String, keyColumn As String, connectionString As String) As Integer
+            Dim o = Scalar(String.Format("select max({0}) from {1}", keyColumn, tableName), connectionString)
+            Return If(o Is Nothing OrElse IsDBNull(o), 0, CInt(o)) + 1
+        End Function
+    End Module
+End Namespace

@@ -1,0 +1,29 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA (book name -> physical tables).
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+    Public Class CLS_MAESTRA
+        Public Property ConnectionString As String = ""
+
+        Public Function GetHeaderTableName(bookName As String) As String
+            Return TableOf(bookName, "TAB_ENC")
+        End Function
+
+        Public Function GetDetailTableName(bookName As String) As String
+            Return TableOf(bookName, "TAB_DET")
+        End Function
+
+        Public Function GetHeaderTableName(bookId As Integer) As String
+            Return TableOf(bookId, "TAB_ENC")
+        End Function
+
+        Public Function GetDetailTableName(bookId As Integer) As String
+            Return TableOf(bookId, "TAB_DET")
+        End Function
+
+        Private Function TableOf(book As Object, column As String) As String
+            EnsureCatalog(ConnectionString)
+            Dim where = If(TypeOf book Is String, "b.DES_BLOQ = @p0", "b.CVE_BLOQ = @p0")
+            Dim o = Scalar(String.Format("select m.{0} from dbCONF_BLOQ b inner join dbMAESTRA m on (b.CVE_BLOQ = m.CVE_BLOQ) where {1}", column, where), ConnectionString, book)
+            Return If(o Is Nothing OrElse IsDBNull(o), "", CStr(o))
+        End Function
+    End Class
+End Namespace
