@@ -23,7 +23,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Property HelpId As Integer
         Public Property BaseField As String = ""
         Public Property ActualizaChecka As Boolean
-        Public Property DisplayFormat As String = ""
+        Public Property DisplayFormat As Boolean
         Public Property isPassword As Boolean
         Public Property Validation As String = ""
         Public Property MultiLine As Boolean

@@ -1,0 +1,388 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
+    Public Class CLS_GeneralConfigInfo
+        Public Enum eCFDVersion
+            CFD
+            CFD3
+            CFD32
+            CFD33
+            CFD40
+            CFD40_UpgradeVersionTasaCambio
+            CFD41
+            Cfdi
+            CFDI22
+            CFDI32
+            Cfdi33
+            CFDi3_3
+            Cfdi40
+            CFDi4_0
+            CFDI_33
+            CFDi_3_2
+            CFDi_3_3
+            CFDI_40
+            CFDi_4_0
+            CFDI_V32
+            CFDi_V33
+            CFDI_V3_3_PAC_V4
+            CFDI_V4_0_PAC_V4
+            CFDI_VERSION_31
+            CFDI_VERSION_33
+            CFDI_VERSION_40
+            CFDI_v40
+            CFDIv22
+            CFDIv4
+            CFDIv5
+            CFDv33
+            CFDv40
+            CFDV41
+            CFDVer3_3
+            CFDVer4_0
+            CFD_22
+            cfd_32
+            CFD_33
+            CFD_4
+            CFD_40
+            CFD_5
+            CFD_Autonumerico
+            CFD_v4
+            CFD_v5
+            CFDi2_2
+            CFDi3_2
+            CFDi3_2_Timbrado
+            CFDi3_3_Timbrado
+            CFDi_2_0
+            CFDi_2_2
+            CFDi_3_0
+            CFDv22
+            CFDv33Produccion
+            CFDv3_2Produccion
+            CFDv3_2Pruebas
+            CFDv3_3Pruebas
+            CFDv4
+            CFDv4Pruebas
+            CFDv5
+            Cfd20Client
+            Cfdi20
+            Cfdi30
+            Current
+            ISO_4_0
+            Paquetes
+            RVOE
+            Standard
+            Tres_tres
+            V1
+            v2
+            v3
+            v32
+            v33
+            v3_3
+            V3d3
+            v4
+            v40
+            v4_0
+            V4d0
+            V5_0
+            VERSION_1_1
+            VERSION_33
+            VERSION_3_2
+            Version_3_3
+            VERSION_4
+            VERSION_40
+            VERSION_42_42
+            Version_4_0
+            VERSION_4_0_Final
+            V_2_0
+            V_3_2
+            V_3_3
+            V_4_0
+            Ver22
+            Ver33
+            Ver3_3
+            Ver3_3_Acuse
+            ver40
+            Ver_3_3
+            Version1
+            Version2OrV4
+            version32
+            Version33
+            Version3_2
+            Version3_3
+            Version4
+            version40
+            Version4_0
+            Version5
+            VersionNueva
+            VersionPreCfd
+            VersionRetenciones
+            Version_CFDI_33
+            Version_CFDI_40
+            Versionn2011
+            Versionn32
+            Versionn33
+            _33
+            _3_2Liverpool
+            _3_3NoSerie
+            _40
+            cfdv3_3
+            cfdv4_0
+            e2011
+            e2012
+            eCFD33
+            eCFDIV3_3
+            eCFDI_1_0
+            eCFDv22
+            eCFDv32
+            eCFDv33
+            eCFDv40
+            v2_0
+            v33_Ingresos
+            v3_0
+            v3_2
+            v4_0_1
+            v4_40_Pagos
+            v5
+            ver11
+            ver20
+            ver32
+            version_CFDI40
+        End Enum
+        Public Enum ePSECFDI
+            AdaptarOpenPax
+            AdminPaq
+            Alfasig
+            AmiposAdvance
+            Arvato
+            CARVAJAL
+            CFDIBuilder
+            CFDiD
+            ComercioDigital
+            COMERCIO_DIGITAL
+            Comercio_Digital_HTML
+            DIGITAL_ComerCIO
+            Diverza
+            DataView
+            DigiCFD
+            Digifact
+            Diverse4Test
+            DiverseMexico
+            ecodex
+            Edicom
+            EdiCFDi
+            EdiCartaPorte
+            EdicomMexico
+            FACTURASPERUANAS
+            FACTURA_INTELIGENTE
+            FactureHoy
+            FACTURE_HOY
+            Finkok
+            FIRMAM2
+            FORMAS_DIGITALES
+            Facte
+            FacturacionModerna
+            Fiel
+            FinkokTest
+            GECE
+            Gigam
+            IDColl1
+            IDColl2
+            InvoiceOne
+            INVOICE_ONE
+            IPAX
+            InfoSysDigitus
+            Konesh
+            MELVONOR
+            MiFacturaEC
+            MicroSip
+            Minetra
+            NAMPAC
+            NONE
+            No
+            OpenStd
+            PDC_WEB_SERVICE
+            Prodigia
+            PSECFDI
+            PaxFactura
+            PorDefinir
+            Publiancy
+            Rallenia
+            SATELITE_FACTURA_E
+            SED
+            SEGIMV2
+            SISA
+            SOFTCODEX
+            SolucionFactible
+            SOLUCION_FACTIBLE
+            SWSapien
+            ServiSigno0330
+            ServicioWebSmarter
+            Servisimple
+            SicofiScp
+            SmartKunna
+            Solución_Factible
+            Sw_Smarter
+            TFactura
+            Tralix
+            UNIVERSAL
+            UnifiedViTal
+            ViT
+            WSSMARTER
+            Xcertia
+            eComercioDigital
+            eDigiCFDi
+            eEcodex
+            eFinkok
+            eInvoiceOne
+            eKonesh
+            eMinetra
+            eSolucionFactible
+            feater
+            iSed
+        End Enum
+        Public Enum eTipoClientePago
+            AutoDeterminar
+            Cliente_Default
+            Cliente_HotelGenerico
+            Cliente_Oasis
+            Complemento
+            ComplementoHotelGenerico
+            ComplementoOASIS
+            ConClientePagos
+            [Default]
+            ExtraFields
+            General
+            Generico
+            GrupoOASIS
+            HotelGenerico
+            LORVAVEX
+            MIDATIA
+            ManejaPropina
+            Modulo
+            Ninguno
+            NoDefinido
+            NoFacturado
+            NoManejar
+            Normal
+            Oasis
+            PagoCliente_Normal
+            Propina
+            RECIBO_PAGOS
+            Seleccione
+            Sinf
+            pagoFacturaPagos
+        End Enum
+        Public Enum eImportProcessPrefacturas
+            GalbedexOnQ
+            MicrosHotelClass
+            MicrosPOS
+            Navision
+            Ninguno
+        End Enum
+        Public Enum eImportProcessSortBy
+            NoFiltrarPorCarpetas
+            NoFiltrarPorCarpetasSoloPorAño
+            NoSort
+            NoSortNoMonth
+            RFC
+            RazonSocial
+        End Enum
+        Public Enum eFeedBackProcessValNet
+            MicrosoftDynamicGP
+            MsDynamicsGp
+        End Enum
+        Public Enum eProcesoContabilizado
+            Aldevia
+            DorlaTix
+            PagoAntCor
+        End Enum
+        Public Enum eCxCProcesoDeContabilizacion
+            DORLATIX
+            LORVAVEX
+            Aldevia
+            Papaya
+        End Enum
+        Public Enum eTipoPagoClientes
+            SinUso
+        End Enum
+        Public Enum eProcesoContabilizacion
+            GrupoDorlaTix
+        End Enum
+        Public Enum eTipoPagoCtas
+            ESC
+        End Enum
+        Public Enum eTipoPagoCliente
+            NuevoPago
+        End Enum
+        Public Property CFDVersion As eCFDVersion
+        Public Property IdZalrevikProject As String = ""
+        Public Property CFDIEnProduccion As String = ""
+        Public Property Id As Integer
+        Public Property SeriePAGDefault As String = ""
+        Public Property IsAutomaticSending2Zalrevik As Boolean
+        Public Property IsAutoSendAcuse As Boolean
+        Public Property SavePDFInDB As String = ""
+        Public Property NoDecimalesCFD As String = ""
+        Public Property PSECFDI As ePSECFDI
+        Public Property ImportProcessPrefacturas As String = ""
+        Public Property idCxCProcesoDeContabilizacion As eCxCProcesoDeContabilizacion
+        Public Property TipoFecha As Date
+        Public Property ImportInputDirectory As String = ""
+        Public Property RegimenFiscal As String = ""
+        Public Property CuentaPagoDefault As String = ""
+        Public Property FieldsOperation As String = ""
+        Public Property TipoPagoClientes As eTipoClientePago
+        Public Property MostrarFhaGenerarCFD As String = ""
+        Public Property IdSINFProject As String = ""
+        Public Property SeEnviaAlGenerar As String = ""
+        Public Property ImportProcessSortBy As eImportProcessSortBy
+        Public Property CxCContabilizaAutomatica As String = ""
+        Public Property ValInterna As String = ""
+        Public Property IdVistaFacturasFijas As String = ""
+        Public Property PSECFDIconsultas As ePSECFDI
+        Public Property AutoImportClient As String = ""
+        Public Property AutoImportSupplier As String = ""
+        Public Property AutoImportTrabajador As String = ""
+        Public Property AutoImportProducts As String = ""
+        Public Property AutoImportSupplierProducts As String = ""
+        Public Property AutoImportTrabajadorProducts As String = ""
+        Public Property Rows As String = ""
+        Public Property CorreosPago As String = ""
+        Public Property CveCtaAjuste As String = ""
+        Public Property ImportErrorPath As Decimal
+        Public Property ImportedDirectory As Decimal
+        Public Property IdIntegrador As String = ""
+        Public Property CveCtaImpDerecho As String = ""
+        Public Property CveCtaIva16 As String = ""
+        Public Property CveCtaISH As String = ""
+        Public Property CveCtaISR As String = ""
+        Public Property CveCtaIvaRetenido As String = ""
+        Public Property CveCtaPropinaFront As String = ""
+        Public Property SeImprimeAlGenerar As String = ""
+        Public Property CierreDiarioActivo As String = ""
+        Public Property IdProjectHistorial As String = ""
+        Public Property ConservaNombreOriginal As String = ""
+        Public Property SeEnviaCC As String = ""
+        Public Property AppendTaxAlways As String = ""
+        Public Property FeedBackProcess As eFeedBackProcessValNet
+        Public Property EnProduccion As String = ""
+        Public Property UserName As String = ""
+        Public Property Password As String = ""
+        Public Property ComprobanteBookId As Integer
+        Public Property ComprobanteId As Integer
+        Public Property Direction As String = ""
+        Public Property QRCode As String = ""
+        Public Property Konesh_cuenta As String = ""
+        Public Property Konesh_token As String = ""
+        Public Property Konesh_usuario As String = ""
+        Public Property Konesh_password As String = ""
+        Public Property CveCtaIva11 As String = ""
+        Public Property CveCtaDescuento As String = ""
+        Public Property CtaIvaXCobrar As String = ""
+        Public Property CtaIvaXPagar As String = ""
+        Public Property CveCtaUtilidadUSD As String = ""
+        Public Property CveCtaPerdidaUSD As String = ""
+        Public Property CveCtaMayorClientes As String = ""
+        Public Property CveCtaMayorProdcts As String = ""
+        Public Property ImportProcesedPath As String = ""
+        Public Property ValidarEstatusSAT As String = ""
+    End Class
+End Namespace
