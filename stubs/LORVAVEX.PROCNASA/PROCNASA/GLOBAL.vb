@@ -1,0 +1,11 @@
+' Stand-in for the maker's framework module LORVAVEX.PROCNASA.GLOBAL (process-wide configuration and user).
+' LORVAVEX.EVRERA.GLOBAL forwards to this same state.
+Namespace LORVAVEX.PROCNASA
+    Public Module [GLOBAL]
+        Public Property CONFIG As BusinessLayer.CLS_Config99
+        Public Property CONFIG_CORP As BusinessLayer.CLS_ConfigCorp
+        Public Property gUsuario As Classes.CLS_USUARIO
+        Public Property SateliteProductName As String
+        Public Property SateliteProductVersion As String
+    End Module
+End Namespace
