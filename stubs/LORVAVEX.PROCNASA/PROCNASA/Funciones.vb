@@ -1,0 +1,65 @@
+' Stand-in for the maker's module LORVAVEX.PROCNASA.Funciones (general helpers).
+Imports System.Text
+Imports System.Globalization
+
+Namespace LORVAVEX.PROCNASA
+    Public Module Funciones
+        ''' <summary>Doubles single quotes for a T-SQL string literal.</summary>
+        Public Function sqlEscape(Value As String) As String
+            Return If(Value, "").Replace("'", "''")
+        End Function
+
+        ''' <summary>The folder path ending in a separator.</summary>
+        Public Function mod_path_(Path As String) As String
+            Path = If(Path, "").Trim()
+            If Path = "" OrElse Path.EndsWith("\") OrElse Path.EndsWith("/") Then Return Path
+            Return Path & If(Path.Contains("\"), "\", IO.Path.DirectorySeparatorChar.ToString())
+        End Function
+
+        ''' <summary>Removes accents and keeps letters, digits and spaces only.</summary>
+        Public Function RemoveSpecialCharacters(Value As String) As String
+            Dim sb As New StringBuilder()
+            For Each c In If(Value, "").Normalize(NormalizationForm.FormD)
+                If Char.IsLetterOrDigit(c) OrElse c = " "c Then sb.Append(c)
+            Next
+            Return sb.ToString().Normalize(NormalizationForm.FormC)
+        End Function
+
+        ''' <summary>Value cut to at most Length characters (Nothing gives Filler, or "").</summary>
+        Public Function StringLimit(Value As String, Length As Integer, Optional Filler As String = Nothing) As String
+            If Value Is Nothing Then Return If(Filler, "")
+            Return If(Value.Length > Length, Value.Substring(0, Length), Value)
+        End Function
+
+        ''' <summary>Encodes a key string (stand-in: AES-256 of CLS_Encryption).</summary>
+        Public Function Codifica_(Value As String) As String
+            Return BusinessLayer.CLS_Encryption.AES256_Encrypt(Value)
+        End Function
+
+        ''' <summary>Decodes what Codifica_ encoded; anything else raises an error.</summary>
+        Public Function Decodifica_(Value As String) As String
+            Return BusinessLayer.CLS_Encryption.AES256_Decrypt(Value)
+        End Function
+
+        ''' <summary>F4 help: shows the rows of Table (filtered by Filter) with up to three Field/Caption columns; returns the row chosen, or Nothing.</summary>
+        Public Function ayudaF4x_(Table As DataTable, Filter As String, Title As String, Field1 As String, Caption1 As String, Field2 As String, Caption2 As String,
+                                  Field3 As String, Caption3 As String, Field4 As String, Caption4 As String) As DataRow
+            Dim view As New DataView(Table) With {.RowFilter = If(Filter, "")}
+            Using f As New Form With {.Text = Title, .Width = 640, .Height = 420, .StartPosition = FormStartPosition.CenterParent},
+                  g As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .AutoGenerateColumns = False, .DataSource = view}
+                For Each p In {({Field1, Caption1}), ({Field2, Caption2}), ({Field3, Caption3}), ({Field4, Caption4})}
+                    If Not String.IsNullOrEmpty(p(0)) AndAlso Table.Columns.Contains(p(0)) Then
+                        g.Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = p(0), .HeaderText = If(String.IsNullOrEmpty(p(1)), p(0), p(1)), .AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill})
+                    End If
+                Next
+                Dim chosen As DataRow = Nothing
+                AddHandler g.CellDoubleClick, Sub(s, e)
+                                                  If e.RowIndex >= 0 Then chosen = view(e.RowIndex).Row : f.DialogResult = DialogResult.OK
+                                              End Sub
+                f.Controls.Add(g)
+                f.ShowDialog()
+                Return chosen
+            End Using
+        End Function
+    End Module
+End Namespace
