@@ -1,0 +1,63 @@
+' Stand-in for DevExpress.XtraEditors.Repository.RepositoryItem: the settings of an editor (read-only, format,
+' buttons...), shared by a standalone editor or a grid column.
+Imports DevExpress.Utils
+
+Namespace DevExpress.XtraEditors.Repository
+    Public Class RepositoryItem
+        Inherits System.ComponentModel.Component
+        Implements System.ComponentModel.ISupportInitialize
+
+        Private _readOnly As Boolean
+        Friend Event Changed As EventHandler
+        Public Event EditValueChanged As EventHandler
+        Public Event EditValueChanging As EventHandler(Of Controls.ChangingEventArgs)
+        Public Property Name As String
+        Public Property Tag As Object
+        Public Property AutoHeight As Boolean = True
+        Public Property AllowFocused As Boolean = True
+        Public Property NullText As String = ""
+        Public Property DisplayFormat As New FormatInfo()
+        Public Property EditFormat As New FormatInfo()
+        Public Property ExportMode As ExportMode
+        Public ReadOnly Property Appearance As Object = New OptionBag()
+        Public ReadOnly Property AppearanceDisabled As Object = New OptionBag()
+        Public ReadOnly Property AppearanceFocused As Object = New OptionBag()
+        Public ReadOnly Property AppearanceReadOnly As Object = New OptionBag()
+        Public ReadOnly Property AppearanceDropDown As Object = New OptionBag()
+        Public ReadOnly Property LookAndFeel As Object = New OptionBag()
+        Public ReadOnly Property Mask As Object = New OptionBag()
+        Public Property BorderStyle As Controls.BorderStyles
+
+        Public Property [ReadOnly] As Boolean
+            Get
+                Return _readOnly
+            End Get
+            Set(value As Boolean)
+                _readOnly = value
+                OnChanged()
+            End Set
+        End Property
+
+        Protected Sub OnChanged()
+            RaiseEvent Changed(Me, EventArgs.Empty)
+        End Sub
+
+        Friend Sub RaiseEditValueChanged(sender As Object)
+            RaiseEvent EditValueChanged(sender, EventArgs.Empty)
+        End Sub
+
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+            OnChanged()
+        End Sub
+
+        Public Sub BeginUpdate()
+        End Sub
+
+        Public Sub EndUpdate()
+            OnChanged()
+        End Sub
+    End Class
+End Namespace
