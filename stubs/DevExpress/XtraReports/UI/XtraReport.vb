@@ -1,0 +1,102 @@
+' Stand-in for DevExpress.XtraReports.UI.XtraReport: a banded report over a data source (DataSource, or the XML file
+' at XmlDataPath); prints page header, one detail band per row and page footer; exports to PDF and previews on screen.
+Imports System.IO
+Imports DevExpress.XtraPrinting
+
+Namespace DevExpress.XtraReports.UI
+    Public Class XtraReport
+        Inherits System.ComponentModel.Component
+
+        Public ReadOnly Property Bands As New BandCollection()
+        Public ReadOnly Property Watermark As New Drawing.PageWatermark()
+        Public Property DataSource As Object
+        Public Property DataMember As String
+        Public Property XmlDataPath As String
+        Public Property Margins As New System.Drawing.Printing.Margins(100, 100, 100, 100)
+        Public Property PageWidth As Integer = 850
+        Public Property PageHeight As Integer = 1100
+        Public Property Version As String
+        Public Property Name As String
+        Public Property DisplayName As String
+        Public Property Landscape As Boolean
+        Public Property Layout As Byte()
+
+        ''' <summary>Loads a saved report layout; its bytes are kept with the report.</summary>
+        Public Shared Function FromStream(stream As Stream, loadState As Boolean) As XtraReport
+            If stream.CanSeek Then stream.Position = 0
+            Dim ms As New MemoryStream()
+            stream.CopyTo(ms)
+            Return New XtraReport With {.Layout = ms.ToArray()}
+        End Function
+
+        Private Function Rows() As IEnumerable
+            Dim src = DataSource
+            If Not String.IsNullOrEmpty(XmlDataPath) AndAlso File.Exists(XmlDataPath) Then
+                Dim ds As New DataSet()
+                ds.ReadXml(XmlDataPath)
+                src = ds
+            End If
+            Dim ds2 = TryCast(src, DataSet)
+            If ds2 IsNot Nothing Then
+                If ds2.Tables.Count = 0 Then Return New Object() {}
+                src = If(Not String.IsNullOrEmpty(DataMember) AndAlso ds2.Tables.Contains(DataMember), ds2.Tables(DataMember), ds2.Tables(0))
+            End If
+            Dim dt = TryCast(src, DataTable)
+            If dt IsNot Nothing Then Return dt.DefaultView
+            Dim ls = TryCast(src, System.ComponentModel.IListSource)
+            If ls IsNot Nothing Then Return ls.GetList()
+            Return If(TryCast(src, IEnumerable), New Object() {})
+        End Function
+
+        ''' <summary>Lays the report out into pages.</summary>
+        Friend Function CreatePages() As List(Of PrintedPage)
+            Dim pages As New List(Of PrintedPage)
+            Dim header = Bands.OfType(Of PageHeaderBand)().FirstOrDefault()
+            Dim footer = Bands.OfType(Of PageFooterBand)().FirstOrDefault()
+            Dim detail = Bands.OfType(Of DetailBand)().FirstOrDefault()
+            Dim size = If(Landscape, New SizeF(PageHeight, PageWidth), New SizeF(PageWidth, PageHeight))
+            Dim page As PrintedPage = Nothing
+            Dim y As Single
+            Dim bottom = size.Height - Margins.Bottom - If(footer Is Nothing, 0, footer.Height)
+            Dim newPage = Sub()
+                              If page IsNot Nothing AndAlso footer IsNot Nothing Then Place(page, footer, Nothing, bottom)
+                              page = New PrintedPage With {.Size = size, .Watermark = Watermark.Text}
+                              pages.Add(page)
+                              y = Margins.Top
+                              If header IsNot Nothing Then Place(page, header, Nothing, y) : y += header.Height
+                          End Sub
+            newPage()
+            If detail IsNot Nothing Then
+                Dim any = False
+                For Each row In Rows()
+                    any = True
+                    If y + detail.Height > bottom AndAlso y > Margins.Top + If(header Is Nothing, 0, header.Height) Then newPage()
+                    Place(page, detail, row, y)
+                    y += detail.Height
+                Next
+                If Not any AndAlso DataSource Is Nothing AndAlso String.IsNullOrEmpty(XmlDataPath) Then Place(page, detail, Nothing, y)
+            End If
+            If footer IsNot Nothing Then Place(page, footer, Nothing, bottom)
+            Return pages
+        End Function
+
+        Private Sub Place(page As PrintedPage, band As Band, row As Object, top As Single)
+            For Each c In band.Controls
+                If Not c.Visible Then Continue For
+                page.Add(New RectangleF(Margins.Left + c.Location.X, top + c.Location.Y, c.Size.Width, c.Size.Height), c.PrintText(row), c.Font, c.TextAlignment)
+            Next
+        End Sub
+
+        Public Sub CreateDocument()
+            CreatePages()
+        End Sub
+
+        Public Sub ExportToPdf(path As String)
+            PdfWriter.Write(CreatePages(), path)
+        End Sub
+
+        Public Sub ExportToPdf(stream As Stream)
+            PdfWriter.Write(CreatePages(), stream)
+        End Sub
+    End Class
+End Namespace
