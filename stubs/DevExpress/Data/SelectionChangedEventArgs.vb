@@ -1,0 +1,9 @@
+' Stand-in for DevExpress.Data.SelectionChangedEventArgs: the selected rows of a view changed.
+Namespace DevExpress.Data
+    Public Class SelectionChangedEventArgs
+        Inherits EventArgs
+
+        Public Property ControllerRow As Integer = -1
+        Public Property Action As System.ComponentModel.CollectionChangeAction = System.ComponentModel.CollectionChangeAction.Refresh
+    End Class
+End Namespace

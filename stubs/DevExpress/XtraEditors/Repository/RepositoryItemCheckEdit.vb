@@ -1,0 +1,20 @@
+' Stand-in for DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit: settings of a check box editor.
+Namespace DevExpress.XtraEditors.Repository
+    Public Class RepositoryItemCheckEdit
+        Inherits RepositoryItem
+
+        Public Property Caption As String = ""
+        Public Property ValueChecked As Object = True
+        Public Property ValueUnchecked As Object = False
+        Public Property ValueGrayed As Object
+        Public Property AllowGrayed As Boolean
+        Public Property CheckStyle As Controls.CheckStyles
+        Public Property NullStyle As Controls.StyleIndeterminate
+        Public Property GlyphAlignment As DevExpress.Utils.HorzAlignment
+        Public Property RadioGroupIndex As Integer = -1
+        Public Property PictureChecked As Image
+        Public Property PictureUnchecked As Image
+        Public Property PictureGrayed As Image
+        Public ReadOnly Property ImageOptions As Object = New OptionBag()
+    End Class
+End Namespace

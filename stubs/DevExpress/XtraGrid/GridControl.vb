@@ -1,0 +1,176 @@
+' Stand-in for DevExpress.XtraGrid.GridControl: shows its DataSource through its MainView, in a standard DataGridView.
+Imports DevExpress.XtraGrid.Views.Base
+Imports DevExpress.XtraEditors.Repository
+
+Namespace DevExpress.XtraGrid
+    Public Class GridControl
+        Inherits Control
+        Implements System.ComponentModel.ISupportInitialize
+
+        Public Const InvalidRowHandle As Integer = Integer.MinValue
+        Public Const NewItemRowHandle As Integer = Integer.MinValue + 1
+        Public Const AutoFilterRowHandle As Integer = Integer.MinValue + 2
+
+        Friend ReadOnly Grid As New DataGridView With {.Dock = DockStyle.Fill, .AutoGenerateColumns = False, .AllowUserToAddRows = False,
+            .AllowUserToDeleteRows = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .RowHeadersVisible = False,
+            .BackgroundColor = SystemColors.Window, .AllowUserToResizeRows = False}
+        Friend ReadOnly Binding As New BindingSource()
+        Private _view As BaseView
+        Private _initializing As Boolean
+        Private _building As Boolean
+        Public ReadOnly Property ViewCollection As New List(Of BaseView)
+        Public ReadOnly Property RepositoryItems As New RepositoryItemCollection()
+        Public ReadOnly Property LevelTree As New GridLevelNode()
+        Public ReadOnly Property EmbeddedNavigator As Object = New OptionBag()
+        Public ReadOnly Property LookAndFeel As Object = New OptionBag()
+        Public Property UseEmbeddedNavigator As Boolean
+        Public Property ShowOnlyPredefinedDetails As Boolean
+        Public Event DataSourceChanged As EventHandler
+
+        Public Sub New()
+            Size = New Size(400, 200)
+            Controls.Add(Grid)
+            Grid.DataSource = Binding
+            AddHandler Grid.DoubleClick, Sub(s, e) OnDoubleClick(e)
+            AddHandler Grid.Click, Sub(s, e) OnClick(e)
+            AddHandler Grid.KeyDown, Sub(s, e) OnKeyDown(e)
+            AddHandler Grid.MouseDown, Sub(s, e) OnMouseDown(e)
+            AddHandler Grid.MouseUp, Sub(s, e) OnMouseUp(e)
+            AddHandler Binding.ListChanged, Sub(s, e) If e.ListChangedType = System.ComponentModel.ListChangedType.PropertyDescriptorChanged OrElse e.ListChangedType = System.ComponentModel.ListChangedType.Reset Then RebuildIfNeeded()
+        End Sub
+
+        Public Property DataSource As Object
+            Get
+                Return Binding.DataSource
+            End Get
+            Set(value As Object)
+                If TypeOf value Is DataSet AndAlso String.IsNullOrEmpty(Binding.DataMember) AndAlso CType(value, DataSet).Tables.Count > 0 Then
+                    Binding.DataSource = value : Binding.DataMember = CType(value, DataSet).Tables(0).TableName
+                Else
+                    Binding.DataSource = value
+                End If
+                Rebuild()
+                RaiseEvent DataSourceChanged(Me, EventArgs.Empty)
+            End Set
+        End Property
+
+        Public Property DataMember As String
+            Get
+                Return Binding.DataMember
+            End Get
+            Set(value As String)
+                Binding.DataMember = If(value, "")
+                Rebuild()
+            End Set
+        End Property
+
+        Public Property MainView As BaseView
+            Get
+                If _view Is Nothing Then MainView = New Views.Grid.GridView()
+                Return _view
+            End Get
+            Set(value As BaseView)
+                _view = value
+                If value IsNot Nothing Then
+                    value.GridControl = Me
+                    If Not ViewCollection.Contains(value) Then ViewCollection.Add(value)
+                End If
+                Rebuild()
+            End Set
+        End Property
+
+        Public ReadOnly Property DefaultView As BaseView
+            Get
+                Return MainView
+            End Get
+        End Property
+
+        Public ReadOnly Property FocusedView As BaseView
+            Get
+                Return MainView
+            End Get
+        End Property
+
+        Public ReadOnly Property Views As List(Of BaseView)
+            Get
+                Return ViewCollection
+            End Get
+        End Property
+
+        Private Sub RebuildIfNeeded()
+            Dim cv = TryCast(_view, ColumnView)
+            If cv IsNot Nothing AndAlso cv.Columns.Count = 0 Then Rebuild()
+        End Sub
+
+        ''' <summary>Recreates the grid columns from the main view's visible columns.</summary>
+        Friend Sub Rebuild()
+            If _initializing OrElse _building Then Return
+            _building = True
+            Try
+                Dim cv = TryCast(_view, ColumnView)
+                If cv IsNot Nothing Then cv.BuildGridColumns(Grid) Else Grid.AutoGenerateColumns = True
+            Finally
+                _building = False
+            End Try
+        End Sub
+
+        Public Sub RefreshDataSource()
+            Binding.ResetBindings(False)
+            Rebuild()
+        End Sub
+
+        Public Sub ForceInitialize()
+            Rebuild()
+        End Sub
+
+        Public Sub BeginUpdate()
+            _initializing = True
+        End Sub
+
+        Public Sub EndUpdate()
+            _initializing = False
+            Rebuild()
+        End Sub
+
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+            _initializing = True
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+            _initializing = False
+            Rebuild()
+        End Sub
+
+        Public Sub ExportToXls(path As String)
+            MainView.ExportToXls(path)
+        End Sub
+
+        Public Sub ExportToXlsx(path As String)
+            MainView.ExportToXlsx(path)
+        End Sub
+
+        Public Sub ExportToPdf(path As String)
+            MainView.ExportToPdf(path)
+        End Sub
+
+        Public Sub ExportToCsv(path As String)
+            MainView.ExportToCsv(path)
+        End Sub
+
+        Public Sub ExportToHtml(path As String)
+            MainView.ExportToHtml(path)
+        End Sub
+
+        Public Sub ExportToText(path As String)
+            MainView.ExportToText(path)
+        End Sub
+
+        Public Sub ShowPrintPreview()
+            MainView.ShowPrintPreview()
+        End Sub
+
+        Public Sub Print()
+            MainView.Print()
+        End Sub
+    End Class
+End Namespace

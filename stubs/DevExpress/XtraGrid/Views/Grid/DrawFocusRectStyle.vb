@@ -1,0 +1,10 @@
+' Stand-in for DevExpress.XtraGrid.Views.Grid.DrawFocusRectStyle.
+Namespace DevExpress.XtraGrid.Views.Grid
+    Public Enum DrawFocusRectStyle
+        [Default]
+        CellFocus
+        RowFocus
+        RowFullFocus
+        None
+    End Enum
+End Namespace
