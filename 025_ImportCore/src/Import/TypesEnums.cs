@@ -1,6 +1,3 @@
-using CFDlibSerializer.v1._0._0._2;
-using CFDlibSerializer.v1._0._0._2.ReadCfdUtls;
-
 namespace ImportCore.Import
 {
     public class TypesEnums
@@ -8,7 +5,7 @@ namespace ImportCore.Import
         /// <summary>
         /// How import data is obtained.
         /// </summary>
-        public enum TypeImport { WebService, Scrapping }
+        public enum TypeImport { WebService, Scrapping, Plain, UploadXml }
 
         public class OrigenDatos
         {
