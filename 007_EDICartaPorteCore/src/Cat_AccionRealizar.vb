@@ -1,3 +1,4 @@
+Namespace EDICartaPorte30
 ''' <summary>
 ''' Written to XML by member name, e.g. "T120". Integer values follow declaration order, so T120 is
 ''' 10 and T900 is 13.
@@ -48,3 +49,4 @@ Public Enum Cat_AccionRealizar
     '''<remarks/>
     T900
 End Enum
+End Namespace

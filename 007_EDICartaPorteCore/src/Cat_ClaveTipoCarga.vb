@@ -1,3 +1,4 @@
+Namespace EDICartaPorte30
 ''' <summary>
 ''' Written to XML by member name; an unset field holds CGS, value 0.
 ''' </summary>
@@ -23,3 +24,4 @@ Public Enum Cat_ClaveTipoCarga
     '''<remarks/>
     PYD
 End Enum
+End Namespace

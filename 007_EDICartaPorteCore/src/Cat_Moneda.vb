@@ -1,3 +1,4 @@
+Namespace EDICartaPorte30
 ''' <summary>
 ''' Members are ISO 4217 currency codes, written to XML by member name. TRY is bracketed because it
 ''' is a Visual Basic keyword; the brackets are not part of the name, so the XML text is still
@@ -541,3 +542,4 @@ Public Enum Cat_Moneda
     '''<remarks/>
     ZWL
 End Enum
+End Namespace

@@ -1,3 +1,4 @@
+Namespace EDICartaPorte30
 ''' <summary>
 ''' Members are ISO 3166-1 alpha-3 country codes, written to XML by member name. They are not in
 ''' code order (DEU follows ALB, USA follows ESP), so find entries by search, not by position. AND
@@ -757,3 +758,4 @@ Public Enum Cat_Pais
     '''<remarks/>
     ZZZ
 End Enum
+End Namespace

@@ -7,6 +7,7 @@ Imports System.Diagnostics
 Imports System.Xml.Serialization
 
 
+Namespace EDICartaPorte30
 <System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.7.3081.0"), _
  System.SerializableAttribute(), _
  System.Diagnostics.DebuggerStepThroughAttribute(), _
@@ -1471,3 +1472,4 @@ Partial Public Class EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoSeguros
         End Set
     End Property
 End Class
+End Namespace

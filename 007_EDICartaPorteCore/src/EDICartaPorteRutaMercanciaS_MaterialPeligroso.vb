@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 ''' <summary>
 ''' The XML text is "Sí" with the accent; "Si" fails to read.
 ''' </summary>
@@ -14,3 +15,4 @@ Public Enum EDICartaPorteRutaMercanciaS_MaterialPeligroso
     '''<remarks/>
     No
 End Enum
+End Namespace

@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 ''' <summary>
 ''' XmlEnum maps the text "01" or "02"; "Item01" or "1" would not match on read.
 ''' </summary>
@@ -16,3 +17,4 @@ Public Enum EDICartaPorteRutaTramoUnidadVehiculoRemolqueContenedorBarcazaTipo
     <System.Xml.Serialization.XmlEnumAttribute("02")>  _
     Item02
 End Enum
+End Namespace

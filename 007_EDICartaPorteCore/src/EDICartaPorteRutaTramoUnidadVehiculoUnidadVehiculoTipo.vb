@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 ''' <summary>
 ''' XmlEnum maps "01" or "02"; this is a separate type from the trailer Tipo enum.
 ''' </summary>
@@ -16,3 +17,4 @@ Public Enum EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipo
     <System.Xml.Serialization.XmlEnumAttribute("02")>  _
     Item02
 End Enum
+End Namespace

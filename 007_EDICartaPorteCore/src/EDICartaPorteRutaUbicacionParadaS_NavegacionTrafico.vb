@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 ''' <summary>
 ''' Written as "Altura" or "Cabotaje"; an unset field holds Altura, value 0.
 ''' </summary>
@@ -14,3 +15,4 @@ Public Enum EDICartaPorteRutaUbicacionParadaS_NavegacionTrafico
     '''<remarks/>
     Cabotaje
 End Enum
+End Namespace

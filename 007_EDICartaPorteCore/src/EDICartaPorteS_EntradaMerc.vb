@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 ''' <summary>
 ''' Same members as EDICartaPorteS_SalidaMerc but a distinct type; unset means Entrada.
 ''' </summary>
@@ -14,3 +15,4 @@ Public Enum EDICartaPorteS_EntradaMerc
     '''<remarks/>
     Salida
 End Enum
+End Namespace

@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 ''' <summary>
 ''' Same members as EDICartaPorteS_EntradaMerc, separate type; an unset field holds Entrada.
 ''' </summary>
@@ -14,3 +15,4 @@ Public Enum EDICartaPorteS_SalidaMerc
     '''<remarks/>
     Salida
 End Enum
+End Namespace

@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 ''' <summary>
 ''' The accented "Sí" is the exact XML text; "Si" is rejected on read.
 ''' </summary>
@@ -14,3 +15,4 @@ Public Enum EDICartaPorteS_TranspInternac
     '''<remarks/>
     No
 End Enum
+End Namespace

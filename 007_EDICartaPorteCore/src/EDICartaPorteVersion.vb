@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 ''' <summary>
 ''' Only "2.0" reads back. Item20 is value 0, so an unset field holds "2.0".
 ''' </summary>
@@ -11,4 +12,8 @@ Public Enum EDICartaPorteVersion
     '''<remarks/>
     <System.Xml.Serialization.XmlEnumAttribute("2.0")>
     Item20
+    
+    <System.Xml.Serialization.XmlEnumAttribute("3.0")>
+    Item30
 End Enum
+End Namespace

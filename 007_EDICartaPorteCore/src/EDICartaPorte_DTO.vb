@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 
+Namespace EDICartaPorte30
 '''<remarks/>
 <System.SerializableAttribute(),  _
  System.CodeDom.Compiler.GeneratedCodeAttribute("xsd", "4.7.3081.0"),  _
@@ -618,3 +619,4 @@ Partial Public Class EDICartaPorteRutaTramoUnidadVehiculoRemolqueContenedorBarca
         End Set
     End Property
 End Class
+End Namespace
