@@ -19,13 +19,14 @@ namespace ImportCore.Loader
     public partial class LoaderDataSet
     {
         private static readonly string[] Meses = { "Enero", "Febrero", "Marzo", "Abril", "Mayo", "Junio", "Julio", "Agosto", "Septiembre", "Octubre", "Noviembre", "Diciembre" };
-        private readonly string ConnectionString;
+        private readonly CLS_LoaderQuerys Querys;
         private CLS_LoaderQuerys LoaderQuery;
         private DataSet dsAditionals;
 
+        /// <summary>Without a connection string the groupings come only from LoaderSettings.</summary>
         public LoaderDataSet(string connectionString)
         {
-            ConnectionString = connectionString;
+            if (!string.IsNullOrEmpty(connectionString)) Querys = new CLS_LoaderQuerys(connectionString);
         }
 
         public ImportMessagesDto ImportMessage { get; set; } = new ImportMessagesDto();
@@ -120,8 +121,8 @@ namespace ImportCore.Loader
                 dtUUIDsExistentes.Rows.Add(LoaderQuery.GetIdByUUID(uuid), uuid);
             }
             int agrupacion = LoaderSettings.Aroupings?.FirstOrDefault(a => a.Source == origen && string.Equals(a.TypeCFDI, tipo, StringComparison.OrdinalIgnoreCase))?.Id ?? 0;
-            if (agrupacion == 0 && LoaderQuery != null)
-                agrupacion = new CLS_LoaderQuerys(ConnectionString).GetAgrupacionSinClasificar(origen, tipo).Id;
+            if (agrupacion == 0 && Querys != null)
+                agrupacion = Querys.GetAgrupacionSinClasificar(origen, tipo).Id;
             if (agrupacion == 0)
                 throw new Exception(string.Format("No pude encontrar la agrupación 'Sin Clasificar' del Origen [{0}] del TipoComprobante [{1}]. Darla de alta en la configuracion de agrupaciones.", origen, tipo));
             DateTime timbrado = DateTime.Parse(tfd.GetAttribute("FechaTimbrado"));

@@ -165,8 +165,7 @@ namespace ImportCore.SQL
         }
         public AroupingsDto GetAgrupacionSinClasificar(string Source, string TypeCFDI)
         {
-            // TAB_ENC is an int, so it is formatted below as a number and not as a table name
-            // string.
+            // TAB_ENC is the book's header table name (dbMAESTRA), formatted below into FROM.
             DBConfBloqDto Bloq = GetBloq("gAgrupaciones");
             StringBuilder Consulta = new StringBuilder();
             Consulta.AppendLine("SELECT ");

@@ -7,9 +7,9 @@ namespace ImportCore.SQL
     public class DBConfBloqDto
     {
         public int CVE_BLOQ { get; set; }
-        public int DES_BLOQ { get; set; }
+        public string DES_BLOQ { get; set; }
         public int FOL_ACT { get; set; }
-        public int TAB_ENC { get; set; }
-        public int TAB_DET { get; set; }
+        public string TAB_ENC { get; set; }
+        public string TAB_DET { get; set; }
     }
 }
