@@ -7,14 +7,12 @@ using System.Text;
 using System;
 using System.Collections.Generic;
 using System.Web.Services;
-using CFDLib.Enumerations.Publicos;
 using CFDLib.Entities.Complementos;
 using CFDLib.Entities.ComercioExteriorConstruccion;
 using CFDLib.Entities.NotariosPublicosEntity;
 using CFDLib.Entities.Servicios_parciales_construccion;
 using CFDLib.Entities.INEConstruccion;
 using CFDLib;
-using CFDLib.DbCFDTableAdapters;
 using CFDLib.Entities.Complementos.Nomina12;
 using CFDLib.Entities.Complementos.RecepcionPagos;
 

@@ -1,6 +1,5 @@
 using System;
 using System.Text;
-using dravotro.ODBCutils;
 using System.Xml;
 using System.IO;
 using System.Net.Security;
@@ -8,16 +7,9 @@ using System.Security.Cryptography.X509Certificates;
 using Ionic.Zip;
 using CFDLib.Entities;
 using CFDLib.Entities.Retenciones;
-using CFDLib.SATWS2;
-using CFDLib.SATRecepcionDescargaWS;
 using lib_q;
 using DevExpress.XtraCharts;
-using CFDLib.Utilerias;
-using CFDLib.Clientes;
 using System.Data;
-using CFDLib.SATWSCancelacion;
-using CFDLib.Empleados;
-using CFDLib.Catalogos;
 
 namespace CFDLib
 {

@@ -1,5 +1,4 @@
 using CFDLib.Entities.Cfd33;
-using CFDLib.Entities.CartaPorte20;
 using System;
 using System.IO;
 using System.Linq;
@@ -13,7 +12,6 @@ using System.Xml.Serialization;
 using CFDLib.Entities.NotariosPublicosEntity;
 using CFDLib.Entities.Complementos;
 using CFDLib.Entities.Complementos.Nomina12;
-using Procnasa;
 using CFDLib.Enumerations;
 using DevExpress.XtraCharts;
 

@@ -1,6 +1,5 @@
 using CFDLib.Entities;
 using CFDLib.Entities.Cfd33;
-using CFDLib.Entities.Complemento.Nomina;
 using Ionic.Zip;
 using System;
 using System.Collections.Generic;

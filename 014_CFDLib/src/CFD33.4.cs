@@ -2,16 +2,11 @@ using System;
 using System.Collections.Generic;
 using CFDLib.Entities.Complementos.Nomina12;
 using CFDLib.Entities.Cfd33;
-using CFDLib.Entities.DatosHacienda;
-using CFDLib.Entities.Chequeroja;
-using CFDLib.Entities.IEDU;
 using CFDLib.Entities.ComercioExteriorConstruccion;
 using System.Text.RegularExpressions;
 using CFDLib.Entities.Servicios_parciales_construccion;
 using CFDLib.Entities.NotariosPublicosEntity;
-using CFDLib.Entities.Societario;
 using CFDLib.Entities.INEConstruccion;
-using CFDLib.Entities.SectorFinanciero;
 
 namespace CFDLib
 {

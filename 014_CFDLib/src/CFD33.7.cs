@@ -10,7 +10,6 @@ using Org.BouncyCastle.Crypto;
 
 using CFDLib.Entities;
 using CFDLib.Entities.Cfd33;
-using CFDLib.Entities.Structures;
 using DevExpress.XtraCharts;
 using DevExpress.Utils.Svg;
 

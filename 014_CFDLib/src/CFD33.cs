@@ -4,8 +4,6 @@ namespace CFDLib
     using CFDLib.Entities;
     using CFDLib.Entities.Cfd33;
     using Cryptography.Components;
-    using Cryptography.Entities;
-    using EvreraXmlSource;
     using System;
     using System.Collections.Generic;
 

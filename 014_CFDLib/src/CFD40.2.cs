@@ -11,18 +11,11 @@ using CFDLib.Entities.Cfd40;
 using System.Security.Cryptography.X509Certificates;
 using System.Xml.Schema;
 using System.Linq.Expressions;
-using Evrera;
-using CFDLib.Entities.DataSorurce;
-using CFDLib.Dictionaries;
 using DevExpress.XtraCharts;
 using DevExpress.XtraReports.UI;
 using DevExpress.Printing;
 using DevExpress.XtraPrinting;
 using DevExpress.XtraPrinting.BarCode;
-using ZXing.Common;
-using ZXing;
-using ZXing.QrCode;
-using ServiceReference;
 using System.ServiceModel;
 using System.ServiceModel.Configuration;
 using System.Drawing.Printing;
@@ -33,10 +26,7 @@ using Org.BouncyCastle.Crypto.Prng;
 using Org.BouncyCastle.Crypto.Signers;
 using Org.BouncyCastle.X509;
 using Org.BouncyCastle.Crypto.Parameters;
-using ICSharpCode.SharpZipLib.Zip;
 using System.Web.UI.WebControls;
-using SuiteWSCertificacion;
-using CFDLib.Dtos;
 namespace CFDLib
 {
     public partial class CFD40

@@ -15,7 +15,7 @@ namespace CFDLib
     public partial class CFD40
     {
         private CFDLib.DalvatixCFDIService.Service m_DalvatixCFDIService;
-        private List<String> _fields;
+        internal List<String> _fields;
 
         public CFD40()
         {

@@ -10,7 +10,6 @@ namespace CFDLib
 {
     public partial class CFD40
     {
-        DalvatixCFDIService.Service m_DalvatixCFDIService;
 
         public CFDLib.Entities.CfdEntity CertifyInvoiceWithSwSmarter(CFDLib.Entities.Cfd40.Comprobante Comprobante, CFDLib.Entities.CfdEntity cfd, CFDLib.Entities.ConfiguracionEntity Configuration, string UserName, string Password, bool EnProduccion, int IdLicencia, int IdProyecto)
         {

@@ -1,8 +1,5 @@
 using CFDLib.Entities.Cfd40;
 using Ionic.Zip;
-using Evrera.Services.SecurityServer.CryptData;
-using Evrera.Services.SecurityServer.Validacion;
-using Evrera.Services.SecurityServer.Validacion.Objetos;
 using System;
 using System.Net.NetworkInformation;
 using System.Xml;
@@ -32,7 +29,7 @@ namespace CFDLib
 
             return Contador;
         }
-        void CfdiWriteAttribute(Boolean GenerarCadena, XmlTextWriter writer, string name, string value)
+        internal void CfdiWriteAttribute(Boolean GenerarCadena, XmlTextWriter writer, string name, string value)
         {
             string Nombre, Valor;
 
@@ -53,7 +50,7 @@ namespace CFDLib
             }
         }
 
-        void CfdiWriteStartElement(Boolean GenerarCadena, System.Xml.XmlTextWriter writer, string name)
+        internal void CfdiWriteStartElement(Boolean GenerarCadena, System.Xml.XmlTextWriter writer, string name)
         {
             // Does nothing when building the signing string or when there is no writer.
             if (!GenerarCadena && writer != null)
@@ -62,7 +59,7 @@ namespace CFDLib
             }
         }
 
-        void CfdiWriteEndElement(Boolean GenerarCadena, System.Xml.XmlTextWriter writer)
+        internal void CfdiWriteEndElement(Boolean GenerarCadena, System.Xml.XmlTextWriter writer)
         {
             if (!GenerarCadena && writer != null)
             {

@@ -7,27 +7,19 @@ using System.Security.Cryptography;
 using System.Xml;
 using System.Xml.Xsl;
 using System.Net;
-using Procnasa.DocumentosElectronicos.ContratoOperaciones;
 using CFDLib.Entities.Cfd33;
-using CFDLib.PAC.WsFinkok.timbrado33;
 using CFDLib.Bussines;
 using CFDLib.CFDIInvoiceOne;
 using CFDLib.FacturakCFDIService;
 using CFDLib.Entities;
 using System.Net.Security;
-using TimbFisc;
 using System.ServiceModel;
 using System.Data;
-using LibCartaPorte10;
-using QRCoder;
-using SxConLetra;
 using DevExpress.XtraReports.Utils;
 using DevExpress.XtraReports.UI;
 using DevExpress.XtraCharts;
 using System.Linq.Expressions;
-using com.myfreshworks.smarterp;
 using CFDLib.PAC.WsSmarter.Dto;
-using CFDLib.PAC.WsSmarter.Response;
 
 namespace CFDLib
 {

@@ -1,13 +1,8 @@
-using CFDLib.CfdxHelpers;
 using CFDLib.Entities;
-using CFDLib.Responses;
 using Cryptography;
 using Ionic.Zip;
 using System.Xml;
 using CFDLib.Entities.Cfd40;
-using Procnasa.Lib;
-using CFDLib.Tool;
-using CFDLib.ComplementosPago10;
 
 namespace CFDLib
 {
@@ -17,7 +12,7 @@ namespace CFDLib
 		/// Returns 0 to 4, one per transport mode present. Complemento, CartaPorte20 and Mercancias
 		/// must not be null, or this throws.
 		/// </summary>
-		private int CantidadTransporte20(Entities.Cfd33.Comprobante comprobante)
+		internal int CantidadTransporte20(Entities.Cfd33.Comprobante comprobante)
 		{
 			int resultado = 0;
 

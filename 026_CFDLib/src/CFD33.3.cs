@@ -13,7 +13,7 @@ namespace CFDLib
     /// <summary>
     /// Checks a version 3.3 invoice object for required data before it is processed further.
     /// </summary>
-    public class CFD33
+    public partial class CFD33
     {
         /// <summary>
         /// Verifica que se los campos minimos

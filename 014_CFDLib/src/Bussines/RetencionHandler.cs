@@ -13,7 +13,6 @@ using static CFDLib.Entities.Retenciones.RetencionesEntity;
 using CFDLib.CFDIInvoiceOne;
 using System.Xml.Schema;
 using System.ServiceModel.Security;
-using Procnasa.Automatizador.PAC.CFDIEnviarProduccion;
 
 namespace CFDLib.Bussines
 {
