@@ -8,7 +8,6 @@ Imports System.Data.SqlClient
 Partial Public Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
 
-    Public Shared ReadOnly Property BookName As String
 
 #Region "Metodos Read"
 

@@ -20,11 +20,6 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Partial Class CLS_OperacionDAO
     Inherits CLS_BaseDataObject
 
-    ''' <summary>
-    ''' The BookName parameters of the methods below shadow this shared property. Inside them,
-    ''' BookName always means the argument.
-    ''' </summary>
-    Public Shared ReadOnly Property BookName As String
 
     ''' <summary>
     ''' This converts the header table's deDescuento column from int to float so discount

@@ -11,7 +11,6 @@ Partial Public Class CLS_OperacionDAO
 
 #Region " Propiedades Customizadas "
 
-    Public Shared ReadOnly Property BookName As String
 
 #End Region
 

@@ -10,7 +10,6 @@ Partial Public Class CLS_OperacionDAO
     ''' </summary>
     Private BookDataset As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset
 
-    Public Shared ReadOnly Property BookName As String
 
 #Region "CCE"
     ''' <summary>

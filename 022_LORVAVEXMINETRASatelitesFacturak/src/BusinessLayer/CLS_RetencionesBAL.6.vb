@@ -19,7 +19,6 @@ Imports LORVAVEX.PROCNASA.[GLOBAL]
 Namespace BusinessLayer
 Partial Public Class CLS_RetencionesBAL
 
-    Public Property ConnectionString As String
 
     ''' <summary>
     ''' Adds the "Emitir Retención" button to the Integrador main section, only when no button with

@@ -15,7 +15,6 @@ Imports LORVAVEX.PROCNASA.DataAccess
 Namespace BusinessLayer.Complementos
 Partial Public Class CLS_RecepcionPagosBAL
 
-    Public Property ConnectionString As String
 
     ''' <summary>
     ''' Runs the same checks and the same per-document mapping as GenerarPolizaPago_DorlaTix, but

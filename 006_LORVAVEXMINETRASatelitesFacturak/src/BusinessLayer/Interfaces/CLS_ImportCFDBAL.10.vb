@@ -476,6 +476,220 @@ Namespace BusinessLayer.Interfaces
             Return False
         End Function
 
+        ''' <summary>
+        ''' Any failure loading the configuration counts as disabled. The same holds for the two
+        ''' flag readers below.
+        ''' </summary>
+        Public Function IsEnabledValInternaNH() As Boolean
+            Try
+                Dim pCfg As CLS_TorlaTia_Info.GeneralConfig = CLS_TorlaTia_Info.LoadConfig()
+
+                If pCfg IsNot Nothing Then
+                    Return pCfg.EnableValInterna
+                End If
+            Catch
+                'Se usa el valor por defecto que es False
+            End Try
+            Return False
+        End Function
+
+        ''' <summary>
+        ''' Rewrites CfdRow's ResultMessage with a supplier-facing message chosen from file checks,
+        ''' the SAT result and the supplier's business rules. The row is changed in place.
+        ''' </summary>
+        Public Function ValInternaNH(ByRef CfdRow As DataRow) As Boolean
+            Dim ValidaNHEnabled As Boolean = False
+            Dim EnabledMM As Boolean = True
+            Dim EnabledFI As Boolean = False
+
+            Dim HasClientRuleMM As Boolean = False
+            Dim HasClientRuleFI As Boolean = False
+            Dim IsValidMM As Boolean = True
+            Dim IsValidFI As Boolean = True
+            Dim FilesError As Boolean = False
+            Dim PDFExists As Boolean = True
+            Try
+                ' When supplier responses are adjusted and FTP is active, a PDF with the same base
+                ' name as the XML must exist and be readable. Exit Function still runs the Finally
+                ' block, which sets the reason and deletes the FTP files.
+                If IsEnabledAdjustSupplierResponse() Then
+                    Dim pdfDir As String = System.IO.Path.GetDirectoryName(CfdRow.Item("CfdFileName").ToString)
+
+                    If ActivarFTP AndAlso Not String.IsNullOrWhiteSpace(pdfDir) Then
+                        Dim xmlName As String = IO.Path.GetFileNameWithoutExtension(CfdRow.Item("CfdFileName"))
+                        Dim pdfPath As String = String.Format("{0}.pdf", IO.Path.Combine(pdfDir, xmlName))
+
+                        PDFExists = IO.File.Exists(pdfPath)
+
+                        If PDFExists Then
+                            Try
+                                Try
+                                    ' The extracted text is discarded; only readability matters.
+                                    ' The second reader is tried only if the first throws, and
+                                    ' FILES_ERROR is set only when both fail.
+                                    LORVAVEX.PDFREADER.PdfReader.GetPdfText(pdfPath)
+                                Catch
+                                    CLS_PdfReader.GetPdfText(pdfPath)
+                                End Try
+                            Catch ex As Exception
+                                FilesError = True
+                            End Try
+
+                            If FilesError Then Exit Function
+                        Else
+                            PDFExists = False
+                            Exit Function
+                        End If
+                    End If
+                End If
+
+                If EnabledMM = True OrElse EnabledFI = True Then
+                    ValidaNHEnabled = IsEnabledValInternaNH()
+                End If
+
+                ' CBool on a DBNull or non-boolean IsValid throws. That error is rethrown wrapped
+                ' as a ValInternaNH error.
+                If CBool(CfdRow.Item("IsValid")) Then
+                    If ValidaNHEnabled AndAlso (EnabledMM = True OrElse EnabledFI = True) Then
+                        Dim xLoadedCfd = LoadComprobante2(CfdRow.Item("CFDXMLString"), CfdRow.Item("Version"))
+                        ' Only loaded documents whose tipoDeComprobante is 0 or 1 go through the
+                        ' business rules.
+                        If xLoadedCfd IsNot Nothing AndAlso (xLoadedCfd.tipoDeComprobante = 0 OrElse xLoadedCfd.tipoDeComprobante = 1) Then
+                            Dim xpath As String = IO.Path.GetDirectoryName(CfdRow.Item("CfdFileName"))
+                            Dim xfilename As String = IO.Path.GetFileNameWithoutExtension(CfdRow.Item("CfdFileName"))
+                            Dim xpdfpath As String = String.Format("{0}.pdf", IO.Path.Combine(xpath, xfilename))
+
+                            If IO.File.Exists(xpdfpath) Then
+                                Dim boProveedorBal As New CLS_SupplierBAL
+                                Dim gpFiltro As New CLS_SupplierInfo With {
+                                    .RFC = CfdRow("EmisorRFC").ToString
+                                }
+
+                                ' Only the first supplier found for the RFC is used. An
+                                ' unregistered RFC throws and stops the business-rule checks for
+                                ' this row.
+                                Dim varProveedor As List(Of CLS_SupplierInfo) = boProveedorBal.FindBy(gpFiltro)
+
+                                If varProveedor IsNot Nothing AndAlso varProveedor.Count > 0 Then
+                                    gpFiltro = varProveedor(0)
+                                Else
+                                    Throw New Exception(String.Format("Proveedor <{0}> No registrado en el sistema de validación. No es posible validar las reglas de negocio.", gpFiltro.RFC))
+                                End If
+
+                                If EnabledMM = True Then
+                                    If gpFiltro.ValInterna.Contains("MM") Then
+                                        ' MM passes when at least one account number is read from
+                                        ' the PDF. ValInterna then records the result against the
+                                        ' row's NUM_DOC.
+                                        IsValidMM = PdfGetAccountNumbers(xpdfpath).Count > 0
+                                        HasClientRuleMM = True
+                                        ValInterna(If(IsValidMM, "MM_VALIDO", "MM_NO_VALIDO"), CfdRow.Item("NUM_DOC"))
+
+                                    End If
+                                End If
+
+                                If EnabledFI = True Then
+                                    If gpFiltro.ValInterna.Contains("FI") Then
+
+                                        Dim CompaniaBal As New CLS_CompaniaBAL
+                                        Dim CompaniaInfo As CLS_CompaniaInfo = CompaniaBal.GetCompaniaInfo()
+                                        If CompaniaInfo IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(CompaniaInfo.RazonSocial) Then
+                                            IsValidFI = PdfContainRazonSocial(xpdfpath, CfdRow.Item(CompaniaInfo.RazonSocial.Trim).ToString)
+                                            HasClientRuleFI = True
+                                            ValInterna(If(IsValidFI, "FI_VALIDO", "FI_NO_VALIDO"), CfdRow.Item("NUM_DOC"))
+                                        End If
+                                    End If
+                                End If
+                            End If
+                        End If
+                    End If
+                End If
+            Catch ex As Exception
+                ' Errors whose message contains FILES_ERROR are absorbed and become that reason
+                ' code. Any other error is rethrown, but the Finally block still rewrites
+                ' ResultMessage and may delete the FTP files before it propagates.
+                FilesError = ex.Message.Contains("FILES_ERROR")
+
+                If Not FilesError Then
+                    Throw New Exception(String.Format("ValInternaNH: {0}", ex.Message))
+                End If
+            Finally
+                Dim ReasonCod As String = String.Empty
+                If FilesError Then
+                    ReasonCod = "FILES_ERROR"
+                End If
+
+                ' This check comes after FILES_ERROR, so a missing PDF takes precedence as the
+                ' reason.
+                If Not PDFExists Then
+                    ReasonCod = "PDF_NOT_EXISTS"
+                End If
+
+                If FilesError OrElse Not PDFExists Then
+                    Me.DeleteFtpFiles(CfdRow.Item("CfdFileName"), CfdRow.Item("EmisorRFC"))
+                End If
+
+                ' Classification from the SAT message happens only when a message exists and the
+                ' files were usable. Otherwise the FILES_ERROR or PDF_NOT_EXISTS reason set above
+                ' stands.
+                If (Not String.IsNullOrWhiteSpace(CfdRow.Item("ResultMessage").ToString()) AndAlso Not FilesError AndAlso PDFExists) Then
+                    Dim SATMessage As String = CfdRow.Item("ResultMessage").ToString().Trim
+
+                    If Not String.IsNullOrWhiteSpace(CfdRow.Item("IsValid").ToString()) AndAlso CBool(CfdRow.Item("IsValid")) = True Then
+                        If SATMessage.Contains("CANCELADO EN SAT") Then
+                            ReasonCod = "CANCELADO"
+                        End If
+
+                        Dim pattern As Regex = New Regex("SHA\d+")
+
+                        ' This test runs after the cancellation test, so a message matching SHA
+                        ' followed by digits ends as VALIDO even if it also says CANCELADO EN SAT.
+                        ' A valid row matching neither leaves ReasonCod empty, and its message is
+                        ' then not rewritten.
+                        If pattern.IsMatch(SATMessage.Trim) Then
+                            ReasonCod = "VALIDO"
+                        End If
+                    Else
+                        ReasonCod = "NO_VALIDO"
+                    End If
+
+                End If
+
+                If IsEnabledAdjustSupplierResponse() Then
+                    Select Case ReasonCod
+                        Case "VALIDO"
+                            CfdRow.Item("ResultMessage") = "Su factura ha sido recibida y está aceptada: cumple con validación fiscal."
+                        Case "NO_VALIDO"
+                            CfdRow.Item("ResultMessage") = "Su factura ha sido recibida pero está rechazada. Razón: No cumple con validación fiscal. Favor de validarlo en portal SAT y enviarla nuevamente."
+                        Case "CANCELADO"
+                            CfdRow.Item("ResultMessage") = "Su factura ha sido recibida pero está cancelada ante el SAT."
+                        Case "FILES_ERROR"
+                            CfdRow.Item("ResultMessage") = "Su Factura ha sido recibida pero está rechazada. Razón: Los archivos están dañados."
+                        Case "PDF_NOT_EXISTS"
+                            CfdRow.Item("ResultMessage") = "Su factura ha sido recibida pero está rechazada. Razón: Nombre de archivo PDF y XML son diferentes. Favor de corregir y enviarla nuevamente."
+
+                    End Select
+                End If
+
+                ' For a VALIDO row checked against the MM rule, this message replaces the VALIDO
+                ' text set above. A failure also removes the FTP copies of the files.
+                If ValidaNHEnabled Then
+                    If ReasonCod = "VALIDO" Then
+                        If EnabledMM AndAlso HasClientRuleMM Then
+                            If IsValidMM Then
+                                CfdRow.Item("ResultMessage") = "Su factura ha sido recibida y está aceptada: cumple con validación fiscal y con regla de negocio: 10 dígitos de la orden de compra."
+                            Else
+                                CfdRow.Item("ResultMessage") = "Su factura ha sido recibida pero está rechazada. Razón: No cumple con regla de negocio 10 dígitos de orden de compra. Favor de corregir y enviarla nuevamente."
+                                Me.DeleteFtpFiles(CfdRow.Item("CfdFileName"), CfdRow.Item("EmisorRFC"))
+                            End If
+                        End If
+                    End If
+                End If
+
+            End Try
+
+        End Function
+
         Public Function IsEnabledAdjustSupplierResponse() As Boolean
             Try
                 Dim config = CLS_TorlaTia_Info.LoadConfig()

@@ -24,8 +24,6 @@ Imports System.Net.Mail
 Namespace BusinessLayer.Interfaces
 Partial Public Class CLS_ImportCFDBALVilla
 #Region " Properties "
-    Public Property ImportCFDXMLTable As DataTable
-    Public Property ConnectionString As String
 #End Region
 
 #Region "Interface Methods"

@@ -605,6 +605,177 @@ Namespace BusinessLayer.Procesos
 
         End Function
 
+
+        ''' <summary>
+        ''' Inserta el cargo de la cta devengar de la Orden Compra
+        ''' </summary>
+        Private Function InsertaPagoFacturaCxC_CargoCtaDevengarOrden(ByVal CveCtaDevengar As String, ByVal MontoPagoTotal As Double, ByVal NumFacturaEncPol As String, ByVal SerieFacturaEncPol As String, ByVal FechaPoliza As Date, ByVal FolioPoliza As Long, ByVal IdCapturaContable As Integer, Optional ByVal EsCancelacion As Boolean = False, Optional ByVal ConceptoServicio As String = "", Optional ByVal NumMovimiento As Integer = 0) As CLS_PolizaInfo
+
+            Try
+
+                Dim mclsPoliza As New CLS_PolizaInfo()
+                With mclsPoliza
+                    .CveBusqueda1 = "PAGO"
+                    .CveBusqueda2 = "PAGO"
+                    If EsCancelacion Then
+                        .CveBusqueda1 = "CAN"
+                        .CveBusqueda2 = "CAN"
+                    End If
+                    .Estatus = "P"
+                    .CveCtaContable = CveCtaDevengar
+                    .CveDepartamento = "50"
+                    .EstatusDet = 0
+                    Dim mclsCta As New CLS_CuentaContableBAL()
+                    Dim mclsCtaInfo As CLS_CuentaContableInfo = mclsCta.GetCuentaInfo(CveCtaDevengar)
+                    .DescripCuenta = mclsCtaInfo.Descripcion
+
+                    .ReferenciaMovto = "ORDEN CTA. DEVENGAR CXC/ #Cuenta Devengar:: " & CveCtaDevengar
+                    If EsCancelacion = True Then .ReferenciaMovto = "CANC ORDEN CTA. DEVENGAR CXC #Cuenta Devengar:: " & CveCtaDevengar
+                    .FechaPoliza = FechaPoliza
+                    If EsCancelacion = True Then .FechaPoliza = Now.Date
+                    .FechaMovto = Now
+                    .FolioPoliza = FolioPoliza
+                    .NumPoliza = NumFacturaEncPol
+                    .IdCapturaContable = IdCapturaContable
+                    ' Zero or negative means "not given" and becomes movement 1.
+                    .NumMovimiento = If(NumMovimiento > 0, NumMovimiento, 1)
+                    ' A blank service concept leaves CopaConceptoServicio untouched.
+                    If Not String.IsNullOrWhiteSpace(ConceptoServicio) Then
+                        .CopaConceptoServicio = ConceptoServicio
+                    End If
+
+                    ' On cancellation the amount is credited exactly as received, with no sign check.
+                    ' Only the payment path moves a negative amount to the credit side as its absolute
+                    ' value, e.g. -300 credits 300.
+                    If EsCancelacion Then
+                        .Cargo = 0.0#
+                        .Credito = MontoPagoTotal
+                    Else
+                        If MontoPagoTotal < 0 Then
+                            .Cargo = 0.0#
+                            .Credito = (MontoPagoTotal * -1)
+                        Else
+                            .Cargo = MontoPagoTotal
+                            .Credito = 0.0#
+                        End If
+                    End If
+
+                    ' This builder has no invoice number parameter, so the reference uses the policy
+                    ' number and series.
+                    .NumReferencia = NumFacturaEncPol
+                    .SerieReferencia = SerieFacturaEncPol
+
+                    .ReferPoliza = ""
+                    .MesProceso = DateAndTime.Month(FechaPoliza)
+                    .AnioProceso = DateAndTime.Year(FechaPoliza)
+                End With
+
+                Return mclsPoliza
+
+            Catch ex As Exception
+                Throw ex
+            End Try
+
+        End Function
+
+        ''' <summary>
+        ''' Inserta el abono de la cta de ingreso de la Orden Compra
+        ''' </summary>
+        Private Function InsertaPagoFacturaCxC_CreditoIngresoORDEN(ByVal UUIDxml As String, ByVal CveCtaProd As String, ByVal NumFactura As String, ByVal CantidadAbonar As Double, ByVal NumFacturaEncPol As String, ByVal SerieFactura As String, ByVal Moneda As String, ByVal Paridad As Double, ByVal FechaPoliza As Date, ByVal FolioPoliza As Long, ByVal IdCapturaContable As Integer, Optional ByVal EsCancelacion As Boolean = False, Optional ByVal OperBookId As Integer = 0, Optional ByVal ConceptoServicio As String = "", Optional ByVal CveDepartamentoContable As String = "", Optional ByVal NumMovimiento As Integer = 0) As CLS_PolizaInfo
+
+            Try
+
+                Dim mclsPoliza As New CLS_PolizaInfo()
+                ' Single quotes are doubled so the key stays a literal inside the filter expression. A
+                ' Nothing key searches for an empty Clave.
+                Dim mclsProd As New CLS_BookDataset("eProduct", String.Format("Clave = '{0}'", If(CveCtaProd, "").Replace("'", "''")))
+                ' A product missing from eProduct stops the whole line rather than posting to an
+                ' unknown account.
+                If mclsProd.HeaderTable Is Nothing OrElse mclsProd.HeaderTable.Rows.Count <= 0 Then
+                    Throw New Exception(String.Format("No fue posible encontrar el producto con clave [{0}] en eProduct.", CveCtaProd))
+                End If
+                Dim CveCtaProducto As String = mclsProd.HeaderTable.Rows(0)("CveCtaContable").ToString().Trim()
+                ' An empty or DBNull product department leaves the caller's department in place;
+                ' ToString turns DBNull into an empty string.
+                If Not String.IsNullOrEmpty(mclsProd.HeaderTable.Rows(0)("CveDeptoContable").ToString.Trim) Then
+                    CveDepartamentoContable = mclsProd.HeaderTable.Rows(0)("CveDeptoContable").ToString().Trim()
+                End If
+
+                'PONGO LA CTA.DEVENGAR COMO CTA DE PRODUCTO.
+                If Not String.IsNullOrWhiteSpace(CveCtaProducto) Then
+                    ' Replaces the first character of the product's account key with "7" to post to
+                    ' the accrual account, e.g. "4010-001" becomes "7010-001". A one-character key
+                    ' becomes just "7", and a blank key is left blank.
+                    CveCtaProducto = String.Format("7{0}", CveCtaProducto.Substring(1, CveCtaProducto.Length - 1))
+                End If
+
+                mclsPoliza.CveBusqueda1 = "PAGO"
+                mclsPoliza.CveBusqueda2 = "PAGO"
+                If EsCancelacion Then
+                    mclsPoliza.CveBusqueda1 = "CAN"
+                    mclsPoliza.CveBusqueda2 = "CAN"
+                End If
+                mclsPoliza.Estatus = "P"
+                ' The account description comes from the rewritten "7" account, not from the product's
+                ' own account.
+                mclsPoliza.CveCtaContable = CveCtaProducto
+                mclsPoliza.CveDepartamento = If(Not String.IsNullOrWhiteSpace(CveDepartamentoContable), CveDepartamentoContable, If(IsDBNull(mclsProd.HeaderTable.Rows(0)("CveDeptoContable")) OrElse String.IsNullOrWhiteSpace(mclsProd.HeaderTable.Rows(0)("CveDeptoContable")), "50", mclsProd.HeaderTable.Rows(0)("CveDeptoContable").ToString().Trim()))
+                mclsPoliza.EstatusDet = 0
+                Dim mclsCta As New CLS_CuentaContableBAL()
+                Dim mclsCtaInfo As CLS_CuentaContableInfo = mclsCta.GetCuentaInfo(CveCtaProducto)
+
+                mclsPoliza.DescripCuenta = mclsCtaInfo.Descripcion
+                mclsPoliza.ReferenciaMovto = "INGRESO CTA. ORDEN CXC FACTURA/" & SerieFactura & NumFactura & " #Cuenta Prod:: " & CveCtaProducto
+                If EsCancelacion Then mclsPoliza.ReferenciaMovto = "CANC INGRESO CTA. ORDEN CXC FACTURA/" & SerieFactura & NumFactura & " #Cuenta Prod:: " & CveCtaProducto
+                mclsPoliza.FechaPoliza = FechaPoliza
+                If EsCancelacion = True Then mclsPoliza.FechaPoliza = Now.Date
+                mclsPoliza.FechaMovto = Now
+                mclsPoliza.FolioPoliza = FolioPoliza
+                mclsPoliza.NumPoliza = NumFacturaEncPol
+                mclsPoliza.IdCapturaContable = IdCapturaContable
+                ' Zero or negative means "not given" and becomes movement 1.
+                mclsPoliza.NumMovimiento = If(NumMovimiento > 0, NumMovimiento, 1)
+                If Not String.IsNullOrWhiteSpace(ConceptoServicio) Then
+                    mclsPoliza.CopaConceptoServicio = ConceptoServicio
+                End If
+
+                ' Mirror of the accrual debit. Cancellation debits CantidadAbonar as received. A
+                ' payment with a negative amount becomes a debit of its absolute value instead of a
+                ' credit.
+                If EsCancelacion Then
+                    mclsPoliza.Cargo = CantidadAbonar
+                    mclsPoliza.Credito = 0.0#
+                Else
+                    If CantidadAbonar < 0 Then
+                        mclsPoliza.Cargo = (CantidadAbonar * -1)
+                        mclsPoliza.Credito = 0.0#
+                    Else
+                        mclsPoliza.Cargo = 0.0#
+                        mclsPoliza.Credito = CantidadAbonar
+                    End If
+                End If
+
+                mclsPoliza.Moneda = Moneda
+                mclsPoliza.Paridad = Paridad
+                mclsPoliza.NumReferencia = NumFactura
+                mclsPoliza.SerieReferencia = SerieFactura
+                mclsPoliza.TipoMovimiento = "P"
+
+                mclsPoliza.ReferPoliza = ""
+
+                mclsPoliza.MesProceso = DateAndTime.Month(FechaPoliza)
+                mclsPoliza.AnioProceso = DateAndTime.Year(FechaPoliza)
+                ' UUIDxml must not be Nothing; calling ToString on it would throw
+                ' NullReferenceException.
+                mclsPoliza.UUIDxml = UUIDxml.ToString()
+                Return mclsPoliza
+
+            Catch ex As Exception
+                Throw ex
+            End Try
+
+        End Function
+
     End Class
 
 
