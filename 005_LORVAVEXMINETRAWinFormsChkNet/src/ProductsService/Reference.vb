@@ -488,6 +488,8 @@ Namespace ProductsService
                 Me.versionField = value
             End Set
         End Property
+
+        Public Property Replace As Boolean
     End Class
     
     ''' <summary>
