@@ -18,5 +18,12 @@ Namespace My
                 Return CStr(Me("CHK_NETWinForms_v5_1_ProductsService_Service"))
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSetting(), Global.System.Configuration.DefaultSettingValue("http://127.0.0.1/ZalrevikService/Service.svc")>
+        Public ReadOnly Property CHK_NETWinForms_ZalrevikService_Service As String
+            Get
+                Return CStr(Me("CHK_NETWinForms_ZalrevikService_Service"))
+            End Get
+        End Property
     End Class
 End Namespace

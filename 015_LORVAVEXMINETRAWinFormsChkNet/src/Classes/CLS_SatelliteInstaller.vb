@@ -311,7 +311,7 @@ Public Class CLS_SatelliteInstaller
                 backupDatabase = False
             End If
             If OnlyUpdateDlls Then backupDatabase = False
-            If Not doBackup Then
+            If Not doBackup OrElse Not backupDatabase Then
                 backupDatabase = False
             Else
                 backupDatabase = True
@@ -382,7 +382,7 @@ Public Class CLS_SatelliteInstaller
                 backupDatabase = False
             End If
             If OnlyUpdateDlls Then backupDatabase = False
-            If Not doBackup Then
+            If Not doBackup OrElse Not backupDatabase Then
                 backupDatabase = False
             Else
                 backupDatabase = True
