@@ -7,5 +7,12 @@ Namespace LORVAVEX.PROCNASA
         Public Property gUsuario As Classes.CLS_USUARIO
         Public Property SateliteProductName As String
         Public Property SateliteProductVersion As String
+        Public Property Customization As CLS_Customization
+
+        ''' <summary>Indexes of the Facturak user permissions in CLS_ELEMENTO.Permisos.</summary>
+        Public Enum eFXPermisos
+            USUARIO_TODAS_SUCURSALES = 0
+            USUARIO_ES_PREFACTURISTA = 8
+        End Enum
     End Module
 End Namespace
