@@ -1,0 +1,9 @@
+' Stand-in for DevExpress.XtraEditors.Repository.RepositoryItemGridLookUpEdit: a look-up whose drop-down is a grid view.
+Namespace DevExpress.XtraEditors.Repository
+    Public Class RepositoryItemGridLookUpEdit
+        Inherits RepositoryItemLookUpEditBase
+
+        Public Property View As New DevExpress.XtraGrid.Views.Grid.GridView()
+        Public Property PopupView As DevExpress.XtraGrid.Views.Base.ColumnView
+    End Class
+End Namespace

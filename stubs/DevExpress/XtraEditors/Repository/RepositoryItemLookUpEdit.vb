@@ -1,0 +1,17 @@
+' Stand-in for DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit: settings and drop-down columns of a look-up.
+Namespace DevExpress.XtraEditors.Repository
+    Public Class RepositoryItemLookUpEdit
+        Inherits RepositoryItemLookUpEditBase
+
+        Public ReadOnly Property Columns As New Controls.LookUpColumnInfoCollection()
+
+        Public Sub PopulateColumns()
+            Columns.Clear()
+            Dim l = Rows()
+            If l.Count = 0 Then Return
+            For Each p As System.ComponentModel.PropertyDescriptor In System.ComponentModel.TypeDescriptor.GetProperties(l(0))
+                Columns.Add(New Controls.LookUpColumnInfo(p.Name))
+            Next
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,12 @@
+' Stand-in for DevExpress.XtraEditors.Repository.RepositoryItemRadioGroup: the choices of a radio group.
+Namespace DevExpress.XtraEditors.Repository
+    Public Class RepositoryItemRadioGroup
+        Inherits RepositoryItem
+
+        Public ReadOnly Property Items As New Controls.RadioGroupItemCollection()
+        Public Property Columns As Integer
+        Public Property ItemsLayout As Object
+        Public Property GlyphAlignment As DevExpress.Utils.HorzAlignment
+        Public Property EnableFocusRect As Boolean
+    End Class
+End Namespace
