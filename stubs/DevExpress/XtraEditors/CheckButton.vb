@@ -1,0 +1,16 @@
+' Stand-in for DevExpress.XtraEditors.CheckButton: a button that stays pressed (Checked) until clicked again.
+Namespace DevExpress.XtraEditors
+    Public Class CheckButton
+        Inherits CheckBox
+
+        Public ReadOnly Property Appearance2 As Object = New OptionBag()
+        Public ReadOnly Property ImageOptions As Object = New OptionBag()
+        Public Property GroupIndex As Integer = -1
+        Public Property AllowAllUnchecked As Boolean = True
+
+        Public Sub New()
+            MyBase.Appearance = System.Windows.Forms.Appearance.Button
+            TextAlign = ContentAlignment.MiddleCenter
+        End Sub
+    End Class
+End Namespace

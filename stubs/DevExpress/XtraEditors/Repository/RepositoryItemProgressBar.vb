@@ -1,0 +1,17 @@
+' Stand-in for DevExpress.XtraEditors.Repository.RepositoryItemProgressBar: range and step of a progress bar.
+Namespace DevExpress.XtraEditors.Repository
+    Public Class RepositoryItemProgressBar
+        Inherits RepositoryItem
+
+        Public Property Minimum As Integer
+        Public Property Maximum As Integer = 100
+        Public Property [Step] As Integer = 10
+        Public Property ShowTitle As Boolean
+        Public Property PercentView As Boolean = True
+        Public Property ProgressViewStyle As Controls.ProgressViewStyle
+        Public Property ProgressKind As Object
+        Public Property StartColor As Color
+        Public Property EndColor As Color
+        Public Property FlowAnimationEnabled As Boolean
+    End Class
+End Namespace
