@@ -53,6 +53,26 @@ Namespace DevExpress.XtraEditors.Repository
             OnChanged()
         End Sub
 
+        ''' <summary>Takes the settings of another item of the same kind (a bar editor's Edit).</summary>
+        Friend Sub CopyFrom(other As RepositoryItem)
+            If other Is Nothing OrElse Not Me.GetType().IsAssignableFrom(other.GetType()) Then Return
+            For Each p In Me.GetType().GetProperties().Where(Function(x) x.CanRead AndAlso x.CanWrite AndAlso x.GetIndexParameters().Length = 0)
+                p.SetValue(Me, p.GetValue(other))
+            Next
+            For Each f In {"Items", "Buttons", "Columns"}
+                Dim p = Me.GetType().GetProperty(f)
+                If p IsNot Nothing AndAlso Not p.CanWrite Then
+                    Dim mine = TryCast(p.GetValue(Me), IList), theirs = TryCast(p.GetValue(other), IList)
+                    If mine IsNot Nothing AndAlso theirs IsNot Nothing Then
+                        mine.Clear()
+                        For Each x In theirs : mine.Add(x) : Next
+                    End If
+                End If
+            Next
+            AddHandler other.Changed, Sub() CopyFrom(other)
+            OnChanged()
+        End Sub
+
         Public Sub BeginUpdate()
         End Sub
 
