@@ -1,0 +1,10 @@
+' Stand-in for DevExpress.XtraLayout.SplitterItem: a layout cell without a control (space, line or splitter).
+Namespace DevExpress.XtraLayout
+    Public Class SplitterItem
+        Inherits BaseLayoutItem
+
+        Public Sub New()
+            TextVisible = False
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,9 @@
+' Stand-in for DevExpress.XtraLayout.TextAlignModeItem.
+Namespace DevExpress.XtraLayout
+    Public Enum TextAlignModeItem
+        UseParentOptions
+        AutoSize
+        CustomSize
+        AutoSizeInGroups
+    End Enum
+End Namespace
