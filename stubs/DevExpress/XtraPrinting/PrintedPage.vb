@@ -17,6 +17,20 @@ Namespace DevExpress.XtraPrinting
             Boxes.Add(New Box With {.Bounds = bounds, .Text = If(text, ""), .Font = If(font, SystemFonts.DefaultFont), .Align = align})
         End Sub
 
+        ''' <summary>A window showing the pages one under the other.</summary>
+        Public Shared Function PreviewForm(pages As IEnumerable(Of PrintedPage), title As String) As Form
+            Dim f As New Form With {.Text = title, .Width = 900, .Height = 700, .StartPosition = FormStartPosition.CenterScreen}
+            Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .BackColor = Color.Gray}
+            For Each p In pages
+                Dim page = p
+                Dim box As New PictureBox With {.Size = New Size(CInt(p.Size.Width * 0.96F), CInt(p.Size.Height * 0.96F)), .Margin = New Padding(10)}
+                AddHandler box.Paint, Sub(s, e) page.Draw(e.Graphics, 0.96F)
+                flow.Controls.Add(box)
+            Next
+            f.Controls.Add(flow)
+            Return f
+        End Function
+
         ''' <summary>Draws the page on a graphics surface (preview and printing).</summary>
         Public Sub Draw(g As Graphics, scale As Single)
             g.Clear(Color.White)

@@ -16,17 +16,7 @@ Namespace DevExpress.XtraReports.UI
         End Function
 
         Private Function CreatePreview(report As XtraReport) As Form
-            Dim pages = report.CreatePages()
-            Dim f As New Form With {.Text = If(report.DisplayName, report.Name), .Width = 900, .Height = 700, .StartPosition = FormStartPosition.CenterScreen}
-            Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .BackColor = Color.Gray}
-            For Each p In pages
-                Dim page = p
-                Dim box As New PictureBox With {.Size = New Size(CInt(p.Size.Width * 0.96F), CInt(p.Size.Height * 0.96F)), .Margin = New Padding(10)}
-                AddHandler box.Paint, Sub(s, e) page.Draw(e.Graphics, 0.96F)
-                flow.Controls.Add(box)
-            Next
-            f.Controls.Add(flow)
-            Return f
+            Return DevExpress.XtraPrinting.PrintedPage.PreviewForm(report.CreatePages(), If(report.DisplayName, report.Name))
         End Function
     End Module
 End Namespace

@@ -417,16 +417,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Public Overrides Sub ShowPrintPreview()
             Dim t = Table()
-            Dim pages = TableExport.Pages(t.Header, t.Rows)
-            Using f As New Form With {.Text = ViewCaption, .Width = 900, .Height = 700, .StartPosition = FormStartPosition.CenterScreen}
-                Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .BackColor = Color.Gray}
-                For Each p In pages
-                    Dim page = p
-                    Dim box As New PictureBox With {.Size = New Size(CInt(p.Size.Width * 0.96F), CInt(p.Size.Height * 0.96F)), .Margin = New Padding(10)}
-                    AddHandler box.Paint, Sub(s, e) page.Draw(e.Graphics, 0.96F)
-                    flow.Controls.Add(box)
-                Next
-                f.Controls.Add(flow)
+            Using f = PrintedPage.PreviewForm(TableExport.Pages(t.Header, t.Rows), ViewCaption)
                 f.ShowDialog()
             End Using
         End Sub

@@ -1,0 +1,49 @@
+' Stand-in for DevExpress.XtraEditors.CheckedListBoxControl: a checked list box; items may be CheckedListBoxItems or
+' come from DataSource (DisplayMember/ValueMember).
+Imports DevExpress.XtraEditors.Controls
+
+Namespace DevExpress.XtraEditors
+    Public Class CheckedListBoxControl
+        Inherits CheckedListBox
+
+        Public ReadOnly Property Appearance As Object = New OptionBag()
+        Public ReadOnly Property LookAndFeel As Object = New OptionBag()
+
+        Public Sub New()
+            CheckOnClick = True
+        End Sub
+
+        Protected Overrides Sub OnItemCheck(ice As ItemCheckEventArgs)
+            MyBase.OnItemCheck(ice)
+            Dim it = TryCast(Items(ice.Index), CheckedListBoxItem)
+            If it IsNot Nothing Then it.CheckState = ice.NewValue
+        End Sub
+
+        Public Function GetItemValue(index As Integer) As Object
+            Dim it = Items(index)
+            If TypeOf it Is CheckedListBoxItem Then Return CType(it, CheckedListBoxItem).Value
+            If Not String.IsNullOrEmpty(ValueMember) Then Return FilterItemOnProperty(it, ValueMember)
+            Return it
+        End Function
+
+        Public Sub CheckAll()
+            For i = 0 To Items.Count - 1
+                SetItemChecked(i, True)
+            Next
+        End Sub
+
+        Public Sub UnCheckAll()
+            For i = 0 To Items.Count - 1
+                SetItemChecked(i, False)
+            Next
+        End Sub
+
+        Protected Overrides Sub OnCreateControl()
+            MyBase.OnCreateControl()
+            For i = 0 To Items.Count - 1
+                Dim it = TryCast(Items(i), CheckedListBoxItem)
+                If it IsNot Nothing Then SetItemCheckState(i, it.CheckState)
+            Next
+        End Sub
+    End Class
+End Namespace

@@ -1,0 +1,12 @@
+' Stand-in for DevExpress.XtraGrid.Views.BandedGrid.BandedGridView: a grid view whose columns sit under bands;
+' its columns are shown as the grid's columns.
+Namespace DevExpress.XtraGrid.Views.BandedGrid
+    Public Class BandedGridView
+        Inherits DevExpress.XtraGrid.Views.Grid.GridView
+
+        Public ReadOnly Property Bands As New GridBandCollection()
+        Public ReadOnly Property OptionsBand As Object = New OptionBag()
+        Public ReadOnly Property AppearanceBandPanel As Object = New OptionBag()
+        Public Property BandPanelRowHeight As Integer = -1
+    End Class
+End Namespace

@@ -1,0 +1,6 @@
+' Stand-in for DevExpress.XtraGrid.Views.Layout.LayoutViewCard: the template layout of a card (held only).
+Namespace DevExpress.XtraGrid.Views.Layout
+    Public Class LayoutViewCard
+        Inherits DevExpress.XtraLayout.LayoutControlGroup
+    End Class
+End Namespace
