@@ -37,6 +37,8 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Event Click As EventHandler
         Public Event KeyDown As KeyEventHandler
         Public Event ShowingEditor As CancelEventHandler
+        Public Event ShownEditor As EventHandler
+        Public ReadOnly Property ActiveEditor As DevExpress.XtraEditors.BaseEdit
 
         Public Sub New()
             Columns = New GridColumnCollection(Me)
@@ -68,6 +70,12 @@ Namespace DevExpress.XtraGrid.Views.Base
                                                 Dim c As New CancelEventArgs()
                                                 RaiseEvent ShowingEditor(Me, c)
                                                 e.Cancel = c.Cancel
+                                                If c.Cancel Then Return
+                                                ' The cell's editor: a handler may make it read-only.
+                                                _ActiveEditor = New DevExpress.XtraEditors.TextEdit()
+                                                _ActiveEditor.EditValue = g.CurrentCell?.Value
+                                                RaiseEvent ShownEditor(Me, EventArgs.Empty)
+                                                e.Cancel = _ActiveEditor.Properties.ReadOnly
                                             End Sub
                 AddHandler g.CurrentCellDirtyStateChanged, Sub() If TypeOf g.CurrentCell Is DataGridViewCheckBoxCell Then g.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 AddHandler g.DataError, Sub(s, e) e.ThrowException = False

@@ -12,5 +12,21 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public ReadOnly Property OptionsSingleRecordMode As Object = New OptionBag()
         Public ReadOnly Property OptionsCarouselMode As Object = New OptionBag()
         Public ReadOnly Property OptionsHeaderPanel As Object = New OptionBag()
+        Public Event CustomCardStyle As EventHandler(Of Events.LayoutViewCardStyleEventArgs)
+
+        Friend Overrides Sub BuildGridColumns(g As DataGridView)
+            Dim first = Grid IsNot g
+            MyBase.BuildGridColumns(g)
+            If first Then AddHandler g.RowPrePaint, AddressOf OnRowPrePaint
+        End Sub
+
+        ' The card colours asked for apply to the record's row.
+        Private Sub OnRowPrePaint(sender As Object, e As DataGridViewRowPrePaintEventArgs)
+            Dim a As New DevExpress.Utils.AppearanceObject()
+            RaiseEvent CustomCardStyle(Me, New Events.LayoutViewCardStyleEventArgs(e.RowIndex, a))
+            Dim back = If(a.BackColor <> Color.Empty, a.BackColor, If(a.BorderColor <> Color.Empty AndAlso a.BorderColor <> Color.Transparent, ControlPaint.LightLight(a.BorderColor), Color.Empty))
+            If back <> Color.Empty Then Grid.Rows(e.RowIndex).DefaultCellStyle.BackColor = back
+            If a.ForeColor <> Color.Empty Then Grid.Rows(e.RowIndex).DefaultCellStyle.ForeColor = a.ForeColor
+        End Sub
     End Class
 End Namespace
