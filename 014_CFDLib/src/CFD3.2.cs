@@ -46,7 +46,7 @@ namespace CFDLib
 
 					using (CFDIEdicom.CFDiService cfdiService = new CFDIEdicom.CFDiService())
 					{
-						ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(this.OnValidateCertificate);
+						ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(OnValidateCertificate);
 
 						byte[] bCFDSigned = null; //<- factura certificada y comprimida
 
@@ -413,7 +413,7 @@ namespace CFDLib
 
 				using (CFDLib.CFDIInvoiceOne.TimbreCFDI timbrador = new CFDLib.CFDIInvoiceOne.TimbreCFDI())
 				{
-					ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(this.OnValidateCertificate);
+					ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(OnValidateCertificate);
 
 					CFDLib.CFDIInvoiceOne.IOAcuseTimbradoCfdi acuseTimbrado = null;
 
@@ -503,7 +503,7 @@ namespace CFDLib
 
 					using (CFDIEdicom.CFDiService cfdiService = new CFDIEdicom.CFDiService())
 					{
-						ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(this.OnValidateCertificate);
+						ServicePointManager.ServerCertificateValidationCallback = new RemoteCertificateValidationCallback(OnValidateCertificate);
 
 						byte[] bCFDSigned = null; //<- factura certificada y comprimida
 

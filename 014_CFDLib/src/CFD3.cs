@@ -11,7 +11,6 @@ using Cryptography.Components;
 using CFDLib.CFDIInvoiceOne;
 using CFDLib.CFDIKonesh;
 using Ionic.Zip;
-using LORVAVEX.EVRERA.BaseClasses;
 using LORVAVEX.EVRERA.BusinessLayer;
 using CFDLib.CFDISolucionFactible;
 using CFDLib.CFDIEdicom;
@@ -20,7 +19,7 @@ namespace CFDLib
 {
     public partial class CFD3
     {
-        private FacturakCFDIService.Service m_FacturakCFDIService;
+        private DalvatixCFDIService.Service m_DalvatixCFDIService;
         public CFD3()
         {
         }

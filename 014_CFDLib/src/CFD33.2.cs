@@ -12,6 +12,10 @@ using System.Xml.Serialization;
 using CFDLib.Entities.NotariosPublicosEntity;
 using CFDLib.Entities.Complementos;
 using CFDLib.Entities.Complementos.Nomina12;
+using NominaEntity = CFDLib.Entities.Complementos.Nomina12.NominaEntity;
+using PercepcionEntity = CFDLib.Entities.Complementos.Nomina12.PercepcionEntity;
+using DeduccionEntity = CFDLib.Entities.Complementos.Nomina12.DeduccionEntity;
+using IncapacidadEntity = CFDLib.Entities.Complementos.Nomina12.IncapacidadEntity;
 using CFDLib.Enumerations;
 using DevExpress.XtraCharts;
 
@@ -3100,7 +3104,7 @@ namespace CFDLib
                                 {
                                     writer.WriteStartElement("cce11:Mercancias");
 
-                                    foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_Mercancia m in ce.Mercancias)
+                                    foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_Mercancia merc in ce.Mercancias)
                                     {
                                         writer.WriteStartElement("cce11:Mercancia");
 
@@ -3108,45 +3112,45 @@ namespace CFDLib
                                         // ValorUnitarioAduana are skipped when zero and use their
                                         // default decimal text.
                                         writer.WriteStartAttribute("NoIdentificacion");
-                                        writer.WriteString(m.NoIdentificacion.Trim());
+                                        writer.WriteString(merc.NoIdentificacion.Trim());
                                         writer.WriteEndAttribute();
 
-                                        if (!string.IsNullOrEmpty(m.FraccionArancelaria))
+                                        if (!string.IsNullOrEmpty(merc.FraccionArancelaria))
                                         {
                                             writer.WriteStartAttribute("FraccionArancelaria");
-                                            writer.WriteString(m.FraccionArancelaria.Trim());
+                                            writer.WriteString(merc.FraccionArancelaria.Trim());
                                             writer.WriteEndAttribute();
                                         }
 
-                                        if (m.CantidadAduana != 0)
+                                        if (merc.CantidadAduana != 0)
                                         {
                                             writer.WriteStartAttribute("CantidadAduana");
-                                            writer.WriteString(m.CantidadAduana.ToString().Replace(",", ""));
+                                            writer.WriteString(merc.CantidadAduana.ToString().Replace(",", ""));
                                             writer.WriteEndAttribute();
                                         }
 
-                                        if (!string.IsNullOrEmpty(m.UnidadAduana))
+                                        if (!string.IsNullOrEmpty(merc.UnidadAduana))
                                         {
                                             writer.WriteStartAttribute("UnidadAduana");
-                                            writer.WriteString(m.UnidadAduana.Trim());
+                                            writer.WriteString(merc.UnidadAduana.Trim());
                                             writer.WriteEndAttribute();
                                         }
 
-                                        if (m.ValorUnitarioAduana != 0)
+                                        if (merc.ValorUnitarioAduana != 0)
                                         {
                                             writer.WriteStartAttribute("ValorUnitarioAduana");
-                                            writer.WriteString(m.ValorUnitarioAduana.ToString().Replace(",", ""));
+                                            writer.WriteString(merc.ValorUnitarioAduana.ToString().Replace(",", ""));
                                             writer.WriteEndAttribute();
                                         }
 
                                         writer.WriteStartAttribute("ValorDolares");
-                                        writer.WriteString(m.ValorDolares.ToString("N2").Replace(",", ""));
+                                        writer.WriteString(merc.ValorDolares.ToString("N2").Replace(",", ""));
                                         writer.WriteEndAttribute();
 
                                         // DescripcionesEspecificas is iterated without a null
                                         // check. Marca is required, and the other fields are
                                         // optional.
-                                        foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_DescripcionEspecifica des in m.DescripcionesEspecificas)
+                                        foreach (CFDLib.Entities.ComercioExteriorConstruccion.CLS_DescripcionEspecifica des in merc.DescripcionesEspecificas)
                                         {
 
                                             writer.WriteStartElement("cce11:DescripcionesEspecificas");

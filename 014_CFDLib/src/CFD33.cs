@@ -9,7 +9,7 @@ namespace CFDLib
 
     public partial class CFD33
     {
-        private CFDLib.DalvatixCFDIService.Service m_DalvatixCFDIService;
+        private CFDLib.FacturakCFDIService.Service m_FacturakCFDIService;
         private List<string> _fields;
 
         public CFD33()

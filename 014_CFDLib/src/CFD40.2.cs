@@ -5,7 +5,6 @@ using System.Xml.Serialization;
 using System.Xml.Xsl;
 
 using Ionic.Zip;
-using CfdiValidador;
 using CFDLib.Entities;
 using CFDLib.Entities.Cfd40;
 using System.Security.Cryptography.X509Certificates;

@@ -10,7 +10,6 @@ using System.Security.Cryptography;
 using Cryptography;
 using System.Data;
 using LORVAVEX.PROCNASA.BusinessLayer;
-using LORVAVEX.PROCNASA.DataLayer;
 using CFDLib.Entities.Cfd40;
 using CFDLib.Entities;
 

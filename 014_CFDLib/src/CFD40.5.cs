@@ -35,14 +35,14 @@ namespace CFDLib
 
         private void GeneraXml_CartaPorte20(XmlTextWriter writer, Comprobante comprobante, short cantidad_decimales, ConfiguracionEntity configuracion)
         {
-            CartaPorte20(isCadenaOriginal: false, writer, comprobante, cantidad_decimales, configuracion);
+            CartaPorte20(generar_cadena: false, writer, comprobante, cantidad_decimales, configuracion);
         }
 
         private void GeneraCadena_CartaPorte20(Comprobante comprobante, short cantidad_decimales, ConfiguracionEntity configuracion)
         {
             // The writer is null when building the original signing string, so CartaPorte20 must
             // not write XML in that mode.
-            CartaPorte20(isCadenaOriginal: true, null, comprobante, cantidad_decimales, configuracion);
+            CartaPorte20(generar_cadena: true, null, comprobante, cantidad_decimales, configuracion);
         }
     }
 }

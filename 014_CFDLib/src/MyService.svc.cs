@@ -20,6 +20,10 @@ using CFDLib.Entities.Complementos;
 
 using CFDLib.Entities.Servicios_parciales_construccion;
 using CFDLib.Entities.Complementos.Nomina12;
+using NominaEntity = CFDLib.Entities.Complementos.Nomina12.NominaEntity;
+using PercepcionEntity = CFDLib.Entities.Complementos.Nomina12.PercepcionEntity;
+using DeduccionEntity = CFDLib.Entities.Complementos.Nomina12.DeduccionEntity;
+using IncapacidadEntity = CFDLib.Entities.Complementos.Nomina12.IncapacidadEntity;
 using CFDLib.Entities.Cfd40;
 using CFDLib.Entities.ComercioExteriorConstruccion;
 using CFDLib.Entities.INEConstruccion;

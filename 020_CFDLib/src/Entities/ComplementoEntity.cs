@@ -4,10 +4,8 @@ using System.Collections.Generic;
 using CFDLib.Entities.Servicios_parciales_construccion;
 using CFDLib.Entities.INEConstruccion;
 using System;
-using CFDLib.Support;
 using CFDLib.Entities.Complementos;
 using CFDLib.Entities.Complementos.RecepcionPagos;
-using CFDLib.Services;
 
 namespace CFDLib.Entities
 {

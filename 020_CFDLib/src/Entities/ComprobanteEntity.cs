@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using CFDLib.Support;
 using CFDLib.Enumerations;
 
 namespace CFDLib.Entities

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using System;
-using CFDLib.Support;
 using CFDLib.Entities.Cfd33;
 
 namespace CFDLib.Entities

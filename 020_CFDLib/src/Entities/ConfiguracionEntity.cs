@@ -47,6 +47,7 @@ namespace CFDLib.Entities
             set { m_CantidadDecimalesEnCFD = value; }
             get { return m_CantidadDecimalesEnCFD; }
         }
+        public short CantidadDecimalesPorMoneda { get; set; } = 2;
 
         public string IdIntegrator
         {

@@ -15,7 +15,7 @@ namespace CFDLib.Entities.Cfd40
     public class Complemento
     {
         private ImpuestosLocalesEntity _ImpuestosLocales;
-        private List<NominaEntity> _NominaEntity12;
+        private List<Complementos.Nomina12.NominaEntity> _NominaEntity12;
         private CLS_RecepcionPagos _RecepcionPagos;
         private List<CLS_ComercioExteriorEntity> _ComercioExterior;
         private List<CLS_INEEntity> _INEConstruccion;
@@ -36,7 +36,7 @@ namespace CFDLib.Entities.Cfd40
         /// <summary>
         /// List of payroll entries; null and empty are both possible and callers must handle each.
         /// </summary>
-        public List<NominaEntity> NominaEntity12 { get => _NominaEntity12; set => _NominaEntity12 = value; }
+        public List<Complementos.Nomina12.NominaEntity> NominaEntity12 { get => _NominaEntity12; set => _NominaEntity12 = value; }
 
         public CLS_RecepcionPagos RecepcionPagos { get => _RecepcionPagos; set => _RecepcionPagos = value; }
         public List<CLS_ComercioExteriorEntity> ComercioExterior { get => _ComercioExterior; set => _ComercioExterior = value; }
@@ -50,5 +50,7 @@ namespace CFDLib.Entities.Cfd40
         public CLS_LeyendasFiscales LeyendasFiscales { get => _LeyendasFiscales; set => _LeyendasFiscales = value; }
         public CFDLib.Entities.Complementos.CartaPorte.CartaPorte CartaPorte { get => _CartaPorte; set => _CartaPorte = value; }
         public CFDLib.Entities.Complementos.CartaPorte20.CartaPorte CartaPorte20 { get => _CartaPorte20; set => _CartaPorte20 = value; }
+        public CFDLib.Entities.Complementos.CartaPorte30.CartaPorte CartaPorte30 { get; set; }
+        public CFDLib.Entities.Complementos.CartaPorte31.CartaPorte CartaPorte31 { get; set; }
     }
 }

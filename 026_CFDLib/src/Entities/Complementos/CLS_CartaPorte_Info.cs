@@ -14,5 +14,7 @@ namespace CFDLib.Entities.Complementos
 		/// </summary>
 		public CartaPorte.CartaPorte CartaPorte10 { get; set; }
 		public CFDLib.Entities.Complementos.CartaPorte20.CartaPorte CartaPorte20 { get; set; }
+		public CFDLib.Entities.Complementos.CartaPorte30.CartaPorte CartaPorte30 { get; set; }
+		public CFDLib.Entities.Complementos.CartaPorte31.CartaPorte CartaPorte31 { get; set; }
 	}
 }
