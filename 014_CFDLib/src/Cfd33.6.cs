@@ -10,6 +10,7 @@ using System.Net;
 using CFDLib.Entities.Cfd33;
 using CFDLib.Bussines;
 using CFDLib.CFDIInvoiceOne;
+using static CFDLib.PAC.WsSmarter.Response;
 using CFDLib.FacturakCFDIService;
 using CFDLib.Entities;
 using System.Net.Security;
