@@ -38,7 +38,7 @@ Public Class CLS_CFDIMaster
             Dim _catMetodoPago = New BusinessLayer.CLS_CFDIMetodoPagoBAL
             Dim _catMoneda = New BusinessLayer.CLS_CFDIMonedaBAL
             Dim _catNumPedimento = New BusinessLayer.CLS_CFDINumPedimentoAduanaBAL
-            Dim _catPais = New BusinessLayer.CLS_CFDIPaisBAL
+            Dim _catPais = New Business.CLS_CFDIPaisBAL
             Dim _catPatenteAduanal = New BusinessLayer.CLS_CFDIPatenteAduanalBAL
             Dim _catRegimenFiscal = New BusinessLayer.CLS_CFDIRegimenFiscalBAL
             Dim _catTipoComprobante = New BusinessLayer.CLS_CFDITipoComprobanteBAL
@@ -259,7 +259,7 @@ Public Class CLS_CFDIMaster
             Dim _catMetodoPago = New BusinessLayer.CLS_CFDIMetodoPagoBAL
             Dim _catMoneda = New BusinessLayer.CLS_CFDIMonedaBAL
             Dim _catNumPedimento = New BusinessLayer.CLS_CFDINumPedimentoAduanaBAL
-            Dim _catPais = New BusinessLayer.CLS_CFDIPaisBAL
+            Dim _catPais = New Business.CLS_CFDIPaisBAL
             Dim _catPatenteAduanal = New BusinessLayer.CLS_CFDIPatenteAduanalBAL
             Dim _catRegimenFiscal = New BusinessLayer.CLS_CFDIRegimenFiscalBAL
             Dim _catTipoComprobante = New BusinessLayer.CLS_CFDITipoComprobanteBAL

@@ -1,0 +1,20 @@
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
+Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Complementos
+
+Namespace BusinessLayer
+    ''' <summary>SAT catalogue CFDITipoPagoRetenido.</summary>
+    Public Class CLS_CFDITipoPagoRetenidoBAL
+        Inherits CLS_CatalogoSATBAL
+
+        Public Const m_BookName As String = "CFDITipoPagoRetenido"
+
+        Protected Overrides ReadOnly Property BookName As String = m_BookName
+        Protected Overrides ReadOnly Property Description As String = "Tipo Pago Retenido CFDI"
+        Protected Overrides ReadOnly Property Columns As String() = {"Clave", "Descripcion"}
+        Protected Overrides ReadOnly Property ResourceFile As Byte()
+            Get
+                Return My.Resources.TipoPagoRetenido
+            End Get
+        End Property
+    End Class
+End Namespace
