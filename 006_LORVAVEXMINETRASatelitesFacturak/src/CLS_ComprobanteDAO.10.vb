@@ -41,7 +41,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSucursal As String = Bloq.GetHeaderTableName("eFact_UserSucursal")
             If (Not String.IsNullOrEmpty(_bookOperationUserSucursal)) Then
                 Dim _UserSucursalBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalBAL()
-                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalVO) = _UserSucursalBAL.GetUserSucursal("0=0")
+                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
                 If (USS.Count > 0) Then
                     filtroSerieMult = String.Format(" and (isNull(REPLACE(ExpedidoEn, ''SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR isNull(REPLACE(ExpedidoEn, '', SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR ExpedidoEn is null OR ExpedidoEn = '''') ", _bookOperationUserSucursal, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
@@ -51,7 +51,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSerieNoAsign As String = Bloq.GetHeaderTableName("eFact_UserSerie")
             If (Not String.IsNullOrEmpty(_bookOperationUserSerieNoAsign)) Then
                 Dim _UserSerieBALNoAsign As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSerieBAL()
-                Dim USeriesNoAsign As List(Of LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSerieVO) = _UserSerieBALNoAsign.GetUserSerie("0=0")
+                Dim USeriesNoAsign As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSerieInfo) = _UserSerieBALNoAsign.GetUserSerie("0=0")
                 If (USeriesNoAsign.Count > 0) Then
                     filtroSerieNoAsignadas = String.Format(" and tbl.FolioSeries in (select us.serie from {0} us where us.asignadoausuario=''{1}'')", _bookOperationUserSerieNoAsign, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
@@ -157,7 +157,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSucursal As String = Bloq.GetHeaderTableName("eFact_UserSucursal")
             If (Not String.IsNullOrEmpty(_bookOperationUserSucursal)) Then
                 Dim _UserSucursalBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalBAL()
-                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalVO) = _UserSucursalBAL.GetUserSucursal("0=0")
+                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
                 If (USS.Count > 0) Then
                     filtroSerieMult = String.Format(" and (isNull(REPLACE(ExpedidoEn, ''SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR isNull(REPLACE(ExpedidoEn, '', SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR ExpedidoEn is null OR ExpedidoEn = '''') ", _bookOperationUserSucursal, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
@@ -167,7 +167,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSerieNoAsign As String = Bloq.GetHeaderTableName("eFact_UserSerie")
             If (Not String.IsNullOrEmpty(_bookOperationUserSerieNoAsign)) Then
                 Dim _UserSerieBALNoAsign As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSerieBAL()
-                Dim USeriesNoAsign As List(Of LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSerieVO) = _UserSerieBALNoAsign.GetUserSerie("0=0")
+                Dim USeriesNoAsign As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSerieInfo) = _UserSerieBALNoAsign.GetUserSerie("0=0")
                 If (USeriesNoAsign.Count > 0) Then
                     filtroSerieNoAsignadas = String.Format(" and tbl.FolioSeries in (select us.serie from {0} us where us.asignadoausuario=''{1}'')", _bookOperationUserSerieNoAsign, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
@@ -302,7 +302,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSucursal As String = Bloq.GetHeaderTableName("eFact_UserSucursal")
             If (Not String.IsNullOrEmpty(_bookOperationUserSucursal)) Then
                 Dim _UserSucursalBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalBAL()
-                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalVO) = _UserSucursalBAL.GetUserSucursal("0=0")
+                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
                 If (USS.Count > 0) Then
                     filtroSerieMult = String.Format(" and (isNull(REPLACE(ExpedidoEn, ''SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR isNull(REPLACE(ExpedidoEn, '', SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR ExpedidoEn is null OR ExpedidoEn = '''') ", _bookOperationUserSucursal, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
@@ -312,7 +312,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSerieNoAsign As String = Bloq.GetHeaderTableName("eFact_UserSerie")
             If (Not String.IsNullOrEmpty(_bookOperationUserSerieNoAsign)) Then
                 Dim _UserSerieBALNoAsign As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSerieBAL()
-                Dim USeriesNoAsign As List(Of LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSerieVO) = _UserSerieBALNoAsign.GetUserSerie("0=0")
+                Dim USeriesNoAsign As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSerieInfo) = _UserSerieBALNoAsign.GetUserSerie("0=0")
                 If (USeriesNoAsign.Count > 0) Then
                     filtroSerieNoAsignadas = String.Format(" and tbl.FolioSeries in (select us.serie from {0} us where us.asignadoausuario=''{1}'')", _bookOperationUserSerieNoAsign, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
