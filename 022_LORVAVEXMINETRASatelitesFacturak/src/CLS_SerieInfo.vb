@@ -54,11 +54,11 @@ Public Class CLS_SerieInfo
     ''' Any integer converts to TypeCFD, so a stored number with no matching member comes back
     ''' as that bare number, not as an error.
     ''' </summary>
-    Public Property OperationType As CFD.TypeCFD
+    Public Property OperationType As TypeCFD
         Get
-            Return CType(m_OperationType, CFD.TypeCFD)
+            Return CType(m_OperationType, TypeCFD)
         End Get
-        Set(ByVal Value As CFD.TypeCFD)
+        Set(ByVal Value As TypeCFD)
             m_OperationType = CInt(Value)
         End Set
     End Property

@@ -396,7 +396,7 @@ Public Class CLS_CancelacionCFDI
     ''' Builds the one-row table for the supplier notice. The last column always holds today's date,
     ''' not a stored one.
     ''' </summary>
-    Public Function GetPlantillaCancelacion(ByVal CancelacionInfo As CLS_FacturasCancelacion_Info) As String
+    Public Function GetPlantillaCancelacion(ByVal CancelacionInfo As EntityObjects.CLS_FacturasCancelacion_Info) As String
         Try
             Dim fechatimbraadostring As String
 
@@ -464,14 +464,14 @@ Public Class CLS_CancelacionCFDI
                 Throw New Exception("No se fue posible cargar la configuración general.")
             End If
 
-            Dim lista As List(Of CLS_FacturasCancelacion_Info) = Nothing
+            Dim lista As List(Of EntityObjects.CLS_FacturasCancelacion_Info) = Nothing
 
             ' Without UUIDs, the pending set comes from the Horas filter. With UUIDs, only those
             ' are queried and Horas is ignored.
             If UUIDs Is Nothing OrElse UUIDs.Count <= 0 Then
-                lista = m_CancelacionBAL.GetEntityObjects(CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso, Horas)
+                lista = m_CancelacionBAL.GetEntityObjects(EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso, Horas)
             Else
-                lista = m_CancelacionBAL.GetCancelacionesInfo(UUIDs, CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso)
+                lista = m_CancelacionBAL.GetCancelacionesInfo(UUIDs, EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteDeCliente, CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso)
             End If
 
             If lista IsNot Nothing AndAlso lista.Count > 0 Then
@@ -664,7 +664,7 @@ Public Class CLS_CancelacionCFDI
             m_LastConsultedUUIDs = Nothing
 
             'Actualizar estatus de cancelación de los CFDIs enviados anteriormente
-            ActualizarEstatusCfdi(CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
+            ActualizarEstatusCfdi(EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor)
 
             ' The status refresh above runs before the configuration is loaded and outside the
             ' transaction opened below. If it throws, this method returns False with nothing to
@@ -756,12 +756,12 @@ Public Class CLS_CancelacionCFDI
                 For Each UUID As String In Result
                     ' An unknown UUID starts a new record. An existing record has the fields below
                     ' overwritten and gets one more detail.
-                    Dim CancelacionInfo As CLS_FacturasCancelacion_Info = m_FacturasCancelacionBAL.GetCancelacionInfo(UUID)
-                    If CancelacionInfo Is Nothing Then CancelacionInfo = New CLS_FacturasCancelacion_Info
+                    Dim CancelacionInfo As EntityObjects.CLS_FacturasCancelacion_Info = m_FacturasCancelacionBAL.GetCancelacionInfo(UUID)
+                    If CancelacionInfo Is Nothing Then CancelacionInfo = New EntityObjects.CLS_FacturasCancelacion_Info
 
                     Console.WriteLine(Result.IndexOf(UUID))
 
-                    CancelacionInfo.Tipo = CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
+                    CancelacionInfo.Tipo = EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor
                     CancelacionInfo.UUID = UUID
                     ' All records saved in one run share the same FechaSolicitud.
                     CancelacionInfo.FechaSolicitud = FechaConsulta
@@ -769,7 +769,7 @@ Public Class CLS_CancelacionCFDI
                     CancelacionInfo.RFCReceptor = CompaniaInfo.Rfc
 
                     'Salvar movimiento
-                    Dim CancelacionConsultaDetailsInfo As New CLS_FacturasCancelacion_Info.DetailsInfo
+                    Dim CancelacionConsultaDetailsInfo As New EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo
                     With CancelacionConsultaDetailsInfo
                         .FechaConsulta_ = FechaConsulta
                         .Usuario_ = PROC.[GLOBAL].gUsuario.Login
@@ -780,7 +780,7 @@ Public Class CLS_CancelacionCFDI
                         .FolioNumber_ = serie_info.NextFolio
                         .PSECFDI_ = CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                     End With
-                    If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of CLS_FacturasCancelacion_Info.DetailsInfo)
+                    If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo)
                     CancelacionInfo.Details.Add(CancelacionConsultaDetailsInfo)
 
                     m_FacturasCancelacionBAL.Save(CancelacionInfo)
@@ -813,7 +813,7 @@ Public Class CLS_CancelacionCFDI
     ''' </summary>
     ''' <param name="ComprobanteInfo"></param>
     ''' <param name="CancelacionInfo"></param>
-    Public Function ObtenerEstatusDeCancelacion(ByVal ComprobanteInfo As CLS_ComprobanteInfo, ByVal CancelacionInfo As CLS_FacturasCancelacion_Info, ByRef AcuseXML As String, Optional ByVal splash As DevExpress.XtraSplashScreen.SplashScreenManager = Nothing) As CLS_ComprobanteInfo.eEstatusCancelacion
+    Public Function ObtenerEstatusDeCancelacion(ByVal ComprobanteInfo As CLS_ComprobanteInfo, ByVal CancelacionInfo As EntityObjects.CLS_FacturasCancelacion_Info, ByRef AcuseXML As String, Optional ByVal splash As DevExpress.XtraSplashScreen.SplashScreenManager = Nothing) As CLS_ComprobanteInfo.eEstatusCancelacion
 
         ' Queries the provider for one comprobante, records the query in the cancellation record
         ' with a CANC or CONS folio, and returns the resulting status. Every error is rethrown
@@ -971,7 +971,7 @@ Public Class CLS_CancelacionCFDI
             CancelacionInfo.EstatusCancelacion = ComprobanteInfo.EstatusCancelacion
             CancelacionInfo.EsCancelable = ComprobanteInfo.EsCancelable
 
-            Dim CancelacionConsultaDetailsInfo As New CLS_FacturasCancelacion_Info.DetailsInfo
+            Dim CancelacionConsultaDetailsInfo As New EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo
             With CancelacionConsultaDetailsInfo
                 .FechaConsulta_ = Now
                 .Usuario_ = PROC.[GLOBAL].gUsuario.Login
@@ -981,7 +981,7 @@ Public Class CLS_CancelacionCFDI
                 [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatusInfo.PAC, .PSECFDI_)
 
             End With
-            If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of CLS_FacturasCancelacion_Info.DetailsInfo)
+            If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo)
             CancelacionInfo.Details.Add(CancelacionConsultaDetailsInfo)
 
             Me.m_CancelacionBAL.Save(CancelacionInfo)
@@ -1029,13 +1029,13 @@ Public Class CLS_CancelacionCFDI
         Try
             Dim BusinessLayer As New CLS_FacturasCancelacion_BAL
             Dim datoscanceladosvencidos As DataTable = Nothing
-            datoscanceladosvencidos = BusinessLayer.GetCancelacionesPendientes(CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, True)
+            datoscanceladosvencidos = BusinessLayer.GetCancelacionesPendientes(EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion.RespuestaPendienteAProveedor, True)
             If datoscanceladosvencidos IsNot Nothing And UUID IsNot Nothing Then
-                Dim ListaVigente As New List(Of CLS_FacturasCancelacion_Info)
+                Dim ListaVigente As New List(Of EntityObjects.CLS_FacturasCancelacion_Info)
 
-                Dim Info As CLS_FacturasCancelacion_Info = Nothing
+                Dim Info As EntityObjects.CLS_FacturasCancelacion_Info = Nothing
                 For Each row As DataRow In datoscanceladosvencidos.Rows
-                    Info = New CLS_FacturasCancelacion_Info
+                    Info = New EntityObjects.CLS_FacturasCancelacion_Info
                     With Info
                         .Id = row("NUM_DOC").ToString()
                         .Tipo = Convert.ToInt32(row("TIPO").ToString())
@@ -1074,7 +1074,7 @@ Public Class CLS_CancelacionCFDI
                 ' expired, so the caller's list is changed in place. List.Remove drops only the
                 ' first matching entry, so a UUID the provider listed twice stays in the list
                 ' once.
-                For Each objeto As CLS_FacturasCancelacion_Info In ListaVigente
+                For Each objeto As EntityObjects.CLS_FacturasCancelacion_Info In ListaVigente
                     If UUID IsNot Nothing AndAlso UUID.Contains(objeto.UUID) Then
                         UUID.Remove(objeto.UUID)
                     Else
@@ -1088,11 +1088,11 @@ Public Class CLS_CancelacionCFDI
             ElseIf datoscanceladosvencidos IsNot Nothing And UUID Is Nothing Then
                 ' With no provider list at all, every pending row is marked PlazoVencido and
                 ' "CANCELADO".
-                Dim ListaVigente As New List(Of CLS_FacturasCancelacion_Info)
+                Dim ListaVigente As New List(Of EntityObjects.CLS_FacturasCancelacion_Info)
 
-                Dim Info As CLS_FacturasCancelacion_Info = Nothing
+                Dim Info As EntityObjects.CLS_FacturasCancelacion_Info = Nothing
                 For Each row As DataRow In datoscanceladosvencidos.Rows
-                    Info = New CLS_FacturasCancelacion_Info
+                    Info = New EntityObjects.CLS_FacturasCancelacion_Info
                     With Info
                         .Id = row("NUM_DOC").ToString()
                         .Tipo = Convert.ToInt32(row("TIPO").ToString())
@@ -1123,7 +1123,7 @@ Public Class CLS_CancelacionCFDI
                     ListaVigente.Add(Info)
 
                 Next
-                For Each objeto As CLS_FacturasCancelacion_Info In ListaVigente
+                For Each objeto As EntityObjects.CLS_FacturasCancelacion_Info In ListaVigente
                     objeto.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.PlazoVencido
                     objeto.Estatus = "CANCELADO"
                     BusinessLayer.Save(objeto)
@@ -1138,7 +1138,7 @@ Public Class CLS_CancelacionCFDI
     ''' <summary>
     ''' Analiza las respuestas pendientes por SAT u otro medio.
     ''' </summary>
-    Public Sub ActualizarEstatusCfdi(ByVal TipoPendiente As CLS_FacturasCancelacion_Info.eTipoCancelacion)
+    Public Sub ActualizarEstatusCfdi(ByVal TipoPendiente As EntityObjects.CLS_FacturasCancelacion_Info.eTipoCancelacion)
         ' Re-queries the provider for every pending cancellation of the given type and writes the
         ' returned status back to the cancellation record.
         Try
@@ -1175,7 +1175,7 @@ Public Class CLS_CancelacionCFDI
                             For Each r As DataRow In rows_set
                                 Dim current_uuid = "Ok"
                                 Try
-                                    Dim ci As New CLS_FacturasCancelacion_Info
+                                    Dim ci As New EntityObjects.CLS_FacturasCancelacion_Info
                                     ci.Id = r("NUM_DOC").ToString()
                                     ci.RFCEmisor = r("RFCEmisor").ToString()
                                     ci.RFCReceptor = r("RFCReceptor").ToString()
@@ -1391,7 +1391,7 @@ Public Class CLS_CancelacionCFDI
                     ' Example of the normalisation: "Plazo vencido" becomes "PLAZO_VENCIDO".
                     Dim EstatusCancelacion = RemoveSpecialCharacters(StatusCfdi.EstatusCancelacion.Trim.Replace(" ", "_")).ToUpper
                     Dim IsAutomaticSending2Zalrevik As Boolean = False
-                    Dim CancelacionInfo As CLS_FacturasCancelacion_Info = m_CancelacionBAL.GetCancelacionInfo(StatusCfdi.UUID)
+                    Dim CancelacionInfo As EntityObjects.CLS_FacturasCancelacion_Info = m_CancelacionBAL.GetCancelacionInfo(StatusCfdi.UUID)
                     ' Only "ACEPTACION" and "PLAZO_VENCIDO" mark the record cancelled and trigger
                     ' Zalrevik and the local cancellation. Any other status is still saved with
                     ' Respuesta "ACEPTADA" and a new detail.
@@ -1413,7 +1413,7 @@ Public Class CLS_CancelacionCFDI
                     CancelacionInfo.Respuesta = "ACEPTADA"
 
                     'Salvar movimiento
-                    Dim CancelacionConsultaDetailsInfo As New CLS_FacturasCancelacion_Info.DetailsInfo
+                    Dim CancelacionConsultaDetailsInfo As New EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo
                     With CancelacionConsultaDetailsInfo
                         .FechaConsulta_ = StatusCfdi.Fecha
                         .Usuario_ = PROC.[GLOBAL].gUsuario.Login
@@ -1422,7 +1422,7 @@ Public Class CLS_CancelacionCFDI
                         .FolioNumber_ = serie_info.NextFolio
                         .PSECFDI_ = CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                     End With
-                    If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of CLS_FacturasCancelacion_Info.DetailsInfo)
+                    If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo)
                     CancelacionInfo.Details.Add(CancelacionConsultaDetailsInfo)
 
                     m_FacturasCancelacionBAL.Save(CancelacionInfo)
@@ -1540,7 +1540,7 @@ Public Class CLS_CancelacionCFDI
                 For Each StatusCfdi As CFDLib.Bussines.FacturaHandler.CfdiStatusInfo In Result
                     Dim EstatusCancelacion = RemoveSpecialCharacters(StatusCfdi.EstatusCancelacion.Trim.Replace(" ", "_")).ToUpper
                     Dim IsAutomaticSending2Zalrevik As Boolean = False
-                    Dim CancelacionInfo As CLS_FacturasCancelacion_Info = m_CancelacionBAL.GetCancelacionInfo(StatusCfdi.UUID)
+                    Dim CancelacionInfo As EntityObjects.CLS_FacturasCancelacion_Info = m_CancelacionBAL.GetCancelacionInfo(StatusCfdi.UUID)
                     ' "RECHAZO" only records the response and the user. Estatus, Zalrevik and the
                     ' local comprobante are left unchanged.
                     If EstatusCancelacion = "RECHAZO" Then
@@ -1561,7 +1561,7 @@ Public Class CLS_CancelacionCFDI
                     End If
 
                     'Salvar movimiento
-                    Dim CancelacionConsultaDetailsInfo As New CLS_FacturasCancelacion_Info.DetailsInfo
+                    Dim CancelacionConsultaDetailsInfo As New EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo
                     With CancelacionConsultaDetailsInfo
                         .FechaConsulta_ = StatusCfdi.Fecha
                         .Usuario_ = PROC.[GLOBAL].gUsuario.Login
@@ -1570,7 +1570,7 @@ Public Class CLS_CancelacionCFDI
                         .FolioNumber_ = serie_info.NextFolio
                         .PSECFDI_ = CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                     End With
-                    If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of CLS_FacturasCancelacion_Info.DetailsInfo)
+                    If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo)
                     CancelacionInfo.Details.Add(CancelacionConsultaDetailsInfo)
 
                     m_FacturasCancelacionBAL.Save(CancelacionInfo)
@@ -2090,7 +2090,7 @@ skip_if:
     ''' Notifies the supplier with the plain accept or reject template. Recipients come from
     ''' EmailEmisor, split on ';', and at least one valid address is required.
     ''' </summary>
-    Public Function NotificarRespuestaAProveedor(ByVal CancelacionInfo As CLS_FacturasCancelacion_Info, ByVal IsDecline As Boolean, ByVal Comments As String) As Boolean
+    Public Function NotificarRespuestaAProveedor(ByVal CancelacionInfo As EntityObjects.CLS_FacturasCancelacion_Info, ByVal IsDecline As Boolean, ByVal Comments As String) As Boolean
         Try
             If CancelacionInfo Is Nothing Then Throw New Exception("No se ha recibido el resultado de la ejecución del proceso.")
 
@@ -2138,7 +2138,7 @@ skip_if:
     ''' Same notice as NotificarRespuestaAProveedor, but with the designed templates and the one-row
     ''' table from GetPlantillaCancelacion.
     ''' </summary>
-    Public Function NotificarRespuestaAProveedorPlantilla(ByVal CancelacionInfo As CLS_FacturasCancelacion_Info, ByVal IsDecline As Boolean, ByVal Comments As String) As Boolean
+    Public Function NotificarRespuestaAProveedorPlantilla(ByVal CancelacionInfo As EntityObjects.CLS_FacturasCancelacion_Info, ByVal IsDecline As Boolean, ByVal Comments As String) As Boolean
         Try
 
             Dim Proveedor

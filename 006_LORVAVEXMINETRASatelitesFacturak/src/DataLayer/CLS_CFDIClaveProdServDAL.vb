@@ -40,7 +40,7 @@ Public Class CLS_CFDIClaveProdServDAL
         End If
     End Sub
 
-    Public Function VerifyData(ByVal TablaClaveProdServ As Data.DataTable) As Boolean
+    Public Function VerifyData(ByVal TablaClaveProdServ As DataTable) As Boolean
         Dim sbq As StringBuilder = New StringBuilder()
         ' Unlike the other catalogs, this table is emptied and every row is reinserted without an
         ' existence check. A key repeated in the input is stored twice, and folios assigned
@@ -70,7 +70,7 @@ Public Class CLS_CFDIClaveProdServDAL
     ''' <summary>
     ''' Obtiene el catalogo de Claves de Prod y Serv
     ''' </summary>
-    Public Function GetCatalogo() As Data.DataTable
+    Public Function GetCatalogo() As DataTable
         ' Rows without a positive folio are left out.
         Return DataAccess.SqlHelper.ExecuteDatatable($"select Clave from {m_BookName} where num_doc > 0", Me.ConnectionString)
     End Function

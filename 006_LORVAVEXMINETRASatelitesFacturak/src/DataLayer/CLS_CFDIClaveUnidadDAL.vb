@@ -52,7 +52,7 @@ Public Class CLS_CFDIClaveUnidadDAL
 
 #Region "Metodos"
 
-    Public Function VerifyData(ByVal TablaClaveUnidad As Data.DataTable) As Boolean
+    Public Function VerifyData(ByVal TablaClaveUnidad As DataTable) As Boolean
         Dim sbq As StringBuilder = New StringBuilder()
         If TablaClaveUnidad IsNot Nothing AndAlso TablaClaveUnidad.Rows.Count > 0 Then
             'inserta los registros del xml al catalogo
@@ -86,7 +86,7 @@ Public Class CLS_CFDIClaveUnidadDAL
     ''' <summary>
     ''' Obtiene el catalogo de Claves de Unidad
     ''' </summary>
-    Public Function GetCatalogo() As Data.DataTable
+    Public Function GetCatalogo() As DataTable
         ' Unlike the other catalogs, this returns Nombre along with the key, and only for rows
         ' with a positive folio.
         Return DataAccess.SqlHelper.ExecuteDatatable($"select Clave,Nombre from {m_BookName} where num_doc > 0", Me.ConnectionString)

@@ -52,7 +52,7 @@ Public Class CLS_CFDIFormaPagoDAL
 #End Region
 
 #Region "Metodos"
-    Public Function VerifyData(ByVal TablaFormaPago As Data.DataTable) As Boolean
+    Public Function VerifyData(ByVal TablaFormaPago As DataTable) As Boolean
         Dim sbq As StringBuilder = New StringBuilder()
         If TablaFormaPago IsNot Nothing AndAlso TablaFormaPago.Rows.Count > 0 Then
             'inserta los registros del xml al catalogo
@@ -98,7 +98,7 @@ Public Class CLS_CFDIFormaPagoDAL
     ''' <summary>
     ''' Obtiene el catalogo de la Formas de Pago
     ''' </summary>
-    Public Function GetCatalogo() As Data.DataTable
+    Public Function GetCatalogo() As DataTable
         ' Rows without a positive folio are left out.
         Return DataAccess.SqlHelper.ExecuteDatatable($"select Clave from {m_BookName} where num_doc > 0", Me.ConnectionString)
     End Function

@@ -52,7 +52,7 @@ Public Class CLS_CFDITipoFactorDAL
 #End Region
 
 #Region "Metodos"
-    Public Function VerifyData(ByVal TablaTipoFactor As Data.DataTable) As Boolean
+    Public Function VerifyData(ByVal TablaTipoFactor As DataTable) As Boolean
         Dim sbq As StringBuilder = New StringBuilder()
         If TablaTipoFactor IsNot Nothing AndAlso TablaTipoFactor.Rows.Count > 0 Then
             'inserta los registros del xml al catalogo
@@ -128,7 +128,7 @@ Public Class CLS_CFDITipoFactorDAL
     ''' <summary>
     ''' Obtiene el catalogo de Tipo de Factor
     ''' </summary>
-    Public Function GetCatalogo() As Data.DataTable
+    Public Function GetCatalogo() As DataTable
         ' Only rows with a positive folio are listed, so rows with num_doc still unset are left
         ' out.
         Return DataAccess.SqlHelper.ExecuteDatatable($"select Clave from {m_BookName} where num_doc > 0", Me.ConnectionString)

@@ -50,7 +50,7 @@ Public Class CLS_CFDITipoRelacionDAL
 #End Region
 
 #Region "Metodos"
-    Public Function VerifyData(ByVal TablaTipoRelacion As Data.DataTable) As Boolean
+    Public Function VerifyData(ByVal TablaTipoRelacion As DataTable) As Boolean
         Dim sbq As StringBuilder = New StringBuilder()
         If TablaTipoRelacion IsNot Nothing AndAlso TablaTipoRelacion.Rows.Count > 0 Then
             'inserta los registros del xml al catalogo
@@ -78,7 +78,7 @@ Public Class CLS_CFDITipoRelacionDAL
     ''' <summary>
     ''' Obtiene el catalogo de Tipo de Relacion
     ''' </summary>
-    Public Function GetCatalogo() As Data.DataTable
+    Public Function GetCatalogo() As DataTable
         ' Rows without a positive folio are left out.
         Return DataAccess.SqlHelper.ExecuteDatatable($"select Clave from {m_BookName} where num_doc > 0", Me.ConnectionString)
     End Function

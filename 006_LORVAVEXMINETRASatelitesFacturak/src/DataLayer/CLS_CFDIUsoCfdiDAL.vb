@@ -51,7 +51,7 @@ Public Class CLS_CFDIUsoCfdiDAL
 #End Region
 
 #Region "Metodos"
-    Public Function VerifyData(ByVal TablaUsoCfdi As Data.DataTable) As Boolean
+    Public Function VerifyData(ByVal TablaUsoCfdi As DataTable) As Boolean
         Dim sbq As StringBuilder = New StringBuilder()
         If TablaUsoCfdi IsNot Nothing AndAlso TablaUsoCfdi.Rows.Count > 0 Then
             'inserta los registros del xml al catalogo
@@ -86,14 +86,14 @@ Public Class CLS_CFDIUsoCfdiDAL
     ''' <summary>
     ''' Obtiene el catalogo de UsoCFDI
     ''' </summary>
-    Public Function GetCatalogo() As Data.DataTable
+    Public Function GetCatalogo() As DataTable
         Return DataAccess.SqlHelper.ExecuteDatatable($"select Clave from {m_BookName} where num_doc > 0", Me.ConnectionString)
     End Function
 
     ''' <summary>
     ''' Obtiene el catalogo de la Clave y Descripcion
     ''' </summary>
-    Public Function GetCatalogoClaveDesc() As Data.DataTable
+    Public Function GetCatalogoClaveDesc() As DataTable
         ' Uses the same positive-folio filter as GetCatalogo and also returns Descripcion.
         Return DataAccess.SqlHelper.ExecuteDatatable($"select Clave, Descripcion from {m_BookName} where num_doc > 0", Me.ConnectionString)
     End Function

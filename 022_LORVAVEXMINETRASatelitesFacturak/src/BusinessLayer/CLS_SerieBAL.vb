@@ -148,11 +148,11 @@ Namespace BusinessLayer
         End Function
 
 
-        Public Function GetSeriesBySerie(SerieName As String) As DataLayer.CLS_SerieInfo
+        Public Function GetSeriesBySerie(SerieName As String) As CLS_SerieInfo
             Return m_SerieDAO.GetSerieBySerie(SerieName)
         End Function
 
-        Public Function GetSeriesBySerie(SerieName As String, connectionString_ As String) As DataLayer.CLS_SerieInfo
+        Public Function GetSeriesBySerie(SerieName As String, connectionString_ As String) As CLS_SerieInfo
             Return m_SerieDAO.GetSerieBySerie(SerieName, connectionString_)
         End Function
 
@@ -165,16 +165,16 @@ Namespace BusinessLayer
             m_SerieDAO.DeleteUnnecessaryFieldsFromTemplate()
         End Sub
 
-        Public Function GetSeriesBySerieWithTransact(SerieName As String, CLS_SqlCommandWithTransaction As CLS_SqlCommandWithTransaction) As DataLayer.CLS_SerieInfo
+        Public Function GetSeriesBySerieWithTransact(SerieName As String, CLS_SqlCommandWithTransaction As CLS_SqlCommandWithTransaction) As CLS_SerieInfo
             Return m_SerieDAO.GetSerieBySerie(SerieName, CLS_SqlCommandWithTransaction)
         End Function
 
-        Public Function GetSeriesBySerieFolio(SerieName As String, FolioNumber As Integer) As DataLayer.CLS_SerieInfo
+        Public Function GetSeriesBySerieFolio(SerieName As String, FolioNumber As Integer) As CLS_SerieInfo
             Return m_SerieDAO.GetSerieBySerieFolio(SerieName, FolioNumber)
         End Function
 
 
-        Public Function GetSerieByCodeClient(CodeClient As String, TypeDocument As TypeCFD, FolioNumber As Integer) As DataLayer.CLS_SerieInfo
+        Public Function GetSerieByCodeClient(CodeClient As String, TypeDocument As TypeCFD, FolioNumber As Integer) As CLS_SerieInfo
             Dim SerieInfo As CLS_SerieInfo = Nothing
             Try
 
@@ -279,11 +279,11 @@ Namespace BusinessLayer
         Public Function GetSerie(Id As Integer) As CLS_SerieInfo
             Return m_SerieDAO.GetSerie(Id)
         End Function
-        Public Function GetSerieFolio(SerieName As String, FolioNumber As String, Transaction As CLS_SqlCommandWithTransaction, Optional Re_Timbrar As Boolean = False) As DataLayer.CLS_SerieInfo
+        Public Function GetSerieFolio(SerieName As String, FolioNumber As String, Transaction As CLS_SqlCommandWithTransaction, Optional Re_Timbrar As Boolean = False) As CLS_SerieInfo
             Return m_SerieDAO.GetSerieFolio(SerieName, FolioNumber, Transaction, Re_Timbrar)
         End Function
 
-        Public Function GetSerieFolio(SerieName As String, FolioNumber As String, Optional Re_Timbrar As Boolean = False) As DataLayer.CLS_SerieInfo
+        Public Function GetSerieFolio(SerieName As String, FolioNumber As String, Optional Re_Timbrar As Boolean = False) As CLS_SerieInfo
             Return m_SerieDAO.GetSerieFolio(SerieName, FolioNumber, Re_Timbrar)
         End Function
 

@@ -9,7 +9,7 @@ Namespace BusinessLayer
     ''' </summary>
     Public Class CLS_SucursalBAL
         Public Const BookName As String = "eFact_Sucursales"
-        Dim m_SucursalDAO As New DataAccessLayer.CLS_SucursalDAO
+        Dim m_SucursalDAO As New CLS_SucursalDAO
         Public Const DefaultSubsetCode As String = "Subset_Sucursales"
         Public Const TemplateVersion As String = "4.2.7.7"
         ''' <summary>
@@ -33,7 +33,7 @@ Namespace BusinessLayer
         End Sub
 
 
-        Public Function GetSucursal(ByVal SucursalId As Integer) As EntityObjects.CLS_SurcursalInfo
+        Public Function GetSucursal(ByVal SucursalId As Integer) As CLS_SurcursalInfo
             Try
                 Return m_SucursalDAO.GetSucursal(SucursalId)
             Catch ex As Exception
@@ -42,11 +42,11 @@ Namespace BusinessLayer
         End Function
 
 
-        Public Function GetSucursales() As List(Of EntityObjects.CLS_SurcursalInfo)
+        Public Function GetSucursales() As List(Of CLS_SurcursalInfo)
             Try
                 ' This builds a fresh DAO, so a connection string assigned earlier through
                 ' ConnectionString is not carried into this call or later ones.
-                m_SucursalDAO = New DataAccessLayer.CLS_SucursalDAO
+                m_SucursalDAO = New CLS_SucursalDAO
                 Return m_SucursalDAO.GetSucursales
             Catch ex As Exception
                 Throw ex

@@ -18,7 +18,7 @@ Namespace BusinessLayer.Complementos
         ''' created if none exists. The receiver, extra fields and one fixed concept line are copied
         ''' over. Nothing is saved here except a newly created series.
         ''' </summary>
-        Public Function CreateOperacionPago(OperacionFacturaInfo As EntityObjects.CLS_OperacionInfo, Optional NoDeControl As String = "", Optional SeriePago As String = "") As EntityObjects.CLS_OperacionInfo
+        Public Function CreateOperacionPago(OperacionFacturaInfo As CLS_OperacionInfo, Optional NoDeControl As String = "", Optional SeriePago As String = "") As CLS_OperacionInfo
 
             Dim Operacion As New CLS_OperacionInfo
             Dim SerieInfo As New CLS_SerieInfo

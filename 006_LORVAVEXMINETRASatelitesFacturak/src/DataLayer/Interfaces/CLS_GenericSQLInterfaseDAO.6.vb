@@ -10,10 +10,10 @@ Namespace DataLayer.Interfaces
         ''' is foreign. Columns read directly must exist, or the row indexer throws. Columns checked
         ''' with Contains are optional and keep the line's default when absent or DBNull.
         ''' </summary>
-        Private Function GetSQLOperationDetail(ByVal Row As DataRow, ByVal moneda As String, ByVal paridad As Double) As EntityObjects.CLS_OperacionDetalleInfo
+        Private Function GetSQLOperationDetail(ByVal Row As DataRow, ByVal moneda As String, ByVal paridad As Double) As CLS_OperacionDetalleInfo
             Try
                 If (Row IsNot Nothing) Then
-                    Dim NewLine As New EntityObjects.CLS_OperacionDetalleInfo
+                    Dim NewLine As New CLS_OperacionDetalleInfo
                     With NewLine
                         ' IIf evaluates both branches. Val reads only the leading numeric part of
                         ' the value's text.

@@ -4,7 +4,7 @@ Namespace BusinessLayer.Interfaces
 ''' between calls.
 ''' </summary>
 Public Class CLS_LorratoBAL
-    Private _LorratoDAO As DataLayer.Interfaces.CLS_LorratoDAO
+    Private _LorratoDAO As DataLayer.CLS_LorratoDAO
 
 #Region "Metodos Publicos"
 
@@ -17,7 +17,7 @@ Public Class CLS_LorratoBAL
     ''' <remarks></remarks>
     Public Function GetLayoutFromReceived(ByVal FechaInicial As Date, ByVal FechaFinal As Date) As DataTable
         Try
-            _LorratoDAO = New DataLayer.Interfaces.CLS_LorratoDAO
+            _LorratoDAO = New DataLayer.CLS_LorratoDAO
             Return _LorratoDAO.GetLayoutFromReceived(FechaInicial, FechaFinal)
         Catch ex As Exception
             Throw ex

@@ -403,7 +403,7 @@ Namespace DataLayer.Complementos
                                                row.Item("CodigoPostal").ToString,
                                                "")
 
-                returnValue.Mercancias = New List(Of EntityObjects.Complementos.CLS_Mercancia)
+                returnValue.Mercancias = New List(Of Entity.CLS_Mercancia)
 
                 ' The goods table links to its complement through OperacionId, which holds the
                 ' complement's NUM_DOC (Id), not the complement's own OperacionId column. Passing
@@ -438,14 +438,14 @@ Namespace DataLayer.Complementos
         ''' NoIdentificacion. The list is empty, never Nothing, when the table is unmapped or no
         ''' rows match.
         ''' </summary>
-        Public Function GetComplementoByOperationId2(NoIdent As String, OperationId As Integer) As List(Of EntityObjects.Complementos.CLS_Mercancia)
-            Dim returnValue As List(Of EntityObjects.Complementos.CLS_Mercancia)
+        Public Function GetComplementoByOperationId2(NoIdent As String, OperationId As Integer) As List(Of Entity.CLS_Mercancia)
+            Dim returnValue As List(Of Entity.CLS_Mercancia)
             Dim m_BooksMap As CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
             Dim m_HeaderTableName As String
             Dim SQL As String
             Dim dt As DataTable
             Try
-                returnValue = New List(Of EntityObjects.Complementos.CLS_Mercancia)
+                returnValue = New List(Of Entity.CLS_Mercancia)
                 m_BooksMap = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
                 m_BooksMap.ConnectionString = ConnectionString
                 m_HeaderTableName = m_BooksMap.GetHeaderTableName(m_BookName2)
@@ -476,11 +476,11 @@ Namespace DataLayer.Complementos
             End Try
         End Function
 
-        Private Function GetEntityObject2(row As DataRow) As EntityObjects.Complementos.CLS_Mercancia
-            Dim returnValue As EntityObjects.Complementos.CLS_Mercancia = Nothing
+        Private Function GetEntityObject2(row As DataRow) As Entity.CLS_Mercancia
+            Dim returnValue As Entity.CLS_Mercancia = Nothing
 
             If row IsNot Nothing Then
-                returnValue = New EntityObjects.Complementos.CLS_Mercancia
+                returnValue = New Entity.CLS_Mercancia
 
                 ' The goods query also requires num_doc > 0, so this read always finds a value.
                 returnValue.Id = row.Item("NUM_DOC")
@@ -510,7 +510,7 @@ Namespace DataLayer.Complementos
                                                row.Item("ValorDolares"),
                                                0))
 
-                returnValue.DescripcionesEspecificas = New List(Of EntityObjects.Complementos.CLS_DescripcionEspecifica)
+                returnValue.DescripcionesEspecificas = New List(Of Entity.CLS_DescripcionEspecifica)
 
                 ' A description row links to its good through OperacionId, which holds the good's
                 ' NUM_DOC. So loading one complement runs one goods query plus one description
@@ -526,11 +526,11 @@ Namespace DataLayer.Complementos
         ''' Returns the specific descriptions whose OperacionId equals OperationId (a good's
         ''' NUM_DOC). The list is empty, never Nothing, when the table is unmapped or no rows match.
         ''' </summary>
-        Public Function GetComplementoByOperationId3(OperationBookId As Integer, OperationId As Integer) As List(Of EntityObjects.Complementos.CLS_DescripcionEspecifica)
+        Public Function GetComplementoByOperationId3(OperationBookId As Integer, OperationId As Integer) As List(Of Entity.CLS_DescripcionEspecifica)
             Dim SQL As String
             Dim dt As New DataTable
             Dim m_HeaderTableName As String
-            Dim returnValue As New List(Of EntityObjects.Complementos.CLS_DescripcionEspecifica)
+            Dim returnValue As New List(Of Entity.CLS_DescripcionEspecifica)
             Dim m_BooksMap As CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
 
             Try
@@ -558,11 +558,11 @@ Namespace DataLayer.Complementos
         ''' Description entities get no Id; only the four text fields are filled, each falling back
         ''' to "" on DBNull.
         ''' </summary>
-        Private Function GetEntityObject3(row As DataRow) As EntityObjects.Complementos.CLS_DescripcionEspecifica
-            Dim returnValue As EntityObjects.Complementos.CLS_DescripcionEspecifica = Nothing
+        Private Function GetEntityObject3(row As DataRow) As Entity.CLS_DescripcionEspecifica
+            Dim returnValue As Entity.CLS_DescripcionEspecifica = Nothing
 
             If row IsNot Nothing Then
-                returnValue = New EntityObjects.Complementos.CLS_DescripcionEspecifica
+                returnValue = New Entity.CLS_DescripcionEspecifica
 
                 returnValue.Marca = IIf(Not IsDBNull(row.Item("Marca")),
                                                row.Item("Marca"),

@@ -3,6 +3,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 
 Namespace DataLayer.Zalrevik
 ''' <summary>

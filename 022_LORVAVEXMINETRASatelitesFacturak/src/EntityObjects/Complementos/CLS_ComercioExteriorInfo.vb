@@ -1,3 +1,4 @@
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
 Namespace EntityObjects.Complementos
 
     ''' <summary>
