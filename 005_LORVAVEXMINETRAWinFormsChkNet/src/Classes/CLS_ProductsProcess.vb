@@ -414,6 +414,17 @@ Namespace Classes
         ''' Returns True only when both the file list and the keep-list were non-empty. Returns
         ''' False on any exception.
         ''' </summary>
+        ''' <summary>
+        ''' Records the version now installed of a product in the product table of the given project.
+        ''' </summary>
+        Public Shared Sub RegisterProductVersion(ProjectId As Integer, ProductName As String, Version As String)
+            Dim ProjectBAL As New CLS_Project
+            Dim BAL As New CLS_ProductoSatelliteBAL With {
+                    .ConnectionString = ProjectBAL.GetConnectionStringsObject(ProjectBAL.GetProjectFromSys(ProjectId)).SystemConnectionString
+                }
+            BAL.SaveVersionByName(New CLS_ProductoSatelliteInfo With {.Name = ProductName, .Version = Version})
+        End Sub
+
         Public Shared Function DeleteProductoByWs(programCode As String, version As String, Optional newVersion As String = "") As Boolean
 
             Try
