@@ -1,5 +1,5 @@
 ''' <summary>
-''' Start of CHK_NET: the licence key chooses the licence (CC120010); while no DbMinetra server is
+''' Start of CHK_NET: the project (Lorvavex.sys) and DbMinetra (MinetraCorp.sys) settings are read; the licence key chooses the licence (CC120010); while no DbMinetra server is
 ''' configured the first-time wizard (xCNC300010) runs; then the project administrator (xCNC180010).
 ''' </summary>
 Module MOD_Main
@@ -7,6 +7,10 @@ Module MOD_Main
     <STAThread>
     Sub Main()
         Application.EnableVisualStyles()
+        PROCNASA.GLOBAL.CONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Lorvavex")
+        If IO.File.Exists(PROCNASA.GLOBAL.CONFIG.FullFileName) Then PROCNASA.GLOBAL.CONFIG.Read()
+        PROCNASA.GLOBAL.CONFIG_CORP = New PROCNASA.BusinessLayer.CLS_ConfigCorp("MinetraCorp")
+        PROCNASA.GLOBAL.CONFIG_CORP.Read()
         Dim LicenseServiceProxy As New CoreFoundation.Chk_Net.BusinessLayer.CLS_LicenseServiceProxy
         Dim LicenseInfo As CoreFoundation.CHK_NET.EntityObjects.CLS_LicenseInfo
         Using Choice As New CC120010
