@@ -25,7 +25,7 @@ Namespace Classes
         Public Shared Function IsConectedToInternet() As Boolean
             Try
                 ' Only DNS resolution is tested, and any failure counts as offline.
-                Dns.GetHostEntry("www.google.com.mx")
+                Dns.GetHostEntry(My.MySettings.Default.CHK_NETWinForms_InternetCheckHost)
                 Return True
             Catch ex As Exception
                 Return False

@@ -25,5 +25,19 @@ Namespace My
                 Return CStr(Me("CHK_NETWinForms_ZalrevikService_Service"))
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSetting(), Global.System.Configuration.DefaultSettingValue("http://127.0.0.1/WS/CentralService/Service.asmx")>
+        Public ReadOnly Property CHK_NETWinForms_CentralService_Service As String
+            Get
+                Return CStr(Me("CHK_NETWinForms_CentralService_Service"))
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSetting(), Global.System.Configuration.DefaultSettingValue("127.0.0.1")>
+        Public ReadOnly Property CHK_NETWinForms_InternetCheckHost As String
+            Get
+                Return CStr(Me("CHK_NETWinForms_InternetCheckHost"))
+            End Get
+        End Property
     End Class
 End Namespace

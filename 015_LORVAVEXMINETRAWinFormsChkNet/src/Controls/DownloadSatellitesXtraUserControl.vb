@@ -407,7 +407,7 @@ Public Class DownloadSatellitesXtraUserControl
         Try
             Dim Credential As New Chk_Net.Classes.Authorization.MinetraCorpServiceCredential
             Dim License As String = PROCNASA.GLOBAL.CONFIG.LicenseSerial
-            Dim req As New PROCNASA.BusinessLayer.CLS_WebService.SOAP("https://services.example/WS/CentralService/Service.asmx")
+            Dim req As New PROCNASA.BusinessLayer.CLS_WebService.SOAP(My.MySettings.Default.CHK_NETWinForms_CentralService_Service)
             Dim Request As New PROCNASA.BusinessLayer.CLS_WebService.SOAP.WsRequestInfo
             With Request
                 .SoapAction = "http://tempuri.org/GetDbMinetraConnection"
