@@ -429,8 +429,8 @@ Partial Public Class Engine
     End Sub
 
     Private Sub TableCollations(table As String)
-        Dim target = Tr(Lex(table)).Trim()
-        Dim rs = Query("SELECT cid + 1 AS colid, name, NULL AS tds_collation_100, NULL AS collation_100 FROM pragma_table_info(" & Q(target.Trim(""""c)) & ")")
+        Dim target = Lex(table).Last(Function(x) x.Kind = "q"c OrElse x.Kind = "w"c).Text
+        Dim rs = Query("SELECT cid + 1 AS colid, name, NULL AS tds_collation_100, NULL AS collation_100 FROM pragma_table_info(" & Q(target) & ")")
         rs.DeclTypes = New List(Of String) From {"int", "nvarchar", "varbinary", "nvarchar"}
         Result(rs)
     End Sub

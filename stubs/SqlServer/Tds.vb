@@ -8,6 +8,7 @@ Public Class TdsSession
     Private ReadOnly Eng As Engine
     Private PacketSize As Integer = 4096
     Private BulkTable As String
+    Private Shared ReadOnly Trace As Boolean = Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1"
     Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
 
     Public Sub New(client As TcpClient, dataDir As String)
@@ -132,6 +133,7 @@ Public Class TdsSession
     Private Sub Batch(m As Byte(), w As TokenWriter)
         Dim at = SkipHeaders(m)
         Dim sql = Encoding.Unicode.GetString(m, at, m.Length - at)
+        If Trace Then Console.WriteLine("batch: " & sql)
         Dim bulk = Regex.Match(sql, "^\s*insert\s+bulk\s+(\S+)\s*\(", RegexOptions.IgnoreCase)
         If bulk.Success Then
             BulkTable = bulk.Groups(1).Value
@@ -161,6 +163,7 @@ Public Class TdsSession
             proc = Encoding.Unicode.GetString(r.ReadBytes(nameLen * 2))
         End If
         r.ReadUInt16()
+        If Trace Then Console.WriteLine("rpc: " & proc)
         Dim pars As New List(Of Param)
         While r.BaseStream.Position < m.Length
             Dim p As New Param()
