@@ -24,7 +24,7 @@ Partial Public Class Engine
     Private Conn As SqliteConnection
     Private Vars As New Dictionary(Of String, Var)(StringComparer.OrdinalIgnoreCase)
     Private ReadOnly Cursors As New Dictionary(Of String, Cursor)(StringComparer.OrdinalIgnoreCase)
-    Private NoCount, FmtOnly As Boolean
+    Private NoCount, FmtOnly, NoBrowse As Boolean
     Private TranCount, FetchStatus As Integer
     Private RowCount As Long
     Private LastError As String = ""
@@ -310,6 +310,7 @@ Partial Public Class Engine
             Dim opt = t(1).U, isOn = t.Last().Is_("ON")
             If opt = "NOCOUNT" Then NoCount = isOn
             If opt = "FMTONLY" Then FmtOnly = isOn
+            If opt = "NO_BROWSETABLE" Then NoBrowse = isOn
             Return
         End If
         Dim name = t(1).Text, op = t(2).Text
@@ -566,7 +567,13 @@ Partial Public Class Engine
         Using c = Command(sql, Nothing)
             Return Wrap(sql, Function()
                             Dim rs As New ResultSet()
-                            Using r = c.ExecuteReader()
+                            Using r = c.ExecuteReader(If(NoBrowse, Data.CommandBehavior.KeyInfo, Data.CommandBehavior.Default))
+                                If NoBrowse Then
+                                    rs.Bases = New List(Of Object())
+                                    For Each b As Data.DataRow In r.GetSchemaTable().Rows
+                                        rs.Bases.Add({b("BaseTableName"), b("BaseColumnName"), b("IsKey"), b("IsAutoIncrement")})
+                                    Next
+                                End If
                                 For i = 0 To r.FieldCount - 1
                                     Dim n = r.GetName(i)
                                     rs.Names.Add(If(n.Contains("(") OrElse n.Contains("'") OrElse n.Contains(" ") OrElse Regex.IsMatch(n, "^[\d.-]+$"), "", n))
@@ -594,8 +601,10 @@ Partial Public Class Engine
             Return f()
         Catch ex As SqliteException
             Console.Error.WriteLine("sqlite: " & sql)
-            Dim msg = ex.Message.Replace(vbCr, " ").Replace(vbLf, " ")
-            Dim num = If(msg.Contains("syntax error"), 102, If(msg.Contains("no such table"), 208, If(msg.Contains("no such column"), 207,
+            Dim msg = Regex.Replace(ex.Message, "^SQLite error\s*", "").Replace(vbCr, " ").Replace(vbLf, " ")
+            Dim obj = Regex.Match(msg, "no such (table|column): (?:\w+\.)?(.+)$")
+            If obj.Success Then msg = "Invalid " & If(obj.Groups(1).Value = "table", "object", "column") & " name '" & obj.Groups(2).Value & "'."
+            Dim num = If(msg.Contains("syntax error"), 102, If(msg.StartsWith("Invalid object"), 208, If(msg.StartsWith("Invalid column"), 207,
                       If(msg.Contains("UNIQUE constraint"), 2627, If(msg.Contains("already exists"), 2714, 50000)))))
             Throw New SqlFault(msg, num)
         End Try

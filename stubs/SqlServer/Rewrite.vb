@@ -238,6 +238,6 @@ Partial Public Class Engine
             End If
             parts.Add(sql)
         Next
-        Return head & " (" & Regex.Replace(String.Join(", ", parts), "(\w+) \( (\d+) (?:, (\d+) )?\)", Function(m) m.Groups(1).Value & "(" & m.Groups(2).Value & If(m.Groups(3).Success, "," & m.Groups(3).Value, "") & ")") & ")"
+        Return head & " (" & Regex.Replace(String.Join(", ", parts), "(\w+)\s*\(\s*(\d+)\s*(?:,\s*(\d+)\s*)?\)", Function(m) m.Groups(1).Value & "(" & m.Groups(2).Value & If(m.Groups(3).Success, "," & m.Groups(3).Value, "") & ")") & ")"
     End Function
 End Class

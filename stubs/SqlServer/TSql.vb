@@ -162,6 +162,7 @@ Public Module TSql
                 If k.Is_(";") Then Exit While
                 Dim stops = Starters.Contains(k.Text)
                 If k.Is_("END") AndAlso cases > 0 Then cases -= 1 : stops = False
+                If k.Is_("ELSE") AndAlso cases > 0 Then stops = False
                 If stops AndAlso first <> "IF" AndAlso first <> "WHILE" Then
                     Dim pu = If(prev Is Nothing, "", prev.U)
                     If k.Is_("SELECT") AndAlso (((first = "INSERT" AndAlso Not r.Any(Function(x) x.Is_("VALUES")) OrElse first = "WITH" OrElse first = "CREATE") AndAlso Not seenSelect) OrElse

@@ -538,12 +538,32 @@ Public Class TokenWriter
         Dim scales = Enumerable.Range(0, n).Select(Function(i) ScaleOf(rs, i, kinds(i))).ToArray()
         w.Write(CByte(&H81)) : w.Write(CUShort(n))
         For i = 0 To n - 1
-            w.Write(0) : w.Write(CUShort(9)) : TypeInfoOf(kinds(i), scales(i)) : BVarchar(rs.Names(i))
+            Dim ident = rs.Bases IsNot Nothing AndAlso True.Equals(rs.Bases(i)(3))
+            w.Write(0) : w.Write(CUShort(If(ident, &H11, 9))) : TypeInfoOf(kinds(i), scales(i)) : BVarchar(rs.Names(i))
         Next
+        If rs.Bases IsNot Nothing Then KeyInfo(rs)
         For Each r In rs.Rows
             w.Write(CByte(&HD1))
             For i = 0 To n - 1 : Value(kinds(i), scales(i), r(i)) : Next
         Next
+    End Sub
+
+    ' TABNAME and COLINFO: the base table and column of each result column, and which are keys.
+    Private Sub KeyInfo(rs As ResultSet)
+        Dim tables = rs.Bases.Select(Function(b) If(TypeOf b(0) Is String, CStr(b(0)), "")).Where(Function(x) x <> "").Distinct().ToList()
+        Dim tab As New MemoryStream(), tw As New BinaryWriter(tab)
+        For Each t In tables
+            tw.Write(CByte(1)) : tw.Write(CUShort(t.Length)) : tw.Write(Encoding.Unicode.GetBytes(t))
+        Next
+        w.Write(CByte(&HA4)) : w.Write(CUShort(tab.Length)) : w.Write(tab.ToArray())
+        Dim col As New MemoryStream(), cw As New BinaryWriter(col)
+        For i = 0 To rs.Bases.Count - 1
+            Dim b = rs.Bases(i), t = If(TypeOf b(0) Is String, CStr(b(0)), ""), c = If(TypeOf b(1) Is String, CStr(b(1)), "")
+            Dim status = If(t = "", 4, 0) Or If(True.Equals(b(2)), 8, 0) Or If(t <> "" AndAlso c <> rs.Names(i), &H20, 0)
+            cw.Write(CByte(i + 1)) : cw.Write(CByte(tables.IndexOf(t) + 1)) : cw.Write(CByte(status))
+            If (status And &H20) <> 0 Then cw.Write(CByte(c.Length)) : cw.Write(Encoding.Unicode.GetBytes(c))
+        Next
+        w.Write(CByte(&HA5)) : w.Write(CUShort(col.Length)) : w.Write(col.ToArray())
     End Sub
 
     Public Sub ReturnValue(ordinal As Integer, p As Param)
@@ -565,6 +585,8 @@ End Class
 
 Public Class ResultSet
     Public Names As New List(Of String), DeclTypes As New List(Of String), Rows As New List(Of Object())
+    ' For each column (base table, base column, is key, is identity) when the client asked for key information.
+    Public Bases As List(Of Object())
 End Class
 
 Public Class Outcome
