@@ -244,6 +244,7 @@ Partial Public Class Engine
             Case "TRUNCATE" : Count(Exec("DELETE FROM " & Tr(s.Toks.Skip(2).ToList())))
             Case "SELECT" : SelectStmt(s.Toks)
             Case "INSERT", "UPDATE", "DELETE", "WITH"
+                If JoinedDml(s.Toks) Then Return
                 If s.Toks(0).Is_("DELETE") AndAlso s.Toks.Count > 1 AndAlso Not s.Toks(1).Is_("FROM") Then s.Toks.Insert(1, New Tok("w"c, "FROM"))
                 If s.Toks(0).Is_("INSERT") AndAlso Not s.Toks(1).Is_("INTO") Then s.Toks.Insert(1, New Tok("w"c, "INTO"))
                 Dim ex = s.Toks.FindIndex(Function(x) x.Is_("EXEC", "EXECUTE"))
@@ -371,6 +372,47 @@ Partial Public Class Engine
         If FmtOnly Then rs.Rows.Clear()
         Result(rs)
     End Sub
+
+    ' UPDATE alias SET ... FROM table alias JOIN ... / DELETE alias FROM ...: SQLite takes these through rowid.
+    Private Function JoinedDml(t As List(Of Tok)) As Boolean
+        If t.Count < 4 OrElse t(1).Is_("FROM") OrElse t(0).Is_("INSERT", "WITH") Then Return False
+        Dim top = New List(Of Integer), d = 0
+        For i = 0 To t.Count - 1
+            If t(i).Is_("(") Then d += 1
+            If t(i).Is_(")") Then d -= 1
+            If d = 0 AndAlso t(i).Is_("FROM", "WHERE", "SET") Then top.Add(i)
+        Next
+        Dim from = top.FirstOrDefault(Function(i) t(i).Is_("FROM"))
+        If from = 0 Then Return False
+        Dim alias_ = t(1).Text
+        Dim rest = t.Skip(from + 1).ToList()
+        Dim table As Tok = Nothing
+        For j = 0 To rest.Count - 1
+            If Not rest(j).Text.Equals(alias_, StringComparison.OrdinalIgnoreCase) OrElse (rest(j).Kind <> "w"c AndAlso rest(j).Kind <> "q"c) Then Continue For
+            Dim p = If(j > 0 AndAlso rest(j - 1).Is_("AS"), j - 2, j - 1)
+            table = If(p >= 0 AndAlso (rest(p).Kind = "q"c OrElse (rest(p).Kind = "w"c AndAlso Not rest(p).Is_("FROM", "JOIN", "ON", "AND", "OR", "WHERE", ","))), rest(p), rest(j))
+            Exit For
+        Next
+        If table Is Nothing Then table = t(1)
+        Dim target = Tr(New List(Of Tok) From {table}), al = Tr(New List(Of Tok) From {t(1)})
+        If t(0).Is_("DELETE") Then
+            Count(Exec("DELETE FROM " & target & " WHERE rowid IN (SELECT " & al & ".rowid FROM " & Tr(rest) & ")"))
+            Return True
+        End If
+        Dim setAt = top.FirstOrDefault(Function(i) t(i).Is_("SET"))
+        Dim whereAt = top.FirstOrDefault(Function(i) i > from AndAlso t(i).Is_("WHERE"))
+        Dim fromSql = Tr(t, from + 1, If(whereAt > 0, whereAt, t.Count))
+        Dim cond = If(whereAt > 0, "(" & Tr(t, whereAt + 1, t.Count) & ") AND ", "")
+        Dim items = New List(Of Tok) From {New Tok("o"c, "(")}.Concat(t.Skip(setAt + 1).Take(from - setAt - 1)).Concat({New Tok("o"c, ")")}).ToList()
+        Dim sets As New List(Of String)
+        For Each r In Args(items, 0)
+            Dim it = items.GetRange(r.Item1, r.Item2 - r.Item1)
+            Dim eq = it.FindIndex(Function(x) x.Is_("="))
+            sets.Add(Name(it(eq - 1).Text) & " = (SELECT " & Tr(it, eq + 1, it.Count) & " FROM " & fromSql & " WHERE " & cond & al & ".rowid = __u.rowid)")
+        Next
+        Count(Exec("UPDATE " & target & " AS __u SET " & String.Join(", ", sets) & " WHERE __u.rowid IN (SELECT " & al & ".rowid FROM " & fromSql & If(whereAt > 0, " WHERE " & Tr(t, whereAt + 1, t.Count), "") & ")"))
+        Return True
+    End Function
 
     Private Sub InsertExec(t As List(Of Tok), ex As Integer)
         Dim inner As New List(Of Outcome), saved = Outs
@@ -603,9 +645,11 @@ Partial Public Class Engine
             Console.Error.WriteLine("sqlite: " & sql)
             Dim msg = Regex.Replace(ex.Message, "^SQLite error\s*", "").Replace(vbCr, " ").Replace(vbLf, " ")
             Dim obj = Regex.Match(msg, "no such (table|column): (?:\w+\.)?(.+)$")
+            Dim dup = Regex.Match(msg, "^(?:table|index) (\S+) already exists")
+            If dup.Success Then msg = "There is already an object named '" & dup.Groups(1).Value & "' in the database."
             If obj.Success Then msg = "Invalid " & If(obj.Groups(1).Value = "table", "object", "column") & " name '" & obj.Groups(2).Value & "'."
             Dim num = If(msg.Contains("syntax error"), 102, If(msg.StartsWith("Invalid object"), 208, If(msg.StartsWith("Invalid column"), 207,
-                      If(msg.Contains("UNIQUE constraint"), 2627, If(msg.Contains("already exists"), 2714, 50000)))))
+                      If(msg.Contains("UNIQUE constraint"), 2627, If(msg.StartsWith("There is already"), 2714, 50000)))))
             Throw New SqlFault(msg, num)
         End Try
     End Function

@@ -140,9 +140,10 @@ Public Class TdsSession
             w.Done(0, 0, 0, &HFD)
             Return
         End If
-        Dim outs As New List(Of Outcome)
+        Dim outs As New List(Of Outcome), db = Eng.Db
         Try
             Eng.Batch(sql, Nothing, outs)
+            If Eng.Db <> db Then w.EnvChange(1, Eng.Db, db)
             WriteOutcomes(w, outs, &HFD, False)
         Catch ex As Exception
             WriteOutcomes(w, outs, &HFD, True)
@@ -439,6 +440,8 @@ Public Class TokenWriter
         If rs.DeclTypes(i) <> "" AndAlso dk IsNot GetType(String) AndAlso Convertible(rs, i, dk) Then Return dk
         Dim kinds = rs.Rows.Select(Function(r) r(i)).Where(Function(v) v IsNot Nothing AndAlso Not TypeOf v Is DBNull).Select(Function(v) v.GetType()).Distinct().ToList()
         If kinds.Count = 0 Then Return Engine.DeclaredKind(rs.DeclTypes(i))
+        If rs.DeclTypes(i) = "" AndAlso kinds.Count = 1 AndAlso kinds(0) Is GetType(String) AndAlso
+           rs.Rows.All(Function(r) Not TypeOf r(i) Is String OrElse Regex.IsMatch(CStr(r(i)), "^\d{4}-\d\d-\d\d \d\d:\d\d:\d\d(\.\d+)?$")) Then Return GetType(DateTime)
         If kinds.Count > 1 Then
             If kinds.All(Function(k) k Is GetType(Integer) OrElse k Is GetType(Long) OrElse k Is GetType(Short) OrElse k Is GetType(Byte)) Then Return GetType(Long)
             If kinds.All(Function(k) k Is GetType(Integer) OrElse k Is GetType(Long) OrElse k Is GetType(Double) OrElse k Is GetType(Decimal)) Then Return GetType(Double)
