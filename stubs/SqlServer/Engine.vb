@@ -491,7 +491,7 @@ Partial Public Class Engine
                     If File.Exists(f) Then Throw New SqlFault("Database '" & t(2).Text & "' already exists. Choose a different database name.", 1801)
                     Using c As New SqliteConnection("Data Source=" & f) : c.Open() : End Using
                 End If
-            Case "PROC", "PROCEDURE"
+            Case "PROC", "PROCEDURE", "FUNCTION"
                 Dim name = ProcName(t)
                 If t(0).Is_("DROP") Then Exec("DELETE FROM __procs WHERE name = " & Q(name)) : Return
                 Dim src = "CREATE " & SourceOf(t.Skip(1).ToList())
@@ -503,7 +503,7 @@ Partial Public Class Engine
             Case "TABLE"
                 If t(0).Is_("CREATE") Then Exec(CreateTable(t)) : Return
                 If t(0).Is_("DROP") Then Exec(Tr(t)) : Return
-                Dim verb = t.FindIndex(Function(x) x.Is_("ADD", "DROP", "ALTER"))
+                Dim verb = t.FindIndex(3, Function(x) x.Is_("ADD", "DROP", "ALTER"))
                 Dim tableSql = Tr(t, 2, verb)
                 If t(verb).Is_("ADD") AndAlso Not t(verb + 1).Is_("CONSTRAINT", "PRIMARY", "UNIQUE", "FOREIGN", "CHECK") Then
                     Dim defs = New List(Of Tok) From {New Tok("o"c, "(")}.Concat(t.Skip(verb + 1)).Concat({New Tok("o"c, ")")}).ToList()

@@ -22,7 +22,9 @@ Partial Public Class Engine
                 Case "x"c : sb.Append("X'" & If(k.Text.Length Mod 2 = 1, "0", "") & k.Text & "'")
                 Case "q"c : sb.Append(Name(k.Text))
                 Case "n"c : sb.Append(k.Text)
-                Case "v"c : sb.Append(VarSql(k.Text))
+                Case "v"c
+                    Dim tv As Var = Nothing
+                    sb.Append(If(Vars.TryGetValue(k.Text, tv) AndAlso tv.Type = "TABLE", Name(k.Text), VarSql(k.Text)))
                 Case "o"c
                     If k.Is_("(") Then
                         Dim c = Matching(t, i)
@@ -204,7 +206,7 @@ Partial Public Class Engine
 
     ' A name given as text ('dbo.X', '[X]', 'tempdb..#X') reduced to the bare object name.
     Private Shared Function ObjName(e As String) As String
-        Return "replace(replace(replace(replace(replace(" & e & ", 'tempdb..', ''), 'dbo.', ''), '[', ''), ']', ''), 'DBO.', '')"
+        Return "replace(replace(replace(replace(replace(" & e & ", '[', ''), ']', ''), 'tempdb..', ''), 'dbo.', ''), 'DBO.', '')"
     End Function
 
     ' CREATE TABLE: identity columns become SQLite's autoincrement key; text columns compare without case, as SQL Server's.

@@ -165,7 +165,7 @@ Public Module TSql
                 If k.Is_("ELSE") AndAlso cases > 0 Then stops = False
                 If stops AndAlso first <> "IF" AndAlso first <> "WHILE" Then
                     Dim pu = If(prev Is Nothing, "", prev.U)
-                    If k.Is_("SELECT") AndAlso (((first = "INSERT" AndAlso Not r.Any(Function(x) x.Is_("VALUES")) OrElse first = "WITH" OrElse first = "CREATE") AndAlso Not seenSelect) OrElse
+                    If k.Is_("SELECT") AndAlso (((first = "INSERT" AndAlso Not r.Any(Function(x) x.Is_("VALUES", "EXEC", "EXECUTE")) OrElse first = "WITH" OrElse first = "CREATE") AndAlso Not seenSelect) OrElse
                         pu = "UNION" OrElse pu = "ALL" OrElse pu = "EXCEPT" OrElse pu = "INTERSECT" OrElse pu = "FOR") Then stops = False : seenSelect = True
                     If k.Is_("SET") AndAlso first = "UPDATE" AndAlso Not seenSet Then stops = False : seenSet = True
                     If k.Is_("WITH") AndAlso i + 1 < t.Count AndAlso t(i + 1).Is_("(") Then stops = False
