@@ -74,6 +74,16 @@ Partial Public Class Engine
                 'PROCEDURE' AS ROUTINE_TYPE FROM main.__procs;")
     End Sub
 
+    ' A pooled connection handed out again: temp tables, variables, cursors, options and open work go.
+    Public Sub Reset()
+        If TranCount > 0 Then Exec("ROLLBACK")
+        TranCount = 0 : NoCount = False : FmtOnly = False : NoBrowse = False
+        Vars.Clear() : Cursors.Clear()
+        For Each row In Query("SELECT name FROM temp.sqlite_master WHERE type = 'table'").Rows
+            Exec("DROP TABLE temp." & Name(CStr(row(0))))
+        Next
+    End Sub
+
     Public Sub Close()
         If Conn IsNot Nothing Then Conn.Dispose() : Conn = Nothing
     End Sub

@@ -7,7 +7,7 @@ Public Class TdsSession
     Private ReadOnly Net As NetworkStream
     Private ReadOnly Eng As Engine
     Private PacketSize As Integer = 4096
-    Private BulkTable As String
+    Private BulkTable As String, ResetRequested As Boolean
     Private Shared ReadOnly Trace As Boolean = Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1"
     Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
 
@@ -23,6 +23,7 @@ Public Class TdsSession
                 Dim msg = ReadMessage(type)
                 If msg Is Nothing Then Exit Do
                 Dim w As New TokenWriter()
+                If ResetRequested Then Eng.Reset()
                 Select Case type
                     Case &H12 : Send(PreloginReply())
                     Case &H10 : Login(msg, w)
@@ -37,6 +38,8 @@ Public Class TdsSession
             Loop
         Catch ex As IOException
         Catch ex As ObjectDisposedException
+        Catch ex As Exception
+            Console.Error.WriteLine("session ended: " & ex.ToString())
         Finally
             Eng.Close()
             Net.Close()
@@ -56,10 +59,12 @@ Public Class TdsSession
 
     Private Function ReadMessage(ByRef type As Byte) As Byte()
         Dim ms As New MemoryStream()
+        ResetRequested = False
         Do
             Dim h = ReadExact(8)
             If h Is Nothing Then Return Nothing
             type = h(0)
+            If ms.Length = 0 AndAlso (h(1) And &H18) <> 0 Then ResetRequested = True
             Dim body = ReadExact(h(2) * 256 + h(3) - 8)
             If body Is Nothing Then Return Nothing
             ms.Write(body, 0, body.Length)
