@@ -655,10 +655,12 @@ Partial Public Class Engine
             Console.Error.WriteLine("sqlite: " & sql)
             Dim msg = Regex.Replace(ex.Message, "^SQLite error\s*", "").Replace(vbCr, " ").Replace(vbLf, " ")
             Dim obj = Regex.Match(msg, "no such (table|column): (?:\w+\.)?(.+)$")
+            Dim near = Regex.Match(msg, "^near ""(.*)"": syntax error")
+            If near.Success Then msg = "Incorrect syntax near '" & near.Groups(1).Value & "'."
             Dim dup = Regex.Match(msg, "^(?:table|index) (\S+) already exists")
             If dup.Success Then msg = "There is already an object named '" & dup.Groups(1).Value & "' in the database."
             If obj.Success Then msg = "Invalid " & If(obj.Groups(1).Value = "table", "object", "column") & " name '" & obj.Groups(2).Value & "'."
-            Dim num = If(msg.Contains("syntax error"), 102, If(msg.StartsWith("Invalid object"), 208, If(msg.StartsWith("Invalid column"), 207,
+            Dim num = If(msg.StartsWith("Incorrect syntax") OrElse msg.Contains("syntax error"), 102, If(msg.StartsWith("Invalid object"), 208, If(msg.StartsWith("Invalid column"), 207,
                       If(msg.Contains("UNIQUE constraint"), 2627, If(msg.StartsWith("There is already"), 2714, 50000)))))
             Throw New SqlFault(msg, num)
         End Try

@@ -1,4 +1,5 @@
 ' Stands in for SQL Server's T-SQL expression semantics: rewrites a statement's tokens into SQLite text.
+Imports System.Globalization
 Partial Public Class Engine
     Private Shared ReadOnly Hints As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         "NOLOCK", "READUNCOMMITTED", "ROWLOCK", "UPDLOCK", "HOLDLOCK", "READPAST", "TABLOCK", "TABLOCKX", "XLOCK", "PAGLOCK", "INDEX", "NOWAIT"}
@@ -18,7 +19,7 @@ Partial Public Class Engine
                 i += If(n2.Is_("."), 3, 2) : Continue While
             End If
             Select Case k.Kind
-                Case "s"c : sb.Append(Q(k.Text))
+                Case "s"c : sb.Append(Q(DateLiteral(k.Text)))
                 Case "x"c : sb.Append("X'" & If(k.Text.Length Mod 2 = 1, "0", "") & k.Text & "'")
                 Case "q"c : sb.Append(Name(k.Text))
                 Case "n"c : sb.Append(k.Text)
@@ -74,6 +75,18 @@ Partial Public Class Engine
         Return sb.ToString()
     End Function
 
+    ' Dates written as yyyy/MM/dd, MM/dd/yyyy or yyyy-MM-ddTHH:mm:ss are read by SQL Server as dates; here they become
+    ' the stored form yyyy-MM-dd HH:mm:ss.fff, so that they compare with stored dates.
+    Private Shared Function DateLiteral(s As String) As String
+        Dim d As DateTime
+        If s.Length >= 10 AndAlso s.Length <= 23 AndAlso Regex.IsMatch(s, "^(\d{4}/\d\d/\d\d|\d\d/\d\d/\d{4}|\d{4}-\d\d-\d\dT\d)") AndAlso
+           DateTime.TryParseExact(s, {"yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss", "yyyy/MM/dd HH:mm", "MM/dd/yyyy", "MM/dd/yyyy HH:mm:ss", "MM/dd/yyyy HH:mm",
+                                      "yyyy-MM-ddTHH:mm:ss", "yyyy-MM-ddTHH:mm:ss.fff", "yyyy-MM-ddTHH:mm"}, CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then
+            Return d.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture)
+        End If
+        Return s
+    End Function
+
     ' Whether the operand at t(i) is text, so that + joins strings.
     Private Function Stringy(t As List(Of Tok), i As Integer, before As Boolean) As Boolean
         If i < 0 OrElse i >= t.Count Then Return False
@@ -97,6 +110,7 @@ Partial Public Class Engine
         End If
         If fn Is Nothing Then Return False
         If TextFuncs.Contains(fn.Text) Then Return True
+        If fn.Is_("ISNULL", "COALESCE", "IIF") AndAlso t.Skip(open).Take(Matching(t, open) - open).Any(Function(x) x.Kind = "s"c) Then Return True
         If fn.Is_("CAST", "CONVERT") Then
             Return t.Skip(open).Take(Matching(t, open) - open).Any(Function(x) x.Kind = "w"c AndAlso Regex.IsMatch(x.Text, "^n?(var)?char$|^n?text$|^sysname$", RegexOptions.IgnoreCase))
         End If
@@ -156,6 +170,12 @@ Partial Public Class Engine
                 Dim p = DatePart(typeOf_(0))
                 Return "CAST(strftime('" & If(f.ContainsKey(p), f(p), "%d") & "', " & arg(1) & ") AS INTEGER)"
             Case "DATEADD"
+                Dim part = DatePart(typeOf_(0))
+                If part = "months" OrElse part = "years" Then
+                    Dim d = arg(2), n = "((" & arg(1) & ")" & If(part = "years", " * 12", "") & ")"
+                    Return "(CASE WHEN strftime('%d', " & d & ", " & n & " || ' months') <> strftime('%d', " & d & ") THEN strftime('%Y-%m-%d', " & d &
+                           ", 'start of month', (" & n & " + 1) || ' months', '-1 day') || strftime(' %H:%M:%f', " & d & ") ELSE strftime('%Y-%m-%d %H:%M:%f', " & d & ", " & n & " || ' months') END)"
+                End If
                 Return "strftime('%Y-%m-%d %H:%M:%f', " & arg(2) & ", (" & arg(1) & ") || ' " & DatePart(typeOf_(0)) & "')"
             Case "DATEDIFF"
                 Dim x = arg(1), y = arg(2)
