@@ -656,6 +656,7 @@ Partial Public Class Engine
             Dim msg = Regex.Replace(ex.Message, "^SQLite error\s*", "").Replace(vbCr, " ").Replace(vbLf, " ")
             Dim obj = Regex.Match(msg, "no such (table|column): (?:\w+\.)?(.+)$")
             Dim near = Regex.Match(msg, "^near ""(.*)"": syntax error")
+            If msg.StartsWith("incomplete input") Then msg = "Incorrect syntax near the end of the batch."
             If near.Success Then msg = "Incorrect syntax near '" & near.Groups(1).Value & "'."
             Dim dup = Regex.Match(msg, "^(?:table|index) (\S+) already exists")
             If dup.Success Then msg = "There is already an object named '" & dup.Groups(1).Value & "' in the database."

@@ -3,6 +3,9 @@ Imports System.Globalization
 Partial Public Class Engine
     Private Shared ReadOnly Hints As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         "NOLOCK", "READUNCOMMITTED", "ROWLOCK", "UPDLOCK", "HOLDLOCK", "READPAST", "TABLOCK", "TABLOCKX", "XLOCK", "PAGLOCK", "INDEX", "NOWAIT"}
+    Private Shared ReadOnly Breaks As New HashSet(Of String) From {
+        "SELECT", "FROM", "WHERE", "AND", "OR", "NOT", "THEN", "ELSE", "WHEN", "CASE", "AS", "ON", "SET", "IS", "IN", "LIKE", "BETWEEN",
+        "ORDER", "GROUP", "BY", "HAVING", "UNION", "JOIN", "VALUES", "INTO", "DISTINCT", "TOP", "LEFT", "INNER", "OUTER", "RIGHT", "CROSS", "EXISTS"}
     Private Shared ReadOnly TextFuncs As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         "LTRIM", "RTRIM", "UPPER", "LOWER", "SUBSTRING", "REPLACE", "LEFT", "RIGHT", "CONCAT", "REPLICATE", "SPACE", "DB_NAME", "NEWID"}
 
@@ -41,7 +44,7 @@ Partial Public Class Engine
                     End If
                 Case Else
                     Dim u = k.U
-                    If Not nx.Is_("(") AndAlso u <> "END" Then chain = False
+                    If Breaks.Contains(u) Then chain = False
                     If (u = "SYS" OrElse u = "INFORMATION_SCHEMA") AndAlso nx.Is_(".") Then
                         Dim obj = n2.Text.ToLowerInvariant()
                         If u <> "SYS" Then obj = n2.Text.ToUpperInvariant()

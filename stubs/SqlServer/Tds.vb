@@ -9,7 +9,6 @@ Public Class TdsSession
     Private PacketSize As Integer = 4096
     Private BulkTable As String, ResetRequested As Boolean
     Private Shared ReadOnly Trace As Boolean = Environment.GetEnvironmentVariable("SQLSERVER_TRACE") = "1"
-    Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
 
     Public Sub New(client As TcpClient, dataDir As String)
         Net = client.GetStream()
@@ -110,12 +109,12 @@ Public Class TdsSession
         Try
             Eng.Open(db)
         Catch ex As Exception
-            w.Err(4060, "Cannot open database """ & db & """ requested by the login. " & ex.Message, 11)
+            w.Err(4060, "Cannot open database """ & db & """ requested by the login. The login failed.", 11)
             w.Done(2, 0, 0, &HFD)
             Return
         End Try
         w.EnvChange(1, db, "master")
-        w.EnvChangeBytes(7, Collation)
+        w.EnvChangeBytes(7, TokenWriter.Collation)
         w.EnvChange(4, PacketSize.ToString(), "4096")
         w.Raw(&HAD)
         Dim prog = Encoding.Unicode.GetBytes("Microsoft SQL Server")
@@ -387,7 +386,8 @@ End Class
 Public Class TokenWriter
     Private ReadOnly ms As New MemoryStream()
     Private ReadOnly w As BinaryWriter
-    Private Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
+    ' Latin1_General_CI_AS, code page 1252: the server's collation.
+    Friend Shared ReadOnly Collation As Byte() = {&H9, &H4, &HD0, &H0, &H34}
 
     Public Sub New()
         w = New BinaryWriter(ms)
