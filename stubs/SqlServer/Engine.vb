@@ -251,7 +251,10 @@ Partial Public Class Engine
                 End If
                 If sev > 10 Then Throw New SqlFault(CStr(msg), 50000, CByte(Math.Min(sev, 18)))
             Case "CREATE", "ALTER", "DROP" : Ddl(s.Toks)
-            Case "TRUNCATE" : Count(Exec("DELETE FROM " & Tr(s.Toks.Skip(2).ToList())))
+            Case "TRUNCATE"
+                Dim target = s.Toks.Last(Function(x) x.Kind = "q"c OrElse x.Kind = "w"c).Text
+                Exec("DELETE FROM " & Tr(s.Toks.Skip(2).ToList()))
+                If CLng(Scalar("SELECT count(*) FROM sqlite_master WHERE name = 'sqlite_sequence'", Nothing)) > 0 Then Exec("DELETE FROM sqlite_sequence WHERE name = " & Q(target))
             Case "SELECT" : SelectStmt(s.Toks)
             Case "INSERT", "UPDATE", "DELETE", "WITH"
                 If JoinedDml(s.Toks) Then Return

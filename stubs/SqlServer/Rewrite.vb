@@ -48,10 +48,11 @@ Partial Public Class Engine
                     If (u = "SYS" OrElse u = "INFORMATION_SCHEMA") AndAlso nx.Is_(".") Then
                         Dim obj = n2.Text.ToLowerInvariant()
                         If u <> "SYS" Then obj = n2.Text.ToUpperInvariant()
-                        sb.Append(If(obj = "databases", DbList(), Name(k.Text.ToLowerInvariant().Replace("information_schema", "INFORMATION_SCHEMA") & "." & obj)))
+                        If obj = "databases" OrElse obj = "master_files" Then DbList()
+                        sb.Append(Name(k.Text.ToLowerInvariant().Replace("information_schema", "INFORMATION_SCHEMA") & "." & obj))
                         i += 3 : sb.Append(" ") : Continue While
                     End If
-                    If u = "SYSDATABASES" Then sb.Append(DbList()) : i += 1 : sb.Append(" ") : Continue While
+                    If u = "SYSDATABASES" Then DbList() : sb.Append(Name("sys.databases")) : i += 1 : sb.Append(" ") : Continue While
                     If u = "TOP" Then
                         If nx.Is_("(") Then
                             Dim c = Matching(t, i + 1)
@@ -134,11 +135,21 @@ Partial Public Class Engine
         Return v
     End Function
 
-    Private Function DbList() As String
-        Dim names = Directory.GetFiles(DataDir, "*.db").Select(Function(f) Path.GetFileNameWithoutExtension(f)).ToList()
-        If Not names.Contains("master") Then names.Insert(0, "master")
-        Return "(" & String.Join(" UNION ALL ", names.Select(Function(x, n) "SELECT " & Q(x) & " AS name, " & (n + 1) & " AS database_id, " & (n + 1) & " AS dbid")) & ")"
-    End Function
+    ' sys.databases and sys.master_files as they stand now: one database per file of the data folder.
+    Private Sub DbList()
+        Exec("DROP TABLE IF EXISTS temp.""sys.databases""; DROP TABLE IF EXISTS temp.""sys.master_files"";
+              CREATE TEMP TABLE ""sys.databases"" (name TEXT COLLATE NOCASE, database_id INT, dbid INT);
+              CREATE TEMP TABLE ""sys.master_files"" (database_id INT, file_id INT, type INT, name TEXT COLLATE NOCASE, physical_name TEXT, size INT)")
+        Dim n = 0
+        For Each f In Directory.GetFiles(DataDir, "*.db").OrderBy(Function(x) x)
+            n += 1
+            Dim size = New FileInfo(f).Length + If(File.Exists(f & "-wal"), New FileInfo(f & "-wal").Length, 0)
+            Dim vals As New Dictionary(Of String, Object) From {{"@n", Path.GetFileNameWithoutExtension(f)}, {"@i", n}, {"@f", f}, {"@s", (size + 8191) \ 8192}}
+            Using c = Command("INSERT INTO ""sys.databases"" VALUES (@n, @i, @i); INSERT INTO ""sys.master_files"" VALUES (@i, 1, 0, @n, @f, @s)", vals)
+                c.ExecuteNonQuery()
+            End Using
+        Next
+    End Sub
 
     ' A T-SQL function call at t(i) rewritten for SQLite, or Nothing when SQLite has it as it is.
     Private Function Func(t As List(Of Tok), i As Integer, u As String) As String
@@ -155,6 +166,13 @@ Partial Public Class Engine
             Case "IDENT_CURRENT" : Return "(SELECT seq FROM sqlite_sequence WHERE name = " & ObjName(arg(0)) & ")"
             Case "OBJECT_ID" : Return "(SELECT id FROM sysobjects WHERE name = " & ObjName(arg(0)) & ")"
             Case "DB_NAME" : Return Q(Db)
+            Case "SERVERPROPERTY"
+                Return "(CASE upper(" & arg(0) & ") WHEN 'PRODUCTVERSION' THEN '14.0.1000.169' WHEN 'PRODUCTLEVEL' THEN 'RTM' WHEN 'SERVERNAME' THEN 'SqlServer' WHEN 'MACHINENAME' THEN 'SqlServer' END)"
+            Case "COL_LENGTH"
+                Return "(SELECT CASE WHEN instr(type, '(') > 0 THEN CAST(substr(type, instr(type, '(') + 1) AS INTEGER) * (CASE WHEN upper(type) LIKE 'N%' THEN 2 ELSE 1 END) " &
+                       "WHEN upper(type) LIKE '%CHAR%' OR upper(type) LIKE '%TEXT%' OR upper(type) LIKE '%BINARY%' THEN -1 WHEN upper(type) LIKE 'BIGINT%' THEN 8 WHEN upper(type) LIKE 'SMALLINT%' THEN 2 " &
+                       "WHEN upper(type) LIKE 'TINYINT%' OR upper(type) LIKE 'BIT%' THEN 1 WHEN upper(type) LIKE 'INT%' THEN 4 WHEN upper(type) LIKE 'UNIQUEIDENTIFIER%' THEN 16 ELSE 8 END " &
+                       "FROM pragma_table_info(" & ObjName(arg(0)) & ") WHERE name = " & arg(1) & " COLLATE NOCASE)"
             Case "SUSER_SNAME", "USER_NAME", "SUSER_NAME", "HOST_NAME" : Return Q("sa")
             Case "ERROR_MESSAGE" : Return Q(LastError)
             Case "ERROR_NUMBER" : Return "50000"
