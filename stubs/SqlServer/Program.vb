@@ -1,5 +1,7 @@
 ' Stands in for the SQL Server service: listens on 127.0.0.1:PORT and serves each client on its own thread,
 ' keeping one SQLite file per database name under DATADIR.  Usage: mono SqlServer.exe [PORT [DATADIR]]
+' A database exists once CREATE DATABASE made it, or DATADIR/NAME.db exists (an empty file will do); any SQL login
+' (User Id/Password) is accepted, without encryption.  SQLSERVER_TRACE=1 prints every batch and RPC received.
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Threading

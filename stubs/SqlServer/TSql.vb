@@ -1,5 +1,5 @@
-' Stands in for SQL Server's T-SQL parser: splits batches into statements and rewrites T-SQL into SQLite's dialect
-' (TOP, ISNULL, GETDATE, CONVERT/CAST styles, LEN, brackets, dbo. prefixes, identity, #temp tables, catalogs).
+' Stands in for SQL Server's T-SQL parser: splits a batch into tokens and statements (blocks, IF/ELSE, WHILE, TRY/CATCH);
+' the rewriting into SQLite's dialect is in Rewrite.vb.
 Imports System.Globalization
 
 Public Class Tok
