@@ -1,0 +1,116 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Text;
+using System.Xml.Linq;
+using CFDLib;
+using CFDLib.Bussines;
+using CFDLib.Entities;
+using CFDLib.Entities.Cfd40;
+using Cryptography.Components;
+using Org.BouncyCastle.Asn1.Pkcs;
+using Org.BouncyCastle.Asn1.X509;
+using Org.BouncyCastle.Crypto;
+using Org.BouncyCastle.Crypto.Generators;
+using Org.BouncyCastle.Crypto.Operators;
+using Org.BouncyCastle.Math;
+using Org.BouncyCastle.Pkcs;
+using Org.BouncyCastle.Security;
+using Org.BouncyCastle.X509;
+using Xunit;
+
+public class Cfdi40Tests : IDisposable
+{
+    private readonly string dir = Path.Combine(Path.GetTempPath(), "cfdlib-tests-" + Guid.NewGuid().ToString("N"));
+    private const string Serial = "30001000000400002434";
+
+    public Cfdi40Tests() { Directory.CreateDirectory(dir); }
+    public void Dispose() { try { Directory.Delete(dir, true); } catch { } }
+
+    // A test CSD: RSA key (.key, PKCS#8 encrypted) and certificate (.cer) valid between the given dates,
+    // turned into the signing-key file the way the program imports a certificate.
+    private (CertificadoEntity cert, string keyFile, string cerFile) MakeCsd(DateTime from, DateTime to)
+    {
+        var gen = new RsaKeyPairGenerator();
+        gen.Init(new KeyGenerationParameters(new SecureRandom(), 2048));
+        AsymmetricCipherKeyPair pair = gen.GenerateKeyPair();
+        var name = new X509Name("CN=ESCUELA KEMPER URGATE,O=ESCUELA KEMPER URGATE,C=MX");
+        var cg = new X509V3CertificateGenerator();
+        cg.SetSerialNumber(new BigInteger(1, Encoding.ASCII.GetBytes(Serial)));
+        cg.SetIssuerDN(name); cg.SetSubjectDN(name);
+        cg.SetNotBefore(from); cg.SetNotAfter(to);
+        cg.SetPublicKey(pair.Public);
+        var x509 = cg.Generate(new Asn1SignatureFactory("SHA256WITHRSA", pair.Private));
+        string cer = Path.Combine(dir, "csd.cer"), key = Path.Combine(dir, "csd.key");
+        File.WriteAllBytes(cer, x509.GetEncoded());
+        byte[] salt = new byte[8]; new SecureRandom().NextBytes(salt);
+        File.WriteAllBytes(key, EncryptedPrivateKeyInfoFactory.CreateEncryptedPrivateKeyInfo(
+            PkcsObjectIdentifiers.PbeWithShaAnd3KeyTripleDesCbc.Id, "12345678a".ToCharArray(), salt, 2048,
+            PrivateKeyInfoFactory.CreatePrivateKeyInfo(pair.Private)).GetEncoded());
+        var info = new FirebirdCryptography().ExtractAndEncryptPrivateKeyEx(key, "12345678a", cer, dir);
+        var entity = new CertificadoEntity { SerialNumber = info.SerialNumber, Data = info.Data, PrivateKeyLength = info.PrivateKeyLength };
+        return (entity, info.ResultKeyFile, cer);
+    }
+
+    private static Comprobante Invoice(DateTime fecha)
+    {
+        return new Comprobante
+        {
+            Version = "4.0", Fecha = fecha, FormaPago = "01", MetodoPago = "PUE", Moneda = "MXN", TipoDeComprobante = "I",
+            ExportacionSAT = "01", LugarExpedicion = "42501", SubTotal = 100m, Total = 116m,
+            Emisor = new Emisor { Rfc = "EKU9003173C9", Nombre = "ESCUELA KEMPER URGATE", RegimenFiscal = "601" },
+            Receptor = new Receptor { Rfc = "XAXX010101000", Nombre = "PUBLICO EN GENERAL", DomicilioFiscalReceptor = "42501", RegimenFiscalReceptor = "616", UsoCFDI = "S01" },
+            Conceptos = new Conceptos
+            {
+                Concepto = new List<Concepto>
+                {
+                    new Concepto
+                    {
+                        ClaveProdServ = "01010101", Cantidad = 1m, ClaveUnidad = "H87", Descripcion = "Servicio", ValorUnitario = 100m, Importe = 100m, ObjetoImpuesto = "02",
+                        Impuestos = new Impuestos { Traslados = new Traslados { Traslado = new List<Traslado> { new Traslado { Base = 100m, Impuesto = "002", TipoFactor = "Tasa", TasaOCuota = 0.16m, Importe = 16m } } } }
+                    }
+                }
+            },
+            Impuestos = new Impuestos { TotalImpuestosTraslados = 16m, Traslados = new Traslados { Traslado = new List<Traslado> { new Traslado { Base = 100m, Impuesto = "002", TipoFactor = "Tasa", TasaOCuota = 0.16m, Importe = 16m } } } }
+        };
+    }
+
+    private static FoliosEntity Folios() { return new FoliosEntity { Serie = "A", NextFolio = 101 }; }
+
+    [Fact]
+    public void GeneraFacturaEx_builds_and_seals_a_CFDI40()
+    {
+        var csd = MakeCsd(DateTime.Now.AddYears(-1), DateTime.Now.AddYears(3));
+        string xmlFile = Path.Combine(dir, "A101.xml");
+
+        CfdEntity cfd = new CFD40().GeneraFacturaEx(csd.cert, Folios(), Invoice(new DateTime(2024, 5, 10, 12, 30, 0)), csd.keyFile, xmlFile, new ConfiguracionEntity(), false);
+
+        Assert.StartsWith("||4.0|A|101|2024-05-10T12:30:00|01|" + Serial + "|100.00|MXN|116.00|I|01|PUE|42501|EKU9003173C9|ESCUELA KEMPER URGATE|601|XAXX010101000|", cfd.CadenaOriginal);
+        Assert.EndsWith("||", cfd.CadenaOriginal);
+        XElement root = XDocument.Load(xmlFile).Root;
+        Assert.Equal("Comprobante", root.Name.LocalName);
+        Assert.Equal("4.0", (string)root.Attribute("Version"));
+        Assert.Equal(cfd.Sello, (string)root.Attribute("Sello"));
+        Assert.Equal(Serial, (string)root.Attribute("NoCertificado"));
+        Assert.Equal("SHA256", new FacturaHandler().ValidateData(csd.cerFile, cfd.CadenaOriginal, cfd.Sello));
+    }
+
+    [Fact]
+    public void GeneraFacturaEx_refuses_to_seal_with_an_expired_certificate()
+    {
+        var csd = MakeCsd(new DateTime(2019, 1, 1), new DateTime(2023, 1, 1));
+        var ex = Assert.Throws<Exception>(() => new CFD40().GeneraFacturaEx(csd.cert, Folios(), Invoice(new DateTime(2024, 5, 10, 12, 30, 0)), csd.keyFile, Path.Combine(dir, "x.xml"), new ConfiguracionEntity(), false));
+        Assert.Equal("Certificado Expiro", ex.Message);
+        Assert.False(File.Exists(Path.Combine(dir, "x.xml")));
+    }
+
+    [Fact]
+    public void VerificarCamposMandatorios_names_the_missing_fields()
+    {
+        Comprobante c = Invoice(new DateTime(2024, 5, 10, 12, 30, 0));
+        c.Receptor.Rfc = "";
+        c.Emisor = null;
+        var ex = Assert.Throws<Exception>(() => new CFD40().VerificarCamposMandatorios(c, new ConfiguracionEntity()));
+        Assert.Equal("Faltan Campos mandatorios: Emisor, Receptor.Rfc", ex.Message);
+    }
+}
