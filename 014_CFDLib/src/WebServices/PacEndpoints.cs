@@ -12,5 +12,12 @@ namespace CFDLib
             string url = ConfigurationManager.AppSettings[service + ".Url"];
             return string.IsNullOrEmpty(url) ? "http://127.0.0.1/" + service.Replace('.', '/') : url;
         }
+
+        /// <summary>The address in appSettings[key] when set, else the one the code names.</summary>
+        internal static string Host(string key, string named)
+        {
+            string url = ConfigurationManager.AppSettings[key];
+            return string.IsNullOrEmpty(url) ? named : url;
+        }
     }
 }

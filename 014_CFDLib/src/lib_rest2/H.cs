@@ -314,9 +314,9 @@ namespace lib_rest2
 			string server = "";
 			// This overload picks its server from the test flag and ignores H.host.
 			if ( test )
-				server = "https://pruebas.comercio-digital.mx";
+				server = CFDLib.PacEndpoints.Host("ComercioDigital.Cancela.Test.Url", "https://pruebas.comercio-digital.mx");
 			else
-				server = "https://cancela.comercio-digital.mx";
+				server = CFDLib.PacEndpoints.Host("ComercioDigital.Cancela.Url", "https://cancela.comercio-digital.mx");
 
 
 			string cer = Convert.ToBase64String ( public_cert );

@@ -123,7 +123,7 @@ namespace lib_wsV5
 
 	public class wsV5
 	{
-		public static string host = "https://app2.comercio-digital.mx";
+		public static string host = CFDLib.PacEndpoints.Host("ComercioDigital.WsV5.Url", "https://app2.comercio-digital.mx");
 
 		
 		/// <summary>

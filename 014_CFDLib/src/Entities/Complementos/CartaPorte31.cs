@@ -389,6 +389,8 @@ namespace CFDLib.Entities.Complementos.CartaPorte31
         [XmlAttribute] public string TipoContenedor { get; set; }
         [XmlAttribute] public decimal PesoContenedorVacio { get; set; }
         [XmlAttribute] public decimal PesoNetoMercancia { get; set; }
+        [XmlAttribute] public string MatriculaContenedor { get; set; }
+        [XmlAttribute] public string NumPrecinto { get; set; }
     }
 
     [Serializable]

@@ -10,7 +10,7 @@ namespace CFDLib.Entities.Complementos.RecepcionPagos
     {
         public List<CLS_Pago> Pagos { get; set; }
         [XmlAttribute] public string Version { get; set; }
-        [XmlElement] public CLS_RecepcionPagosTotales Totales { get; set; }
+        [XmlElement] public CLS_Totales Totales { get; set; }
     }
 
     [Serializable]
@@ -32,8 +32,8 @@ namespace CFDLib.Entities.Complementos.RecepcionPagos
         [XmlAttribute] public string CertPago { get; set; }
         [XmlAttribute] public string CadPago { get; set; }
         [XmlAttribute] public string SelloPago { get; set; }
-        [XmlElement] public CLS_DoctoRelacionado[] Documentos { get; set; }
-        [XmlElement] public CLS_Impuestos[] Impuestos { get; set; }
+        public List<CLS_DoctoRelacionado> Documentos { get; set; }
+        public List<CLS_Impuestos> Impuestos { get; set; }
     }
 
     [Serializable]
@@ -86,7 +86,7 @@ namespace CFDLib.Entities.Complementos.RecepcionPagos
 
     [Serializable]
     [XmlType(Namespace = "http://www.sat.gob.mx/Pagos")]
-    public class CLS_RecepcionPagosTotales
+    public class CLS_Totales
     {
         [XmlAttribute] public decimal TotalRetencionesIVA { get; set; }
         [XmlAttribute] public decimal TotalRetencionesISR { get; set; }

@@ -24,7 +24,7 @@ namespace CFDLib.PAC.ComercioDigital
             // as & would otherwise break the parameters.
             rfc = DXHttpUtility.UrlEncodeToUnicodeCompatible(rfc);
 
-            string url = "https://acciones.comercio-digital.mx/validador/rfcValido?usr=" + usr + "&pwd=" + pass + "&rfc=" + rfc;
+            string url = PacEndpoints.Host("ComercioDigital.ValidaRFC.Url", "https://acciones.comercio-digital.mx/validador/rfcValido") + "?usr=" + usr + "&pwd=" + pass + "&rfc=" + rfc;
 
             try
             {

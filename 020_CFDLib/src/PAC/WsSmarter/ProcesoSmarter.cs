@@ -16,8 +16,8 @@ namespace CFDLib.PAC.WsSmarter
     /// </summary>
     public class ProcesoSmarter
     {
-        private const string URLTest = "https://services.test.sw.com.mx";
-        private const string URLProduccion = "https://services.sw.com.mx";
+        private static readonly string URLTest = PacEndpoints.Host("SwSmarter.Test.Url", "https://services.test.sw.com.mx");
+        private static readonly string URLProduccion = PacEndpoints.Host("SwSmarter.Url", "https://services.sw.com.mx");
         private Validation Validate;
 
         public ProcesoSmarter()
