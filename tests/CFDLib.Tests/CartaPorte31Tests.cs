@@ -1,0 +1,69 @@
+using System;
+using System.Collections.Generic;
+using System.Text;
+using CFDLib;
+using CFDLib.Bussines.Complementos;
+using CFDLib.Entities;
+using CFDLib.Entities.Cfd40;
+using CFDLib.Entities.Complementos;
+using CP = CFDLib.Entities.Complementos.CartaPorte31;
+using Xunit;
+
+public class CartaPorte31Tests
+{
+    private static Comprobante Traslado()
+    {
+        var dom = new CP.CartaPorteUbicacionDomicilio { Estado = "JAL", Pais = "MEX", CodigoPostal = "45100" };
+        return new Comprobante
+        {
+            Version = "4.0", Fecha = new DateTime(2024, 5, 10, 12, 30, 0), Serie = "T", Folio = "7", Moneda = "XXX", TipoDeComprobante = "T",
+            ExportacionSAT = "01", LugarExpedicion = "45100", NoCertificado = "30001000000400002434", Certificado = "MIIB", Sello = "abc",
+            Emisor = new Emisor { Rfc = "EKU9003173C9", Nombre = "ESCUELA KEMPER URGATE", RegimenFiscal = "601" },
+            Receptor = new Receptor { Rfc = "EKU9003173C9", Nombre = "ESCUELA KEMPER URGATE", DomicilioFiscalReceptor = "45100", RegimenFiscalReceptor = "601", UsoCFDI = "S01" },
+            Conceptos = new Conceptos { Concepto = new List<Concepto> { new Concepto { ClaveProdServ = "78101800", Cantidad = 1m, ClaveUnidad = "E48", Descripcion = "Flete", ObjetoImpuesto = "01" } } },
+            Complemento = new Complemento
+            {
+                CartaPorte31 = new CP.CartaPorte
+                {
+                    Version = "3.1", IdCCP = "CCCBCD94-870A-4332-A52A-A52AA52AA52A", TranspInternac = CP.CartaPorteTranspInternac.No, TotalDistRec = 120.5m,
+                    Ubicaciones = new[]
+                    {
+                        new CP.CartaPorteUbicacion { TipoUbicacion = CP.CartaPorteUbicacionTipoUbicacion.Origen, IDUbicacion = "OR000001", RFCRemitenteDestinatario = "EKU9003173C9", FechaHoraSalidaLlegada = "2024-05-10T08:00:00", Domicilio = dom },
+                        new CP.CartaPorteUbicacion { TipoUbicacion = CP.CartaPorteUbicacionTipoUbicacion.Destino, IDUbicacion = "DE000002", RFCRemitenteDestinatario = "EKU9003173C9", FechaHoraSalidaLlegada = "2024-05-10T12:00:00", DistanciaRecorrida = 120.5m, Domicilio = dom }
+                    },
+                    Mercancias = new CP.CartaPorteMercancias
+                    {
+                        PesoBrutoTotal = 10m, UnidadPeso = "KGM", NumTotalMercancias = 1,
+                        Mercancia = new[] { new CP.CartaPorteMercanciasMercancia { BienesTransp = "10101500", Descripcion = "Animales", Cantidad = 2m, ClaveUnidad = "H87", PesoEnKg = 10m } },
+                        Autotransporte = new CP.CartaPorteMercanciasAutotransporte
+                        {
+                            PermSCT = "TPAF01", NumPermisoSCT = "NumPermisoSCT",
+                            IdentificacionVehicular = new CP.CartaPorteMercanciasAutotransporteIdentificacionVehicular { ConfigVehicular = "C2", PesoBrutoVehicular = 3.5m, PlacaVM = "501AAA", AnioModeloVM = 2020 },
+                            Seguros = new CP.CartaPorteMercanciasAutotransporteSeguros { AseguraRespCivil = "SW Seguros", PolizaRespCivil = "123456789" }
+                        }
+                    },
+                    FiguraTransporte = new[] { new CP.CartaPorteTiposFigura { TipoFigura = "01", RFCFigura = "URE180429TM6", NumLicencia = "NumLicencia", NombreFigura = "Operador" } }
+                }
+            }
+        };
+    }
+
+    [Fact]
+    public void CartaPorte31_written_in_the_CFDI_reads_back()
+    {
+        var config = new ConfiguracionEntity();
+        string xml = Encoding.UTF8.GetString(new CFD40().GeneraArchivoXml(Traslado(), config)).TrimStart('\uFEFF');
+
+        CLS_CartaPorte_Info info = new CLS_CartaPorte().GetCartaPorte(xml);
+
+        Assert.Equal("3.1", info.Version);
+        CP.CartaPorte cp = info.CartaPorte31;
+        Assert.Equal(CP.CartaPorteTranspInternac.No, cp.TranspInternac);
+        Assert.Equal(120.5m, cp.TotalDistRec);
+        Assert.Equal(2, cp.Ubicaciones.Length);
+        Assert.Equal(CP.CartaPorteUbicacionTipoUbicacion.Destino, cp.Ubicaciones[1].TipoUbicacion);
+        Assert.Equal("10101500", cp.Mercancias.Mercancia[0].BienesTransp);
+        Assert.Equal("501AAA", cp.Mercancias.Autotransporte.IdentificacionVehicular.PlacaVM);
+        Assert.Equal("URE180429TM6", cp.FiguraTransporte[0].RFCFigura);
+    }
+}
