@@ -7,6 +7,7 @@ using CFDLib;
 using CFDLib.Bussines;
 using CFDLib.Entities;
 using CFDLib.Entities.Cfd40;
+using CFDLib.Entities.Retenciones;
 using Cryptography.Components;
 using Org.BouncyCastle.Asn1.Pkcs;
 using Org.BouncyCastle.Asn1.X509;
@@ -112,5 +113,25 @@ public class Cfdi40Tests : IDisposable
         c.Emisor = null;
         var ex = Assert.Throws<Exception>(() => new CFD40().VerificarCamposMandatorios(c, new ConfiguracionEntity()));
         Assert.Equal("Faltan Campos mandatorios: Emisor, Receptor.Rfc", ex.Message);
+    }
+
+    [Fact]
+    public void GeneraFacturaEx20_builds_and_seals_a_Retenciones20()
+    {
+        var csd = MakeCsd(DateTime.Now.AddYears(-1), DateTime.Now.AddYears(3));
+        var ret = new RetencionesEntity
+        {
+            Retenciones = new BaseRetencionEntity { FechaExp = new DateTime(2024, 5, 10, 12, 30, 0), LugarExpRetenc = "42501", CveRetenc = "14" },
+            Emisor = new CFDLib.Entities.Retenciones.EmisorEntity { RFCEmisor = "EKU9003173C9", NomDenRazSocE = "ESCUELA KEMPER URGATE", RegimenFiscalE = "601" },
+            Receptor = new CFDLib.Entities.Retenciones.ReceptorEntity { Nacionalidad = "Nacional", Nacional = new RNacionalEntity { RFCRecep = "XAXX010101000", NomDenRazSocR = "PUBLICO EN GENERAL", DomicilioFiscalR = "42501" } },
+            Periodo = new PeriodoEntity { MesIni = 1, MesFin = 1, MesIniSAT = "01", MesFinSAT = "01", Ejerc = 2024 },
+            Totales = new TotalesEntity { MontoTotOperacion = 1000m, MontoTotGrav = 1000m, MontTotRet = 100m, ImpuestosRetenidos = new List<ImpRetenidos> { new ImpRetenidos { BaseRet = 1000m, Impuesto = "001", MontoRet = 100m, TipoPagoRet = "01", TipoPagoRetSAT = "01" } } }
+        };
+
+        CfdEntity cfd = new RetencionHandler().GeneraFacturaEx20(csd.cert, Folios(), ret, csd.keyFile, Path.Combine(dir, "R.xml"), new ConfiguracionEntity());
+
+        Assert.StartsWith("||2.0|" + Serial + "|101|2024-05-10T", cfd.CadenaOriginal);
+        Assert.Contains("|EKU9003173C9|", cfd.CadenaOriginal);
+        Assert.Equal("SHA256", new FacturaHandler().ValidateData(csd.cerFile, cfd.CadenaOriginal, cfd.Sello));
     }
 }
