@@ -33,8 +33,8 @@ namespace CFDLib.Entities.Cfd33
         [XmlElement] public Emisor Emisor { get; set; }
         [XmlElement] public Receptor Receptor { get; set; }
         [XmlElement] public Impuestos Impuestos { get; set; }
-        [XmlAttribute] public bool IsCancelled { get; set; }
-        [XmlAttribute] public string CadenaOriginal { get; set; }
+        [XmlIgnore] public bool IsCancelled { get; set; }
+        [XmlIgnore] public string CadenaOriginal { get; set; }
     }
 
     [Serializable]

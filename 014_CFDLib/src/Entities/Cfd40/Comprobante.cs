@@ -30,15 +30,15 @@ namespace CFDLib.Entities.Cfd40
         [XmlAttribute] public decimal Descuento { get; set; }
         [XmlAttribute] public decimal TipoCambio { get; set; }
         [XmlAttribute] public decimal Total { get; set; }
-        [XmlAttribute] public string ExportacionSAT { get; set; }
+        [XmlAttribute("Exportacion")] public string ExportacionSAT { get; set; }
         [XmlAttribute] public string MetodoPago { get; set; }
         [XmlAttribute] public string Confirmacion { get; set; }
-        [XmlAttribute] public string PeriodicidadSAT { get; set; }
-        [XmlAttribute] public string MesesSAT { get; set; }
-        [XmlAttribute] public string AnioSAT { get; set; }
+        [XmlAttribute("Periodicidad")] public string PeriodicidadSAT { get; set; }
+        [XmlAttribute("Meses")] public string MesesSAT { get; set; }
+        [XmlAttribute("Año")] public string AnioSAT { get; set; }
         [XmlElement] public ComplementoDetallista ComplementoDetallista { get; set; }
-        [XmlAttribute] public bool IsCancelled { get; set; }
-        [XmlAttribute] public string CadenaOriginal { get; set; }
+        [XmlIgnore] public bool IsCancelled { get; set; }
+        [XmlIgnore] public string CadenaOriginal { get; set; }
     }
 
     [Serializable]

@@ -41,11 +41,11 @@ namespace CFDLib.Entities.Complementos.CartaPorte30
         [XmlAttribute] public string Version { get; set; }
         [XmlAttribute] public CartaPorteTranspInternac TranspInternac { get; set; }
         [XmlAttribute] public CartaPorteEntradaSalidaMerc EntradaSalidaMerc { get; set; }
-        [XmlAttribute] public bool EntradaSalidaMercSpecified { get; set; }
+        [XmlIgnore] public bool EntradaSalidaMercSpecified { get; set; }
         [XmlAttribute] public string PaisOrigenDestino { get; set; }
         [XmlAttribute] public string ViaEntradaSalida { get; set; }
         [XmlAttribute] public decimal TotalDistRec { get; set; }
-        [XmlAttribute] public bool TotalDistRecSpecified { get; set; }
+        [XmlIgnore] public bool TotalDistRecSpecified { get; set; }
         [XmlElement] public CartaPorteUbicacion[] Ubicaciones { get; set; }
         [XmlElement] public CartaPorteMercancias Mercancias { get; set; }
         [XmlElement] public CartaPorteTiposFigura[] FiguraTransporte { get; set; }
@@ -69,11 +69,11 @@ namespace CFDLib.Entities.Complementos.CartaPorte30
         [XmlAttribute] public string NumEstacion { get; set; }
         [XmlAttribute] public string NombreEstacion { get; set; }
         [XmlAttribute] public CartaPorteUbicacionNavegacionTrafico NavegacionTrafico { get; set; }
-        [XmlAttribute] public bool NavegacionTraficoSpecified { get; set; }
+        [XmlIgnore] public bool NavegacionTraficoSpecified { get; set; }
         [XmlAttribute] public string FechaHoraSalidaLlegada { get; set; }
         [XmlAttribute] public string TipoEstacion { get; set; }
         [XmlAttribute] public decimal DistanciaRecorrida { get; set; }
-        [XmlAttribute] public bool DistanciaRecorridaSpecified { get; set; }
+        [XmlIgnore] public bool DistanciaRecorridaSpecified { get; set; }
         [XmlElement] public CartaPorteUbicacionDomicilio Domicilio { get; set; }
     }
 
@@ -87,7 +87,7 @@ namespace CFDLib.Entities.Complementos.CartaPorte30
         [XmlAttribute] public int NumTotalMercancias { get; set; }
         [XmlAttribute] public decimal CargoPorTasacion { get; set; }
         [XmlAttribute] public bool LogisticaInversaRecoleccionDevolucion { get; set; }
-        [XmlAttribute] public bool PesoNetoTotalSpecified { get; set; }
+        [XmlIgnore] public bool PesoNetoTotalSpecified { get; set; }
         [XmlElement] public CartaPorteMercanciasMercancia[] Mercancia { get; set; }
         [XmlElement] public CartaPorteMercanciasAutotransporte Autotransporte { get; set; }
         [XmlElement] public CartaPorteMercanciasTransporteAereo TransporteAereo { get; set; }
@@ -107,7 +107,7 @@ namespace CFDLib.Entities.Complementos.CartaPorte30
         [XmlAttribute] public string Unidad { get; set; }
         [XmlAttribute] public string Dimensiones { get; set; }
         [XmlAttribute] public CartaPorteMercanciasMercanciaMaterialPeligroso MaterialPeligroso { get; set; }
-        [XmlAttribute] public bool MaterialPeligrosoSpecified { get; set; }
+        [XmlIgnore] public bool MaterialPeligrosoSpecified { get; set; }
         [XmlAttribute] public string CveMaterialPeligroso { get; set; }
         [XmlAttribute] public string Embalaje { get; set; }
         [XmlAttribute] public string DescripEmbalaje { get; set; }
@@ -212,7 +212,7 @@ namespace CFDLib.Entities.Complementos.CartaPorte30
         [XmlAttribute] public decimal PesoNeto { get; set; }
         [XmlAttribute] public decimal PesoTara { get; set; }
         [XmlAttribute] public int NumPiezas { get; set; }
-        [XmlAttribute] public bool NumPiezasSpecified { get; set; }
+        [XmlIgnore] public bool NumPiezasSpecified { get; set; }
     }
 
     [Serializable]
@@ -282,10 +282,10 @@ namespace CFDLib.Entities.Complementos.CartaPorte30
         [XmlAttribute] public string NumConocEmbarc { get; set; }
         [XmlAttribute] public decimal Puntal { get; set; }
         [XmlAttribute] public string PermisoTempNavegacion { get; set; }
-        [XmlAttribute] public bool AnioEmbarcacionSpecified { get; set; }
-        [XmlAttribute] public bool CaladoSpecified { get; set; }
-        [XmlAttribute] public bool EsloraSpecified { get; set; }
-        [XmlAttribute] public bool MangaSpecified { get; set; }
+        [XmlIgnore] public bool AnioEmbarcacionSpecified { get; set; }
+        [XmlIgnore] public bool CaladoSpecified { get; set; }
+        [XmlIgnore] public bool EsloraSpecified { get; set; }
+        [XmlIgnore] public bool MangaSpecified { get; set; }
         [XmlElement] public CartaPorteMercanciasTransporteMaritimoContenedor[] Contenedor { get; set; }
         [XmlElement] public CartaPorteMercanciasTransporteMaritimoRemolquesCCP[] RemolquesCCP { get; set; }
     }
