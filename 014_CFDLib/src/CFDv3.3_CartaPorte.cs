@@ -16,10 +16,10 @@ namespace CFDLib
         /// </summary>
         public void CartaPorte20(bool generar_cadena, XmlTextWriter writer, Comprobante comprobante, short CantidadDecimales,ConfiguracionEntity configuracion)
         {
-            // The whole supplement is written only when generar_cadena is true and the invoice
-            // carries a Complemento with a CartaPorte20. In every other case the method returns
-            // before writing anything, so no partial element is opened.
-            if (comprobante == null || comprobante.Complemento == null || !generar_cadena || comprobante.Complemento.CartaPorte20 == null)
+            // The supplement is written only when the invoice carries a Complemento with a
+            // CartaPorte20. Otherwise the method returns before writing anything, so no partial
+            // element is opened.
+            if (comprobante == null || comprobante.Complemento == null || comprobante.Complemento.CartaPorte20 == null)
                 return;
             // A standard "N" format string built from CantidadDecimales. With CantidadDecimales =
             // 2, 1234.5 becomes "1,234.50". Each numeric write below then strips the commas to get
