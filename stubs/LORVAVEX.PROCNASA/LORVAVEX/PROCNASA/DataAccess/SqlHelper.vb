@@ -11,10 +11,15 @@ Namespace LORVAVEX.PROCNASA.DataAccess
             Return New SqlConnectionStringBuilder With {.DataSource = Server, .UserID = User, .Password = Password, .InitialCatalog = Database}.ConnectionString
         End Function
 
-        ''' <summary>The shared connection and transaction, when CHKConnections is open.</summary>
+        ''' <summary>The shared connection and transaction, when CHKConnections is open on the database of ConnectionString.</summary>
         Public Shared Function GetCHKConnections(ConnectionString As String) As Tuple(Of SqlConnection, SqlTransaction)
             Dim chk = CHKConnections
             If chk Is Nothing OrElse chk.ConnectionEbook Is Nothing Then Return Nothing
+            If Not String.IsNullOrEmpty(ConnectionString) Then
+                Dim a As New SqlConnectionStringBuilder(ConnectionString), b As New SqlConnectionStringBuilder(chk.ConnectionEbook.ConnectionString)
+                If Not (String.Equals(a.DataSource, b.DataSource, StringComparison.OrdinalIgnoreCase) AndAlso
+                        String.Equals(a.InitialCatalog, b.InitialCatalog, StringComparison.OrdinalIgnoreCase)) Then Return Nothing
+            End If
             Return Tuple.Create(chk.ConnectionEbook, chk.TransactionEbook)
         End Function
 
