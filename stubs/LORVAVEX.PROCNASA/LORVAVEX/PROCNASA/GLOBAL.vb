@@ -3,7 +3,7 @@
 Namespace LORVAVEX.PROCNASA
     Public Module [GLOBAL]
         Public Property CONFIG As BusinessLayer.CLS_Config99
-        Public Property CONFIG_CORP As BusinessLayer.CLS_ConfigCorp
+        Public Property CONFIG_CORP As New BusinessLayer.CLS_ConfigCorp("MinetraCorp")
         Public Property gUsuario As Classes.CLS_USUARIO
         Public Property SateliteProductName As String
         Public Property SateliteProductVersion As String
