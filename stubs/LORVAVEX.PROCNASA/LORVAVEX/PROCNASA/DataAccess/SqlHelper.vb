@@ -31,7 +31,7 @@ Namespace LORVAVEX.PROCNASA.DataAccess
                 If cn.State <> ConnectionState.Open Then cn.Open()
                 Using cmd As New SqlCommand(Sql, cn, If(shared_ IsNot Nothing, shared_.Item2, Nothing))
                     cmd.CommandType = Type
-                    If Timeout > 0 Then cmd.CommandTimeout = Timeout
+                    If Timeout >= 0 Then cmd.CommandTimeout = Timeout
                     Return Work(cmd)
                 End Using
             Finally
@@ -47,23 +47,23 @@ Namespace LORVAVEX.PROCNASA.DataAccess
             Return dt
         End Function
 
-        Public Shared Function ExecuteDatatable(Sql As String, ConnectionString As String, Optional Timeout As Integer = 0) As DataTable
+        Public Shared Function ExecuteDatatable(Sql As String, ConnectionString As String, Optional Timeout As Integer = -1) As DataTable
             Return Run(Sql, ConnectionString, Timeout, CommandType.Text, AddressOf Fill)
         End Function
 
-        Public Shared Function ExecuteNonQuery(Sql As String, ConnectionString As String, Optional Timeout As Integer = 0) As Integer
+        Public Shared Function ExecuteNonQuery(Sql As String, ConnectionString As String, Optional Timeout As Integer = -1) As Integer
             Return Run(Sql, ConnectionString, Timeout, CommandType.Text, Function(c) c.ExecuteNonQuery())
         End Function
 
         ''' <summary>Runs the statement on an open connection the caller owns, inside Transaction when given.</summary>
-        Public Shared Function ExecuteNonQuery(Sql As String, Connection As SqlConnection, Transaction As SqlTransaction, Optional Timeout As Integer = 0) As Integer
+        Public Shared Function ExecuteNonQuery(Sql As String, Connection As SqlConnection, Transaction As SqlTransaction, Optional Timeout As Integer = -1) As Integer
             Using cmd As New SqlCommand(Sql, Connection, Transaction)
-                If Timeout > 0 Then cmd.CommandTimeout = Timeout
+                If Timeout >= 0 Then cmd.CommandTimeout = Timeout
                 Return cmd.ExecuteNonQuery()
             End Using
         End Function
 
-        Public Shared Function ExecuteScalar(Sql As String, ConnectionString As String, Optional Timeout As Integer = 0) As Object
+        Public Shared Function ExecuteScalar(Sql As String, ConnectionString As String, Optional Timeout As Integer = -1) As Object
             Return Run(Sql, ConnectionString, Timeout, CommandType.Text, Function(c) c.ExecuteScalar())
         End Function
 
@@ -82,14 +82,14 @@ Namespace LORVAVEX.PROCNASA.DataAccess
             End If
         End Sub
 
-        Public Shared Function GetTableFromStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String, Optional Timeout As Integer = 0) As DataTable
+        Public Shared Function GetTableFromStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String, Optional Timeout As Integer = -1) As DataTable
             Return Run(Name, ConnectionString, Timeout, CommandType.StoredProcedure, Function(c)
                                                                                           AddParameters(c, Parameters)
                                                                                           Return Fill(c)
                                                                                       End Function)
         End Function
 
-        Public Shared Function GetDataSetFromStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String, Optional Timeout As Integer = 0) As DataSet
+        Public Shared Function GetDataSetFromStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String, Optional Timeout As Integer = -1) As DataSet
             Return Run(Name, ConnectionString, Timeout, CommandType.StoredProcedure, Function(c)
                                                                                           AddParameters(c, Parameters)
                                                                                           Dim ds As New DataSet()
@@ -101,7 +101,7 @@ Namespace LORVAVEX.PROCNASA.DataAccess
         End Function
 
         Public Shared Function ExecuteStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String) As Integer
-            Return ExecuteStoredProcedure(Name, Parameters, Nothing, ConnectionString, 0)
+            Return ExecuteStoredProcedure(Name, Parameters, Nothing, ConnectionString, -1)
         End Function
 
         ''' <summary>Runs the procedure; the Outputs entries go as input/output parameters and come back with their values.</summary>
