@@ -17,6 +17,9 @@ Namespace DevExpress.XtraEditors
         Public Property ErrorText As String
         Public Property IsModified As Boolean
         Public Property EnterMoveNextControl As Boolean
+        Public Property SuperTip As DevExpress.Utils.SuperToolTip
+        Public Property MenuManager As Object
+        Public Property ToolTip As String
 
         Public Sub New()
             Size = New Size(100, 20)

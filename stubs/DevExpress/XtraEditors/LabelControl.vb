@@ -11,7 +11,7 @@ Namespace DevExpress.XtraEditors
         Private _html As Boolean
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
-        Public ReadOnly Property LineStyle As Object = New OptionBag()
+        Public Property LineStyle As Object = New OptionBag()
         Public Property LineLocation As LineLocation
         Public Property LineVisible As Boolean
         Public Property LineOrientation As Object

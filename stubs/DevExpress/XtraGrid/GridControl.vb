@@ -25,6 +25,7 @@ Namespace DevExpress.XtraGrid
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
         Public Property UseEmbeddedNavigator As Boolean
         Public Property ShowOnlyPredefinedDetails As Boolean
+        Public Property MenuManager As Object
         Public Event DataSourceChanged As EventHandler
 
         Public Sub New()

@@ -19,6 +19,11 @@ Namespace DevExpress.XtraWizard
         Public Property WizardStyle As WizardStyle
         Public Property Image As Image
         Public Property HeaderImage As Image
+        Public Property TitleImage As Image
+        Public Property UseCancelButton As Boolean = True
+        Public Property ImageLayout As ImageLayout
+        Public Property ShowHeaderImage As Boolean
+        Public Property ImageWidth As Integer
         Public Property NextText As String = "Next >"
         Public Property PreviousText As String = "< Back"
         Public Property FinishText As String = "Finish"
@@ -101,6 +106,7 @@ Namespace DevExpress.XtraWizard
             BackButton.Enabled = i > 0 AndAlso (p Is Nothing OrElse p.AllowBack)
             NextButton.Enabled = p Is Nothing OrElse If(i = s.Count - 1, p.AllowFinish, p.AllowNext)
             CancelButton.Enabled = p Is Nothing OrElse p.AllowCancel
+            CancelButton.Visible = UseCancelButton
         End Sub
 
         Private Function Leave(direction As Direction) As Boolean

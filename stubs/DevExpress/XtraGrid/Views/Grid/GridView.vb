@@ -19,6 +19,8 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property PreviewFieldName As String
         Public Property LevelIndent As Integer
         Public Property ScrollStyle As Object
+
+        Public Property GroupCount As Integer
         Public ReadOnly Property GroupSummary As New GridSummaryItemCollection()
         Public ReadOnly Property SortInfo As New GridColumnSortInfoCollection()
         Public ReadOnly Property FormatRules As Object = New OptionBag()

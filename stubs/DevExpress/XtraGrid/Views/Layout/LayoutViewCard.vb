@@ -2,5 +2,8 @@
 Namespace DevExpress.XtraGrid.Views.Layout
     Public Class LayoutViewCard
         Inherits DevExpress.XtraLayout.LayoutControlGroup
+
+        Public Property HeaderButtonsLocation As Object
+        Public Property ExpandButtonLocation As Object
     End Class
 End Namespace
