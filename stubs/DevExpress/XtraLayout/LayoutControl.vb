@@ -7,6 +7,7 @@ Namespace DevExpress.XtraLayout
 
         Private _root As LayoutControlGroup
         Private _initializing As Boolean
+        Private _arranging As Boolean
         Private ReadOnly Captions As New List(Of Tuple(Of String, Rectangle))
         Public ReadOnly Property HiddenItems As New List(Of BaseLayoutItem)
         Public ReadOnly Property OptionsView As Object = New OptionBag()
@@ -55,7 +56,18 @@ Namespace DevExpress.XtraLayout
 
         Protected Overrides Sub OnLayout(levent As LayoutEventArgs)
             MyBase.OnLayout(levent)
-            If _initializing OrElse _root Is Nothing Then Return
+            If _initializing OrElse _arranging OrElse _root Is Nothing Then Return
+            _arranging = True
+            SuspendLayout()
+            Try
+                Arrange()
+            Finally
+                ResumeLayout(False)
+                _arranging = False
+            End Try
+        End Sub
+
+        Private Sub Arrange()
             Captions.Clear()
             For Each h In HiddenItems.OfType(Of LayoutControlItem)()
                 If h.Control IsNot Nothing Then h.Control.Visible = False
