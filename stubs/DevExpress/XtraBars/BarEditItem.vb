@@ -11,6 +11,16 @@ Namespace DevExpress.XtraBars
         Public Property EditWidth As Integer = 100
         Public Property EditHeight As Integer
         Public Property CaptionAlignment As Object
+        Public Property CausesValidation As Boolean
+
+        Public Property Width As Integer
+            Get
+                Return EditWidth
+            End Get
+            Set(value As Integer)
+                EditWidth = value
+            End Set
+        End Property
         Public Event EditValueChanged As EventHandler
 
         Public Property EditValue As Object

@@ -16,6 +16,8 @@ Namespace DevExpress.XtraBars
         Public Property LargeGlyph As Image
         Public Property ImageIndex As Integer = -1
         Public Property LargeImageIndex As Integer = -1
+        Public Property ImageIndexDisabled As Integer = -1
+        Public Property LargeImageIndexDisabled As Integer = -1
         Public Property Description As String
         Public Property SuperTip As DevExpress.Utils.SuperToolTip
         Public Property PaintStyle As BarItemPaintStyle

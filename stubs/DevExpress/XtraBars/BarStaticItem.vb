@@ -5,6 +5,7 @@ Namespace DevExpress.XtraBars
 
         Public Property AutoSize As BarStaticItemSize = BarStaticItemSize.Content
         Public Property Width As Integer
+        Public Property Size As Size
         Public Property TextAlignment As StringAlignment
         Public Property LeftIndent As Integer
         Public Property RightIndent As Integer

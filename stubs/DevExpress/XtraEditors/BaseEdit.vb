@@ -21,6 +21,15 @@ Namespace DevExpress.XtraEditors
         Public Property MenuManager As Object
         Public Property ToolTip As String
 
+        Public Property [ReadOnly] As Boolean
+            Get
+                Return PropertiesCore.ReadOnly
+            End Get
+            Set(value As Boolean)
+                PropertiesCore.ReadOnly = value
+            End Set
+        End Property
+
         Public Sub New()
             Size = New Size(100, 20)
             Inner = CreateInner()

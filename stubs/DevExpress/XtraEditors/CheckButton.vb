@@ -7,6 +7,7 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
         Public Property GroupIndex As Integer = -1
         Public Property AllowAllUnchecked As Boolean = True
+        Public Shadows Property ImageList As Object
 
         Public Sub New()
             MyBase.Appearance = System.Windows.Forms.Appearance.Button

@@ -19,6 +19,8 @@ Namespace DevExpress.XtraEditors
         Public Property ImageAlignToText As ImageAlignToText
         Public Property StyleController As Object
         Public Property IndentBetweenImageAndText As Integer
+        Public Property ToolTip As String
+        Public Property ToolTipIconType As DevExpress.Utils.ToolTipIconType
         Public Event HyperlinkClick As EventHandler(Of DevExpress.Utils.HyperlinkClickEventArgs)
 
         Public Sub New()

@@ -12,6 +12,8 @@ Namespace DevExpress.XtraLayout
         Public Property LayoutMode As Object
         Public Property DefaultLayoutType As Object
         Public Property AllowCustomizeChildren As Boolean = True
+        Public Property AllowHide As Boolean = True
+        Public Property AllowDrawBackground As Boolean = True
         Public ReadOnly Property OptionsItemText As Object = New OptionBag()
         Public ReadOnly Property AppearanceGroup As Object = New OptionBag()
         Public ReadOnly Property OptionsTableLayoutGroup As Object = New OptionBag()

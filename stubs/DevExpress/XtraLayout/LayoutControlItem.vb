@@ -7,6 +7,7 @@ Namespace DevExpress.XtraLayout
         Private _control As Control
         Public Property ControlAlignment As ContentAlignment
         Public Property ContentVisible As Boolean = True
+        Public Property FillControlToClientArea As Boolean = True
 
         Public Sub New()
         End Sub

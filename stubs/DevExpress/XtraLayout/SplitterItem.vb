@@ -1,7 +1,11 @@
-' Stand-in for DevExpress.XtraLayout.SplitterItem: a layout cell without a control (space, line or splitter).
+' Stand-in for DevExpress.XtraLayout.SplitterItem: a splitter line between layout cells (held only).
 Namespace DevExpress.XtraLayout
     Public Class SplitterItem
         Inherits BaseLayoutItem
+
+        Public Property IsCollapsible As DevExpress.Utils.DefaultBoolean
+        Public Property IsCollapsed As Boolean
+        Public Property Inverted As Boolean
 
         Public Sub New()
             TextVisible = False

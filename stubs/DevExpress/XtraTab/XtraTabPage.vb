@@ -10,5 +10,6 @@ Namespace DevExpress.XtraTab
         Public Property ShowCloseButton As DevExpress.Utils.DefaultBoolean
         Public Property Image As Image
         Public Property TooltipTitle As String
+        Public Property Tooltip As String
     End Class
 End Namespace

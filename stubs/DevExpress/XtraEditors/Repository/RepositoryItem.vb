@@ -16,6 +16,9 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property AutoHeight As Boolean = True
         Public Property AllowFocused As Boolean = True
         Public Property NullText As String = ""
+        Public Property NullValuePrompt As String
+        Public Property NullValuePromptShowForEmptyValue As Boolean
+        Public Property EditValueChangedFiringMode As Controls.EditValueChangedFiringMode
         Public Property DisplayFormat As New FormatInfo()
         Public Property EditFormat As New FormatInfo()
         Public Property ExportMode As ExportMode

@@ -15,6 +15,11 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property PictureChecked As Image
         Public Property PictureUnchecked As Image
         Public Property PictureGrayed As Image
+        Public Property DisplayValueChecked As String
+        Public Property DisplayValueUnchecked As String
+        Public Property DisplayValueGrayed As String
+        Public Property AutoWidth As Boolean
+        Public Property ImageIndexChecked As Integer = -1
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
     End Class
 End Namespace

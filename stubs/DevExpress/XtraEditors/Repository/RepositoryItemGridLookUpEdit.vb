@@ -5,5 +5,6 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public Property View As New DevExpress.XtraGrid.Views.Grid.GridView()
         Public Property PopupView As DevExpress.XtraGrid.Views.Base.ColumnView
+        Public ReadOnly Property RepositoryItems As New RepositoryItemCollection()
     End Class
 End Namespace

@@ -13,5 +13,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property StartColor As Color
         Public Property EndColor As Color
         Public Property FlowAnimationEnabled As Boolean
+        Public Property ProgressAnimationMode As DevExpress.Utils.Drawing.ProgressAnimationMode
     End Class
 End Namespace

@@ -8,6 +8,5 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property MaxLength As Integer
         Public Property CharacterCasing As CharacterCasing
         Public Property ValidateOnEnterKey As Boolean
-        Public Property EditValueChangedFiringMode As Controls.EditValueChangedFiringMode
     End Class
 End Namespace

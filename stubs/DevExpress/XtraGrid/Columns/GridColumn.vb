@@ -31,6 +31,7 @@ Namespace DevExpress.XtraGrid.Columns
         Public Property ImageIndex As Integer = -1
         Public Property ImageAlignment As StringAlignment
         Public Property CustomizationCaption As String
+        Public Property ShowButtonMode As DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum
         Public ReadOnly Property Summary As New GridSummaryItemCollection()
         Public ReadOnly Property AppearanceCell As Object = New OptionBag()
         Public ReadOnly Property AppearanceHeader As Object = New OptionBag()

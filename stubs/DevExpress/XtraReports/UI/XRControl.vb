@@ -21,6 +21,33 @@ Namespace DevExpress.XtraReports.UI
         Public ReadOnly Property DataBindings As New XRBindingCollection()
         Public ReadOnly Property Controls As New XRControlCollection()
 
+        Public Property LocationFloat As DevExpress.Utils.PointFloat
+            Get
+                Return New DevExpress.Utils.PointFloat(Location.X, Location.Y)
+            End Get
+            Set(value As DevExpress.Utils.PointFloat)
+                Location = New Point(CInt(value.X), CInt(value.Y))
+            End Set
+        End Property
+
+        Public Property SizeF As SizeF
+            Get
+                Return Size
+            End Get
+            Set(value As SizeF)
+                Size = Size.Round(value)
+            End Set
+        End Property
+
+        Public Property HeightF As Single
+            Get
+                Return Height
+            End Get
+            Set(value As Single)
+                Height = CInt(value)
+            End Set
+        End Property
+
         Public Property Height As Integer
             Get
                 Return Size.Height

@@ -21,6 +21,24 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property ScrollStyle As Object
 
         Public Property GroupCount As Integer
+        Public Property CustomizationFormBounds As Rectangle
+        Public Property ShowButtonMode As DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum
+        Public ReadOnly Property OptionsEditForm As Object = New OptionBag()
+
+        Public ReadOnly Property VisibleColumns As List(Of GridColumn)
+            Get
+                Return Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).ToList()
+            End Get
+        End Property
+
+        ''' <summary>Shows an error text on the focused row's cell of the column.</summary>
+        Public Sub SetColumnError(column As GridColumn, errorText As String)
+            Dim h = FocusedRowHandle
+            If Not IsValidRowHandle(h) Then Return
+            For Each c As DataGridViewColumn In Grid.Columns
+                If c.Tag Is column OrElse column Is Nothing Then Grid.Rows(h).Cells(c.Index).ErrorText = errorText
+            Next
+        End Sub
         Public ReadOnly Property GroupSummary As New GridSummaryItemCollection()
         Public ReadOnly Property SortInfo As New GridColumnSortInfoCollection()
         Public ReadOnly Property FormatRules As Object = New OptionBag()
