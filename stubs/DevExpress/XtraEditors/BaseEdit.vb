@@ -20,6 +20,7 @@ Namespace DevExpress.XtraEditors
         Public Property SuperTip As DevExpress.Utils.SuperToolTip
         Public Property MenuManager As Object
         Public Property ToolTip As String
+        Public Property AllowHtmlTextInToolTip As DevExpress.Utils.DefaultBoolean
 
         Public Property [ReadOnly] As Boolean
             Get
