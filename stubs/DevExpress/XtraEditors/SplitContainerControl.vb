@@ -12,7 +12,17 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property Panel2 As New SplitGroupPanel With {.Dock = DockStyle.Fill}
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
+        Private _collapsePanel As SplitCollapsePanel
+
         Public Property CollapsePanel As SplitCollapsePanel
+            Get
+                Return _collapsePanel
+            End Get
+            Set(value As SplitCollapsePanel)
+                _collapsePanel = value
+                Collapsed = _collapsed
+            End Set
+        End Property
         Public Event SplitterPositionChanged As EventHandler
 
         Public Sub New()
@@ -74,6 +84,12 @@ Namespace DevExpress.XtraEditors
                 Split.Panel1Collapsed = value AndAlso CollapsePanel = SplitCollapsePanel.Panel1
                 Split.Panel2Collapsed = value AndAlso CollapsePanel = SplitCollapsePanel.Panel2
             End Set
+        End Property
+
+        Public ReadOnly Property IsPanelCollapsed As Boolean
+            Get
+                Return Split.Panel1Collapsed OrElse Split.Panel2Collapsed
+            End Get
         End Property
 
         Protected Overrides Sub OnLayout(levent As LayoutEventArgs)
