@@ -16,6 +16,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property AutoHeight As Boolean = True
         Public Property AllowFocused As Boolean = True
         Public Property NullText As String = ""
+        Public Property AllowHtmlDraw As DevExpress.Utils.DefaultBoolean
         Public Property NullValuePrompt As String
         Public Property NullValuePromptShowForEmptyValue As Boolean
         Public Property EditValueChangedFiringMode As Controls.EditValueChangedFiringMode

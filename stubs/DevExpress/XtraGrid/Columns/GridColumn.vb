@@ -33,6 +33,15 @@ Namespace DevExpress.XtraGrid.Columns
         Public Property CustomizationCaption As String
         Public Property ShowButtonMode As DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum
         Public ReadOnly Property Summary As New GridSummaryItemCollection()
+
+        ''' <summary>The column's (first) total; made on first use.</summary>
+        Public ReadOnly Property SummaryItem As GridColumnSummaryItem
+            Get
+                Dim s = Summary.OfType(Of GridColumnSummaryItem)().FirstOrDefault()
+                If s Is Nothing Then s = New GridColumnSummaryItem() With {.FieldName = FieldName} : Summary.Add(s)
+                Return s
+            End Get
+        End Property
         Public ReadOnly Property AppearanceCell As Object = New OptionBag()
         Public ReadOnly Property AppearanceHeader As Object = New OptionBag()
         Public ReadOnly Property OptionsColumn As Object = New OptionBag()

@@ -21,13 +21,56 @@ Namespace DevExpress.XtraReports.UI
         Public Property Landscape As Boolean
         Public Property Layout As Byte()
 
-        ''' <summary>Loads a saved report layout; its bytes are kept with the report.</summary>
+        ''' <summary>Loads a report layout written by SaveLayout (other layouts are kept as bytes only).</summary>
         Public Shared Function FromStream(stream As Stream, loadState As Boolean) As XtraReport
             If stream.CanSeek Then stream.Position = 0
             Dim ms As New MemoryStream()
             stream.CopyTo(ms)
-            Return New XtraReport With {.Layout = ms.ToArray()}
+            Dim r As New XtraReport With {.Layout = ms.ToArray()}
+            Dim x As XElement = Nothing
+            Try
+                ms.Position = 0
+                x = XElement.Load(ms)
+            Catch ex As Xml.XmlException
+            End Try
+            If x Is Nothing OrElse x.Name <> "XtraReport" Then Return r
+            r.PageWidth = CInt(x.@PageWidth) : r.PageHeight = CInt(x.@PageHeight) : r.Landscape = CBool(x.@Landscape) : r.DataMember = x.@DataMember
+            For Each b In x.Elements("Band")
+                Dim band = CType(Activator.CreateInstance(GetType(Band).Assembly.GetType("DevExpress.XtraReports.UI." & b.@Kind)), Band)
+                band.Height = CInt(b.@Height)
+                For Each c In b.Elements("Control")
+                    Dim ctl = CType(Activator.CreateInstance(GetType(Band).Assembly.GetType("DevExpress.XtraReports.UI." & c.@Kind)), XRControl)
+                    ctl.Name = c.@Name : ctl.Text = c.@Text
+                    ctl.Location = New Point(CInt(c.@X), CInt(c.@Y)) : ctl.Size = New Size(CInt(c.@Width), CInt(c.@Height))
+                    ctl.TextAlignment = CType([Enum].Parse(GetType(TextAlignment), c.@TextAlignment), TextAlignment)
+                    For Each d In c.Elements("Binding")
+                        ctl.DataBindings.Add(New XRBinding(d.@Property, Nothing, d.@Member, d.@Format))
+                    Next
+                    band.Controls.Add(ctl)
+                Next
+                r.Bands.Add(band)
+            Next
+            Return r
         End Function
+
+        ''' <summary>Writes the report's bands, controls and bindings as an XML layout (read back by FromStream).</summary>
+        Public Sub SaveLayout(stream As Stream)
+            Dim x = <XtraReport PageWidth=<%= PageWidth %> PageHeight=<%= PageHeight %> Landscape=<%= Landscape %> DataMember=<%= If(DataMember, "") %>>
+                        <%= From b In Bands Select <Band Kind=<%= b.GetType().Name %> Height=<%= b.Height %>>
+                                                       <%= From c In b.Controls Select <Control Kind=<%= c.GetType().Name %> Name=<%= If(c.Name, "") %> Text=<%= If(c.Text, "") %>
+                                                                                           X=<%= c.Location.X %> Y=<%= c.Location.Y %> Width=<%= c.Size.Width %> Height=<%= c.Size.Height %> TextAlignment=<%= c.TextAlignment %>>
+                                                                                           <%= From d In c.DataBindings Select <Binding Property=<%= d.PropertyName %> Member=<%= d.DataMember %> Format=<%= If(d.FormatString, "") %>/> %>
+                                                                                       </Control> %>
+                                                   </Band> %>
+                    </XtraReport>
+            x.Save(stream)
+        End Sub
+
+        Public Sub SaveLayout(path As String)
+            Using fs = File.Create(path)
+                SaveLayout(fs)
+            End Using
+        End Sub
 
         Private Function Rows() As IEnumerable
             Dim src = DataSource

@@ -21,6 +21,30 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property ScrollStyle As Object
 
         Public Property GroupCount As Integer
+        Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
+
+        ''' <summary>Rows are not grouped here: a group row handle is its data row handle.</summary>
+        Public Function GetDataRowHandleByGroupRowHandle(rowHandle As Integer) As Integer
+            Return rowHandle
+        End Function
+
+        ''' <summary>Writes the columns' field, visibility, order and width to an XML file.</summary>
+        Public Sub SaveLayoutToXml(path As String)
+            Dim x As New XElement("GridViewLayout", Columns.Select(Function(c) New XElement("Column", New XAttribute("FieldName", c.FieldName), New XAttribute("Visible", c.Visible),
+                New XAttribute("VisibleIndex", c.VisibleIndex), New XAttribute("Width", c.Width))))
+            x.Save(path)
+        End Sub
+
+        ''' <summary>Reads back a layout written by SaveLayoutToXml onto the columns of the same fields.</summary>
+        Public Sub RestoreLayoutFromXml(path As String)
+            For Each e In XElement.Load(path).Elements("Column")
+                Dim c = Columns.ColumnByFieldName(CStr(e.Attribute("FieldName")))
+                If c Is Nothing Then Continue For
+                c.Width = CInt(e.Attribute("Width"))
+                c.VisibleIndex = If(CBool(e.Attribute("Visible")), CInt(e.Attribute("VisibleIndex")), -1)
+            Next
+            GridControl?.Rebuild()
+        End Sub
         Public Property CustomizationFormBounds As Rectangle
         Public Property ShowButtonMode As DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum
         Public ReadOnly Property OptionsEditForm As Object = New OptionBag()
