@@ -7,20 +7,23 @@ Namespace DevExpress
         Inherits DynamicObject
         Private ReadOnly Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
-        Default Public Property Item(name As String) As Object
-            Get
-                Dim v As Object = Nothing
-                Values.TryGetValue(name, v)
-                Return v
-            End Get
-            Set(value As Object)
-                Values(name) = value
-            End Set
-        End Property
+        ''' <summary>The value held under a name (Nothing when never set).</summary>
+        Friend Function Value(name As String) As Object
+            Dim v As Object = Nothing
+            Values.TryGetValue(name, v)
+            Return If(TypeOf v Is OptionBag, Nothing, v)
+        End Function
 
         Public Overrides Function TryGetMember(binder As GetMemberBinder, ByRef result As Object) As Boolean
-            If Not Values.TryGetValue(binder.Name, result) Then result = New OptionBag() : Values(binder.Name) = result
+            result = GetOrAdd(binder.Name)
             Return True
+        End Function
+
+        ' An unset name gives a new bag, so that chains like Appearance.Options.UseFont = True can be set.
+        Private Function GetOrAdd(name As String) As Object
+            Dim v As Object = Nothing
+            If Not Values.TryGetValue(name, v) Then v = New OptionBag() : Values(name) = v
+            Return v
         End Function
 
         Public Overrides Function TrySetMember(binder As SetMemberBinder, value As Object) As Boolean
@@ -28,8 +31,10 @@ Namespace DevExpress
             Return True
         End Function
 
+        ' Visual Basic reads a late-bound member without arguments through this call; calls with arguments
+        ' (AddRange, Add...) are held as nothing.
         Public Overrides Function TryInvokeMember(binder As InvokeMemberBinder, args() As Object, ByRef result As Object) As Boolean
-            result = Nothing
+            result = If(args.Length = 0, GetOrAdd(binder.Name), Nothing)
             Return True
         End Function
     End Class

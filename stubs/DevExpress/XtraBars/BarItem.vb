@@ -85,8 +85,8 @@ Namespace DevExpress.XtraBars
         ''' <summary>The image to show: the glyph, the ImageOptions image, or the manager's image list entry.</summary>
         Friend Function Image(large As Boolean) As Image
             Dim bag = CType(ImageOptions, OptionBag)
-            Dim img = If(large, If(LargeGlyph, TryCast(bag("LargeImage"), Image)), Nothing)
-            img = If(img, If(Glyph, TryCast(bag("Image"), Image)))
+            Dim img = If(large, If(LargeGlyph, TryCast(bag.Value("LargeImage"), Image)), Nothing)
+            img = If(img, If(Glyph, TryCast(bag.Value("Image"), Image)))
             If img IsNot Nothing Then Return img
             Dim idx = If(large AndAlso LargeImageIndex >= 0, LargeImageIndex, ImageIndex)
             Dim list = If(TypeOf Manager Is BarManager, If(large AndAlso LargeImageIndex >= 0, CType(Manager, BarManager).LargeImages, CType(Manager, BarManager).Images),

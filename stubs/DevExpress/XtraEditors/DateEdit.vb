@@ -42,7 +42,7 @@ Namespace DevExpress.XtraEditors
             Picker.MinDate = Properties.MinValue
             Picker.MaxDate = Properties.MaxValue
             Picker.Enabled = Not Properties.ReadOnly
-            Dim mask = CStr(CType(Properties.Mask, OptionBag)("EditMask"))
+            Dim mask = CStr(CType(Properties.Mask, OptionBag).Value("EditMask"))
             If Not String.IsNullOrEmpty(mask) AndAlso mask.Length > 1 Then Picker.Format = DateTimePickerFormat.Custom : Picker.CustomFormat = mask
             MyBase.ApplyProperties()
         End Sub

@@ -52,7 +52,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         ''' <summary>Reads a setting held in one of the Options* bags (Nothing when never set).</summary>
         Friend Shared Function Opt(bag As Object, name As String) As Object
-            Return CType(bag, OptionBag)(name)
+            Return CType(bag, OptionBag).Value(name)
         End Function
 
         Friend Overridable Sub BuildGridColumns(g As DataGridView)
