@@ -17,6 +17,19 @@ Namespace DevExpress.XtraEditors
         Public Property ErrorText As String
         Public Property IsModified As Boolean
         Public Property EnterMoveNextControl As Boolean
+        Public Property SuperTip As DevExpress.Utils.SuperToolTip
+        Public Property MenuManager As Object
+        Public Property ToolTip As String
+        Public Property AllowHtmlTextInToolTip As DevExpress.Utils.DefaultBoolean
+
+        Public Property [ReadOnly] As Boolean
+            Get
+                Return PropertiesCore.ReadOnly
+            End Get
+            Set(value As Boolean)
+                PropertiesCore.ReadOnly = value
+            End Set
+        End Property
 
         Public Sub New()
             Size = New Size(100, 20)

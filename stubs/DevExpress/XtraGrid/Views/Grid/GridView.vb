@@ -19,6 +19,50 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Property PreviewFieldName As String
         Public Property LevelIndent As Integer
         Public Property ScrollStyle As Object
+
+        Public Property GroupCount As Integer
+        Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
+
+        ''' <summary>Rows are not grouped here: a group row handle is its data row handle.</summary>
+        Public Function GetDataRowHandleByGroupRowHandle(rowHandle As Integer) As Integer
+            Return rowHandle
+        End Function
+
+        ''' <summary>Writes the columns' field, visibility, order and width to an XML file.</summary>
+        Public Sub SaveLayoutToXml(path As String)
+            Dim x As New XElement("GridViewLayout", Columns.Select(Function(c) New XElement("Column", New XAttribute("FieldName", c.FieldName), New XAttribute("Visible", c.Visible),
+                New XAttribute("VisibleIndex", c.VisibleIndex), New XAttribute("Width", c.Width))))
+            x.Save(path)
+        End Sub
+
+        ''' <summary>Reads back a layout written by SaveLayoutToXml onto the columns of the same fields.</summary>
+        Public Sub RestoreLayoutFromXml(path As String)
+            For Each e In XElement.Load(path).Elements("Column")
+                Dim c = Columns.ColumnByFieldName(CStr(e.Attribute("FieldName")))
+                If c Is Nothing Then Continue For
+                c.Width = CInt(e.Attribute("Width"))
+                c.VisibleIndex = If(CBool(e.Attribute("Visible")), CInt(e.Attribute("VisibleIndex")), -1)
+            Next
+            GridControl?.Rebuild()
+        End Sub
+        Public Property CustomizationFormBounds As Rectangle
+        Public Property ShowButtonMode As DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum
+        Public ReadOnly Property OptionsEditForm As Object = New OptionBag()
+
+        Public ReadOnly Property VisibleColumns As List(Of GridColumn)
+            Get
+                Return Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).ToList()
+            End Get
+        End Property
+
+        ''' <summary>Shows an error text on the focused row's cell of the column.</summary>
+        Public Sub SetColumnError(column As GridColumn, errorText As String)
+            Dim h = FocusedRowHandle
+            If Not IsValidRowHandle(h) Then Return
+            For Each c As DataGridViewColumn In Grid.Columns
+                If c.Tag Is column OrElse column Is Nothing Then Grid.Rows(h).Cells(c.Index).ErrorText = errorText
+            Next
+        End Sub
         Public ReadOnly Property GroupSummary As New GridSummaryItemCollection()
         Public ReadOnly Property SortInfo As New GridColumnSortInfoCollection()
         Public ReadOnly Property FormatRules As Object = New OptionBag()
