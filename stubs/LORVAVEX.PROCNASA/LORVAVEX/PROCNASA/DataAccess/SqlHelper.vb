@@ -11,10 +11,15 @@ Namespace LORVAVEX.PROCNASA.DataAccess
             Return New SqlConnectionStringBuilder With {.DataSource = Server, .UserID = User, .Password = Password, .InitialCatalog = Database}.ConnectionString
         End Function
 
-        ''' <summary>The shared connection and transaction, when CHKConnections is open.</summary>
+        ''' <summary>The shared connection and transaction, when CHKConnections is open on the database of ConnectionString.</summary>
         Public Shared Function GetCHKConnections(ConnectionString As String) As Tuple(Of SqlConnection, SqlTransaction)
             Dim chk = CHKConnections
             If chk Is Nothing OrElse chk.ConnectionEbook Is Nothing Then Return Nothing
+            If Not String.IsNullOrEmpty(ConnectionString) Then
+                Dim a As New SqlConnectionStringBuilder(ConnectionString), b As New SqlConnectionStringBuilder(chk.ConnectionEbook.ConnectionString)
+                If Not (String.Equals(a.DataSource, b.DataSource, StringComparison.OrdinalIgnoreCase) AndAlso
+                        String.Equals(a.InitialCatalog, b.InitialCatalog, StringComparison.OrdinalIgnoreCase)) Then Return Nothing
+            End If
             Return Tuple.Create(chk.ConnectionEbook, chk.TransactionEbook)
         End Function
 
@@ -26,7 +31,7 @@ Namespace LORVAVEX.PROCNASA.DataAccess
                 If cn.State <> ConnectionState.Open Then cn.Open()
                 Using cmd As New SqlCommand(Sql, cn, If(shared_ IsNot Nothing, shared_.Item2, Nothing))
                     cmd.CommandType = Type
-                    If Timeout > 0 Then cmd.CommandTimeout = Timeout
+                    If Timeout >= 0 Then cmd.CommandTimeout = Timeout
                     Return Work(cmd)
                 End Using
             Finally
@@ -42,23 +47,23 @@ Namespace LORVAVEX.PROCNASA.DataAccess
             Return dt
         End Function
 
-        Public Shared Function ExecuteDatatable(Sql As String, ConnectionString As String, Optional Timeout As Integer = 0) As DataTable
+        Public Shared Function ExecuteDatatable(Sql As String, ConnectionString As String, Optional Timeout As Integer = -1) As DataTable
             Return Run(Sql, ConnectionString, Timeout, CommandType.Text, AddressOf Fill)
         End Function
 
-        Public Shared Function ExecuteNonQuery(Sql As String, ConnectionString As String, Optional Timeout As Integer = 0) As Integer
+        Public Shared Function ExecuteNonQuery(Sql As String, ConnectionString As String, Optional Timeout As Integer = -1) As Integer
             Return Run(Sql, ConnectionString, Timeout, CommandType.Text, Function(c) c.ExecuteNonQuery())
         End Function
 
         ''' <summary>Runs the statement on an open connection the caller owns, inside Transaction when given.</summary>
-        Public Shared Function ExecuteNonQuery(Sql As String, Connection As SqlConnection, Transaction As SqlTransaction, Optional Timeout As Integer = 0) As Integer
+        Public Shared Function ExecuteNonQuery(Sql As String, Connection As SqlConnection, Transaction As SqlTransaction, Optional Timeout As Integer = -1) As Integer
             Using cmd As New SqlCommand(Sql, Connection, Transaction)
-                If Timeout > 0 Then cmd.CommandTimeout = Timeout
+                If Timeout >= 0 Then cmd.CommandTimeout = Timeout
                 Return cmd.ExecuteNonQuery()
             End Using
         End Function
 
-        Public Shared Function ExecuteScalar(Sql As String, ConnectionString As String, Optional Timeout As Integer = 0) As Object
+        Public Shared Function ExecuteScalar(Sql As String, ConnectionString As String, Optional Timeout As Integer = -1) As Object
             Return Run(Sql, ConnectionString, Timeout, CommandType.Text, Function(c) c.ExecuteScalar())
         End Function
 
@@ -77,14 +82,14 @@ Namespace LORVAVEX.PROCNASA.DataAccess
             End If
         End Sub
 
-        Public Shared Function GetTableFromStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String, Optional Timeout As Integer = 0) As DataTable
+        Public Shared Function GetTableFromStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String, Optional Timeout As Integer = -1) As DataTable
             Return Run(Name, ConnectionString, Timeout, CommandType.StoredProcedure, Function(c)
                                                                                           AddParameters(c, Parameters)
                                                                                           Return Fill(c)
                                                                                       End Function)
         End Function
 
-        Public Shared Function GetDataSetFromStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String, Optional Timeout As Integer = 0) As DataSet
+        Public Shared Function GetDataSetFromStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String, Optional Timeout As Integer = -1) As DataSet
             Return Run(Name, ConnectionString, Timeout, CommandType.StoredProcedure, Function(c)
                                                                                           AddParameters(c, Parameters)
                                                                                           Dim ds As New DataSet()
@@ -96,7 +101,7 @@ Namespace LORVAVEX.PROCNASA.DataAccess
         End Function
 
         Public Shared Function ExecuteStoredProcedure(Name As String, Parameters As Hashtable, ConnectionString As String) As Integer
-            Return ExecuteStoredProcedure(Name, Parameters, Nothing, ConnectionString, 0)
+            Return ExecuteStoredProcedure(Name, Parameters, Nothing, ConnectionString, -1)
         End Function
 
         ''' <summary>Runs the procedure; the Outputs entries go as input/output parameters and come back with their values.</summary>
