@@ -28,7 +28,7 @@ Inherits LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfase.CLS_Interfa
 
             Dim cp_edi_baL As New CLS_EDICartaPorte_BAL()
 
-            Dim cp_edi_x = cp_edi_baL.InsertCCartaPorteByEDI(xml_cp)
+            Dim cp_edi_x = cp_edi_baL.InsertCCartaPorteByEDI(doc)
 
             ' The waybill is linked only when the insert returned a positive id and the
             ' operation has positive Id and BookId; otherwise it stays stored but unlinked,

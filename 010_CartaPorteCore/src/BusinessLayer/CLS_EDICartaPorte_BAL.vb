@@ -24,7 +24,7 @@ Namespace BusinessLayer
     ''' also cleans imported XML, saves the results, moves imported files and defines the book
     ''' template.
     ''' </summary>
-    Public Class CLS_EDICartaPorte_BAL
+    Partial Public Class CLS_EDICartaPorte_BAL
 
 #Region "Declarations"
 

@@ -3,7 +3,7 @@ Namespace General
     ''' Members without explicit values are numbered from 0 in declaration order. Inserting or
     ''' reordering a member changes the numbers of every member after it.
     ''' </summary>
-    Public Class CLS_Enumeradores
+    Partial Public Class CLS_Enumeradores
 
         Public Enum eStatusStepType
             WAITING

@@ -7,8 +7,9 @@ Namespace General
     ''' Códigos considerados en este diccionario:
     ''' SOLO SE CONSIDERAN LOS CÓDIGOS SAT ACTUALIZADOS A FEBRERO 2015.
     ''' </summary>
-    Public Class CLS_Enumeradores
+    Partial Public Class CLS_Enumeradores
 
+#If False Then ' repeats of CLS_Enumeradores.2.vb's enums (the members callers use)
         ''' <summary>
         ''' This enum has no Ninguno member, so an unset field of this type reads as Internacional
         ''' (0). Its descriptions are lower case, unlike those of eTipoNavegacionTrafico.
@@ -26,6 +27,7 @@ Namespace General
             <Description("Destino")> _
             Destino
         End Enum
+#End If
 
         ''' <summary>
         ''' The member Año is singular while its description is plural. A lookup by description must
