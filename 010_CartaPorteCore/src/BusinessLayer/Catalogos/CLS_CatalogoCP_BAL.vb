@@ -16,7 +16,8 @@ Namespace BusinessLayer.Catalogos
         Public Const TemplateVersion As String = "1.0.0.0"
         Public ReadOnly Property BookName As String
         Protected ReadOnly Fields As String()
-        Public Property ConnectionString As String = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+        ''' <summary>Set by the caller; else the catalogue data layer's (the system connection).</summary>
+        Public Property ConnectionString As String
 
         Protected Sub New(BookName As String, FieldNameClass As Type)
             Me.BookName = BookName
@@ -42,7 +43,13 @@ Namespace BusinessLayer.Catalogos
 
         ''' <summary>The catalogue's first two fields (key and description) of every row, as the capture help.</summary>
         Public Function GetSimpleHelpTable() As DataTable
-            Return New CartaPorteCore.DataLayer.CLS_Catalogos_DAL With {.ConnectionString = ConnectionString}.GetSimpleHelpTable(BookName, Fields.Take(2).ToArray())
+            Return Dal().GetSimpleHelpTable(BookName, Fields.Take(2).ToArray())
+        End Function
+
+        Protected Function Dal() As CartaPorteCore.DataLayer.CLS_Catalogos_DAL
+            Dim result As New CartaPorteCore.DataLayer.CLS_Catalogos_DAL
+            If ConnectionString IsNot Nothing Then result.ConnectionString = ConnectionString
+            Return result
         End Function
     End Class
 
@@ -54,7 +61,7 @@ Namespace BusinessLayer.Catalogos
 
         ''' <summary>Records the version of the sheet a catalogue was loaded from, in the caller's transaction.</summary>
         Public Sub UpdateVersionCatalogo(Catalogo As String, Version As String, Transaccion As LORVAVEX.PROCNASA.DataAccess.CLS_SqlCommandWithTransaction)
-            Dim table As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
+            Dim table As String = New CLS_MAESTRA With {.ConnectionString = Dal().ConnectionString}.GetHeaderTableName(BookName)
             Using cmd As New SqlCommand(String.Format("UPDATE {0} SET {1} = @version WHERE {2} = @catalogo", table,
                                                       CLS_CartaPorteCatalogosVersiones_Info.FieldName.Version, CLS_CartaPorteCatalogosVersiones_Info.FieldName.Catalogo),
                                         Transaccion.Connection, Transaccion.Transaction)
