@@ -37,6 +37,8 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Event Click As EventHandler
         Public Event KeyDown As KeyEventHandler
         Public Event ShowingEditor As CancelEventHandler
+        Public Event ShownEditor As EventHandler
+        Public ReadOnly Property ActiveEditor As DevExpress.XtraEditors.BaseEdit
 
         Public Sub New()
             Columns = New GridColumnCollection(Me)
@@ -68,6 +70,12 @@ Namespace DevExpress.XtraGrid.Views.Base
                                                 Dim c As New CancelEventArgs()
                                                 RaiseEvent ShowingEditor(Me, c)
                                                 e.Cancel = c.Cancel
+                                                If c.Cancel Then Return
+                                                ' The cell's editor: a handler may make it read-only.
+                                                _ActiveEditor = New DevExpress.XtraEditors.TextEdit()
+                                                _ActiveEditor.EditValue = g.CurrentCell?.Value
+                                                RaiseEvent ShownEditor(Me, EventArgs.Empty)
+                                                e.Cancel = _ActiveEditor.Properties.ReadOnly
                                             End Sub
                 AddHandler g.CurrentCellDirtyStateChanged, Sub() If TypeOf g.CurrentCell Is DataGridViewCheckBoxCell Then g.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 AddHandler g.DataError, Sub(s, e) e.ThrowException = False
@@ -417,16 +425,7 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Public Overrides Sub ShowPrintPreview()
             Dim t = Table()
-            Dim pages = TableExport.Pages(t.Header, t.Rows)
-            Using f As New Form With {.Text = ViewCaption, .Width = 900, .Height = 700, .StartPosition = FormStartPosition.CenterScreen}
-                Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .AutoScroll = True, .FlowDirection = FlowDirection.TopDown, .WrapContents = False, .BackColor = Color.Gray}
-                For Each p In pages
-                    Dim page = p
-                    Dim box As New PictureBox With {.Size = New Size(CInt(p.Size.Width * 0.96F), CInt(p.Size.Height * 0.96F)), .Margin = New Padding(10)}
-                    AddHandler box.Paint, Sub(s, e) page.Draw(e.Graphics, 0.96F)
-                    flow.Controls.Add(box)
-                Next
-                f.Controls.Add(flow)
+            Using f = PrintedPage.PreviewForm(TableExport.Pages(t.Header, t.Rows), ViewCaption)
                 f.ShowDialog()
             End Using
         End Sub
