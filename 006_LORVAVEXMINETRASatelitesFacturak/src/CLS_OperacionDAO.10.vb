@@ -259,7 +259,7 @@ Partial Public Class CLS_OperacionDAO
 
                         If Not IsDBNull(.Item("ExportacionSAT")) Then _OperacionInfo.ExportacionSAT = .Item("ExportacionSAT")
                         If Not IsDBNull(.Item("PeriodicidadSAT")) Then _OperacionInfo.PeriodicidadSAT = .Item("PeriodicidadSAT")
-                        If Not IsDBNull(.Item("AnioSAT")) Then _OperacionInfo.AnioSAT = .Item("AnioSAT")
+                        If Not IsDBNull(.Item("AnioSAT")) Then _OperacionInfo.Anio = .Item("AnioSAT")
                         If Not IsDBNull(.Item("MesesSAT")) Then _OperacionInfo.MesesSAT = .Item("MesesSAT")
                         If Not IsDBNull(.Item("FacAtrAdquirente")) Then _OperacionInfo.FacAtrAdquirente = .Item("FacAtrAdquirente")
 

@@ -208,7 +208,7 @@ Partial Public Class CLS_OperacionDAO
                 oCampos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("IDFacturaFija", .IDFacturaFija, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMBER))
                 oCampos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("PeriodicidadSAT", .PeriodicidadSAT))
                 oCampos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("MesesSAT", .MesesSAT))
-                oCampos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("AnioSAT", .AnioSAT, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMBER))
+                oCampos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("AnioSAT", .Anio, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NUMBER))
                 oCampos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("FacAtrAdquirente", .FacAtrAdquirente))
                 oCampos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("ExportacionSAT", .ExportacionSAT))
 

@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 
 Partial Public Class CLS_OperacionDAO
-	Inherits LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_BaseDataObject
+	Inherits CLS_BaseDataObject
 
 	''' <summary>
 	''' Writes the edited invoice header and all its line items to the existing record
@@ -191,7 +191,7 @@ Partial Public Class CLS_OperacionDAO
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("IDFacturaFija", .IDFacturaFija, ModEnums.FieldType.Number))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("PeriodicidadSAT", .PeriodicidadSAT))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("MesesSAT", .MesesSAT))
-			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("AnioSAT", .AnioSAT, ModEnums.FieldType.Number))
+			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("AnioSAT", .Anio, ModEnums.FieldType.Number))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("FacAtrAdquirente", .FacAtrAdquirente))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("ExportacionSAT", .ExportacionSAT))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("RegimenFiscalReceptor", .Receptor.RegimenFiscalReceptor))

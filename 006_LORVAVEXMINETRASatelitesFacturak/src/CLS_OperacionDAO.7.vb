@@ -239,7 +239,7 @@ Partial Public Class CLS_OperacionDAO
 
                 ColumnValues.Add(New CLS_FieldValues("PeriodicidadSAT", .PeriodicidadSAT))
                 ColumnValues.Add(New CLS_FieldValues("MesesSAT", .MesesSAT))
-                ColumnValues.Add(New CLS_FieldValues("AnioSAT", CStr(.AnioSAT), 3))
+                ColumnValues.Add(New CLS_FieldValues("AnioSAT", CStr(.Anio), 3))
 
                 ColumnValues.Add(New CLS_FieldValues("FacAtrAdquirente", .FacAtrAdquirente))
                 ColumnValues.Add(New CLS_FieldValues("ExportacionSAT", .ExportacionSAT))

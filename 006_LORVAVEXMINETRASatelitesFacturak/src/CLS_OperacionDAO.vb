@@ -193,7 +193,7 @@ Partial Public Class CLS_OperacionDAO
 				l_FieldsValues.Add(New CLS_FieldValues("IDFacturaFija", CStr(.IDFacturaFija), FieldType.Numeric))
 				l_FieldsValues.Add(New CLS_FieldValues("PeriodicidadSAT", .PeriodicidadSAT, FieldType.Text))
 				l_FieldsValues.Add(New CLS_FieldValues("MesesSAT", .MesesSAT, FieldType.Text))
-				l_FieldsValues.Add(New CLS_FieldValues("AnioSAT", CStr(.AnioSAT), FieldType.Numeric))
+				l_FieldsValues.Add(New CLS_FieldValues("AnioSAT", CStr(.Anio), FieldType.Numeric))
 				l_FieldsValues.Add(New CLS_FieldValues("FacAtrAdquirente", .FacAtrAdquirente, FieldType.Text))
 				l_FieldsValues.Add(New CLS_FieldValues("ExportacionSAT", .ExportacionSAT, FieldType.Text))
 				' The receiver's tax regime is read from Receptor, not from OperacionInfo

@@ -29,7 +29,7 @@ Namespace BusinessLayer.Complementos
 
                     .PeriodicidadSAT = OperacionInfo.PeriodicidadSAT
                     .MesesSAT = OperacionInfo.MesesSAT
-                    .AnioSAT = CStr(OperacionInfo.AnioSAT)
+                    .AnioSAT = CStr(OperacionInfo.Anio)
                     .ExportacionSAT = OperacionInfo.ExportacionSAT
 
                     ' Truncates the current local time to whole seconds.

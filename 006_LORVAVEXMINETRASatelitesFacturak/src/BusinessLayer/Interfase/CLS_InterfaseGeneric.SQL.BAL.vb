@@ -143,7 +143,7 @@ Namespace BusinessLayer.Interfase
                                     ' receptor name is taken upper-cased from the catalog,
                                     ' together with its UsoCFDI.
                                     If theOperationInfo.Receptor.Rfc = "XAXX010101000" AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0 _
-                                            AndAlso theOperationInfo.AnioSAT > 2000 Then
+                                            AndAlso theOperationInfo.Anio > 2000 Then
                                         theOperationInfo.Receptor.RazonSocial = theClienteInfo.RazonSocial.ToUpper()
                                         theOperationInfo.Receptor.UsoCFDI = theClienteInfo.UsoCFDI
                                     End If

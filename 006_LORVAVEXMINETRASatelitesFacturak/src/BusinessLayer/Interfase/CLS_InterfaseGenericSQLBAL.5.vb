@@ -210,7 +210,7 @@ Namespace BusinessLayer.Interfase
             OperationInfo.IDCliente = SQLOperacionInfo.IDCliente
             OperationInfo.ImpuestosLocales = SQLOperacionInfo.ImpuestosLocales
             OperationInfo.PeriodicidadSAT = SQLOperacionInfo.PeriodicidadSAT
-            OperationInfo.AnioSAT = SQLOperacionInfo.AnioSAT
+            OperationInfo.Anio = SQLOperacionInfo.Anio
             OperationInfo.MesesSAT = SQLOperacionInfo.MesesSAT
             OperationInfo.ExportacionSAT = SQLOperacionInfo.Exportacion
             OperationInfo.FacAtrAdquirente = SQLOperacionInfo.FacAtrAdquirente

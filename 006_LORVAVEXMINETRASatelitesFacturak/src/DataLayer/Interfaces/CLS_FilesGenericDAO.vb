@@ -851,11 +851,11 @@ Namespace DataLayer.Interfaces
                                                                 If GetStringValue(FistHeaderString, 25) = "XAXX010101000" Then
                                                                     .Periodicidad = GetStringValue(FistHeaderString, 2, True)
                                                                     .Meses = GetStringValue(FistHeaderString, 3, True)
-                                                                    .AnioSAT = CInt(GetStringValue(FistHeaderString, 4, True))
+                                                                    .Anio = CInt(GetStringValue(FistHeaderString, 4, True))
                                                                 Else
                                                                     .Periodicidad = GetStringValue(FistHeaderString, 2, False)
                                                                     .Meses = GetStringValue(FistHeaderString, 3, False)
-                                                                    .AnioSAT = If(String.IsNullOrEmpty(GetStringValue(FistHeaderString, 4, False)), Nothing, GetStringValue(FistHeaderString, 4, False))
+                                                                    .Anio = If(String.IsNullOrEmpty(GetStringValue(FistHeaderString, 4, False)), Nothing, GetStringValue(FistHeaderString, 4, False))
                                                                 End If
                                                                 ' A blank emitter name falls back to the company
                                                                 ' record, and a blank regime to the general

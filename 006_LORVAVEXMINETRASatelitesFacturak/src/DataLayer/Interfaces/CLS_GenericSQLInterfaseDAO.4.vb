@@ -307,7 +307,7 @@ Namespace DataLayer.Interfaces
 
                         .PeriodicidadSAT = If(Not IsDBNull(Row.Item("Periodicidad")), Row.Item("Periodicidad").ToString.Trim, "")
                         .MesesSAT = If(Not IsDBNull(Row.Item("Meses")), Row.Item("Meses").ToString.Trim, "")
-                        .AnioSAT = If(Not IsDBNull(Row.Item("Anio")), Row.Item("Anio"), 0)
+                        .Anio = If(Not IsDBNull(Row.Item("Anio")), Row.Item("Anio"), 0)
                         .Exportacion = If(Not IsDBNull(Row.Item("Exportacion")), Row.Item("Exportacion").ToString.Trim, "")
 
                     End With

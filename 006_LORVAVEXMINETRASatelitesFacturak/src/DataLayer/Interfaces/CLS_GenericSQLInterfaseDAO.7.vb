@@ -190,7 +190,7 @@ Namespace DataLayer.Interfaces
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.Periodicidad))))
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.Meses))))
                             ' AnioSAT fills the Anio column.
-                            InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.AnioSAT))))
+                            InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.Anio))))
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.RazonSocial)))
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.RegimenFiscal))))
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.FacAtrAdquirente))))
