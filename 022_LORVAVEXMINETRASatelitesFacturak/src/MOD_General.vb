@@ -11,7 +11,7 @@ Public Module MOD_General
     Public gGeneralConfig As LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
     Public gInterfaseBetaConfig As EntityObjects.Interfaces.CLS_InterfaseBetaConfigInfo
     Public gZalrevikConfig As Satelites.Facturak.Entity.CLS_GeneralConfigInfo
-    Public Const gCatalogosSATWebFolder As String = "http://www.invoicing.example/catalogosSAT/"
+    Public ReadOnly gCatalogosSATWebFolder As String = My.Settings.CatalogosSATWebFolder
     ''' <summary>
     ''' Both connection strings start empty and must be set before any connection is opened with
     ''' them.

@@ -221,7 +221,7 @@ Public Class CLS_CFDIObjetoImpuestoBAL
         Try
             ' The remote name is taken from _catalogueExcelFile, so the constant must match the
             ' file name on the server.
-            Dim webpage As String = String.Format("{0}{1}", "https://www.catalogos.example/catalogosSAT/", _catalogueExcelFile)
+            Dim webpage As String = String.Format("{0}{1}", MOD_General.gCatalogosSATWebFolder, _catalogueExcelFile)
             Dim wb As New WebClient
 
             wb.DownloadFile(New Uri(webpage), ExcelFileName)

@@ -219,7 +219,7 @@ Public Class CLS_CFDIPaisBAL
         Dim ExcelFileName As String = "CFDIPais.xlsx"
         Dim ExcelFilePath As String = Path.Combine(Environment.CurrentDirectory, ExcelFileName)
 
-        Dim webpage As String = String.Format("{0}{1}", "https://www.catalogos.example/catalogosSAT/", ExcelFileName)
+        Dim webpage As String = String.Format("{0}{1}", MOD_General.gCatalogosSATWebFolder, ExcelFileName)
 
         Dim wb As New WebClient
         Dim exit_code As Boolean = False

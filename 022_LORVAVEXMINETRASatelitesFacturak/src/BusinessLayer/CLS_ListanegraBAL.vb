@@ -90,11 +90,11 @@ Namespace BusinessLayer
                     cmdDA.Fill(dtSearch)
 
                     ''descarga
-                    Dim url69Incumplidos As String = "https://siat.sat.gob.mx/PTSC/consultapdc/articulo69/inc_fm_todos/fis_mor/efed/TODAS/globalIncumplidos.xlsx"
-                    Dim url69Localizados As String = "https://siat.sat.gob.mx/PTSC/consultapdc/articulo69/gral_no_localizados/fis_mor/efed/TODAS/globalNoLocalizados.xlsx"
-                    Dim url69bPresuntos As String = "https://siat.sat.gob.mx/PTSC/consultapdc/articulo69b/presuntos/fis_mor/TODAS/globalPresuntos.xlsx"
-                    Dim url69bDefinitivos As String = "https://siat.sat.gob.mx/PTSC/consultapdc/articulo69b/definitivos/fis_mor/TODAS/globalDefinitivos.xlsx"
-                    Dim url69bDesvirtuados As String = "https://siat.sat.gob.mx/PTSC/consultapdc/articulo69b/desvirtuaron/fis_mor/TODAS/globalDesvirtuaron.xlsx"
+                    Dim url69Incumplidos As String = My.Settings.SiatSatUrl & "PTSC/consultapdc/articulo69/inc_fm_todos/fis_mor/efed/TODAS/globalIncumplidos.xlsx"
+                    Dim url69Localizados As String = My.Settings.SiatSatUrl & "PTSC/consultapdc/articulo69/gral_no_localizados/fis_mor/efed/TODAS/globalNoLocalizados.xlsx"
+                    Dim url69bPresuntos As String = My.Settings.SiatSatUrl & "PTSC/consultapdc/articulo69b/presuntos/fis_mor/TODAS/globalPresuntos.xlsx"
+                    Dim url69bDefinitivos As String = My.Settings.SiatSatUrl & "PTSC/consultapdc/articulo69b/definitivos/fis_mor/TODAS/globalDefinitivos.xlsx"
+                    Dim url69bDesvirtuados As String = My.Settings.SiatSatUrl & "PTSC/consultapdc/articulo69b/desvirtuaron/fis_mor/TODAS/globalDesvirtuaron.xlsx"
                     Dim rfcDescarga As String = ""
                     Dim nombreDescarga As String = ""
 

@@ -102,6 +102,22 @@ Namespace My
                 Return CType(Me("eFacturasCore_v4_0_0_0_FacturakService40_Service1"),String)
             End Get
         End Property
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://www.invoicing.example/catalogosSAT/")>  _
+        Public ReadOnly Property CatalogosSATWebFolder() As String
+            Get
+                Return CType(Me("CatalogosSATWebFolder"),String)
+            End Get
+        End Property
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://siat.sat.gob.mx/")>  _
+        Public ReadOnly Property SiatSatUrl() As String
+            Get
+                Return CType(Me("SiatSatUrl"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
