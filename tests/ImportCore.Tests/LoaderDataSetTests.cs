@@ -3,6 +3,7 @@ using ImportCore.Loader;
 using System;
 using System.Collections.Generic;
 using System.Data;
+using System.Data.SqlClient;
 using System.IO;
 using Xunit;
 
@@ -84,6 +85,31 @@ namespace ImportCore.Tests
             Assert.Equal(new[] { 1d, 2d }, new[] { Convert.ToDouble(pago.Rows[0]["OperacionId"]), Convert.ToDouble(pago.Rows[1]["OperacionId"]) });
             Assert.Equal("DOC1", ds.Tables["ComplementosPagosDoctoRelacionado"].Rows[0]["IdDocumento"]);
             Assert.Equal(1, ds.Tables["ComplementosPagosTotales"].Rows.Count);
+        }
+
+        [Fact(Skip = "SQL Server stand-in returns CAST(1 AS BIT) as int, so ExistByUUID's (bool) cast fails; passes once it returns bit")]
+        public void Load_StoredUUID_IsReplacedOnlyWhenOverwriting()
+        {
+            // Needs the SQL Server stand-in on 127.0.0.1,1433 (started by .ci/run).
+            const string cs = "Data Source=127.0.0.1,1433;Initial Catalog=ImportCoreTests;User ID=sa;Password=sa;Pooling=false";
+            using (var cn = new SqlConnection(cs.Replace("ImportCoreTests", "master")))
+            {
+                cn.Open();
+                try { new SqlCommand("create database ImportCoreTests", cn).ExecuteNonQuery(); } catch (SqlException e) when (e.Number == 1801) { }
+                cn.ChangeDatabase("ImportCoreTests");
+                new SqlCommand("if object_id('dbENC_gMaestra') is not null drop table dbENC_gMaestra; create table dbENC_gMaestra (NUM_DOC int, UUID nvarchar(50)); insert into dbENC_gMaestra values (42, 'UUID-S')", cn).ExecuteNonQuery();
+            }
+            string file = Write("s.xml", "I", Company, "BBB020202BBB", "uuid-s", Concepto);
+            foreach (bool overwrite in new[] { false, true })
+            {
+                var loader = Loader();
+                loader.LoaderSettings.Overwrite = overwrite;
+                loader.SetLoaderQuery(cs, "dbENC_gMaestra", "UUID");
+                DataSet ds = loader.Load(new List<string> { file });
+                Assert.Equal(overwrite ? 1 : 0, ds.Tables["gMaestra"].Rows.Count);
+                Assert.Equal(overwrite ? 0 : 1, ds.Tables["FailImportXml"].Rows.Count);
+                Assert.Equal(overwrite ? new object[] { 42m, "UUID-S" } : null, overwrite ? loader.dtUUIDsExistentes.Rows[0].ItemArray : null);
+            }
         }
 
         [Fact]
