@@ -4,14 +4,12 @@ namespace CFDLib
     using CFDLib.Entities;
     using CFDLib.Entities.Cfd33;
     using Cryptography.Components;
-    using Cryptography.Entities;
-    using EvreraXmlSource;
     using System;
     using System.Collections.Generic;
 
     public partial class CFD33
     {
-        private CFDLib.DalvatixCFDIService.Service m_DalvatixCFDIService;
+        private CFDLib.FacturakCFDIService.Service m_FacturakCFDIService;
         private List<string> _fields;
 
         public CFD33()
