@@ -1,6 +1,7 @@
 ' Helper of the LORVAVEX.MINETRA.CoreFoundation stand-in (no framework type): the eBook catalogue tables and the data calls
 ' of the book classes. Statements without values go through PROCNASA's SqlHelper; statements carrying values use parameters.
 Imports System.Data.SqlClient
+Imports LORVAVEX.PROCNASA.DataAccess
 
 Namespace LORVAVEX.MINETRA.CoreFoundation
     Friend Module BookDb
@@ -12,40 +13,47 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
         End Function
 
         Friend Function SystemConnectionString() As String
-            Return ""
+            Dim c = LORVAVEX.PROCNASA.GLOBAL.CONFIG
+            Return If(c Is Nothing, "", c.SystemConnectionString)
         End Function
 
         Friend Function Table(sql As String, connectionString As String, ParamArray values() As Object) As DataTable
-            Using cn As New SqlConnection(Cs(connectionString)), cmd As SqlCommand = Prepare(sql, cn, values)
-                Dim dt As New DataTable
-                Using da As New SqlDataAdapter(cmd)
-                    da.Fill(dt)
-                End Using
-                Return dt
-            End Using
+            If values.Length = 0 Then Return SqlHelper.ExecuteDatatable(sql, Cs(connectionString))
+            Return Run(sql, connectionString, values, Function(cmd)
+                                                          Dim dt As New DataTable
+                                                          Using da As New SqlDataAdapter(cmd)
+                                                              da.Fill(dt)
+                                                          End Using
+                                                          Return dt
+                                                      End Function)
         End Function
 
         Friend Function Exec(sql As String, connectionString As String, ParamArray values() As Object) As Integer
-            Using cn As New SqlConnection(Cs(connectionString)), cmd As SqlCommand = Prepare(sql, cn, values)
-                cn.Open()
-                Return cmd.ExecuteNonQuery()
-            End Using
+            If values.Length = 0 Then Return SqlHelper.ExecuteNonQuery(sql, Cs(connectionString))
+            Return Run(sql, connectionString, values, Function(cmd) cmd.ExecuteNonQuery())
         End Function
 
         Friend Function Scalar(sql As String, connectionString As String, ParamArray values() As Object) As Object
-            Using cn As New SqlConnection(Cs(connectionString)), cmd As SqlCommand = Prepare(sql, cn, values)
-                cn.Open()
-                Return cmd.ExecuteScalar()
-            End Using
+            If values.Length = 0 Then Return SqlHelper.ExecuteScalar(sql, Cs(connectionString))
+            Return Run(sql, connectionString, values, Function(cmd) cmd.ExecuteScalar())
         End Function
 
-        ' Values are bound in order to @p0, @p1, ...
-        Private Function Prepare(sql As String, cn As SqlConnection, values() As Object) As SqlCommand
-            Dim cmd As New SqlCommand(sql, cn)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
-            Next
-            Return cmd
+        ' Values are bound in order to @p0, @p1, ...; the command joins SqlHelper's shared connection and transaction when one is open.
+        Private Function Run(Of T)(sql As String, connectionString As String, values() As Object, work As Func(Of SqlCommand, T)) As T
+            Dim c = Cs(connectionString)
+            Dim chk = SqlHelper.GetCHKConnections(c)
+            Dim cn = If(chk IsNot Nothing, chk.Item1, New SqlConnection(c))
+            Try
+                If cn.State <> ConnectionState.Open Then cn.Open()
+                Using cmd As New SqlCommand(sql, cn, If(chk IsNot Nothing, chk.Item2, Nothing))
+                    For i = 0 To values.Length - 1
+                        cmd.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
+                    Next
+                    Return work(cmd)
+                End Using
+            Finally
+                If chk Is Nothing Then cn.Dispose()
+            End Try
         End Function
 
         Friend Function TableExists(name As String, connectionString As String) As Boolean

@@ -2,7 +2,8 @@
 Namespace LORVAVEX.MINETRA.CoreFoundation.Common
     Friend Module CurrentUser
         Friend Function Login() As String
-            Return ""
+            Dim u = LORVAVEX.PROCNASA.GLOBAL.gUsuario
+            Return If(u Is Nothing, "", u.Login)
         End Function
     End Module
 End Namespace
