@@ -1,9 +1,10 @@
-' Stand-in for the maker's module LORVAVEX.PROCNASA.Funciones (general helpers).
+' Stand-in for the maker's general helpers LORVAVEX.PROCNASA.Funciones (module BasicasProcnasa, whose members the
+' namespace and its Imports reach).
 Imports System.Text
 Imports System.Globalization
 
-Namespace LORVAVEX.PROCNASA
-    Public Module Funciones
+Namespace LORVAVEX.PROCNASA.Funciones
+    Public Module BasicasProcnasa
         ''' <summary>Doubles single quotes for a T-SQL string literal.</summary>
         Public Function sqlEscape(Value As String) As String
             Return If(Value, "").Replace("'", "''")
@@ -33,12 +34,12 @@ Namespace LORVAVEX.PROCNASA
 
         ''' <summary>Encodes a key string (stand-in: AES-256 of CLS_Encryption).</summary>
         Public Function Codifica_(Value As String) As String
-            Return BusinessLayer.CLS_Encryption.AES256_Encrypt(Value)
+            Return PROCNASA.BusinessLayer.CLS_Encryption.AES256_Encrypt(Value)
         End Function
 
         ''' <summary>Decodes what Codifica_ encoded; anything else raises an error.</summary>
         Public Function Decodifica_(Value As String) As String
-            Return BusinessLayer.CLS_Encryption.AES256_Decrypt(Value)
+            Return PROCNASA.BusinessLayer.CLS_Encryption.AES256_Decrypt(Value)
         End Function
 
         ''' <summary>F4 help: shows the rows of Table (filtered by Filter) with up to three Field/Caption columns; returns the row chosen, or Nothing.</summary>
