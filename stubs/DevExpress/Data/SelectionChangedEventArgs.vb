@@ -3,7 +3,6 @@ Namespace DevExpress.Data
     Public Class SelectionChangedEventArgs
         Inherits EventArgs
 
-        Public Property ControllerRow As Integer = -1
         Public Property Action As System.ComponentModel.CollectionChangeAction = System.ComponentModel.CollectionChangeAction.Refresh
     End Class
 End Namespace

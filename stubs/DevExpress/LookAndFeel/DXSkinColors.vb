@@ -5,7 +5,6 @@ Namespace DevExpress.LookAndFeel
             Public Shared ReadOnly Property Success As Color = Color.FromArgb(87, 167, 94)
             Public Shared ReadOnly Property Danger As Color = Color.FromArgb(214, 74, 74)
             Public Shared ReadOnly Property Warning As Color = Color.FromArgb(230, 160, 40)
-            Public Shared ReadOnly Property Primary As Color = Color.FromArgb(73, 129, 199)
         End Class
     End Class
 End Namespace

@@ -7,7 +7,6 @@ Namespace DevExpress.Utils
         Public Property BackColor2 As Color
         Public Property BorderColor As Color
         Public Property Image As Image
-        Public Property GradientMode As Drawing2D.LinearGradientMode
         Public ReadOnly Property Options As Object = New OptionBag()
         Public ReadOnly Property TextOptions As Object = New OptionBag()
     End Class

@@ -5,6 +5,5 @@ Namespace DevExpress.Utils
 
         Public Property Link As String
         Public Property Text As String
-        Public Property MouseArgs As MouseEventArgs
     End Class
 End Namespace

@@ -13,8 +13,6 @@ Namespace DevExpress.XtraBars
         Public Property DockCol As Integer
         Public Property CanDockStyle As BarCanDockStyle = BarCanDockStyle.All
         Public Property FloatLocation As Point
-        Public Property FloatSize As Size
-        Public Property Offset As Integer
         Public Property Manager As BarManager
         Public ReadOnly Property OptionsBar As Object = New OptionBag()
         Public ReadOnly Property BarAppearance As Object = New OptionBag()

@@ -5,10 +5,8 @@ Namespace DevExpress.XtraBars
 
         Private _down As Boolean
         Public Property ButtonStyle As BarButtonStyle
-        Public Property AllowAllUp As Boolean
         Public Property GroupIndex As Integer
         Public Property DropDownControl As Object
-        Public Property ActAsDropDown As Boolean
         Public Event DownChanged As EventHandler(Of ItemClickEventArgs)
 
         Public Sub New()

@@ -23,18 +23,14 @@ Namespace DevExpress.XtraBars
         Public Property PaintStyle As BarItemPaintStyle
         Public Property Alignment As BarItemLinkAlignment
         Public Property Border As DevExpress.XtraEditors.Controls.BorderStyles
-        Public Property ItemShortcut As BarShortcut
         Public Property Category As BarManagerCategory
         Public Property CategoryGuid As Guid
         Public Property RibbonStyle As Ribbon.RibbonItemStyles
-        Public Property AllowRightClickInMenu As Boolean = True
         Public Property Manager As Object
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
         Public ReadOnly Property ItemAppearance As Object = New OptionBag()
         Public ReadOnly Property Appearance As Object = New OptionBag()
-        Public ReadOnly Property ItemInMenuAppearance As Object = New OptionBag()
         Public Event ItemClick As EventHandler(Of ItemClickEventArgs)
-        Public Event ItemDoubleClick As EventHandler(Of ItemClickEventArgs)
 
         Public Property Caption As String
             Get
@@ -136,10 +132,5 @@ Namespace DevExpress.XtraBars
             OnClick(New BarItemLink(Me))
         End Sub
 
-        Public ReadOnly Property Links As List(Of BarItemLink)
-            Get
-                Return Views.Select(Function(v) TryCast(v.Tag, BarItemLink)).Where(Function(l) l IsNot Nothing).ToList()
-            End Get
-        End Property
     End Class
 End Namespace

@@ -11,19 +11,13 @@ Namespace DevExpress.XtraBars
         Public ReadOnly Property DockControls As New List(Of BarDockControl)
         Public ReadOnly Property Categories As New List(Of BarManagerCategory)
         Public ReadOnly Property RepositoryItems As New DevExpress.XtraEditors.Repository.RepositoryItemCollection()
-        Public ReadOnly Property Controller As Object = New OptionBag()
         Public Property Form As Control
         Public Property MainMenu As Bar
         Public Property StatusBar As Bar
         Public Property Images As Object
         Public Property LargeImages As Object
         Public Property MaxItemId As Integer
-        Public Property AllowCustomization As Boolean = True
         Public Property AllowQuickCustomization As Boolean = True
-        Public Property AllowShowToolbarsPopup As Boolean = True
-        Public Property ShowFullMenus As Boolean
-        Public Property ShowScreenTipsInToolbars As Boolean = True
-        Public Property TransparentEditors As Boolean
         Public Event ItemClick As EventHandler(Of ItemClickEventArgs)
 
         Public Sub New()

@@ -8,7 +8,6 @@ Namespace DevExpress.XtraBars
         Public Property Size As Size
         Public Property TextAlignment As StringAlignment
         Public Property LeftIndent As Integer
-        Public Property RightIndent As Integer
         Public Property AllowHtmlText As DevExpress.Utils.DefaultBoolean
 
         Friend Overrides Function CreateStripItem(link As BarItemLink, large As Boolean) As ToolStripItem

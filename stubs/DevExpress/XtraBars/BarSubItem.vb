@@ -5,7 +5,6 @@ Namespace DevExpress.XtraBars
 
         Public ReadOnly Property LinksPersistInfo As New LinksInfo()
         Public ReadOnly Property ItemLinks As New BarItemLinkCollection()
-        Public Property MenuDrawMode As Object
         Public Event Popup As EventHandler
 
         Public Sub AddItem(item As BarItem)

@@ -8,7 +8,6 @@ Namespace DevExpress.XtraBars
         Public Property Manager As BarManager
         Public Property Ribbon As Ribbon.RibbonControl
         Public Property Name As String
-        Public Property MenuCaption As String
         Public Property ShowCaption As Boolean
         Public Event Popup As EventHandler
         Public Event CloseUp As EventHandler
@@ -38,7 +37,5 @@ Namespace DevExpress.XtraBars
             menu.Show(screenPoint)
         End Sub
 
-        Public Sub HidePopup()
-        End Sub
     End Class
 End Namespace

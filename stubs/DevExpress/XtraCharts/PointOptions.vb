@@ -2,6 +2,5 @@
 Namespace DevExpress.XtraCharts
     Public Class PointOptions
         Public ReadOnly Property ValueNumericOptions As Object = New OptionBag()
-        Public ReadOnly Property ArgumentNumericOptions As Object = New OptionBag()
     End Class
 End Namespace

@@ -141,13 +141,6 @@ Namespace DevExpress.XtraEditors
             ShowValue()
         End Sub
 
-        Public Overridable Function DoValidate() As Boolean
-            Dim e As New System.ComponentModel.CancelEventArgs()
-            OnValidating(e)
-            If Not e.Cancel Then OnValidated(EventArgs.Empty)
-            Return Not e.Cancel
-        End Function
-
         Public Overridable Sub SelectAll()
             Dim tb = TryCast(Inner, TextBoxBase)
             If tb IsNot Nothing Then tb.SelectAll()

@@ -3,10 +3,8 @@ Namespace DevExpress.XtraEditors
     Public Class CheckButton
         Inherits CheckBox
 
-        Public ReadOnly Property Appearance2 As Object = New OptionBag()
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
         Public Property GroupIndex As Integer = -1
-        Public Property AllowAllUnchecked As Boolean = True
         Public Shadows Property ImageList As Object
 
         Public Sub New()

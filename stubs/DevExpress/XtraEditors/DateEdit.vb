@@ -56,13 +56,5 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property DateOnly As Date
-            Get
-                Return DateTime.Date
-            End Get
-            Set(value As Date)
-                DateTime = value
-            End Set
-        End Property
     End Class
 End Namespace

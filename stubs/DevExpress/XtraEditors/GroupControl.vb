@@ -6,11 +6,8 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property AppearanceCaption As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
-        Public ReadOnly Property CustomHeaderButtons As Object = New OptionBag()
-        Public Property CaptionLocation As DevExpress.Utils.Locations
         Public Property ShowCaption As Boolean = True
         Public Property GroupStyle As Object
-        Public Property CaptionImage As Image
         Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
     End Class
 End Namespace

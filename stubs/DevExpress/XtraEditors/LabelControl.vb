@@ -14,11 +14,8 @@ Namespace DevExpress.XtraEditors
         Public Property LineStyle As Object = New OptionBag()
         Public Property LineLocation As LineLocation
         Public Property LineVisible As Boolean
-        Public Property LineOrientation As Object
-        Public Property ShowLineShadow As Boolean
         Public Property ImageAlignToText As ImageAlignToText
         Public Property StyleController As Object
-        Public Property IndentBetweenImageAndText As Integer
         Public Property ToolTip As String
         Public Property ToolTipIconType As DevExpress.Utils.ToolTipIconType
         Public Event HyperlinkClick As EventHandler(Of DevExpress.Utils.HyperlinkClickEventArgs)

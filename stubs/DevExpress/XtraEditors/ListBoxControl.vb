@@ -6,8 +6,6 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
         Public Property StyleController As Object
-        Public Property HotTrackItems As Boolean
-        Public Property HighlightedItemStyle As Object
 
     End Class
 End Namespace

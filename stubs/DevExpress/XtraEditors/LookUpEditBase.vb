@@ -82,10 +82,6 @@ Namespace DevExpress.XtraEditors
             Return If(i < 0, Nothing, l(i))
         End Function
 
-        Public Function GetColumnValue(fieldName As String) As Object
-            Return RepositoryItemLookUpEditBase.Field(GetSelectedDataRow(), fieldName)
-        End Function
-
         Public Overrides Property Text As String
             Get
                 Dim d = RepositoryItemLookUpEditBase.Field(GetSelectedDataRow(), LookupProps.DisplayMember)

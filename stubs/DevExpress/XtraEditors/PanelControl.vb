@@ -6,7 +6,5 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
         Public Shadows Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
-        Public Property ContentImage As Image
-        Public Property ContentImageAlignment As ContentAlignment
     End Class
 End Namespace

@@ -41,10 +41,5 @@ Namespace DevExpress.XtraEditors
             If Combo IsNot Nothing Then Combo.DroppedDown = False
         End Sub
 
-        Public ReadOnly Property IsPopupOpen As Boolean
-            Get
-                Return Combo IsNot Nothing AndAlso Combo.DroppedDown
-            End Get
-        End Property
     End Class
 End Namespace

@@ -64,8 +64,5 @@ Namespace DevExpress.XtraEditors
             Position += value
         End Sub
 
-        Public Sub ResetProgress()
-            Position = Properties.Minimum
-        End Sub
     End Class
 End Namespace

@@ -65,16 +65,6 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
-        Public Property PanelVisibility As SplitPanelVisibility
-            Get
-                Return If(Split.Panel1Collapsed, SplitPanelVisibility.Panel2, If(Split.Panel2Collapsed, SplitPanelVisibility.Panel1, SplitPanelVisibility.Both))
-            End Get
-            Set(value As SplitPanelVisibility)
-                Split.Panel1Collapsed = value = SplitPanelVisibility.Panel2
-                Split.Panel2Collapsed = value = SplitPanelVisibility.Panel1
-            End Set
-        End Property
-
         Public Property Collapsed As Boolean
             Get
                 Return _collapsed

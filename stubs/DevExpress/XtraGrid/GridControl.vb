@@ -23,7 +23,6 @@ Namespace DevExpress.XtraGrid
         Public ReadOnly Property LevelTree As New GridLevelNode()
         Public ReadOnly Property EmbeddedNavigator As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
-        Public Property UseEmbeddedNavigator As Boolean
         Public Property ShowOnlyPredefinedDetails As Boolean
         Public Property MenuManager As Object
         Public Event DataSourceChanged As EventHandler
@@ -81,12 +80,6 @@ Namespace DevExpress.XtraGrid
         End Property
 
         Public ReadOnly Property DefaultView As BaseView
-            Get
-                Return MainView
-            End Get
-        End Property
-
-        Public ReadOnly Property FocusedView As BaseView
             Get
                 Return MainView
             End Get

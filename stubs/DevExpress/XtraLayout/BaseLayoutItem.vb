@@ -18,16 +18,13 @@ Namespace DevExpress.XtraLayout
         Public Property TextToControlDistance As Integer = 5
         Public Property CustomizationFormText As String
         Public Property AllowHotTrack As Boolean
-        Public Property AllowHtmlStringInCaption As Boolean
         Public Property SizeConstraintsType As SizeConstraintsType
         Public Property MinSize As Size
         Public Property MaxSize As Size
         Public Property Padding As Padding
-        Public Property Spacing As Padding
         Public Property Tag As Object
         Public Property Parent As LayoutControlGroup
         Public ReadOnly Property AppearanceItemCaption As Object = New OptionBag()
-        Public ReadOnly Property OptionsToolTip As Object = New OptionBag()
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
 
         Public Property Text As String

@@ -12,11 +12,9 @@ Namespace DevExpress.XtraLayout
         Public ReadOnly Property HiddenItems As New List(Of BaseLayoutItem)
         Public ReadOnly Property OptionsView As Object = New OptionBag()
         Public ReadOnly Property OptionsCustomizationForm As Object = New OptionBag()
-        Public ReadOnly Property OptionsFocus As Object = New OptionBag()
         Public ReadOnly Property OptionsItemText As Object = New OptionBag()
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
-        Public Property AllowCustomizationMenu As Boolean = True
         Public Property StyleController As Object
 
         Public Sub New()
@@ -49,10 +47,6 @@ Namespace DevExpress.XtraLayout
                 Return all
             End Get
         End Property
-
-        Public Function GetItemByControl(control As Control) As LayoutControlItem
-            Return Items.OfType(Of LayoutControlItem)().FirstOrDefault(Function(i) i.Control Is control)
-        End Function
 
         Protected Overrides Sub OnLayout(levent As LayoutEventArgs)
             MyBase.OnLayout(levent)

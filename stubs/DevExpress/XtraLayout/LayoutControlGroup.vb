@@ -7,16 +7,11 @@ Namespace DevExpress.XtraLayout
         Public ReadOnly Property Items As LayoutGroupItemCollection
         Public Property GroupBordersVisible As Boolean = True
         Public Property EnableIndentsWithoutBorders As DevExpress.Utils.DefaultBoolean = DevExpress.Utils.DefaultBoolean.Default
-        Public Property ExpandButtonVisible As Boolean
         Public Property Expanded As Boolean = True
-        Public Property LayoutMode As Object
-        Public Property DefaultLayoutType As Object
-        Public Property AllowCustomizeChildren As Boolean = True
         Public Property AllowHide As Boolean = True
         Public Property AllowDrawBackground As Boolean = True
         Public ReadOnly Property OptionsItemText As Object = New OptionBag()
         Public ReadOnly Property AppearanceGroup As Object = New OptionBag()
-        Public ReadOnly Property OptionsTableLayoutGroup As Object = New OptionBag()
         Friend Owner As LayoutControl
 
         Public Sub New()
@@ -31,12 +26,6 @@ Namespace DevExpress.XtraLayout
             Dim i As New LayoutControlItem With {.Text = text, .Control = control}
             Items.Add(i)
             Return i
-        End Function
-
-        Public Function AddGroup(Optional text As String = "") As LayoutControlGroup
-            Dim g As New LayoutControlGroup With {.Text = text}
-            Items.Add(g)
-            Return g
         End Function
 
         Private ReadOnly Property ContentOffset As Point

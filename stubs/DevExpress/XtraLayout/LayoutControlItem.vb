@@ -5,7 +5,6 @@ Namespace DevExpress.XtraLayout
         Inherits BaseLayoutItem
 
         Private _control As Control
-        Public Property ControlAlignment As ContentAlignment
         Public Property ContentVisible As Boolean = True
         Public Property FillControlToClientArea As Boolean = True
 

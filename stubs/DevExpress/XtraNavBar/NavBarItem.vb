@@ -8,7 +8,6 @@ Namespace DevExpress.XtraNavBar
         Public Property Hint As String
         Public Property Enabled As Boolean = True
         Public Property Visible As Boolean = True
-        Public Property SmallImageIndex As Integer = -1
         Public Property LargeImageIndex As Integer = -1
         Public Property SmallImage As Image
         Public Property LargeImage As Image

@@ -11,7 +11,6 @@ Namespace DevExpress.XtraPivotGrid
         Public Property Visible As Boolean = True
         Public Property Width As Integer = 100
         Public Property CellFormat As New DevExpress.Utils.FormatInfo()
-        Public Property ValueFormat As New DevExpress.Utils.FormatInfo()
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property Options As Object = New OptionBag()
     End Class

@@ -6,7 +6,6 @@ Namespace DevExpress.XtraRichEdit
         Public Property MenuManager As Object
         Public ReadOnly Property Options As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
-        Public Property ActiveViewType As Object
         Public ReadOnly Property Appearance As Object = New OptionBag()
     End Class
 End Namespace

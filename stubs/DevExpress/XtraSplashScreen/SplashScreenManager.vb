@@ -11,7 +11,6 @@ Namespace DevExpress.XtraSplashScreen
         Private Form As Form
         Public Shared Property [Default] As SplashScreenManager
         Public Property ClosingDelay As Integer
-        Public Property SplashFormStartPosition As Object
 
         Public Sub New()
         End Sub
@@ -51,11 +50,6 @@ Namespace DevExpress.XtraSplashScreen
         Public Sub SetWaitFormDescription(description As String)
             Dim wf = TryCast(Form, WaitForm)
             If wf IsNot Nothing Then wf.SetDescription(description) : wf.Refresh()
-        End Sub
-
-        Public Sub SendCommand(cmd As [Enum], arg As Object)
-            Dim wf = TryCast(Form, WaitForm)
-            If wf IsNot Nothing Then wf.ProcessCommand(cmd, arg)
         End Sub
 
         Public Shared Sub ShowForm(parent As Form, formType As Type, useFadeIn As Boolean, useFadeOut As Boolean, Optional throwIfOpen As Boolean = False)

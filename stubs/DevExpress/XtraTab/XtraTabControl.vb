@@ -6,13 +6,7 @@ Namespace DevExpress.XtraTab
 
         Private _prev As XtraTabPage
         Public ReadOnly Property Appearance As Object = New OptionBag()
-        Public ReadOnly Property AppearancePage As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
-        Public Property HeaderLocation As DevExpress.Utils.Locations
-        Public Property HeaderOrientation As Object
-        Public Property ShowTabHeader As DevExpress.Utils.DefaultBoolean
-        Public Property ClosePageButtonShowMode As Object
-        Public Property PageImagePosition As Object
         Public Event SelectedPageChanged As EventHandler(Of TabPageChangedEventArgs)
         Public Event SelectedPageChanging As EventHandler(Of TabPageChangingEventArgs)
 

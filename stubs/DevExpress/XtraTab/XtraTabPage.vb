@@ -7,9 +7,7 @@ Namespace DevExpress.XtraTab
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
         Public Property PageVisible As Boolean = True
         Public Property PageEnabled As Boolean = True
-        Public Property ShowCloseButton As DevExpress.Utils.DefaultBoolean
         Public Property Image As Image
-        Public Property TooltipTitle As String
         Public Property Tooltip As String
     End Class
 End Namespace

@@ -17,7 +17,6 @@ Namespace DevExpress.XtraVerticalGrid
         Public ReadOnly Property OptionsBehavior As Object = New OptionBag()
         Public Property RecordWidth As Integer = 100
         Public Property RowHeaderWidth As Integer = 100
-        Public Property LayoutStyle As Object
 
         Public Sub New()
             Size = New Size(300, 200)

@@ -17,19 +17,10 @@ Namespace DevExpress.XtraBars.Ribbon
         Public ReadOnly Property SearchEditItem As New BarEditItem()
         Public ReadOnly Property Toolbar As Object = New OptionBag()
         Public ReadOnly Property ApplicationButtonImageOptions As Object = New OptionBag()
-        Public ReadOnly Property OptionsTouch As Object = New OptionBag()
         Public Property Images As Object
         Public Property LargeImages As Object
         Public Property MaxItemId As Integer
         Public Property ShowApplicationButton As DevExpress.Utils.DefaultBoolean
-        Public Property ShowPageHeadersMode As Object
-        Public Property ShowToolbarCustomizeItem As Boolean
-        Public Property ShowExpandCollapseButton As DevExpress.Utils.DefaultBoolean
-        Public Property ShowDisplayOptionsMenuButton As DevExpress.Utils.DefaultBoolean
-        Public Property ShowQatLocationSelector As Boolean
-        Public Property ShowCategoryInCaption As Boolean
-        Public Property ToolbarLocation As Object
-        Public Property ApplicationButtonText As String
         Public Property ApplicationIcon As Bitmap
         Public Property RibbonStyle As RibbonControlStyle
         Public Property StatusBar As RibbonStatusBar

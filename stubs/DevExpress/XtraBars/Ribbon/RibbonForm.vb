@@ -5,7 +5,5 @@ Namespace DevExpress.XtraBars.Ribbon
 
         Public Property Ribbon As RibbonControl
         Public Property StatusBar As RibbonStatusBar
-        Public Property AllowFormGlass As DevExpress.Utils.DefaultBoolean
-        Public Property RibbonVisibility As Object
     End Class
 End Namespace

@@ -8,7 +8,6 @@ Namespace DevExpress.XtraBars.Ribbon
         Public ReadOnly Property ItemLinks As New BarItemLinkCollection()
         Public Property Name As String
         Public Property ShowCaptionButton As Boolean = True
-        Public Property AllowTextClipping As Boolean = True
         Public Property Alignment As Object
         Public Property State As Object
         Public Property Tag As Object

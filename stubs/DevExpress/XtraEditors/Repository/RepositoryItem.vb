@@ -25,9 +25,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property ExportMode As ExportMode
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property AppearanceDisabled As Object = New OptionBag()
-        Public ReadOnly Property AppearanceFocused As Object = New OptionBag()
-        Public ReadOnly Property AppearanceReadOnly As Object = New OptionBag()
-        Public ReadOnly Property AppearanceDropDown As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
         Public ReadOnly Property Mask As Object = New OptionBag()
         Public Property BorderStyle As Controls.BorderStyles

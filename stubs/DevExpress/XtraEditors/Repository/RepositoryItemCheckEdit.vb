@@ -11,7 +11,6 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property CheckStyle As Controls.CheckStyles
         Public Property NullStyle As Controls.StyleIndeterminate
         Public Property GlyphAlignment As DevExpress.Utils.HorzAlignment
-        Public Property RadioGroupIndex As Integer = -1
         Public Property PictureChecked As Image
         Public Property PictureUnchecked As Image
         Public Property PictureGrayed As Image

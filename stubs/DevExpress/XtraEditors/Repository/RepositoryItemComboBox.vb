@@ -5,8 +5,6 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public ReadOnly Property Items As New Controls.ComboBoxItemCollection()
         Public Property DropDownRows As Integer = 7
-        Public Property Sorted As Boolean
-        Public Property CycleOnDblClick As Boolean = True
         Public Property AutoComplete As Boolean = True
         Public Property ImmediatePopup As Boolean
         Public Event SelectedIndexChanged As EventHandler

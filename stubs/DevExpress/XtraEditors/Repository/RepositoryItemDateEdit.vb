@@ -5,13 +5,6 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public Property MinValue As Date = DateTimePicker.MinimumDateTime
         Public Property MaxValue As Date = DateTimePicker.MaximumDateTime
-        Public Property NullDate As Object
-        Public Property ShowToday As Boolean = True
-        Public Property ShowClear As Boolean = True
-        Public Property VistaDisplayMode As DevExpress.Utils.DefaultBoolean
-        Public Property VistaEditTime As DevExpress.Utils.DefaultBoolean
-        Public Property CalendarView As Object
-        Public Property FirstDayOfWeek As DayOfWeek
         Public ReadOnly Property CalendarTimeProperties As Object = New OptionBag()
         Public ReadOnly Property VistaTimeProperties As Object = New OptionBag()
     End Class

@@ -4,7 +4,6 @@ Namespace DevExpress.XtraEditors.Repository
         Inherits RepositoryItemLookUpEditBase
 
         Public Property View As New DevExpress.XtraGrid.Views.Grid.GridView()
-        Public Property PopupView As DevExpress.XtraGrid.Views.Base.ColumnView
         Public ReadOnly Property RepositoryItems As New RepositoryItemCollection()
     End Class
 End Namespace

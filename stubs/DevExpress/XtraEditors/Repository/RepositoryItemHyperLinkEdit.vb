@@ -4,9 +4,7 @@ Namespace DevExpress.XtraEditors.Repository
         Inherits RepositoryItemButtonEdit
 
         Public Property Caption As String
-        Public Property LinkColor As Color
         Public Property SingleClick As Boolean
-        Public Property StartKey As Keys
         Public Event OpenLink As EventHandler(Of Controls.OpenLinkEventArgs)
 
         Friend Sub RaiseOpenLink(sender As Object, e As Controls.OpenLinkEventArgs)

@@ -9,19 +9,13 @@ Namespace DevExpress.XtraEditors.Repository
         Private _source As Object
         Private _display As String = ""
         Private _value As String = ""
-        Public Property ShowHeader As Boolean = True
         Public Property ShowFooter As Boolean = True
-        Public Property ShowLines As Boolean = True
-        Public Property PopupWidth As Integer
         Public Property DropDownRows As Integer = 7
         Public Property SearchMode As Controls.SearchMode
         Public Property BestFitMode As Controls.BestFitMode
         Public Property AutoSearchColumnIndex As Integer
-        Public Property HeaderClickMode As Object
         Public Property AllowNullInput As DevExpress.Utils.DefaultBoolean
-        Public Property KeyMember As String
         Public Property ImmediatePopup As Boolean
-        Public Event ProcessNewValue As EventHandler
 
         Public Property DataSource As Object
             Get
@@ -85,18 +79,9 @@ Namespace DevExpress.XtraEditors.Repository
             Return If(i < 0, Nothing, Rows()(i))
         End Function
 
-        Public Function GetDataSourceValue(fieldName As String, rowIndex As Integer) As Object
-            Dim l = Rows()
-            Return If(rowIndex < 0 OrElse rowIndex >= l.Count, Nothing, Field(l(rowIndex), fieldName))
-        End Function
-
         Public Function GetDataSourceRowByDisplayValue(displayValue As Object) As Object
             Dim i = GetDataSourceRowIndex(DisplayMember, displayValue)
             Return If(i < 0, Nothing, Rows()(i))
-        End Function
-
-        Public Function GetDisplayValueByKeyValue(keyValue As Object) As Object
-            Return Field(GetDataSourceRowByKeyValue(keyValue), DisplayMember)
         End Function
 
         Public Function GetKeyValueByDisplayValue(displayValue As Object) As Object

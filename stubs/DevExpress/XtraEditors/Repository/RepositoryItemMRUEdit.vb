@@ -3,6 +3,5 @@ Namespace DevExpress.XtraEditors.Repository
     Public Class RepositoryItemMRUEdit
         Inherits RepositoryItemComboBox
 
-        Public Property MaxItemCount As Integer = 10
     End Class
 End Namespace

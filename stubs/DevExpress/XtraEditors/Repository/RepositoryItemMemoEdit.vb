@@ -5,8 +5,6 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public Property ScrollBars As ScrollBars = ScrollBars.Vertical
         Public Property WordWrap As Boolean = True
-        Public Property AcceptsTab As Boolean
         Public Property AcceptsReturn As Boolean = True
-        Public Property LinesCount As Integer
     End Class
 End Namespace

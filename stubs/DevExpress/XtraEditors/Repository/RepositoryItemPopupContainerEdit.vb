@@ -4,7 +4,5 @@ Namespace DevExpress.XtraEditors.Repository
         Inherits RepositoryItemPopupBase
 
         Public Property PopupControl As PopupContainerControl
-        Public Property ShowPopupCloseButton As Boolean = True
-        Public Property CloseOnLostFocus As Boolean = True
     End Class
 End Namespace

@@ -7,12 +7,7 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property Maximum As Integer = 100
         Public Property [Step] As Integer = 10
         Public Property ShowTitle As Boolean
-        Public Property PercentView As Boolean = True
         Public Property ProgressViewStyle As Controls.ProgressViewStyle
-        Public Property ProgressKind As Object
-        Public Property StartColor As Color
-        Public Property EndColor As Color
-        Public Property FlowAnimationEnabled As Boolean
         Public Property ProgressAnimationMode As DevExpress.Utils.Drawing.ProgressAnimationMode
     End Class
 End Namespace

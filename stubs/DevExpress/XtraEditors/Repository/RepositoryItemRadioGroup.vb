@@ -5,8 +5,6 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public ReadOnly Property Items As New Controls.RadioGroupItemCollection()
         Public Property Columns As Integer
-        Public Property ItemsLayout As Object
         Public Property GlyphAlignment As DevExpress.Utils.HorzAlignment
-        Public Property EnableFocusRect As Boolean
     End Class
 End Namespace

@@ -23,13 +23,9 @@ Namespace DevExpress.XtraGrid.Columns
         Public Property UnboundType As DevExpress.Data.UnboundColumnType
         Public Property UnboundExpression As String
         Public Property SortOrder As DevExpress.Data.ColumnSortOrder
-        Public Property SortIndex As Integer = -1
         Public Property GroupIndex As Integer = -1
         Public Property GroupInterval As ColumnGroupInterval
-        Public Property FilterMode As Object
-        Public Property Fixed As Object
         Public Property ImageIndex As Integer = -1
-        Public Property ImageAlignment As StringAlignment
         Public Property CustomizationCaption As String
         Public Property ShowButtonMode As DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum
         Public ReadOnly Property Summary As New GridSummaryItemCollection()
@@ -70,12 +66,6 @@ Namespace DevExpress.XtraGrid.Columns
                 _visible = value >= 0
                 Changed()
             End Set
-        End Property
-
-        Public ReadOnly Property AbsoluteIndex As Integer
-            Get
-                Return If(View Is Nothing, -1, View.Columns.IndexOf(Me))
-            End Get
         End Property
 
         Public ReadOnly Property ColumnType As Type

@@ -21,20 +21,9 @@ Namespace DevExpress.XtraGrid.Columns
             Return Me.FirstOrDefault(Function(c) String.Equals(c.FieldName, fieldName, StringComparison.OrdinalIgnoreCase))
         End Function
 
-        Public Function ColumnByName(name As String) As GridColumn
-            Return Me.FirstOrDefault(Function(c) c.Name = name)
-        End Function
-
         Public Function AddField(fieldName As String) As GridColumn
             Dim c As New GridColumn With {.FieldName = fieldName, .Caption = fieldName}
             Add(c)
-            Return c
-        End Function
-
-        Public Function AddVisible(fieldName As String, Optional caption As String = Nothing) As GridColumn
-            Dim c = AddField(fieldName)
-            If caption IsNot Nothing Then c.Caption = caption
-            c.Visible = True
             Return c
         End Function
 

@@ -4,6 +4,5 @@ Namespace DevExpress.XtraPrinting.Drawing
         Public Property Text As String = ""
         Public Property Font As Font
         Public Property ForeColor As Color
-        Public Property TextTransparency As Integer
     End Class
 End Namespace

@@ -130,10 +130,6 @@ Namespace DevExpress.XtraReports.UI
             Next
         End Sub
 
-        Public Sub CreateDocument()
-            CreatePages()
-        End Sub
-
         Public Sub ExportToPdf(path As String)
             PdfWriter.Write(CreatePages(), path)
         End Sub

@@ -5,7 +5,5 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
 
         Public Property OwnerBand As GridBand
         Public Property RowIndex As Integer
-        Public Property ColVIndex As Integer
-        Public Property AutoFillDown As Boolean
     End Class
 End Namespace

@@ -6,7 +6,5 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
 
         Public ReadOnly Property Bands As New GridBandCollection()
         Public ReadOnly Property OptionsBand As Object = New OptionBag()
-        Public ReadOnly Property AppearanceBandPanel As Object = New OptionBag()
-        Public Property BandPanelRowHeight As Integer = -1
     End Class
 End Namespace

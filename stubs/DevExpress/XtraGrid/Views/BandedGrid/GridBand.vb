@@ -10,7 +10,6 @@ Namespace DevExpress.XtraGrid.Views.BandedGrid
         Public Property Visible As Boolean = True
         Public Property Tag As Object
         Public ReadOnly Property Columns As New BandedGridColumnCollection(Me)
-        Public ReadOnly Property Children As New GridBandCollection()
         Public ReadOnly Property AppearanceHeader As Object = New OptionBag()
         Public ReadOnly Property OptionsBand As Object = New OptionBag()
     End Class

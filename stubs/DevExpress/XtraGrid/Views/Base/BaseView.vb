@@ -8,8 +8,6 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Property Tag As Object
         Public Property ViewCaption As String
         Public ReadOnly Property Appearance As Object = New OptionBag()
-        Public ReadOnly Property AppearancePrint As Object = New OptionBag()
-        Public ReadOnly Property PaintStyleName As String = "Default"
         Public Property GridControl As GridControl
 
         Public Overridable Sub ExportToXls(path As String)

@@ -20,12 +20,8 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public ReadOnly Property OptionsPrint As Object = New OptionBag()
         Public ReadOnly Property OptionsMenu As Object = New OptionBag()
         Public ReadOnly Property OptionsNavigation As Object = New OptionBag()
-        Public ReadOnly Property OptionsLayout As Object = New OptionBag()
         Public ReadOnly Property OptionsDetail As Object = New OptionBag()
-        Public ReadOnly Property OptionsClipboard As Object = New OptionBag()
-        Public ReadOnly Property OptionsImageLoad As Object = New OptionBag()
         Public Property ActiveFilterString As String
-        Public Property ActiveFilterEnabled As Boolean = True
         Public Property FocusedColumn As GridColumn
 
         Public Event FocusedRowChanged As EventHandler(Of FocusedRowChangedEventArgs)
@@ -174,14 +170,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             Return rowHandle >= 0 AndAlso rowHandle < RowCount
         End Function
 
-        Public Function IsDataRow(rowHandle As Integer) As Boolean
-            Return IsValidRowHandle(rowHandle)
-        End Function
-
-        Public Function IsNewItemRow(rowHandle As Integer) As Boolean
-            Return rowHandle = GridControl.NewItemRowHandle
-        End Function
-
         Public Property FocusedRowHandle As Integer
             Get
                 If Grid Is Nothing OrElse Grid.CurrentCell Is Nothing Then Return GridControl.InvalidRowHandle
@@ -299,10 +287,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             If IsValidRowHandle(rowHandle) Then Grid.Rows(rowHandle).Selected = True
         End Sub
 
-        Public Sub UnselectRow(rowHandle As Integer)
-            If IsValidRowHandle(rowHandle) Then Grid.Rows(rowHandle).Selected = False
-        End Sub
-
         Public Function IsRowSelected(rowHandle As Integer) As Boolean
             Return IsValidRowHandle(rowHandle) AndAlso Grid.Rows(rowHandle).Selected
         End Function
@@ -352,21 +336,9 @@ Namespace DevExpress.XtraGrid.Views.Base
             Grid?.Refresh()
         End Sub
 
-        Public Sub RefreshRow(rowHandle As Integer)
-            If IsValidRowHandle(rowHandle) Then Grid.InvalidateRow(rowHandle)
-        End Sub
-
         Public Function PostEditor() As Boolean
             Return Grid Is Nothing OrElse Grid.EndEdit()
         End Function
-
-        Public Sub CloseEditor()
-            PostEditor()
-        End Sub
-
-        Public Sub HideEditor()
-            Grid?.CancelEdit()
-        End Sub
 
         Public Sub ShowEditor()
             Grid?.BeginEdit(True)
@@ -377,16 +349,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             GridControl?.Binding.EndEdit()
             Return True
         End Function
-
-        Public Sub ClearColumnsFilter()
-            ActiveFilterString = ""
-        End Sub
-
-        Public Sub ClearSorting()
-            For Each c In Columns
-                c.SortOrder = DevExpress.Data.ColumnSortOrder.None
-            Next
-        End Sub
 
         ' ---- export: the visible columns and rows as shown ----
         Friend Function Table() As (Header As String(), Rows As List(Of String()))

@@ -9,16 +9,9 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         Public Property GroupPanelText As String
         Public Property NewItemRowText As String
-        Public Property RowHeight As Integer = -1
-        Public Property ColumnPanelRowHeight As Integer = -1
-        Public Property IndicatorWidth As Integer = -1
-        Public Property FixedLineWidth As Integer
         Public Property HorzScrollVisibility As ScrollVisibility
-        Public Property VertScrollVisibility As ScrollVisibility
         Public Property FocusRectStyle As DrawFocusRectStyle
         Public Property PreviewFieldName As String
-        Public Property LevelIndent As Integer
-        Public Property ScrollStyle As Object
 
         Public Property GroupCount As Integer
         Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
@@ -65,8 +58,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Sub
         Public ReadOnly Property GroupSummary As New GridSummaryItemCollection()
         Public ReadOnly Property SortInfo As New GridColumnSortInfoCollection()
-        Public ReadOnly Property FormatRules As Object = New OptionBag()
-        Public ReadOnly Property FormatConditions As Object = New OptionBag()
         Public ReadOnly Property Images As Object
         Public Event RowStyle As EventHandler(Of RowStyleEventArgs)
         Public Event RowCellStyle As EventHandler(Of RowCellStyleEventArgs)
@@ -140,7 +131,5 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Sub ShowFindPanel()
         End Sub
 
-        Public Sub ShowCustomization()
-        End Sub
     End Class
 End Namespace

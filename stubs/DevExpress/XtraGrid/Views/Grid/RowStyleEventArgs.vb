@@ -4,7 +4,6 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Inherits EventArgs
 
         Public Property RowHandle As Integer
-        Public Property HighPriority As Boolean
         Public Property Appearance As DevExpress.Utils.AppearanceObject
 
         Public Sub New(rowhandle_ As Integer, appearance_ As DevExpress.Utils.AppearanceObject)

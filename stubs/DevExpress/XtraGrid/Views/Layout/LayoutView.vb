@@ -9,9 +9,6 @@ Namespace DevExpress.XtraGrid.Views.Layout
         Public ReadOnly Property HiddenItems As New List(Of DevExpress.XtraLayout.BaseLayoutItem)
         Public ReadOnly Property OptionsItemText As Object = New OptionBag()
         Public ReadOnly Property OptionsMultiRecordMode As Object = New OptionBag()
-        Public ReadOnly Property OptionsSingleRecordMode As Object = New OptionBag()
-        Public ReadOnly Property OptionsCarouselMode As Object = New OptionBag()
-        Public ReadOnly Property OptionsHeaderPanel As Object = New OptionBag()
         Public Event CustomCardStyle As EventHandler(Of Events.LayoutViewCardStyleEventArgs)
 
         Friend Overrides Sub BuildGridColumns(g As DataGridView)
