@@ -15,6 +15,7 @@ Namespace DevExpress.XtraGrid
             .AllowUserToDeleteRows = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .RowHeadersVisible = False,
             .BackgroundColor = SystemColors.Window, .AllowUserToResizeRows = False}
         Friend ReadOnly Binding As New BindingSource()
+        Private ReadOnly Footer As New Label With {.Dock = DockStyle.Bottom, .Height = 20, .Visible = False, .TextAlign = ContentAlignment.MiddleRight, .BorderStyle = BorderStyle.FixedSingle}
         Private _view As BaseView
         Private _initializing As Boolean
         Private _building As Boolean
@@ -30,6 +31,8 @@ Namespace DevExpress.XtraGrid
         Public Sub New()
             Size = New Size(400, 200)
             Controls.Add(Grid)
+            Controls.Add(Footer)
+            AddHandler Binding.ListChanged, Sub() ShowFooter()
             Grid.DataSource = Binding
             AddHandler Grid.DoubleClick, Sub(s, e) OnDoubleClick(e)
             AddHandler Grid.Click, Sub(s, e) OnClick(e)
@@ -103,9 +106,17 @@ Namespace DevExpress.XtraGrid
             Try
                 Dim cv = TryCast(_view, ColumnView)
                 If cv IsNot Nothing Then cv.BuildGridColumns(Grid) Else Grid.AutoGenerateColumns = True
+                ShowFooter()
             Finally
                 _building = False
             End Try
+        End Sub
+
+        ''' <summary>The column totals under the rows, when the view shows its footer.</summary>
+        Private Sub ShowFooter()
+            Dim gv = TryCast(_view, Views.Grid.GridView)
+            Footer.Visible = gv IsNot Nothing AndAlso Object.Equals(ColumnView.Opt(gv.OptionsView, "ShowFooter"), True)
+            If Footer.Visible Then Footer.Text = gv.GetFooterText()
         End Sub
 
         Public Sub RefreshDataSource()

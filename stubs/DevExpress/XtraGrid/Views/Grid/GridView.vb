@@ -105,7 +105,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Function
 
         ''' <summary>Text of the column totals (the footer line).</summary>
-        Public Function GetFooterText() As String
+        Friend Function GetFooterText() As String
             Dim parts As New List(Of String)
             For Each c In Columns
                 For Each s In c.Summary
