@@ -21,7 +21,18 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public ReadOnly Property OptionsMenu As Object = New OptionBag()
         Public ReadOnly Property OptionsNavigation As Object = New OptionBag()
         Public ReadOnly Property OptionsDetail As Object = New OptionBag()
+        Private _filter As String
+
+        ''' <summary>A filter over the rows; its [Field] = value form is also a DataView row filter.</summary>
         Public Property ActiveFilterString As String
+            Get
+                Return _filter
+            End Get
+            Set(value As String)
+                _filter = value
+                If GridControl IsNot Nothing AndAlso GridControl.Binding.SupportsFiltering Then GridControl.Binding.Filter = If(String.IsNullOrEmpty(value), Nothing, value)
+            End Set
+        End Property
         Public Property FocusedColumn As GridColumn
 
         Public Event FocusedRowChanged As EventHandler(Of FocusedRowChangedEventArgs)
@@ -85,6 +96,10 @@ Namespace DevExpress.XtraGrid.Views.Base
             For Each c In Columns.Where(Function(x) x.Visible).OrderBy(Function(x) x.VisibleIndex)
                 g.Columns.Add(c.CreateGridColumn())
             Next
+            Dim sorted = Columns.Where(Function(c) c.SortOrder <> DevExpress.Data.ColumnSortOrder.None AndAlso Not c.IsUnbound).ToList()
+            If sorted.Count > 0 AndAlso GridControl.Binding.SupportsSorting Then
+                GridControl.Binding.Sort = String.Join(", ", sorted.Select(Function(c) c.FieldName & If(c.SortOrder = DevExpress.Data.ColumnSortOrder.Descending, " DESC", " ASC")))
+            End If
         End Sub
 
         Private Sub OnCellClick(e As DataGridViewCellEventArgs)
