@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 using CFDLib;
+using CFDLib.Bussines;
 using CFDLib.Bussines.Complementos;
 using CFDLib.Entities;
 using CFDLib.Entities.Cfd40;
@@ -65,5 +66,17 @@ public class CartaPorte31Tests
         Assert.Equal("10101500", cp.Mercancias.Mercancia[0].BienesTransp);
         Assert.Equal("501AAA", cp.Mercancias.Autotransporte.IdentificacionVehicular.PlacaVM);
         Assert.Equal("URE180429TM6", cp.FiguraTransporte[0].RFCFigura);
+    }
+
+    [Fact]
+    public void Preview_puts_a_test_stamp_that_GetTimbreFiscalDigital_reads()
+    {
+        string xml = Encoding.UTF8.GetString(new CFD40().GeneraArchivoXml(Traslado(), new ConfiguracionEntity())).TrimStart('\uFEFF');
+
+        string preview = new CFD3().GetXMLWithFakeTimbre(xml);
+        TimbreFiscalDigitalEntity tfd = new FacturaHandler().GetTimbreFiscalDigital(preview);
+
+        Assert.Equal("33333333-TEST-TEST-TEST-333333333333", tfd.UUID);
+        Assert.Equal(new DateTime(2011, 1, 1), tfd.FechaTimbrado);
     }
 }
