@@ -12,7 +12,8 @@ namespace CFDLib.PAC.WsSmarter.Dto
 
     public enum eAcceptReject
     {
-
+        Accept,
+        Reject
     }
 
     [Serializable]
@@ -59,7 +60,7 @@ namespace CFDLib.PAC.WsSmarter.Dto
     public class AcceptRejectItem
     {
         [XmlAttribute] public string uuid { get; set; }
-        [XmlAttribute] public string action { get; set; }
+        [XmlAttribute] public eAcceptReject action { get; set; }
     }
 
     [Serializable]
