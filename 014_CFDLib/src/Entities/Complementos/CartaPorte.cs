@@ -25,13 +25,15 @@ namespace CFDLib.Entities.Complementos.CartaPorte
     public enum CartaPorteUbicacionOrigenNavegacionTrafico
     {
         Altura,
-        Autotransporte
+        Autotransporte,
+        Cabotaje
     }
 
     public enum CartaPorteUbicacionDestinoNavegacionTrafico
     {
         Altura,
-        Autotransporte
+        Autotransporte,
+        Cabotaje
     }
 
     [Serializable]

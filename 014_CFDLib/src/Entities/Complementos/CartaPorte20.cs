@@ -25,7 +25,8 @@ namespace CFDLib.Entities.Complementos.CartaPorte20
     public enum CartaPorteUbicacionNavegacionTrafico
     {
         Altura,
-        Autotransporte
+        Autotransporte,
+        Cabotaje
     }
 
     public enum CartaPorteUbicacionTipoUbicacion

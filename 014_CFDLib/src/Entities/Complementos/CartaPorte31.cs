@@ -31,7 +31,8 @@ namespace CFDLib.Entities.Complementos.CartaPorte31
     public enum CartaPorteUbicacionNavegacionTrafico
     {
         Altura,
-        Autotransporte
+        Autotransporte,
+        Cabotaje
     }
 
     [Serializable]
