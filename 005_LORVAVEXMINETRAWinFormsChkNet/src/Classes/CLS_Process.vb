@@ -194,7 +194,7 @@ Public Class CLS_Process
 
     Public Shared Property VerifyTable As DataTable
     Public Shared Property StatusImageCollection As ImageCollection
-    Public Shared Property SatelliteInfo As CLS_SatelliteInfo
+    Public Shared Property SatelliteInfo As CoreFoundation.CHK_NET.EntityObjects.CLS_SatelliteInfo
 #Region "Metodos"
     ''' <summary>
     ''' Actualizar la tabla de steps
@@ -894,10 +894,10 @@ Public Class CLS_Process
                 Dim archivo As String = $"{PathFiles.MainPath}\_VersionesMinetra\"
                 IO.Directory.CreateDirectory(archivo)
 
-                ' The name is "LogInstall_" followed by Satellite and Version with no separator,
-                ' then "-yyyyMMddHHmmss.txt". For example, Satellite "SAT" with Version "1.0"
+                ' The name is "LogInstall_" followed by ProgramCode and Version with no separator,
+                ' then "-yyyyMMddHHmmss.txt". For example, ProgramCode "SAT" with Version "1.0"
                 ' gives LogInstall_SAT1.0-yyyyMMddHHmmss.txt.
-                PathFiles._LogFullFileName = $"{archivo}{PathFiles.LogFileName}{_SatelliteInfo.Satellite}{_SatelliteInfo.Version}-{DateTime.Now.ToString("yyyyMMddHHmmss")}.txt"
+                PathFiles._LogFullFileName = $"{archivo}{PathFiles.LogFileName}{_SatelliteInfo.ProgramCode}{_SatelliteInfo.Version}-{DateTime.Now.ToString("yyyyMMddHHmmss")}.txt"
 
             End If
 
@@ -924,7 +924,7 @@ Public Class CLS_Process
                 If Not IO.Directory.Exists(archivo) Then
                     IO.Directory.CreateDirectory(archivo)
                 End If
-                PathFiles._LogFullFileName = $"{archivo}{PathFiles.LogFileName}{_SatelliteInfo.Satellite}{_SatelliteInfo.Version}-{DateTime.Now.ToString("yyyyMMddHHmmss")}.txt"
+                PathFiles._LogFullFileName = $"{archivo}{PathFiles.LogFileName}{_SatelliteInfo.ProgramCode}{_SatelliteInfo.Version}-{DateTime.Now.ToString("yyyyMMddHHmmss")}.txt"
 
             End If
             Dim sb As New StringBuilder
