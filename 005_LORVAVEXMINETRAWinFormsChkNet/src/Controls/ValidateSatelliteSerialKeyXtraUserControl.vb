@@ -54,8 +54,7 @@ Public Class ValidateSatelliteSerialKeyXtraUserControl
     End Sub
 
     Public Function RegisterSerialKey(ByVal ProjectId As Integer) As Boolean
-        If Not IsValid Then Return False
-        LicenseServiceProxy.RegisterSatelliteSerialKey(ProjectId, ProgramCode, SerialKey)
+        If Not IsValid OrElse Not LicenseServiceProxy.RegisterSatelliteSerialKey(ProjectId, ProgramCode, SerialKey) Then Return False
         Call New CoreFoundation.Chk_Net.BusinessLayer.CLS_SatelliteBAL().RegisterSatelliteSerialKey(ProgramCode, SerialKey)
         Return True
     End Function
