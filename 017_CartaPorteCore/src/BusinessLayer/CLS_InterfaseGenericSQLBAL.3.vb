@@ -12,7 +12,6 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eFacturasFiscales.ReportLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 
 Namespace BusinessLayer
 Partial Public Class CLS_InterfaseGenericSQLBAL

@@ -9,9 +9,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.DefaultBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Facturak
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos

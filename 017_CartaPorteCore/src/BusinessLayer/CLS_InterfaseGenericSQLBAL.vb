@@ -36,7 +36,7 @@ Namespace BusinessLayer
         ''' <summary>
         ''' Private, unlike the other DAOs, so derived classes cannot reach it directly.
         ''' </summary>
-        Private m_InterfaseDAO As CLS_GenericSQLInterfaseDAO
+        Private m_InterfaseDAO As CartaPorteCore.DataLayer.CLS_GenericSQLInterfaseDAO
         ''' <summary>
         ''' None of these import DAOs is created here; each stays Nothing until it is assigned.
         ''' </summary>
