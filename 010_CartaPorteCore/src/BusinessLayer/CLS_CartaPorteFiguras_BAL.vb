@@ -8,13 +8,13 @@ Namespace BusinessLayer
     ''' The book of one kind of transport figure of the waybill: its structure (the figure, its address, the link ids
     ''' and the parts of transport it answers for), reading rows of the waybill data set and saving.
     ''' </summary>
-    Public MustInherit Class CLS_CartaPorteFigura_BAL(Of T As {CLS_TipoFigura_Info, New})
+    Partial Public MustInherit Class CLS_CartaPorteFigura_BAL(Of T As {CLS_TipoFigura_Info, New})
         Public Const TemplateVersion As String = "1.0.0.0"
         Protected ReadOnly m_DAL As CLS_CartaPorteFigura_DAL(Of T)
         Private ReadOnly m_Description As String
 
-        Protected Sub New(BookName As String, Description As String)
-            m_DAL = New CLS_CartaPorteFigura_DAL(Of T)(BookName)
+        Protected Sub New(BookName As String, Description As String, Optional WithLinks As Boolean = True)
+            m_DAL = New CLS_CartaPorteFigura_DAL(Of T)(BookName, WithLinks)
             m_Description = Description
         End Sub
 
@@ -61,7 +61,7 @@ Namespace BusinessLayer
             Next
             add(CLS_TipoFigura_Info.FieldName.Pais, "CLAVE", 3, "E"c)
             add(CLS_TipoFigura_Info.FieldName.CodigoPostal, "TEXTO", 12, "E"c)
-            For Each name In CLS_CartaPorteFigura_DAL(Of T).LinkFields
+            For Each name In m_DAL.LinkFields
                 add(name, "NUMERO", 0, "E"c)
             Next
             add(CLS_TipoFigura_Info.FieldName.Details.ParteTransporte, "CLAVE", 5, "D"c)
@@ -113,6 +113,46 @@ Namespace BusinessLayer
         Inherits CLS_CartaPorteFigura_BAL(Of CLS_CartaPorteNotificado_Info)
         Public Sub New()
             MyBase.New("CartaPorteNotificado", "Notificados del transporte de la Carta Porte.")
+        End Sub
+    End Class
+    ''' <summary>A catalogue of transport figures (the capture's help books eOperadores, ePropietarios...): the figure and its address.</summary>
+    Partial Public MustInherit Class CLS_eFigura_BAL(Of T As {CLS_TipoFigura_Info, New})
+        Inherits CLS_CartaPorteFigura_BAL(Of T)
+        Protected ReadOnly DefaultSubsetCode As String
+        Protected ReadOnly SubsetTitle As String
+
+        Protected Sub New(BookName As String, Description As String, SubsetTitle As String)
+            MyBase.New(BookName, Description, False)
+            DefaultSubsetCode = "Subset_" & BookName
+            Me.SubsetTitle = SubsetTitle
+        End Sub
+    End Class
+
+    Partial Public Class CLS_eOperador_BAL
+        Inherits CLS_eFigura_BAL(Of CLS_eOperador_Info)
+        Public Sub New()
+            MyBase.New(CLS_eOperador_DAL.BookName, "Catálogo de operadores.", "Operadores registrados")
+        End Sub
+    End Class
+
+    Partial Public Class CLS_ePropietario_BAL
+        Inherits CLS_eFigura_BAL(Of CLS_ePropietario_Info)
+        Public Sub New()
+            MyBase.New("ePropietarios", "Catálogo de propietarios.", "Propietarios registrados")
+        End Sub
+    End Class
+
+    Partial Public Class CLS_eArrendatario_BAL
+        Inherits CLS_eFigura_BAL(Of CLS_eArrendatario_Info)
+        Public Sub New()
+            MyBase.New("eArrendatarios", "Catálogo de arrendatarios.", "Arrendatarios registrados")
+        End Sub
+    End Class
+
+    Partial Public Class CLS_eNotificado_BAL
+        Inherits CLS_eFigura_BAL(Of CLS_eNotificado_Info)
+        Public Sub New()
+            MyBase.New("eNotificados", "Catálogo de notificados.", "Notificados registrados")
         End Sub
     End Class
 End Namespace

@@ -11,7 +11,7 @@ Namespace BusinessLayer
     ''' rows, held in the entity's list of its own nested detail class): the book structure, reading a header or detail row into the entity and
     ''' saving it, each column to the entity property of the same constant name.
     ''' </summary>
-    Public MustInherit Class CLS_CartaPorteLibro_BAL(Of T As New)
+    Partial Public MustInherit Class CLS_CartaPorteLibro_BAL(Of T As New)
         Public Const TemplateVersion As String = "1.0.0.0"
         Public ReadOnly Property BookName As String
         Public Property ConnectionString As String
@@ -83,7 +83,7 @@ Namespace BusinessLayer
             Return target
         End Function
 
-        Public Function GetEntityHeader(ByVal row As DataRow) As T
+        Public Overridable Function GetEntityHeader(ByVal row As DataRow) As T
             Return Fill(New T, row, "NUM_DOC", False)
         End Function
 
@@ -105,7 +105,7 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>Id 0 inserts and returns the new Id; any other Id updates that record and returns it, or 0 when no row changed.</summary>
-        Public Function Save(ByVal EntityObject As T) As Integer
+        Public Overridable Function Save(ByVal EntityObject As T) As Integer
             Try
                 If EntityObject Is Nothing Then Throw New Exception("No recibí el parámetro correcto para guardar los datos.")
                 Dim details As List(Of List(Of CLS_FieldValues)) = Nothing
@@ -168,6 +168,34 @@ Namespace BusinessLayer
         Inherits CLS_CartaPorteLibro_BAL(Of CLS_CartaPorteTransporteFerroviarioCarro_Info)
         Public Sub New()
             MyBase.New("CartaPorteTransporteFerroviarioCarro", "Carros del transporte ferroviario de la Carta Porte.")
+        End Sub
+    End Class
+    ''' <summary>The air transport of the waybill: the book its data layer reads and writes.</summary>
+    Partial Public Class CLS_CartaPorteTransporteAereo_BAL
+        Inherits CLS_CartaPorteLibro_BAL(Of CLS_CartaPorteTransporteAereo_Info)
+        Private ReadOnly m_DAL As New CartaPorteCore.DataLayer.CLS_CartaPorteTransporteAereo_DAL
+
+        Public Sub New()
+            MyBase.New("CartaPorteTransporteAereo", "Transporte aéreo de la Carta Porte.")
+        End Sub
+
+        Public Overrides Function GetEntityHeader(ByVal row As DataRow) As CLS_CartaPorteTransporteAereo_Info
+            m_DAL.ConnectionString = ConnectionString
+            Return m_DAL.GetEntityHeader(row)
+        End Function
+
+        Public Overrides Function Save(ByVal EntityObject As CLS_CartaPorteTransporteAereo_Info) As Integer
+            m_DAL.ConnectionString = ConnectionString
+            If EntityObject.Id = 0 Then Return m_DAL.Insert(EntityObject)
+            Return If(m_DAL.Update(EntityObject) > 0, EntityObject.Id, 0)
+        End Function
+    End Class
+
+    ''' <summary>The catalogue of vehicles (capture help eAutoTransporteFederal) with their trailers.</summary>
+    Partial Public Class CLS_eAutoTransporteFederal_BAL
+        Inherits CLS_CartaPorteLibro_BAL(Of CLS_eAutoTransporteFederal_Info)
+        Public Sub New()
+            MyBase.New("eAutoTransporteFederal", "Catálogo de autotransportes.")
         End Sub
     End Class
 End Namespace

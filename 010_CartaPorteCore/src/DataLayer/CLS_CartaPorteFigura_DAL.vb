@@ -4,16 +4,18 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Namespace DataLayer
     ''' <summary>
     ''' A transport figure of a waybill (operator, owner, lessee, notified party) in its own book: the figure fields
-    ''' of CLS_TipoFigura_DAL plus the ids linking it to its operation, waybill and voucher.
+    ''' of CLS_TipoFigura_DAL plus (on the waybill's books) the ids linking it to its operation, waybill and voucher.
     ''' </summary>
     Public Class CLS_CartaPorteFigura_DAL(Of T As {EntityObjects.CLS_TipoFigura_Info, New})
         Inherits CLS_TipoFigura_DAL
 
         Private ReadOnly m_BookName As String
-        Public Shared ReadOnly LinkFields As String() = {"OperacionBookId", "OperacionId", "CartaPorteId", "ComprobanteId"}
+        Public ReadOnly LinkFields As String() = {"OperacionBookId", "OperacionId", "CartaPorteId", "ComprobanteId"}
 
-        Public Sub New(BookName As String)
+        ''' <param name="WithLinks">False for the figure catalogues (eOperadores...), which hold no link ids.</param>
+        Public Sub New(BookName As String, Optional WithLinks As Boolean = True)
             m_BookName = BookName
+            If Not WithLinks Then LinkFields = {}
         End Sub
 
         Public Overrides ReadOnly Property BookName As String
