@@ -26,7 +26,10 @@ Partial Public Class xFEC1120010
     Friend WithEvents LugarExpedicionLayoutControlItem As DevExpress.XtraLayout.LayoutControlItem
     Friend WithEvents EmptySpaceItem4 As DevExpress.XtraLayout.EmptySpaceItem
 
+' Pago is declared in xFEC1120010.vb; built once there.
+#If False Then
     Public Property Pago As CLS_Pago
+#End If
     Public Property Monedas As List(Of CLS_CFDIMonedaInfo)
     Public Property SplashScreenManager3 As SplashScreenManager
 

@@ -21,8 +21,11 @@ Partial Public Class xFEC1120010
     Friend WithEvents TipoCambioTextEdit As DevExpress.XtraEditors.TextEdit
     Friend WithEvents CtaBeneficiarioTextEdit As DevExpress.XtraEditors.TextEdit
     Friend WithEvents DocumentosGridView As DevExpress.XtraGrid.Views.Grid.GridView
+' Pago and Monedas are declared in xFEC1120010.vb and .2; built once there.
+#If False Then
     Public Property Pago As CLS_Pago
     Public Property Monedas As List(Of CLS_CFDIMonedaInfo)
+#End If
 
     ''' <summary>
     ''' The currency is read from e.NewValue because the control still holds the previous value

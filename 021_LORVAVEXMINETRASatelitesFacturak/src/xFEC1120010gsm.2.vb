@@ -77,7 +77,10 @@ Partial Public Class xFEC1120010gsm
     ''' This auto-property stays Nothing until a caller assigns it, so any code that reads it before
     ''' then gets Nothing.
     ''' </summary>
+' Pago is declared in xFEC1120010gsm.vb; built once there.
+#If False Then
     Public Property Pago As CLS_Pago
+#End If
     ''' <summary>
     ''' This stays Nothing until assigned, which is not the same as an empty list. Code that
     ''' enumerates it must handle Nothing.

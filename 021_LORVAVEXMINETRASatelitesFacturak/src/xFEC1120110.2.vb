@@ -84,7 +84,10 @@ Partial Public Class xFEC1120110
     ''' <summary>
     ''' Entidad principal: Pago
     ''' </summary>
+' Pago is declared in xFEC1120110.vb; built once there.
+#If False Then
     Public Property Pago As EntityObjects.Complementos.CLS_Pago
+#End If
 
     ''' <summary>
     ''' Repositorio de monedas

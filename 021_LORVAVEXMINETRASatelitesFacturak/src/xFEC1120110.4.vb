@@ -30,7 +30,10 @@ Partial Public Class xFEC1120110
 
 #Region "Properties"
 
+' Pago is declared in xFEC1120110.vb; built once there.
+#If False Then
     Property Pago As CLS_Pago
+#End If
 
 #End Region
 

@@ -142,7 +142,10 @@ Partial Public Class xFEC540011
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
+' ViewSeries is declared Public in xFEC540011.2.vb; built once there.
+#If False Then
     Private Property ViewSeries As String
+#End If
 
     ''' <summary>
     ''' Almacena el tipo de consulta que se realiza.
@@ -150,7 +153,10 @@ Partial Public Class xFEC540011
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
+' FieldOperation is declared Public in xFEC540011.2.vb; built once there.
+#If False Then
     Private Property FieldOperation As String
+#End If
 
     ''' <summary>
     ''' This field starts at 0 and the constructor does not change it. Any read before it is

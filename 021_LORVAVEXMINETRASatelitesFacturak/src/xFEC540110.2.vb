@@ -33,10 +33,16 @@ Partial Public Class xFEC540110
     ''' This auto-property starts as Nothing. Code that reads it must handle Nothing when no caller
     ''' has set it.
     ''' </summary>
+' ViewSeries is declared in xFEC540110.vb; built once there.
+#If False Then
     Public Property ViewSeries As String
+#End If
     ''' <summary>
     ''' This also starts as Nothing. It is set and read independently of ViewSeries and IsReciboNet,
     ''' and no check here ties the three settings together.
     ''' </summary>
+' FieldOperation is declared in xFEC540110.vb; built once there.
+#If False Then
     Public Property FieldOperation As String
+#End If
 End Class

@@ -12,7 +12,10 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Partial Public Class xFEC540110
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
+' IsZalrevikActivate is declared in xFEC540110.vb; built once there.
+#If False Then
     Private IsZalrevikActivate As Boolean
+#End If
 
 
     ''' <summary>

@@ -128,7 +128,10 @@ Namespace Forms
 
 
 #Region "Propiedades"
+' RFC is declared in xFEC840111.2.vb; built once there.
+#If False Then
         Public Property RFC As String
+#End If
 
 #End Region
 

@@ -355,6 +355,8 @@ End Namespace
 
 Namespace Ecodex.Real.Clientes
     
+' CuentaEstatus and ListaCertificados are declared in RFCData.vb; built once there.
+#If False Then
     ''' <summary>
     ''' The contract name and namespace must match the service schema, or the members will not bind
     ''' on deserialization. IExtensibleDataObject keeps elements this class does not declare, so
@@ -469,4 +471,5 @@ Namespace Ecodex.Real.Clientes
         Inherits System.Collections.Generic.List(Of CertificadoCargado)
         
     End Class
+#End If
 End Namespace
