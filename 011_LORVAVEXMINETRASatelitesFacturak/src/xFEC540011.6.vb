@@ -130,7 +130,7 @@ Partial Public Class xFEC540011
         End Try
     End Sub
 
-    Private Sub BarButtonItemBRIDATO_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarButtonItemBRIDATO.ItemClick
+    Private Sub BarButtonItemBRIDATO_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarButtonItemBRIDATO.ItemClick, BarButtonItemHEB.ItemClick
         Try
             ' Only the first checked row is used. With no rows checked, nothing happens.
             If Me.TempGridCheckMarksSelection.SelectedCount > 0 Then

@@ -165,7 +165,7 @@ Partial Public Class xFEC540110
 #End Region
 
 #Region "BRIDATO pdf"
-    Private Sub BarButtonItemBRIDATO_ItemClick(sender As System.Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemBRIDATO.ItemClick
+    Private Sub BarButtonItemBRIDATO_ItemClick(sender As System.Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemHEB.ItemClick
         Try
             If TempGridCheckMarksSelection.SelectedCount > 0 Then
 

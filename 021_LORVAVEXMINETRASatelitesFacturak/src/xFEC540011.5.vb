@@ -192,14 +192,14 @@ Partial Public Class xFEC540011
         End If
     End Sub
     ''' <summary>
-    ''' Sin utilizar
+    ''' Envía el comprobante seleccionado a HEB (botón BarButtonItemHEB)
     ''' </summary>
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks>
-    ''' Sin utilizar
+    ''' Botón "Mandar a HEB" del ribbon.
     ''' </remarks>
-    Private Sub BarButtonItemBRIDATO_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemBRIDATO.ItemClick
+    Private Sub BarButtonItemBRIDATO_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemBRIDATO.ItemClick, BarButtonItemHEB.ItemClick
         Try
             ' Reads only the first checked row; any further selection is ignored and any error is
             ' swallowed without a message.

@@ -381,7 +381,7 @@ Partial Public Class xFEC540110
     End Sub
 
 
-    Private Sub BarButtonItemBRIDATO_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemBRIDATO.ItemClick
+    Private Sub BarButtonItemBRIDATO_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemBRIDATO.ItemClick, BarButtonItemHEB.ItemClick
 
         Try
             Dim intNumDoc As Integer
