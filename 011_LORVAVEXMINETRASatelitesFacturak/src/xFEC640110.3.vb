@@ -27,7 +27,7 @@ Partial Public Class xFEC640110
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub xFEC640110_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub xFEC640110_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' Activated fires every time the form regains focus, so bStart limits this setup to the
         ' first activation. A second run would add each binding again, which WinForms rejects for
         ' a property that is already bound. It would also append every enum name to the combos a

@@ -15,7 +15,7 @@ Partial Public Class xFEC670011
     ''' The load runs only on the first activation because bStart is cleared at once. bEnableEvents
     ''' stays False while controls are filled so change handlers don't react to the initial values.
     ''' </summary>
-    Private Sub xFEC670011_Activated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub xFEC670011_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         If bStart Then
             bStart = False
             If bEnableEvents Then

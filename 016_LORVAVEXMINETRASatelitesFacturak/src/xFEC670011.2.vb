@@ -34,7 +34,7 @@ Partial Public Class xFEC670011
     ''' activation, and bEnableEvents is held False so editor change handlers ignore the values
     ''' filled in here.
     ''' </summary>
-    Private Sub xFEC670011_Activated(sender As Object, e As EventArgs)
+    Private Sub xFEC670011_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         If Not Me.bStart Then Return
         Me.bStart = False
         If Not Me.bEnableEvents Then Return

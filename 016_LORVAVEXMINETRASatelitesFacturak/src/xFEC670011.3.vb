@@ -98,7 +98,7 @@ Partial Public Class xFEC670011
 
 #Region "Events Action"
 
-  Private Sub SaveBarLargeButtonItem_ItemClick(sender As System.Object, e As DevExpress.XtraBars.ItemClickEventArgs)
+  Private Sub SaveBarLargeButtonItem_ItemClick(sender As System.Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles SaveBarLargeButtonItem.ItemClick
     ' bEnableEvents blocks re-entry while the save runs. Finally resets it on every path,
     ' including Exit Sub.
     If bEnableEvents Then
@@ -353,7 +353,7 @@ Partial Public Class xFEC670011
     End If
   End Sub
 
-  Private Sub SimpleButtonConfig_Click(sender As System.Object, e As System.EventArgs)
+  Private Sub SimpleButtonConfig_Click(sender As System.Object, e As System.EventArgs) Handles SimpleButtonConfig.Click
     If bEnableEvents Then
       bEnableEvents = False
       Cursor = Cursors.WaitCursor
@@ -375,7 +375,7 @@ Partial Public Class xFEC670011
     End If
   End Sub
 
-  Private Sub SimpleButtonConfigPAC_Click(sender As System.Object, e As System.EventArgs)
+  Private Sub SimpleButtonConfigPAC_Click(sender As System.Object, e As System.EventArgs) Handles SimpleButtonConfigPAC.Click
     If bEnableEvents Then
       bEnableEvents = False
       Cursor = Cursors.WaitCursor
@@ -400,7 +400,7 @@ Partial Public Class xFEC670011
     End If
   End Sub
 
-  Private Sub ImportedDirectoryButtonEdit_ButtonClick(sender As System.Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs)
+  Private Sub ImportedDirectoryButtonEdit_ButtonClick(sender As System.Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ImportedDirectoryButtonEdit.ButtonClick, ImportInputDirectoryButtonEdit.ButtonClick
     If bEnableEvents Then
       bEnableEvents = False
       Cursor = Cursors.WaitCursor
@@ -421,7 +421,7 @@ Partial Public Class xFEC670011
     End If
   End Sub
 
-  Private Sub PSECFDIComboBoxEdit_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+  Private Sub PSECFDIComboBoxEdit_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles PSECFDIComboBoxEdit.SelectedIndexChanged
     ' Same index set as SimpleButtonConfigPAC_Click. Any other index leaves the button with
     ' nothing to open, so it is disabled.
     If PSECFDIComboBoxEdit.SelectedIndex = 3 Or PSECFDIComboBoxEdit.SelectedIndex = 2 Or PSECFDIComboBoxEdit.SelectedIndex = 6 Or PSECFDIComboBoxEdit.SelectedIndex = 5 Then
@@ -431,7 +431,7 @@ Partial Public Class xFEC670011
     End If
   End Sub
 
-  Private Sub ProjectIdButtonEdit1_ButtonClick(sender As System.Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs)
+  Private Sub ProjectIdButtonEdit1_ButtonClick(sender As System.Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles ProjectIdButtonEdit1.ButtonClick
     If bEnableEvents Then
       bEnableEvents = False
       Try

@@ -198,7 +198,7 @@ Partial Public Class xFEC670011
         End Try
     End Sub
 
-    Private Sub SpinEditNoDecimalesCFD_Leave(sender As Object, e As EventArgs)
+    Private Sub SpinEditNoDecimalesCFD_Leave(sender As Object, e As EventArgs) Handles SpinEditNoDecimalesCFD.Leave
         ' Decimals are clamped to the range 2 to 6 on leaving the field. For example, 8 becomes 6
         ' and 0 becomes 2.
         If SpinEditNoDecimalesCFD.Value > 6 Then
@@ -296,7 +296,7 @@ Partial Public Class xFEC670011
 
     End Function
 
-    Private Sub chkFormatOutputName_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub chkFormatOutputName_CheckedChanged(sender As Object, e As EventArgs) Handles chkFormatOutputName.CheckedChanged
         txtFormatOutputName.Enabled = chkFormatOutputName.Checked
 
         ' Turning the custom format off also discards its text, so a disabled field never keeps a
@@ -313,7 +313,7 @@ Partial Public Class xFEC670011
         End If
     End Sub
 
-    Private Sub txtFormatOutputName_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub txtFormatOutputName_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFormatOutputName.KeyDown
         If e.KeyCode = Keys.F4 Then
             'Mostrar forma de ayuda de literales
             Dim oForm As New xFEC250012
@@ -321,12 +321,12 @@ Partial Public Class xFEC670011
         End If
     End Sub
 
-    Private Sub txtFormatOutputName_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub txtFormatOutputName_DoubleClick(sender As Object, e As EventArgs) Handles txtFormatOutputName.DoubleClick
         Dim oForm As New xFEC250012
         oForm.ShowDialog()
     End Sub
 
-    Private Sub IdProyectoHistrorialButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs)
+    Private Sub IdProyectoHistrorialButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles IdProyectoHistrorialButtonEdit.ButtonClick
         If bEnableEvents Then
             Dim oDlgResult As DialogResult
 
@@ -362,7 +362,7 @@ Partial Public Class xFEC670011
         End If
     End Sub
 
-    Private Sub CierresDiariosCheckEdit_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub CierresDiariosCheckEdit_CheckedChanged(sender As Object, e As EventArgs) Handles CierresDiariosCheckEdit.CheckedChanged
         ' The history project can only be chosen while daily closings are enabled.
         If CierresDiariosCheckEdit.Checked Then
             IdProyectoHistrorialButtonEdit.Enabled = True
@@ -371,13 +371,13 @@ Partial Public Class xFEC670011
         End If
     End Sub
 
-    Private Sub ConservarNombreCheckEdit_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub ConservarNombreCheckEdit_CheckedChanged(sender As Object, e As EventArgs) Handles ConservarNombreCheckEdit.CheckedChanged
         If ConservarNombreCheckEdit.Checked Then
             chkFormatOutputName.Checked = False
         End If
     End Sub
 
-    Private Sub SINFIdTextEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs)
+    Private Sub SINFIdTextEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles SINFIdTextEdit.ButtonClick
         If bEnableEvents Then
             Dim oDlgResult As DialogResult
 
@@ -475,7 +475,7 @@ Partial Public Class xFEC670011
         End Try
     End Sub
 
-    Private Sub CFDVersionComboBoxEdit_SelectedValueChanged(sender As Object, e As EventArgs)
+    Private Sub CFDVersionComboBoxEdit_SelectedValueChanged(sender As Object, e As EventArgs) Handles CFDVersionComboBoxEdit.SelectedValueChanged
         ' The combo text is compared with the enum member names, so the item captions must match
         ' Version4 and Version5 exactly. The FormIsValid payment-account check runs only while
         ' this item is visible.

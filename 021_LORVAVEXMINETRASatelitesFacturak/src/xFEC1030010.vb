@@ -25,7 +25,7 @@ Partial Public Class xFEC1030010
 
     ' Sucesos
 
-    Private Sub xFEC1030010_Load(sender As Object, e As EventArgs)
+    Private Sub xFEC1030010_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
 
             ' With no row, every field stays blank.

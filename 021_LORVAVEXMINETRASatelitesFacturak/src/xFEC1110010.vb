@@ -68,7 +68,7 @@ Partial Public Class xFEC1110010
     End Property
 #End Region
 
-    Private Sub xFEC1110010_Load(sender As Object, e As EventArgs)
+    Private Sub xFEC1110010_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             ' Without a row the fields stay blank; DBNull values also load as empty text, so
             ' validation then asks for them.

@@ -15,7 +15,7 @@ Partial Public Class xFEC670011
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
 
-    Private Sub xFEC670011_Activated(sender As Object, e As EventArgs)
+    Private Sub xFEC670011_Activated(sender As Object, e As EventArgs) Handles Me.Activated
 
         ' The form loads only on its first activation. bStart is cleared before the bEnableEvents
         ' test, so if events are disabled at that moment the load is skipped and is not tried
