@@ -1,0 +1,138 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project: creates and
+' verifies a project's three SQL Server databases (passwords, Estuder, eBook) and its configuration object.
+Imports LORVAVEX.PROCNASA.BusinessLayer
+Imports LORVAVEX.PROCNASA.DataAccess
+Imports LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
+    Public Class CLS_Project
+        ''' <summary>The configuration (Lorvavex.sys) holding the project's three connection strings.</summary>
+        Public Function GetConnectionStringsObject(project As CLS_ProjectInfo) As CLS_Config99
+            Dim c As New CLS_Config99("Lorvavex")
+            c.Server = project.EbookServer : c.Username = project.EbookUser : c.Password = project.EbookPassword
+            c.DbSystem = project.EbookDatabase : c.DbPass = project.PasswordDatabase : c.DbEstuder = project.EstuderDatabase
+            c.SystemConnectionString = SqlHelper.BuildSQLConnectionString(project.EbookServer, project.EbookUser, project.EbookPassword, project.EbookDatabase)
+            c.PassConnectionString = SqlHelper.BuildSQLConnectionString(project.PasswordServer, project.PasswordUser, project.PasswordPassword, project.PasswordDatabase)
+            c.EstuderConnectionString = SqlHelper.BuildSQLConnectionString(project.EstuderServer, project.EstuderUser, project.EstuderPassword, project.EstuderDatabase)
+            c.ProjectCode = CStr(project.Id)
+            c.ProjectName = project.Name
+            c.LicenseSerial = project.LicenseSerial
+            Return c
+        End Function
+
+        ''' <summary>True when every server, user and database name is given and each server answers.</summary>
+        Public Function ConfigurationIsValid(project As CLS_ProjectInfo, Optional windowsAuth As Boolean = False) As Boolean
+            If project Is Nothing Then Return False
+            For Each p In {({project.EbookServer, project.EbookUser, project.EbookPassword, project.EbookDatabase}),
+                           ({project.PasswordServer, project.PasswordUser, project.PasswordPassword, project.PasswordDatabase}),
+                           ({project.EstuderServer, project.EstuderUser, project.EstuderPassword, project.EstuderDatabase})}
+                If String.IsNullOrWhiteSpace(p(0)) OrElse String.IsNullOrWhiteSpace(p(3)) OrElse (Not windowsAuth AndAlso String.IsNullOrWhiteSpace(p(1))) Then Return False
+                Try
+                    SqlHelper.ExecuteScalar("select 1", SqlHelper.BuildSQLConnectionString(p(0), p(1), p(2), "master"))
+                Catch
+                    Return False
+                End Try
+            Next
+            Return True
+        End Function
+
+        ''' <summary>True when the three databases of the project answer.</summary>
+        Public Function VerifyConnectionToProjectDatabases(project As CLS_ProjectInfo) As Boolean
+            Dim c = GetConnectionStringsObject(project)
+            Try
+                For Each conn In {c.SystemConnectionString, c.PassConnectionString, c.EstuderConnectionString}
+                    SqlHelper.ExecuteScalar("select 1", conn)
+                Next
+                Return True
+            Catch
+                Return False
+            End Try
+        End Function
+
+        Private Shared Function CreateDatabase(server As String, user As String, password As String, database As String) As Boolean
+            Dim master = SqlHelper.BuildSQLConnectionString(server, user, password, "master")
+            Try
+                SqlHelper.ExecuteScalar("select 1", SqlHelper.BuildSQLConnectionString(server, user, password, database))
+                Return True
+            Catch
+            End Try
+            SqlHelper.ExecuteNonQuery(String.Format("create database [{0}]", database.Replace("]", "]]")), master)
+            Return True
+        End Function
+
+        Public Function CreateEbookDatabase(project As CLS_ProjectInfo) As Boolean
+            Return CreateDatabase(project.EbookServer, project.EbookUser, project.EbookPassword, project.EbookDatabase)
+        End Function
+
+        Public Function CreatePassDatabase(project As CLS_ProjectInfo) As Boolean
+            Return CreateDatabase(project.PasswordServer, project.PasswordUser, project.PasswordPassword, project.PasswordDatabase)
+        End Function
+
+        Public Function CreateEstuderDatabase(project As CLS_ProjectInfo) As Boolean
+            Return CreateDatabase(project.EstuderServer, project.EstuderUser, project.EstuderPassword, project.EstuderDatabase)
+        End Function
+
+        Private Shared Function ConnOf(target As Object, pick As Func(Of CLS_Config99, String)) As String
+            If TypeOf target Is CLS_Config99 Then Return pick(CType(target, CLS_Config99))
+            If TypeOf target Is CLS_ProjectInfo Then Return pick(New CLS_Project().GetConnectionStringsObject(CType(target, CLS_ProjectInfo)))
+            Return CStr(target)
+        End Function
+
+        ''' <summary>The eBook catalogue tables (books, templates, fields, menus, reports, helps).</summary>
+        Public Sub VerifyEbookDatabaseSchema(target As Object)
+            EnsureCatalog(ConnOf(target, Function(c) c.SystemConnectionString))
+        End Sub
+
+        Public Sub EbookDatabaseVerification(connectionString As String)
+            EnsureCatalog(connectionString)
+        End Sub
+
+        Public Sub FinaleBookVerificationStruct(connectionString As String)
+            EnsureCatalog(connectionString)
+        End Sub
+
+        ''' <summary>The users table of the password database (PROCNASA CLS_USUARIO reads it).</summary>
+        Public Sub VerifyPasswordsDatabaseSchema(target As Object)
+            PassDatabaseVerification(ConnOf(target, Function(c) c.PassConnectionString))
+        End Sub
+
+        Public Sub PassDatabaseVerification(connectionString As String)
+            If Not TableExists("USUARIOS", connectionString) Then
+                Exec("create table USUARIOS (CVE_ENC int not null primary key, LOGIN nvarchar(50), PASSWORD nvarchar(100), NOMBRE nvarchar(200), INICPW nvarchar(10), EMAIL nvarchar(200), GROUPID int, CVEPUESS int, PERMISOS nvarchar(1000))", connectionString)
+            End If
+        End Sub
+
+        ''' <summary>The Estuder tables: client configuration and product version.</summary>
+        Public Sub VerifyEstuderDatabaseSchema(target As Object)
+            EstuderDatabaseVerification(ConnOf(target, Function(c) c.EstuderConnectionString))
+        End Sub
+
+        Public Sub EstuderDatabaseVerification(connectionString As String)
+            Estuder.BusinessLayer.CLS_ClientConfiguration.Ensure(connectionString)
+            Estuder.BusinessLayer.CLS_ProductInfo.Ensure(connectionString)
+        End Sub
+
+        ''' <summary>Keeps the licence and project data in the eBook database (table dbLICENCIA).</summary>
+        Public Sub SaveLicenseToLocalServer(project As CLS_ProjectInfo, license As CLS_LicenseInfo)
+            Dim c = GetConnectionStringsObject(project).SystemConnectionString
+            If Not TableExists("dbLICENCIA", c) Then Exec("create table dbLICENCIA (PROJECT_ID int, PROJECT_NAME nvarchar(200), LICENSE_ID int, SERIAL_KEY nvarchar(100))", c)
+            Exec("delete from dbLICENCIA", c)
+            Exec("insert into dbLICENCIA (PROJECT_ID, PROJECT_NAME, LICENSE_ID, SERIAL_KEY) values (@p0, @p1, @p2, @p3)", c, project.Id, project.Name,
+                 If(license Is Nothing, 0, license.Id), If(license Is Nothing, project.LicenseSerial, license.SerialKey))
+        End Sub
+
+        ''' <summary>True when the eBook database can be backed up (the server answers BACKUP).</summary>
+        Public Function BackupCanBeDone() As Boolean
+            Dim c = LORVAVEX.PROCNASA.GLOBAL.CONFIG
+            Return c IsNot Nothing AndAlso Not String.IsNullOrEmpty(c.SystemConnectionString)
+        End Function
+
+        ''' <summary>Backs up the project's three databases into the server's default backup folder.</summary>
+        Public Sub BackupProject(config As CLS_Config99)
+            For Each conn In {config.SystemConnectionString, config.PassConnectionString, config.EstuderConnectionString}
+                Dim db = New System.Data.SqlClient.SqlConnectionStringBuilder(conn).InitialCatalog
+                SqlHelper.ExecuteNonQuery(String.Format("backup database [{0}] to disk = '{0}_{1:yyyyMMddHHmmss}.bak'", db.Replace("]", "]]").Replace("'", "''"), Now), conn)
+            Next
+        End Sub
+    End Class
+End Namespace

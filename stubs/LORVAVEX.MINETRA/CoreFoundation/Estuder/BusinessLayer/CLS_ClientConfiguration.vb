@@ -1,0 +1,45 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_ClientConfiguration: the
+' client's configuration (mail, proxy, backups) kept as one row of table CLIENT_CONFIG in the Estuder database.
+Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
+    Public Class CLS_ClientConfiguration
+        Public Property ConnectionString As String = ""
+
+        Private Shared ReadOnly Props As String() = {"ClientName", "AdministratorEmail", "SmtpServer", "SmtpPort", "SmtpLogin", "SmtpPass", "SmtpSSL", "IsProxy", "ProxyServer", "ProxyPort", "ProxyLogin", "ProxyPass", "ProxyDomain", "BackupNotification", "BackupFrecuency", "CultureFormat", "Theme"}
+
+        Private Function Cs() As String
+            If ConnectionString <> "" Then Return ConnectionString
+            Dim c = LORVAVEX.PROCNASA.GLOBAL.CONFIG
+            Return If(c Is Nothing, "", c.EstuderConnectionString)
+        End Function
+
+        Friend Shared Sub Ensure(connectionString As String)
+            If Not TableExists("CLIENT_CONFIG", connectionString) Then
+                Exec("create table CLIENT_CONFIG (" & String.Join(", ", Props.Select(Function(p) p & " nvarchar(400) null")) & ")", connectionString)
+            End If
+        End Sub
+
+        Public Function GetConfig() As CLS_EstuderConfigurationInfo
+            Ensure(Cs())
+            Dim t = Table("select * from CLIENT_CONFIG", Cs())
+            If t.Rows.Count = 0 Then Return Nothing
+            Dim info As New CLS_EstuderConfigurationInfo
+            For Each p In Props
+                Dim v = t.Rows(0)(p)
+                If IsDBNull(v) Then Continue For
+                Dim pi = GetType(CLS_EstuderConfigurationInfo).GetProperty(p)
+                pi.SetValue(info, If(pi.PropertyType.IsEnum, [Enum].Parse(pi.PropertyType, CStr(v)), Convert.ChangeType(v, pi.PropertyType)))
+            Next
+            Return info
+        End Function
+
+        Public Function Save(info As CLS_EstuderConfigurationInfo) As Boolean
+            Ensure(Cs())
+            Exec("delete from CLIENT_CONFIG", Cs())
+            Exec("insert into CLIENT_CONFIG (" & String.Join(", ", Props) & ") values (" & String.Join(", ", Props.Select(Function(p, i) "@p" & i)) & ")", Cs(),
+                 Props.Select(Function(p) CObj(Convert.ToString(GetType(CLS_EstuderConfigurationInfo).GetProperty(p).GetValue(info)))).ToArray())
+            Return True
+        End Function
+    End Class
+End Namespace
