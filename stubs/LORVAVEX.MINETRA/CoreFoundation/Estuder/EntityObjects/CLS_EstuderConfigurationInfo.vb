@@ -20,7 +20,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
         Public Property ProxyPass As String = ""
         Public Property IsProxy As Boolean
         Public Property ProxyPort As Integer
-        Public Property BackupNotification As String = ""
+        Public Property BackupNotification As Boolean
         Public Property CultureFormat As String = ""
         Public Property Theme As String = ""
         Public Property ProxyDomain As String = ""
