@@ -19,6 +19,10 @@ Namespace DevExpress.XtraEditors
             If it IsNot Nothing Then it.CheckState = ice.NewValue
         End Sub
 
+        Public Function GetDisplayItemValue(index As Integer) As Object
+            Return GetItemText(Items(index))
+        End Function
+
         Public Function GetItemValue(index As Integer) As Object
             Dim it = Items(index)
             If TypeOf it Is CheckedListBoxItem Then Return CType(it, CheckedListBoxItem).Value

@@ -57,6 +57,15 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
+        Public Property SelectedText As String
+            Get
+                Return Combo.SelectedText
+            End Get
+            Set(value As String)
+                Combo.SelectedText = value
+            End Set
+        End Property
+
         Public Property SelectedItem As Object
             Get
                 Return If(SelectedIndex >= 0, EditValue, Nothing)

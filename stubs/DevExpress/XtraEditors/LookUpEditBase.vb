@@ -76,6 +76,10 @@ Namespace DevExpress.XtraEditors
             End Set
         End Property
 
+        Public Sub RefreshEditValue()
+            ApplyProperties()
+        End Sub
+
         Public Function GetSelectedDataRow() As Object
             Dim l = LookupProps.Rows()
             Dim i = If(EditValue Is Nothing, -1, If(String.IsNullOrEmpty(LookupProps.ValueMember), l.IndexOf(EditValue), LookupProps.GetDataSourceRowIndex(LookupProps.ValueMember, EditValue)))

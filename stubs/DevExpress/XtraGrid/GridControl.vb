@@ -32,7 +32,10 @@ Namespace DevExpress.XtraGrid
             Size = New Size(400, 200)
             Controls.Add(Grid)
             Controls.Add(Footer)
-            AddHandler Binding.ListChanged, Sub() ShowFooter()
+            AddHandler Binding.ListChanged, Sub()
+                                                ShowFooter()
+                                                TryCast(_view, ColumnView)?.OnDataChanged(False)
+                                            End Sub
             Grid.DataSource = Binding
             AddHandler Grid.DoubleClick, Sub(s, e) OnDoubleClick(e)
             AddHandler Grid.Click, Sub(s, e) OnClick(e)
@@ -54,6 +57,7 @@ Namespace DevExpress.XtraGrid
                 End If
                 Rebuild()
                 RaiseEvent DataSourceChanged(Me, EventArgs.Empty)
+                TryCast(_view, ColumnView)?.OnDataChanged(True)
             End Set
         End Property
 

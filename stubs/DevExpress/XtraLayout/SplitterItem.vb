@@ -6,6 +6,7 @@ Namespace DevExpress.XtraLayout
         Public Property IsCollapsible As DevExpress.Utils.DefaultBoolean
         Public Property IsCollapsed As Boolean
         Public Property Inverted As Boolean
+        Public Event Click As EventHandler
 
         Public Sub New()
             TextVisible = False

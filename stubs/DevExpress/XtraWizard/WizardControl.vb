@@ -121,6 +121,11 @@ Namespace DevExpress.XtraWizard
             Return True
         End Function
 
+        ''' <summary>Moves on as the Next button does.</summary>
+        Public Sub SetNextPage()
+            MoveNext()
+        End Sub
+
         Private Sub MoveNext()
             Dim s = Steps
             Dim i = s.IndexOf(SelectedPage)

@@ -18,6 +18,7 @@ Namespace DevExpress.XtraBars.Ribbon
         Public ReadOnly Property Toolbar As Object = New OptionBag()
         Public ReadOnly Property ApplicationButtonImageOptions As Object = New OptionBag()
         Public Property Images As Object
+        Public Property ApplicationButtonDropDownControl As Object
         Public Property LargeImages As Object
         Public Property MaxItemId As Integer
         Public Property ShowApplicationButton As DevExpress.Utils.DefaultBoolean

@@ -10,6 +10,7 @@ Namespace DevExpress.XtraEditors.Repository
         Private _readOnly As Boolean
         Friend Event Changed As EventHandler
         Public Event EditValueChanged As EventHandler
+        Public Event Click As EventHandler
         Public Event EditValueChanging As EventHandler(Of Controls.ChangingEventArgs)
         Public Property Name As String
         Public Property Tag As Object
@@ -45,6 +46,10 @@ Namespace DevExpress.XtraEditors.Repository
 
         Friend Sub RaiseEditValueChanged(sender As Object)
             RaiseEvent EditValueChanged(sender, EventArgs.Empty)
+        End Sub
+
+        Friend Sub RaiseClick(sender As Object)
+            RaiseEvent Click(sender, EventArgs.Empty)
         End Sub
 
         Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit

@@ -20,5 +20,10 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property AutoWidth As Boolean
         Public Property ImageIndexChecked As Integer = -1
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
+        Public Event CheckedChanged As EventHandler
+
+        Friend Sub RaiseCheckedChanged(sender As Object)
+            RaiseEvent CheckedChanged(sender, EventArgs.Empty)
+        End Sub
     End Class
 End Namespace

@@ -4,6 +4,11 @@ Namespace DevExpress.XtraEditors.Repository
         Inherits RepositoryItemLookUpEditBase
 
         Public ReadOnly Property Columns As New Controls.LookUpColumnInfoCollection()
+        Public Property AllowDropDownWhenReadOnly As DevExpress.Utils.DefaultBoolean
+
+        ''' <summary>The drop-down is sized by the list itself.</summary>
+        Public Sub BestFit()
+        End Sub
 
         Public Sub PopulateColumns()
             Columns.Clear()

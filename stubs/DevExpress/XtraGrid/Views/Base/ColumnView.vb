@@ -45,6 +45,15 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Event KeyDown As KeyEventHandler
         Public Event ShowingEditor As CancelEventHandler
         Public Event ShownEditor As EventHandler
+        Public Event DataSourceChanged As EventHandler
+        Public Event RowCountChanged As EventHandler
+        Private _rowCount As Integer = -1
+
+        ''' <summary>Called by the grid when its data source or its rows change.</summary>
+        Friend Sub OnDataChanged(sourceChanged As Boolean)
+            If sourceChanged Then RaiseEvent DataSourceChanged(Me, EventArgs.Empty)
+            If RowCount <> _rowCount Then _rowCount = RowCount : RaiseEvent RowCountChanged(Me, EventArgs.Empty)
+        End Sub
         Public ReadOnly Property ActiveEditor As DevExpress.XtraEditors.BaseEdit
 
         Public Sub New()
@@ -104,7 +113,9 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Private Sub OnCellClick(e As DataGridViewCellEventArgs)
             RaiseEvent Click(Me, EventArgs.Empty)
-            OnRowCellClick(e.RowIndex, If(e.ColumnIndex >= 0, ColumnOf(Grid.Columns(e.ColumnIndex)), Nothing))
+            Dim col = If(e.ColumnIndex >= 0, ColumnOf(Grid.Columns(e.ColumnIndex)), Nothing)
+            If e.RowIndex >= 0 Then col?.ColumnEdit?.RaiseClick(Grid)
+            OnRowCellClick(e.RowIndex, col)
         End Sub
 
         Protected Overridable Sub OnRowCellClick(rowHandle As Integer, column As GridColumn)
@@ -149,6 +160,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Function
 
         Friend Sub RaiseCellValueChanged(rowHandle As Integer, column As GridColumn, value As Object)
+            TryCast(column?.ColumnEdit, DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit)?.RaiseCheckedChanged(Grid)
             RaiseEvent CellValueChanged(Me, New CellValueChangedEventArgs(rowHandle, column, value))
         End Sub
 
@@ -213,6 +225,27 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Function GetFocusedDataRow() As DataRow
             Return GetDataRow(FocusedRowHandle)
         End Function
+
+        Public Function GetFocusedDataSourceRowIndex() As Integer
+            Return GetDataSourceRowIndex(FocusedRowHandle)
+        End Function
+
+        Public ReadOnly Property DataSource As Object
+            Get
+                Return GridControl?.DataSource
+            End Get
+        End Property
+
+        Public Sub MoveBy(delta As Integer)
+            FocusedRowHandle = Math.Max(0, Math.Min(RowCount - 1, FocusedRowHandle + delta))
+        End Sub
+
+        Public Sub BeginSort()
+        End Sub
+
+        Public Sub EndSort()
+            GridControl?.Rebuild()
+        End Sub
 
         Public Function GetDataSourceRowIndex(rowHandle As Integer) As Integer
             Dim item = GetRow(rowHandle)

@@ -15,6 +15,16 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         Public Property GroupCount As Integer
         Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
+        Public Property DetailHeight As Integer = 350
+        Public ReadOnly Property IsFindPanelVisible As Boolean
+
+        Public Sub HideFindPanel()
+        End Sub
+
+        ''' <summary>Rows are not grouped here, so no row is a group row.</summary>
+        Public Function IsGroupRow(rowHandle As Integer) As Boolean
+            Return False
+        End Function
 
         ''' <summary>Rows are not grouped here: a group row handle is its data row handle.</summary>
         Public Function GetDataRowHandleByGroupRowHandle(rowHandle As Integer) As Integer
