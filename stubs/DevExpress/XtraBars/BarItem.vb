@@ -16,23 +16,21 @@ Namespace DevExpress.XtraBars
         Public Property LargeGlyph As Image
         Public Property ImageIndex As Integer = -1
         Public Property LargeImageIndex As Integer = -1
+        Public Property ImageIndexDisabled As Integer = -1
+        Public Property LargeImageIndexDisabled As Integer = -1
         Public Property Description As String
         Public Property SuperTip As DevExpress.Utils.SuperToolTip
         Public Property PaintStyle As BarItemPaintStyle
         Public Property Alignment As BarItemLinkAlignment
         Public Property Border As DevExpress.XtraEditors.Controls.BorderStyles
-        Public Property ItemShortcut As BarShortcut
         Public Property Category As BarManagerCategory
         Public Property CategoryGuid As Guid
         Public Property RibbonStyle As Ribbon.RibbonItemStyles
-        Public Property AllowRightClickInMenu As Boolean = True
         Public Property Manager As Object
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
         Public ReadOnly Property ItemAppearance As Object = New OptionBag()
         Public ReadOnly Property Appearance As Object = New OptionBag()
-        Public ReadOnly Property ItemInMenuAppearance As Object = New OptionBag()
         Public Event ItemClick As EventHandler(Of ItemClickEventArgs)
-        Public Event ItemDoubleClick As EventHandler(Of ItemClickEventArgs)
 
         Public Property Caption As String
             Get
@@ -83,8 +81,8 @@ Namespace DevExpress.XtraBars
         ''' <summary>The image to show: the glyph, the ImageOptions image, or the manager's image list entry.</summary>
         Friend Function Image(large As Boolean) As Image
             Dim bag = CType(ImageOptions, OptionBag)
-            Dim img = If(large, If(LargeGlyph, TryCast(bag("LargeImage"), Image)), Nothing)
-            img = If(img, If(Glyph, TryCast(bag("Image"), Image)))
+            Dim img = If(large, If(LargeGlyph, TryCast(bag.Value("LargeImage"), Image)), Nothing)
+            img = If(img, If(Glyph, TryCast(bag.Value("Image"), Image)))
             If img IsNot Nothing Then Return img
             Dim idx = If(large AndAlso LargeImageIndex >= 0, LargeImageIndex, ImageIndex)
             Dim list = If(TypeOf Manager Is BarManager, If(large AndAlso LargeImageIndex >= 0, CType(Manager, BarManager).LargeImages, CType(Manager, BarManager).Images),
@@ -134,10 +132,5 @@ Namespace DevExpress.XtraBars
             OnClick(New BarItemLink(Me))
         End Sub
 
-        Public ReadOnly Property Links As List(Of BarItemLink)
-            Get
-                Return Views.Select(Function(v) TryCast(v.Tag, BarItemLink)).Where(Function(l) l IsNot Nothing).ToList()
-            End Get
-        End Property
     End Class
 End Namespace

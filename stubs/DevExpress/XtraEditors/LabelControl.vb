@@ -11,14 +11,13 @@ Namespace DevExpress.XtraEditors
         Private _html As Boolean
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
-        Public ReadOnly Property LineStyle As Object = New OptionBag()
+        Public Property LineStyle As Object = New OptionBag()
         Public Property LineLocation As LineLocation
         Public Property LineVisible As Boolean
-        Public Property LineOrientation As Object
-        Public Property ShowLineShadow As Boolean
         Public Property ImageAlignToText As ImageAlignToText
         Public Property StyleController As Object
-        Public Property IndentBetweenImageAndText As Integer
+        Public Property ToolTip As String
+        Public Property ToolTipIconType As DevExpress.Utils.ToolTipIconType
         Public Event HyperlinkClick As EventHandler(Of DevExpress.Utils.HyperlinkClickEventArgs)
 
         Public Sub New()

@@ -7,15 +7,14 @@ Namespace DevExpress.XtraLayout
 
         Private _root As LayoutControlGroup
         Private _initializing As Boolean
+        Private _arranging As Boolean
         Private ReadOnly Captions As New List(Of Tuple(Of String, Rectangle))
         Public ReadOnly Property HiddenItems As New List(Of BaseLayoutItem)
         Public ReadOnly Property OptionsView As Object = New OptionBag()
         Public ReadOnly Property OptionsCustomizationForm As Object = New OptionBag()
-        Public ReadOnly Property OptionsFocus As Object = New OptionBag()
         Public ReadOnly Property OptionsItemText As Object = New OptionBag()
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
-        Public Property AllowCustomizationMenu As Boolean = True
         Public Property StyleController As Object
 
         Public Sub New()
@@ -49,13 +48,20 @@ Namespace DevExpress.XtraLayout
             End Get
         End Property
 
-        Public Function GetItemByControl(control As Control) As LayoutControlItem
-            Return Items.OfType(Of LayoutControlItem)().FirstOrDefault(Function(i) i.Control Is control)
-        End Function
-
         Protected Overrides Sub OnLayout(levent As LayoutEventArgs)
             MyBase.OnLayout(levent)
-            If _initializing OrElse _root Is Nothing Then Return
+            If _initializing OrElse _arranging OrElse _root Is Nothing Then Return
+            _arranging = True
+            SuspendLayout()
+            Try
+                Arrange()
+            Finally
+                ResumeLayout(False)
+                _arranging = False
+            End Try
+        End Sub
+
+        Private Sub Arrange()
             Captions.Clear()
             For Each h In HiddenItems.OfType(Of LayoutControlItem)()
                 If h.Control IsNot Nothing Then h.Control.Visible = False

@@ -16,14 +16,15 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property AutoHeight As Boolean = True
         Public Property AllowFocused As Boolean = True
         Public Property NullText As String = ""
+        Public Property AllowHtmlDraw As DevExpress.Utils.DefaultBoolean
+        Public Property NullValuePrompt As String
+        Public Property NullValuePromptShowForEmptyValue As Boolean
+        Public Property EditValueChangedFiringMode As Controls.EditValueChangedFiringMode
         Public Property DisplayFormat As New FormatInfo()
         Public Property EditFormat As New FormatInfo()
         Public Property ExportMode As ExportMode
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Public ReadOnly Property AppearanceDisabled As Object = New OptionBag()
-        Public ReadOnly Property AppearanceFocused As Object = New OptionBag()
-        Public ReadOnly Property AppearanceReadOnly As Object = New OptionBag()
-        Public ReadOnly Property AppearanceDropDown As Object = New OptionBag()
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
         Public ReadOnly Property Mask As Object = New OptionBag()
         Public Property BorderStyle As Controls.BorderStyles

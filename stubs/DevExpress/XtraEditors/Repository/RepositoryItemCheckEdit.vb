@@ -11,10 +11,14 @@ Namespace DevExpress.XtraEditors.Repository
         Public Property CheckStyle As Controls.CheckStyles
         Public Property NullStyle As Controls.StyleIndeterminate
         Public Property GlyphAlignment As DevExpress.Utils.HorzAlignment
-        Public Property RadioGroupIndex As Integer = -1
         Public Property PictureChecked As Image
         Public Property PictureUnchecked As Image
         Public Property PictureGrayed As Image
+        Public Property DisplayValueChecked As String
+        Public Property DisplayValueUnchecked As String
+        Public Property DisplayValueGrayed As String
+        Public Property AutoWidth As Boolean
+        Public Property ImageIndexChecked As Integer = -1
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
     End Class
 End Namespace

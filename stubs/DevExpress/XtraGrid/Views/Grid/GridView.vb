@@ -9,20 +9,55 @@ Namespace DevExpress.XtraGrid.Views.Grid
 
         Public Property GroupPanelText As String
         Public Property NewItemRowText As String
-        Public Property RowHeight As Integer = -1
-        Public Property ColumnPanelRowHeight As Integer = -1
-        Public Property IndicatorWidth As Integer = -1
-        Public Property FixedLineWidth As Integer
         Public Property HorzScrollVisibility As ScrollVisibility
-        Public Property VertScrollVisibility As ScrollVisibility
         Public Property FocusRectStyle As DrawFocusRectStyle
         Public Property PreviewFieldName As String
-        Public Property LevelIndent As Integer
-        Public Property ScrollStyle As Object
+
+        Public Property GroupCount As Integer
+        Public Property BorderStyle As DevExpress.XtraEditors.Controls.BorderStyles
+
+        ''' <summary>Rows are not grouped here: a group row handle is its data row handle.</summary>
+        Public Function GetDataRowHandleByGroupRowHandle(rowHandle As Integer) As Integer
+            Return rowHandle
+        End Function
+
+        ''' <summary>Writes the columns' field, visibility, order and width to an XML file.</summary>
+        Public Sub SaveLayoutToXml(path As String)
+            Dim x As New XElement("GridViewLayout", Columns.Select(Function(c) New XElement("Column", New XAttribute("FieldName", c.FieldName), New XAttribute("Visible", c.Visible),
+                New XAttribute("VisibleIndex", c.VisibleIndex), New XAttribute("Width", c.Width))))
+            x.Save(path)
+        End Sub
+
+        ''' <summary>Reads back a layout written by SaveLayoutToXml onto the columns of the same fields.</summary>
+        Public Sub RestoreLayoutFromXml(path As String)
+            For Each e In XElement.Load(path).Elements("Column")
+                Dim c = Columns.ColumnByFieldName(CStr(e.Attribute("FieldName")))
+                If c Is Nothing Then Continue For
+                c.Width = CInt(e.Attribute("Width"))
+                c.VisibleIndex = If(CBool(e.Attribute("Visible")), CInt(e.Attribute("VisibleIndex")), -1)
+            Next
+            GridControl?.Rebuild()
+        End Sub
+        Public Property CustomizationFormBounds As Rectangle
+        Public Property ShowButtonMode As DevExpress.XtraGrid.Views.Base.ShowButtonModeEnum
+        Public ReadOnly Property OptionsEditForm As Object = New OptionBag()
+
+        Public ReadOnly Property VisibleColumns As List(Of GridColumn)
+            Get
+                Return Columns.Where(Function(c) c.Visible).OrderBy(Function(c) c.VisibleIndex).ToList()
+            End Get
+        End Property
+
+        ''' <summary>Shows an error text on the focused row's cell of the column.</summary>
+        Public Sub SetColumnError(column As GridColumn, errorText As String)
+            Dim h = FocusedRowHandle
+            If Not IsValidRowHandle(h) Then Return
+            For Each c As DataGridViewColumn In Grid.Columns
+                If c.Tag Is column OrElse column Is Nothing Then Grid.Rows(h).Cells(c.Index).ErrorText = errorText
+            Next
+        End Sub
         Public ReadOnly Property GroupSummary As New GridSummaryItemCollection()
         Public ReadOnly Property SortInfo As New GridColumnSortInfoCollection()
-        Public ReadOnly Property FormatRules As Object = New OptionBag()
-        Public ReadOnly Property FormatConditions As Object = New OptionBag()
         Public ReadOnly Property Images As Object
         Public Event RowStyle As EventHandler(Of RowStyleEventArgs)
         Public Event RowCellStyle As EventHandler(Of RowCellStyleEventArgs)
@@ -70,7 +105,7 @@ Namespace DevExpress.XtraGrid.Views.Grid
         End Function
 
         ''' <summary>Text of the column totals (the footer line).</summary>
-        Public Function GetFooterText() As String
+        Friend Function GetFooterText() As String
             Dim parts As New List(Of String)
             For Each c In Columns
                 For Each s In c.Summary
@@ -96,7 +131,5 @@ Namespace DevExpress.XtraGrid.Views.Grid
         Public Sub ShowFindPanel()
         End Sub
 
-        Public Sub ShowCustomization()
-        End Sub
     End Class
 End Namespace
