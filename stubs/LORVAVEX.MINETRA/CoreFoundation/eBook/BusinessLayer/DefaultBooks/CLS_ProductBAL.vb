@@ -1,0 +1,19 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_ProductBAL: the products of
+' the default book eProduct.
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
+    Public Class CLS_ProductBAL
+        Public Const BookName As String = "eProduct"
+        Public Property ConnectionString As String = ""
+
+        ''' <summary>The documents of eProduct matching the filter's given values.</summary>
+        Public Function FindBy(filter As CLS_ProductInfo, Optional transaction As Object = Nothing) As List(Of CLS_ProductInfo)
+            Return EntityBook.FindBy(BookName, filter, ConnectionString)
+        End Function
+
+        Public Function Save(info As CLS_ProductInfo) As Integer
+            Return EntityBook.Save(BookName, info, ConnectionString)
+        End Function
+    End Class
+End Namespace

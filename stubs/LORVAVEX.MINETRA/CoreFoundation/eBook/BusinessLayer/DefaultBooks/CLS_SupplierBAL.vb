@@ -1,0 +1,19 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_SupplierBAL: the suppliers of
+' the default book eSupplier.
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
+    Public Class CLS_SupplierBAL
+        Public Const BookName As String = "eSupplier"
+        Public Property ConnectionString As String = ""
+
+        ''' <summary>The documents of eSupplier matching the filter's given values.</summary>
+        Public Function FindBy(filter As CLS_SupplierInfo, Optional transaction As Object = Nothing) As List(Of CLS_SupplierInfo)
+            Return EntityBook.FindBy(BookName, filter, ConnectionString)
+        End Function
+
+        Public Function Save(info As CLS_SupplierInfo) As Integer
+            Return EntityBook.Save(BookName, info, ConnectionString)
+        End Function
+    End Class
+End Namespace

@@ -1,0 +1,24 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client: the clients of
+' the default book eClient.
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
+    Public Class Client
+        Public Const BookName As String = "eClient"
+        Public Property ConnectionString As String = ""
+
+        ''' <summary>The documents of eClient matching the filter's given values.</summary>
+        Public Function FindBy(filter As CLS_ClientInfo, Optional transaction As Object = Nothing) As List(Of CLS_ClientInfo)
+            Return EntityBook.FindBy(BookName, filter, ConnectionString)
+        End Function
+
+        ''' <summary>The client with this RFC (and id, when given); Nothing when there is none.</summary>
+        Public Function GetClient(rfc As String, Optional id As Integer = 0) As CLS_ClientInfo
+            Return FindBy(New CLS_ClientInfo With {.Rfc = rfc, .Id = id}).FirstOrDefault()
+        End Function
+
+        Public Function Save(info As CLS_ClientInfo) As Integer
+            Return EntityBook.Save(BookName, info, ConnectionString)
+        End Function
+    End Class
+End Namespace
