@@ -198,4 +198,11 @@ Namespace BusinessLayer
             MyBase.New("eAutoTransporteFederal", "Catálogo de autotransportes.")
         End Sub
     End Class
+    ''' <summary>Which integrator key each series of the module sends its vouchers with.</summary>
+    Public Class CLS_RelacionSerieIntegrador_BAL
+        Inherits CLS_CartaPorteLibro_BAL(Of CLS_RelacionSerieIntegrador_Info)
+        Public Sub New()
+            MyBase.New("CP_RelacionSerieIntegrador", "Relación de series con la clave de integrador.")
+        End Sub
+    End Class
 End Namespace

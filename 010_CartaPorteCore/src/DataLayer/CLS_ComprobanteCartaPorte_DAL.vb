@@ -14,7 +14,7 @@ Namespace DataLayer
     ''' Data access for carta porte invoices kept in monthly books. Books are listed in dbCONF_BLOQ
     ''' and their header tables in dbMAESTRA.
     ''' </summary>
-    Public Class CLS_ComprobanteCartaPorte_DAL
+    Partial Public Class CLS_ComprobanteCartaPorte_DAL
         Inherits CLS_BaseDataObject
 
         ''' <summary>

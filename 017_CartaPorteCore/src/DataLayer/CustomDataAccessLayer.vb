@@ -79,7 +79,7 @@ Namespace DataLayer
 
 
     ''' <summary>Data Access Layer para Operacion Carta Porte.</summary>
-    Public Class CLS_OperacionCartaPorte_DAL
+    Partial Public Class CLS_OperacionCartaPorte_DAL
 
         Public Property ConnectionString As String
 
