@@ -20,12 +20,19 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public ReadOnly Property OptionsPrint As Object = New OptionBag()
         Public ReadOnly Property OptionsMenu As Object = New OptionBag()
         Public ReadOnly Property OptionsNavigation As Object = New OptionBag()
-        Public ReadOnly Property OptionsLayout As Object = New OptionBag()
         Public ReadOnly Property OptionsDetail As Object = New OptionBag()
-        Public ReadOnly Property OptionsClipboard As Object = New OptionBag()
-        Public ReadOnly Property OptionsImageLoad As Object = New OptionBag()
+        Private _filter As String
+
+        ''' <summary>A filter over the rows; its [Field] = value form is also a DataView row filter.</summary>
         Public Property ActiveFilterString As String
-        Public Property ActiveFilterEnabled As Boolean = True
+            Get
+                Return _filter
+            End Get
+            Set(value As String)
+                _filter = value
+                If GridControl IsNot Nothing AndAlso GridControl.Binding.SupportsFiltering Then GridControl.Binding.Filter = If(String.IsNullOrEmpty(value), Nothing, value)
+            End Set
+        End Property
         Public Property FocusedColumn As GridColumn
 
         Public Event FocusedRowChanged As EventHandler(Of FocusedRowChangedEventArgs)
@@ -89,6 +96,10 @@ Namespace DevExpress.XtraGrid.Views.Base
             For Each c In Columns.Where(Function(x) x.Visible).OrderBy(Function(x) x.VisibleIndex)
                 g.Columns.Add(c.CreateGridColumn())
             Next
+            Dim sorted = Columns.Where(Function(c) c.SortOrder <> DevExpress.Data.ColumnSortOrder.None AndAlso Not c.IsUnbound).ToList()
+            If sorted.Count > 0 AndAlso GridControl.Binding.SupportsSorting Then
+                GridControl.Binding.Sort = String.Join(", ", sorted.Select(Function(c) c.FieldName & If(c.SortOrder = DevExpress.Data.ColumnSortOrder.Descending, " DESC", " ASC")))
+            End If
         End Sub
 
         Private Sub OnCellClick(e As DataGridViewCellEventArgs)
@@ -172,14 +183,6 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Public Function IsValidRowHandle(rowHandle As Integer) As Boolean
             Return rowHandle >= 0 AndAlso rowHandle < RowCount
-        End Function
-
-        Public Function IsDataRow(rowHandle As Integer) As Boolean
-            Return IsValidRowHandle(rowHandle)
-        End Function
-
-        Public Function IsNewItemRow(rowHandle As Integer) As Boolean
-            Return rowHandle = GridControl.NewItemRowHandle
         End Function
 
         Public Property FocusedRowHandle As Integer
@@ -299,10 +302,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             If IsValidRowHandle(rowHandle) Then Grid.Rows(rowHandle).Selected = True
         End Sub
 
-        Public Sub UnselectRow(rowHandle As Integer)
-            If IsValidRowHandle(rowHandle) Then Grid.Rows(rowHandle).Selected = False
-        End Sub
-
         Public Function IsRowSelected(rowHandle As Integer) As Boolean
             Return IsValidRowHandle(rowHandle) AndAlso Grid.Rows(rowHandle).Selected
         End Function
@@ -352,21 +351,9 @@ Namespace DevExpress.XtraGrid.Views.Base
             Grid?.Refresh()
         End Sub
 
-        Public Sub RefreshRow(rowHandle As Integer)
-            If IsValidRowHandle(rowHandle) Then Grid.InvalidateRow(rowHandle)
-        End Sub
-
         Public Function PostEditor() As Boolean
             Return Grid Is Nothing OrElse Grid.EndEdit()
         End Function
-
-        Public Sub CloseEditor()
-            PostEditor()
-        End Sub
-
-        Public Sub HideEditor()
-            Grid?.CancelEdit()
-        End Sub
 
         Public Sub ShowEditor()
             Grid?.BeginEdit(True)
@@ -377,16 +364,6 @@ Namespace DevExpress.XtraGrid.Views.Base
             GridControl?.Binding.EndEdit()
             Return True
         End Function
-
-        Public Sub ClearColumnsFilter()
-            ActiveFilterString = ""
-        End Sub
-
-        Public Sub ClearSorting()
-            For Each c In Columns
-                c.SortOrder = DevExpress.Data.ColumnSortOrder.None
-            Next
-        End Sub
 
         ' ---- export: the visible columns and rows as shown ----
         Friend Function Table() As (Header As String(), Rows As List(Of String()))
