@@ -28,7 +28,7 @@ Namespace BusinessLayer
     ''' saves and looks up comprobantes, cancels them through the configured PAC, and emails or
     ''' exports their files. The cancellation flag is shared by all instances.
     ''' </summary>
-    Public Class CLS_ComprobanteCartaPorte_BAL
+    Partial Public Class CLS_ComprobanteCartaPorte_BAL
 
 #Region "Declarations"
         ''' <summary>
