@@ -35,8 +35,8 @@ Public Class CLS_InterfaseFacturak_DAL
             ' With no invoice row, operation_bookid stays 0 and the method fails at the operation
             ' book lookup below.
             If dtFac IsNot Nothing AndAlso dtFac.Rows.Count > 0 Then
-                operation_bookid = dtFac(0)("OperationBookId")
-                operation_id = dtFac(0)("OperationId")
+                operation_bookid = dtFac.Rows(0)("OperationBookId")
+                operation_id = dtFac.Rows(0)("OperationId")
             End If
 
             Dim operation_bookname As String = bfac.GetHeaderTableName(operation_bookid)
@@ -158,7 +158,7 @@ Public Class CLS_InterfaseFacturak_DAL
             Dim operation_bookname As String = dtHeadOper.TableName
 
             If True Then
-                Dim UUID As String = dtHeadComp(0)("UUID").ToString.Trim()
+                Dim UUID As String = dtHeadComp.Rows(0)("UUID").ToString.Trim()
                 ' The invoice book is searched by UUID. A result greater than 0 means the invoice
                 ' already exists.
                 Dim invoice_id As Integer = GetInvoicIdFromFacturak(invoice_bookname, UUID, FacturakConnectionString)
@@ -187,19 +187,19 @@ Public Class CLS_InterfaseFacturak_DAL
 
                 ' The series is uppercased and trimmed before lookup. The RFCs below are passed to
                 ' the lookups untrimmed.
-                Dim idSerie As String = dtHeadComp(0)("FolioSeries").ToString.ToUpper.Trim()
+                Dim idSerie As String = dtHeadComp.Rows(0)("FolioSeries").ToString.ToUpper.Trim()
                 Dim serieid As Integer = GetSerieId(idSerie, FacturakConnectionString)
                 If serieid <= 0 Then
                     Throw New Exception(String.Format("No se encontró la serie: {0}.", idSerie))
                 End If
                 ' This variable holds the RFC and is used only in the error message.
-                Dim EmisorName As String = dtHeadComp(0)("EmisorRFC").ToString.ToUpper.Trim()
-                Dim sucursalid As Integer = GetSucursalId(dtHeadComp(0)("EmisorRFC").ToString, dtHeadComp(0)("EmisorName").ToString, FacturakConnectionString)
+                Dim EmisorName As String = dtHeadComp.Rows(0)("EmisorRFC").ToString.ToUpper.Trim()
+                Dim sucursalid As Integer = GetSucursalId(dtHeadComp.Rows(0)("EmisorRFC").ToString, dtHeadComp.Rows(0)("EmisorName").ToString, FacturakConnectionString)
                 If sucursalid <= 0 Then
                     Throw New Exception(String.Format("No se encontró la sucursal: {0}.", EmisorName))
                 End If
-                Dim ReceptorName As String = dtHeadComp(0)("ReceptorRFC").ToString.ToUpper.Trim()
-                Dim clientid As Integer = GetClientId(dtHeadComp(0)("ReceptorRFC").ToString, dtHeadComp(0)("ReceptorName").ToString, FacturakConnectionString)
+                Dim ReceptorName As String = dtHeadComp.Rows(0)("ReceptorRFC").ToString.ToUpper.Trim()
+                Dim clientid As Integer = GetClientId(dtHeadComp.Rows(0)("ReceptorRFC").ToString, dtHeadComp.Rows(0)("ReceptorName").ToString, FacturakConnectionString)
                 If clientid <= 0 Then
                     Throw New Exception(String.Format("No se encontró al cliente: {0}.", ReceptorName))
                 End If
@@ -220,8 +220,8 @@ Public Class CLS_InterfaseFacturak_DAL
                         paso = "Operación"
                         Dim next_folio_operation As Integer = GetNextFolio(operation_bookname, tr)
                         SetHeaderInternalValues(dtHeadOper, operation_bookid, next_folio_operation)
-                        dtHeadOper(0)("ComprobanteBookId") = invoice_bookid
-                        dtHeadOper(0)("IDCliente") = clientid
+                        dtHeadOper.Rows(0)("ComprobanteBookId") = invoice_bookid
+                        dtHeadOper.Rows(0)("IDCliente") = clientid
                         Dim d As Dictionary(Of String, String) = GetData(dtHeadOper.Rows(0))
                         assql_comprobante.AppendFormat("insert into {0} ({1}) values ({2});{3}", header_operation_bookname, d("Columns"), d("Values"), Environment.NewLine)
                         ' The identity is read in the same batch as the insert, so it is read
@@ -257,11 +257,11 @@ Public Class CLS_InterfaseFacturak_DAL
                         paso = "Comprobante"
                         Dim next_folio_invoice As Integer = GetNextFolio(invoice_bookname, tr)
                         SetHeaderInternalValues(dtHeadComp, invoice_bookid, next_folio_invoice)
-                        dtHeadComp(0)("OperationBookId") = operation_bookid
-                        dtHeadComp(0)("OperationId") = next_folio_operation
-                        dtHeadComp(0)("SerieId") = serieid
-                        dtHeadComp(0)("Sucursal") = sucursalid
-                        dtHeadComp(0)("IDCliente") = clientid
+                        dtHeadComp.Rows(0)("OperationBookId") = operation_bookid
+                        dtHeadComp.Rows(0)("OperationId") = next_folio_operation
+                        dtHeadComp.Rows(0)("SerieId") = serieid
+                        dtHeadComp.Rows(0)("Sucursal") = sucursalid
+                        dtHeadComp.Rows(0)("IDCliente") = clientid
                         Dim di2 As Dictionary(Of String, String) = GetData(dtHeadComp.Rows(0))
                         assql_comprobante.Clear()
                         assql_comprobante.AppendFormat("insert into {0} ({1}) values ({2});{3}", header_invoice_bookname, di2("Columns"), di2("Values"), Environment.NewLine)
