@@ -26,6 +26,9 @@ Partial Public Class Engine
     Private ReadOnly Cursors As New Dictionary(Of String, Cursor)(StringComparer.OrdinalIgnoreCase)
     Private NoCount, FmtOnly, NoBrowse As Boolean
     Private TranCount, FetchStatus As Integer
+    ' A transaction begun whose SQLite transaction waits for its first write: until then other sessions write, and reads see
+    ' what they committed, as under SQL Server's read committed.
+    Private Pending As Boolean
     Private RowCount As Long
     Private LastError As String = ""
     Private Outs As List(Of Outcome)
@@ -44,10 +47,11 @@ Partial Public Class Engine
             Throw New SqlFault("Cannot open database """ & name & """. It does not exist.", 4060, 11)
         End If
         Close()
-        Conn = New SqliteConnection("Data Source=" & f)
+        ' Mono.Data.Sqlite sets the journal mode at each open (Delete unless told), which would wait on any open transaction.
+        Conn = New SqliteConnection("Data Source=" & f & ";Journal Mode=WAL")
         Conn.Open()
         Db = name
-        Exec("PRAGMA busy_timeout = 15000; PRAGMA journal_mode = WAL;
+        Exec("PRAGMA busy_timeout = 15000;
               CREATE TABLE IF NOT EXISTS __procs (name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT);
               CREATE TEMP VIEW sysobjects AS
                 SELECT name, rowid AS id, CASE type WHEN 'view' THEN 'V' ELSE 'U' END AS xtype, CASE type WHEN 'view' THEN 'V' ELSE 'U' END AS type, 1 AS uid
@@ -69,15 +73,17 @@ Partial Public Class Engine
               CREATE TEMP VIEW ""INFORMATION_SCHEMA.COLUMNS"" AS SELECT " & Q(name) & " AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, table_name AS TABLE_NAME,
                 name AS COLUMN_NAME, column_id AS ORDINAL_POSITION, dflt AS COLUMN_DEFAULT, CASE WHEN nn THEN 'NO' ELSE 'YES' END AS IS_NULLABLE,
                 lower(CASE WHEN instr(type, '(') > 0 THEN substr(type, 1, instr(type, '(') - 1) ELSE type END) AS DATA_TYPE,
-                CASE WHEN instr(type, '(') > 0 THEN CAST(substr(type, instr(type, '(') + 1) AS INTEGER) END AS CHARACTER_MAXIMUM_LENGTH FROM ""sys.columns_"";
+                CASE WHEN instr(type, '(') > 0 THEN CAST(substr(type, instr(type, '(') + 1) AS INTEGER) END AS CHARACTER_MAXIMUM_LENGTH,
+                CASE WHEN type LIKE 'decimal%' OR type LIKE 'numeric%' THEN ifnull(CAST(substr(type, nullif(instr(type, '('), 0) + 1) AS INTEGER), 18) END AS NUMERIC_PRECISION,
+                CASE WHEN type LIKE 'decimal%' OR type LIKE 'numeric%' THEN ifnull(CAST(substr(type, nullif(instr(type, ','), 0) + 1) AS INTEGER), 0) END AS NUMERIC_SCALE FROM ""sys.columns_"";
               CREATE TEMP VIEW ""INFORMATION_SCHEMA.ROUTINES"" AS SELECT " & Q(name) & " AS ROUTINE_CATALOG, 'dbo' AS ROUTINE_SCHEMA, name AS ROUTINE_NAME,
                 'PROCEDURE' AS ROUTINE_TYPE FROM main.__procs;")
     End Sub
 
     ' A pooled connection handed out again: temp tables, variables, cursors, options and open work go.
     Public Sub Reset()
-        If TranCount > 0 Then Exec("ROLLBACK")
-        TranCount = 0 : NoCount = False : FmtOnly = False : NoBrowse = False
+        If TranCount > 0 AndAlso Not Pending Then Exec("ROLLBACK")
+        TranCount = 0 : Pending = False : NoCount = False : FmtOnly = False : NoBrowse = False
         Vars.Clear() : Cursors.Clear()
         For Each row In Query("SELECT name FROM temp.sqlite_master WHERE type = 'table'").Rows
             Exec("DROP TABLE temp." & Name(CStr(row(0))))
@@ -203,14 +209,14 @@ Partial Public Class Engine
             Case "RETURN"
                 Throw New ReturnSignal With {.Status = If(s.Toks.Count > 1, CInt(Eval(s.Toks.Skip(1).ToList())), 0)}
             Case "BEGINTRAN"
-                If TranCount = 0 Then Exec("BEGIN")
+                If TranCount = 0 Then Pending = True
                 TranCount += 1
             Case "COMMIT"
-                If TranCount = 1 Then Exec("COMMIT")
-                TranCount = Math.Max(0, TranCount - 1)
+                If TranCount = 1 AndAlso Not Pending Then Exec("COMMIT")
+                TranCount = Math.Max(0, TranCount - 1) : Pending = Pending AndAlso TranCount > 0
             Case "ROLLBACK"
-                If TranCount > 0 Then Exec("ROLLBACK")
-                TranCount = 0
+                If TranCount > 0 AndAlso Not Pending Then Exec("ROLLBACK")
+                TranCount = 0 : Pending = False
             Case "PRINT", "DEALLOCATE"
             Case "CLOSE" : Cursors.Remove(s.Toks(s.Toks.Count - 1).Text)
             Case "USE" : Open(s.Toks(1).Text)
@@ -383,7 +389,28 @@ Partial Public Class Engine
             Return
         End If
         If FmtOnly Then rs.Rows.Clear()
+        BitItems(body, rs)
         Result(rs)
+    End Sub
+
+    ' Select items cast or converted to BIT: SQLite gives them no declared type; SQL Server sends them as bit.
+    Private Shared Sub BitItems(body As List(Of Tok), rs As ResultSet)
+        Dim d = 0, e = body.Count, s = If(body.Count > 1 AndAlso body(1).Is_("DISTINCT"), 2, 1)
+        For i = 1 To body.Count - 1
+            If body(i).Is_("(") Then d += 1
+            If body(i).Is_(")") Then d -= 1
+            If d = 0 AndAlso body(i).Is_("FROM", "WHERE", "UNION", "ORDER", "GROUP") Then e = i : Exit For
+        Next
+        If s + 1 < e AndAlso body(s).Is_("TOP") Then s += If(body(s + 1).Is_("("), Matching(body, s + 1) - s + 1, 2)
+        Dim items = New List(Of Tok) From {New Tok("o"c, "(")}.Concat(body.Skip(s).Take(e - s)).Concat({New Tok("o"c, ")")}).ToList()
+        Dim n = 0
+        For Each r In Args(items, 0)
+            Dim it = items.GetRange(r.Item1, r.Item2 - r.Item1)
+            If it.Last().Is_("*") OrElse n >= rs.DeclTypes.Count Then Exit For
+            Dim c = If(it.Count > 3 AndAlso it(0).Is_("CAST", "CONVERT") AndAlso it(1).Is_("("), Matching(it, 1), -1), rest = it.Count - c - 1
+            If c > 0 AndAlso If(it(0).Is_("CAST"), it(c - 1), it(2)).Is_("BIT") AndAlso (rest = 0 OrElse (rest = 1 AndAlso it(c + 1).Kind <> "o"c) OrElse (rest = 2 AndAlso it(c + 1).Is_("AS"))) Then rs.DeclTypes(n) = "bit"
+            n += 1
+        Next
     End Sub
 
     ' UPDATE alias SET ... FROM table alias JOIN ... / DELETE alias FROM ...: SQLite takes these through rowid.
@@ -514,9 +541,10 @@ Partial Public Class Engine
                     c.ExecuteNonQuery()
                 End Using
             Case "TABLE"
-                If t(0).Is_("CREATE") Then Exec(CreateTable(t)) : Return
+                If t(0).Is_("CREATE") Then Exec(CreateTable(t)) : BitTriggers(t(t.FindIndex(Function(x) x.Is_("(")) - 1).Text) : Return
                 If t(0).Is_("DROP") Then Exec(Tr(t)) : Return
                 Dim verb = t.FindIndex(3, Function(x) x.Is_("ADD", "DROP", "ALTER"))
+                BitTriggers(t(verb - 1).Text, False)
                 Dim tableSql = Tr(t, 2, verb)
                 If t(verb).Is_("ADD") AndAlso Not t(verb + 1).Is_("CONSTRAINT", "PRIMARY", "UNIQUE", "FOREIGN", "CHECK") Then
                     Dim defs = New List(Of Tok) From {New Tok("o"c, "(")}.Concat(t.Skip(verb + 1)).Concat({New Tok("o"c, ")")}).ToList()
@@ -527,6 +555,7 @@ Partial Public Class Engine
                 ElseIf t(verb).Is_("DROP") AndAlso t(verb + 1).Is_("COLUMN") Then
                     Exec(Tr(t))
                 End If
+                BitTriggers(t(verb - 1).Text)
             Case "INDEX"
                 If t(0).Is_("DROP") Then Exec("DROP INDEX IF EXISTS " & Name(t(t.Count - 1).Text)) : Return
                 Dim d = t.Where(Function(x) Not x.Is_("CLUSTERED", "NONCLUSTERED")).ToList()
@@ -537,6 +566,18 @@ Partial Public Class Engine
             Case Else
                 Exec(Tr(t))
         End Select
+    End Sub
+
+    ' SQL Server stores the text 'True'/'False' given to a bit column as 1/0: triggers do it here after each insert and update.
+    Private Sub BitTriggers(table As String, Optional create As Boolean = True)
+        Dim bits = Query("SELECT name FROM pragma_table_info(" & Q(table) & ") WHERE type LIKE 'bit%'").Rows.Select(Function(r) Name(CStr(r(0)))).ToList()
+        For Each ev In {"INSERT", "UPDATE"}
+            Exec("DROP TRIGGER IF EXISTS " & Name(table & "__bit_" & ev))
+            If create AndAlso bits.Count > 0 Then
+                Exec("CREATE TRIGGER " & Name(table & "__bit_" & ev) & " AFTER " & ev & " ON " & Name(table) & " WHEN " & String.Join(" OR ", bits.Select(Function(c) "typeof(new." & c & ") = 'text'")) &
+                     " BEGIN UPDATE " & Name(table) & " SET " & String.Join(", ", bits.Select(Function(c) c & " = CASE upper(" & c & ") WHEN 'TRUE' THEN 1 WHEN 'FALSE' THEN 0 ELSE " & c & " END")) & " WHERE rowid = new.rowid; END")
+            End If
+        Next
     End Sub
 
     Private Shared Function ProcName(t As List(Of Tok)) As String
@@ -587,6 +628,9 @@ Partial Public Class Engine
     ' ---- SQLite ----
     Private Function Command(sql As String, extra As Dictionary(Of String, Object)) As SqliteCommand
         Dim c = Conn.CreateCommand()
+        If Pending AndAlso Not Regex.IsMatch(sql, "^\s*SELECT\b", RegexOptions.IgnoreCase) Then
+            Pending = False : c.CommandText = "BEGIN IMMEDIATE" : Wrap(c.CommandText, Function() c.ExecuteNonQuery())
+        End If
         c.CommandText = sql
         For Each m As Match In Regex.Matches(sql, "(?<![@\w])@\w+")
             If c.Parameters.Cast(Of SqliteParameter).Any(Function(x) x.ParameterName = m.Value) Then Continue For

@@ -236,7 +236,8 @@ Partial Public Class Engine
         If ty.StartsWith("DATETIME") OrElse ty = "SMALLDATETIME" Then Return "strftime('%Y-%m-%d %H:%M:%f', " & v & ")"
         If ty = "DATE" Then Return "date(" & v & ")"
         If Regex.IsMatch(ty, "CHAR|TEXT|SYSNAME") Then Return "CAST(" & v & " AS TEXT)"
-        If Regex.IsMatch(ty, "INT|BIT") Then Return "CAST(" & v & " AS INTEGER)"
+        If ty = "BIT" Then Return "(CASE upper(" & v & ") WHEN 'TRUE' THEN 1 WHEN 'FALSE' THEN 0 ELSE CAST(" & v & " AS INTEGER) <> 0 END)"
+        If ty.Contains("INT") Then Return "CAST(" & v & " AS INTEGER)"
         If Regex.IsMatch(ty, "FLOAT|REAL") Then Return "CAST(" & v & " AS REAL)"
         If Regex.IsMatch(ty, "DECIMAL|NUMERIC|MONEY") Then
             Dim m = Regex.Match(ty, ",(\d+)")

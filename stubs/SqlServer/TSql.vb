@@ -172,6 +172,7 @@ Public Module TSql
                     If k.Is_("INSERT", "UPDATE", "DELETE", "SELECT") AndAlso first = "WITH" AndAlso Not seenDml Then stops = False : seenDml = True
                     If k.Is_("EXEC", "EXECUTE") AndAlso first = "INSERT" Then stops = False
                     If k.Is_("DELETE", "UPDATE") AndAlso pu = "ON" Then stops = False
+                    If k.Is_("DROP", "ALTER") AndAlso first = "ALTER" AndAlso r.Count > 0 AndAlso r(0).Is_("TABLE") AndAlso Not r.Any(Function(x) x.Is_("ADD", "DROP", "ALTER")) Then stops = False
                     If k.Is_("IF") AndAlso pu <> "" AndAlso r.Count = 1 Then stops = False
                 End If
                 If stops AndAlso (r.Count > 0 OrElse first = "IF" OrElse first = "WHILE") Then Exit While
