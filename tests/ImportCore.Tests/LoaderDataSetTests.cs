@@ -87,7 +87,7 @@ namespace ImportCore.Tests
             Assert.Equal(1, ds.Tables["ComplementosPagosTotales"].Rows.Count);
         }
 
-        [Fact(Skip = "SQL Server stand-in returns CAST(1 AS BIT) as int, so ExistByUUID's (bool) cast fails; passes once it returns bit")]
+        [Fact]
         public void Load_StoredUUID_IsReplacedOnlyWhenOverwriting()
         {
             // Needs the SQL Server stand-in on 127.0.0.1,1433 (started by .ci/run).
