@@ -5,6 +5,7 @@ Imports DevExpress.XtraLayout.Utils
 Namespace DevExpress.XtraLayout
     Public Class BaseLayoutItem
         Inherits System.ComponentModel.Component
+        Implements System.ComponentModel.ISupportInitialize
 
         Private _visibility As LayoutVisibility = LayoutVisibility.Always
         Private _text As String = ""
@@ -94,10 +95,10 @@ Namespace DevExpress.XtraLayout
             If shown AndAlso TextVisible AndAlso _text <> "" Then captions.Add(Tuple.Create(_text, bounds))
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
         End Sub
 
-        Public Sub EndInit()
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
         End Sub
     End Class
 End Namespace

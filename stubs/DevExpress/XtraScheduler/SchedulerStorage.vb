@@ -3,6 +3,14 @@
 Namespace DevExpress.XtraScheduler
     Public Class SchedulerStorage
         Inherits System.ComponentModel.Component
+        Implements System.ComponentModel.ISupportInitialize
+
+        ' The designers bracket their settings with BeginInit/EndInit; nothing waits for them here.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
 
         Public Sub New(container As System.ComponentModel.IContainer)
             container?.Add(Me)
