@@ -307,8 +307,8 @@ Partial Public Class xFEC840111
 
                         Me.RepositoryItemPopupContainerEdit3.PopupControl = oPopupContainerControl
 
-                        AddHandler Me.CTRL_FactFija.Acept, AddressOf CTRL_FactFija_Acept
-                        AddHandler Me.CTRL_FactFija.Cancel, AddressOf CTRL_FactFija_Cancel
+                        AddHandler Me.CTRL_FactFija.Acept, AddressOf AceptChanges
+                        AddHandler Me.CTRL_FactFija.Cancel, AddressOf CancelChanges
 
                         ' This builds one text from the first detail row of each selected
                         ' template. The first description stands alone, and each later one is put

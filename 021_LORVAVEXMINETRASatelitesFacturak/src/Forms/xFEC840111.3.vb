@@ -292,8 +292,8 @@ Partial Public Class xFEC840111
                     PopContainerControl.Controls.Add(Me.CTRL_FactFija)
                     Me.RepositoryItemPopupContainerEdit3.PopupControl = PopContainerControl
 
-                    AddHandler Me.CTRL_FactFija.Acept, AddressOf CTRL_FactFija_Acept
-                    AddHandler Me.CTRL_FactFija.Cancel, AddressOf CTRL_FactFija_Cancel
+                    AddHandler Me.CTRL_FactFija.Acept, AddressOf AceptChanges
+                    AddHandler Me.CTRL_FactFija.Cancel, AddressOf CancelChanges
 
                     ' Each checked template adds the Descripcion of its first detail row. Lines
                     ' after the first are prefixed with "* ", so "A" and "B" give "A", a line

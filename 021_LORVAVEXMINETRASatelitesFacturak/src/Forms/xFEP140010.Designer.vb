@@ -30,7 +30,7 @@ Partial Class xFEP140010
         Me.GridColumnRazonSocial = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.GridColumnTotal = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.GridColumnFolio = New DevExpress.XtraGrid.Columns.GridColumn()
-        Me.SplashScreenManager1 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(Global.WaitForm1), True, True)
+        Me.SplashScreenManager1 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(WaitForm1), True, True)
         Me.Fecha = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.SerieGridColumn = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.UUIDGridColumn = New DevExpress.XtraGrid.Columns.GridColumn()
