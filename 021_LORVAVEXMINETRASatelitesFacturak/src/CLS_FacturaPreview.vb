@@ -9,7 +9,6 @@ Imports LORVAVEX.PROCNASA.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.DataAccessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 Imports DevExpress.XtraPrinting.Drawing
 
 ''' <summary>
