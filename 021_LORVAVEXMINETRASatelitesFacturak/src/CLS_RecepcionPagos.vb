@@ -25,7 +25,7 @@ Public Class CLS_RecepcionPagos
     Public Property ProgramMessageBarStaticItem As BarStaticItem
     ''' <summary>
     ''' Must be set before calling methods that show the wait form unconditionally. GenerarPago
-    ''' and GenerarPagoSOLBENO_copiaFrm skip it when OmitirSplash is True.
+    ''' and GenerarPagoGSM_copiaFrm skip it when OmitirSplash is True.
     ''' </summary>
     Public Property SplashScreenManager1 As SplashScreenManager
 
@@ -847,7 +847,7 @@ Public Class CLS_RecepcionPagos
     ''' idCxCProcesoDeContabilizacion: 0 uses the client account, and 2 uses CLS_ContabilizaBAL
     ''' accounts split by currency.
     ''' </summary>
-    Public Function GenerarPagoSOLBENO_copiaFrm(OperacionList As List(Of CLS_OperacionInfo), ByRef OperacionPago As CLS_OperacionInfo, Optional ByVal OmitirSplash As Boolean = False, Optional IDP As Integer = 0) As Boolean
+    Public Function GenerarPagoGSM_copiaFrm(OperacionList As List(Of CLS_OperacionInfo), ByRef OperacionPago As CLS_OperacionInfo, Optional ByVal OmitirSplash As Boolean = False, Optional IDP As Integer = 0) As Boolean
         Dim Flag As Boolean
 
         Try
@@ -1077,7 +1077,7 @@ Public Class CLS_RecepcionPagos
                 End If
             End Using
         Catch ex As Exception
-            MessageBox.Show(String.Format("GenerarPagoSOLBENO_copiaFrm: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            MessageBox.Show(String.Format("GenerarPagoGSM_copiaFrm: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Return Flag
     End Function

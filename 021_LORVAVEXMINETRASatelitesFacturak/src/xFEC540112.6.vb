@@ -106,7 +106,7 @@ Partial Public Class xFEC540112
 
                 ' lPolizaInfo starts as Nothing and is read after generation to report the entry
                 ' and the receipt.
-                If Not lOperacionesList Is Nothing AndAlso lOperacionesList.Count > 0 AndAlso lRecepcion.GenerarPagoSOLBENO_copiaFrm(lOperacionesList, lPolizaInfo, False, 0) Then
+                If Not lOperacionesList Is Nothing AndAlso lOperacionesList.Count > 0 AndAlso lRecepcion.GenerarPagoGSM_copiaFrm(lOperacionesList, lPolizaInfo, False, 0) Then
                     ' The flag is reopened before PerformClick, so a search handler that checks it
                     ' can refresh the list.
                     bEnableEvents = True
