@@ -488,7 +488,7 @@ Public Class CLS_Execute
 
     End Sub
     Public Sub PerfomFacturacionFija1()
-        Using _frm As New Forms.xFEC810010
+        Using _frm As New xFEC810010
             _frm.ShowDialog()
         End Using
 
@@ -499,7 +499,7 @@ Public Class CLS_Execute
             If Not VerificaVersion3() Then
 
             End If
-            Dim _frm = New Forms.xFEC560010
+            Dim _frm = New xFEC560010
             If Parent IsNot Nothing Then
                 _frm.MdiParent = Parent
                 _frm.Show()
