@@ -9,7 +9,7 @@ Public Class AddendaSelectionTests
         Return CType(form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), T)
     End Function
 
-    <Fact(Skip:="The DevExpress stand-in PanelControl is not ISupportInitialize yet; the screen's InitializeComponent casts it (passes once it is)")>
+    <Fact>
     Public Sub OkReturnsTheChosenAddenda()
         Dim soriana As New CLS_AddendaInfo With {.Addenda = "Soriana"}
         Dim heb As New CLS_AddendaInfo With {.Addenda = "HEB"}

@@ -18,10 +18,10 @@ Namespace LORVAVEX.MINETRA.WinForms
         Public Property DescripcionFormulario As String = ""
         Public Property UrlDocumentation As String = ""
 
-        Friend WithEvents RibbonControl As DevExpress.XtraBars.Ribbon.RibbonControl
-        Friend WithEvents ClientPanel As DevExpress.XtraEditors.PanelControl
-        Friend WithEvents GeneralSmallImageCollection As DevExpress.Utils.ImageCollection
-        Friend WithEvents RepositoryItemProgressBar1 As DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
+        Protected Friend WithEvents RibbonControl As DevExpress.XtraBars.Ribbon.RibbonControl
+        Protected Friend WithEvents ClientPanel As DevExpress.XtraEditors.PanelControl
+        Protected Friend WithEvents GeneralSmallImageCollection As DevExpress.Utils.ImageCollection
+        Protected Friend WithEvents RepositoryItemProgressBar1 As DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
         Public WithEvents StatusMinetraXtraStatusBar As MinetraXtraStatusBar
         Public WithEvents FormNameBarStaticItem As BarStaticItem
         Public WithEvents ProgramMessageBarStaticItem As BarStaticItem
