@@ -23,7 +23,7 @@ Namespace Forms
         ''' Returns True for a Nothing row, an unknown Periodicidad, or date fields that are DBNull
         ''' or not dates. A rejection shows a message and stops at the first failing check.
         ''' </summary>
-        Public Function ValidateDocument(Row As Data.DataRow) As Boolean
+        Public Function ValidateDocument(Row As DataRow) As Boolean
             If Not IsNothing(Row) Then
                 'Definimos "tmpFecha"
                 Select Case Row("Periodicidad").ToString
