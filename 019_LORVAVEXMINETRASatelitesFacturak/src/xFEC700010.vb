@@ -40,6 +40,26 @@ Public Class xFEC700010
     End Sub
 
 #Region "Metodos Privados"
+
+    Private Sub xFEC700010_Load(sender As Object, e As EventArgs)
+        SetDataGridViewStyle()
+        m_size = Me.Size
+        m_LorvavexInterfaseBAL = New CLS_InterfaseBAL()
+        m_SoldeniaInterfaseBAL = New CLS_SoldeniaInterfaseBAL()
+        m_GenericSQLInterfaseBAL = New CLS_InterfaseGenericSQLBAL()
+        ' The configured interface type picks the processor that the worker thread runs.
+        Select Case gSystemConfig.InterfaseType
+            Case CLS_ConfiguracionInfo.eInterfaseType.GenericSQL
+                m_ThreadFacturak = New Thread(AddressOf m_GenericSQLInterfaseBAL.ProcessFacturas)
+            Case CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa
+                m_ThreadFacturak = New Thread(AddressOf m_GenericSQLInterfaseBAL.ProcessFacturasMultiEmpresa)
+            Case CLS_ConfiguracionInfo.eInterfaseType.Soldenia
+                m_ThreadFacturak = New Thread(AddressOf m_SoldeniaInterfaseBAL.ProcessFacturas)
+            Case Else
+                m_ThreadFacturak = New Thread(AddressOf m_LorvavexInterfaseBAL.ProcessFacturas)
+        End Select
+        m_ThreadFacturak.IsBackground = True
+    End Sub
     Private Sub xFEC700010_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Button2 makes "No" the default, so pressing Enter keeps the window and the worker
         ' running.

@@ -27,6 +27,14 @@ Public Class xFEC800010
 
 #Region "Eventos"
 
+    Private Sub xFEC800010_Load(sender As Object, e As EventArgs)
+        SetDataGridViewStyle()
+        m_size = Me.Size
+        m_SoldeniaInterfaseBAL = New CLS_SoldeniaInterfaseBAL()
+        m_ThreadFacturak = New System.Threading.Thread(AddressOf m_SoldeniaInterfaseBAL.ProcessFacturas)
+        m_ThreadFacturak.IsBackground = True
+    End Sub
+
     Private Sub xFEC800010_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         Select Case MessageBox.Show("¿Desea salir de la Interfase @Facturak?",

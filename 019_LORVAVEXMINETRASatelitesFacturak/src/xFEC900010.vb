@@ -27,6 +27,30 @@ Public Class xFEC900010
 
 #Region " Eventos "
 
+    Private Sub xFEC900010_Load(sender As Object, e As EventArgs)
+        SetUnhandlerExceptionEvents()
+        SetDataGridViewStyle()
+        m_size = Me.Size
+        m_LorvavexInterfaseBAL = New CLS_InterfaseBAL()
+        m_SoldeniaInterfaseBAL = New CLS_SoldeniaInterfaseBAL()
+        m_GenericSQLInterfaseBAL = New CLS_InterfaseGenericSQLBAL()
+        m_InterfazSendAddendaBAL = New CLS_InterfazSendAddendaBAL()
+        ' The configured interface type picks the processor that the worker thread runs.
+        Select Case gSystemConfig.InterfaseType
+            Case CLS_ConfiguracionInfo.eInterfaseType.GenericSQL
+                m_ThreadFacturak = New Thread(AddressOf m_GenericSQLInterfaseBAL.ProcessFacturas)
+            Case CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa
+                m_ThreadFacturak = New Thread(AddressOf m_GenericSQLInterfaseBAL.ProcessFacturasMultiEmpresa)
+            Case CLS_ConfiguracionInfo.eInterfaseType.Soldenia
+                m_ThreadFacturak = New Thread(AddressOf m_SoldeniaInterfaseBAL.ProcessFacturas)
+            Case CLS_ConfiguracionInfo.eInterfaseType.SendAddenda
+                m_ThreadFacturak = New Thread(AddressOf m_InterfazSendAddendaBAL.ProcessFacturas)
+            Case Else
+                m_ThreadFacturak = New Thread(AddressOf m_LorvavexInterfaseBAL.ProcessFacturas)
+        End Select
+        m_ThreadFacturak.IsBackground = True
+    End Sub
+
     Private Sub xFEC900010_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         ' The single-copy check and the title update run only on the first activation;
         ' ValidOpenForm stays True afterwards.

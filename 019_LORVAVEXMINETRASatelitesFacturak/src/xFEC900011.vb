@@ -31,6 +31,29 @@ Public Class xFEC900011
         AddHandler Me.Load, AddressOf xFEC900011_Load
     End Sub
 
+    Private Sub xFEC900011_Load(sender As Object, e As EventArgs)
+        SetDataGridViewStyle()
+        m_size = Me.Size
+        m_LorvavexInterfaseBAL = New CLS_InterfaseBAL()
+        m_SoldeniaInterfaseBAL = New CLS_SoldeniaInterfaseBAL()
+        m_GenericSQLInterfaseBAL = New CLS_InterfaseGenericSQLBAL()
+        m_InterfazSendAddendaBAL = New CLS_InterfazSendAddendaBAL()
+        ' The configured interface type picks the processor that the worker thread runs.
+        Select Case gSystemConfig.InterfaseType
+            Case CLS_ConfiguracionInfo.eInterfaseType.GenericSQL
+                m_ThreadFacturak = New Thread(AddressOf m_GenericSQLInterfaseBAL.ProcessFacturas)
+            Case CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa
+                m_ThreadFacturak = New Thread(AddressOf m_GenericSQLInterfaseBAL.ProcessFacturasMultiEmpresa)
+            Case CLS_ConfiguracionInfo.eInterfaseType.Soldenia
+                m_ThreadFacturak = New Thread(AddressOf m_SoldeniaInterfaseBAL.ProcessFacturas)
+            Case CLS_ConfiguracionInfo.eInterfaseType.SendAddenda
+                m_ThreadFacturak = New Thread(AddressOf m_InterfazSendAddendaBAL.ProcessFacturas)
+            Case Else
+                m_ThreadFacturak = New Thread(AddressOf m_LorvavexInterfaseBAL.ProcessFacturas)
+        End Select
+        m_ThreadFacturak.IsBackground = True
+    End Sub
+
     Private Sub xFEC900011_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' No is the default button, so pressing Enter keeps the interface running.
         If MessageBox.Show("¿Desea salir de la Interfase @Facturak?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then

@@ -16,6 +16,14 @@ Public Class xFEP130010
     End Sub
 
 #Region "Event Handlers"
+
+    Private Sub xFEP130010_Load(sender As Object, e As EventArgs)
+        SetDataGridViewStyle()
+        m_size = Me.Size
+        m_LorvavexInterfaseBAL = New CLS_InterfaseBAL()
+        m_ThreadFacturak = New Thread(AddressOf m_LorvavexInterfaseBAL.ProcessFacturas)
+        m_ThreadFacturak.IsBackground = True
+    End Sub
     '<--Cierra el formulario y mata todos los procesos.-->
     'Debe hacer clic en Si, Para cerrar el formulario o cancelar para .
     Private Sub xFEP130010_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing

@@ -22,7 +22,7 @@ Partial Friend Class MyApplication
         Try
 
             If [GLOBAL].CONFIG Is Nothing OrElse [GLOBAL].CONFIG.SystemConnectionString.Trim = "" Then
-                [GLOBAL].CONFIG = New BusinessLayer.CLS_Config99("Lorvavex")
+                [GLOBAL].CONFIG = New PROCNASA.BusinessLayer.CLS_Config99("Lorvavex")
                 With [GLOBAL].CONFIG
                     .Read()
                     .CONN_STRING_SIST = .EstuderConnectionString
