@@ -30,6 +30,9 @@ Public Class xFEC800010
     Private Sub xFEC800010_Load(sender As Object, e As EventArgs)
         SetDataGridViewStyle()
         m_size = Me.Size
+        stapForm.Caption = Me.Name
+        txtEntrada.Text = gSystemConfig.InputDirectory
+        txtSalida.Text = gSystemConfig.OutputDirectory
         m_SoldeniaInterfaseBAL = New CLS_SoldeniaInterfaseBAL()
         m_ThreadFacturak = New System.Threading.Thread(AddressOf m_SoldeniaInterfaseBAL.ProcessFacturas)
         m_ThreadFacturak.IsBackground = True

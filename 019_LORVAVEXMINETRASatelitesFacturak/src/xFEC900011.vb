@@ -34,6 +34,12 @@ Public Class xFEC900011
     Private Sub xFEC900011_Load(sender As Object, e As EventArgs)
         SetDataGridViewStyle()
         m_size = Me.Size
+        stapForm.Caption = Me.Name
+        stapProyect.Caption = LORVAVEX.PROCNASA.GLOBAL.CONFIG.ProjectCode
+        stapInterfase.Caption = gSystemConfig.InterfaseType.ToString()
+        txtEntrada.Text = gSystemConfig.InputDirectory
+        txtSalida.Text = gSystemConfig.OutputDirectory
+        tmrTime.Start()
         m_LorvavexInterfaseBAL = New CLS_InterfaseBAL()
         m_SoldeniaInterfaseBAL = New CLS_SoldeniaInterfaseBAL()
         m_GenericSQLInterfaseBAL = New CLS_InterfaseGenericSQLBAL()
