@@ -97,7 +97,7 @@ End Class
  System.Diagnostics.DebuggerStepThroughAttribute(), _
  System.Runtime.Serialization.CollectionDataContractAttribute(Name:="ListaCertificados", [Namespace]:="http://Ecodex.WS.Model/2011/CFDI", ItemName:="CertificadoCargado")> _
 Public Class ListaCertificados
-    Inherits System.Collections.Generic.List(Of Clientes.CertificadoCargado)
+    Inherits System.Collections.Generic.List(Of CertificadoCargado)
 
 End Class
 ''' <summary>

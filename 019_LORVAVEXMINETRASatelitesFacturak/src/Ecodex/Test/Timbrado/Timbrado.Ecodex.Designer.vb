@@ -512,7 +512,7 @@ Namespace Ecodex.Test.Timbrado
     End Class
 End Namespace
 
-Namespace Ecodex.Test.Timbrado
+Namespace Ecodex.Timbrado
     
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.Runtime.Serialization", "4.0.0.0"),  _
