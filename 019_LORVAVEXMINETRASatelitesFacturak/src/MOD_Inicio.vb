@@ -4,12 +4,11 @@
 Friend Module MOD_Inicio
 
     ''' <summary>
-    ''' Loads the interface configuration (folders, printers, mail and interface type) and the
-    ''' general Facturak configuration that the interface processors read.
+    ''' Loads the interface configuration (folders, printers, mail and interface type) that the
+    ''' interface processors read from gSystemConfig.
     ''' </summary>
     Friend Sub SetInitialParamters()
         gSystemConfig = New CLS_ConfiguracionBAL().LoadConfiguracionInterfase()
-        gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
     End Sub
 
 End Module
