@@ -1,0 +1,47 @@
+Imports System.Data.SqlClient
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
+Imports LORVAVEX.PROCNASA
+
+''' <summary>
+''' The local-taxes complement of an imported CFDI (as CLS_IoXMLBAL saves it for Zalrevik): the header saved first,
+''' its withheld and transferred taxes linked to the header's id, and a re-import clearing the old header.
+''' </summary>
+Public Class ImpuestosLocalesTests
+    <Fact>
+    Public Sub SavesTheHeaderAndLinksItsTaxesThenDeleteOldClearsIt()
+        Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
+        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
+        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        Dim cs As String = server & name
+        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "test"}
+
+        Dim impuestos As New CLS_ImpuestosLocalesBAL With {.TypeModule = CLS_ImpuestosLocalesBAL.TypeSystem.Zalrevik}
+        Dim retenciones As New CLS_RetencionesLocalesBAL With {.TypeModule = CLS_RetencionesLocalesBAL.TypeSystem.Zalrevik}
+        Dim traslados As New CLS_TrasladosLocalesBAL With {.TypeModule = CLS_TrasladosLocalesBAL.TypeSystem.Zalrevik}
+        For Each s In {impuestos.GetBookStructure("Facturak"), retenciones.GetBookStructure("Facturak"), traslados.GetBookStructure("Facturak")}
+            Call New CLS_Book(cs).CreateBook(s)
+        Next
+
+        Dim id As Integer = impuestos.Save(New CLS_ImpuestosLocalesInfo With {.IdComprobante = 41, .Version = "1.0", .TotaldeRetenciones = "15.00", .TotaldeTraslados = "8.00"}, cs)
+        Assert.True(id > 0)
+        retenciones.Save(New CLS_RetencionesLocalesInfo With {.IdComprobante = 41, .IdImpuestoLocal = id, .ImpLocRetenido = "ISN", .TasadeRetencion = "3", .Importe = "15.00"}, cs)
+        traslados.Save(New CLS_TrasladosLocalesInfo With {.IdComprobante = 41, .IdImpuestoLocal = id, .ImpLocTrasladado = "ISH", .TasadeTraslado = "2", .Importe = "8.00"}, cs)
+
+        Dim rows = Function(book As String) DataAccess.SqlHelper.ExecuteDatatable("select * from " &
+            New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.GetHeaderTableName(book) & " where NUM_DOC > 0", cs)
+        Dim header = rows(CLS_ImpuestosLocalesBAL.BookName)
+        Assert.Equal(1, header.Rows.Count)
+        Assert.Equal("15.00", header.Rows(0)("TotaldeRetenciones").ToString())
+        Assert.Equal(id, CInt(rows(CLS_RetencionesLocalesBAL.BookName).Rows(0)("IdImpuestoLocal")))
+        Assert.Equal("ISH", rows(CLS_TrasladosLocalesBAL.BookName).Rows(0)("ImpLocTrasladado").ToString())
+
+        impuestos.DeleteOld(41)
+        Assert.Equal(0, rows(CLS_ImpuestosLocalesBAL.BookName).Rows.Count)
+    End Sub
+End Class
