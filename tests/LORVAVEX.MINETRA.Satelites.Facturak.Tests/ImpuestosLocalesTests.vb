@@ -37,7 +37,7 @@ Public Class ImpuestosLocalesTests
             New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.GetHeaderTableName(book) & " where NUM_DOC > 0", cs)
         Dim header = rows(CLS_ImpuestosLocalesBAL.BookName)
         Assert.Equal(1, header.Rows.Count)
-        Assert.Equal("15.00", header.Rows(0)("TotaldeRetenciones").ToString())
+        Assert.Equal(15D, CDec(header.Rows(0)("TotaldeRetenciones")))
         Assert.Equal(id, CInt(rows(CLS_RetencionesLocalesBAL.BookName).Rows(0)("IdImpuestoLocal")))
         Assert.Equal("ISH", rows(CLS_TrasladosLocalesBAL.BookName).Rows(0)("ImpLocTrasladado").ToString())
 
