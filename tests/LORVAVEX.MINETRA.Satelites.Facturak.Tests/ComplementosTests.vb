@@ -5,22 +5,28 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports LORVAVEX.PROCNASA
 
 ''' <summary>
-''' The local-taxes complement of an imported CFDI (as CLS_IoXMLBAL saves it for Zalrevik): the header saved first,
-''' its withheld and transferred taxes linked to the header's id, and a re-import clearing the old header.
+''' The complements of an operation, each in its book, against the SQL Server stand-in (a database per test).
 ''' </summary>
-Public Class ImpuestosLocalesTests
-    <Fact>
-    Public Sub SavesTheHeaderAndLinksItsTaxesThenDeleteOldClearsIt()
+Public Class ComplementosTests
+    Private Shared Function NewDatabase() As String
         Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
         Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
         Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
             cn.Open()
             cmd.ExecuteNonQuery()
         End Using
-        Dim cs As String = server & name
-        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name}
         [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "test"}
+        Return server & name
+    End Function
 
+    ''' <summary>
+    ''' Local taxes of an imported CFDI (as CLS_IoXMLBAL saves them for Zalrevik): the header saved first, its withheld
+    ''' and transferred taxes linked to the header's id, and a re-import clearing the old header.
+    ''' </summary>
+    <Fact>
+    Public Sub SavesTheHeaderAndLinksItsTaxesThenDeleteOldClearsIt()
+        Dim cs As String = NewDatabase()
         Dim impuestos As New CLS_ImpuestosLocalesBAL With {.TypeModule = CLS_ImpuestosLocalesBAL.TypeSystem.Zalrevik}
         Dim retenciones As New CLS_RetencionesLocalesBAL With {.TypeModule = CLS_RetencionesLocalesBAL.TypeSystem.Zalrevik}
         Dim traslados As New CLS_TrasladosLocalesBAL With {.TypeModule = CLS_TrasladosLocalesBAL.TypeSystem.Zalrevik}
@@ -43,5 +49,21 @@ Public Class ImpuestosLocalesTests
 
         impuestos.DeleteOld(41)
         Assert.Equal(0, rows(CLS_ImpuestosLocalesBAL.BookName).Rows.Count)
+    End Sub
+
+    ''' <summary>The used-vehicle complement: saved for an operation and found again by that operation only.</summary>
+    <Fact>
+    Public Sub VehiculoUsadoIsFoundByItsOperation()
+        Dim cs As String = NewDatabase()
+        Dim bal As New CLS_VehiculosUsadosBAL
+        Call New CLS_Book(cs).CreateBook(bal.GetBookStructure("Facturak"))
+        Dim dao As New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Complementos.CLS_VehiculosUsadosDAO With {.ConnectionString = cs}
+        dao.Insert(New CLS_VehiculoUsadoInfo With {.OperacionBookId = 5, .OperacionId = 9, .Marca = "Nissan", .NIV = "3N1AB7AP5KY000001", .MontoAdquisicion = 120000D})
+
+        Dim found = bal.GetComplementoByOperationId(5, 9)
+        Assert.Equal("Nissan", found.Marca)
+        Assert.Equal("3N1AB7AP5KY000001", found.NIV)
+        Assert.Equal(120000D, found.MontoAdquisicion)
+        Assert.Null(bal.GetComplementoByOperationId(5, 10))
     End Sub
 End Class
