@@ -7,7 +7,7 @@ Imports Ionic.Zip
 Imports System.Data.SqlClient
 Imports System.Management
 Imports System.Runtime.InteropServices
-Imports CLS_SatelliteInstaller.CLS_Processes
+Imports LORVAVEX.MINETRA.WinForms.Chk_Net.Classes.CLS_SatelliteInstaller.CLS_Processes
 Imports Microsoft.Win32
 Namespace Classes.Helpers
     ''' <summary>
