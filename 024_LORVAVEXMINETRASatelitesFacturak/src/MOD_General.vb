@@ -35,6 +35,8 @@ Module MOD_General
     ''' </summary>
     Private namedPipeClientStream As NamedPipeClientStream
     Private Const Server As String = "ConnectionServer"
+    ' The lib's MOD_General holds the same name, which this module hides here.
+    Public gGeneralConfig As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 
     Public Sub PerformMenuCompaniaClick(ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs)
         Try
@@ -287,6 +289,135 @@ Module MOD_General
             End With
         Else
             DocRelacion.ShowDialog()
+        End If
+    End Sub
+
+    Public Sub SetInitialParamters()
+        gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+    End Sub
+
+    ' Carries out the option given on the command line (user pass option [parameters...]) with no
+    ' main window; the program ends after it. The keys are those of ParametrosFacturak.xml.
+    Public Sub CheckAndPerformAppParams(ByVal e As ApplicationServices.StartupEventArgs)
+        Dim Param As String = My.Application.AppParams.Trim
+        Dim Opt As Specialized.StringCollection = My.Application.OptionParameters
+        Dim Exist As Boolean = False
+        GetParametrosFacturak(Param, Exist)
+        e.Cancel = True
+        If Not Exist Then
+            MessageBox.Show(String.Format("La opción especificada [{0}] no existe", Param), "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            PerformParamFacturak(Param)
+            Return
+        End If
+        My.Application.ExistParam = True
+        Select Case Param
+            Case "AA" : PerformMenuCompaniaClick(e)
+            Case "AB" : PerformMenuTipoOperacionClick(e)
+            Case "AC" : PerformMenuSucursalesClick(e)
+            Case "AD" : PerformMenuCertificadoClick(Nothing, e)
+            Case "AE" : PerformMenuSeriesClick(Nothing, e)
+            Case "AE3" : PerformMenuFoliosClick(Nothing, e)
+            Case "AF" : PerformMenuCorreoTemplateClick(Nothing, e)
+            Case "AG" : PerformMenuFormatoImpresionClick(Nothing)
+            Case "AH" : PerformMenuAddendasCfgClick(Nothing)
+            Case "AAJ" : PerformReglasDeImpresionClick(Nothing)
+            Case "AAK" : PerformMenuGeneralConfigClick(Nothing)
+            Case "ALM" : PerformMenuAlmacenClick(e)
+            Case "DOCREL" : PerformMenuDocRelacionClick(Nothing, e)
+            Case "SAT" : PerformValidaContraSATClick(e)
+            Case "BB" : PerformMenuProductosClick()
+            Case "CCA" : PerformMenuPendientesPorEnviarClick(Nothing)
+            Case "CCB" : PerformMenuComprobantesEmitidosClick(Nothing)
+            Case "CCC" : PerformMenuComprobantesCanceladosClick(Nothing)
+            Case "CCACD" : PerfomFacturacionFija()
+            Case "CCD" : PerformMenuArchicoSatClick(Nothing)
+            Case "DC" : ExecuteFacturakChk()
+            Case "CHKAUTO" : ChkAuto()
+            Case "DIJ" : perfromMailTemplateRulers()
+            Case "XFER130010" : PerformMenuRestriccionesClick(Nothing)
+            Case "XFEC8400" : PerformPrefacturasFijas(Nothing)
+            Case "DH" : PerformDownloadCertificates()
+            Case "LISTANEGRA" : UpdateListaNegra()
+            Case "LISTANEGRAIND" : UpdateListaNegraIndividual()
+            Case "NOTIFYCFD" : PerformNotifyPendingCFD()
+            Case "PROVEEDORES" : PerformSuppliersImport(Opt)
+            Case "RECIBIDOSIMP" : PerformSendReceivedReports(Opt, DataLayer.CLS_ReceivedComprobanteDAO.TipoReporteRecibidos.Importados)
+            Case "RECIBIDOSERR" : PerformSendReceivedReports(Opt, DataLayer.CLS_ReceivedComprobanteDAO.TipoReporteRecibidos.Errores)
+            Case "VERPAGO" : VisualizarPago(Opt(0), Opt(1))
+            Case "VERXMLPAGO" : VisualizarXMLPagos(Opt(0), Opt(1))
+            Case "EXPXMLPAGO" : ExportarXMLPagos(Opt(0), Opt(1))
+            Case "EXPPDFPAGO" : ExportarPDFPagos(Opt(0), Opt(1))
+            Case "ENVPAGO" : EnviarPago(Opt(0), Opt(1), If(Opt.Count > 2, Opt(2), ""))
+            Case "SUPPAGO" : SuprimirPago(Opt(0), Opt(1))
+            Case "CANPAGO" : CancelarPago(Opt(0), Opt(1))
+            Case "GUARTADA" : Import2Guartada(Opt(0), Opt(1), If(Opt.Count > 2, Opt(2), ""))
+            Case "VERPAGO2" : VisualizarPago2(Opt(0), Opt(1))
+            Case "VERXMLPAGO2" : VisualizarXMLPagos2(Opt(0), Opt(1))
+            Case "EXPPDFPAGO2" : ExportarPDFPagos2(Opt(0), Opt(1))
+            Case "EXPXMLPAGO2" : ExportarXMLPagos2(Opt(0), Opt(1))
+            Case "SUPPAGO2" : SuprimirPago2(Opt(0), Opt(1))
+            Case "ENVPAGO2" : EnviarPago2(Opt(0), Opt(1))
+            Case "CANPAGO2" : CancelarPago2(Opt(0), Opt(1))
+            Case "SATPAGO2" : ValidarEstatusPagoSAT(Opt(0), Opt(1))
+            Case "GUARTADA2" : Import2Guartada2(Opt(0), Opt(1))
+            Case "PAGARFACTURA" : PerformPagarFactura(Opt(0), Opt(1))
+            Case "EMITIDOFOLIO" : PerformMenu_ComprobantesEmitidosByFolioNumberClick(CInt(Opt(0)), Opt(1))
+            Case "NOTACOMP" : InsertaNotaComoComprobante(CInt(Opt(0)))
+        End Select
+    End Sub
+
+    Public Sub PerformMenuPendientesEmitirClick(ByVal Parent As Form, Optional ByVal ViewOperation As String = "", Optional ByVal ViewSeries As String = "", Optional ByVal Pedido As Integer = 0)
+        If ValidaCertificado(Now) AndAlso ValidaSeries() Then
+            Dim Form As New eFacturasWinForms.xFEC500110
+            If Pedido <> 0 Then Form.Pedido = Pedido
+            Form.ViewOperation = ViewOperation
+            Form.ViewSeries = ViewSeries
+            If Parent IsNot Nothing Then
+                Form.MdiParent = Parent
+                Form.Show()
+            Else
+                Form.ShowDialog()
+            End If
+        End If
+    End Sub
+
+    Public Sub PerformMenuComprobantesEmitidosClick(ByVal Parent As Form, Optional ByVal ViewSeries As String = "")
+        If ValidaSeries() Then
+            Dim Form As New eFacturasWinForms.xFEC540011
+            Form.ViewSeries = ViewSeries
+            If Parent IsNot Nothing Then
+                Form.MdiParent = Parent
+                Form.Show()
+            Else
+                Form.ShowDialog()
+            End If
+        End If
+    End Sub
+
+    ' CFDI 3.3 and 4.0 keep series in xFEC240012 and folios in xFEC260010; older versions both in xFEC240011.
+    Public Sub PerformMenuSeriesClick(ByVal Parent As Form, ByVal e As ApplicationServices.StartupEventArgs)
+        PerformSeriesForm(If(IsCFDI33o40(), CType(New eFacturasWinForms.xFEC240012, Form), New eFacturasWinForms.xFEC240011), Parent, e)
+    End Sub
+
+    Public Sub PerformMenuFoliosClick(ByVal Parent As Form, ByVal e As ApplicationServices.StartupEventArgs)
+        PerformSeriesForm(If(IsCFDI33o40(), CType(New eFacturasWinForms.xFEC260010, Form), New eFacturasWinForms.xFEC240011), Parent, e)
+    End Sub
+
+    Private Function IsCFDI33o40() As Boolean
+        SetInitialParamters()
+        Return gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_33 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_40
+    End Function
+
+    Private Sub PerformSeriesForm(ByVal Form As Object, ByVal Parent As Form, ByVal e As ApplicationServices.StartupEventArgs)
+        If e IsNot Nothing Then
+            Dim URLDoc As String = LORVAVEX.PROCNASA.BusinessLayer.CLS_ExecutableArguments.ArgumentRequest(e.CommandLine, "URLDOC")
+            If Not String.IsNullOrEmpty(URLDoc) Then Form.UrlDocumentation = URLDoc
+        End If
+        If Parent IsNot Nothing Then
+            Form.MdiParent = Parent
+            Form.Show()
+        Else
+            Form.ShowDialog()
         End If
     End Sub
 
@@ -1309,7 +1440,7 @@ Module MOD_General
     ''' <param name="Parent"></param>
     ''' <remarks></remarks>
     Public Sub PerformMenuProcesoFacturasRecibidas(ByVal Parent As Form)
-        Dim frm As New eFacturasWinForms.xFEC720010()
+        Dim frm As New xFEC720010()
         If Parent IsNot Nothing Then
             With frm
                 .MdiParent = Parent
@@ -2562,7 +2693,7 @@ Module MOD_General
     End Function
 
     Public Sub PerfomReconsPref()
-        Using Frm As New Facturak.eFacturasWinForms.xFEP140010()
+        Using Frm As New xFEP140010()
             Frm.ShowDialog()
         End Using
     End Sub
@@ -2663,7 +2794,7 @@ Module MOD_General
     Public Sub PerformParamFacturak(ByVal Param As String)
         Try
 
-            Using frm As New Facturak.eFacturasWinForms.xFEC790010()
+            Using frm As New xFEC790010()
                 ' Exist is discarded here; the form receives the full parameter table.
                 Dim dt As DataTable = GetParametrosFacturak(Param, False)
                 frm.SetDataSource(dt)
