@@ -421,6 +421,15 @@ Module MOD_General
         End If
     End Sub
 
+    ' The screens' grid layouts, kept as the screens dll keeps them (one file a form name).
+    Public Function SaveDevexpressLayout(ByVal ParentForm As Form, ByVal gv As DevExpress.XtraGrid.Views.Grid.GridView) As Boolean
+        Return eFacturasWinForms.ModGlobal.SaveDevexpressLayout(ParentForm, gv)
+    End Function
+
+    Public Function RestoreDevexpressLayout(ByVal ParentForm As Form, ByVal gv As DevExpress.XtraGrid.Views.Grid.GridView) As Boolean
+        Return eFacturasWinForms.ModGlobal.RestoreDevexpressLayout(ParentForm, gv)
+    End Function
+
     Public Sub PerformListadoSeries(ByVal Parent As Form)
 
         Dim FrmListadoSeries As New eFacturasWinForms.xFEC240310

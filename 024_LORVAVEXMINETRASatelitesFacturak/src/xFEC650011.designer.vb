@@ -256,7 +256,7 @@ Partial Class xFEC650011
         Me.Controls.Add(Me.barDockControlBottom)
         Me.Controls.Add(Me.barDockControlTop)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
-        Me.Name = "xFEC650010"
+        Me.Name = "xFEC650011"
         Me.Text = "Facturak - Importacion archivos Excel [Cliente Demo]"
         CType(Me.LargeImage, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.BarManager1, System.ComponentModel.ISupportInitialize).EndInit()

@@ -223,7 +223,7 @@ Partial Class xFEC750013
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(782, 579)
-        Me.Name = "xFEC640013"
+        Me.Name = "xFEC750013"
         Me.Text = "Importacion de facturas"
         CType(Me.RibbonControl, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.ClientPanel, System.ComponentModel.ISupportInitialize).EndInit()
