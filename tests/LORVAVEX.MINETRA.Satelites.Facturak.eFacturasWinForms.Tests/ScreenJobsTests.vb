@@ -1,3 +1,4 @@
+Imports System.Data
 Imports System.Reflection
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
@@ -32,5 +33,33 @@ Public Class ScreenJobsTests
             hide.Checked = True
             Assert.Equal("*"c, pwd.Properties.PasswordChar)
         End Using
+    End Sub
+    ' xFEC1070010 / xFEC1090010 (a payment's taxes and withholdings): Guardar writes the edits into the book row.
+    <Fact>
+    Public Sub PaymentTaxEditors_SaveWriteTheRow()
+        Dim taxes As New DataTable()
+        taxes.Columns.Add("TotalImpuestosRetenidos", GetType(Decimal))
+        taxes.Columns.Add("TotalImpuestosTrasladados", GetType(Decimal))
+        Dim row = taxes.NewRow()
+        Using screen As New xFEC1070010 With {.EditingRow = row}
+            screen.Show()
+            Control(Of SpinEdit)(screen, "TrasladadosSpinEdit").EditValue = 16D
+            Control(Of SimpleButton)(screen, "SaveSimpleButton").PerformClick()
+            Assert.Equal(DialogResult.OK, screen.DialogResult)
+        End Using
+        Assert.Equal(16D, row("TotalImpuestosTrasladados"))
+        Assert.Equal(0D, row("TotalImpuestosRetenidos"))
+
+        Dim withholdings As New DataTable()
+        withholdings.Columns.Add("Impuesto")
+        withholdings.Columns.Add("Importe", GetType(Decimal))
+        row = withholdings.Rows.Add("001", 10D)
+        Using screen As New xFEC1090010 With {.EditingRow = row}
+            screen.Show()
+            Assert.Equal("001", Control(Of TextEdit)(screen, "ImpuestoTextEdit").Text)
+            Control(Of SpinEdit)(screen, "ImporteSpinEdit").EditValue = 12.5D
+            Control(Of SimpleButton)(screen, "SaveSimpleButton").PerformClick()
+        End Using
+        Assert.Equal(12.5D, row("Importe"))
     End Sub
 End Class
