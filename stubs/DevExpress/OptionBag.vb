@@ -5,6 +5,7 @@ Imports System.Dynamic
 Namespace DevExpress
     Friend Class OptionBag
         Inherits DynamicObject
+        Implements System.ComponentModel.ISupportInitialize
         Private ReadOnly Values As New Dictionary(Of String, Object)(StringComparer.OrdinalIgnoreCase)
 
         ''' <summary>The value held under a name (Nothing when never set).</summary>
@@ -37,5 +38,11 @@ Namespace DevExpress
             result = If(args.Length = 0, GetOrAdd(binder.Name), Nothing)
             Return True
         End Function
+
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
     End Class
 End Namespace

@@ -13,11 +13,33 @@ Namespace DevExpress.Utils
             container.Add(Me)
         End Sub
 
-        Public ReadOnly Property Images As ImageList.ImageCollection
+        Public ReadOnly Property Images As ImageItems
             Get
-                Return List.Images
+                Return New ImageItems(List)
             End Get
         End Property
+
+        ' The images; the designer names keys for images a blank resource lacks, which then stand as blank images.
+        Public Class ImageItems
+            Private ReadOnly L As ImageList
+
+            Friend Sub New(list As ImageList)
+                L = list
+            End Sub
+
+            Default Public ReadOnly Property Item(index As Integer) As Image
+                Get
+                    Return L.Images(index)
+                End Get
+            End Property
+
+            Public Sub SetKeyName(index As Integer, name As String)
+                While L.Images.Count <= index
+                    L.Images.Add(New Bitmap(L.ImageSize.Width, L.ImageSize.Height))
+                End While
+                L.Images.SetKeyName(index, name)
+            End Sub
+        End Class
 
         Public Property ImageSize As Size
             Get

@@ -2,6 +2,7 @@
 Namespace DevExpress.XtraBars
     Public Class PopupMenu
         Inherits System.ComponentModel.Component
+        Implements System.ComponentModel.ISupportInitialize
 
         Public ReadOnly Property LinksPersistInfo As New LinksInfo()
         Public ReadOnly Property ItemLinks As New BarItemLinkCollection()
@@ -37,5 +38,10 @@ Namespace DevExpress.XtraBars
             menu.Show(screenPoint)
         End Sub
 
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
     End Class
 End Namespace

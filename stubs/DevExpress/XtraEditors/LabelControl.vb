@@ -16,6 +16,7 @@ Namespace DevExpress.XtraEditors
         Public Property LineVisible As Boolean
         Public Property ImageAlignToText As ImageAlignToText
         Public Property StyleController As Object
+        Public Shadows Property BorderStyle As Controls.BorderStyles
         Public Property ToolTip As String
         Public Property ToolTipIconType As DevExpress.Utils.ToolTipIconType
         Public Event HyperlinkClick As EventHandler(Of DevExpress.Utils.HyperlinkClickEventArgs)
