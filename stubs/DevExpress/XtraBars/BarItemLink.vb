@@ -4,6 +4,7 @@ Namespace DevExpress.XtraBars
         Public ReadOnly Property Item As BarItem
         Public Property BeginGroup As Boolean
         Public Property UserCaption As String
+        Public Property KeyTip As String
         Public Property Visible As Boolean = True
 
         Public Sub New(item As BarItem, Optional beginGroup As Boolean = False)

@@ -11,6 +11,12 @@ Namespace DevExpress.XtraBars
             Return l
         End Function
 
+        Public Overloads Function Add(item As BarItem, keyTip As String) As BarItemLink
+            Dim l = Add(item)
+            l.KeyTip = keyTip
+            Return l
+        End Function
+
         Public Sub AddRange(items As BarItem())
             For Each i In items
                 Add(i)

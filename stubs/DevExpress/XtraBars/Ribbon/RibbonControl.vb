@@ -1,11 +1,12 @@
 ' Stand-in for DevExpress.XtraBars.Ribbon.RibbonControl: a tab per visible page, each a tool strip of its groups' items
-' (large items with the image above the caption); item clicks raise ItemClick.
+' (large items with the image above the caption), the page header's items in a strip above; item clicks raise ItemClick.
 Namespace DevExpress.XtraBars.Ribbon
     Public Class RibbonControl
         Inherits Control
         Implements System.ComponentModel.ISupportInitialize
 
         Private ReadOnly Tabs As New TabControl With {.Dock = DockStyle.Fill}
+        Private ReadOnly Header As New ToolStrip With {.Dock = DockStyle.Top, .GripStyle = ToolStripGripStyle.Hidden}
         Private _initializing As Boolean
         Public ReadOnly Property Pages As New RibbonPageCollection()
         Public ReadOnly Property Items As New BarItems(Me)
@@ -33,6 +34,7 @@ Namespace DevExpress.XtraBars.Ribbon
             Dock = DockStyle.Top
             Height = 120
             Controls.Add(Tabs)
+            Controls.Add(Header)
             AddHandler Pages.Changed, Sub() Rebuild()
             AddHandler Tabs.SelectedIndexChanged, Sub() RaiseEvent SelectedPageChanged(Me, EventArgs.Empty)
         End Sub
@@ -74,6 +76,12 @@ Namespace DevExpress.XtraBars.Ribbon
                 Tabs.TabPages.Add(tab)
             Next
             If selected IsNot Nothing Then SelectedPage = selected
+            Header.Items.Clear()
+            For Each l In PageHeaderItemLinks
+                If l.Item.Manager Is Nothing Then l.Item.Manager = Me
+            Next
+            Header.Items.AddRange(PageHeaderItemLinks.CreateStripItems(False).ToArray())
+            Header.Visible = Header.Items.Count > 0
         End Sub
 
         Protected Overrides Sub OnHandleCreated(e As EventArgs)
