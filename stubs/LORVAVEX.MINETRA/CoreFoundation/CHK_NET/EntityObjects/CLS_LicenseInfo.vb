@@ -5,5 +5,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects
         Public Property Id As Integer
         Public Property ClientId As Integer
         Public Property LicenseKey As String = ""
+        Public Property MaximumProjects As Integer
+        Public Property MaximumUsers As Integer
+        Public Property ExpirationDate As Date
     End Class
 End Namespace
