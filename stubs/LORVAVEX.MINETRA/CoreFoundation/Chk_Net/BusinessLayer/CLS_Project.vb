@@ -127,6 +127,27 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
             Return c IsNot Nothing AndAlso Not String.IsNullOrEmpty(c.SystemConnectionString)
         End Function
 
+        ''' <summary>True when the server answers for each of the three databases.</summary>
+        Public Function BackupCanBeDone(server As String, user As String, password As String, ebookDb As String, passDb As String, estuderDb As String) As Boolean
+            Return {ebookDb, passDb, estuderDb}.All(Function(d) SqlHelper.VerifyDatabaseConnection(SqlHelper.BuildSQLConnectionString(server, user, password, d)))
+        End Function
+
+        Public Sub BackupProject(server As String, user As String, password As String, ebookDb As String, passDb As String, estuderDb As String)
+            BackupProject(New CLS_Config99("Lorvavex") With {.SystemConnectionString = SqlHelper.BuildSQLConnectionString(server, user, password, ebookDb),
+                .PassConnectionString = SqlHelper.BuildSQLConnectionString(server, user, password, passDb), .EstuderConnectionString = SqlHelper.BuildSQLConnectionString(server, user, password, estuderDb)})
+        End Sub
+
+        ''' <summary>Keeps the licence's projects in Projects.xml beside the program.</summary>
+        Public Sub SerializeProjects(projects As List(Of CLS_ProjectInfo))
+            Using w As New IO.StreamWriter(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Projects.xml"))
+                Call New Xml.Serialization.XmlSerializer(GetType(List(Of CLS_ProjectInfo))).Serialize(w, projects)
+            End Using
+        End Sub
+
+        Public Function CreateDbMinetraDatabase(project As CLS_ProjectInfo) As Boolean
+            Return CreateDatabase(project.MinetraServer, project.MinetraUser, project.MinetraPassword, project.MinetraDatabase)
+        End Function
+
         ''' <summary>Backs up the project's three databases into the server's default backup folder.</summary>
         Public Sub BackupProject(config As CLS_Config99)
             For Each conn In {config.SystemConnectionString, config.PassConnectionString, config.EstuderConnectionString}

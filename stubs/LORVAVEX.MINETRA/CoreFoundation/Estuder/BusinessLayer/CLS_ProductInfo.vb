@@ -2,8 +2,11 @@
 ' version stored in the Estuder database (table PRODUCT_INFO).
 Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
     Public Class CLS_ProductInfo
-        Private Shared Function Cs() As String
+        Public Property ConnectionString As String
+
+        Private Function Cs() As String
             Dim c = LORVAVEX.PROCNASA.GLOBAL.CONFIG
+            If Not String.IsNullOrEmpty(ConnectionString) Then Return ConnectionString
             Return If(c Is Nothing, "", c.EstuderConnectionString)
         End Function
 
