@@ -19,6 +19,17 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
             Return TableOf(bookId, "TAB_DET")
         End Function
 
+        ''' <summary>The header table of the book, looked up on the transaction's connection (plainly when it is Nothing).</summary>
+        Public Function GetHeaderTableName(bookName As String, transaction As LORVAVEX.PROCNASA.DataAccess.CLS_SqlCommandWithTransaction) As String
+            If transaction Is Nothing Then Return GetHeaderTableName(bookName)
+            Using cmd As New System.Data.SqlClient.SqlCommand("select m.TAB_ENC from dbCONF_BLOQ b inner join dbMAESTRA m on (b.CVE_BLOQ = m.CVE_BLOQ) where b.DES_BLOQ = @p0",
+                                                               transaction.Connection, transaction.Transaction)
+                cmd.Parameters.AddWithValue("@p0", bookName)
+                Dim o = cmd.ExecuteScalar()
+                Return If(o Is Nothing OrElse IsDBNull(o), "", CStr(o))
+            End Using
+        End Function
+
         Private Function TableOf(book As Object, column As String) As String
             EnsureCatalog(ConnectionString)
             Dim where = If(TypeOf book Is String, "b.DES_BLOQ = @p0", "b.CVE_BLOQ = @p0")
