@@ -27,5 +27,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects
         Public Property ProjectKey As String = ""
         Public Property IsActive As Boolean
         Public Property CreationDate As Date
+        Public Property ClientId As Integer
+        Public Property IdSerial As Integer
+        Public Property Consecutivo As Integer
     End Class
 End Namespace

@@ -20,9 +20,18 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
         End Function
 
         Public Function GetProductos() As List(Of CLS_ProductoSatelliteInfo)
-            Return Run("select " & Fields & " from dbPRODUCTOS_SATELITE order by NAME").Rows.Cast(Of DataRow).Select(Function(r) New CLS_ProductoSatelliteInfo With {
+            Return GetProductosTable().Rows.Cast(Of DataRow).Select(Function(r) New CLS_ProductoSatelliteInfo With {
                 .Name = r(0).ToString(), .Description = r(1).ToString(), .ExeFile = r(2).ToString(), .Icon = r(3).ToString(), .URL = r(4).ToString(), .Version = r(5).ToString()}).ToList()
         End Function
+
+        Public Function GetProductosTable() As DataTable
+            Return Run("select " & Fields & " from dbPRODUCTOS_SATELITE order by NAME")
+        End Function
+
+        ''' <summary>Sets the version of the product of that name.</summary>
+        Public Sub SaveVersionByName(p As CLS_ProductoSatelliteInfo)
+            Run("update dbPRODUCTOS_SATELITE set VERSION = @p1 where NAME = @p0", p.Name, p.Version)
+        End Sub
 
         ''' <summary>Updates the product of that name, or adds it.</summary>
         Public Sub SaveByName(p As CLS_ProductoSatelliteInfo)
