@@ -150,9 +150,9 @@ Namespace Classes
                 ' The second result set of sp_spaceused holds "reserved" as text such as "2048
                 ' KB", and \d+ keeps the leading number in KB. @updateusage refreshes the counts
                 ' first.
-                Dim databaseMinetra As Double = Convert.ToDouble(Regex.Match(SqlHelper.GetDataSetFromStoredProcedure("sp_spaceused", hash, CONFIG.SystemConnectionString, 90).Tables(1)(0)("reserved"), "\d+").Value)
-                Dim databaseEstuder As Double = Convert.ToDouble(Regex.Match(SqlHelper.GetDataSetFromStoredProcedure("sp_spaceused", hash, CONFIG.EstuderConnectionString, 90).Tables(1)(0)("reserved").ToString, "\d+").Value)
-                Dim databasePass As Double = Convert.ToDouble(Regex.Match(SqlHelper.GetDataSetFromStoredProcedure("sp_spaceused", hash, CONFIG.PassConnectionString, 90).Tables(1)(0)("reserved").ToString, "\d+").Value)
+                Dim databaseMinetra As Double = Convert.ToDouble(Regex.Match(SqlHelper.GetDataSetFromStoredProcedure("sp_spaceused", hash, CONFIG.SystemConnectionString, 90).Tables(1).Rows(0)("reserved"), "\d+").Value)
+                Dim databaseEstuder As Double = Convert.ToDouble(Regex.Match(SqlHelper.GetDataSetFromStoredProcedure("sp_spaceused", hash, CONFIG.EstuderConnectionString, 90).Tables(1).Rows(0)("reserved").ToString, "\d+").Value)
+                Dim databasePass As Double = Convert.ToDouble(Regex.Match(SqlHelper.GetDataSetFromStoredProcedure("sp_spaceused", hash, CONFIG.PassConnectionString, 90).Tables(1).Rows(0)("reserved").ToString, "\d+").Value)
                 ' KB to MB, for example (2048 + 1024 + 1024) / 1024 = 4.00.
                 Dim sizeDB As Double = Math.Round((databaseMinetra + databaseEstuder + databasePass) / 1024, 2)
                 Return sizeDB

@@ -112,18 +112,18 @@ Public Class UpdateProductsXtraUserControl
                 For indexRowProduct = 0 To dtProducts.Rows.Count - 1
                     ' A DBNull expiry cannot convert to Date, so it ends the whole load through
                     ' the ERROR step.
-                    Dim expirationDate As Date = dtProducts(indexRowProduct)(Me.ProductExpirationGridColumn.FieldName)
+                    Dim expirationDate As Date = dtProducts.Rows(indexRowProduct)(Me.ProductExpirationGridColumn.FieldName)
                     ' Licence state per product: 3 if already expired, 2 if it expires within 90
                     ' days, 1 otherwise. For example, an expiry 30 days ahead gives 2, 120 days
                     ' ahead gives 1, and yesterday gives 3.
                     If expirationDate < DateTime.Now.AddDays(90) Then
                         If expirationDate < DateTime.Now Then
-                            dtProducts(indexRowProduct)(Me.ProductStatusLicenseGridColumn.FieldName) = 3
+                            dtProducts.Rows(indexRowProduct)(Me.ProductStatusLicenseGridColumn.FieldName) = 3
                         Else
-                            dtProducts(indexRowProduct)(Me.ProductStatusLicenseGridColumn.FieldName) = 2
+                            dtProducts.Rows(indexRowProduct)(Me.ProductStatusLicenseGridColumn.FieldName) = 2
                         End If
                     Else
-                        dtProducts(indexRowProduct)(Me.ProductStatusLicenseGridColumn.FieldName) = 1
+                        dtProducts.Rows(indexRowProduct)(Me.ProductStatusLicenseGridColumn.FieldName) = 1
                     End If
                 Next
             End If

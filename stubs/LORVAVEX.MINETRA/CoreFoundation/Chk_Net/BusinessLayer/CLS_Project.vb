@@ -144,6 +144,39 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
             End Using
         End Sub
 
+        ''' <summary>The licence's projects kept in Projects.xml, one column a property.</summary>
+        Public Function GetProjectsTable(serialKey As String) As DataTable
+            Dim t As New DataTable("Projects")
+            Dim props = GetType(CLS_ProjectInfo).GetProperties()
+            For Each pr In props : t.Columns.Add(pr.Name, pr.PropertyType) : Next
+            Dim f = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Projects.xml")
+            If Not IO.File.Exists(f) Then Return t
+            Using r As New IO.StreamReader(f)
+                For Each p In CType(New Xml.Serialization.XmlSerializer(GetType(List(Of CLS_ProjectInfo))).Deserialize(r), List(Of CLS_ProjectInfo)).Where(Function(x) x.LicenseSerial = serialKey)
+                    t.Rows.Add(props.Select(Function(pr) pr.GetValue(p)).ToArray())
+                Next
+            End Using
+            Return t
+        End Function
+
+        Public Function GetEntityObject(row As DataRow) As CLS_ProjectInfo
+            Dim p As New CLS_ProjectInfo
+            For Each pr In GetType(CLS_ProjectInfo).GetProperties()
+                If row.Table.Columns.Contains(pr.Name) AndAlso row(pr.Name) IsNot DBNull.Value Then pr.SetValue(p, row(pr.Name))
+            Next
+            Return p
+        End Function
+
+        ''' <summary>The project that the configuration (Lorvavex.sys) holds, when it is the one asked for.</summary>
+        Public Function GetProjectFromSys(projectId As Integer) As CLS_ProjectInfo
+            Dim c As New CLS_Config99("Lorvavex")
+            c.Read()
+            If c.ProjectCode <> CStr(projectId) Then Return Nothing
+            Return New CLS_ProjectInfo With {.Id = projectId, .Name = c.ProjectName, .LicenseSerial = c.LicenseSerial, .EbookServer = c.Server, .EbookUser = c.Username, .EbookPassword = c.Password,
+                .EbookDatabase = c.DbSystem, .PasswordServer = c.Server, .PasswordUser = c.Username, .PasswordPassword = c.Password, .PasswordDatabase = c.DbPass,
+                .EstuderServer = c.Server, .EstuderUser = c.Username, .EstuderPassword = c.Password, .EstuderDatabase = c.DbEstuder}
+        End Function
+
         Public Function CreateDbMinetraDatabase(project As CLS_ProjectInfo) As Boolean
             Return CreateDatabase(project.MinetraServer, project.MinetraUser, project.MinetraPassword, project.MinetraDatabase)
         End Function
