@@ -119,5 +119,54 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Friend Shared Function Reserved(name As String) As Boolean
             Return {"CVE_ENC", "CVE_DET", "NUM_DOC", "CVE_BLOQ", "USUARIO", "FECHA", "RENGLON"}.Contains(name, StringComparer.OrdinalIgnoreCase)
         End Function
+
+        Public Function GetBookName(bookId As Integer) As String
+            Dim b = GetBook(bookId)
+            Return If(b Is Nothing, "", b.Name)
+        End Function
+
+        ''' <summary>Registers the book (a new id when its Id is 0) under its template, with its header and detail table names; returns its id.</summary>
+        Public Function Save(info As CLS_BookInfo) As Integer
+            EnsureCatalog(ConnectionString)
+            If info.Id <= 0 Then info.Id = NextId("dbCONF_BLOQ", "CVE_BLOQ", ConnectionString)
+            info.HeaderTableName = "dbENC" & info.Id
+            info.DetailTableName = "dbDET" & info.Id
+            Exec("delete from dbCONF_BLOQ where CVE_BLOQ = @p0", ConnectionString, info.Id)
+            Exec("delete from dbMAESTRA where CVE_BLOQ = @p0", ConnectionString, info.Id)
+            Exec("insert into dbCONF_BLOQ (CVE_BLOQ, DES_BLOQ, DESCRIPCION, ESTATUS, FOL_INI, FOL_ACT, CVE_DOC, ENSAMBLADO, USUARIO) values (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8)",
+                 ConnectionString, info.Id, info.Name, info.Description, If(info.Status = CLS_BookInfo.eStatus.Inactive, "I", If(info.Status = CLS_BookInfo.eStatus.Draft, "D", "A")),
+                 info.InitialFolio, Math.Max(info.ActualFolio, info.InitialFolio), info.TemplateId, info.ModuleName, info.LastUser)
+            Exec("insert into dbMAESTRA (CVE_BLOQ, TAB_ENC, TAB_DET) values (@p0, @p1, @p2)", ConnectionString, info.Id, info.HeaderTableName, info.DetailTableName)
+            Return info.Id
+        End Function
+
+        ''' <summary>Creates the book's header and detail tables with its template's fields; returns the number of tables created.</summary>
+        Public Function CreateNormalBookTables(info As CLS_BookInfo) As Integer
+            Dim tpl As New CLS_Template
+            tpl.Load(info.TemplateId, ConnectionString)
+            Return CreateTables(GetBook(info.Id), tpl.Fields)
+        End Function
+
+        ''' <summary>Creates the book's header and detail tables with only the columns every book has.</summary>
+        Public Function CreateBookTablesOnlyFixedFields(bookId As Integer) As Boolean
+            Dim b = GetBook(bookId)
+            If b Is Nothing Then Return False
+            CreateTables(b, New List(Of CLS_Template_Fields))
+            Return True
+        End Function
+
+        Private Function CreateTables(b As CLS_BookInfo, fields As List(Of CLS_Template_Fields)) As Integer
+            Dim cols = Function(detail As Boolean) String.Concat(fields.Where(Function(f) (f.SectionType = "D"c) = detail AndAlso Not Reserved(f.FieldName)).GroupBy(Function(f) f.FieldName.ToUpperInvariant()).Select(Function(g) String.Format(", [{0}] {1} null", g.First().FieldName, g.First().SqlType())))
+            Dim n = 0
+            If Not TableExists(b.HeaderTableName, ConnectionString) Then
+                Exec(String.Format("create table {0} (CVE_ENC int identity(1,1) not null primary key, NUM_DOC int null, CVE_BLOQ int null, USUARIO nvarchar(100) null, FECHA datetime null{1})", b.HeaderTableName, cols(False)), ConnectionString)
+                n += 1
+            End If
+            If Not TableExists(b.DetailTableName, ConnectionString) Then
+                Exec(String.Format("create table {0} (CVE_DET int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null{1})", b.DetailTableName, cols(True)), ConnectionString)
+                n += 1
+            End If
+            Return n
+        End Function
     End Class
 End Namespace

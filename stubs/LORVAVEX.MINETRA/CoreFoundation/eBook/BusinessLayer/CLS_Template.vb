@@ -71,5 +71,15 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Function GetLastLetter() As String
             Return Fields.Select(Function(f) f.Letter).Where(Function(l) Not String.IsNullOrEmpty(l)).DefaultIfEmpty("").Max()
         End Function
+
+        Public Property PnlHeight As Integer
+        Public Property TemplateType As EntityObjects.CLS_TemplateInfo.eType
+
+        ''' <summary>Stores the template (with its fields when new) and returns its id.</summary>
+        Public Function Save() As Integer
+            If Id <= 0 Then Return Insert(ConnectionString)
+            Exec("update dbCONF_DOC set DESC_DOC = @p0, VERSION = @p1, PLANTILLAPADRE = @p2 where CVE_DOC = @p3", ConnectionString, Description, Version, ParentTemplate, Id)
+            Return Id
+        End Function
     End Class
 End Namespace

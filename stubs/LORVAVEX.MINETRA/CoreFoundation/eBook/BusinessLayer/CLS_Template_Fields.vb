@@ -27,6 +27,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Property isPassword As Boolean
         Public Property Validation As String = ""
         Public Property MultiLine As Boolean
+        ''' <summary>The help (TAB_EST) of the book this field links to.</summary>
+        Public Property LinkToBook As Integer
+        Public Property SpecialFunction As String = ""
+        ''' <summary>The fields handed to SpecialFunction, separated by ";".</summary>
+        Public Property FunctionInParameters As String = ""
 
         ''' <summary>The SQL Server column type of this field.</summary>
         Public Function SqlType() As String

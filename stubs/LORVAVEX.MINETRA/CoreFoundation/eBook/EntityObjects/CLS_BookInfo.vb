@@ -5,6 +5,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
             Draft
             Active
             Inactive
+            ENABLED = Active
+            Inicializado = Active
+            ConValores = Active
         End Enum
 
         Public Property Id As Integer
@@ -20,5 +23,6 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
         Public Property IsForModule As Boolean
         Public Property ModuleName As String = ""
         Public Property IsInternalBook As Boolean
+        Public Property isMonthlyBook As Boolean
     End Class
 End Namespace
