@@ -84,6 +84,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
                     Return If(Date.TryParse(CStr(v), d), CObj(d), DBNull.Value)
                 Case ModEnums.FieldType.Numero, ModEnums.FieldType.SiNo
                     If TypeOf v Is Boolean Then Return If(CBool(v), 1, 0)
+                    Dim b As Boolean
+                    If f.FieldType = ModEnums.FieldType.SiNo AndAlso Boolean.TryParse(CStr(v), b) Then Return If(b, 1, 0)
                     Return If(IsNumeric(v), CObj(CDbl(v)), DBNull.Value)
                 Case Else
                     Return v
