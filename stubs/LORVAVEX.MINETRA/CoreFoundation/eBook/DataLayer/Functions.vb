@@ -1,20 +1,20 @@
-' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions (writes rows into books).
+' Stands in for the maker's framework module LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions (writes rows into books).
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
-    Public Class Functions
-        Public Shared Function GetHeaderTableName(book As Object, Optional connectionString As String = "") As String
+    Public Module Functions
+        Public Function GetHeaderTableName(book As Object, Optional connectionString As String = "") As String
             Dim m As New CLS_MAESTRA With {.ConnectionString = connectionString}
             Return If(TypeOf book Is String, m.GetHeaderTableName(CStr(book)), m.GetHeaderTableName(CInt(book)))
         End Function
 
-        Public Shared Function GetDetailTableName(book As Object, Optional connectionString As String = "") As String
+        Public Function GetDetailTableName(book As Object, Optional connectionString As String = "") As String
             Dim m As New CLS_MAESTRA With {.ConnectionString = connectionString}
             Return If(TypeOf book Is String, m.GetDetailTableName(CStr(book)), m.GetDetailTableName(CInt(book)))
         End Function
 
-        Private Shared Function BookOf(book As Object, connectionString As String) As EntityObjects.CLS_BookInfo
+        Private Function BookOf(book As Object, connectionString As String) As EntityObjects.CLS_BookInfo
             Dim b As New CLS_Book(connectionString)
             Dim info = If(TypeOf book Is String, b.GetBook(CStr(book)), b.GetBook(CInt(book)))
             If info Is Nothing Then Throw New Exception(String.Format("No existe el libro {0}.", book))
@@ -22,7 +22,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
         End Function
 
         ''' <summary>Inserts a document (header and detail rows) into the book; its NUM_DOC is its key unless the fields give one. Returns the NUM_DOC.</summary>
-        Public Shared Function InsertinBook(book As Object, header As List(Of CLS_FieldValues), Optional details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional connectionString As String = "") As Integer
+        Public Function InsertinBook(book As Object, header As List(Of CLS_FieldValues), Optional details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional connectionString As String = "") As Integer
             Dim info = BookOf(book, connectionString)
             Dim given = header.FirstOrDefault(Function(f) f.FieldName.Equals("num_doc", StringComparison.OrdinalIgnoreCase))
             Dim fields = header.Where(Function(f) Not CLS_Book.Reserved(f.FieldName)).ToList()
@@ -36,7 +36,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
         End Function
 
         ''' <summary>Updates the header fields of document NUM_DOC = id; detail rows, when given, replace the stored ones. Returns the rows changed.</summary>
-        Public Shared Function UpdateinBook(book As Object, header As List(Of CLS_FieldValues), Optional details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional id As Long = 0, Optional connectionString As String = "") As Integer
+        Public Function UpdateinBook(book As Object, header As List(Of CLS_FieldValues), Optional details As List(Of List(Of CLS_FieldValues)) = Nothing, Optional id As Long = 0, Optional connectionString As String = "") As Integer
             Dim info = BookOf(book, connectionString)
             Dim fields = header.Where(Function(f) Not CLS_Book.Reserved(f.FieldName)).ToList()
             Dim n = 1
@@ -55,7 +55,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
             Return n
         End Function
 
-        Private Shared Sub WriteDetails(info As EntityObjects.CLS_BookInfo, key As Integer, id As Integer, details As List(Of List(Of CLS_FieldValues)), connectionString As String)
+        Private Sub WriteDetails(info As EntityObjects.CLS_BookInfo, key As Integer, id As Integer, details As List(Of List(Of CLS_FieldValues)), connectionString As String)
             If details Is Nothing Then Return
             Dim ren = 0
             For Each row In details
@@ -66,7 +66,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
         End Sub
 
         ' Inserts one row and returns its identity key.
-        Private Shared Function InsertRow(tableName As String, keys() As String, keyValues() As Object, fields As List(Of CLS_FieldValues), connectionString As String) As Integer
+        Private Function InsertRow(tableName As String, keys() As String, keyValues() As Object, fields As List(Of CLS_FieldValues), connectionString As String) As Integer
             Dim names = keys.Concat(fields.Select(Function(f) "[" & f.FieldName & "]")).ToList()
             Dim values = keyValues.Concat(fields.Select(Function(f) ToDb(f))).ToArray()
             Return CInt(Scalar(String.Format("insert into {0} ({1}) values ({2}); select cast(scope_identity() as int)", tableName, String.Join(", ", names),
@@ -74,7 +74,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
         End Function
 
         ' A value as the column of its field type takes it.
-        Private Shared Function ToDb(f As CLS_FieldValues) As Object
+        Private Function ToDb(f As CLS_FieldValues) As Object
             Dim v = f.Value
             If v Is Nothing OrElse IsDBNull(v) Then Return DBNull.Value
             Select Case f.FieldType
@@ -91,5 +91,5 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
                     Return v
             End Select
         End Function
-    End Class
+    End Module
 End Namespace
