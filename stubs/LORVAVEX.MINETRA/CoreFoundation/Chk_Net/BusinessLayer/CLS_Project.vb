@@ -127,6 +127,60 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
             Return c IsNot Nothing AndAlso Not String.IsNullOrEmpty(c.SystemConnectionString)
         End Function
 
+        ''' <summary>True when the server answers for each of the three databases.</summary>
+        Public Function BackupCanBeDone(server As String, user As String, password As String, ebookDb As String, passDb As String, estuderDb As String) As Boolean
+            Return {ebookDb, passDb, estuderDb}.All(Function(d) SqlHelper.VerifyDatabaseConnection(SqlHelper.BuildSQLConnectionString(server, user, password, d)))
+        End Function
+
+        Public Sub BackupProject(server As String, user As String, password As String, ebookDb As String, passDb As String, estuderDb As String)
+            BackupProject(New CLS_Config99("Lorvavex") With {.SystemConnectionString = SqlHelper.BuildSQLConnectionString(server, user, password, ebookDb),
+                .PassConnectionString = SqlHelper.BuildSQLConnectionString(server, user, password, passDb), .EstuderConnectionString = SqlHelper.BuildSQLConnectionString(server, user, password, estuderDb)})
+        End Sub
+
+        ''' <summary>Keeps the licence's projects in Projects.xml beside the program.</summary>
+        Public Sub SerializeProjects(projects As List(Of CLS_ProjectInfo))
+            Using w As New IO.StreamWriter(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Projects.xml"))
+                Call New Xml.Serialization.XmlSerializer(GetType(List(Of CLS_ProjectInfo))).Serialize(w, projects)
+            End Using
+        End Sub
+
+        ''' <summary>The licence's projects kept in Projects.xml, one column a property.</summary>
+        Public Function GetProjectsTable(serialKey As String) As DataTable
+            Dim t As New DataTable("Projects")
+            Dim props = GetType(CLS_ProjectInfo).GetProperties()
+            For Each pr In props : t.Columns.Add(pr.Name, pr.PropertyType) : Next
+            Dim f = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Projects.xml")
+            If Not IO.File.Exists(f) Then Return t
+            Using r As New IO.StreamReader(f)
+                For Each p In CType(New Xml.Serialization.XmlSerializer(GetType(List(Of CLS_ProjectInfo))).Deserialize(r), List(Of CLS_ProjectInfo)).Where(Function(x) x.LicenseSerial = serialKey)
+                    t.Rows.Add(props.Select(Function(pr) pr.GetValue(p)).ToArray())
+                Next
+            End Using
+            Return t
+        End Function
+
+        Public Function GetEntityObject(row As DataRow) As CLS_ProjectInfo
+            Dim p As New CLS_ProjectInfo
+            For Each pr In GetType(CLS_ProjectInfo).GetProperties()
+                If row.Table.Columns.Contains(pr.Name) AndAlso row(pr.Name) IsNot DBNull.Value Then pr.SetValue(p, row(pr.Name))
+            Next
+            Return p
+        End Function
+
+        ''' <summary>The project that the configuration (Lorvavex.sys) holds, when it is the one asked for.</summary>
+        Public Function GetProjectFromSys(projectId As Integer) As CLS_ProjectInfo
+            Dim c As New CLS_Config99("Lorvavex")
+            c.Read()
+            If c.ProjectCode <> CStr(projectId) Then Return Nothing
+            Return New CLS_ProjectInfo With {.Id = projectId, .Name = c.ProjectName, .LicenseSerial = c.LicenseSerial, .EbookServer = c.Server, .EbookUser = c.Username, .EbookPassword = c.Password,
+                .EbookDatabase = c.DbSystem, .PasswordServer = c.Server, .PasswordUser = c.Username, .PasswordPassword = c.Password, .PasswordDatabase = c.DbPass,
+                .EstuderServer = c.Server, .EstuderUser = c.Username, .EstuderPassword = c.Password, .EstuderDatabase = c.DbEstuder}
+        End Function
+
+        Public Function CreateDbMinetraDatabase(project As CLS_ProjectInfo) As Boolean
+            Return CreateDatabase(project.MinetraServer, project.MinetraUser, project.MinetraPassword, project.MinetraDatabase)
+        End Function
+
         ''' <summary>Backs up the project's three databases into the server's default backup folder.</summary>
         Public Sub BackupProject(config As CLS_Config99)
             For Each conn In {config.SystemConnectionString, config.PassConnectionString, config.EstuderConnectionString}
