@@ -43,5 +43,28 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 Case Else : Return If(Length <= 0 OrElse Length > 4000, "nvarchar(max)", "nvarchar(" & Length & ")")
             End Select
         End Function
+
+        ''' <summary>The fields of template TemplateId named FieldName (in section SectionType when given).</summary>
+        Public Shared Function FindBy(criteria As CLS_Template_Fields) As CLS_Template_Field_Collection
+            Dim tpl As New CLS_Template
+            tpl.Load(criteria.TemplateId, "")
+            Dim r As New CLS_Template_Field_Collection
+            r.AddRange(tpl.Fields.Where(Function(f) (String.IsNullOrEmpty(criteria.FieldName) OrElse String.Equals(f.FieldName, criteria.FieldName, StringComparison.OrdinalIgnoreCase)) AndAlso
+                                            (criteria.SectionType = Nothing OrElse f.SectionType = criteria.SectionType)))
+            Return r
+        End Function
+
+        ''' <summary>Stores the field: rewrites its row (dbDOC_CVE02) or, when new, adds it to its template.</summary>
+        Public Sub Save()
+            If Id <= 0 Then
+                Dim tpl As New CLS_Template With {.Id = TemplateId}
+                tpl.InsertField(Me, "")
+                Return
+            End If
+            Exec("update dbDOC_CVE02 set TIPO_SEC = @p0, NOM_COL = @p1, NOMBRE = @p2, TIPO = @p3, LONGITUD = @p4, LETRA = @p5, OBLIGATORIO = @p6, SOLO_LECTURA = @p7, " &
+                 "COORD_X = @p8, COORD_Y = @p9, ANCHO = @p10, TAB_INDEX = @p11, TAB_ID = @p12, VISIBLE = @p13 where ID_CVE02 = @p14", "",
+                 CStr(SectionType), FieldName, Description, UCase(FieldType), Length, Letter, If(isMandatory, 1, 0), If(Read_Only, 1, 0),
+                 Coord_X, Coord_Y, Width, TabIndex, HelpId, If(Hide, 0, 1), Id)
+        End Sub
     End Class
 End Namespace
