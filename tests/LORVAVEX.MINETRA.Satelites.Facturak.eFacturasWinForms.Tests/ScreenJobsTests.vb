@@ -1,0 +1,65 @@
+Imports System.Data
+Imports System.Reflection
+Imports DevExpress.XtraBars
+Imports DevExpress.XtraEditors
+Imports LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
+
+' Small capture screens, run through their own buttons: what they hand back.
+Public Class ScreenJobsTests
+    Private Shared Function Control(Of T)(form As Form, name As String) As T
+        Return CType(form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), T)
+    End Function
+
+    ' xFEP130010 (XML editor): Accept hands back the edited XML with OK.
+    <Fact>
+    Public Sub XmlEditor_AcceptReturnsTheEditedXml()
+        Using screen As New xFEP130010()
+            screen.XMLData = "<a/>"
+            screen.Show()
+            Control(Of MemoEdit)(screen, "XMLMemoEdit").Text = "<cfdi:Comprobante/>"
+            Control(Of BarButtonItem)(screen, "AcceptBarLargeButtonItem").PerformClick()
+            Assert.Equal(DialogResult.OK, screen.DialogResult)
+            Assert.Equal("<cfdi:Comprobante/>", screen.XMLData)
+        End Using
+    End Sub
+    ' AgregarCertificados (adding a seal certificate): unticking Hide shows the key password, ticking hides it again.
+    <Fact>
+    Public Sub AddCertificate_HideTogglesThePasswordMask()
+        Using panel As New AgregarCertificados()
+            Dim hide = CType(GetType(AgregarCertificados).GetProperty("HideChekEdit", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(panel), CheckEdit)
+            Dim pwd = CType(GetType(AgregarCertificados).GetProperty("PasswordTextBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(panel), TextEdit)
+            hide.Checked = False
+            Assert.Equal(ChrW(0), pwd.Properties.PasswordChar)
+            hide.Checked = True
+            Assert.Equal("*"c, pwd.Properties.PasswordChar)
+        End Using
+    End Sub
+    ' xFEC1070010 / xFEC1090010 (a payment's taxes and withholdings): Guardar writes the edits into the book row.
+    <Fact>
+    Public Sub PaymentTaxEditors_SaveWriteTheRow()
+        Dim taxes As New DataTable()
+        taxes.Columns.Add("TotalImpuestosRetenidos", GetType(Decimal))
+        taxes.Columns.Add("TotalImpuestosTrasladados", GetType(Decimal))
+        Dim row = taxes.NewRow()
+        Using screen As New xFEC1070010 With {.EditingRow = row}
+            screen.Show()
+            Control(Of SpinEdit)(screen, "TrasladadosSpinEdit").EditValue = 16D
+            Control(Of SimpleButton)(screen, "SaveSimpleButton").PerformClick()
+            Assert.Equal(DialogResult.OK, screen.DialogResult)
+        End Using
+        Assert.Equal(16D, row("TotalImpuestosTrasladados"))
+        Assert.Equal(0D, row("TotalImpuestosRetenidos"))
+
+        Dim withholdings As New DataTable()
+        withholdings.Columns.Add("Impuesto")
+        withholdings.Columns.Add("Importe", GetType(Decimal))
+        row = withholdings.Rows.Add("001", 10D)
+        Using screen As New xFEC1090010 With {.EditingRow = row}
+            screen.Show()
+            Assert.Equal("001", Control(Of TextEdit)(screen, "ImpuestoTextEdit").Text)
+            Control(Of SpinEdit)(screen, "ImporteSpinEdit").EditValue = 12.5D
+            Control(Of SimpleButton)(screen, "SaveSimpleButton").PerformClick()
+        End Using
+        Assert.Equal(12.5D, row("Importe"))
+    End Sub
+End Class
