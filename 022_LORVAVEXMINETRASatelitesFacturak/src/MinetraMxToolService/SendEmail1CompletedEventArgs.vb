@@ -1,0 +1,9 @@
+Namespace MinetraMxToolService
+    ''' <summary>Completion data of an asynchronous SendEmail1 call (the argument type its handler in Reference.vb names).</summary>
+    Public Class SendEmail1CompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+        Friend Sub New(ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+        End Sub
+    End Class
+End Namespace
