@@ -1,3 +1,4 @@
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_GeneralConfigInfo
 Imports System.IO
 Imports System.Xml
 Imports System.Xml.Serialization

@@ -1,4 +1,5 @@
 Option Strict Off
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports CFDLib.Bussines.FacturaHandler
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer

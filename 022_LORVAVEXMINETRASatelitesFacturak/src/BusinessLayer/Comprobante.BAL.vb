@@ -1,3 +1,4 @@
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports LORVAVEX.MINETRA.Core.DataAccess
 Imports LORVAVEX.MINETRA.Core.EntityObjects
 Imports System.Data

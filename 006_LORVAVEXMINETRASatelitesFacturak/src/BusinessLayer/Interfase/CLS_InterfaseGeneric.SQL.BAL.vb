@@ -1,3 +1,4 @@
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports System.Linq
 Imports System.Windows.Forms
 Imports CFDLib.Entities

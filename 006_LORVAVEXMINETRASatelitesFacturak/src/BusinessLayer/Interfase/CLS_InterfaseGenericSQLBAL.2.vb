@@ -1,3 +1,4 @@
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports System.Globalization
 Imports LORVAVEX.Minetra.Satelites.Facturak.DataLayer.Interfaces
 Imports LORVAVEX.Minetra.Satelites.Facturak.EntityObjects

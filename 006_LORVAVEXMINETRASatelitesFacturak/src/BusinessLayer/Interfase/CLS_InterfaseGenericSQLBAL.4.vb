@@ -207,7 +207,7 @@ Namespace BusinessLayer.Interfase
         ''' nothing and raises no error. Every DAO gets whatever GenericSQLConnectionString holds at
         ''' that moment, so VerifyInterfaseConnection should already have filled it.
         ''' </summary>
-        Public Overridable Sub ExecuteImportProcess(Optional ListRFcsInterface As List(Of CLS_ConfiguracionInfo) = Nothing) Implements IFacturakGenericSQLInterfase.ExecuteImportProcess
+        Public Overridable Sub ExecuteImportProcess(Optional ListRFcsInterface As List(Of CLS_ConfiguracionInfo) = Nothing)
             Try
                 Select Case gSystemConfig.ImportProcess
                     Case CLS_ConfiguracionInfo.eImportProcess.SAPB1_To_Facturak

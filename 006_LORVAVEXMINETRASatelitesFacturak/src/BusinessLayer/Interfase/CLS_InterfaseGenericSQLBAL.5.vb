@@ -32,7 +32,7 @@ Namespace BusinessLayer.Interfase
         ''' <param name="OperationInfo">Información de la Operación, Objeto OperationInfo</param>
         ''' <remarks>Cargar todos los valores no nulos ya que al obtener un Objeto OperationInfo no son seteado las variables</remarks>
         Public Sub SetValuesToOperation(ByVal SQLOperacionInfo As CLS_InterfaseGenericOperationInfo,
-                                        ByVal OperationInfo As CLS_OperacionInfo) Implements IFacturakGenericSQLInterfase.SetValuesToOperation
+                                        ByVal OperationInfo As CLS_OperacionInfo)
             ' This throws on an invalid detail line before any field is copied, so a rejected
             ' document leaves OperationInfo unchanged. The Boolean result is not used.
             IsValidDocument(SQLOperacionInfo)
@@ -221,7 +221,7 @@ Namespace BusinessLayer.Interfase
             OperationInfo.Receptor.RegimenFiscalReceptor = SQLOperacionInfo.Receptor.RegimenFiscalReceptor
         End Sub
 
-        Public Function IsValidDocument(ByVal SQLOperacionInfo As CLS_InterfaseGenericOperationInfo) As Boolean Implements IFacturakGenericSQLInterfase.IsValidDocument
+        Public Function IsValidDocument(ByVal SQLOperacionInfo As CLS_InterfaseGenericOperationInfo) As Boolean
             Dim result As Boolean = True
             Try
                 ' **************************************************************************************
@@ -256,7 +256,7 @@ Namespace BusinessLayer.Interfase
         ''' <param name="OperationInfo">Info de la Operacion para formar objeto de CFDI Relacionado</param>
         ''' <param name="MontoCFDisRelacionados">Montos de los CFDI Relacionados</param>
         Public Sub AddDocumentosRelacion(ByVal OperationInfo As CLS_OperacionInfo,
-                                         ByVal MontoCFDisRelacionados As String) Implements IFacturakGenericSQLInterfase.AddDocumentosRelacion
+                                         ByVal MontoCFDisRelacionados As String)
 
             Try
                 Dim documentoRelacionBAL As New CLS_DocumentoRelacionBAL()
@@ -592,7 +592,7 @@ Namespace BusinessLayer.Interfase
         End Function
 
         Public Function GetRecordsFromInterfazTable(ByVal FechaInicial As Date,
-                                                    ByVal FechaFinal As Date) As DataTable Implements IFacturakGenericSQLInterfase.GetRecordsFromInterfazTable
+                                                    ByVal FechaFinal As Date) As DataTable
             Try
                 ' The interface connection is verified before any records are read.
                 VerifyInterfaseConnection()
@@ -609,7 +609,7 @@ Namespace BusinessLayer.Interfase
         End Function
 
         Public Function GetRecordsFromInterfazPagoTable(ByVal FechaInicial As Date,
-                                                        ByVal FechaFinal As Date) As DataTable Implements IFacturakGenericSQLInterfase.GetRecordsFromInterfazPagoTable
+                                                        ByVal FechaFinal As Date) As DataTable
             Try
                 VerifyInterfaseConnection()
 

@@ -162,7 +162,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
     ''' Only CFDCancelado = 1 posts anything; every other value returns without action. The 0/1
     ''' values convert to False/True.
     ''' </summary>
-    Public Sub ContabilizaFactCancelada(CFDCancelado As Integer, m_OperationInfo As CLS_OperacionInfo) Implements IFacturakGenericSQLInterfase.ContabilizaFactCancelada
+    Public Sub ContabilizaFactCancelada(CFDCancelado As Integer, m_OperationInfo As CLS_OperacionInfo)
 
         Dim CFDCanceladoOK As Boolean
         Select Case CFDCancelado
@@ -256,7 +256,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
     ''' the product event. Any exception is swallowed, so callers may receive a partly filled
     ''' object.
     ''' </summary>
-    Public Function FillBitacoraObject(OperacionInfo As CLS_OperacionInfo, Evento As String, Optional Position As Integer = 0) As CLS_BitacoraWelvoNiaInfo Implements IFacturakGenericSQLInterfase.FillBitacoraObject
+    Public Function FillBitacoraObject(OperacionInfo As CLS_OperacionInfo, Evento As String, Optional Position As Integer = 0) As CLS_BitacoraWelvoNiaInfo
         Dim infoCliente As New CLS_ClienteInfo
         Dim infoProducto As New CLS_ProductoInfo
         Dim tieneCuentaContable As Boolean = False
@@ -346,7 +346,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
     ''' This fills the OperationInfo that is passed in and returns that same object. The general
     ''' configuration is reloaded on every call instead of read from gGeneralConfig.
     ''' </summary>
-    Public Function SetValuesToOperationEventos(ByVal SQLOperacionInfo As CLS_InterfaseGenericOperationInfo, OperationInfo As CLS_OperacionInfo) As CLS_OperacionInfo Implements IFacturakGenericSQLInterfase.SetValuesToOperationEventos
+    Public Function SetValuesToOperationEventos(ByVal SQLOperacionInfo As CLS_InterfaseGenericOperationInfo, OperationInfo As CLS_OperacionInfo) As CLS_OperacionInfo
         Dim GeneralBal = New CLS_GeneralConfigBAL
         Dim Impuesto As CLS_ImpuestoInfo
         Dim generalConfig As New CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo

@@ -821,7 +821,7 @@ Public Class CLS_SoldeniaInterfaseBAL
 
     End Function
 
-    Private Function GetInfoAddendaFromFile(FileInfo As CLS_FileInfo) As Boolean Implements IFacturakFilesInterfase.GetInfoAddendaFromFile
+    Private Function GetInfoAddendaFromFile(FileInfo As CLS_FileInfo) As Boolean
 
         Dim FileReader As StreamReader = Nothing
         Try

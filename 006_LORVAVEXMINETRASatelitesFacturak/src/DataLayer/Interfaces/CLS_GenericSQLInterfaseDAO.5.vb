@@ -1,3 +1,4 @@
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports System.Data.SqlClient
 Imports LORVAVEX.MINETRA.Framework
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects

@@ -1,3 +1,4 @@
+Imports CLS_ComercioExteriorInfo = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_ComercioExteriorInfo
 Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
