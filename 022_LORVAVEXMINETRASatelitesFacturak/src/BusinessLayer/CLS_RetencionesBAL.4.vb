@@ -103,7 +103,7 @@ Namespace BusinessLayer
         ''' Cancels the receipt's UUID through the configured certification provider, then records
         ''' the cancellation. Returns the provider's response text.
         ''' </summary>
-        Public Function CancelarRetencion(RetencionInfo As Entities.Retenciones.RetencionesEntity) As String
+        Public Function CancelarRetencion(RetencionInfo As CFDLib.Entities.Retenciones.RetencionesEntity) As String
 
             Dim Respuesta = ""
 
@@ -175,7 +175,7 @@ Namespace BusinessLayer
             Return strResp
         End Function
 
-        Public Function RetryCancelarRetencion(RetencionInfp As Entities.Retenciones.RetencionesEntity) As Integer
+        Public Function RetryCancelarRetencion(RetencionInfp As CFDLib.Entities.Retenciones.RetencionesEntity) As Integer
             Dim result As Integer
             Return result
         End Function
@@ -291,10 +291,10 @@ Namespace BusinessLayer
         ''' from Op_Info. The issuer's name, RFC and place of issue are always replaced with the
         ''' company's data, and the fiscal regime with the general configuration's.
         ''' </summary>
-        Public Function ComplementRetencion(Op_Info As Entities.Retenciones.RetencionesEntity,
-                                       m_CompaniaInfo As CLS_CompaniaInfo) As Entities.Retenciones.RetencionesEntity
+        Public Function ComplementRetencion(Op_Info As CFDLib.Entities.Retenciones.RetencionesEntity,
+                                       m_CompaniaInfo As CLS_CompaniaInfo) As CFDLib.Entities.Retenciones.RetencionesEntity
 
-            Dim ret As New Entities.Retenciones.RetencionesEntity
+            Dim ret As New CFDLib.Entities.Retenciones.RetencionesEntity
             ret.Complementos = Op_Info.Complementos
             ret.Periodo = Op_Info.Periodo
 

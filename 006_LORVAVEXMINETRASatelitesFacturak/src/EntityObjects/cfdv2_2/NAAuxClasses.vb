@@ -1,5 +1,6 @@
 Imports System.Xml.Serialization
 Namespace EntityObjects.cfdv2_2
+#If False Then ' ComprobanteAddenda is built from 022's EntityObjects\cfdv2_2\ComprobanteAddenda.vb (a repeat)
 ''' <summary>
 ''' Holds the Addenda element of a CFD 2.2 invoice as raw XML elements. It offers text, file and
 ''' copy helpers that match the other classes here.
@@ -184,6 +185,7 @@ Public Class ComprobanteAddenda
     End Function
 End Class
 
+#End If
 ''' <summary>
 ''' Holds the Complemento element of the invoice as raw XML elements. It uses the same text, file
 ''' and copy helpers as Addenda.

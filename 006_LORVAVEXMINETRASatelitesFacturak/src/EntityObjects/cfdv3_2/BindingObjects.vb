@@ -839,6 +839,7 @@ Namespace EntityObjects.cfdv3_2
     ''' Representa la clase la Cuenta Predial
     ''' </summary>
 
+#If False Then ' ComprobanteConceptoCuentaPredial is built from 022's EntityObjects\cfdv3_2\Comprobante.Cfdv3_2.vb (a repeat)
     <System.Serializable(), _
     System.CodeDom.Compiler.GeneratedCode("System.Xml", "2.0.50727.5420"), _
     System.Xml.Serialization.XmlType(AnonymousType:=True, Namespace:="http://www.sat.gob.mx/cfd/3"), _
@@ -974,4 +975,5 @@ Namespace EntityObjects.cfdv3_2
 
     End Class
 
+#End If
 End Namespace

@@ -1,0 +1,28 @@
+Imports System.Xml.Serialization
+
+Namespace EntityObjects.cfdv2
+    ''' <summary>Tax address of the issuer (CFD 2.0 schema).</summary>
+    <Serializable(), XmlType([Namespace]:="http://www.sat.gob.mx/cfd/2")>
+    Public Class t_UbicacionFiscal
+        <XmlAttribute()>
+        Public Property calle As String
+        <XmlAttribute()>
+        Public Property noExterior As String
+        <XmlAttribute()>
+        Public Property noInterior As String
+        <XmlAttribute()>
+        Public Property colonia As String
+        <XmlAttribute()>
+        Public Property localidad As String
+        <XmlAttribute()>
+        Public Property referencia As String
+        <XmlAttribute()>
+        Public Property municipio As String
+        <XmlAttribute()>
+        Public Property estado As String
+        <XmlAttribute()>
+        Public Property pais As String
+        <XmlAttribute()>
+        Public Property codigoPostal As String
+    End Class
+End Namespace

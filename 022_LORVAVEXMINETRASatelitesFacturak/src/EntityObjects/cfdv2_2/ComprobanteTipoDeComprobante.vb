@@ -1,0 +1,11 @@
+Imports System.Xml.Serialization
+
+Namespace EntityObjects.cfdv2_2
+    ''' <summary>Kind of document (CFD 2.2 schema).</summary>
+    <Serializable(), XmlType(AnonymousType:=True, [Namespace]:="http://www.sat.gob.mx/cfd/2")>
+    Public Enum ComprobanteTipoDeComprobante
+        ingreso
+        egreso
+        traslado
+    End Enum
+End Namespace

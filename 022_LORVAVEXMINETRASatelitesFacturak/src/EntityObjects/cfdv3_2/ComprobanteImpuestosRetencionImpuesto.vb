@@ -1,0 +1,10 @@
+Imports System.Xml.Serialization
+
+Namespace EntityObjects.cfdv3_2
+    ''' <summary>Tax of a withheld-tax line (CFD 3.2 schema).</summary>
+    <Serializable(), XmlType(AnonymousType:=True, [Namespace]:="http://www.sat.gob.mx/cfd/3")>
+    Public Enum ComprobanteImpuestosRetencionImpuesto
+        ISR
+        IVA
+    End Enum
+End Namespace
