@@ -427,9 +427,9 @@ Namespace Controls
        Dim User = CStr(dtAllProjects.Rows(j).Item("PASSWORDUSER"))
        Dim Database = CStr(dtAllProjects.Rows(j).Item("PASSWORDDATABASE"))
 
-       Me.ProjectName = dtAllProjects(j)("PROJECTNAME")
-       Me.ProjectId = dtAllProjects(j)("PROJECTID")
-       Me.License = dtAllProjects(j)("LICENSESERIAL")
+       Me.ProjectName = dtAllProjects.Rows(j)("PROJECTNAME")
+       Me.ProjectId = dtAllProjects.Rows(j)("PROJECTID")
+       Me.License = dtAllProjects.Rows(j)("LICENSESERIAL")
 
        Try
         ' i counts the selected projects from 1 and is the index the splash shows; a shared
@@ -483,7 +483,7 @@ Namespace Controls
           'Si existe en la tabla de proyectos importados nos e descarga nada de informacion
           'Se actualiza el estado del listado que cada proyecto ya se migro anteriormente
           'Es Visual
-          Me.dtProjectsToImport.ImportRow(dtAllProjects(j))
+          Me.dtProjectsToImport.ImportRow(dtAllProjects.Rows(j))
           Dim rows_ = Me.dtProjectsToImport.Select(String.Format("PROJECTID = '{0}'", dtAllProjects.Rows(j)("PROJECTID")))
           If rows_.Length > 0 Then rows_(0)("Compartido") = "SI"
 
@@ -531,7 +531,7 @@ Namespace Controls
 
           'Actualizar Estado del listadod e proyectos
           'es Visual
-          Me.dtProjectsToImport.ImportRow(dtAllProjects(j))
+          Me.dtProjectsToImport.ImportRow(dtAllProjects.Rows(j))
           Dim rows_ = Me.dtProjectsToImport.Select(String.Format("PROJECTID = '{0}'", dtAllProjects.Rows(j)("PROJECTID")))
           If rows_.Length > 0 Then rows_(0)("Compartido") = "NO"
 
@@ -548,10 +548,10 @@ Namespace Controls
                                                                                .LicenseSerial = Me.License})
 
           'Configuraciones para conexion a las bases de datos
-          LORVAVEX.PROCNASA.[GLOBAL].CONFIG.DbSystem = dtAllProjects(j)("EBOOKDATABASE")
-          LORVAVEX.PROCNASA.[GLOBAL].CONFIG.Username = dtAllProjects(j)("EBOOKUSER")
-          LORVAVEX.PROCNASA.[GLOBAL].CONFIG.Server = dtAllProjects(j)("EBOOKSERVER")
-          LORVAVEX.PROCNASA.[GLOBAL].CONFIG.Password = dtAllProjects(j)("EBOOKPASSWORD")
+          LORVAVEX.PROCNASA.[GLOBAL].CONFIG.DbSystem = dtAllProjects.Rows(j)("EBOOKDATABASE")
+          LORVAVEX.PROCNASA.[GLOBAL].CONFIG.Username = dtAllProjects.Rows(j)("EBOOKUSER")
+          LORVAVEX.PROCNASA.[GLOBAL].CONFIG.Server = dtAllProjects.Rows(j)("EBOOKSERVER")
+          LORVAVEX.PROCNASA.[GLOBAL].CONFIG.Password = dtAllProjects.Rows(j)("EBOOKPASSWORD")
           LORVAVEX.PROCNASA.[GLOBAL].CONFIG.LicenseSerial = Me.License
 
           'Validar si se logra conectar con la base de datos
