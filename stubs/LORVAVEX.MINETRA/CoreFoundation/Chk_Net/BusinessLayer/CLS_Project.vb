@@ -144,19 +144,47 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
             End Using
         End Sub
 
+        ''' <summary>The projects kept in Projects.xml (none when the file is missing).</summary>
+        Public Function DeserializeProjects() As List(Of CLS_ProjectInfo)
+            Dim f = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Projects.xml")
+            If Not IO.File.Exists(f) Then Return New List(Of CLS_ProjectInfo)
+            Using r As New IO.StreamReader(f)
+                Return CType(New Xml.Serialization.XmlSerializer(GetType(List(Of CLS_ProjectInfo))).Deserialize(r), List(Of CLS_ProjectInfo))
+            End Using
+        End Function
+
         ''' <summary>The licence's projects kept in Projects.xml, one column a property.</summary>
         Public Function GetProjectsTable(serialKey As String) As DataTable
             Dim t As New DataTable("Projects")
             Dim props = GetType(CLS_ProjectInfo).GetProperties()
             For Each pr In props : t.Columns.Add(pr.Name, pr.PropertyType) : Next
-            Dim f = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Projects.xml")
-            If Not IO.File.Exists(f) Then Return t
-            Using r As New IO.StreamReader(f)
-                For Each p In CType(New Xml.Serialization.XmlSerializer(GetType(List(Of CLS_ProjectInfo))).Deserialize(r), List(Of CLS_ProjectInfo)).Where(Function(x) x.LicenseSerial = serialKey)
-                    t.Rows.Add(props.Select(Function(pr) pr.GetValue(p)).ToArray())
-                Next
-            End Using
+            For Each p In DeserializeProjects().Where(Function(x) x.LicenseSerial = serialKey)
+                t.Rows.Add(props.Select(Function(pr) pr.GetValue(p)).ToArray())
+            Next
             Return t
+        End Function
+
+        ''' <summary>Keeps the project in table PROYECTOS of the DbMinetra database (CONFIG_CORP) under its Id; returns its Consecutivo there.</summary>
+        Public Function SaveProjectsLocal(project As CLS_ProjectInfo, licenseSerial As String) As Integer
+            Dim cs = LORVAVEX.PROCNASA.GLOBAL.CONFIG_CORP.DbMinetraConnectionString
+            Dim kept = GetProjects(licenseSerial).Find(Function(x) x.Id = project.Id)
+            project.Consecutivo = If(kept IsNot Nothing AndAlso kept.Consecutivo > 0, kept.Consecutivo, NextId("PROYECTOS", "cast(Consecutivo as int)", cs))
+            project.LicenseSerial = licenseSerial
+            Exec("delete from PROYECTOS where Id = @p0", cs, project.Id)
+            EntityRows.Insert("PROYECTOS", "Id", {CObj(project.Id)}, project, cs)
+            Return project.Consecutivo
+        End Function
+
+        ''' <summary>The licence's projects kept in the DbMinetra database.</summary>
+        Public Function GetProjects(serialKey As String) As List(Of CLS_ProjectInfo)
+            Dim cs = LORVAVEX.PROCNASA.GLOBAL.CONFIG_CORP.DbMinetraConnectionString
+            EntityRows.Ensure("PROYECTOS", GetType(CLS_ProjectInfo), "Id int not null primary key", cs)
+            Return EntityRows.Load(Of CLS_ProjectInfo)("PROYECTOS", "LicenseSerial = @p0", cs, serialKey)
+        End Function
+
+        ''' <summary>Sends the project's data to the licence service, which refuses: nothing is updated.</summary>
+        Public Function SaveProjectsWS(project As CLS_ProjectInfo) As Boolean
+            Return False
         End Function
 
         Public Function GetEntityObject(row As DataRow) As CLS_ProjectInfo

@@ -56,5 +56,19 @@ Namespace LORVAVEX.PROCNASA.Classes
             Dim dt = Query("SELECT TOP 1 * FROM USUARIOS ORDER BY CVE_ENC", [GLOBAL].CONFIG.PassConnectionString)
             Return If(dt.Rows.Count = 0, Nothing, GetEntityObject(dt.Rows(0)))
         End Function
+
+        ''' <summary>The users of the DbMinetra database.</summary>
+        Public Shared Function GetAllUsuarioDbMinetra(ConnectionString As String) As DataTable
+            Return CLS_DBMINETRA.GetAll("USUARIOS", ConnectionString)
+        End Function
+
+        ''' <summary>Adds the user to the DbMinetra database (CONFIG_CORP) with its group and puesto, and its group relation
+        ''' (creation date and user from the project's relation row); returns the user's new id there.</summary>
+        Public Function ImportToDbMinetra(Relation As DataRow, License As String) As Integer
+            Dim cs = [GLOBAL].CONFIG_CORP.DbMinetraConnectionString
+            Dim id = CLS_DBMINETRA.Insert("USUARIOS", cs, {"LOGIN", "PASSWORD", "NOMBRE", "INICPW", "EMAIL", "GROUPID", "CVEPUESS", "PERMISOS"}, Login, Password, Nombre, Iniciales, Email, GroupId, Puesto, PermisosString)
+            CLS_DBMINETRA.Insert("GRUPOS_USUARIOS", cs, {"USER_ID", "GROUP_ID", "CREATE_DATE", "CREATE_USER"}, id, GroupId, Relation("CREATE_DATE"), Relation("CREATE_USER"))
+            Return id
+        End Function
     End Class
 End Namespace
