@@ -427,7 +427,7 @@ Public Class xCNC280010
                                 ' comma, or a shorter second part, throws here, and the outer
                                 ' handler reports it.
                                 Dim currentName = CType(Verify.Message.Split(","c)(1).Remove(0, 33), String).Trim
-                                Dim dependencyProcess As New CLS_Processes
+                                Dim dependencyProcess As New CLS_SatelliteInstaller.CLS_Processes
 
                                 ' The wizard is hidden while the dependency installer runs and is
                                 ' passed to it as the owner.
