@@ -86,7 +86,7 @@ Public Class xFEC500510
         End If
     End Sub
 
-    Private Sub FormaPagoTextEdit_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub FormaPagoTextEdit_DoubleClick(sender As Object, e As EventArgs) Handles FormaPagoComboBox.DoubleClick
         If Me.bEnableEvents = True Then
             Me.bEnableEvents = False
             AyudaFormasPago()
@@ -94,15 +94,15 @@ Public Class xFEC500510
         End If
     End Sub
 
-    Private Sub FormaPagoTextEdit_GotFocus(sender As Object, e As EventArgs)
+    Private Sub FormaPagoTextEdit_GotFocus(sender As Object, e As EventArgs) Handles FormaPagoComboBox.GotFocus
         MensajeBarStaticItem.Caption = "<F4> Ayuda Catálogo Formas de Pago"
     End Sub
 
-    Private Sub FormaPagoTextEdit_LostFocus(sender As Object, e As EventArgs)
+    Private Sub FormaPagoTextEdit_LostFocus(sender As Object, e As EventArgs) Handles FormaPagoComboBox.LostFocus
         MensajeBarStaticItem.Caption = ""
     End Sub
 
-    Private Sub FormaPagoTextEdit_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub FormaPagoTextEdit_KeyDown(sender As Object, e As KeyEventArgs) Handles FormaPagoComboBox.KeyDown
         If e.KeyCode = Keys.F4 Then
             Me.bEnableEvents = False
             AyudaFormasPago()
@@ -110,7 +110,7 @@ Public Class xFEC500510
         End If
     End Sub
 
-    Private Sub MetodoPagoTextEdit_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub MetodoPagoTextEdit_DoubleClick(sender As Object, e As EventArgs) Handles MetodoPagoComboBox.DoubleClick
         If Me.bEnableEvents = True Then
             Me.bEnableEvents = False
             AyudaMetodoPago()
@@ -118,15 +118,15 @@ Public Class xFEC500510
         End If
     End Sub
 
-    Private Sub MetodoPagoTextEdit_GotFocus(sender As Object, e As EventArgs)
+    Private Sub MetodoPagoTextEdit_GotFocus(sender As Object, e As EventArgs) Handles MetodoPagoComboBox.GotFocus
         MensajeBarStaticItem.Caption = "<F4> Ayuda Catálogo Metodos de Pago"
     End Sub
 
-    Private Sub MetodoPagoTextEdit_LostFocus(sender As Object, e As EventArgs)
+    Private Sub MetodoPagoTextEdit_LostFocus(sender As Object, e As EventArgs) Handles MetodoPagoComboBox.LostFocus
         MensajeBarStaticItem.Caption = ""
     End Sub
 
-    Private Sub MetodoPagoTextEdit_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub MetodoPagoTextEdit_KeyDown(sender As Object, e As KeyEventArgs) Handles MetodoPagoComboBox.KeyDown
         If e.KeyCode = Keys.F4 Then
             Me.bEnableEvents = False
             AyudaMetodoPago()
@@ -319,12 +319,14 @@ Public Class xFEC500510
     Private Sub AyudaFormasPago()
         Dim aDataRow As DataRow = LORVAVEX.PROCNASA.Funciones.ayudaF4x_(Me.dtFormaPago, "", "Formas de Pago", "Descripcion", "Descripcion", "", "", "", "", "", "")
         If aDataRow IsNot Nothing Then
+            FormaPagoComboBox.Text = aDataRow("Descripcion").ToString()
         End If
     End Sub
 
     Private Sub AyudaMetodoPago()
         Dim aDataRow As DataRow = LORVAVEX.PROCNASA.Funciones.ayudaF4x_(Me.dtMetodoPago, "", "Metodos de Pago", "Descripcion", "Descripcion", "", "", "", "", "", "")
         If aDataRow IsNot Nothing Then
+            MetodoPagoComboBox.Text = aDataRow("Descripcion").ToString()
         End If
     End Sub
 

@@ -29,6 +29,7 @@ Public Class xFEP150010
                 bbtnDetener.Enabled = False
 
                 m_size = Size
+                AddHandler XtraImportCFDGrid1.ValidateFilesGridView.CellValueChanged, AddressOf ValidateFilesGridView_CellValueChanged
                 stapVersion.Caption = String.Format("v{0}", My.Application.Info.Version.ToString)
                 stapForm.Caption = Name
                 stapTime.Caption = Date.Now.ToLongTimeString

@@ -106,7 +106,7 @@ Public Class xFEC500510
 
 #Region " Metodos Eventos del Text Box Forma de Pago "
 
-    Private Sub FormaPagoTextEdit_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormaPagoTextEdit_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles FormaPagoComboBox.DoubleClick
         If bEnableEvents Then
             bEnableEvents = False
             Call AyudaFormasPago()
@@ -114,15 +114,15 @@ Public Class xFEC500510
         End If
     End Sub
 
-    Private Sub FormaPagoTextEdit_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormaPagoTextEdit_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles FormaPagoComboBox.GotFocus
         MensajeBarStaticItem.Caption = "<F4> Ayuda Catálogo Formas de Pago"
     End Sub
 
-    Private Sub FormaPagoTextEdit_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FormaPagoTextEdit_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles FormaPagoComboBox.LostFocus
         MensajeBarStaticItem.Caption = ""
     End Sub
 
-    Private Sub FormaPagoTextEdit_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub FormaPagoTextEdit_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles FormaPagoComboBox.KeyDown
         If e.KeyCode = Keys.F4 Then
             bEnableEvents = False
             Call AyudaFormasPago()
@@ -132,7 +132,7 @@ Public Class xFEC500510
 #End Region
 
 #Region " Metodos Eventos del Text Box Metodo de Pago "
-    Private Sub MetodoPagoTextEdit_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MetodoPagoTextEdit_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles MetodoPagoComboBox.DoubleClick
         If bEnableEvents Then
             bEnableEvents = False
             AyudaMetodoPago()
@@ -140,14 +140,14 @@ Public Class xFEC500510
         End If
     End Sub
 
-    Private Sub MetodoPagoTextEdit_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MetodoPagoTextEdit_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MetodoPagoComboBox.GotFocus
         MensajeBarStaticItem.Caption = "<F4> Ayuda Catálogo Metodos de Pago"
     End Sub
 
-    Private Sub MetodoPagoTextEdit_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MetodoPagoTextEdit_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MetodoPagoComboBox.LostFocus
         MensajeBarStaticItem.Caption = ""
     End Sub
-    Private Sub MetodoPagoTextEdit_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub MetodoPagoTextEdit_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MetodoPagoComboBox.KeyDown
         If e.KeyCode = Keys.F4 Then
             bEnableEvents = False
             AyudaMetodoPago()
@@ -394,10 +394,12 @@ Public Class xFEC500510
     End Sub
 
     Private Sub AyudaFormasPago()
-        ayudaF4x_(dtFormaPago, "", "Formas de Pago", "Descripcion", "Descripcion", "", "", "", "", "", "")
+        Dim aDataRow As DataRow = ayudaF4x_(dtFormaPago, "", "Formas de Pago", "Descripcion", "Descripcion", "", "", "", "", "", "")
+        If aDataRow IsNot Nothing Then FormaPagoComboBox.Text = aDataRow("Descripcion").ToString()
     End Sub
     Private Sub AyudaMetodoPago()
-        ayudaF4x_(dtMetodoPago, "", "Metodos de Pago", "Descripcion", "Descripcion", "", "", "", "", "", "")
+        Dim aDataRow As DataRow = ayudaF4x_(dtMetodoPago, "", "Metodos de Pago", "Descripcion", "Descripcion", "", "", "", "", "", "")
+        If aDataRow IsNot Nothing Then MetodoPagoComboBox.Text = aDataRow("Descripcion").ToString()
     End Sub
 
     ''' <summary>

@@ -49,6 +49,7 @@ Public Class xFEP150010
                 bbtnDetener.Enabled = False
 
                 m_size = Size
+                AddHandler XtraImportCFDGrid1.ValidateFilesGridView.CellValueChanged, AddressOf ValidateFilesGridView_CellValueChanged
 
                 '...despliega el estado de la aplicación 
                 stapVersion.Caption = String.Format("v{0}", My.Application.Info.Version.ToString)
