@@ -62,9 +62,9 @@ Public Class CLS_Interface2Zalrevik
             Dim ComprobanteInfo As CLS_ComprobanteInfo
             Dim DataParams As CLS_SqlCommandWithTransaction
             Dim CLS_gTrasladosBAL As New CLS_gTrasladosBAL
-            CLS_gTrasladosBAL.TypeModule = CLS_gTrasladosBAL.TypeSystem.eFacturas
+            CLS_gTrasladosBAL.TypeModule = CLS_gTrasladosBAL.TypeSystem.Zalrevik
             Dim CLS_gRetencionesBAL As New CLS_gRetencionesBAL
-            CLS_gRetencionesBAL.TypeModule = CLS_gRetencionesBAL.TypeSystem.eFacturas
+            CLS_gRetencionesBAL.TypeModule = CLS_gRetencionesBAL.TypeSystem.Zalrevik
             'Tomar datos de configuracion y comprobar si al importar facturas deben quedar clientes, proveedores, productos, etc.
             'Si estan actualizados los datos entonces no consultarlos, de lo contrario en cada factura importada que tenga 
             'cliente, producto, etc. debera de ser actualizado en el sistema.
@@ -290,11 +290,11 @@ Public Class CLS_Interface2Zalrevik
                             If Not ImpuestosLocales Is Nothing Then
                                 ' The local tax header is saved first because its ID is copied
                                 ' into every local withholding and transfer below.
-                                Dim Id_ImpLocales As Integer = New Satelites.Facturak.BusinessLayer.Complementos.CLS_ImpuestosLocalesBAL() With {.TypeModule = Satelites.Facturak.BusinessLayer.Complementos.CLS_ImpuestosLocalesBAL.TypeSystem.eFacturas}.Save(ImpuestosLocales, ConnectionString)
+                                Dim Id_ImpLocales As Integer = New Satelites.Facturak.BusinessLayer.Complementos.CLS_ImpuestosLocalesBAL() With {.TypeModule = Satelites.Facturak.BusinessLayer.Complementos.CLS_ImpuestosLocalesBAL.TypeSystem.Zalrevik}.Save(ImpuestosLocales, ConnectionString)
                                 If Not ImpuestosLocales.RetencionesLocales Is Nothing Then
                                     Dim CatalogoBAL As Satelites.Facturak.BusinessLayer.Complementos.CLS_RetencionesLocalesBAL
                                     CatalogoBAL = New Satelites.Facturak.BusinessLayer.Complementos.CLS_RetencionesLocalesBAL
-                                    CatalogoBAL.TypeModule = Satelites.Facturak.BusinessLayer.Complementos.CLS_RetencionesLocalesBAL.TypeSystem.eFacturas
+                                    CatalogoBAL.TypeModule = Satelites.Facturak.BusinessLayer.Complementos.CLS_RetencionesLocalesBAL.TypeSystem.Zalrevik
                                     For Each RetencionInfo As Satelites.Facturak.EntityObjects.Complementos.CLS_RetencionesLocalesInfo In ImpuestosLocales.RetencionesLocales
                                         RetencionInfo.IdImpuestoLocal = Id_ImpLocales
                                         CatalogoBAL.Save(RetencionInfo, ConnectionString)
@@ -303,7 +303,7 @@ Public Class CLS_Interface2Zalrevik
                                 If Not ImpuestosLocales.TrasladoLocales Is Nothing Then
                                     Dim CatalogoBAL As Satelites.Facturak.BusinessLayer.Complementos.CLS_TrasladosLocalesBAL
                                     CatalogoBAL = New Satelites.Facturak.BusinessLayer.Complementos.CLS_TrasladosLocalesBAL
-                                    CatalogoBAL.TypeModule = Satelites.Facturak.BusinessLayer.Complementos.CLS_TrasladosLocalesBAL.TypeSystem.eFacturas
+                                    CatalogoBAL.TypeModule = Satelites.Facturak.BusinessLayer.Complementos.CLS_TrasladosLocalesBAL.TypeSystem.Zalrevik
                                     For Each TrasladoInfo As Satelites.Facturak.EntityObjects.Complementos.CLS_TrasladosLocalesInfo In ImpuestosLocales.TrasladoLocales
                                         TrasladoInfo.IdImpuestoLocal = Id_ImpLocales
                                         CatalogoBAL.Save(TrasladoInfo, ConnectionString)
@@ -311,7 +311,7 @@ Public Class CLS_Interface2Zalrevik
                                 End If
                             End If
                             'Impuestos Detallados con su tasa
-                            ImpuestoProducto_BAL = New Satelites.Facturak.Business.CLS_ImpuestoProducto_BAL With {.TypeModule = Satelites.Facturak.Business.CLS_ImpuestoProducto_BAL.TypeSystem.eFacturas}
+                            ImpuestoProducto_BAL = New Satelites.Facturak.Business.CLS_ImpuestoProducto_BAL With {.TypeModule = Satelites.Facturak.Business.CLS_ImpuestoProducto_BAL.TypeSystem.Zalrevik}
                             ImpuestoProducto_BAL.ConnectionString = ConnectionString
                             ' Product taxes are parsed from CFDXML in memory, not from the
                             ' temporary file.
