@@ -62,4 +62,27 @@ Public Class ScreenJobsTests
         End Using
         Assert.Equal(12.5D, row("Importe"))
     End Sub
+    ' xFEC910010 / xFED110010 (a complement row of Comercio Exterior, Por cuenta de terceros): the row's fields but its keys are edited, Guardar writes them.
+    <Fact>
+    Public Sub ComplementRowEditors_SaveWriteTheFields()
+        Dim book As New DataTable()
+        For Each name In {"NUM_DOC", "OperacionId", "OperacionBookId", "ConceptoId", "Version", "RFC", "Nombre"}
+            book.Columns.Add(name)
+        Next
+        Dim row = book.Rows.Add("7", "1", "2", "3", "1.1", "XAXX010101000", Nothing)
+        For Each screen As Form In {New xFEC910010 With {.EditingRow = row}, New xFED110010 With {.EditingRow = row}}
+            Using screen
+                screen.Show()
+                Dim fields = screen.Controls.OfType(Of TableLayoutPanel).Single().Controls
+                Dim labels = fields.OfType(Of LabelControl).Select(Function(l) l.Text).ToList()
+                Assert.DoesNotContain("NUM_DOC", labels)
+                Assert.DoesNotContain("OperacionId", labels)
+                CType(fields(fields.IndexOf(fields.OfType(Of LabelControl).First(Function(l) l.Text = "Nombre")) + 1), TextEdit).Text = screen.GetType().Name
+                Control(Of SimpleButton)(screen, "SaveSimpleButton").PerformClick()
+                Assert.Equal(DialogResult.OK, screen.DialogResult)
+            End Using
+            Assert.Equal(screen.GetType().Name, row("Nombre"))
+            Assert.Equal("7", row("NUM_DOC"))
+        Next
+    End Sub
 End Class
