@@ -10,6 +10,10 @@ Namespace EDICartaPorte30
 Public Enum EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipo
     
     '''<remarks/>
+    <System.Xml.Serialization.XmlEnumAttribute("00")>  _
+    Item00
+    
+    '''<remarks/>
     <System.Xml.Serialization.XmlEnumAttribute("01")>  _
     Item01
     

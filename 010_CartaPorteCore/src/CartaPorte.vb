@@ -1,5 +1,7 @@
 Imports System.Xml
 Imports System.Xml.Serialization
+' The CP 1.0 schema classes; their own namespace keeps them from hiding CFDLib's CartaPorte20/30 classes that the converters import.
+Namespace CartaPorte10
 
 ''' <summary>
 ''' XmlSerializer maps this class to an element in the CartaPorte namespace. Each attribute name is
@@ -1595,3 +1597,4 @@ Public Class CartaPorteMercanciasTransporteMaritimoContenedor
     End Property
 
 End Class
+End Namespace

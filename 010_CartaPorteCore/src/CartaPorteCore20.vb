@@ -1,4 +1,6 @@
 Imports System.Xml.Serialization
+' The CP 1.0 schema classes; their own namespace keeps them from hiding CFDLib's CartaPorte20/30 classes that the converters import.
+Namespace CartaPorte10
 
 ''' <summary>
 ''' Values of the tax authority's CartaPorte complement. XmlSerializer writes each member name
@@ -46,3 +48,4 @@ Public Enum CartaPorteUbicacionOrigenNavegacionTrafico
     Altura
     Cabotaje
 End Enum
+End Namespace

@@ -4,6 +4,8 @@ Imports System.Xml
 Imports System.Xml.XPath
 Imports MinetraLogic
 Imports System.Xml.Serialization
+' The CP 1.0 schema classes; their own namespace keeps them from hiding CFDLib's CartaPorte20/30 classes that the converters import.
+Namespace CartaPorte10
 
 #Region "Complementos"
 ''' <summary>
@@ -1353,3 +1355,4 @@ Public Class CartaPorteFiguraTransporteNotificadoDomicilio
     End Property
 End Class
 #End Region
+End Namespace

@@ -116,6 +116,7 @@ Namespace General
             TRANSPORTE_AEREO
             TRANSPORTE_FERROVIARIO
             DUCTO
+            NACIONAL
         End Enum
 
         Public Enum eFiguraTransporte

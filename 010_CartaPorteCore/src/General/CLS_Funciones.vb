@@ -20,7 +20,7 @@ Public Class CLS_Funciones
     ''' from FieldsList. It then attaches the help and filter to FieldName in the book's template
     ''' and in every document whose PLANTILLAPADRE is that template.
     ''' </summary>
-    Public Sub GetOrCreateHelpFields(BookNameField As String, BookNameHelp As String, NameHelp As String, FieldName As String, FieldsList As ArrayList, FilterParentField As String, FilterField As String, FilterId As Integer)
+    Public Sub GetOrCreateHelpFields(BookNameField As String, BookNameHelp As String, NameHelp As String, FieldName As String, FieldsList As ArrayList, Optional FilterParentField As String = "", Optional FilterField As String = "", Optional FilterId As Integer = 0)
 
         Try
             Dim HelpId As Integer
@@ -216,7 +216,7 @@ Public Class CLS_Funciones
         BindingField As String,
         BookName As String,
         BindingTable As String,
-        CampoClave As Boolean)
+        Optional CampoClave As Boolean = False)
 
         Try
             SetImportDocuments(BookName, FieldName, "E", BindingTable, BindingField, CampoClave)
