@@ -35,7 +35,7 @@ Namespace BusinessLayer
                 If operacion_info.TipoComprobante.TipoCfd = TypeCFD.Pago Then
 
                     'generar conceptos del match de mercancia para poder generar CFDI's de carta porte
-                    CartaPorteMercanciasAConceptos(operacion_info.BookId, operacion_info.Id, sql_command_with_transaction)
+                    Me.m_ComprobanteCartaPorte_DAL.CartaPorteMercanciasAConceptos(operacion_info.BookId, operacion_info.Id, sql_command_with_transaction)
 
                     ' Details are loaded only after the concepts are generated, and through the
                     ' same transaction, so rows written by that step are visible to the query.
@@ -52,7 +52,7 @@ Namespace BusinessLayer
                     Throw New Exception("No es posible generar el CFD debido a que su prefactura no es válida.")
                 End If
                 '---------------------------------------------------------------------------------------------------
-                SetOperacionCartaPorteId(operacion_info.BookId, operacion_info.Id)
+                Me.m_ComprobanteCartaPorte_DAL.SetOperacionCartaPorteId(operacion_info.BookId, operacion_info.Id)
 
                 Dim info_carta_porte As CLS_ComplementoCartaPorte_Info = GetOperacionCartaPorte(operacion_info.BookId, operacion_info.Id)
 

@@ -233,5 +233,20 @@ Namespace My.Resources
                 Return ResourceManager.GetString("usp_SetCartaPorteOperacionId", Culture)
             End Get
         End Property
+        Friend ReadOnly Property usp_GetOperacionCartaPorte As String
+            Get
+                Return ResourceManager.GetString("usp_GetOperacionCartaPorte", Culture)
+            End Get
+        End Property
+        Friend ReadOnly Property usp_SetOperacionCartaPorteId As String
+            Get
+                Return ResourceManager.GetString("usp_SetOperacionCartaPorteId", Culture)
+            End Get
+        End Property
+        Friend ReadOnly Property usp_CartaPorteMercanciasAConceptos As String
+            Get
+                Return ResourceManager.GetString("usp_CartaPorteMercanciasAConceptos", Culture)
+            End Get
+        End Property
     End Module
 End Namespace
