@@ -2,6 +2,7 @@ Imports CartaPorteCore.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook
 Imports LORVAVEX.EVRERA.GLOBAL
 Imports LORVAVEX.MINETRA.Satelites.Facturak
+Imports CLS_ConfiguracionDAL = CartaPorteCore.DataLayer.CLS_ConfiguracionDAL
 
 Namespace BusinessLayer
     Public Class CLS_ConfiguracionBAL

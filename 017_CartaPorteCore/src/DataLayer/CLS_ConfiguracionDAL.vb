@@ -48,7 +48,7 @@ Namespace DataLayer
                 ' returned row is read. The query has no ORDER BY, so when several rows qualify
                 ' the database chooses which one comes first.
                 sSQLCommand = String.Format("select top 1 * from {0} where (num_doc>0);", sTableName)
-                Dim dtSearch As DataTable = Me.ExecuteDatatable(sSQLCommand)
+                Dim dtSearch As DataTable = Me.ExecuteDatatable(sSQLCommand, Nothing, Nothing)
                 ' When no row is found, nothing is assigned and the argument is returned as it was
                 ' passed.
                 If dtSearch IsNot Nothing And dtSearch.Rows.Count > 0 Then
@@ -138,7 +138,7 @@ Namespace DataLayer
                 ' so O'Brien is sent as 'O''Brien'. A Nothing key is sent as an empty string.
                 sSQLCommand = String.Format("select top 1 * from {0} where (num_doc>0) and ({1}='{2}');", sTableName, "Clave", If(ClaveConfiguracion, "").Replace("'", "''"))
 
-                dTable = Me.ExecuteDatatable(sSQLCommand)
+                dTable = Me.ExecuteDatatable(sSQLCommand, Nothing, Nothing)
 
                 If dTable IsNot Nothing And dTable.Rows.Count > 0 Then
                     dRow = dTable.Rows(0)
