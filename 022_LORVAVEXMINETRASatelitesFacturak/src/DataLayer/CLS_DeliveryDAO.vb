@@ -85,7 +85,7 @@ Public Class CLS_DeliveryDAO
     ''' Maps one header row to an entity. A DBNull num_doc becomes 0. Text columns go through
     ''' ToString, so a DBNull value becomes an empty string, and every text value is trimmed.
     ''' </summary>
-    Private Function GetEntityObject(Row As Data.DataRow) As EntityObjects.CLS_DeliveryInfo
+    Private Function GetEntityObject(Row As DataRow) As EntityObjects.CLS_DeliveryInfo
         Try
             Dim DeliveryInfo As New EntityObjects.CLS_DeliveryInfo
 
@@ -118,10 +118,10 @@ Public Class CLS_DeliveryDAO
             Dim oMaestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim HeaderName As String = oMaestra.GetHeaderTableName(BookName)
             Dim strSql As String = String.Format("select * from {0} where {1}={2};", HeaderName, "num_doc", Id)
-            Dim dt As Data.DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(strSql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(strSql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Dim DeliveryInfo As EntityObjects.CLS_DeliveryInfo = Nothing
             If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
-                Dim row As Data.DataRow = dt.Rows(0)
+                Dim row As DataRow = dt.Rows(0)
                 DeliveryInfo = GetEntityObject(row)
             End If
             Return DeliveryInfo
@@ -140,10 +140,10 @@ Public Class CLS_DeliveryDAO
             Dim HeaderName As String = oMaestra.GetHeaderTableName(BookName)
             Dim strSql As New Text.StringBuilder(String.Format("select * from {0} where num_doc > 0 and {1}='{2}' ", HeaderName, "RFC", PROCNASA.Funciones.sqlEscape(RFC)))
             strSql.Append(String.Format("and {0} = '{1}';", "Clave", PROCNASA.Funciones.sqlEscape(Clave)))
-            Dim dt As Data.DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(strSql.ToString, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(strSql.ToString, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Dim DeliveryInfo As EntityObjects.CLS_DeliveryInfo = Nothing
             If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
-                Dim row As Data.DataRow = dt.Rows(0)
+                Dim row As DataRow = dt.Rows(0)
                 DeliveryInfo = GetEntityObject(row)
             End If
             Return DeliveryInfo
@@ -187,10 +187,10 @@ Public Class CLS_DeliveryDAO
                 Dim HeaderName As String = oMaestra.GetHeaderTableName(BookName)
                 ' With no fields set, this still filters on NUM_DOC>0 and returns every such row.
                 Dim strSql As String = String.Format("select * from {0} {1};", HeaderName, swWhere.ToString())
-                Dim dt As Data.DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(strSql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(strSql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                     oRes = New List(Of EntityObjects.CLS_DeliveryInfo)
-                    For Each row As Data.DataRow In dt.Rows
+                    For Each row As DataRow In dt.Rows
                         oRes.Add(GetEntityObject(row))
                     Next
                 End If

@@ -12,7 +12,7 @@ Namespace DataLayer
     ''' purchase.
     ''' </summary>
     Public Class CLS_FoliosControlDAO
-        Inherits Common.DataLayer.CLS_BaseDataObject
+        Inherits CLS_BaseDataObject
 
         Public Const BookName As String = "eFact_FoliosControl"
         Public Const SubSetName As String = "SubSet-eFact_FoliosControl"

@@ -13,7 +13,7 @@ Namespace DataLayer
     ''' book name is not the table name.
     ''' </summary>
     Public Class CLS_MailTemplateDAO
-        Inherits CoreFoundation.eBOOK.CLS_BaseDataObject
+        Inherits CLS_BaseDataObject
 
         Private Const m_BookNamePrefix As String = "eFact_EmailCfg"
         Public Shared ReadOnly Property BookName() As String
