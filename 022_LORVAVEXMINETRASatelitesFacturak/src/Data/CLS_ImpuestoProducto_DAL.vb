@@ -113,7 +113,7 @@ Public Class CLS_ImpuestoProducto_DAL
                 End With
 
 
-                Return DataLayer.Functions.InsertinBook(GetBookName(), lstFields, Nothing, ConnectionString)
+                Return Functions.InsertinBook(GetBookName(), lstFields, Nothing, ConnectionString)
             End If
 
             Return 0
@@ -149,7 +149,7 @@ Public Class CLS_ImpuestoProducto_DAL
 
                 ' ImpuestoProducto.Id identifies the record to update. The other fields are
                 ' overwritten.
-                Return DataLayer.Functions.UpdateinBook(GetBookName(), lstFields, Nothing, ImpuestoProducto.Id, ConnectionString)
+                Return Functions.UpdateinBook(GetBookName(), lstFields, Nothing, ImpuestoProducto.Id, ConnectionString)
 
             End If
 
