@@ -117,7 +117,7 @@ Public Class CLS_Estado_BAL
         Try
             ' Only rows with num_doc > 0 are loaded; this is what decides whether the catalog
             ' counts as empty.
-            Dim pBookDataset As New BusinessLayer.CLS_BookDataset(BookName, "num_doc > 0")
+            Dim pBookDataset As New CoreFoundation.eBOOK.BusinessLayer.CLS_BookDataset(BookName, "num_doc > 0")
             If pBookDataset IsNot Nothing Then
                 ' The spreadsheet resource is written to a Temp folder under the current directory
                 ' so the Excel reader can open it by path. The folder is created on first use.
@@ -129,7 +129,7 @@ Public Class CLS_Estado_BAL
                 Dim strFile As String = Path.Combine(strFolder, TmplName)
                 Call CLS_FileAccess.WriteFile(strFile, My.Resources.Estados)
 
-                Dim pData = BusinessLayer.CLS_Excel.GetExcelData(strFile)
+                Dim pData = PROCNASA.BusinessLayer.CLS_Excel.GetExcelData(strFile)
                 ' Only the first sheet is read. Column 0 becomes Clave and column 1 becomes
                 ' Descripcion, both trimmed.
                 Dim dt = pData.Tables(0)

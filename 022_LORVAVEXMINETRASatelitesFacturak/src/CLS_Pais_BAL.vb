@@ -117,7 +117,7 @@ Public Class CLS_Pais_BAL
     Public Sub InsertarRegistrosDefault()
         Try
             ' Only rows with num_doc > 0 are loaded; this decides whether defaults are needed.
-            Dim pBookDataset As New BusinessLayer.CLS_BookDataset(BookName, "num_doc > 0")
+            Dim pBookDataset As New CoreFoundation.eBOOK.BusinessLayer.CLS_BookDataset(BookName, "num_doc > 0")
             If pBookDataset IsNot Nothing Then
                 ' The resource must exist as a file so the Excel reader can open it. The Temp
                 ' folder under the current directory is created if it is missing.
@@ -129,7 +129,7 @@ Public Class CLS_Pais_BAL
                 Dim strFile As String = Path.Combine(strFolder, TmplName)
                 Call CLS_FileAccess.WriteFile(strFile, My.Resources.Paises)
 
-                Dim pData = BusinessLayer.CLS_Excel.GetExcelData(strFile)
+                Dim pData = PROCNASA.BusinessLayer.CLS_Excel.GetExcelData(strFile)
                 ' Only the first sheet is read. Column 0 maps to Clave and column 1 to
                 ' Descripcion, both trimmed.
                 Dim dt = pData.Tables(0)

@@ -158,7 +158,7 @@ Public Class CLS_SucursalDAO
                     Dim tmpDoc = New CLS_DOC_GRL01 _
                     With {.CmpBase = "1"c, .Coord_Y = CShort(Renglon * 20), .Cve_Doc = NumDoc, .Dato_Gen = Campo, _
                      .Documentacion = Help, .Idx_Tab = CShort(Renglon * 4), .Longitud = 40S, .Nombre = Campo, _
-                     .O_Dato = "1"c, .Plantilla = NumDoc, .Tipo_Sec = "E"c, .Width = 112S, .O_Dato = "1"c, .C_Dato = 0}
+                     .O_Dato = "1"c, .Plantilla = NumDoc, .Tipo_Sec = "E"c, .Width = 112S, .C_Dato = 0}
                     Dim InsertResult As Integer = tmpDoc.Insert
                 End If
                 '-------------------------------------------------------------------------------------

@@ -508,7 +508,7 @@ Public Class CLS_TipoComprobanteBAL
 
         ' When the book id is not above zero, no help is searched or created and 0 is returned.
         If BookId > 0 Then
-            Dim TabestDAO As New CLS_HELP
+            Dim TabestDAO As New CoreFoundation.eBOOK.DataLayer.CLS_HELP
             Dim EO As New CLS_TabEstInfo With {
                 .Description = CLS_TipoComprobanteBAL.TipoComprobanteHelpName
             }

@@ -99,7 +99,7 @@ Public Module MOD_Funciones
         End Try
     End Function
 
-    Function CheckFieldinTemplate(ByVal nField As Integer, ByVal FieldType As FieldType, ByVal FieldName As String, ByVal TemplateId As Integer, ByVal Documentation As String, ByVal Length As Integer) As Integer
+    Function CheckFieldinTemplate(ByVal nField As Integer, ByVal FieldType As FieldType, ByVal FieldName As String, ByVal TemplateId As Integer, ByVal Documentation As String, Optional ByVal Length As Integer = 0) As Integer
         Dim Result As Integer = 0
         Try
             Select Case FieldType
