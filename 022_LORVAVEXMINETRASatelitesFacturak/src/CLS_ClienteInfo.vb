@@ -85,6 +85,12 @@ Public Class CLS_ClienteInfo
             m_DOMICILIO = value
         End Set
     End Property
+    ''' <summary>The receiver's tax domicile as CFDI 4.0 names it: the postal code of its fiscal address.</summary>
+    Public ReadOnly Property DomicilioFiscalReceptor() As String
+        Get
+            Return If(m_DOMICILIO Is Nothing, "", m_DOMICILIO.CodigoPostal)
+        End Get
+    End Property
     Public Property RegimenFiscalReceptor() As String
         Get
             Return m_regimenFiscalReceptor

@@ -738,6 +738,13 @@ Public Class CLS_OperacionInfo
         End Set
     End Property
 
+    ''' <summary>Carta Porte data of the operation and the free text fields a credit note carries over from its original invoice.</summary>
+    Public Property CartaPorte As New EntityObjects.CLS_CartaPorteInfo
+    Public Property ExtraVarchar4 As String
+    Public Property ExtraVarchar4Origen As String
+    Public Property ExtraVarchar18 As String
+    Public Property ExtraVarchar18PeridoAnterior As String
+
     ''' <summary>
     ''' Receptor and EntregarA start as separate new CLS_ClienteInfo objects. Assigning the same
     ''' object to both makes later changes through one visible through the other.
