@@ -269,4 +269,40 @@ Partial Public Class CLS_OperacionDAO
             Throw ex
         End Try
     End Function
+    ''' <summary>
+    ''' Header counterpart of CheckFieldsDetails: each header field an operation carries (the
+    ''' constants of CLS_OperacionInfo.FieldName.Header) gets a column in the header table of
+    ''' BookName and a definition in template TemplateId where it lacks one; what exists is left
+    ''' as it is. A new column's type follows the CLS_OperacionInfo property of the constant's name:
+    ''' numbers float, dates datetime, flags bit, anything else nvarchar(500). Returns the number of
+    ''' columns added.
+    ''' </summary>
+    Private Function CheckFieldsHeader(ByVal BookName As String, ByVal TemplateId As Integer) As Integer
+        Dim schema As DataTable = MOD_Funciones.GetHeaderTableSchema(BookName)
+        If schema Is Nothing OrElse schema.Columns.Count = 0 OrElse TemplateId <= 0 Then Return 0
+        Dim added As New List(Of String)
+        Dim position As Integer = schema.Columns.Count
+        For Each constant In GetType(CLS_OperacionInfo.FieldName.Header).GetFields()
+            Dim name As String = CStr(constant.GetValue(Nothing))
+            If name = CLS_OperacionInfo.FieldName.Header.Id Then Continue For
+            Dim prop = GetType(CLS_OperacionInfo).GetProperty(constant.Name)
+            Dim kind As FieldType = FieldType.Texto, sqlType As String = "nvarchar(500)"
+            Select Case Type.GetTypeCode(If(prop Is Nothing, GetType(String), If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType)))
+                Case TypeCode.Decimal, TypeCode.Double, TypeCode.Single, TypeCode.Int16, TypeCode.Int32, TypeCode.Int64
+                    kind = FieldType.Numero : sqlType = "float"
+                Case TypeCode.DateTime
+                    kind = FieldType.Fecha : sqlType = "datetime"
+                Case TypeCode.Boolean
+                    kind = FieldType.SINO : sqlType = "bit"
+            End Select
+            If Not schema.Columns.Contains(name) Then added.Add(String.Format("[{0}] {1}", name, sqlType))
+            CheckFieldinTemplate(position, kind, name, TemplateId, "", 500)
+            position += 1
+        Next
+        If added.Count > 0 Then
+            Dim master As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
+            ExecuteNonQuery(String.Format("alter table {0} add {1}", master.GetHeaderTableName(BookName), String.Join(", ", added)), Nothing, Nothing)
+        End If
+        Return added.Count
+    End Function
 End Class
