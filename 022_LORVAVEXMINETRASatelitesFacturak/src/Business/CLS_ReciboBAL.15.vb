@@ -24,7 +24,7 @@ Partial Public Class CLS_ReciboBAL
     ''' nodes in Comprobante.Complemento.Any. Comprobante is untyped, so its members are resolved by
     ''' late binding at run time.
     ''' </summary>
-    Public Function CreateNomina12Object3_3(ByVal Ds As DataSet, Comprobante) As CFDLib.Entities.Complementos.Nomina12.NominaEntity
+    Public Function CreateNomina12Object3_3(ByVal Ds As DataSet, Comprobante As Object) As CFDLib.Entities.Complementos.Nomina12.NominaEntity
         ' Every exception raised below, including the two thrown on purpose, is rethrown as a
         ' plain Exception. Callers therefore cannot catch by type and must read the message.
         Try

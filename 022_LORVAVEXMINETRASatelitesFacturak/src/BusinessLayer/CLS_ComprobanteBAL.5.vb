@@ -14,7 +14,7 @@ Namespace BusinessLayer
 
 #Region "Funcioones de envio de correo"
 
-        Public Overridable Function SendByMail(ComprobanteInfo As CLS_ComprobanteInfo, GeneralCfg As LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo, PrintTemplateInfo As CLS_PrintTemplateInfo, ConnectionInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo) As Integer
+        Public Overloads Overridable Function SendByMail(ComprobanteInfo As CLS_ComprobanteInfo, GeneralCfg As LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo, PrintTemplateInfo As CLS_PrintTemplateInfo, ConnectionInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo) As Integer
 
             Dim rpt As New CrystalDecisions.CrystalReports.Engine.ReportDocument
             Try

@@ -3,7 +3,6 @@ Imports DataLayer = LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
 Imports LogicLayer = LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LogicLayerBook = LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
 Imports EntityObjectsBook = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
-Imports CFDlibSerializer = LORVAVEX.MINETRA.CoreFoundation.CFDlib.Serializacion.Complementos
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
@@ -48,7 +47,7 @@ Namespace BusinessLayer.Complementos
             ' was never set.
             If SerieInfo.Serie = "" Then
                 '2. Buscar numero de serie con que generar los pagos.
-                Dim TipoOperacionBAL As New LogicLayer.CLS_TipoOperacionBAL
+                Dim TipoOperacionBAL As New CLS_TipoOperacionBAL
                 Dim TipOperInfo As CLS_TipoOperacionInfo = TipoOperacionBAL.GetTipoOperacionByTypeCFD(eCFD.TypeCFD.Pago)
                 '3.- Si esta activa la opcion Facturacion Sin Serie y/o Folio debera buscar una serie que genere todo tipo de CFDI menos facturas
                 Dim TipoComprobanteBAL As New LogicLayer.CLS_TipoComprobanteBAL
