@@ -69,7 +69,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
         End Function
 
         ' The framework's catalogue: books (dbCONF_BLOQ), their tables (dbMAESTRA), templates (dbCONF_DOC) and
-        ' template fields (dbDOC_CVE02), menus, ribbons, reports and helps.
+        ' template fields (dbDOC_CVE02), menus, ribbons, reports and helps; the documents' notes (dbNotas).
         Friend Sub EnsureCatalog(connectionString As String)
             Dim c = Cs(connectionString)
             SyncLock Checked
@@ -83,7 +83,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
                 "dbTAB_EST|TAB_ID int not null primary key, DESCRIP nvarchar(200), CVE_BLOQ int, CAMPO_CLAVE nvarchar(100), CAMPO_DESC nvarchar(100)",
                 "dbMENU|ID_MENU int not null primary key, ENSAMBLADO nvarchar(200), CLAVE nvarchar(50), DESCRIPCION nvarchar(200), PADRE nvarchar(50), PROGRAMA nvarchar(400), PARAMETROS nvarchar(400), ORDEN int",
                 "dbCONF_REPORTES|ID_REPORTE int not null primary key, NOMBRE nvarchar(200), DESCRIPCION nvarchar(400), ENSAMBLADO nvarchar(200), CVE_BLOQ int, ARCHIVO nvarchar(400)",
-                "dbFILE_ATTACH|ID_ATTACH int not null primary key, PROGRAM_SEC nvarchar(100), ID_SEC int, FILE_NAME nvarchar(400), ATTACH_DATE datetime, FILE_DATA varbinary(max)"}
+                "dbFILE_ATTACH|ID_ATTACH int not null primary key, PROGRAM_SEC nvarchar(100), ID_SEC int, FILE_NAME nvarchar(400), ATTACH_DATE datetime, FILE_DATA varbinary(max)",
+                "dbNotas|tabname nvarchar(100) not null, num_doc int not null, NOTA nvarchar(max)"}
             For Each d In ddl
                 Dim p = d.Split("|"c)
                 If Not TableExists(p(0), c) Then Exec(String.Format("create table {0} ({1})", p(0), p(1)), c)

@@ -79,6 +79,17 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Return changes
         End Function
 
+        ''' <summary>Creates or verifies the book; returns its id, isNew tells whether it was created.</summary>
+        Public Function VerifyBookStruct(struct As CLS_BookStructure, ByRef isNew As Boolean) As Integer
+            isNew = GetBook(struct.Book.Name) Is Nothing
+            VerifyBookStruct(struct)
+            Return struct.Book.Id
+        End Function
+
+        Public Function VerifyBookStruct(book As CLS_BookInfo, template As CLS_Template, ByRef isNew As Boolean) As Integer
+            Return VerifyBookStruct(New CLS_BookStructure(book.ModuleName, book, book.Description, template), isNew)
+        End Function
+
         Private Function AddColumns(tableName As String, fields As IEnumerable(Of CLS_Template_Fields)) As Integer
             If String.IsNullOrEmpty(tableName) Then Return 0
             Dim have = Columns(tableName, ConnectionString)

@@ -11,10 +11,18 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Private ReadOnly Transaction As Object
 
         Public Sub New(bookName As String, filter As String, Optional transaction As Object = Nothing, Optional connectionString As String = "")
+            Me.New(New CLS_Book(connectionString).GetBook(bookName), filter, transaction, connectionString, bookName)
+        End Sub
+
+        Public Sub New(bookId As Integer, filter As String, Optional transaction As Object = Nothing, Optional connectionString As String = "")
+            Me.New(New CLS_Book(connectionString).GetBook(bookId), filter, transaction, connectionString, bookId)
+        End Sub
+
+        Private Sub New(book As EntityObjects.CLS_BookInfo, filter As String, transaction As Object, connectionString As String, asked As Object)
             Me.ConnectionString = connectionString
             Me.Transaction = transaction
-            Book = New CLS_Book(connectionString).GetBook(bookName)
-            If Book Is Nothing Then Throw New Exception(String.Format("No existe el libro {0}.", bookName))
+            Me.Book = book
+            If book Is Nothing Then Throw New Exception(String.Format("No existe el libro {0}.", asked))
             Dim sql = String.Format("select * from {0}", Book.HeaderTableName)
             If Not String.IsNullOrWhiteSpace(filter) Then sql &= " where " & filter
             Dim t = Table(sql, connectionString)

@@ -50,5 +50,67 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             dtEnc.AcceptChanges()
             Return True
         End Function
+
+        ''' <summary>Writes the loaded header row and the detail rows' changes (added, changed, deleted) back to the book.</summary>
+        Public Function Update() As Boolean
+            If Not Save() Then Return False
+            If dtDet Is Nothing Then Return True
+            Dim cols = dtDet.Columns.Cast(Of DataColumn)().Where(Function(c) Not c.ColumnName.Equals("CVE_DET", StringComparison.OrdinalIgnoreCase)).ToList()
+            For Each r As DataRow In dtDet.Rows.Cast(Of DataRow)().ToList()
+                Select Case r.RowState
+                    Case DataRowState.Added
+                        If dtDet.Columns.Contains("CVE_ENC") AndAlso IsDBNull(r("CVE_ENC")) Then r("CVE_ENC") = dtEnc.Rows(0)("CVE_ENC")
+                        If dtDet.Columns.Contains("NUM_DOC") AndAlso IsDBNull(r("NUM_DOC")) Then r("NUM_DOC") = NumDocto
+                        Dim given = cols.Where(Function(c) Not IsDBNull(r(c))).ToList()
+                        Exec(String.Format("insert into {0} ({1}) values ({2})", Book.DetailTableName, String.Join(", ", given.Select(Function(c) "[" & c.ColumnName & "]")),
+                                           String.Join(", ", given.Select(Function(c, i) "@p" & i))), ConnectionString, given.Select(Function(c) r(c)).ToArray())
+                    Case DataRowState.Modified
+                        Exec(String.Format("update {0} set {1} where CVE_DET = @p{2}", Book.DetailTableName,
+                             String.Join(", ", cols.Select(Function(c, i) String.Format("[{0}] = @p{1}", c.ColumnName, i))), cols.Count), ConnectionString,
+                             cols.Select(Function(c) r(c)).Concat({r("CVE_DET")}).ToArray())
+                    Case DataRowState.Deleted
+                        Exec(String.Format("delete from {0} where CVE_DET = @p0", Book.DetailTableName), ConnectionString, r("CVE_DET", DataRowVersion.Original))
+                End Select
+            Next
+            dtDet.AcceptChanges()
+            Return True
+        End Function
+
+        ''' <summary>Deletes the loaded document: its header and detail rows.</summary>
+        Public Sub Delete()
+            If dtEnc Is Nothing Then Return
+            For Each r As DataRow In dtEnc.Rows
+                Exec(String.Format("delete from {0} where CVE_ENC = @p0", Book.DetailTableName), ConnectionString, r("CVE_ENC"))
+                Exec(String.Format("delete from {0} where CVE_ENC = @p0", Book.HeaderTableName), ConnectionString, r("CVE_ENC"))
+            Next
+            dtEnc.Clear()
+            If dtDet IsNot Nothing Then dtDet.Clear()
+        End Sub
+
+        ''' <summary>Copies the loaded document (header and details, the columns both books have) into another book as a new
+        ''' document; returns its NUM_DOC.</summary>
+        Public Function CopyDocumentTo(bookId As Integer) As Integer
+            Dim target = New CLS_Book(ConnectionString).GetBook(bookId)
+            If target Is Nothing Then Throw New Exception(String.Format("No existe el libro {0}.", bookId))
+            If dtEnc Is Nothing OrElse dtEnc.Rows.Count = 0 Then Return 0
+            Dim h = dtEnc.Rows(0)
+            Dim hCols = Columns(target.HeaderTableName, ConnectionString)
+            Dim given = dtEnc.Columns.Cast(Of DataColumn)().Where(Function(c) hCols.Contains(c.ColumnName) AndAlso Not {"CVE_ENC", "NUM_DOC", "CVE_BLOQ"}.Contains(c.ColumnName.ToUpperInvariant()) AndAlso Not IsDBNull(h(c))).ToList()
+            Dim numDoc = CInt(Scalar(String.Format("select isnull(max(NUM_DOC), 0) + 1 from {0}", target.HeaderTableName), ConnectionString))
+            Dim key = CInt(Scalar(String.Format("insert into {0} (NUM_DOC, CVE_BLOQ{1}) values (@p0, @p1{2}); select cast(scope_identity() as int)", target.HeaderTableName,
+                                  String.Concat(given.Select(Function(c) ", [" & c.ColumnName & "]")), String.Concat(given.Select(Function(c, i) ", @p" & (i + 2)))),
+                                  ConnectionString, {CObj(numDoc), target.Id}.Concat(given.Select(Function(c) h(c))).ToArray()))
+            If dtDet IsNot Nothing Then
+                Dim dCols = Columns(target.DetailTableName, ConnectionString)
+                For Each d As DataRow In dtDet.Rows
+                    If d.RowState = DataRowState.Deleted Then Continue For
+                    Dim dg = dtDet.Columns.Cast(Of DataColumn)().Where(Function(c) dCols.Contains(c.ColumnName) AndAlso Not {"CVE_DET", "CVE_ENC", "NUM_DOC"}.Contains(c.ColumnName.ToUpperInvariant()) AndAlso Not IsDBNull(d(c))).ToList()
+                    Exec(String.Format("insert into {0} (CVE_ENC, NUM_DOC{1}) values (@p0, @p1{2})", target.DetailTableName,
+                         String.Concat(dg.Select(Function(c) ", [" & c.ColumnName & "]")), String.Concat(dg.Select(Function(c, i) ", @p" & (i + 2)))),
+                         ConnectionString, {CObj(key), numDoc}.Concat(dg.Select(Function(c) d(c))).ToArray())
+                Next
+            End If
+            Return numDoc
+        End Function
     End Class
 End Namespace

@@ -10,5 +10,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Sub SortFieldsByTabIndex()
             Sort(Function(a, b) a.TabIndex.CompareTo(b.TabIndex))
         End Sub
+
+        ''' <summary>The base fields (BaseField 1, 2, ...) of the given fields, in that order.</summary>
+        Public Shared Function getBaseFields(fields As CLS_Template_Field_Collection) As CLS_Template_Field_Collection
+            Dim r As New CLS_Template_Field_Collection
+            r.AddRange(fields.Where(Function(f) Val(f.BaseField) > 0).OrderBy(Function(f) Val(f.BaseField)))
+            Return r
+        End Function
     End Class
 End Namespace
