@@ -32,6 +32,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Property SpecialFunction As String = ""
         ''' <summary>The fields handed to SpecialFunction, separated by ";".</summary>
         Public Property FunctionInParameters As String = ""
+        Public Property BindingField As String = ""
+        Public Property BindingTable As Integer
+        Public Property Formula As String = ""
+        Public Property isKeyField As Boolean
+        Public Property Definitive As Boolean
+        Public Property IsEmail As Boolean
+        Public Property isTotalizable As Boolean
 
         ''' <summary>The SQL Server column type of this field.</summary>
         Public Function SqlType() As String

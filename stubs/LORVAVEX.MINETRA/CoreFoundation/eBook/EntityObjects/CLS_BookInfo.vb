@@ -8,6 +8,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
             ENABLED = Active
             Inicializado = Active
             ConValores = Active
+            Activo = Active
+            Open = Active
         End Enum
 
         Public Property Id As Integer

@@ -384,5 +384,22 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property CveCtaMayorProdcts As String = ""
         Public Property ImportProcesedPath As String = ""
         Public Property ValidarEstatusSAT As String = ""
+        Public Property FormatOutputName As String = ""
+        Public Property SerieNCAnticipo As String = ""
+        Public Property ValListas As String = ""
+        Public Property OldDaysAllowedForImport As Integer
+        Public Property SendingZalrevikOC As Integer
+        Public Property SendCFDIToMinetra As Boolean
+        Public Property HideExchangeRateXML As Boolean
+        Public Property GenericPDF As Boolean
+        Public Property IsDigitalizadorValidaNET As Boolean
+        Public Property IsDigitalizadorFacturak As Boolean
+        Public Property ModoAgenciasAuto As Boolean
+        Public Property AllowImportUnauthorized As Boolean
+        Public Property ImportCFDIdentity As Boolean
+        Public Property ValidateforWebService As Boolean
+        Public Property ValidateXMLforWebService As Boolean
+        Public Property IsPDFRequired As Boolean
+        Public Property ValidarSoloEnSAT As Boolean
     End Class
 End Namespace

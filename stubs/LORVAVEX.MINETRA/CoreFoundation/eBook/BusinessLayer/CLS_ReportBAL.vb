@@ -1,0 +1,41 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL: the reports a part
+' registers (name, type, SQL) with their questions (filters), kept as rows of dbReport and dbReportQuestion.
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+    Public Class CLS_ReportBAL
+        Private Const Reports As String = "dbReport"
+        Private Const Questions As String = "dbReportQuestion"
+        Public Property ConnectionString As String = ""
+
+        Private Sub EnsureTables()
+            Ensure(Reports, GetType(CLS_ReportInfo), "Id int not null primary key", ConnectionString)
+            Ensure(Questions, GetType(CLS_ReportQuestionInfo), "ReportId int not null, Id int not null", ConnectionString)
+        End Sub
+
+        ''' <summary>The report of this name, Nothing when none is registered.</summary>
+        Public Function GetReport(reportName As String) As CLS_ReportInfo
+            EnsureTables()
+            Return Load(Of CLS_ReportInfo)(Reports, "Name = @p0", ConnectionString, reportName).FirstOrDefault()
+        End Function
+
+        ''' <summary>The id of the report of this name, 0 when none is registered.</summary>
+        Public Function GetId(reportName As String) As Integer
+            Dim r = GetReport(reportName)
+            Return If(r Is Nothing, 0, r.Id)
+        End Function
+
+        ''' <summary>Registers the report (replacing the one of the same name) with its questions; returns its id.</summary>
+        Public Function Save(report As CLS_ReportInfo, filters As List(Of CLS_ReportQuestionInfo)) As Integer
+            EnsureTables()
+            If report.Id <= 0 Then report.Id = GetId(report.Name)
+            Dim id = EntityRows.Save(Reports, report, ConnectionString)
+            Exec(String.Format("delete from {0} where ReportId = @p0", Questions), ConnectionString, id)
+            For i = 0 To If(filters Is Nothing, 0, filters.Count) - 1
+                filters(i).Id = i + 1
+                Insert(Questions, "ReportId, Id", {CObj(id), i + 1}, filters(i), ConnectionString)
+            Next
+            Return id
+        End Function
+    End Class
+End Namespace
