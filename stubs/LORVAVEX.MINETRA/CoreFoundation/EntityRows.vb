@@ -11,7 +11,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
         ''' <summary>Creates the table of this entity type (key columns first) when it is missing.</summary>
         Friend Sub Ensure(table As String, t As Type, keys As String, cs As String)
             If TableExists(table, cs) Then Return
-            Exec(String.Format("create table {0} ({1}{2})", table, keys, String.Concat(Props(t).Select(Function(p) ", [" & p.Name & "] nvarchar(1000) null"))), cs)
+            Exec(String.Format("create table {0} ({1}{2})", table, keys, String.Concat(Props(t).Select(Function(p) ", [" & p.Name & "] nvarchar(max) null"))), cs)
         End Sub
 
         ''' <summary>The rows matching the where clause (values bound to @p0, ...), as entities; Id filled from the Id column when the type has one.</summary>

@@ -36,5 +36,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
             Dim o = Scalar(String.Format("select m.{0} from dbCONF_BLOQ b inner join dbMAESTRA m on (b.CVE_BLOQ = m.CVE_BLOQ) where {1}", column, where), ConnectionString, book)
             Return If(o Is Nothing OrElse IsDBNull(o), "", CStr(o))
         End Function
+        ''' <summary>The id of the book whose header table this is, 0 when none.</summary>
+        Public Function GetBookIdbyTableName(tableName As String) As Integer
+            EnsureCatalog(ConnectionString)
+            Dim o = Scalar("select max(CVE_BLOQ) from dbMAESTRA where TAB_ENC = @p0", ConnectionString, tableName)
+            Return If(o Is Nothing OrElse IsDBNull(o), 0, CInt(o))
+        End Function
     End Class
 End Namespace

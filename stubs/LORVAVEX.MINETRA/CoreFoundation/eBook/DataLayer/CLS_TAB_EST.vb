@@ -74,5 +74,14 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
             Ensure()
             Return Exec("delete from dbTAB_EST where TAB_ID = @p0", ConnectionString, helpId)
         End Function
+        ''' <summary>The help over the book's header table keyed by fieldName and showing fieldDescription; made when missing.
+        ''' Returns its id, 0 when the book does not exist.</summary>
+        Public Function GetBindingId(bookName As String, fieldName As String, fieldDescription As String) As Integer
+            Dim tbl = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(bookName)
+            If tbl = "" Then Return 0
+            Dim found = FindBy(New CLS_TabEstInfo With {.TableName = tbl}).FirstOrDefault(Function(h) String.Equals(h.Field1, fieldName, StringComparison.OrdinalIgnoreCase) AndAlso String.Equals(h.Field2, fieldDescription, StringComparison.OrdinalIgnoreCase))
+            If found IsNot Nothing Then Return found.Id
+            Return Insert(New CLS_TabEstInfo With {.Description = bookName, .TableName = tbl, .Field1 = fieldName, .Field2 = fieldDescription, .Header1 = fieldName, .Header2 = fieldDescription})
+        End Function
     End Class
 End Namespace

@@ -20,5 +20,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Function Save(info As CLS_ClientInfo) As Integer
             Return EntityBook.Save(BookName, info, ConnectionString)
         End Function
+        ''' <summary>The help listing the clients by RFC (with their business name); made when missing.</summary>
+        Public Shared Function GetOrCreateRFCHelp() As Integer
+            Return New CoreFoundation.eBOOK.DataLayer.CLS_TAB_EST().GetBindingId(BookName, "RFC", "RazonSocial")
+        End Function
     End Class
 End Namespace
