@@ -42,6 +42,23 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
             Return info
         End Function
 
+        ''' <summary>The subset of this id with its processes; Nothing when there is none.</summary>
+        Public Function GetSubSetConfiguration(subsetId As Integer) As CLS_SubsetInfo
+            Ensure()
+            Dim t = Table("select * from dbSUBSET where ID_SUBSET = @p0", ConnectionString, subsetId)
+            If t.Rows.Count = 0 Then Return Nothing
+            Dim info = Fill(Of CLS_SubsetInfo)(t.Rows(0))
+            info.Id = subsetId
+            info.Processes = GetSubsetProcessList(subsetId)
+            Return info
+        End Function
+
+        ''' <summary>The subset's processes, in order.</summary>
+        Public Function GetSubsetProcessList(subsetId As Integer) As List(Of CLS_SubsetProcessInfo)
+            Ensure()
+            Return Table("select * from dbSUBSET_PROC where ID_SUBSET = @p0 order by ORDEN", ConnectionString, subsetId).Rows.Cast(Of DataRow).Select(Function(r) Fill(Of CLS_SubsetProcessInfo)(r)).ToList()
+        End Function
+
         ''' <summary>Stores the subset (new when its Id is 0, else rewritten) with its processes; returns its id.</summary>
         Public Function Save(info As CLS_SubsetInfo) As Integer
             Ensure()
