@@ -104,7 +104,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
         End Function
 
         ''' <summary>The report as text: the parameters, then each table's columns and rows.</summary>
-        Private Function Lines() As List(Of String)
+        Friend Function Lines() As List(Of String)
             Dim result As New List(Of String) From {IO.Path.GetFileNameWithoutExtension(If(FileName, GetType(ReportDocument).Name))}
             For Each p In ParameterFields
                 result.Add(String.Format("{0} = {1}", p.Name, p.CurrentValue))

@@ -158,6 +158,16 @@ Namespace DevExpress.XtraGrid
             MainView.ExportToXlsx(path)
         End Sub
 
+        Public Sub ExportToXls(path As String, options As DevExpress.XtraPrinting.XlsExportOptions)
+            Dim t = CType(MainView, ColumnView).Table()
+            DevExpress.XtraPrinting.TableExport.Xls(t.Header, t.Rows, path, options.TextExportMode = DevExpress.XtraPrinting.TextExportMode.Text)
+        End Sub
+
+        Public Sub ExportToXlsx(path As String, options As DevExpress.XtraPrinting.XlsxExportOptions)
+            Dim t = CType(MainView, ColumnView).Table()
+            DevExpress.XtraPrinting.TableExport.Xlsx(t.Header, t.Rows, path, options.TextExportMode = DevExpress.XtraPrinting.TextExportMode.Text)
+        End Sub
+
         Public Sub ExportToPdf(path As String)
             MainView.ExportToPdf(path)
         End Sub

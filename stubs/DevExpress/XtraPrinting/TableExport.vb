@@ -1,8 +1,6 @@
-' Stand-in helper (no DevExpress counterpart of its own): writes a grid's shown table as xls (SpreadsheetML),
-' xlsx (Office Open XML), csv/text, html, or lays it out into pages for PDF and preview.
+' Stand-in helper (no DevExpress counterpart of its own): writes a grid's shown table as xls or xlsx (through NPOI),
+' csv/text, html, or lays it out into pages for PDF and preview.
 Imports System.IO
-Imports System.IO.Compression
-Imports System.Security
 
 Namespace DevExpress.XtraPrinting
     Friend NotInheritable Class TableExport
@@ -26,51 +24,33 @@ Namespace DevExpress.XtraPrinting
             File.WriteAllText(path, sb.ToString(), Text.Encoding.UTF8)
         End Sub
 
-        Public Shared Sub Xls(header As String(), rows As List(Of String()), path As String)
-            Dim sb As New Text.StringBuilder("<?xml version=""1.0""?><?mso-application progid=""Excel.Sheet""?><Workbook xmlns=""urn:schemas-microsoft-com:office:spreadsheet"" xmlns:ss=""urn:schemas-microsoft-com:office:spreadsheet""><Worksheet ss:Name=""Sheet1""><Table>")
-            For Each r In {header}.Concat(rows)
-                sb.Append("<Row>")
-                For Each c In r
-                    Dim n As Double
-                    Dim isNum = Double.TryParse(c, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, n)
-                    sb.Append("<Cell><Data ss:Type=""").Append(If(isNum, "Number", "String")).Append(""">").Append(SecurityElement.Escape(c)).Append("</Data></Cell>")
-                Next
-                sb.Append("</Row>")
-            Next
-            sb.Append("</Table></Worksheet></Workbook>")
-            File.WriteAllText(path, sb.ToString(), Text.Encoding.UTF8)
+        ''' <summary>Writes the table as an Excel 97-2003 workbook (NPOI); asText keeps every cell as shown text.</summary>
+        Public Shared Sub Xls(header As String(), rows As List(Of String()), path As String, Optional asText As Boolean = False)
+            Workbook(New NPOI.HSSF.UserModel.HSSFWorkbook(), header, rows, path, asText)
         End Sub
 
-        Public Shared Sub Xlsx(header As String(), rows As List(Of String()), path As String)
-            Dim sheet As New Text.StringBuilder("<?xml version=""1.0"" encoding=""UTF-8""?><worksheet xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main""><sheetData>")
+        ''' <summary>Writes the table as an Office Open XML workbook (NPOI); asText keeps every cell as shown text.</summary>
+        Public Shared Sub Xlsx(header As String(), rows As List(Of String()), path As String, Optional asText As Boolean = False)
+            Workbook(New NPOI.XSSF.UserModel.XSSFWorkbook(), header, rows, path, asText)
+        End Sub
+
+        Private Shared Sub Workbook(book As NPOI.SS.UserModel.IWorkbook, header As String(), rows As List(Of String()), path As String, asText As Boolean)
+            Dim sheet = book.CreateSheet("Sheet1")
             Dim all = {header}.Concat(rows).ToList()
             For i = 0 To all.Count - 1
-                sheet.Append("<row r=""").Append(i + 1).Append(""">")
+                Dim row = sheet.CreateRow(i)
                 For j = 0 To all(i).Length - 1
                     Dim n As Double
-                    Dim v = all(i)(j)
-                    If i > 0 AndAlso Double.TryParse(v, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, n) Then
-                        sheet.Append("<c><v>").Append(n.ToString(Globalization.CultureInfo.InvariantCulture)).Append("</v></c>")
+                    Dim v = If(all(i)(j), "")
+                    If i > 0 AndAlso Not asText AndAlso Double.TryParse(v, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, n) Then
+                        row.CreateCell(j).SetCellValue(n)
                     Else
-                        sheet.Append("<c t=""inlineStr""><is><t>").Append(SecurityElement.Escape(v)).Append("</t></is></c>")
+                        row.CreateCell(j).SetCellValue(v)
                     End If
                 Next
-                sheet.Append("</row>")
             Next
-            sheet.Append("</sheetData></worksheet>")
-            Dim parts As New Dictionary(Of String, String) From {
-                {"[Content_Types].xml", "<?xml version=""1.0"" encoding=""UTF-8""?><Types xmlns=""http://schemas.openxmlformats.org/package/2006/content-types""><Default Extension=""rels"" ContentType=""application/vnd.openxmlformats-package.relationships+xml""/><Default Extension=""xml"" ContentType=""application/xml""/><Override PartName=""/xl/workbook.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml""/><Override PartName=""/xl/worksheets/sheet1.xml"" ContentType=""application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml""/></Types>"},
-                {"_rels/.rels", "<?xml version=""1.0"" encoding=""UTF-8""?><Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"" Target=""xl/workbook.xml""/></Relationships>"},
-                {"xl/workbook.xml", "<?xml version=""1.0"" encoding=""UTF-8""?><workbook xmlns=""http://schemas.openxmlformats.org/spreadsheetml/2006/main"" xmlns:r=""http://schemas.openxmlformats.org/officeDocument/2006/relationships""><sheets><sheet name=""Sheet1"" sheetId=""1"" r:id=""rId1""/></sheets></workbook>"},
-                {"xl/_rels/workbook.xml.rels", "<?xml version=""1.0"" encoding=""UTF-8""?><Relationships xmlns=""http://schemas.openxmlformats.org/package/2006/relationships""><Relationship Id=""rId1"" Type=""http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"" Target=""worksheets/sheet1.xml""/></Relationships>"},
-                {"xl/worksheets/sheet1.xml", sheet.ToString()}}
-            If File.Exists(path) Then File.Delete(path)
-            Using z = ZipFile.Open(path, ZipArchiveMode.Create)
-                For Each p In parts
-                    Using w As New StreamWriter(z.CreateEntry(p.Key).Open(), New Text.UTF8Encoding(False))
-                        w.Write(p.Value)
-                    End Using
-                Next
+            Using fs = File.Create(path)
+                book.Write(fs)
             End Using
         End Sub
 
