@@ -4,6 +4,16 @@ Namespace CrystalDecisions.Shared
         Public Property ExportDestinationType As ExportDestinationType
         Public Property ExportFormatType As ExportFormatType
         Public Property ExportFormatOptions As Object
+
+        ''' <summary>The same setting as ExportFormatOptions, under its other name.</summary>
+        Public Property FormatOptions As Object
+            Get
+                Return ExportFormatOptions
+            End Get
+            Set(value As Object)
+                ExportFormatOptions = value
+            End Set
+        End Property
         Public Property DestinationOptions As Object
     End Class
 

@@ -13,6 +13,10 @@ Namespace DevExpress.XtraBars
             Me.Item = item : Me.BeginGroup = beginGroup
         End Sub
 
+        Public Sub New(userDefine As BarLinkUserDefines, beginGroup As Boolean, item As BarItem, visible As Boolean)
+            Me.UserDefine = userDefine : Me.Item = item : Me.BeginGroup = beginGroup
+        End Sub
+
         Public Sub New(userDefine As BarLinkUserDefines, item As BarItem, paintStyle As BarItemPaintStyle)
             Me.UserDefine = userDefine : Me.Item = item
         End Sub

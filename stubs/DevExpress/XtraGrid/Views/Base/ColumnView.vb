@@ -236,6 +236,13 @@ Namespace DevExpress.XtraGrid.Views.Base
             End Get
         End Property
 
+        ''' <summary>True when the focused row is the last row shown.</summary>
+        Public ReadOnly Property IsLastVisibleRow As Boolean
+            Get
+                Return RowCount > 0 AndAlso FocusedRowHandle = RowCount - 1
+            End Get
+        End Property
+
         Public Sub MoveBy(delta As Integer)
             FocusedRowHandle = Math.Max(0, Math.Min(RowCount - 1, FocusedRowHandle + delta))
         End Sub
