@@ -31,13 +31,13 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
-        Public Sub ShowPopup()
+        Public Overridable Sub ShowPopup()
             Dim e As New System.ComponentModel.CancelEventArgs()
             RaiseEvent QueryPopUp(Me, e)
             If Not e.Cancel AndAlso Combo IsNot Nothing Then Combo.DroppedDown = True
         End Sub
 
-        Public Sub ClosePopup()
+        Public Overridable Sub ClosePopup()
             If Combo IsNot Nothing Then Combo.DroppedDown = False
         End Sub
 

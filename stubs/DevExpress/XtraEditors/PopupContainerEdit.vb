@@ -3,9 +3,13 @@ Imports DevExpress.XtraEditors.Repository
 
 Namespace DevExpress.XtraEditors
     Public Class PopupContainerEdit
-        Inherits ButtonEdit
+        Inherits PopupBaseEdit
 
         Private ReadOnly Host As New ToolStripDropDown With {.Padding = Padding.Empty}
+
+        Protected Overrides Function CreateInner() As Control
+            Return New TextBox()
+        End Function
 
         Protected Overrides Function CreateProperties() As RepositoryItem
             Return New RepositoryItemPopupContainerEdit()
@@ -22,7 +26,7 @@ Namespace DevExpress.XtraEditors
             If e.Button.Kind = DevExpress.XtraEditors.Controls.ButtonPredefines.Combo OrElse e.Button.Kind = DevExpress.XtraEditors.Controls.ButtonPredefines.DropDown Then ShowPopup()
         End Sub
 
-        Public Sub ShowPopup()
+        Public Overrides Sub ShowPopup()
             Dim pc = Properties.PopupControl
             If pc Is Nothing Then Return
             pc.OwnerEdit = Me
@@ -31,7 +35,7 @@ Namespace DevExpress.XtraEditors
             Host.Show(Me, New Point(0, Height))
         End Sub
 
-        Public Sub ClosePopup()
+        Public Overrides Sub ClosePopup()
             Host.Close()
         End Sub
     End Class

@@ -62,6 +62,11 @@ Namespace DevExpress.XtraSplashScreen
             [Default] = m
         End Sub
 
+        ''' <summary>Shows a wait form of the given type with no owner form.</summary>
+        Public Shared Sub ShowForm(formType As Type)
+            ShowForm(Nothing, formType, True, True)
+        End Sub
+
         Public Shared Sub CloseForm(Optional throwIfNotOpen As Boolean = False)
             If [Default] IsNot Nothing Then
                 [Default].CloseWaitForm()
