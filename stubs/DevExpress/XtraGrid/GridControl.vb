@@ -73,7 +73,7 @@ Namespace DevExpress.XtraGrid
 
         Public Property MainView As BaseView
             Get
-                If _view Is Nothing Then MainView = New Views.Grid.GridView()
+                If _view Is Nothing Then Me.MainView = New Views.Grid.GridView()
                 Return _view
             End Get
             Set(value As BaseView)
