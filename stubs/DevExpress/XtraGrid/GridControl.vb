@@ -73,7 +73,7 @@ Namespace DevExpress.XtraGrid
 
         Public Property MainView As BaseView
             Get
-                If _view Is Nothing Then MainView = New Views.Grid.GridView()
+                If _view Is Nothing Then Me.MainView = New Views.Grid.GridView()
                 Return _view
             End Get
             Set(value As BaseView)
@@ -156,6 +156,16 @@ Namespace DevExpress.XtraGrid
 
         Public Sub ExportToXlsx(path As String)
             MainView.ExportToXlsx(path)
+        End Sub
+
+        Public Sub ExportToXls(path As String, options As DevExpress.XtraPrinting.XlsExportOptions)
+            Dim t = CType(MainView, ColumnView).Table()
+            DevExpress.XtraPrinting.TableExport.Xls(t.Header, t.Rows, path, options.TextExportMode = DevExpress.XtraPrinting.TextExportMode.Text)
+        End Sub
+
+        Public Sub ExportToXlsx(path As String, options As DevExpress.XtraPrinting.XlsxExportOptions)
+            Dim t = CType(MainView, ColumnView).Table()
+            DevExpress.XtraPrinting.TableExport.Xlsx(t.Header, t.Rows, path, options.TextExportMode = DevExpress.XtraPrinting.TextExportMode.Text)
         End Sub
 
         Public Sub ExportToPdf(path As String)
