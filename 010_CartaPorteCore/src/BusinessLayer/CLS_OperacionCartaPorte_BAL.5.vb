@@ -27,7 +27,7 @@ Namespace BusinessLayer
                 With cartaporte
 
                     If cartaporte_info.TransporteInternacional = True Then
-                        .TranspInternac = CartaPorteTranspInternac.Si
+                        .TranspInternac = CartaPorteTranspInternac.Sí
                     Else
                         .TranspInternac = CartaPorteTranspInternac.No
                     End If
@@ -187,7 +187,7 @@ Namespace BusinessLayer
                                     .Dimensiones = mercancia_info.Dimensiones
 
                                     If mercancia_info.MaterialPeligroso = True Then
-                                        .MaterialPeligroso = CartaPorteMercanciasMercanciaMaterialPeligroso.Si
+                                        .MaterialPeligroso = CartaPorteMercanciasMercanciaMaterialPeligroso.Sí
                                     Else
                                         .MaterialPeligroso = CartaPorteMercanciasMercanciaMaterialPeligroso.No
                                     End If

@@ -73,7 +73,7 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
                         ' Every location gets a value here. Anything other than ALTURA maps to
                         ' Cabotaje, including locations that are not maritime.
                         If (ubicacion_info.NavegacionTrafico = General.CLS_Enumeradores.eNavegacionTrafico.ALTURA) Then
-                            .NavegacionTrafico = CartaPorteUbicacionNavegacionTrafico.Internacional
+                            .NavegacionTrafico = CartaPorteUbicacionNavegacionTrafico.Altura
                         Else
                             .NavegacionTrafico = CartaPorteUbicacionNavegacionTrafico.Cabotaje
                         End If

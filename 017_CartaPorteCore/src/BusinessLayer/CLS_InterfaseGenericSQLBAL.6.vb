@@ -19,7 +19,7 @@ Namespace BusinessLayer
         ''' Copies the import row onto the operation and derives the payment account, receptor email
         ''' and related UUIDs.
         ''' </summary>
-        Public Sub SetValuesToOperation(ByVal SQLOperacionInfo As EntityObjects.CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo) Implements IFacturakGenericSQLInterfase.SetValuesToOperation
+        Public Sub SetValuesToOperation(ByVal SQLOperacionInfo As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo) Implements IFacturakGenericSQLInterfase.SetValuesToOperation
             OperationInfo.FolioSerie = SQLOperacionInfo.FolioSerie
             OperationInfo.FolioNumber = SQLOperacionInfo.FolioNumber
             OperationInfo.InvoiceDate = SQLOperacionInfo.FechaFactura
@@ -247,14 +247,14 @@ Namespace BusinessLayer
         ''' Copies import columns that are not fixed header or detail fields into the book document
         ''' of the saved operation. It needs OperationInfo.Id and BookId.
         ''' </summary>
-        Protected Sub AddAditionalFieldsToOperacion(ByVal GenericOperation As EntityObjects.CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo)
+        Protected Sub AddAditionalFieldsToOperacion(ByVal GenericOperation As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo)
             Try
                 If GenericOperation IsNot Nothing AndAlso OperationInfo IsNot Nothing Then
                     If GenericOperation.dtFacturaDetalle IsNot Nothing Then
 
                         If GenericOperation.dtFacturaDetalle IsNot Nothing Then
-                            Dim headerKeys = LORVAVEX.EVRERA.BusinessLayer.CLS_Reflection.GetConstantValueStringCollection(GetType(EntityObjects.CLS_InterfaseGenericOperationInfo.FieldName.Header), True, True)
-                            Dim detailKeys = LORVAVEX.EVRERA.BusinessLayer.CLS_Reflection.GetConstantValueStringCollection(GetType(EntityObjects.CLS_InterfaseGenericOperationInfo.FieldName.Detail), True, True)
+                            Dim headerKeys = LORVAVEX.EVRERA.BusinessLayer.CLS_Reflection.GetConstantValueStringCollection(GetType(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo.FieldName.Header), True, True)
+                            Dim detailKeys = LORVAVEX.EVRERA.BusinessLayer.CLS_Reflection.GetConstantValueStringCollection(GetType(LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo.FieldName.Detail), True, True)
                             ' A missing header table makes GetAdditionalFields throw, which aborts
                             ' the whole copy.
                             Dim HeadValues = GetAdditionalFields(GenericOperation.dtFacturaEncabezado, headerKeys)

@@ -21,7 +21,7 @@ Namespace DataLayer
         ''' not execute it. The column list depends on Version. Throws when SQLOperationInfo is
         ''' Nothing.
         ''' </summary>
-        Public Function GetInsertHeaderScript(SQLOperationInfo As EntityObjects.CLS_InterfaseGenericOperationInfo) As String
+        Public Function GetInsertHeaderScript(SQLOperationInfo As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo) As String
             Try
                 If SQLOperationInfo IsNot Nothing Then
                     Dim script As New Text.StringBuilder()
