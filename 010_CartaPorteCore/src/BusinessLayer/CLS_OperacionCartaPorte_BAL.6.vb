@@ -69,6 +69,7 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
                     regimen31.RegimenAduanero = regimen.RegimenAduanero
                     listaRegimenesAduaneros.Add(regimen31)
                 Next
+                .RegimenesAduaneros = listaRegimenesAduaneros.ToArray()
             End If
 
             'Ubicaciones
