@@ -5,7 +5,7 @@ Public Class xFEC240110
 #Region "Declaraciones"
     Private m_SerieBAL As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
     Private m_CompaniaBAL As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL
-    Private m_SerieInfo As LORVAVEX.MINETRA.Satelites.Facturak.DataTransferObjects.CLS_SerieInfo
+    Private m_SerieInfo As LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo
     Private finish As Boolean = False
 #End Region
 #Region "Constructor"
@@ -185,7 +185,7 @@ Public Class xFEC240110
     ''' Returns 0 when neither set of editors is filled or the call throws, because the function
     ''' value is never assigned on those paths.
     ''' </summary>
-    Private Function SendMailRequest(SerieInfo As LORVAVEX.MINETRA.Satelites.Facturak.DataTransferObjects.CLS_SerieInfo) As Integer
+    Private Function SendMailRequest(SerieInfo As LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo) As Integer
         Try
             If txtNoAprobacion1.EditValue IsNot Nothing And txtAnio1.EditValue IsNot Nothing And txtFolioInicio1.EditValue IsNot Nothing And txtFolioFin1.EditValue IsNot Nothing Then
                 SendMailRequest = m_SerieBAL.SendFoliosRequest(SerieInfo)
