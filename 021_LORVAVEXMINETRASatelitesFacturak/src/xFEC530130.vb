@@ -77,7 +77,7 @@ Public Class xFEC530130
                 'INSTALAR CADA PLANTILLA SELECCIONADA
                 Dim facturakService As New CLS_FacturakServiceProxy()
                 facturakService.ActiveService = facturakService.FacturakServiceActive()
-                Dim reportInfo As New CLS_ReportInfo
+                Dim reportInfo As New FacturakService.CLS_ReportInfo
                 Dim books As New CLS_Book
                 Dim idRequest
                 ' With no rows checked, SelectionIsValid returns True, this loop does nothing and
@@ -208,7 +208,7 @@ Public Class xFEC530130
     ''' Funcion que validad y subir el archivo a la operacion. (Crystal Reports)
     ''' </summary>
     ''' <returns>Retorna cero (0) si el archivo ha sido validado correctamente.</returns>
-    Private Function UploadFileOperation(ByVal reportInfo As CLS_ReportInfo, ByVal type As String, idOperation As Integer) As Integer
+    Private Function UploadFileOperation(ByVal reportInfo As FacturakService.CLS_ReportInfo, ByVal type As String, idOperation As Integer) As Integer
 
         ' There is no Return statement, so every path returns the default 0.
         Try
