@@ -12,7 +12,7 @@ Partial Public Class xFEC1120010gsm
 
     Private ErrorMessage As String = Nothing
 
-    Public gGeneralConfig As New CLS_GeneralConfigInfo
+    Public gGeneralConfig As New CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 
     Public GeneraConfigBAL As New CLS_GeneralConfigBAL
 
