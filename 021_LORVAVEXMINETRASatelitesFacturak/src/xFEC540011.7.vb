@@ -67,7 +67,7 @@ Dim i As Integer
 			SplashScreenManager1.SetWaitFormDescription("Validando factura seleccionada...")
 			SetProgramMessage("Validando Refacturación...")
 
-			Dim clsComprobante As New EntityObjects.Facturak.CLS_ComprobanteInfo
+			Dim clsComprobante As New CLS_ComprobanteInfo
 			Dim bllComprobante As New BusinessLayer.CLS_ComprobanteBAL
 
 			Dim num_doc As Integer
