@@ -338,7 +338,7 @@ Public Class CLS_Execute
                                 'VALIDAMOS SI LA NUEVA OPERACION ES UN TRASLADO
                                 Dim TipoComprobanteBal As New CLS_TipoComprobanteBAL
                                 Dim TipoComprobante_info = TipoComprobanteBal.GetTipoComprobante(serie_.OperationType)
-                                If TipoComprobante_info.TipoOperacion = EntityObjects.Facturak.CLS_TipoComprobanteInfo.eTipoComprobante.TRASLADO_DEREMISION Or TipoComprobante_info.TipoOperacion = EntityObjects.Facturak.CLS_TipoComprobanteInfo.eTipoComprobante.TRASLADO_SIMPLE Then
+                                If TipoComprobante_info.TipoOperacion = TipoOperacion.Factura Then
                                     Using _Prefactura = New xFEC590010
                                         _Prefactura.OperationId = 0
                                         _Prefactura.SerieInfo = serie_
@@ -349,7 +349,7 @@ Public Class CLS_Execute
                                         ' document number.
                                         okguardar = docnum > 0
                                     End Using
-                                ElseIf TipoComprobante_info.TipoOperacion = EntityObjects.Facturak.CLS_TipoComprobanteInfo.eTipoComprobante.TRASLADO_RELACIONADO_FACTURA Then
+                                ElseIf TipoComprobante_info.TipoOperacion = TipoOperacion.Traslado Then
                                     ' Answering No leaves okguardar True and docnum 0, so the
                                     ' book form still opens with no linked document.
                                     If MessageBox.Show("Desea Relacionar el Traslado a una Factura ya generada?", "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
@@ -361,7 +361,7 @@ Public Class CLS_Execute
                                         End Using
                                         okguardar = docnum > 0
                                     End If
-                                ElseIf TipoComprobante_info.TipoOperacion = EntityObjects.Facturak.CLS_TipoComprobanteInfo.eTipoComprobante.PAGO_RECIBIDO Then
+                                ElseIf TipoComprobante_info.TipoOperacion = TipoOperacion.Pago Then
                                     ' A received payment is routed to xFEC501011 instead of
                                     ' the book form below.
                                     _Request = 1

@@ -83,7 +83,7 @@ Public Class ModGlobal
                                 ' closed.
                                 Dim CurrentSerieInfo As CLS_SerieInfo = New BusinessLayer.CLS_SerieBAL().GetSerie(.cboSerie.SelectedValue)
                                 Dim SysTipoComprobante As CLS_TipoComprobanteInfo = (New CLS_TipoComprobanteBAL).GetTipoComprobante(CurrentSerieInfo.OperationType)
-                                If SysTipoComprobante.TipoOperacion = TipoOperacion.FacturaElectronicaNaturaleza Or SysTipoComprobante.TipoOperacion = TipoOperacion.FacturaElectronicaNeto Then
+                                If SysTipoComprobante.TipoOperacion = TipoOperacion.Factura Or SysTipoComprobante.TipoOperacion = TipoOperacion.Factura Then
                                     Using frmFactura As New xFEC590010() ' Facturas electronicas 
                                         frmFactura.OperationId = 0
                                         frmFactura.SerieInfo = CurrentSerieInfo
@@ -93,7 +93,7 @@ Public Class ModGlobal
                                         ' no editor is opened.
                                         NewRegister = OperationId > 0
                                     End Using
-                                ElseIf SysTipoComprobante.TipoOperacion = TipoOperacion.NotaCreditoComNeto Then
+                                ElseIf SysTipoComprobante.TipoOperacion = TipoOperacion.NotaCredito Then
                                     Using frmNotaCredito As New xFEC590110
                                         frmNotaCredito.OperationId = 0
                                         frmNotaCredito.SerieInfo = CurrentSerieInfo
@@ -101,7 +101,7 @@ Public Class ModGlobal
                                         OperationId = frmNotaCredito.IdPrefactura
                                         NewRegister = OperationId > 0
                                     End Using
-                                ElseIf SysTipoComprobante.TipoOperacion = TipoOperacion.TrasladoElectronico Then 'Traslados
+                                ElseIf SysTipoComprobante.TipoOperacion = TipoOperacion.Traslado Then 'Traslados
                                     ' If the user answers No, NewRegister stays True and
                                     ' OperationId stays 0, so the editor opens without a linked
                                     ' document.
