@@ -83,7 +83,7 @@ Public Class ModGlobal
                                 ' closed.
                                 Dim CurrentSerieInfo As CLS_SerieInfo = New BusinessLayer.CLS_SerieBAL().GetSerie(.cboSerie.SelectedValue)
                                 Dim SysTipoComprobante As CLS_TipoComprobanteInfo = (New CLS_TipoComprobanteBAL).GetTipoComprobante(CurrentSerieInfo.OperationType)
-                                If SysTipoComprobante.TipoOperacion = TipoOperacion.Factura Or SysTipoComprobante.TipoOperacion = TipoOperacion.Factura Then
+                                If SysTipoComprobante.TipoOperacion = TipoOperacion.Factura Then
                                     Using frmFactura As New xFEC590010() ' Facturas electronicas 
                                         frmFactura.OperationId = 0
                                         frmFactura.SerieInfo = CurrentSerieInfo
