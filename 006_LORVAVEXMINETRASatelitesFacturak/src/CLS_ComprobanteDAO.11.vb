@@ -438,7 +438,7 @@ Partial Public Class CLS_ComprobanteDAO
     ''' <param name="ClientRFC">RFC del cliente receptor</param>
     ''' <returns>DataTable con el detalle</returns>
     ''' <remarks></remarks>
-    Public Function GetComprobantesEmitidosTable(ByVal ClientRFC As String) As DataTable
+    Public Overloads Function GetComprobantesEmitidosTable(ByVal ClientRFC As String) As DataTable
         Dim _Sql, _SelectFrom, _Campos As String
         Dim _Result, _dt As DataTable
         Dim _BookType As String

@@ -10,7 +10,7 @@ Partial Public Class CLS_ComprobanteDAO
     ''' Saves one invoice into the book named Book_Name and returns the new record number. It
     ''' also updates CFDXML, Id and ComprobanteBookId on the instance passed in.
     ''' </summary>
-    Public Function Insert(ByVal ComprobanteInfo As CLS_ComprobanteInfo, ByVal Book_Name As String,
+    Public Overloads Function Insert(ByVal ComprobanteInfo As CLS_ComprobanteInfo, ByVal Book_Name As String,
                            ByVal Transaction As CLS_SqlCommandWithTransaction) As Integer
         Dim Id As Integer
         Try

@@ -20,7 +20,7 @@ Partial Public Class CLS_OperacionDAO
 
             ' A blank or whitespace-only ConnString falls back to the inherited ConnectionString.
             ' The detail query below uses the same choice.
-            Dim dtOperation As DataTable = ExecuteDatatable(sSQL, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
+            Dim dtOperation As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(sSQL, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
             ' No matching row yields Nothing. When several rows match, only the first is read.
             If dtOperation IsNot Nothing AndAlso dtOperation.Rows.Count > 0 Then
                 Dim row As DataRow = dtOperation.Rows(0)

@@ -64,7 +64,7 @@ Partial Public Class CLS_OperacionDAO
                 SerieList = oSerieDAL.GetSeriesComprobantes()
             End If
 
-            Dim BookBranchesPAG As DataTable = New LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.Facturak.CLS_SerieDAL().GetSeriesPAG()
+            Dim BookBranchesPAG As DataTable = New DataLayer.CLS_SerieDAO().GetSeriesPAG()
 
             AllText = String.Empty
             For Each item In SerieList
@@ -186,7 +186,7 @@ Partial Public Class CLS_OperacionDAO
                 SerieList = oSerieDAL.GetSeriesComprobantes()
             End If
 
-            Dim BookBranchesPAG As DataTable = New LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.Facturak.CLS_SerieDAL().GetSeriesPAG()
+            Dim BookBranchesPAG As DataTable = New DataLayer.CLS_SerieDAO().GetSeriesPAG()
 
             AllText = String.Empty
             For Each item In SerieList

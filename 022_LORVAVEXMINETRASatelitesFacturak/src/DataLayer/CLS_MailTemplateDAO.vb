@@ -91,7 +91,7 @@ Namespace DataLayer
 
                 sqlstring = String.Format("UPDATE {0} SET EMAIL = '{1}' WHERE DISPLAYNAME = 'Facturak'", bookname, Replace(Email, "'", "''"))
 
-                ExecuteScalar(sqlstring, ConnectionString)
+                ExecuteScalar(sqlstring, Nothing, Nothing)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -189,7 +189,7 @@ Namespace DataLayer
                 ' The num_doc>0 filter means rows with a zero or negative num_doc are never read
                 ' by any query in this class.
                 sqlstring = String.Format("select * from {0} where (num_doc>0)and(OperationType={1})", bookname, TipoInfo.Id)
-                table = ExecuteDatatable(sqlstring, ConnectionString)
+                table = ExecuteDatatable(sqlstring, Nothing, Nothing)
                 If Not table Is Nothing AndAlso table.Rows.Count > 0 Then
                     row = table.Rows(0)
                     Return GetEntityObject(row)
@@ -222,7 +222,7 @@ Namespace DataLayer
                 ' CInt turns the argument into a number before it goes into the SQL. A non-numeric
                 ' OperationType throws here, before any query is run.
                 sqlstring = String.Format("select * from {0} where (num_doc>0)and(OperationType={1})", bookname, CInt(OperationType))
-                table = ExecuteDatatable(sqlstring, ConnectionString)
+                table = ExecuteDatatable(sqlstring, Nothing, Nothing)
                 If Not table Is Nothing AndAlso table.Rows.Count > 0 Then
                     For Each row As DataRow In table.Rows
                         Template = GetEntityObject(row)
@@ -256,7 +256,7 @@ Namespace DataLayer
                 bookname = maestra.GetHeaderTableName(m_BookNamePrefix)
 
                 sqlstring = String.Format("select * from {0} where (num_doc>0)", bookname)
-                table = ExecuteDatatable(sqlstring, ConnectionString)
+                table = ExecuteDatatable(sqlstring, Nothing, Nothing)
 
                 Dim Templates As New List(Of CLS_MailTemplateInfo)
 
@@ -300,7 +300,7 @@ Namespace DataLayer
                 sqlstring = String.Format("select cve_doc from dbconf_bloq where des_bloq = '{0}' and estatus = 'A';", m_BookNamePrefix)
                 ' The block number ties the CheckFieldinTemplate calls to this book. A zero block
                 ' skips the whole check.
-                Dim bloqueo As Integer = ExecuteScalar(sqlstring, ConnectionString)
+                Dim bloqueo As Integer = ExecuteScalar(sqlstring, Nothing, Nothing)
 
                 Dim maestra As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
                 maestra.ConnectionString = ConnectionString
@@ -425,13 +425,13 @@ Namespace DataLayer
                     If newFields.Trim <> "" Then
                         tableTemplate = maestra.GetHeaderTableName(m_BookNamePrefix)
                         sqlstring = String.Format("alter table {0} add {1}", tableTemplate, newFields)
-                        ExecuteNonQuery(sqlstring, ConnectionString)
+                        ExecuteNonQuery(sqlstring, Nothing, Nothing)
                     End If
 
                     ' Runs on every call, even when nothing was added. A column whose existing
                     ' data cannot convert to the declared type makes this statement throw.
                     sqlstring3 = String.Format("alter table {0} alter column {1}", tableTemplate, sqlstring2)
-                    ExecuteNonQuery(sqlstring3, ConnectionString)
+                    ExecuteNonQuery(sqlstring3, Nothing, Nothing)
                 End If
             Catch ex As Exception
                 ' The method name is reported as Chk_Fields in the message. Callers get only the

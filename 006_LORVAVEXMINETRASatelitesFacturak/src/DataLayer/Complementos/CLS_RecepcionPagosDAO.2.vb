@@ -29,7 +29,7 @@ Namespace DataLayer.Complementos
                         Next
                         query.AppendLine(String.Format("select SUM(Saldo) AS TotalPagado from #TMP4"))
                         query.AppendLine(String.Format("drop table #TMP4"))
-                        Result = ExecuteDatatable(query.ToString)
+                        Result = ExecuteDatatable(query.ToString, Nothing, Nothing)
                     End If
                 End If
 
@@ -62,7 +62,7 @@ Namespace DataLayer.Complementos
                     query.AppendLine(String.Format("drop table #TMPSaldos"))
 
                     Dim dtSaldos As DataTable
-                    dtSaldos = ExecuteDatatable(query.ToString)
+                    dtSaldos = ExecuteDatatable(query.ToString, Nothing, Nothing)
                     If Not dtSaldos Is Nothing Then
                         If dtSaldos.Rows.Count > 0 Then
                             query = New StringBuilder
@@ -79,7 +79,7 @@ Namespace DataLayer.Complementos
                             query.AppendLine(String.Format("select SUM(Saldo) AS TotalPagado from #TMP2"))
                             query.AppendLine(String.Format("drop table #TMP2"))
 
-                            Result = ExecuteDatatable(query.ToString)
+                            Result = ExecuteDatatable(query.ToString, Nothing, Nothing)
                         End If
                     End If
 
@@ -111,7 +111,7 @@ Namespace DataLayer.Complementos
 
                     Dim dt As DataTable
                     Try
-                        dt = ExecuteDatatable(Query)
+                        dt = ExecuteDatatable(Query, Nothing, Nothing)
                     Catch : dt = Nothing : End Try
                     If Not dt Is Nothing Then
                         If dt.Rows.Count > 0 Then
@@ -127,7 +127,7 @@ Namespace DataLayer.Complementos
                                 If Not dtRow("ComprobanteBookId").ToString.Trim = "" Then
                                     Query = String.Format("select UUID, InvoiceDate, FolioSeries, FolioNumber, IsCancelled from dbENC{0} where num_doc ={1}", dtRow("ComprobanteBookId"), dtRow("ComprobanteId"))
                                     Dim dtENC As DataTable
-                                    dtENC = ExecuteDatatable(Query)
+                                    dtENC = ExecuteDatatable(Query, Nothing, Nothing)
                                     If Not dtENC Is Nothing Then
                                         If dtENC.Rows.Count > 0 Then
                                             Dim NewRow As DataRow = dtResult.NewRow
@@ -178,7 +178,7 @@ Namespace DataLayer.Complementos
                 HeaderPagoTableName = maestra.GetHeaderTableName(m_BookName2)
                 HeaderPagosDRName = maestra.GetHeaderTableName(m_BookName3)
 
-                Dim dtSeriesPag As DataTable = New CoreFoundation.eBook.DataLayer.Facturak.CLS_SerieDAL().GetSeriesPAG()
+                Dim dtSeriesPag As DataTable = New CLS_SerieDAO().GetSeriesPAG()
 
                 Dim BookComp As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book
                 If CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
@@ -205,7 +205,7 @@ Namespace DataLayer.Complementos
 
 
                     Try
-                        dtPagos = ExecuteDatatable(Query)
+                        dtPagos = ExecuteDatatable(Query, Nothing, Nothing)
                     Catch ex As Exception
                         dtPagos = Nothing
                     End Try
@@ -263,7 +263,7 @@ Namespace DataLayer.Complementos
                                         Else
                                             Dim _ComprobantesId = ComprobantesId.Split(",")
                                             Dim queryIdPago As String = $"Select num_doc,OperationId,OperationBookId from dbENC{_BookId} where num_doc In ({ComprobantesId})"
-                                            Dim PagoOpBookId As Integer = ExecuteDatatable(queryIdPago).Rows(0)("OperationBookId")
+                                            Dim PagoOpBookId As Integer = ExecuteDatatable(queryIdPago, Nothing, Nothing).Rows(0)("OperationBookId")
 
                                             Dim bookInfo As CLS_BookInfo = BookComp.GetBook(PagoOpBookId)
                                             queryPagos &= $"Select {_BookId} As BookId, C.num_doc, C.UUID, C.InvoiceDate, C.FolioSeries, C.FolioNumber, C.IsCancelled,OP.cxcFolioPoliza,OP.cxcFolioPolizaCanc  from dbENC{_BookId} C LEFT OUTER JOIN {bookInfo.HeaderTableName} OP On C.FolioNumber = OP.FolioNumber And C.FolioSeries= OP.FolioSerie where C.num_doc in ({ComprobantesId})"
@@ -276,7 +276,7 @@ Namespace DataLayer.Complementos
 
                             Dim dtPagosUnion As DataTable = Nothing
                             If Not String.IsNullOrEmpty(queryPagos) Then
-                                dtPagosUnion = ExecuteDatatable(queryPagos)
+                                dtPagosUnion = ExecuteDatatable(queryPagos, Nothing, Nothing)
                             End If
 
 
@@ -338,7 +338,7 @@ Namespace DataLayer.Complementos
                 Dim HeaderTable As String = Maestra.GetHeaderTableName(m_BookName)
 
                 Dim Query As String = String.Format("select * from {0} where (num_doc > 0) and (OperacionGenericId={1});", HeaderTable, GenericOperationId)
-                Dim dt As DataTable = ExecuteDatatable(Query)
+                Dim dt As DataTable = ExecuteDatatable(Query, Nothing, Nothing)
                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                     _Info = GetEntityObject(dt.Rows(0))
                 End If
@@ -358,7 +358,7 @@ Namespace DataLayer.Complementos
                 If Not String.IsNullOrEmpty(HeaderTable) Then
 
                     Dim Query As String = String.Format("select top(1) * from {0} where (num_doc > 0) and (NumOperacion='{1}' and isGenerated = 1);", HeaderTable, Replace(NumOperacion, "'", "''"))
-                    Dim dt As DataTable = ExecuteDatatable(Query)
+                    Dim dt As DataTable = ExecuteDatatable(Query, Nothing, Nothing)
                     If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                         For Each dtRow As DataRow In dt.Rows
                             datosFinalesPago.Add(GetEntityObject2(dtRow))
@@ -382,7 +382,7 @@ Namespace DataLayer.Complementos
                 If Not String.IsNullOrEmpty(HeaderTable) Then
 
                     Dim Query As String = String.Format("select * from {0} where (num_doc > 0) and (OperacionId={1} and OperacionBookId={2});", HeaderTable, OperationId, OperationBookId)
-                    Dim dt As DataTable = ExecuteDatatable(Query)
+                    Dim dt As DataTable = ExecuteDatatable(Query, Nothing, Nothing)
                     If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                         complemento = GetEntityObject(dt.Rows(0))
                     End If
