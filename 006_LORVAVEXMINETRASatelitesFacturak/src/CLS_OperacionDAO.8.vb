@@ -20,7 +20,7 @@ Partial Public Class CLS_OperacionDAO
            Try
                Dim BookId As Integer = OperacionInfo.BookId
                Dim ListOfValues As New List(Of CLS_FieldValues) From {
-                   New CLS_FieldValues("UUID", OperacionInfo.UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter)
+                   New CLS_FieldValues("UUID", OperacionInfo.UUID, FieldType.Caracter)
                }
                ' Returns the operation Id when at least one row was updated and 0 otherwise,
                ' unlike the other update methods here, which return the UpdateinBook result as
@@ -35,25 +35,25 @@ Partial Public Class CLS_OperacionDAO
        Public Function UpdateStatusGenerado(ByVal OperacionInfo As CLS_OperacionInfo, Optional ByVal ConnString As String = "") As Integer
            Try
                Dim ListOfValues As New List(Of CLS_FieldValues)
-               ListOfValues.Add(New CLS_FieldValues("FolioSerie", OperacionInfo.FolioSerie, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
-               ListOfValues.Add(New CLS_FieldValues("FolioNumber", OperacionInfo.FolioNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
+               ListOfValues.Add(New CLS_FieldValues("FolioSerie", OperacionInfo.FolioSerie, FieldType.Caracter))
+               ListOfValues.Add(New CLS_FieldValues("FolioNumber", OperacionInfo.FolioNumber, FieldType.Caracter))
                ListOfValues.Add(New CLS_FieldValues("InvoiceDate", OperacionInfo.InvoiceDate, FieldType.Fecha))
-               ListOfValues.Add(New CLS_FieldValues("ComprobanteBookId", OperacionInfo.CfdBookId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("ComprobanteId", OperacionInfo.CfdId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("ComprobanteBookId", OperacionInfo.CfdBookId, FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("ComprobanteId", OperacionInfo.CfdId, FieldType.Numerico))
                ' Flags are stored as numeric 1 or 0, not as booleans.
-               ListOfValues.Add(New CLS_FieldValues("IsGenerated", IIf(OperacionInfo.IsGenerated, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("UUID", OperacionInfo.UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
+               ListOfValues.Add(New CLS_FieldValues("IsGenerated", IIf(OperacionInfo.IsGenerated, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("UUID", OperacionInfo.UUID, FieldType.Caracter))
                ' The stamp date is written only when it is later than 1 January 1950. An unset or
                ' default date therefore leaves the stored FechaTimbrado as it was instead of
                ' overwriting it.
                If OperacionInfo.FechaTimbrado > #01/01/1950# Then
                    ListOfValues.Add(New CLS_FieldValues("FechaTimbrado", OperacionInfo.FechaTimbrado, FieldType.Fecha))
                End If
-               ListOfValues.Add(New CLS_FieldValues("IsProgramado", IIf(OperacionInfo.IsProgramado, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("IsPaid", IIf(OperacionInfo.IsPaid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("Version", OperacionInfo.Version, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
+               ListOfValues.Add(New CLS_FieldValues("IsProgramado", IIf(OperacionInfo.IsProgramado, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsPaid", IIf(OperacionInfo.IsPaid, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("Version", OperacionInfo.Version, FieldType.Caracter))
                ' An empty or whitespace-only ConnString falls back to the class ConnectionString.
                UpdateStatusGenerado = UpdateinBook(OperacionInfo.BookId, ListOfValues, , OperacionInfo.Id, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
            Catch ex As Exception
@@ -69,20 +69,20 @@ Partial Public Class CLS_OperacionDAO
        Public Function UpdateStatusGenerado(ByVal OperacionInfo As CLS_OperacionInfo, ByVal Transaction As CLS_SqlCommandWithTransaction) As Integer 'Si necesito manda mi transaccion
            Try
                Dim ListOfValues As New List(Of CLS_FieldValues)
-               ListOfValues.Add(New CLS_FieldValues("FolioSerie", OperacionInfo.FolioSerie, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
-               ListOfValues.Add(New CLS_FieldValues("FolioNumber", OperacionInfo.FolioNumber, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
+               ListOfValues.Add(New CLS_FieldValues("FolioSerie", OperacionInfo.FolioSerie, FieldType.Caracter))
+               ListOfValues.Add(New CLS_FieldValues("FolioNumber", OperacionInfo.FolioNumber, FieldType.Caracter))
                ListOfValues.Add(New CLS_FieldValues("InvoiceDate", OperacionInfo.InvoiceDate, FieldType.Fecha))
-               ListOfValues.Add(New CLS_FieldValues("ComprobanteBookId", OperacionInfo.CfdBookId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("ComprobanteId", OperacionInfo.CfdId, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("IsGenerated", IIf(OperacionInfo.IsGenerated, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("UUID", OperacionInfo.UUID, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
+               ListOfValues.Add(New CLS_FieldValues("ComprobanteBookId", OperacionInfo.CfdBookId, FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("ComprobanteId", OperacionInfo.CfdId, FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsGenerated", IIf(OperacionInfo.IsGenerated, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("UUID", OperacionInfo.UUID, FieldType.Caracter))
                If OperacionInfo.FechaTimbrado > #01/01/1950# Then
                    ListOfValues.Add(New CLS_FieldValues("FechaTimbrado", OperacionInfo.FechaTimbrado, FieldType.Fecha))
                End If
-               ListOfValues.Add(New CLS_FieldValues("IsProgramado", IIf(OperacionInfo.IsProgramado, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("IsPaid", IIf(OperacionInfo.IsPaid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsProgramado", IIf(OperacionInfo.IsProgramado, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsPaid", IIf(OperacionInfo.IsPaid, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), FieldType.Numerico))
                UpdateStatusGenerado = UpdateinBook(OperacionInfo.BookId, ListOfValues, , OperacionInfo.Id)
            Catch ex As Exception
                Throw ex
@@ -97,7 +97,7 @@ Partial Public Class CLS_OperacionDAO
            Try
                Dim ListOfValues As New List(Of CLS_FieldValues)
                'Actualizar campos
-               ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), FieldType.Numerico))
                ' CancelledOn is added only for a cancelled operation whose date is not the
                ' default Date value. Otherwise the flag alone is updated and the stored date is
                ' kept.
@@ -116,7 +116,7 @@ Partial Public Class CLS_OperacionDAO
            Try
                Dim ListOfValues As New List(Of CLS_FieldValues)
                'Actualizar campos
-               ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), FieldType.Numerico))
                ' The whitespace check comes before CDate so that an empty CancelledOnSAT skips
                ' the date column instead of reaching CDate. The column is also written only when
                ' the operation is flagged as cancelled on SAT.
@@ -134,12 +134,12 @@ Partial Public Class CLS_OperacionDAO
                If OperacionInfo Is Nothing OrElse OperacionInfo.Id <= 0 OrElse OperacionInfo.BookId <= 0 Then Throw New Exception("No se recibieron los parámetros correctos, no es posible cancelar en la base de datos.")
                Dim ListOfValues As New List(Of CLS_FieldValues)
                'Actualizar campos
-               ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), FieldType.Numerico))
                ' Local and SAT cancellation are saved in the same update. Each date is written
                ' only when its own flag is set and the date is not the default value.
                If OperacionInfo.IsCancelled AndAlso CDate(OperacionInfo.CancelledOn) <> Nothing Then ListOfValues.Add(New CLS_FieldValues("CancelledOn", OperacionInfo.CancelledOn, FieldType.Fecha))
                'Actualizar campos
-               ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), FieldType.Numerico))
                If OperacionInfo.IsCancelledonSAT AndAlso CDate(OperacionInfo.CancelledOnSAT) <> Nothing Then ListOfValues.Add(New CLS_FieldValues("CancelledOnSAT", OperacionInfo.CancelledOnSAT, FieldType.Fecha))
                UpdateStatusCanceladoCFDI = UpdateinBook(OperacionInfo.BookId, ListOfValues, , OperacionInfo.Id)
            Catch ex As Exception
@@ -156,8 +156,8 @@ Partial Public Class CLS_OperacionDAO
            Try
                Dim ListOfValues As New List(Of CLS_FieldValues)
                'Actualizar campos
-               ListOfValues.Add(New CLS_FieldValues("IsProgramado", IIf(OperacionInfo.IsProgramado, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
-               ListOfValues.Add(New CLS_FieldValues("IsPaid", IIf(OperacionInfo.IsPaid, 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsProgramado", IIf(OperacionInfo.IsProgramado, 1, 0), FieldType.Numerico))
+               ListOfValues.Add(New CLS_FieldValues("IsPaid", IIf(OperacionInfo.IsPaid, 1, 0), FieldType.Numerico))
                ' PaidOn is always written, whatever IsPaid holds, so the caller must supply the
                ' intended date.
                ListOfValues.Add(New CLS_FieldValues("PaidOn", OperacionInfo.PaidOn, FieldType.Fecha))
@@ -172,9 +172,9 @@ Partial Public Class CLS_OperacionDAO
                Dim ListOfValues As New List(Of CLS_FieldValues)
                'Actualizar campos
                If EsCancelacion = 0 Then
-                   ListOfValues.Add(New CLS_FieldValues("cxcFolioPoliza", OperacionInfo.cxcFolioPoliza, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
+                   ListOfValues.Add(New CLS_FieldValues("cxcFolioPoliza", OperacionInfo.cxcFolioPoliza, FieldType.Caracter))
                Else
-                   ListOfValues.Add(New CLS_FieldValues("cxcFolioPolizaCanc", OperacionInfo.cxcFolioPolizaCanc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
+                   ListOfValues.Add(New CLS_FieldValues("cxcFolioPolizaCanc", OperacionInfo.cxcFolioPolizaCanc, FieldType.Caracter))
                End If
 
                UpdateFolioPolizaCXC = UpdateinBook(OperacionInfo.BookId, ListOfValues, , OperacionInfo.Id)
@@ -190,7 +190,7 @@ Partial Public Class CLS_OperacionDAO
            Try
                Dim ListOfValues As New List(Of CLS_FieldValues)
                'Actualizar campos
-               ListOfValues.Add(New CLS_FieldValues("PDFFile", OperacionInfo.PDFFile, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Caracter))
+               ListOfValues.Add(New CLS_FieldValues("PDFFile", OperacionInfo.PDFFile, FieldType.Caracter))
 
                UpdatePDFFile = UpdateinBook(OperacionInfo.BookId, ListOfValues, , OperacionInfo.Id)
            Catch ex As Exception

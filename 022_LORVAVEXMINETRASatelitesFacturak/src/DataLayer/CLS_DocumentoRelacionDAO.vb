@@ -317,7 +317,7 @@ Namespace DataLayer
                             Monto += Relacion.Item("Monto")
                         Next
 
-                        TableName = .GetHeaderTableName(Doc.ComprobanteBookId)
+                        TableName = .GetHeaderTableName(Convert.ToInt32(Doc.ComprobanteBookId))
 
                         SQL = String.Format("Update {0} set {1} = {2} where num_doc = {3}", TableName, "EstatusRelacion", If(Doc.Total = Monto, 1, 0), Doc.ComprobanteId.ToString)
                         SqlHelper.ExecuteNonQuery(SQL, ConnectionString, 99)

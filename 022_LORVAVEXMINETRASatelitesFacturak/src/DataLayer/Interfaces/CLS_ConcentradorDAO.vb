@@ -76,7 +76,7 @@ Partial Public Class CLS_ConcentradorDAO
       End If
 
       strSQL = String.Format("select top 1 * from {0} where (num_doc>0);", TableName)
-      Dtb = ExecuteDatatable(strSQL)
+      Dtb = ExecuteDatatable(strSQL, Nothing, Nothing)
 
       If Not Dtb Is Nothing And Dtb.Rows.Count > 0 Then
         Dim row As DataRow = Dtb.Rows(0)
@@ -115,7 +115,7 @@ Partial Public Class CLS_ConcentradorDAO
       ' Only the detail rows of document 1 are returned, unlike ConcentradorDetails, which reads
       ' every document with num_doc greater than zero.
       strSQL = String.Format("Select * from {0} where (num_doc = 1);", dtlTableName)
-      Dtb = ExecuteDatatable(strSQL)
+      Dtb = ExecuteDatatable(strSQL, Nothing, Nothing)
       Return Dtb
     Catch ex As Exception
       Throw ex
@@ -142,7 +142,7 @@ Partial Public Class CLS_ConcentradorDAO
       ' Mappings from all documents with num_doc greater than zero are merged into one list. When
       ' there are no rows, an empty list is returned, never Nothing.
       strSQL = String.Format("select * from {0} where (num_doc>0);", DtlTableName)
-      Dtb = ExecuteDatatable(strSQL)
+      Dtb = ExecuteDatatable(strSQL, Nothing, Nothing)
       ListadoDetail = New List(Of EntityObjects.Interfaces.CLS_ConcentradorDetalleInfo)
       If Not Dtb Is Nothing AndAlso Dtb.Rows.Count > 0 Then
         For Each row In Dtb.Rows
