@@ -269,4 +269,51 @@ Partial Public Class CLS_OperacionDAO
             Throw ex
         End Try
     End Function
+    ''' <summary>
+    ''' Header counterpart of CheckFieldsDetails: the header table of BookName gets, in one ALTER, the
+    ''' columns Insert writes that it lacks (text as nvarchar(max), amounts as float, dates as datetime).
+    ''' Returns the number of columns added; nothing is done without a schema or a positive TemplateId.
+    ''' </summary>
+    Private Function CheckFieldsHeader(ByVal BookName As String, ByVal TemplateId As Integer) As Integer
+        Dim theTable As DataTable = MOD_Funciones.GetHeaderTableSchema(BookName)
+        If theTable Is Nothing OrElse theTable.Columns.Count = 0 OrElse TemplateId <= 0 Then Return 0
+        Dim fields As New Dictionary(Of String, String)
+        For Each f In ("ExpedidoEn IdEmpresa RFC NombreComercial RazonSocial Calle NoExterior NoInterior Referencia " &
+                       "Colonia Localidad Municipio Estado Pais CodigoPostal Email CondicionesPago MetododePago " &
+                       "FormadePago Moneda NodeOrden NoControl NoRemision MotivoDescuento ExpCalle ExpNoExterior " &
+                       "ExpNoInterior ExpReferencia ExpColonia ExpLocalidad ExpMunicipio ExpEstado ExpPais " &
+                       "ExpCodigoPostal ExpLugarExpedicion Observaciones Observaciones2 Observaciones3 Observaciones4 " &
+                       "Observaciones5 Observaciones6 Observaciones7 Observaciones8 Observaciones9 Observaciones10 " &
+                       "ImpLocRetenidoDesc ImpLocTrasladoDesc ClaveCliente EntregarANombre EntregarARazonSocial " &
+                       "EntregarAColonia EntregarAEstado NumCtaPago FolioFiscalOrig SerieFolioFiscalOrig Version " &
+                       "NumRegIdTrib ResidenciaFiscal UUIDCFDIRelacionado TipoRelacionCFDIRelacionado UsoCFDI " &
+                       "FolioNumber FolioSerie PDFFile Pago Departamento CveCtaContable UUID cxcFolioPoliza " &
+                       "cxcFolioPolizaCanc Observaciones11 Observaciones12 Observaciones13 Observaciones14 " &
+                       "Observaciones15 Observaciones16 Observaciones17 Observaciones18 Observaciones19 Observaciones20 " &
+                       "Observaciones21 Observaciones22 Observaciones23 Observaciones24 Observaciones25 " &
+                       "ImpuestosLocales quienvende PeriodicidadSAT MesesSAT FacAtrAdquirente ExportacionSAT " &
+                       "RegimenFiscalReceptor").Split(" "c)
+            fields(f) = "nvarchar(max)"
+        Next
+        For Each f In ("Paridad numIVA deDescuento Descuento TOT_Importe TotalaPagar IVACalculado ExtraNumerico1 " &
+                       "ExtraNumerico2 ExtraNumerico3 ExtraNumerico4 ExtraNumerico5 ExtraNumerico6 ExtraNumerico7 " &
+                       "ExtraNumerico8 ExtraNumerico9 ExtraNumerico10 Gravable0 Gravable10 Gravable15 Iva10 Iva15 " &
+                       "IepsImporte IepsPorcentaje RetencionISR RetencionIVA ISHPorciento ISHImporte ImpLocRetenidoTasa " &
+                       "ImpLocRetenidoImporte ImpLocTrasladoTasa ImpLocTrasladoImporte MontoFolioFiscalOrig " &
+                       "ComprobanteBookId ComprobanteId IsGenerated GenNotaAnticipo EstadoPagado IDCliente " &
+                       "ImpSanAmbientalPorciento ImpSanAmbientalImporte IDFacturaFija AnioSAT").Split(" "c)
+            fields(f) = "float"
+        Next
+        For Each f In ("FechaFolioFiscalOrig FechaTimbrado InvoiceDate").Split(" "c)
+            fields(f) = "datetime"
+        Next
+        For Each f In ("CveCtaContablePago").Split(" "c)
+            fields(f) = "int"
+        Next
+        Dim missing = fields.Where(Function(f) Not theTable.Columns.Contains(f.Key)).Select(Function(f) $"[{f.Key}] {f.Value}").ToList()
+        If missing.Count > 0 Then
+            ExecuteNonQuery($"alter table {New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)} add {String.Join(", ", missing)}", Nothing, Nothing)
+        End If
+        Return missing.Count
+    End Function
 End Class
