@@ -9,7 +9,7 @@ Imports LORVAVEX.MINETRA.Presentation
 
 Public Class xFEC710111
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
-    Dim m_FileAttach As EntityObjects.CLS_FileAttachInfo
+    Dim m_FileAttach As CoreFoundation.eBook.EntityObjects.CLS_FileAttachInfo
     Dim m_TemplateInfo As CLS_PrintTemplateInfo
     Dim m_TemplateBAL As CLS_PrintTemplateBAL
     Dim lContinua As Boolean = True
