@@ -13,9 +13,9 @@ Partial Public Class xFEC1120110
     ''' </summary>
     Public Sub SetDocuments(Documents As List(Of EntityObjects.Complementos.CLS_DoctoRelacionado))
         gGeneralConfig = GeneraConfigBAL.LoadGeneralConfiguracion()
-        Dim DocumentsBO As New EntityObjects.CLS_OperacionInfo
-        Dim ComprobanteBO As New EntityObjects.CLS_ComprobanteInfo
-        Dim ComprobanteDAO As New EntityObjects.CLS_ComprobanteDAO
+        Dim DocumentsBO As New CLS_OperacionInfo
+        Dim ComprobanteBO As New CLS_ComprobanteInfo
+        Dim ComprobanteDAO As New CLS_ComprobanteDAO
         Dim OperacionBAL As New BusinessLayer.CLS_OperacionBAL
 
         Dim DocumentsDT As New DataTable
