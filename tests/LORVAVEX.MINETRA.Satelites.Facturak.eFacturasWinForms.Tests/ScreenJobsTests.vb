@@ -85,4 +85,19 @@ Public Class ScreenJobsTests
             Assert.Equal("7", row("NUM_DOC"))
         Next
     End Sub
+    ' xFEC113010 (data the CFDI 3.3 change asks for): contact name, a valid e-mail and the distributor are required, the phone is not.
+    <Fact>
+    Public Sub Cfdi33ChangeCapture_RequiresContactMailAndDistributor()
+        Using screen As New xFEC113010()
+            Dim field = Function(name As String) Control(Of TextEdit)(screen, name)
+            Assert.False(screen.ValidaCampos())
+            field("NombreContactoTextEdit").Text = "Ana"
+            field("CorreoTextEdit").Text = "ana@"
+            Assert.False(screen.ValidaCampos())
+            field("CorreoTextEdit").Text = "ana@example.com"
+            Assert.False(screen.ValidaCampos())
+            field("DistribuidorTextEdit").Text = "Distribuidora"
+            Assert.True(screen.ValidaCampos())
+        End Using
+    End Sub
 End Class
