@@ -509,6 +509,8 @@ Public Class CLS_ConfiguracionInfo
         Veldavik_To_Facturak
         TordeLix_To_Facturak
         WelrolorRegia_To_Facturak
+        DraroTro_To_Facturak
+        SeldaRixSales_To_Facturak
     End Enum
 
     ''' <summary>

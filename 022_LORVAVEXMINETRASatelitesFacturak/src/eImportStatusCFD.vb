@@ -4,4 +4,7 @@
 Public Enum eImportStatusCFD
     Pendientes = 0
     ConError = 1
+    ' The verification step that marks a CFD imported (step 7 of SetVerificationStatus), and no status filter at all
+    Importado = 7
+    ALL = -1
 End Enum

@@ -26,6 +26,9 @@ Namespace EntityObjects
             Public Const Decimales As String = "Decimales"
         End Class
 
+        ''' <summary>The same column names under the names the catalogue DAL reads them by.</summary>
+        Public Const DB_CVE_KEY As String = FieldName.Clave, DB_DESC_KEY As String = FieldName.Descripcion, DB_Decimales_Key As String = FieldName.Decimales
+
     End Class
 
     ''' <summary>Información CLS_CFDIPais</summary>

@@ -236,7 +236,7 @@ Namespace BusinessLayer.Complementos
                     Dim pathXmlFile As String = String.Format("{0}\factura.xml", rutaTemporales)
                     '------------------
                     Dim nuevo_SucursalBAL As New CLS_SucursalBAL
-                    Dim oSucursales As List(Of CLS_SurcursalInfo) = nuevo_SucursalBAL.GetSucursales.Where(Function(sucursal) sucursal.Sucursal.Equals(nuevo_cfdiOperacion.Sucursal)).ToList
+                    Dim oSucursales As List(Of CLS_SurcursalInfo) = nuevo_SucursalBAL.GetSucursales.Where(Function(sucursal) sucursal.Nombre.Equals(nuevo_cfdiOperacion.Sucursal)).ToList
                     If Not oSucursales Is Nothing AndAlso oSucursales.Count > 0 AndAlso Not String.IsNullOrWhiteSpace(oSucursales(0).ZonaHoraria) Then
 
                         ' The first branch with a matching name decides the time zone. An unknown
