@@ -13,14 +13,15 @@ Namespace LORVAVEX.MINETRA.WinForms
         Private ReadOnly GeneralGroup As New GroupBox With {.Text = "General", .Dock = DockStyle.Top, .Height = 48}
         Private ReadOnly Program As New TextBox With {.ReadOnly = True, .Dock = DockStyle.Fill}
         Private ReadOnly Layout As New TableLayoutPanel With {.Dock = DockStyle.Fill, .ColumnCount = 2}
-        Private ReadOnly Server As New TextBox With {.Dock = DockStyle.Fill}
-        Private ReadOnly Database As New TextBox With {.Dock = DockStyle.Fill}
-        Private ReadOnly User As New TextBox With {.Dock = DockStyle.Fill}
-        Private ReadOnly Password As New TextBox With {.Dock = DockStyle.Fill, .UseSystemPasswordChar = True}
+        Public ReadOnly ServerTextEdit As New DevExpress.XtraEditors.TextEdit With {.Dock = DockStyle.Fill}
+        Public ReadOnly DatabaseTextEdit As New DevExpress.XtraEditors.TextEdit With {.Dock = DockStyle.Fill}
+        Public ReadOnly UserNameTextEdit As New DevExpress.XtraEditors.TextEdit With {.Dock = DockStyle.Fill}
+        Public ReadOnly PasswordTextEdit As New DevExpress.XtraEditors.TextEdit With {.Dock = DockStyle.Fill}
 
         Public Sub New()
+            PasswordTextEdit.Properties.UseSystemPasswordChar = True
             GeneralGroup.Controls.Add(Program)
-            For Each p In {Tuple.Create("Servidor:", Server), Tuple.Create("Base de datos:", Database), Tuple.Create("Usuario:", User), Tuple.Create("Contraseña:", Password)}
+            For Each p In {Tuple.Create("Servidor:", CType(ServerTextEdit, Control)), Tuple.Create("Base de datos:", CType(DatabaseTextEdit, Control)), Tuple.Create("Usuario:", CType(UserNameTextEdit, Control)), Tuple.Create("Contraseña:", CType(PasswordTextEdit, Control))}
                 Layout.Controls.Add(New Label With {.Text = p.Item1, .AutoSize = True})
                 Layout.Controls.Add(p.Item2)
             Next
@@ -38,25 +39,25 @@ Namespace LORVAVEX.MINETRA.WinForms
 
         Public Property ConnectionInfo As CLS_DatabaseConnectionInfo
             Get
-                m_Info.Server = Server.Text.Trim()
-                m_Info.Database = Database.Text.Trim()
-                m_Info.UserName = User.Text.Trim()
-                m_Info.Password = Password.Text
+                m_Info.Server = ServerTextEdit.Text.Trim()
+                m_Info.Database = DatabaseTextEdit.Text.Trim()
+                m_Info.UserName = UserNameTextEdit.Text.Trim()
+                m_Info.Password = PasswordTextEdit.Text
                 Return m_Info
             End Get
             Set(value As CLS_DatabaseConnectionInfo)
                 m_Info = If(value, New CLS_DatabaseConnectionInfo)
-                Server.Text = m_Info.Server
-                Database.Text = m_Info.Database
-                User.Text = m_Info.UserName
-                Password.Text = m_Info.Password
+                ServerTextEdit.Text = m_Info.Server
+                DatabaseTextEdit.Text = m_Info.Database
+                UserNameTextEdit.Text = m_Info.UserName
+                PasswordTextEdit.Text = m_Info.Password
                 Program.Text = m_Info.ProgramName & " / " & m_Info.ProgramSectionName
             End Set
         End Property
 
         Public ReadOnly Property DataIsValid As Boolean
             Get
-                Return Server.Text.Trim() <> "" AndAlso Database.Text.Trim() <> ""
+                Return ServerTextEdit.Text.Trim() <> "" AndAlso DatabaseTextEdit.Text.Trim() <> ""
             End Get
         End Property
 

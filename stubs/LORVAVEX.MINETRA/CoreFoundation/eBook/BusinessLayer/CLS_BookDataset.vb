@@ -10,11 +10,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public ReadOnly Property Book As EntityObjects.CLS_BookInfo
         Private ReadOnly Transaction As Object
 
-        Public Sub New(bookName As String, filter As String, Optional transaction As Object = Nothing, Optional connectionString As String = "")
+        Public Sub New(bookName As String, Optional filter As String = "", Optional transaction As Object = Nothing, Optional connectionString As String = "")
             Me.New(New CLS_Book(connectionString).GetBook(bookName), filter, transaction, connectionString, bookName)
         End Sub
 
-        Public Sub New(bookId As Integer, filter As String, Optional transaction As Object = Nothing, Optional connectionString As String = "")
+        Public Sub New(bookId As Integer, Optional filter As String = "", Optional transaction As Object = Nothing, Optional connectionString As String = "")
             Me.New(New CLS_Book(connectionString).GetBook(bookId), filter, transaction, connectionString, bookId)
         End Sub
 

@@ -15,5 +15,19 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Function Save(info As CLS_SupplierInfo) As Integer
             Return EntityBook.Save(BookName, info, ConnectionString)
         End Function
+        ''' <summary>All the suppliers.</summary>
+        Public Function GetSuppliers() As List(Of CLS_SupplierInfo)
+            Return FindBy(New CLS_SupplierInfo)
+        End Function
+
+        ''' <summary>The supplier of this RFC, Nothing when there is none.</summary>
+        Public Function GetEntityObjectByRfc(rfc As String) As CLS_SupplierInfo
+            Return FindBy(New CLS_SupplierInfo With {.RFC = If(rfc, "").Trim()}).FirstOrDefault()
+        End Function
+
+        ''' <summary>Writes the supplier's Observaciones.</summary>
+        Public Sub UpdateObservacion(id As Integer, observacion As String)
+            EntityBook.UpdateColumn(BookName, id, "Observaciones", observacion, ConnectionString)
+        End Sub
     End Class
 End Namespace

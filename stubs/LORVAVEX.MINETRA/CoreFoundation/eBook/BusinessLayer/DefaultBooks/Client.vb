@@ -24,5 +24,14 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Shared Function GetOrCreateRFCHelp() As Integer
             Return New CoreFoundation.eBOOK.DataLayer.CLS_TAB_EST().GetBindingId(BookName, "RFC", "RazonSocial")
         End Function
+        ''' <summary>All the clients.</summary>
+        Public Function GetClients() As List(Of CLS_ClientInfo)
+            Return FindBy(New CLS_ClientInfo)
+        End Function
+
+        ''' <summary>Writes the client's Observaciones.</summary>
+        Public Sub UpdateObservacion(id As Integer, observacion As String)
+            EntityBook.UpdateColumn(BookName, id, "Observaciones", observacion, ConnectionString)
+        End Sub
     End Class
 End Namespace

@@ -63,5 +63,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             If t Is GetType(String) Then Return eBOOK.DataLayer.ModEnums.FieldType.Texto
             Return eBOOK.DataLayer.ModEnums.FieldType.Numero
         End Function
+        ''' <summary>Writes one column of document id (NUM_DOC).</summary>
+        Friend Sub UpdateColumn(bookName As String, id As Integer, column As String, value As Object, connectionString As String)
+            Dim tbl = New CLS_Book(connectionString).GetBook(bookName).HeaderTableName
+            Exec(String.Format("update {0} set [{1}] = @p0 where NUM_DOC = @p1", tbl, column), connectionString, value, id)
+        End Sub
     End Module
 End Namespace

@@ -86,6 +86,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
             VERSION_33
             VERSION_3_2
             Version_3_3
+            Version_2_2
             VERSION_4
             VERSION_40
             VERSION_42_42

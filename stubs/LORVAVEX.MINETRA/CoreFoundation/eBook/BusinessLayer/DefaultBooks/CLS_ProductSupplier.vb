@@ -1,0 +1,15 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_ProductSupplier: the supplier products of
+' the default book eProductSupplier.
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
+    Public Class CLS_ProductSupplier
+        Public Const BookName As String = "eProductSupplier"
+        Public Property ConnectionString As String = ""
+
+        ''' <summary>The documents of eProductSupplier matching the filter's given values.</summary>
+        Public Function FindBy(filter As CLS_ProductInfo, Optional transaction As Object = Nothing) As List(Of CLS_ProductInfo)
+            Return EntityBook.FindBy(BookName, filter, ConnectionString)
+        End Function
+    End Class
+End Namespace

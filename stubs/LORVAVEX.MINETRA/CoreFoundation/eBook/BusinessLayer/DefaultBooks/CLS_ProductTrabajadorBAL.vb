@@ -1,0 +1,15 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_ProductTrabajadorBAL: the employees' pay concepts of
+' the default book eProductTrabajador.
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
+    Public Class CLS_ProductTrabajadorBAL
+        Public Const BookName As String = "eProductTrabajador"
+        Public Property ConnectionString As String = ""
+
+        ''' <summary>The documents of eProductTrabajador matching the filter's given values.</summary>
+        Public Function FindBy(filter As CLS_ProductInfo, Optional transaction As Object = Nothing) As List(Of CLS_ProductInfo)
+            Return EntityBook.FindBy(BookName, filter, ConnectionString)
+        End Function
+    End Class
+End Namespace
