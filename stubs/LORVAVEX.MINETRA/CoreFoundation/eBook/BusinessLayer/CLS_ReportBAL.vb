@@ -37,5 +37,37 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Next
             Return id
         End Function
+
+        Private Function GetReport(reportId As Integer) As CLS_ReportInfo
+            EnsureTables()
+            Return Load(Of CLS_ReportInfo)(Reports, "Id = @p0", ConnectionString, reportId).FirstOrDefault()
+        End Function
+
+        ''' <summary>True when the report is a Crystal report.</summary>
+        Public Function IsCrystalReport(reportId As Integer) As Boolean
+            Dim r = GetReport(reportId)
+            Return r IsNot Nothing AndAlso {CLS_ReportInfo.eReportType.CrystalReport, CLS_ReportInfo.eReportType.CRYSTAL_REPORT, CLS_ReportInfo.eReportType.ReporteCristal}.Contains(r.ReportType)
+        End Function
+
+        ''' <summary>Writes the report's stored .rpt file (fileData, Base64) into the directory; its path, "" when the report holds none.</summary>
+        Public Function GetRPTFilePath(directory As String, reportId As Integer) As String
+            Dim r = GetReport(reportId)
+            If r Is Nothing OrElse String.IsNullOrEmpty(r.fileData) Then Return ""
+            Dim path = IO.Path.Combine(directory, If(r.fileName <> "", IO.Path.GetFileName(r.fileName), r.Name & ".rpt"))
+            IO.File.WriteAllBytes(path, Convert.FromBase64String(r.fileData))
+            Return path
+        End Function
+
+        ''' <summary>Opens the .rpt file with the given parameter values (name -> value).</summary>
+        Public Shared Function LoadRPT(filePath As String, parameters As Hashtable, Optional connectionString As String = "") As CrystalDecisions.CrystalReports.Engine.ReportDocument
+            Dim doc As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+            doc.Load(filePath)
+            If parameters IsNot Nothing Then
+                For Each k In parameters.Keys
+                    doc.SetParameterValue(CStr(k), parameters(k))
+                Next
+            End If
+            Return doc
+        End Function
     End Class
 End Namespace

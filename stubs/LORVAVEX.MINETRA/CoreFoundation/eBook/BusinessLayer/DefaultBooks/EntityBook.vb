@@ -28,7 +28,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Return Table(sql, connectionString, values.ToArray()).Rows.Cast(Of DataRow)().Select(Function(r) ToEntity(Of T)(r)).ToList()
         End Function
 
-        Private Function ToEntity(Of T As New)(r As DataRow) As T
+        Friend Function ToEntity(Of T As New)(r As DataRow) As T
             Dim e As New T
             For Each p In Props(GetType(T))
                 Dim col = If(p.Name.Equals("Id", StringComparison.OrdinalIgnoreCase), "NUM_DOC", p.Name)

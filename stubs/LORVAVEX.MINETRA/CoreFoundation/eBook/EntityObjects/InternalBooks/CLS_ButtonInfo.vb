@@ -14,6 +14,16 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
             [Optional]
             OpcionTipoId
             OpcionReporteId_FILTER
+            Button
+            Process
+            Programa
+            Report
+        End Enum
+        Public Enum eProcessType
+            Proceso
+        End Enum
+        Public Enum eOptionType
+            Prompt
         End Enum
         Public Enum eProgramName
             Ventas
@@ -41,6 +51,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
         Public Property ExeParameters As String = ""
         Public Property IconPath As String = ""
         Public Property OptionTypeId As Integer
+        Public Property MinetraParameters As String = ""
         Public Property MinetraOptionType As CLS_OptionTypeInfo.eMinetraElement
         Public Property ProcessType As eType
         Public Property Order As Integer

@@ -1,0 +1,26 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ProductDAO: writes and
+' reads the products of the default book eProduct.
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks
+    Public Class CLS_ProductDAO
+        Public Property ConnectionString As String = ""
+
+        ''' <summary>Adds the product as a new document; returns its NUM_DOC.</summary>
+        Public Function Insert(info As CLS_ProductInfo) As Integer
+            info.Id = 0
+            Return EntityBook.Save(CLS_ProductBAL.BookName, info, ConnectionString)
+        End Function
+
+        ''' <summary>Rewrites product document info.Id; returns it.</summary>
+        Public Function Update(info As CLS_ProductInfo) As Integer
+            Return EntityBook.Save(CLS_ProductBAL.BookName, info, ConnectionString)
+        End Function
+
+        ''' <summary>The product held by a row of eProduct.</summary>
+        Public Function GetEntityObject(row As DataRow) As CLS_ProductInfo
+            Return EntityBook.ToEntity(Of CLS_ProductInfo)(row)
+        End Function
+    End Class
+End Namespace
