@@ -100,4 +100,24 @@ Public Class ScreenJobsTests
             Assert.True(screen.ValidaCampos())
         End Using
     End Sub
+    ' xFEC930010 (a good of the Comercio Exterior complement): Guardar writes the row, an empty optional field as null,
+    ' the dollar value without the trailing dot its mask allows.
+    <Fact>
+    Public Sub ForeignTradeGoodEditor_SaveWritesTheRow()
+        Dim goods As New DataTable()
+        For Each name In {"NoIdentificacion", "FraccionArancelaria", "CantidadAduana", "UnidadAduana", "ValorUnitarioAduana", "ValorDolares"}
+            goods.Columns.Add(name)
+        Next
+        Dim row = goods.Rows.Add("P-1", "01012101", "3", "06", "10", "30")
+        Using screen As New xFEC930010 With {.EditingRow = row}
+            screen.Show()
+            Control(Of TextEdit)(screen, "CantidadAduanaTextEdit").Text = ""
+            Control(Of TextEdit)(screen, "ValorDolaresTextEdit").Text = "12."
+            Control(Of BarButtonItem)(screen, "SaveBarButtonItem").PerformClick()
+            Assert.Equal(DialogResult.OK, screen.DialogResult)
+        End Using
+        Assert.Equal("12", row("ValorDolares"))
+        Assert.Equal(DBNull.Value, row("CantidadAduana"))
+        Assert.Equal("01012101", row("FraccionArancelaria"))
+    End Sub
 End Class
