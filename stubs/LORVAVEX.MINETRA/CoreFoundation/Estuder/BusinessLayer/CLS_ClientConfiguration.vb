@@ -6,7 +6,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
     Public Class CLS_ClientConfiguration
         Public Property ConnectionString As String = ""
 
-        Private Shared ReadOnly Props As String() = {"ClientName", "AdministratorEmail", "SmtpServer", "SmtpPort", "SmtpLogin", "SmtpPass", "SmtpSSL", "IsProxy", "ProxyServer", "ProxyPort", "ProxyLogin", "ProxyPass", "ProxyDomain", "BackupNotification", "BackupFrecuency", "CultureFormat", "Theme"}
+        Private Shared ReadOnly Props As String() = {"ClientName", "AdministratorEmail", "SmtpServer", "SmtpPort", "SmtpLogin", "SmtpPass", "SmtpSSL", "IsProxy", "ProxyServer", "ProxyPort", "ProxyLogin", "ProxyPass", "ProxyDomain", "BackupNotification", "BackupFrecuency", "CultureFormat", "Theme", "OptionTypeId"}
 
         Private Function Cs() As String
             If ConnectionString <> "" Then Return ConnectionString
@@ -24,7 +24,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
             Ensure(Cs())
             Dim t = Table("select * from CLIENT_CONFIG", Cs())
             If t.Rows.Count = 0 Then Return Nothing
-            Dim info As New CLS_EstuderConfigurationInfo
+            Dim info As New CLS_EstuderConfigurationInfo With {.ProjectCode = LORVAVEX.PROCNASA.GLOBAL.CONFIG?.ProjectCode}
             For Each p In Props
                 Dim v = t.Rows(0)(p)
                 If IsDBNull(v) Then Continue For
@@ -41,5 +41,16 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
                  Props.Select(Function(p) CObj(Convert.ToString(GetType(CLS_EstuderConfigurationInfo).GetProperty(p).GetValue(info)))).ToArray())
             Return True
         End Function
+
+        ''' <summary>The menu option the program opens with (OptionTypeId); 0 when none is set.</summary>
+        Public Function GetOptionType() As Integer
+            Return If(GetConfig()?.OptionTypeId, 0)
+        End Function
+
+        ''' <summary>Clears the option the program opens with.</summary>
+        Public Sub UpdateOptionTypeId()
+            Ensure(Cs())
+            Exec("update CLIENT_CONFIG set OptionTypeId = null", Cs())
+        End Sub
     End Class
 End Namespace

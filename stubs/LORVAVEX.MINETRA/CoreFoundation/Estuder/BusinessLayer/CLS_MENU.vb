@@ -48,5 +48,18 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
                  id, parentId, name, description, itemType, program, parameters, If(icon, CObj(DBNull.Value)), url, assemblyName, extra)
             Return id
         End Function
+
+        ''' <summary>Removes the add-on's folders and options from the menu.</summary>
+        Public Sub DeleteSatelliteMenu(programCode As String)
+            Ensure()
+            Exec("delete from MENU where PROGRAM_CODE = @p0", Cs(), programCode)
+        End Sub
+
+        ''' <summary>The id of the menu option with this id; 0 when the menu no longer holds it.</summary>
+        Public Function GetIdNIVMEN00(optionId As Integer) As Integer
+            Ensure()
+            Dim found = Scalar("select ID from MENU where ID = @p0", Cs(), optionId)
+            Return If(found Is Nothing OrElse IsDBNull(found), 0, CInt(found))
+        End Function
     End Class
 End Namespace

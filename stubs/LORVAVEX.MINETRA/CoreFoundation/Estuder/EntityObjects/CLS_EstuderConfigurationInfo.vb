@@ -25,5 +25,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
         Public Property Theme As String = ""
         Public Property ProxyDomain As String = ""
         Public Property BackupFrecuency As backupsFrecuency
+        Public Property OptionTypeId As Integer
+        ''' <summary>The project (CONFIG.ProjectCode) whose Estuder database the configuration was read from.</summary>
+        Public Property ProjectCode As String
     End Class
 End Namespace

@@ -8,5 +8,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
         Public Property Icon As String = ""
         Public Property URL As String = ""
         Public Property Version As String = ""
+        Public Property ProductLicense As String = ""
+        Public Property InstallationDate As Date?
+        Public Property ExpirationDate As Date?
     End Class
 End Namespace

@@ -1,0 +1,13 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_AppExtAssemblyBookConfig:
+' the books each add-on assembly registered, table dbAPPEXT (ENSAMBLADO, CVE_BLOQ) of the eBook database.
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
+    Public Class CLS_AppExtAssemblyBookConfig
+        Public Property ConnectionString As String
+
+        ''' <summary>Removes what the add-on registered; returns the rows removed.</summary>
+        Public Function DeleteAssemblyInformation(programCode As String) As Integer
+            If Not TableExists("dbAPPEXT", ConnectionString) Then Return 0
+            Return Exec("delete from dbAPPEXT where ENSAMBLADO = @p0", ConnectionString, programCode)
+        End Function
+    End Class
+End Namespace
