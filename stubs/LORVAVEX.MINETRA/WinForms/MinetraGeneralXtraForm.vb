@@ -65,6 +65,12 @@ Namespace LORVAVEX.MINETRA.WinForms
             Close()
         End Sub
 
+        ' A screen that puts its controls on the form itself leaves the client panel empty: it is hidden, so it doesn't cover them.
+        Protected Overrides Sub OnLoad(e As EventArgs)
+            If ClientPanel.Controls.Count = 0 Then ClientPanel.Visible = False
+            MyBase.OnLoad(e)
+        End Sub
+
         Private Sub Form_Shown(sender As Object, e As EventArgs) Handles Me.Shown
             If StatusMinetraXtraStatusBar.FormName = "" Then StatusMinetraXtraStatusBar.FormName = Name
             FormNameBarStaticItem.Caption = Text
