@@ -6,6 +6,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects
 ''' The project jobs of the business layer (023) against the SQL Server stand-in (127.0.0.1,1433; started by .ci/run),
 ''' each on three databases of its own. One class: both set the global CONFIG.
 ''' </summary>
+<Collection("CONFIG")>
 Public Class CLS_ProjectTests
     Private Shared Function NewDatabases() As String()
         Dim suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
