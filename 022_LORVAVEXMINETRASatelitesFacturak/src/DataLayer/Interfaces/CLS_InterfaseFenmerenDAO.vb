@@ -476,7 +476,7 @@ Namespace DataLayer.Interfaces
                                                                         .Destinatario.Domicilio.Pais = SplitLine(28).Trim()
                                                                         .Destinatario.Domicilio.CodigoPostal = SplitLine(29).Trim()
 
-                                                                        .Mercancias = New List(Of Facturak.EntityObjects.Complementos.CLS_Mercancia)
+                                                                        .Mercancias = New List(Of Facturak.Entity.CLS_Mercancia)
 
                                                                         ' Goods start at field 32 in blocks of 12. The first
                                                                         ' block reads fields 32, 33, 37, 40 and 41, and the
@@ -487,7 +487,7 @@ Namespace DataLayer.Interfaces
                                                                         Dim mcont As Integer = 32
                                                                         While SplitLine.Count >= (mcont + 1)
                                                                             'Mercancias en bucle
-                                                                            Dim mercancia As New Facturak.EntityObjects.Complementos.CLS_Mercancia
+                                                                            Dim mercancia As New Facturak.Entity.CLS_Mercancia
                                                                             mercancia.NoIdentificacion = SplitLine(mcont).Trim()
                                                                             mercancia.FraccionArancelaria = SplitLine(mcont + 1).Trim()
                                                                             ' Customs quantity, unit and unit value are always
@@ -499,11 +499,11 @@ Namespace DataLayer.Interfaces
 
                                                                             mercancia.ValorDolares = IIf(Not String.IsNullOrEmpty(SplitLine(mcont + 5).Trim()), SplitLine(mcont + 5).Trim(), 0)
 
-                                                                            mercancia.DescripcionesEspecificas = New List(Of Facturak.EntityObjects.Complementos.CLS_DescripcionEspecifica)
+                                                                            mercancia.DescripcionesEspecificas = New List(Of Facturak.Entity.CLS_DescripcionEspecifica)
                                                                             ' Each goods entry gets exactly one specific
                                                                             ' description, built from sub-model and serial
                                                                             ' number.
-                                                                            Dim descEspecifica As New Facturak.EntityObjects.Complementos.CLS_DescripcionEspecifica
+                                                                            Dim descEspecifica As New Facturak.Entity.CLS_DescripcionEspecifica
                                                                             descEspecifica.SubModelo = SplitLine(mcont + 8).Trim()
                                                                             descEspecifica.NumeroSerie = SplitLine(mcont + 9).Trim()
                                                                             mercancia.DescripcionesEspecificas.Add(descEspecifica)

@@ -1,10 +1,10 @@
-Imports CLS_ComercioExteriorInfo = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_ComercioExteriorInfo
 Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
-Imports LORVAVEX.MINETRA.Satelites.Facturak.Entity
+Imports CLS_Mercancia = LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Mercancia
+Imports CLS_DescripcionEspecifica = LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DescripcionEspecifica
 
 Namespace DataLayer.Zalrevik
 ''' <summary>
