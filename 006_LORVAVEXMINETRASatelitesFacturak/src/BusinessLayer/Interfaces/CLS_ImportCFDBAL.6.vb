@@ -38,7 +38,7 @@ Namespace BusinessLayer.Interfaces
             Dim Bal As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Framework.CLS_ComprobanteBAL With {.ConnectionString = Me.ConnectionString}
             ' Only received invoices are stored. The function returns 0 for every direction.
             Select Case CFDDirection
-                Case LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Framework.CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
+                Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                     Bal.SaveValInterna(Valor, Id, "eFact_ReceivedCFD")
             End Select
             Return 0
@@ -47,7 +47,7 @@ Namespace BusinessLayer.Interfaces
             Dim Bal As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Framework.CLS_ComprobanteBAL With {.ConnectionString = Me.ConnectionString}
             ' Only received invoices are flagged. The function returns 0 for every direction.
             Select Case CFDDirection
-                Case LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Framework.CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
+                Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                     Bal.SaveListanegra(Valor, Id, "eFact_ReceivedCFD")
 
             End Select
@@ -59,7 +59,7 @@ Namespace BusinessLayer.Interfaces
         ''' </summary>
         Private Function GetFolioPlusSufixForCFDI(ByVal UUID As String, ByVal InvoiceDate As Date, ByVal Serie As String, ByVal Folio As String) As String
             Dim BalComprobante As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Framework.CLS_ComprobanteBAL With {.ConnectionString = ConnectionString}
-            Dim Comprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Framework.CLS_ComprobanteInfo = BalComprobante.GetComprobanteByUuidFecha(UUID, InvoiceDate)
+            Dim Comprobante As CLS_ComprobanteInfo = BalComprobante.GetComprobanteByUuidFecha(UUID, InvoiceDate)
             If Comprobante Is Nothing Then
                 Dim FoundGoodFolio As Boolean = True
                 Dim SufixIteration As String = ""
@@ -110,7 +110,7 @@ Namespace BusinessLayer.Interfaces
                 If String.IsNullOrEmpty(ProcessedDirectory) = False Then
                     ' The target folder is {direction}\{supplier RFC}\{yyyyMM of the current
                     ' time}. The RFC level is used only for received invoices.
-                    Dim ProcessedPath = Path.Combine(ProcessedDirectory, String.Format("{0}\{1}\{2}", CFDDirection.ToString, IIf(CFDDirection = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Framework.CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, SupplierRFC, ""), Format(Now, "yyyyMM")))
+                    Dim ProcessedPath = Path.Combine(ProcessedDirectory, String.Format("{0}\{1}\{2}", CFDDirection.ToString, IIf(CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, SupplierRFC, ""), Format(Now, "yyyyMM")))
                     If Not Directory.Exists(ProcessedPath) Then
                         Directory.CreateDirectory(ProcessedPath)
                     End If

@@ -292,7 +292,7 @@ Namespace BusinessLayer.Interfase
                             ' already set. The catch then moves the row's files to the error
                             ' location and sends the error mail.
                             If Not operation.IsError Then
-                                ex = New EntityObjects.CoreException(ex.Message, objectId)
+                                ex = New CoreException(ex.Message, objectId)
                             End If
 
                             operation.IsError = True
@@ -302,8 +302,8 @@ Namespace BusinessLayer.Interfase
                             operation.IsError = True
                             operation.FacturakErrorMessage = ex.Message
 
-                            EntityObjects.CoreException.CoreException_MoverArchivosProcesados_AError(operation)
-                            EntityObjects.CoreException.CoreException_EnviarCorreoError(objectId, ex.Message)
+                            CoreException.CoreException_MoverArchivosProcesados_AError(operation)
+                            CoreException.CoreException_EnviarCorreoError(objectId, ex.Message)
                         End Try
                         ' The feedback update runs for both successful and failed rows. If it
                         ' throws, SimpleUpdate is called with the row Id and the error is shown.
@@ -886,7 +886,7 @@ Namespace BusinessLayer.Interfase
                                 ' object was last assigned before the failure.
                                 Dim objectId As String = String.Format("PagoEncabezado_ID:{0}  Serie:{1}  NoControl:{2}", operation.Id, operation.Serie.Serie, operation.NumeroControl)
                                 If Not operation.IsError Then
-                                    ex = New EntityObjects.CoreException(ex.Message, objectId)
+                                    ex = New CoreException(ex.Message, objectId)
                                 End If
                                 operation.IsError = True
                                 SetNewMensaje(newMensaje, 999, True, ex.Message)
@@ -897,8 +897,8 @@ Namespace BusinessLayer.Interfase
                                 ' The payment's file name is copied in so that the file move to
                                 ' the error location uses this row's file.
                                 operation.FacturakFileNameTXT = nameFilePago
-                                EntityObjects.CoreException.CoreException_MoverArchivosProcesados_AErrorPago(operation)
-                                EntityObjects.CoreException.CoreException_EnviarCorreoError(objectId, ex.Message)
+                                CoreException.CoreException_MoverArchivosProcesados_AErrorPago(operation)
+                                CoreException.CoreException_EnviarCorreoError(objectId, ex.Message)
                             End Try
                             ' As with invoices, the feedback is written whether the payment
                             ' succeeded or failed, with SimpleUpdatePago as the fallback when that

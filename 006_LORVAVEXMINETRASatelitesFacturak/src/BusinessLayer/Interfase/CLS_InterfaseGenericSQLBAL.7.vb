@@ -22,7 +22,7 @@ Namespace BusinessLayer.Interfase
                 If clsBook.ChkifBookExists("TipoFactorProducto") Then dt = TipoFactorProductoDAL.ValidClavProdAndTipFactor()
                 If dt IsNot Nothing Then
                     If dt.Rows.Count > 0 Then
-                        For Each Det As Facturak.EntityObjects.CLS_OperacionDetalleInfo In m_OperationInfo.Detalle
+                        For Each Det As CLS_OperacionDetalleInfo In m_OperationInfo.Detalle
                             ' Only the first matching row is used, even if the catalog holds
                             ' several rows for one code.
                             Dim foundRows() = dt.Select(String.Format("ClaveProdServ='{0}'", Det.ClaveProdServ))
