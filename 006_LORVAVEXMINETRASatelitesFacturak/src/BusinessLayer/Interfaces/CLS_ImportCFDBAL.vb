@@ -355,7 +355,7 @@ Namespace BusinessLayer.Interfaces
                                 Dim NumDoc As Integer = 0
                                 If IsValidForImport(LoadComprobante(dRow("CFDFileName").ToString.Trim, dRow("Version").ToString.Trim), dRow, NumDoc, False, False, Nothing) Then
                                     If ImportCFD(dRow("CFDFileName").ToString.Trim, dRow("Version").ToString.Trim, dRow, "1", False, Nothing) Then
-                                        SetVerificationStatus(dRow, CLS_ComprobanteInfo.eImportStatusCFD.ImportadoCorrectamente, True, "")
+                                        SetVerificationStatus(dRow, eImportStatusCFD.Importado, True, "")
 
                                         If conf IsNot Nothing AndAlso conf.IdZalrevikProject > 0 AndAlso conf.IsAutomaticSending2Zalrevik Then
                                             Dim strResult As String = (New Facturak.Business.Zalrevik.CLS_ImportationBAL(ConstringEbook)).Start(dRow("CFDFileName").ToString.Trim)
@@ -449,7 +449,7 @@ Namespace BusinessLayer.Interfaces
                                 ' A failure is recorded as a negative verification of the import,
                                 ' with the text "Importación: ...". A blank exception message
                                 ' stores Nothing.
-                                SetVerificationStatus(dRow, CLS_ComprobanteInfo.eImportStatusCFD.ImportadoCorrectamente, False, If(String.IsNullOrWhiteSpace(ex.Message), Nothing, String.Format("Importación: {0}", ex.Message)))
+                                SetVerificationStatus(dRow, eImportStatusCFD.Importado, False, If(String.IsNullOrWhiteSpace(ex.Message), Nothing, String.Format("Importación: {0}", ex.Message)))
                             End Try
                         Next
                     End If
@@ -519,7 +519,7 @@ Namespace BusinessLayer.Interfaces
                                 If IsValidForImport_MultiRFC(LoadComprobante(dRow("CFDFileName").ToString.Trim, dRow("Version").ToString.Trim), dRow, NumDoc) Then
 
                                     If ImportCFD_MultiRFC(dRow("CFDFileName").ToString.Trim, dRow("Version").ToString.Trim, dRow) Then
-                                        SetVerificationStatus(dRow, CLS_ComprobanteInfo.eImportStatusCFD.ImportadoCorrectamente, True, "")
+                                        SetVerificationStatus(dRow, eImportStatusCFD.Importado, True, "")
 
                                         If conf IsNot Nothing AndAlso conf.IdZalrevikProject > 0 AndAlso conf.IsAutomaticSending2Zalrevik Then
                                             Dim zalrevikDAO As New Facturak.Business.Zalrevik.CLS_ImportationBAL(ConstringEbook)
@@ -534,7 +534,7 @@ Namespace BusinessLayer.Interfaces
 
                             Catch ex As Exception
                                 ' The exception message is stored as it is, even when it is blank.
-                                SetVerificationStatus(dRow, CLS_ComprobanteInfo.eImportStatusCFD.ImportadoCorrectamente, False, String.Format("Importación: {0}", ex.Message))
+                                SetVerificationStatus(dRow, eImportStatusCFD.Importado, False, String.Format("Importación: {0}", ex.Message))
                             End Try
                         Next
                     End If
