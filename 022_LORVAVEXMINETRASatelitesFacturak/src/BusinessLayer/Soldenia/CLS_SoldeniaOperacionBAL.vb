@@ -160,11 +160,11 @@ Public Class CLS_SoldeniaOperacionBAL
                     ComprobanteToCFD.Total = OperacionInfo.TotalImporte
                     'reglas del SAT
                     Select Case OperacionInfo.TipoComprobante.TipoCfd
-                        Case LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.TypeCFD.Ingreso
+                        Case TypeCFD.Ingreso
                             ComprobanteToCFD.TipoDeComprobante = CFDLib.Enumerations.enumTipoDeComprobante.ingreso
-                        Case LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.TypeCFD.Egreso
+                        Case TypeCFD.Egreso
                             ComprobanteToCFD.TipoDeComprobante = CFDLib.Enumerations.enumTipoDeComprobante.egreso
-                        Case LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.TypeCFD.Traslado
+                        Case TypeCFD.Traslado
                             ComprobanteToCFD.TipoDeComprobante = CFDLib.Enumerations.enumTipoDeComprobante.traslado
 
                     End Select
