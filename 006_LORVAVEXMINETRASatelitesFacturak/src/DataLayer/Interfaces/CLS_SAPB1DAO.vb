@@ -375,7 +375,7 @@ Namespace DataLayer.Interfaces
                 Dim Documento As String = ""
 
                 ' Any type other than Ingreso updates orin.
-                If GenericSQLOperation.TipoComprobante.TipoCfd = CFDLib.TypeCFD.Ingreso Then
+                If GenericSQLOperation.TipoComprobante.TipoCfd = TypeCFD.Ingreso Then
                     Documento = "oinv"
                 Else
                     Documento = "orin"
