@@ -265,13 +265,13 @@ Public Class CLS_GruposComprobantesDAL
             With GruposComprobantesInfo
 
                 Dim Field As New Generic.List(Of CLS_FieldValues) From {
-                    New CLS_FieldValues(FieldName.gMaestraId, CStr(.gMaestraId), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.UUID, .UUID, ModEnums.FieldType.CharacterValue),
-                    New CLS_FieldValues(FieldName.GruposNombreId, CStr(.GruposNombreId), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.Mes, .Mes, ModEnums.FieldType.CharacterValue),
-                    New CLS_FieldValues(FieldName.Año, CStr(.Año), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.RFC, .RFC, ModEnums.FieldType.CharacterValue),
-                     New CLS_FieldValues(FieldName.Monto, CStr(.Monto), ModEnums.FieldType.IntNumericValue)
+                    New CLS_FieldValues(FieldName.gMaestraId, CStr(.gMaestraId), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.UUID, .UUID, FieldType.CharacterValue),
+                    New CLS_FieldValues(FieldName.GruposNombreId, CStr(.GruposNombreId), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.Mes, .Mes, FieldType.CharacterValue),
+                    New CLS_FieldValues(FieldName.Año, CStr(.Año), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.RFC, .RFC, FieldType.CharacterValue),
+                     New CLS_FieldValues(FieldName.Monto, CStr(.Monto), FieldType.IntNumericValue)
                 }
 
                 Dim _Mgr As New CLS_MAESTRA() With {
@@ -298,13 +298,13 @@ Public Class CLS_GruposComprobantesDAL
             With GruposComprobantesInfo
 
                 Dim Field As New Generic.List(Of CLS_FieldValues) From {
-                    New CLS_FieldValues(FieldName.gMaestraId, CStr(.gMaestraId), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.UUID, .UUID, ModEnums.FieldType.CharacterValue),
-                    New CLS_FieldValues(FieldName.GruposNombreId, CStr(.GruposNombreId), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.Mes, .Mes, ModEnums.FieldType.CharacterValue),
-                    New CLS_FieldValues(FieldName.Año, CStr(.Año), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues("RFC", .RFC, ModEnums.FieldType.CharacterValue),
-                     New CLS_FieldValues("Monto", CStr(.Monto), ModEnums.FieldType.IntNumericValue)
+                    New CLS_FieldValues(FieldName.gMaestraId, CStr(.gMaestraId), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.UUID, .UUID, FieldType.CharacterValue),
+                    New CLS_FieldValues(FieldName.GruposNombreId, CStr(.GruposNombreId), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.Mes, .Mes, FieldType.CharacterValue),
+                    New CLS_FieldValues(FieldName.Año, CStr(.Año), FieldType.IntNumericValue),
+                    New CLS_FieldValues("RFC", .RFC, FieldType.CharacterValue),
+                     New CLS_FieldValues("Monto", CStr(.Monto), FieldType.IntNumericValue)
                 }
 
                 Dim _Mgr As New CLS_MAESTRA() With {
@@ -330,13 +330,13 @@ Public Class CLS_GruposComprobantesDAL
 
             With GruposComprobantesInfo
                 Dim Fields As New Generic.List(Of CLS_FieldValues) From {
-                    New CLS_FieldValues(FieldName.gMaestraId, CStr(.gMaestraId), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.UUID, .UUID, ModEnums.FieldType.CharacterValue),
-                    New CLS_FieldValues(FieldName.GruposNombreId, CStr(.GruposNombreId), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.Mes, .Mes, ModEnums.FieldType.CharacterValue),
-                    New CLS_FieldValues(FieldName.Año, CStr(.Año), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.RFC, .RFC, ModEnums.FieldType.CharacterValue),
-                     New CLS_FieldValues(FieldName.Monto, CStr(.Monto), ModEnums.FieldType.IntNumericValue)
+                    New CLS_FieldValues(FieldName.gMaestraId, CStr(.gMaestraId), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.UUID, .UUID, FieldType.CharacterValue),
+                    New CLS_FieldValues(FieldName.GruposNombreId, CStr(.GruposNombreId), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.Mes, .Mes, FieldType.CharacterValue),
+                    New CLS_FieldValues(FieldName.Año, CStr(.Año), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.RFC, .RFC, FieldType.CharacterValue),
+                     New CLS_FieldValues(FieldName.Monto, CStr(.Monto), FieldType.IntNumericValue)
                 }
                 Dim _Mgr As New CLS_MAESTRA() With {
                      .ConnectionString = m_ConnectionString
@@ -359,13 +359,13 @@ Public Class CLS_GruposComprobantesDAL
 
             With GruposComprobantesInfo
                 Dim Fields As New Generic.List(Of CLS_FieldValues) From {
-                    New CLS_FieldValues(FieldName.gMaestraId, CStr(.gMaestraId), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.UUID, .UUID, ModEnums.FieldType.CharacterValue),
-                    New CLS_FieldValues(FieldName.GruposNombreId, CStr(.GruposNombreId), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues(FieldName.Mes, .Mes, ModEnums.FieldType.CharacterValue),
-                    New CLS_FieldValues(FieldName.Año, CStr(.Año), ModEnums.FieldType.IntNumericValue),
-                    New CLS_FieldValues("RFC", .RFC, ModEnums.FieldType.CharacterValue),
-                     New CLS_FieldValues("Monto", CStr(.Monto), ModEnums.FieldType.IntNumericValue)
+                    New CLS_FieldValues(FieldName.gMaestraId, CStr(.gMaestraId), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.UUID, .UUID, FieldType.CharacterValue),
+                    New CLS_FieldValues(FieldName.GruposNombreId, CStr(.GruposNombreId), FieldType.IntNumericValue),
+                    New CLS_FieldValues(FieldName.Mes, .Mes, FieldType.CharacterValue),
+                    New CLS_FieldValues(FieldName.Año, CStr(.Año), FieldType.IntNumericValue),
+                    New CLS_FieldValues("RFC", .RFC, FieldType.CharacterValue),
+                     New CLS_FieldValues("Monto", CStr(.Monto), FieldType.IntNumericValue)
                 }
 
                 Dim _Mgr As New CLS_MAESTRA() With {

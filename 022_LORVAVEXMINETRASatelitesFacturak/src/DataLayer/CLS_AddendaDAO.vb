@@ -23,15 +23,15 @@ Public Class CLS_AddendaDAO
     Public Function Insert(ByVal AddendaInfo As CLS_AddendaInfo) As Integer
         Try
             Dim FieldsAndValues As New List(Of CLS_FieldValues)
-            FieldsAndValues.Add(New CLS_FieldValues("RFC", AddendaInfo.Rfc, eBOOK.DataLayer.ModEnums.FieldType.Text))
-            FieldsAndValues.Add(New CLS_FieldValues("NombreComercial", AddendaInfo.NombreComercial, eBOOK.DataLayer.ModEnums.FieldType.Text))
-            FieldsAndValues.Add(New CLS_FieldValues("TipoComprobante", AddendaInfo.TipoComprobante, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaXmlFile", AddendaInfo.AddendaXmlFile, eBOOK.DataLayer.ModEnums.FieldType.Text))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaType", AddendaInfo.AddendaType, eBOOK.DataLayer.ModEnums.FieldType.Text))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaBookId", AddendaInfo.AddendaBookId, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaViewId", AddendaInfo.AdddendaViewId, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaComplemento", AddendaInfo.AddendaComplemento, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("IsAddendaGeneral", AddendaInfo.IsAddendaGeneral, eBOOK.DataLayer.ModEnums.FieldType.Bit))
+            FieldsAndValues.Add(New CLS_FieldValues("RFC", AddendaInfo.Rfc, FieldType.Text))
+            FieldsAndValues.Add(New CLS_FieldValues("NombreComercial", AddendaInfo.NombreComercial, FieldType.Text))
+            FieldsAndValues.Add(New CLS_FieldValues("TipoComprobante", AddendaInfo.TipoComprobante, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaXmlFile", AddendaInfo.AddendaXmlFile, FieldType.Text))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaType", AddendaInfo.AddendaType, FieldType.Text))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaBookId", AddendaInfo.AddendaBookId, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaViewId", AddendaInfo.AdddendaViewId, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaComplemento", AddendaInfo.AddendaComplemento, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("IsAddendaGeneral", AddendaInfo.IsAddendaGeneral, FieldType.Bit))
             Insert = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BookName, FieldsAndValues, Nothing, Me.ConnectionString)
         Catch ex As Exception
             ' Throw ex restarts the stack trace at this method, and the same applies to every
@@ -45,16 +45,16 @@ Public Class CLS_AddendaDAO
             Dim FieldsAndValues As New List(Of CLS_FieldValues)
             ' num_doc is sent as a field and Id is also passed as the key, so both must hold the
             ' same value.
-            FieldsAndValues.Add(New CLS_FieldValues("num_doc", AddendaInfo.Id, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("RFC", AddendaInfo.Rfc, eBOOK.DataLayer.ModEnums.FieldType.Text))
-            FieldsAndValues.Add(New CLS_FieldValues("NombreComercial", AddendaInfo.NombreComercial, eBOOK.DataLayer.ModEnums.FieldType.Text))
-            FieldsAndValues.Add(New CLS_FieldValues("TipoComprobante", AddendaInfo.TipoComprobante, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaXmlFile", AddendaInfo.AddendaXmlFile, eBOOK.DataLayer.ModEnums.FieldType.Text))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaType", AddendaInfo.AddendaType, eBOOK.DataLayer.ModEnums.FieldType.Text))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaBookId", AddendaInfo.AddendaBookId, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaViewId", AddendaInfo.AdddendaViewId, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("AddendaComplemento", AddendaInfo.AddendaComplemento, eBOOK.DataLayer.ModEnums.FieldType.Numeric))
-            FieldsAndValues.Add(New CLS_FieldValues("IsAddendaGeneral", AddendaInfo.IsAddendaGeneral, eBOOK.DataLayer.ModEnums.FieldType.Bit))
+            FieldsAndValues.Add(New CLS_FieldValues("num_doc", AddendaInfo.Id, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("RFC", AddendaInfo.Rfc, FieldType.Text))
+            FieldsAndValues.Add(New CLS_FieldValues("NombreComercial", AddendaInfo.NombreComercial, FieldType.Text))
+            FieldsAndValues.Add(New CLS_FieldValues("TipoComprobante", AddendaInfo.TipoComprobante, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaXmlFile", AddendaInfo.AddendaXmlFile, FieldType.Text))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaType", AddendaInfo.AddendaType, FieldType.Text))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaBookId", AddendaInfo.AddendaBookId, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaViewId", AddendaInfo.AdddendaViewId, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("AddendaComplemento", AddendaInfo.AddendaComplemento, FieldType.Numeric))
+            FieldsAndValues.Add(New CLS_FieldValues("IsAddendaGeneral", AddendaInfo.IsAddendaGeneral, FieldType.Bit))
             Update = CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(BookName, FieldsAndValues, Nothing, AddendaInfo.Id, Me.ConnectionString)
         Catch ex As Exception
             Throw ex

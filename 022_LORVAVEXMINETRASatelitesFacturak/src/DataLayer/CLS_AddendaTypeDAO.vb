@@ -26,7 +26,7 @@ Public Class CLS_AddendaTypeDAO
     Public Function Update(ByVal AddendaTypeInfo As CLS_AddendaTypeInfo) As Integer
         Try
             Dim lFieldValues As New List(Of CLS_FieldValues)
-            lFieldValues.Add(New CLS_FieldValues("num_doc", CStr(AddendaTypeInfo.Id), ModEnums.FieldType.Numeric))
+            lFieldValues.Add(New CLS_FieldValues("num_doc", CStr(AddendaTypeInfo.Id), FieldType.Numeric))
             lFieldValues.Add(New CLS_FieldValues("code", AddendaTypeInfo.Code))
             lFieldValues.Add(New CLS_FieldValues("description", AddendaTypeInfo.Description))
             Return UpdateinBook(BookName, lFieldValues, , AddendaTypeInfo.Id, ConnectionString)
