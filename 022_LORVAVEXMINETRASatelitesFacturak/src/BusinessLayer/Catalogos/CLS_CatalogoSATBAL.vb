@@ -103,7 +103,7 @@ Namespace BusinessLayer
         ''' <summary>Key and description of the book's valid rows.</summary>
         Public Function GetSimpleHelpTable() As DataTable
             Dim table As String = New CLS_MAESTRA().GetHeaderTableName(BookName)
-            Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("select {0},{1} from {2} where NUM_''' > 0;", Columns(0), Columns(1), table), LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("select {0},{1} from {2} where NUM_DOC > 0;", Columns(0), Columns(1), table), LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
         End Function
     End Class
 End Namespace
