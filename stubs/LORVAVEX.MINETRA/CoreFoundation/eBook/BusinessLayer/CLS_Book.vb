@@ -179,5 +179,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             End If
             Return n
         End Function
+        ''' <summary>NUM_DOC of the first document of the book matching the filter, 0 when none.</summary>
+        Public Function GetNumDocFromFilter(bookId As Integer, filter As String) As Integer
+            Dim b = GetBook(bookId)
+            If b Is Nothing Then Return 0
+            Dim o = Scalar(String.Format("select min(NUM_DOC) from {0} where NUM_DOC > 0 and ({1})", b.HeaderTableName, filter), ConnectionString)
+            Return If(o Is Nothing OrElse IsDBNull(o), 0, CInt(o))
+        End Function
     End Class
 End Namespace

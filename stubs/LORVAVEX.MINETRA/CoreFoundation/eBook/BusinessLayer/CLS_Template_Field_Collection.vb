@@ -17,5 +17,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             r.AddRange(fields.Where(Function(f) Val(f.BaseField) > 0).OrderBy(Function(f) Val(f.BaseField)))
             Return r
         End Function
+        ''' <summary>The field of this name in the section ("E" header, "D" detail), Nothing when there is none.</summary>
+        Public Function GetField(fieldName As String, sectionType As Char) As CLS_Template_Fields
+            Return FirstOrDefault(Function(f) String.Equals(f.FieldName, fieldName, StringComparison.OrdinalIgnoreCase) AndAlso f.SectionType = sectionType)
+        End Function
     End Class
 End Namespace

@@ -73,5 +73,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                  CStr(SectionType), FieldName, Description, UCase(FieldType), Length, Letter, If(isMandatory, 1, 0), If(Read_Only, 1, 0),
                  Coord_X, Coord_Y, Width, TabIndex, HelpId, If(Hide, 0, 1), Id)
         End Sub
+        ''' <summary>The help (TAB_EST) this field uses, Nothing when it has none.</summary>
+        Public Function Help() As EntityObjects.CLS_TabEstInfo
+            Return New eBOOK.DataLayer.CLS_TAB_EST().GetHelp(HelpId)
+        End Function
     End Class
 End Namespace

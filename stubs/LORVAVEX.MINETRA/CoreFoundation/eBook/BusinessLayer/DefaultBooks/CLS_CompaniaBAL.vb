@@ -30,5 +30,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Dim c = GetCompaniaInfo()
             Return If(c Is Nothing, 0, c.Id)
         End Function
+        ''' <summary>The help listing the companies by RFC (with their business name); made when missing.</summary>
+        Public Function GetHelpCompany() As Integer
+            Return New eBOOK.DataLayer.CLS_TAB_EST With {.ConnectionString = ConnectionString}.GetBindingId(BookName, "rfc", "razonSocial")
+        End Function
     End Class
 End Namespace

@@ -15,5 +15,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Function Save(info As CLS_ProductInfo) As Integer
             Return EntityBook.Save(BookName, info, ConnectionString)
         End Function
+        ''' <summary>The products whose Code is one of the given codes.</summary>
+        Public Function FindByCodes(codes As IEnumerable(Of String)) As List(Of CLS_ProductInfo)
+            Dim wanted As New HashSet(Of String)(codes, StringComparer.OrdinalIgnoreCase)
+            Return FindBy(New CLS_ProductInfo).Where(Function(p) wanted.Contains(p.Code)).ToList()
+        End Function
     End Class
 End Namespace
