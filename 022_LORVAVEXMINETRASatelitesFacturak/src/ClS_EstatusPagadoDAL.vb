@@ -1,4 +1,4 @@
-Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
+Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
