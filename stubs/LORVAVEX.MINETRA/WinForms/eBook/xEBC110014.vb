@@ -43,7 +43,25 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             End If
             Text = If(Book.Description <> "", Book.Description, Book.Name)
             LoadData()
+            CreateControls()
             bStart = False
+        End Sub
+
+        ''' <summary>The header editor of the current document (one control per header field), over the grid.</summary>
+        Public Property objDocumentUI As CLS_DocumentUI
+
+        Public ReadOnly Property BookDataset As CLS_BookDataset
+            Get
+                Return Data
+            End Get
+        End Property
+
+        ''' <summary>Builds the header editor over the book's header fields, bound to the grid's current document.</summary>
+        Protected Overridable Sub CreateControls()
+            Dim panel As New Panel With {.Dock = DockStyle.Top, .Height = 180, .AutoScroll = True}
+            ClientPanel.Controls.Add(panel)
+            objDocumentUI = New CLS_DocumentUI(panel, New CLS_Template(Book.TemplateId).Fields.Where(Function(f) f.SectionType <> "D"c).ToList())
+            objDocumentUI.SetDocumentNumber(Data.HeaderTable)
         End Sub
 
         Private Sub LoadData()
@@ -94,6 +112,7 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             BindingContext(Data.HeaderTable).EndCurrentEdit()
             Dim n = Data.Update()
             LoadData()
+            If objDocumentUI IsNot Nothing Then objDocumentUI.SetDocumentNumber(Data.HeaderTable)
             SetProgramMessage(String.Format("{0} documento(s) guardado(s)", n))
             Return n
         End Function

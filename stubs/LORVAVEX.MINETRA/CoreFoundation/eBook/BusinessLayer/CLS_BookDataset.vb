@@ -36,6 +36,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             End Get
         End Property
 
+        ''' <summary>The header table (the framework's other name for it).</summary>
+        Public ReadOnly Property dtEnc As DataTable
+            Get
+                Return HeaderTable
+            End Get
+        End Property
+
         Public ReadOnly Property TemplateId As Integer
             Get
                 Return Book.TemplateId
