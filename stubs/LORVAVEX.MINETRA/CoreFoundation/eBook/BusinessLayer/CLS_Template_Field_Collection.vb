@@ -21,5 +21,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Function GetField(fieldName As String, sectionType As Char) As CLS_Template_Fields
             Return FirstOrDefault(Function(f) String.Equals(f.FieldName, fieldName, StringComparison.OrdinalIgnoreCase) AndAlso f.SectionType = sectionType)
         End Function
+        ''' <summary>True when the collection has a field of this name.</summary>
+        Public Overloads Function Contains(fieldName As String) As Boolean
+            Return Exists(Function(f) String.Equals(f.FieldName, fieldName, StringComparison.OrdinalIgnoreCase))
+        End Function
     End Class
 End Namespace

@@ -77,5 +77,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Function Help() As EntityObjects.CLS_TabEstInfo
             Return New eBOOK.DataLayer.CLS_TAB_EST().GetHelp(HelpId)
         End Function
+        ''' <summary>A field for this column of a table, in the given section: its name, kind (from the column's type) and length.</summary>
+        Public Shared Function GetFieldConfiguration(column As DataColumn, section As Mod_Enums.eSectionType, Optional tabIndex As Integer = 0) As CLS_Template_Fields
+            Dim t = column.DataType
+            Dim kind = If(t Is GetType(Date), "FECHA", If(t Is GetType(Boolean), "SINO",
+                       If({GetType(Decimal), GetType(Double), GetType(Single), GetType(Integer), GetType(Long), GetType(Short), GetType(Byte)}.Contains(t), "NUMERO", "TEXTO")))
+            Return New CLS_Template_Fields With {.FieldName = column.ColumnName, .Description = column.ColumnName, .FieldType = kind, .TabIndex = tabIndex,
+                                                 .SectionType = If(section = Mod_Enums.eSectionType.Detail, "D"c, "E"c), .Length = If(column.MaxLength > 0, column.MaxLength, 50)}
+        End Function
     End Class
 End Namespace
