@@ -695,10 +695,8 @@ Namespace BusinessLayer
                                 .S_FraccionArancelaria = oCCartaPorteMercancia.FraccionArancelaria
                                 .S_MaterialPeligroso = If(oCCartaPorteMercancia.MaterialPeligroso, System.Enum.Parse(GetType(EDICartaPorteRutaMercanciaS_MaterialPeligroso), "Sí"), System.Enum.Parse(GetType(EDICartaPorteRutaMercanciaS_MaterialPeligroso), "No"))
                                 .S_MaterialPeligrosoSpecified = If(oCCartaPorteMercancia.MaterialPeligroso, True, False)
-                                ' Moneda must hold a Cat_Moneda name. It is parsed before the
-                                ' empty check on the next line, so Nothing or an unknown code
-                                ' throws.
-                                .S_Moneda = System.Enum.Parse(GetType(Cat_Moneda), oCCartaPorteMercancia.Moneda)
+                                ' Moneda, when given, must hold a Cat_Moneda name; an unknown code throws.
+                                .S_Moneda = If(String.IsNullOrEmpty(oCCartaPorteMercancia.Moneda), Nothing, System.Enum.Parse(GetType(Cat_Moneda), oCCartaPorteMercancia.Moneda))
                                 .S_MonedaSpecified = If(Not String.IsNullOrEmpty(oCCartaPorteMercancia.Moneda), True, False)
                                 .S_Unidad = If(Not String.IsNullOrEmpty(oCCartaPorteMercancia.Unidad), oCCartaPorteMercancia.Unidad, Nothing)
                                 ' A foreign-trade UUID shorter than 10 characters is treated as
