@@ -79,6 +79,17 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Return changes
         End Function
 
+        ''' <summary>Creates or verifies the book; returns its id, isNew tells whether it was created.</summary>
+        Public Function VerifyBookStruct(struct As CLS_BookStructure, ByRef isNew As Boolean) As Integer
+            isNew = GetBook(struct.Book.Name) Is Nothing
+            VerifyBookStruct(struct)
+            Return struct.Book.Id
+        End Function
+
+        Public Function VerifyBookStruct(book As CLS_BookInfo, template As CLS_Template, ByRef isNew As Boolean) As Integer
+            Return VerifyBookStruct(New CLS_BookStructure(book.ModuleName, book, book.Description, template), isNew)
+        End Function
+
         Private Function AddColumns(tableName As String, fields As IEnumerable(Of CLS_Template_Fields)) As Integer
             If String.IsNullOrEmpty(tableName) Then Return 0
             Dim have = Columns(tableName, ConnectionString)
@@ -167,6 +178,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 n += 1
             End If
             Return n
+        End Function
+        ''' <summary>NUM_DOC of the first document of the book matching the filter, 0 when none.</summary>
+        Public Function GetNumDocFromFilter(bookId As Integer, filter As String) As Integer
+            Dim b = GetBook(bookId)
+            If b Is Nothing Then Return 0
+            Dim o = Scalar(String.Format("select min(NUM_DOC) from {0} where NUM_DOC > 0 and ({1})", b.HeaderTableName, filter), ConnectionString)
+            Return If(o Is Nothing OrElse IsDBNull(o), 0, CInt(o))
         End Function
     End Class
 End Namespace

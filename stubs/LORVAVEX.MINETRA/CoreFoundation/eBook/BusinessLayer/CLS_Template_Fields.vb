@@ -32,6 +32,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Property SpecialFunction As String = ""
         ''' <summary>The fields handed to SpecialFunction, separated by ";".</summary>
         Public Property FunctionInParameters As String = ""
+        Public Property BindingField As String = ""
+        Public Property BindingTable As Integer
+        Public Property Formula As String = ""
+        Public Property isKeyField As Boolean
+        Public Property Definitive As Boolean
+        Public Property IsEmail As Boolean
+        Public Property isTotalizable As Boolean
 
         ''' <summary>The SQL Server column type of this field.</summary>
         Public Function SqlType() As String
@@ -66,5 +73,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                  CStr(SectionType), FieldName, Description, UCase(FieldType), Length, Letter, If(isMandatory, 1, 0), If(Read_Only, 1, 0),
                  Coord_X, Coord_Y, Width, TabIndex, HelpId, If(Hide, 0, 1), Id)
         End Sub
+        ''' <summary>The help (TAB_EST) this field uses, Nothing when it has none.</summary>
+        Public Function Help() As EntityObjects.CLS_TabEstInfo
+            Return New eBOOK.DataLayer.CLS_TAB_EST().GetHelp(HelpId)
+        End Function
     End Class
 End Namespace
