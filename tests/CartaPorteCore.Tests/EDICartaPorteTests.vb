@@ -1,0 +1,72 @@
+' Waits for the lib's CLS_OperacionInfo/CLS_ComprobanteInfo, which CLS_EDICartaPorte_BAL and CLS_OperacionCartaPorte_BAL need before
+' they come into the build (the EDI test also for the framework stand-in's detail rows to carry idDet): then drop the #If.
+#If False Then
+Imports System.Data.SqlClient
+Imports CartaPorteCore.BusinessLayer
+Imports CartaPorteCore.EntityObjects
+Imports EDICartaPorteCore.EDICartaPorte30
+Imports EDICartaPorteCore.Funciones
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+
+''' <summary>
+''' The exchange XML (EDICartaPorteCore) imported into the Carta Porte entities and books, and exported back from them,
+''' against the SQL Server stand-in (127.0.0.1,1433) in a database of its own.
+''' </summary>
+Public Class EDICartaPorteTests
+    Private Const Xml As String =
+        "<EDICartaPorte Version=""3.0"" S_RFCRemitente=""AAA010101AAA"" S_NombreRemitente=""Remitente SA"" S_TranspInternac=""No"">" &
+        "<Ruta>" &
+        "<UbicacionParada Secuencia=""1"" S_IDUbicacion=""OR000001"" S_RFCDestinatario=""AAA010101AAA"" S_NombreDestinatario=""Origen SA"" S_FechaHoraSalida=""2024-05-01T08:00:00"" S_FechaHoraLlegada=""2024-05-01T08:00:00"">" &
+        "<DatoContacto S_Calle=""Reforma"" S_CodigoPostal=""06600"" S_Estado=""CMX"" S_Pais=""MEX"" /></UbicacionParada>" &
+        "<UbicacionParada Secuencia=""2"" S_IDUbicacion=""DE000002"" S_RFCDestinatario=""BBB010101BBB"" S_NombreDestinatario=""Destino SA"" KMDelTramo=""120.5"" S_FechaHoraSalida=""2024-05-02T08:00:00"" S_FechaHoraLlegada=""2024-05-02T08:00:00"">" &
+        "<DatoContacto S_Calle=""Juarez"" S_CodigoPostal=""44100"" S_Estado=""JAL"" S_Pais=""MEX"" /></UbicacionParada>" &
+        "<Mercancia S_BienesTransp=""10101500"" S_Descripcion=""Cajas"" S_ClaveUnidad=""H87"" S_PesoEnKg=""20.5"">" &
+        "<MercanciaUbicacion Secuencia=""1"" CantidadARecoger=""2"" /><MercanciaUbicacion Secuencia=""2"" CantiadAEntregar=""2"" /></Mercancia>" &
+        "<TramoUnidadVehiculo><UnidadesVehiculos><UnidadVehiculo Tipo=""00"">" &
+        "<AutotransporteFederal S_PermSCT=""TPAF01"" S_NumPermisoSCT=""123"" S_ConfigVehicular=""C2"" S_PlacaVM=""ABC123"" S_AnioModeloVM=""2020"" S_PesoBrutoVehicular=""15.5"" />" &
+        "<Seguros S_AseguraRespCivil=""Seguros SA"" S_PolizaRespCivil=""P-1"" />" &
+        "<TipoFigura S_TipoFigura=""01"" S_RFCFigura=""CCC010101CCC"" S_NombreFigura=""Juan"" S_NumLicencia=""LIC-1"" />" &
+        "</UnidadVehiculo></UnidadesVehiculos></TramoUnidadVehiculo>" &
+        "</Ruta></EDICartaPorte>"
+
+    <Fact>
+    Public Sub InsertCCartaPorteByEDI_ThenCreateEDICCPByCCartaPorte_GivesTheExchangeDataBack()
+        Dim name As String = "CartaPorte_" & Guid.NewGuid().ToString("N")
+        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
+        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        LORVAVEX.PROCNASA.GLOBAL.CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name}
+        Dim book As New CLS_Book(server & name)
+        For Each structure_ In {New CLS_ComplementoCartaPorte_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteUbicacion_BAL().GetBookStructure("CartaPorte"),
+                New CLS_CartaPorteMercancia_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteAutoTransporteFederal_BAL().GetBookStructure("CartaPorte"),
+                New CLS_CartaPorteTransporteMaritimo_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteTransporteAereo_BAL().GetBookStructure("CartaPorte"),
+                New CLS_CartaPorteTransporteFerroviario_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteTransporteFerroviarioCarro_BAL().GetBookStructure("CartaPorte"),
+                New CLS_CartaPorteOperador_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPortePropietario_BAL().GetBookStructure("CartaPorte"),
+                New CLS_CartaPorteArrendatario_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteNotificado_BAL().GetBookStructure("CartaPorte"),
+                New CLS_CartaPorteGuiaIdentificacion_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPortePedimento_BAL().GetBookStructure("CartaPorte"),
+                New CLS_EDICartaPorte_BAL().GetBookStructure("CartaPorte"), New Catalogos.CLS_ClaveProdServCP_BAL().GetBookStructure("CartaPorte")}
+            book.CreateBook(structure_)
+        Next
+        Dim bal As New CLS_EDICartaPorte_BAL
+        bal.CreateProcedure_GetCartaPorteById()
+        bal.CreateProcedure_DeleteCartaPorte()
+
+        Dim registro As CLS_EDICartaPorte_Info = bal.InsertCCartaPorteByEDI(XDocument.Parse(Xml), New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo())
+        Assert.Equal("AAA010101AAA", registro.S_RFCRemitente)
+        Dim complemento = bal.GetCartaPorteById(CInt(registro.CartaPorteId))
+        Assert.Equal({"000001", "000002"}, complemento.Ubicaciones.Select(Function(u) u.IDUbicacion))
+        Assert.Equal("10101500", complemento.Mercancias.Single().BienesTransportados)
+        Assert.Equal("ABC123", complemento.Transporte.AutotransporteFederal.PlacaVM)
+
+        Dim exportado As EDICartaPorte = FuncionesEDICP.Deserialize(XDocument.Parse(FuncionesEDICP.Serialize(bal.CreateEDICCPByCCartaPorte(CInt(registro.CartaPorteId)))))
+        Assert.Equal("AAA010101AAA", exportado.S_RFCRemitente)
+        Assert.Equal({"OR000001", "DE000002"}, exportado.Ruta.UbicacionParada.Select(Function(u) u.S_IDUbicacion))
+        Assert.Equal("Cajas", exportado.Ruta.Mercancias.Single().S_Descripcion)
+        Dim unidad = exportado.Ruta.TramoUnidadVehiculo(0).UnidadesVehiculos(0)
+        Assert.Equal("ABC123", unidad.AutotransporteFederal.S_PlacaVM)
+        Assert.Equal("CCC010101CCC", unidad.TipoFigura.Single().S_RFCFigura)
+    End Sub
+End Class
+#End If
