@@ -151,7 +151,7 @@ Partial Public Class FC210010
                             item = operationType.GetTipoComprobante(CInt(cboOperationType.SelectedValue))
                             ' An unconfigured document type keeps the dialog open, and
                             ' OperationBook is not set.
-                            If item.TipoOperacion = TipoOperacion.NO_DEFINIDO Then
+                            If item.TipoOperacion = 0 Then
                                 System.Windows.Forms.MessageBox.Show(String.Format("Debe configurar el tipo de operación"), _
                                                                      "Información", _
                                                                      System.Windows.Forms.MessageBoxButtons.OK, _

@@ -139,7 +139,7 @@ Partial Public Class xFEC500110
                             ' single document number.
                             Dim Tp As TipoOperacion = New CLS_TipoComprobanteBAL().GetTipoComprobante(mSerieInfo.OperationType).TipoOperacion
                             Select Case Tp
-                                Case TipoOperacion.NominaCOD
+                                Case TipoOperacion.Pago
                                     Dim Frm As New xFEC501011()
                                     Frm.BookId = mSerieInfo.BookId
                                     Frm.OnlyOneDocument = True

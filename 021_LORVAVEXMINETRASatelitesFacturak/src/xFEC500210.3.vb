@@ -121,7 +121,7 @@ Partial Public Class xFEC500210
                     OperacionInfo.InvoiceDate = fecha_emision
                     OperacionInfo.TipoComprobante = TipoComprobanteInfo
 
-                    If TipoComprobanteInfo.TipoOperacion = TipoOperacion.Nota_de_credito Then
+                    If TipoComprobanteInfo.TipoOperacion = TipoOperacion.NotaCredito Then
                         Dim ComprobanteBAL As New CLS_ComprobanteBAL
                         ' A null EstatusRelacion counts as unrelated, so advances never marked
                         ' still raise the warning.

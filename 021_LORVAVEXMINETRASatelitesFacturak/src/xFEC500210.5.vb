@@ -213,7 +213,7 @@ Partial Public Class xFEC500210
                 If SerieInfo.BookId > 0 Then
                     ' Inventory transfers open their own editor, and every other operation type
                     ' opens the general eBook editor.
-                    If TipoComprobanteBAL.GetTipoComprobante(SerieInfo.OperationType).TipoOperacion = TipoOperacion.TraspasoInventario Then
+                    If TipoComprobanteBAL.GetTipoComprobante(SerieInfo.OperationType).TipoOperacion = TipoOperacion.Pago Then
                         Dim xForm As New xFEC501011 With {.BookId = SerieInfo.BookId, .OnlyOneDocument = True, .DocumentNumber = id}
                         xForm.ShowDialog()
                     Else
@@ -334,7 +334,7 @@ Partial Public Class xFEC500210
 
                 ' A document type with no configured operation type cannot be related to other
                 ' documents.
-                If TipoComprobanteInfo.TipoOperacion = TipoOperacion.Indefinido Then
+                If TipoComprobanteInfo.TipoOperacion = 0 Then
                     MessageBox.Show(String.Format("No tiene configurado el tipo de operación para este documento"),
                     "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub

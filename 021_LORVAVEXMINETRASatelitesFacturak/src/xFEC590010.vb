@@ -57,16 +57,16 @@ Public Class xFEC590010
         Dim monedas = (New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIMonedaBAL).GetMonedas()
         Select Case Tipo
 
-            Case TipoOperacion.NotasCredito
+            Case TipoOperacion.NotaCredito
                 dt = tr.GetTiposRelacionesTable(fields, String.Format("{0} in ('04','06','07')", "Code"))
 
             Case TipoOperacion.Factura
                 dt = tr.GetTiposRelacionesTable(fields, String.Format("{0} in ('01','03','04','06','07')", "Code"))
-            Case TipoOperacion.NotasdeCargo
+            Case TipoOperacion.NotaCargo
                 dt = tr.GetTiposRelacionesTable(fields, String.Format("{0} in ('02','04')", "Code"))
-            Case TipoOperacion.Remisiones
+            Case TipoOperacion.Traslado
                 dt = tr.GetTiposRelacionesTable(fields, String.Format("{0} in ('05')", "Code"))
-            Case TipoOperacion.ENVIODeConsignacion
+            Case TipoOperacion.Traslado
                 dt = tr.GetTiposRelacionesTable(fields, String.Format("{0} in ('04','06','07')", "Code"))
 
         End Select
@@ -98,15 +98,15 @@ Public Class xFEC590010
             MonedaLookUpEdit.Text = "MXN"
             TipoCambioTextEdit.Text = "1"
             Select Case tc.TipoOperacion
-                Case TipoOperacion.NotasCredito
+                Case TipoOperacion.NotaCredito
 
                 Case TipoOperacion.Factura
                     TipoRelacionLookUpEdit.EditValue = "01"
                     TipoRelacionLookUpEdit.Enabled = False
-                Case TipoOperacion.NotasdeCargo
+                Case TipoOperacion.NotaCargo
                     TipoRelacionLookUpEdit.EditValue = "02"
                     TipoRelacionLookUpEdit.Enabled = False
-                Case TipoOperacion.Remisiones
+                Case TipoOperacion.Traslado
                     TipoRelacionLookUpEdit.EditValue = "05"
                     TipoRelacionLookUpEdit.Enabled = False
 
