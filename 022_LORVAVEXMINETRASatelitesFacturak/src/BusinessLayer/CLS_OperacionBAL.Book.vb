@@ -14,5 +14,10 @@ Namespace BusinessLayer
             If result > 0 Then m_OperacionDAO.CheckFields(CLS_OperacionDAO.BookName)
             Return result
         End Function
+
+        ''' <summary>Puts in the operations book's fields that it lacks (CLS_OperacionDAO.CheckFields).</summary>
+        Public Function CheckFields() As Integer
+            Return m_OperacionDAO.CheckFields(CLS_OperacionDAO.BookName)
+        End Function
     End Class
 End Namespace
