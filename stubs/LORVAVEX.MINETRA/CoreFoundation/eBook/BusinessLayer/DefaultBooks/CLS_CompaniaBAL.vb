@@ -34,5 +34,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Function GetHelpCompany() As Integer
             Return New eBOOK.DataLayer.CLS_TAB_EST With {.ConnectionString = ConnectionString}.GetBindingId(BookName, "rfc", "razonSocial")
         End Function
+        ''' <summary>The structure of the book eFact_CompanyInfo: the company's RFC, name, fiscal address and phone.</summary>
+        Public Function GetCompanyInfoBookStructure(assemblyName As String) As CLS_BookStructure
+            Return EntityBook.BookStructure(BookName, "Datos de la empresa", assemblyName, GetType(CLS_CompaniaInfo),
+                                        {"rfc", "razonSocial", "NombreComercial", "calle", "noExterior", "noInterior", "colonia", "localidad", "municipio", "estado", "pais", "codigoPostal", "referencia", "telefono"})
+        End Function
     End Class
 End Namespace

@@ -33,5 +33,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Sub UpdateObservacion(id As Integer, observacion As String)
             EntityBook.UpdateColumn(BookName, id, "Observaciones", observacion, ConnectionString)
         End Sub
+        ''' <summary>The structure of the default book eClient (one field per client property).</summary>
+        Public Function GetClientsBookStructure(assemblyName As String) As CLS_BookStructure
+            Return EntityBook.BookStructure(BookName, "Clientes", assemblyName, GetType(CLS_ClientInfo), EntityBook.FieldsOf(GetType(CLS_ClientInfo)))
+        End Function
     End Class
 End Namespace

@@ -20,5 +20,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Next
             Return info
         End Function
+        ''' <summary>The structure of the default book eEndUser (one field per contact property).</summary>
+        Public Function GetEndUserBookStructure(assemblyName As String) As CLS_BookStructure
+            Return EntityBook.BookStructure(BookName, "Contactos de clientes", assemblyName, GetType(CLS_ContactUserInfo), EntityBook.FieldsOf(GetType(CLS_ContactUserInfo)))
+        End Function
     End Class
 End Namespace

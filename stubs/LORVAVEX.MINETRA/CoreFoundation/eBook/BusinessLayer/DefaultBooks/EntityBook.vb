@@ -68,5 +68,24 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Dim tbl = New CLS_Book(connectionString).GetBook(bookName).HeaderTableName
             Exec(String.Format("update {0} set [{1}] = @p0 where NUM_DOC = @p1", tbl, column), connectionString, value, id)
         End Sub
+        ''' <summary>The structure of a default book: its header fields are the given names, typed after the entity's properties of
+        ''' the same name (text when it has none).</summary>
+        Friend Function BookStructure(bookName As String, description As String, assemblyName As String, entity As Type, fieldNames As IEnumerable(Of String)) As CLS_BookStructure
+            Dim tpl As New CLS_Template With {.Description = bookName}
+            Dim i = 0
+            For Each n In fieldNames
+                Dim p = entity.GetProperty(n, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
+                Dim kind = If(p Is Nothing, eBOOK.DataLayer.ModEnums.FieldType.Texto, TypeOf2(p.PropertyType))
+                i += 1
+                tpl.Fields.Add(New CLS_Template_Fields With {.FieldName = n, .Description = n, .TabIndex = i, .SectionType = "E"c,
+                               .FieldType = If(kind = eBOOK.DataLayer.ModEnums.FieldType.Numero, "NUMERO", If(kind = eBOOK.DataLayer.ModEnums.FieldType.Fecha, "FECHA", If(kind = eBOOK.DataLayer.ModEnums.FieldType.SiNo, "SINO", "TEXTO")))})
+            Next
+            Return New CLS_BookStructure(assemblyName, New EntityObjects.CLS_BookInfo With {.Name = bookName, .Description = description}, description, tpl)
+        End Function
+
+        ''' <summary>The entity's simple properties (Id aside), as field names.</summary>
+        Friend Function FieldsOf(entity As Type) As IEnumerable(Of String)
+            Return Props(entity).Where(Function(p) Not p.Name.Equals("Id", StringComparison.OrdinalIgnoreCase)).Select(Function(p) p.Name)
+        End Function
     End Module
 End Namespace
