@@ -85,4 +85,39 @@ Public Class ScreenJobsTests
             Assert.Equal("7", row("NUM_DOC"))
         Next
     End Sub
+    ' xFEC113010 (data the CFDI 3.3 change asks for): contact name, a valid e-mail and the distributor are required, the phone is not.
+    <Fact>
+    Public Sub Cfdi33ChangeCapture_RequiresContactMailAndDistributor()
+        Using screen As New xFEC113010()
+            Dim field = Function(name As String) Control(Of TextEdit)(screen, name)
+            Assert.False(screen.ValidaCampos())
+            field("NombreContactoTextEdit").Text = "Ana"
+            field("CorreoTextEdit").Text = "ana@"
+            Assert.False(screen.ValidaCampos())
+            field("CorreoTextEdit").Text = "ana@example.com"
+            Assert.False(screen.ValidaCampos())
+            field("DistribuidorTextEdit").Text = "Distribuidora"
+            Assert.True(screen.ValidaCampos())
+        End Using
+    End Sub
+    ' xFEC930010 (a good of the Comercio Exterior complement): Guardar writes the row, an empty optional field as null,
+    ' the dollar value without the trailing dot its mask allows.
+    <Fact>
+    Public Sub ForeignTradeGoodEditor_SaveWritesTheRow()
+        Dim goods As New DataTable()
+        For Each name In {"NoIdentificacion", "FraccionArancelaria", "CantidadAduana", "UnidadAduana", "ValorUnitarioAduana", "ValorDolares"}
+            goods.Columns.Add(name)
+        Next
+        Dim row = goods.Rows.Add("P-1", "01012101", "3", "06", "10", "30")
+        Using screen As New xFEC930010 With {.EditingRow = row}
+            screen.Show()
+            Control(Of TextEdit)(screen, "CantidadAduanaTextEdit").Text = ""
+            Control(Of TextEdit)(screen, "ValorDolaresTextEdit").Text = "12."
+            Control(Of BarButtonItem)(screen, "SaveBarButtonItem").PerformClick()
+            Assert.Equal(DialogResult.OK, screen.DialogResult)
+        End Using
+        Assert.Equal("12", row("ValorDolares"))
+        Assert.Equal(DBNull.Value, row("CantidadAduana"))
+        Assert.Equal("01012101", row("FraccionArancelaria"))
+    End Sub
 End Class

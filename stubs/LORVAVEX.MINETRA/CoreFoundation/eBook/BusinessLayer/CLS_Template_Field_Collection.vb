@@ -17,5 +17,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             r.AddRange(fields.Where(Function(f) Val(f.BaseField) > 0).OrderBy(Function(f) Val(f.BaseField)))
             Return r
         End Function
+        ''' <summary>The field of this name in the section ("E" header, "D" detail), Nothing when there is none.</summary>
+        Public Function GetField(fieldName As String, sectionType As Char) As CLS_Template_Fields
+            Return FirstOrDefault(Function(f) String.Equals(f.FieldName, fieldName, StringComparison.OrdinalIgnoreCase) AndAlso f.SectionType = sectionType)
+        End Function
+        ''' <summary>True when the collection has a field of this name.</summary>
+        Public Overloads Function Contains(fieldName As String) As Boolean
+            Return Exists(Function(f) String.Equals(f.FieldName, fieldName, StringComparison.OrdinalIgnoreCase))
+        End Function
     End Class
 End Namespace
