@@ -63,7 +63,7 @@ Namespace BusinessLayer
 
                 ds = GetReportDataSource(ComprobanteInfo, l_serieinfo)
                 Dim l_TipoComprobante As CLS_TipoComprobanteInfo = l_TipoComprobanteBAL.GetTipoComprobante(ComprobanteInfo.OperationType)
-                Dim mailTemplate As CLS_MailTemplateInfo
+                Dim mailTemplate As EntityObjects.CLS_MailTemplateInfo
 
                 ' Cancellation requests use the fixed eBook template
                 ' "SolicitudCancelacionFacturas". It always attaches PDF and XML and goes through
@@ -81,7 +81,7 @@ Namespace BusinessLayer
                     Dim ebMailTemplateBal As New CLS_EmailTemplate()
                     Dim eBookMailTemplate As CLS_EmailTemplateInfo = ebMailTemplateBal.GetEmailTemplate("SolicitudCancelacionFacturas")
 
-                    mailTemplate = New CLS_MailTemplateInfo()
+                    mailTemplate = New EntityObjects.CLS_MailTemplateInfo()
 
                     With mailTemplate
                         .Body = eBookMailTemplate.Body
