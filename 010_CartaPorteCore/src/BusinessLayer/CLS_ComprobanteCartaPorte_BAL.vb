@@ -19,6 +19,7 @@ Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.PROCNASA.Funciones
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports System.Xml
 
 
