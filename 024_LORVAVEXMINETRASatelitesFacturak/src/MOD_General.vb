@@ -729,7 +729,7 @@ Module MOD_General
             Dim msp As New DevExpress.XtraSplashScreen.SplashScreenManager
             ' The wait form stays up while the download blocks this thread. ShowForm and CloseForm
             ' are static calls.
-            DevExpress.XtraSplashScreen.SplashScreenManager.ShowForm(GetType(WaitForm1))
+            DevExpress.XtraSplashScreen.SplashScreenManager.ShowForm(GetType(WinForms.WaitForm1))
             ' A False result shows no message.
             If New CLS_CertificadoBAL().DownloadCertificatesFromSAT Then
                 MessageBox.Show("Se registraron los certificados correctamente.")

@@ -68,7 +68,7 @@ Partial Class xFEP140010
         Me.BookId = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.OperationBookId = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.OperationId = New DevExpress.XtraGrid.Columns.GridColumn()
-        Me.SplashScreenManager1 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(WaitForm1), True, True)
+        Me.SplashScreenManager1 = New DevExpress.XtraSplashScreen.SplashScreenManager(Me, GetType(WinForms.WaitForm1), True, True)
         CType(Me.SmallImageCollection, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.LargeImageCollection, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.RichEditBarController1, System.ComponentModel.ISupportInitialize).BeginInit()
