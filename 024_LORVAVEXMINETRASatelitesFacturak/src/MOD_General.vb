@@ -1715,7 +1715,7 @@ Module MOD_General
                         Dim AddendaSelected As CLS_AddendaInfo.eAddenda = CType(Frm.ComboBoxEdit.SelectedIndex, CLS_AddendaInfo.eAddenda)
                         Select Case AddendaSelected
                             ' These three members share one book configuration.
-                            Case CLS_AddendaInfo.eAddenda.Dalvolio, CLS_AddendaInfo.eAddenda.Dalvolio_Bodega, CLS_AddendaInfo.eAddenda.Dalvolio_Extrec
+                            Case CLS_AddendaInfo.eAddenda.DalvolioReverse, CLS_AddendaInfo.eAddenda.DalvolioConsolidado, CLS_AddendaInfo.eAddenda.DalvolioPieDeCamion
                                 Call PerformDalvolioAddendaConfiguration(ParentForm)
                             Case CLS_AddendaInfo.eAddenda.Walmart
                                 Call PerformWalmartAddendaConfiguration(ParentForm)
@@ -1735,7 +1735,7 @@ Module MOD_General
                                 Call PerformWellarioAddendaConfiguration()
                             Case CLS_AddendaInfo.eAddenda.Liverpool
                                 Call PerformLiverpoolAddendaConfiguration()
-                            Case CLS_AddendaInfo.eAddenda.Altos_Hornos_de_Mexico
+                            Case CLS_AddendaInfo.eAddenda.AHMSA
                                 Call PerformAHMSAAddendaConfiguration()
                             Case Else
                                 MessageBox.Show("")
