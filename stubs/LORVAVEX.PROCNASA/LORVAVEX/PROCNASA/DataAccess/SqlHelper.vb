@@ -51,6 +51,27 @@ Namespace LORVAVEX.PROCNASA.DataAccess
             Return Run(Sql, ConnectionString, Timeout, CommandType.Text, AddressOf Fill)
         End Function
 
+        ''' <summary>Runs the query on a connection the caller owns (opened if closed, left open: its session's temp tables stay).</summary>
+        Public Shared Function ExecuteDatatable(Sql As String, Connection As SqlConnection, Optional Timeout As Integer = -1) As DataTable
+            Return OnConnection(Sql, Connection, Nothing, Timeout, AddressOf Fill)
+        End Function
+
+        Public Shared Function ExecuteDatatable(Sql As String, Transaction As SqlTransaction, Optional Timeout As Integer = -1) As DataTable
+            Return OnConnection(Sql, Transaction.Connection, Transaction, Timeout, AddressOf Fill)
+        End Function
+
+        Public Shared Function ExecuteScalar(Sql As String, Connection As SqlConnection, Transaction As SqlTransaction, Optional Timeout As Integer = -1) As Object
+            Return OnConnection(Sql, Connection, Transaction, Timeout, Function(c) c.ExecuteScalar())
+        End Function
+
+        Private Shared Function OnConnection(Of T)(Sql As String, Connection As SqlConnection, Transaction As SqlTransaction, Timeout As Integer, Work As Func(Of SqlCommand, T)) As T
+            If Connection.State <> ConnectionState.Open Then Connection.Open()
+            Using cmd As New SqlCommand(Sql, Connection, Transaction)
+                If Timeout >= 0 Then cmd.CommandTimeout = Timeout
+                Return Work(cmd)
+            End Using
+        End Function
+
         Public Shared Function ExecuteNonQuery(Sql As String, ConnectionString As String, Optional Timeout As Integer = -1) As Integer
             Return Run(Sql, ConnectionString, Timeout, CommandType.Text, Function(c) c.ExecuteNonQuery())
         End Function
