@@ -9,6 +9,15 @@ Namespace LORVAVEX.PROCNASA
         Public Property SateliteProductVersion As String
         Public Property Customization As CLS_Customization
 
+        ''' <summary>The connection strings of the current configuration, by the names the data classes import.</summary>
+        Public Class DATOS
+            Public Shared ReadOnly Property SystemConnectionString As String
+                Get
+                    Return CONFIG.SystemConnectionString
+                End Get
+            End Property
+        End Class
+
         ''' <summary>Indexes of the Facturak user permissions in CLS_ELEMENTO.Permisos.</summary>
         Public Enum eFXPermisos
             USUARIO_TODAS_SUCURSALES = 0
