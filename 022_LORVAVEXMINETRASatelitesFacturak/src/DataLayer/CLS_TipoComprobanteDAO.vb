@@ -16,6 +16,20 @@ Namespace DataLayer
             End Get
         End Property
 
+        ''' <summary>Ids (num_doc) of the default rows CheckFields creates, numbered as TipoOperacion.</summary>
+        Public Enum eTipoComprobante
+            Factura = TipoOperacion.Factura
+            NotaCredito = TipoOperacion.NotaCredito
+            NotaCargo = TipoOperacion.NotaCargo
+            NotaPago = TipoOperacion.Pago
+        End Enum
+
+        ''' <summary>CFDDirection of the book: 0 emission, 1 reception.</summary>
+        Public Enum eDirectionType
+            Emision = 0
+            Recepcion = 1
+        End Enum
+
 #Region " Methods "
 
         Public Function Insert(TipoInfo As CLS_TipoComprobanteInfo) As Integer
