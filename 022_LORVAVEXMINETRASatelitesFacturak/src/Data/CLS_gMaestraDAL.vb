@@ -152,6 +152,65 @@ Namespace Data
             Return Update(info)
         End Function
 
+        ' Columns of the book, without Xml when IncludeXML is False; Origenes, a list like "'Clientes','Proveedores'"
+        ' or "Clientes,Proveedores", goes as parameters.
+        Private Function Periodo(Mes As String, Anio As Integer?, IncludeXML As Boolean, Origenes As String) As DataTable
+            Dim cols = If(IncludeXML, "*", String.Join(", ", Columns.Values.Where(Function(c) c <> "Xml").Select(Function(c) $"[{c}]")))
+            Dim names As New List(Of String), values As New List(Of Object), where = ""
+            If Mes IsNot Nothing Then where &= " and Mes = @Mes" : names.Add("@Mes") : values.Add(Mes)
+            If Anio.HasValue Then where &= " and Anio = @Anio" : names.Add("@Anio") : values.Add(Anio.Value)
+            If Not String.IsNullOrWhiteSpace(Origenes) Then
+                Dim o = Origenes.Split(","c).Select(Function(x) x.Trim().Trim("'"c)).ToList()
+                Dim ps = o.Select(Function(x, i) $"@O{i}").ToList()
+                where &= $" and Origen in ({String.Join(",", ps)})" : names.AddRange(ps) : values.AddRange(o)
+            End If
+            Return ExecuteDatatable($"select {cols} from {HeaderTable()} where NUM_DOC > 0{where} order by NUM_DOC", names.ToArray(), values.ToArray())
+        End Function
+
+        Private Function List(dt As DataTable) As List(Of CLS_gMaestraInfo)
+            Return dt.Rows.Cast(Of DataRow).Select(Function(r) GetEntityObjects(r)).ToList()
+        End Function
+
+        Public Function GetEntityObjectsByFechas(FechaInicial As Date, FechaFinal As Date) As List(Of CLS_gMaestraInfo)
+            Return Rows(" and FechaTimbrado between @Ini and @Fin", {"@Ini", "@Fin"}, {FechaInicial, FechaFinal})
+        End Function
+
+        Public Function GetEntityObjectsbyMesAño(Mes As String, Anio As Integer, IncludeXML As Boolean, Optional Origen As String = Nothing) As List(Of CLS_gMaestraInfo)
+            Return List(Periodo(Mes, Anio, IncludeXML, Origen))
+        End Function
+
+        Public Function GetDTbyMesAño(Mes As String, Anio As Integer, IncludeXML As Boolean) As DataTable
+            Return Periodo(Mes, Anio, IncludeXML, Nothing)
+        End Function
+
+        Public Function GetEntityObjectsbyMesAñoDt(Mes As String, Anio As Integer) As DataTable
+            Return Periodo(Mes, Anio, False, Nothing)
+        End Function
+
+        Public Function GetEntityObjectsbyAño(Anio As Integer) As List(Of CLS_gMaestraInfo)
+            Return List(Periodo(Nothing, Anio, False, Nothing))
+        End Function
+
+        Public Function GetDTbyAño(Anio As Integer) As DataTable
+            Return Periodo(Nothing, Anio, False, Nothing)
+        End Function
+
+        ''' <summary>The live records no accounting entry (póliza) has been generated for.</summary>
+        Public Function GetEntityObjectsNoContablilizadas() As List(Of CLS_gMaestraInfo)
+            Return Rows(" and isnull(PolizaGenerada,0) = 0", Nothing, Nothing)
+        End Function
+
+        ''' <summary>Clears the generated-entry mark of the records Ids (NUM_DOC), so they are accounted again.</summary>
+        Public Function DesmarcarPoliza(Ids As List(Of String)) As Boolean
+            If Ids Is Nothing OrElse Ids.Count = 0 Then Return False
+            Dim ps = Ids.Select(Function(x, i) $"@I{i}").ToArray()
+            Return ExecuteNonQuery($"update {HeaderTable()} set PolizaGenerada = 0, FechaGeneracionPoliza = null where NUM_DOC in ({String.Join(",", ps)})", ps, Ids.Select(Function(x) CObj(CInt(x))).ToArray()) > 0
+        End Function
+
+        Public Function ActualizarFechaCambioEstatus(gMaestraInfo As CLS_gMaestraInfo) As Boolean
+            Return ExecuteNonQuery($"update {HeaderTable()} set FechaCambioEstatus = @Fecha where NUM_DOC = @Id", {"@Fecha", "@Id"}, {If(gMaestraInfo.FechaCambioEstatus = Date.MinValue, CObj(DBNull.Value), gMaestraInfo.FechaCambioEstatus), gMaestraInfo.ID}) > 0
+        End Function
+
         ''' <summary>Soft delete, as the other g books do: NUM_DOC turns negative.</summary>
         Public Function Delete(Id As Integer) As Integer
             Return ExecuteNonQuery($"update {HeaderTable()} set NUM_DOC = -NUM_DOC where NUM_DOC = @Id", {"@Id"}, {Id})
