@@ -25,6 +25,8 @@ namespace CFDLib.PacService
     public class CLS_ClientPacConfig_Info
     {
         [DataMember] public string PacCode { get; set; }
+        [DataMember] public string Program { get; set; }
+        [DataMember] public string Type { get; set; }
     }
 
     [DataContract(Namespace = "http://schemas.datacontract.org/2004/07/PacService")]

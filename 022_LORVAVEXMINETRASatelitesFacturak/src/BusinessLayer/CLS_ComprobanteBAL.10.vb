@@ -143,7 +143,7 @@ Partial Public Class CLS_ComprobanteBAL
     Public Function VerifyComprobanteBook() As Boolean
         Try
             Dim retval As Boolean = True
-            Dim CFD_Templates As New LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_Template("eFact_Cfds")
+            Dim CFD_Templates As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template("eFact_Cfds")
 
             retval = (CFD_Templates.Cve_Doc > 0) AndAlso (String.Compare("4.3.0.9", CFD_Templates.Version, True) > 0)
             Dim dao As New CLS_ComprobanteDAO

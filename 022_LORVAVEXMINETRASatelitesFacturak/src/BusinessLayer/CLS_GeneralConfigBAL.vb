@@ -435,7 +435,7 @@ Namespace BusinessLayer
                 With Field
                     ' Calls into CLS_CFDIRegimenFiscalBAL on every structure build. An exception
                     ' there aborts the whole structure through the Catch at the end.
-                    .HelpId = Business.CLS_CFDIRegimenFiscalBAL.GetOrCreateHelpRegimenFiscal()
+                    .HelpId = BusinessLayer.CLS_CFDIRegimenFiscalBAL.GetOrCreateHelpRegimenFiscal()
                     .Coord_X = 0
                     .Coord_Y = 320
                     .Description = "Régimen Fiscal:"

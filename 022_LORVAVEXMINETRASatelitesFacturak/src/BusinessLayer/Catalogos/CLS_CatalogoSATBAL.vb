@@ -89,7 +89,7 @@ Namespace BusinessLayer
         Protected Shared Function GetOrCreateHelp(BookName As String, KeyField As String, DescField As String) As Integer
             Dim bookId As Integer = New CLS_Book().GetId(BookName)
             If bookId <= 0 Then Return 0
-            Dim helps As New CLS_HELP
+            Dim helps As New CLS_TAB_EST
             Dim help As New CLS_TabEstInfo With {.Description = "AYUDA-" & BookName}
             Dim found As List(Of CLS_TabEstInfo) = helps.FindBy(help)
             If found IsNot Nothing AndAlso found.Count > 0 Then Return found(0).Id

@@ -87,6 +87,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             If dtDet IsNot Nothing Then dtDet.Clear()
         End Sub
 
+        ''' <summary>Copies document numDocto of book bookId into this document's book as a new document, and loads the copy.</summary>
+        Public Sub ImportDocument(bookId As Integer, numDocto As Integer)
+            Dim source As New CLS_Book_Document(New CLS_Book(ConnectionString).GetBook(bookId), ConnectionString)
+            source.SetNumDocto(numDocto)
+            SetNumDocto(source.CopyDocumentTo(Book.Id))
+        End Sub
+
         ''' <summary>Copies the loaded document (header and details, the columns both books have) into another book as a new
         ''' document; returns its NUM_DOC.</summary>
         Public Function CopyDocumentTo(bookId As Integer) As Integer

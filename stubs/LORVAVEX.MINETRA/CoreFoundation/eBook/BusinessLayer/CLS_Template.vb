@@ -72,6 +72,18 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Return Fields.Select(Function(f) f.Letter).Where(Function(l) Not String.IsNullOrEmpty(l)).DefaultIfEmpty("").Max()
         End Function
 
+        ''' <summary>The template's key in dbCONF_DOC (0 when none was loaded).</summary>
+        Public ReadOnly Property Cve_Doc As Integer
+            Get
+                Return Id
+            End Get
+        End Property
+
+        ''' <summary>Writes the template's description, version and parent back to dbCONF_DOC.</summary>
+        Public Sub Update()
+            Save()
+        End Sub
+
         Public Property PnlHeight As Integer
         Public Property TemplateType As EntityObjects.CLS_TemplateInfo.eType
 
