@@ -29,13 +29,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
         End Function
 
         ''' <summary>The id of the menu folder under parentId with this name, created when missing.</summary>
-        Public Function CreateMenuItem(parentId As Integer, name As String, description As String, assemblyName As String) As Integer
+        Public Function CreateMenuItem(parentId As Integer, name As String, Optional description As String = "", Optional assemblyName As String = "") As Integer
             Return CreateMenuOption(parentId, name, description, "MENU", "", "", Nothing, "", assemblyName, "")
         End Function
 
         ''' <summary>The id of the option under parentId with this name (created when missing, updated otherwise).</summary>
-        Public Function CreateMenuOption(parentId As Integer, name As String, description As String, itemType As String, program As String, parameters As String,
-                                         icon As Byte(), url As String, assemblyName As String, extra As String) As Integer
+        Public Function CreateMenuOption(parentId As Integer, name As String, Optional description As String = "", Optional itemType As String = "", Optional program As String = "",
+                                         Optional parameters As String = "", Optional icon As Byte() = Nothing, Optional url As String = "", Optional assemblyName As String = "", Optional extra As String = "") As Integer
             Ensure()
             Dim found = Scalar("select max(ID) from MENU where PARENT_ID = @p0 and OPTION_NAME = @p1", Cs(), parentId, name)
             If found IsNot Nothing AndAlso Not IsDBNull(found) Then
@@ -47,6 +47,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
             Exec("insert into MENU (ID, PARENT_ID, OPTION_NAME, DESCRIPCION, ITEM_TYPE, PROGRAM, PARAMETERS, ICON, URL, PROGRAM_CODE, EXTRA, ORDEN) values (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p0)", Cs(),
                  id, parentId, name, description, itemType, program, parameters, If(icon, CObj(DBNull.Value)), url, assemblyName, extra)
             Return id
+        End Function
+
+        ''' <summary>The option that opens the book, subset, integrator or report of this id (its program is the id).</summary>
+        Public Function CreateMenuOption(parentId As Integer, name As String, description As String, itemType As String, id As Integer, icon As Byte(),
+                                         url As String, assemblyName As String, extra As String) As Integer
+            Return CreateMenuOption(parentId, name, description, itemType, CStr(id), "", icon, url, assemblyName, extra)
         End Function
 
         ''' <summary>Removes the add-on's folders and options from the menu.</summary>
