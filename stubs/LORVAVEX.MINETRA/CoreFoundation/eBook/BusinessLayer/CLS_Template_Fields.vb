@@ -26,6 +26,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Property DisplayFormat As Boolean
         Public Property isPassword As Boolean
         Public Property Validation As String = ""
+        ''' <summary>The named check the editor runs on the value (e.g. PersonaFisica_RFC).</summary>
+        Public Property SpecialValidation As String = ""
         Public Property MultiLine As Boolean
         ''' <summary>The help (TAB_EST) of the book this field links to.</summary>
         Public Property LinkToBook As Integer

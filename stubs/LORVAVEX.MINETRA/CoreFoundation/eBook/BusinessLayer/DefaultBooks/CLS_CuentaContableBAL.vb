@@ -6,6 +6,38 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class CLS_CuentaContableBAL
         Public Const BookName As String = "eCuentaContable"
         Public Property ConnectionString As String = ""
+        ''' <summary>The accounts AltaCuenta_Automatica numbers against (filled by the caller from GetCuentasContablesExt).</summary>
+        Public Property HelperDataTable As DataTable
+
+        ''' <summary>The chart of accounts ordered by keyField; filter (a where condition) narrows it when given.</summary>
+        Public Function GetCuentasContablesExt(keyField As String, filter As String) As DataTable
+            Dim tbl = New CLS_Book(ConnectionString).GetBook(BookName).HeaderTableName
+            Return Table(String.Format("select * from {0} where NUM_DOC > 0{1} order by [{2}]", tbl, If(String.IsNullOrWhiteSpace(filter), "", " and (" & filter & ")"), keyField), ConnectionString)
+        End Function
+
+        ''' <summary>Opens the next sub-account of parent (defaultParent when parent is Nothing) for the book's document docId, described by
+        ''' its descField (largeDescField when empty), and writes the new key into the document's account column. Returns the key, Nothing
+        ''' when the key is already taken or there is no parent.</summary>
+        Public Function AltaCuenta_Automatica(book As CLS_BookDataset, parent As CLS_CuentaContableInfo, docId As Integer, descField As String,
+                                              largeDescField As String, accountType As String, defaultParent As String) As String
+            If parent Is Nothing Then parent = GetCuentaInfo(defaultParent)
+            If parent Is Nothing OrElse book Is Nothing OrElse book.Tables.Count = 0 OrElse book.Tables(0).Rows.Count = 0 Then Return Nothing
+            Dim accounts = If(HelperDataTable, GetCuentasContablesExt("CveCtaContable", ""))
+            Dim prefix = parent.CveCtaContable.Trim() & "."
+            Dim keys = accounts.Rows.Cast(Of DataRow)().Select(Function(r) Convert.ToString(r("CveCtaContable")).Trim()).ToList()
+            Dim last = keys.Where(Function(k) k.StartsWith(prefix) AndAlso IsNumeric(k.Substring(prefix.Length))).Select(Function(k) CInt(k.Substring(prefix.Length))).DefaultIfEmpty(0).Max()
+            Dim key = prefix & (last + 1).ToString("000")
+            If keys.Contains(key) Then Return Nothing
+            Dim row = book.Tables(0).Rows(0)
+            Dim desc = If(row.Table.Columns.Contains(descField), Convert.ToString(row(descField)), "")
+            If desc.Trim() = "" AndAlso row.Table.Columns.Contains(largeDescField) Then desc = Convert.ToString(row(largeDescField))
+            EntityBook.Save(BookName, New CLS_CuentaContableInfo With {.CveCtaContable = key, .Descripcion = desc.Trim(), .TipoCuenta = accountType,
+                            .NivelSum = parent.CveCtaContable, .CategoriaCuenta = parent.CategoriaCuenta}, ConnectionString)
+            Dim added = accounts.NewRow() : added("CveCtaContable") = key : accounts.Rows.Add(added)
+            Dim col = {"AccountNumber", "CuentaContable", "CveCtaContable"}.FirstOrDefault(Function(c) row.Table.Columns.Contains(c))
+            If col IsNot Nothing Then row(col) = key : book.Update()
+            Return key
+        End Function
 
         ''' <summary>The account of this key, Nothing when there is none.</summary>
         Public Function GetCuentaInfo(cveCtaContable As String) As CLS_CuentaContableInfo

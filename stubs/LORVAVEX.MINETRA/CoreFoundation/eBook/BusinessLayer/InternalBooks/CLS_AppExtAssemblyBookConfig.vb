@@ -9,5 +9,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
             If Not TableExists("dbAPPEXT", ConnectionString) Then Return 0
             Return Exec("delete from dbAPPEXT where ENSAMBLADO = @p0", ConnectionString, programCode)
         End Function
+
+        ''' <summary>Whether the add-on of this program code has registered books here.</summary>
+        Public Function SatelliteIsInstalled(programCode As String) As Boolean
+            If Not TableExists("dbAPPEXT", ConnectionString) Then Return False
+            Return CInt(Scalar("select count(*) from dbAPPEXT where ENSAMBLADO = @p0", ConnectionString, programCode)) > 0
+        End Function
     End Class
 End Namespace
