@@ -20,7 +20,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             If t Is Nothing OrElse t.Rows.Count = 0 Then Return Nothing
             Dim r = t.Rows(0)
             Dim v = Function(c As String) If(t.Columns.Contains(c) AndAlso Not IsDBNull(r(c)), r(c).ToString().Trim(), "")
-            Dim address = String.Join(" ", {"calle", "noExterior", "noInterior", "colonia", "localidad", "municipio", "estado", "pais", "codigoPostal"}.Select(v).Where(Function(s) s <> ""))
+            Dim address As New CLS_DomicilioFiscalInfo With {.Calle = v("calle"), .noExterior = v("noExterior"), .noInterior = v("noInterior"), .Colonia = v("colonia"),
+                .Localidad = v("localidad"), .Referencia = v("referencia"), .Municipio = v("municipio"), .Estado = v("estado"), .Pais = v("pais"), .CodigoPostal = v("codigoPostal")}
             Return New CLS_CompaniaInfo With {.Id = CInt(r("NUM_DOC")), .Rfc = v("rfc"), .RazonSocial = v("razonSocial"), .NombreComercial = v("NombreComercial"),
                                              .Telefono = v("telefono"), .DomicilioFical = address}
         End Function

@@ -20,5 +20,14 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Dim wanted As New HashSet(Of String)(codes, StringComparer.OrdinalIgnoreCase)
             Return FindBy(New CLS_ProductInfo).Where(Function(p) wanted.Contains(p.Code)).ToList()
         End Function
+        ''' <summary>The book (one field per entity property) for the assembly to create.</summary>
+        Public Function GetBookStructure(assemblyName As String) As CLS_BookStructure
+            Return EntityBook.BookStructure(BookName, "Productos", assemblyName, GetType(CLS_ProductInfo), EntityBook.FieldsOf(GetType(CLS_ProductInfo)))
+        End Function
+
+        ''' <summary>The book a template field bound to this product column reads from (eProduct's id).</summary>
+        Public Function GetBindingTable(fieldName As String) As Integer
+            Return New CLS_Book(ConnectionString).GetId(BookName)
+        End Function
     End Class
 End Namespace

@@ -11,5 +11,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Function FindBy(filter As CLS_ProductInfo, Optional transaction As Object = Nothing) As List(Of CLS_ProductInfo)
             Return EntityBook.FindBy(BookName, filter, ConnectionString)
         End Function
+        ''' <summary>The book (one field per entity property) for the assembly to create.</summary>
+        Public Function GetBookStructure(assemblyName As String) As CLS_BookStructure
+            Return EntityBook.BookStructure(BookName, "Productos de Trabajadores", assemblyName, GetType(CLS_ProductInfo), EntityBook.FieldsOf(GetType(CLS_ProductInfo)))
+        End Function
     End Class
 End Namespace

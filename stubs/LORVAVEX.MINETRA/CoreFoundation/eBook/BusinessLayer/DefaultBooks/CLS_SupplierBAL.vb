@@ -29,5 +29,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Sub UpdateObservacion(id As Integer, observacion As String)
             EntityBook.UpdateColumn(BookName, id, "Observaciones", observacion, ConnectionString)
         End Sub
+        ''' <summary>The book (one field per entity property) for the assembly to create.</summary>
+        Public Function GetBookStructure(assemblyName As String) As CLS_BookStructure
+            Return EntityBook.BookStructure(BookName, "Proveedores", assemblyName, GetType(CLS_SupplierInfo), EntityBook.FieldsOf(GetType(CLS_SupplierInfo)))
+        End Function
     End Class
 End Namespace

@@ -3,7 +3,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
     Public Class CLS_CompaniaInfo
         Public Property Rfc As String = ""
         Public Property RazonSocial As String = ""
-        Public Property DomicilioFical As String = ""
+        Public Property DomicilioFical As New CLS_DomicilioFiscalInfo
         Public Property NombreComercial As String = ""
         Public Property Id As Integer
         Public Property Telefono As String = ""
