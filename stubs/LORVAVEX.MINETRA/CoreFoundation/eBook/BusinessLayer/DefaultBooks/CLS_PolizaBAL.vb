@@ -1,0 +1,29 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_PolizaBAL: writes an
+' accounting policy's movements as documents of its book (ePoliza).
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
+
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
+    Public Class CLS_PolizaBAL
+        Public Property BookName As String = "ePoliza"
+        Public Property ConnectionString As String = ""
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(bookName As String)
+            Me.BookName = bookName
+        End Sub
+
+        ''' <summary>Stores each movement as a document of the book; returns "" when all are stored, else the error's text.</summary>
+        Public Function Save(movements As List(Of CLS_PolizaInfo), transaction As Object) As String
+            Try
+                For Each m In movements
+                    EntityBook.Save(BookName, m, ConnectionString)
+                Next
+                Return ""
+            Catch ex As Exception
+                Return ex.Message
+            End Try
+        End Function
+    End Class
+End Namespace
