@@ -211,6 +211,34 @@ Namespace Data
             Return ExecuteNonQuery($"update {HeaderTable()} set FechaCambioEstatus = @Fecha where NUM_DOC = @Id", {"@Fecha", "@Id"}, {If(gMaestraInfo.FechaCambioEstatus = Date.MinValue, CObj(DBNull.Value), gMaestraInfo.FechaCambioEstatus), gMaestraInfo.ID}) > 0
         End Function
 
+        ''' <summary>The empty table (columns only) of Book: tipo "1" its header table, "2" its detail table.</summary>
+        Public Function GetTableSchemaG(Book As String, tipo As String) As DataTable
+            Dim m As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
+            Return ExecuteDatatable($"select top 0 * from {If(tipo = "2", m.GetDetailTableName(Book), m.GetHeaderTableName(Book))}", Nothing, Nothing)
+        End Function
+
+        ''' <summary>Adds to the book's table the mapped columns it lacks.</summary>
+        Public Sub AltergMaestra()
+            Dim t = HeaderTable()
+            Dim have = ExecuteDatatable("select COLUMN_NAME from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = @t", {"@t"}, {t}).Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)).ToUpperInvariant()).ToList()
+            For Each c In Columns.Where(Function(x) Not have.Contains(x.Value.ToUpperInvariant()))
+                Dim p = Prop(c.Key)
+                Dim pt = If(p Is Nothing, GetType(String), p.PropertyType)
+                Dim sqlType = If(pt Is GetType(String), "nvarchar(max)", If(pt Is GetType(Date), "datetime", If(pt Is GetType(Integer) OrElse pt Is GetType(Boolean), "int", "decimal(18,6)")))
+                ExecuteNonQuery($"alter table {t} add [{c.Value}] {sqlType} null", Nothing, Nothing)
+            Next
+        End Sub
+
+        Public Function BuidQueryAnioMesOrigenIndex() As String
+            Dim t = HeaderTable()
+            Return $"if not exists (select name from sysindexes where name = 'idx_{t}_AnioMesOrigen') create index [idx_{t}_AnioMesOrigen] on [dbo].[{t}] ([Anio], [Mes], [Origen])"
+        End Function
+
+        Public Function CreateAnioMesOrigenIndex() As Boolean
+            ExecuteNonQuery(BuidQueryAnioMesOrigenIndex(), Nothing, Nothing)
+            Return True
+        End Function
+
         ''' <summary>Soft delete, as the other g books do: NUM_DOC turns negative.</summary>
         Public Function Delete(Id As Integer) As Integer
             Return ExecuteNonQuery($"update {HeaderTable()} set NUM_DOC = -NUM_DOC where NUM_DOC = @Id", {"@Id"}, {Id})
