@@ -83,7 +83,7 @@ Namespace BusinessLayer
                         'Agregando los campos que tiene disponible el book de Facturas
 
 
-                        Dim oOperacionDAO As New Data.CLS_OperacionDAO
+                        Dim oOperacionDAO As New CLS_OperacionDAO
                         oOperacionDAO.CheckFields(BookName)
 
                         Dim objTipoComprobanteBAL = New CLS_TipoComprobanteBAL()
@@ -755,7 +755,7 @@ Namespace BusinessLayer
                 MOD_General.gGeneralConfig = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion
             End If
 
-            If MOD_General.gGeneralConfig.CFDVersion = CFDLib.CLS_GeneralConfigInfo.eCFDVersion.e2011 Or MOD_General.gGeneralConfig.CFDVersion = CFDLib.CLS_GeneralConfigInfo.eCFDVersion.e2012 Then
+            If MOD_General.gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.e2011 Or MOD_General.gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.e2012 Then
                 Dim oFoliosControlBAL As New CLS_FoliosControlBAL
                 Dim oFoliosControlInfo As New CLS_FoliosControlInfo
                 oFoliosControlInfo = oFoliosControlBAL.GetEntityObject

@@ -15,5 +15,17 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
                 cmd.ExecuteNonQuery()
             End Using
         End Sub
+
+        ''' <summary>The installed licence (LicenseId 0 when none is installed) and the current project's code.</summary>
+        Public Function GetEntityObject() As CLS_LocalLicenseInfo
+            Dim info As New CLS_LocalLicenseInfo With {.ProjectId = If(LORVAVEX.PROCNASA.GLOBAL.CONFIG Is Nothing, "", LORVAVEX.PROCNASA.GLOBAL.CONFIG.ProjectCode)}
+            Using cn As New System.Data.SqlClient.SqlConnection(LORVAVEX.PROCNASA.GLOBAL.CONFIG_CORP.DbMinetraConnectionString), cmd = cn.CreateCommand()
+                cn.Open()
+                cmd.CommandText = "if object_id('dbLICENCIA') is not null select top 1 LICENSE_ID from dbLICENCIA"
+                Dim v = cmd.ExecuteScalar()
+                If v IsNot Nothing AndAlso Not IsDBNull(v) Then info.LicenseId = CInt(v)
+            End Using
+            Return info
+        End Function
     End Class
 End Namespace
