@@ -57,4 +57,9 @@ Public Class CLS_TipoOperacionBAL
         help.TableName = (New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA).GetHeaderTableName(CLS_TipoOperacionDAO.m_BookNamePrefix)
         Return helpDAL.Insert(help)
     End Function
+
+    ''' <summary>The help bound to this field of the operation types' book (CLS_TAB_EST.GetBindingId).</summary>
+    Public Function GetBinding(FieldName As String, FieldDescription As String) As Integer
+        Return (New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_TAB_EST).GetBindingId(CLS_TipoOperacionDAO.m_BookNamePrefix, FieldName, FieldDescription)
+    End Function
 End Class

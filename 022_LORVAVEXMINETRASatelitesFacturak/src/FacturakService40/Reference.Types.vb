@@ -5,6 +5,12 @@ Option Explicit On
 ''' class: its completion delegates and event arguments, and the service's own types.
 Namespace FacturakService40
 
+    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/")>
+    Public Enum eImportStatusCFD
+        Pendientes = 0
+        ConError = 1
+    End Enum
+
     ''' <summary>The document direction the service takes (same members as CLS_ComprobanteInfo.eCFDDirection).</summary>
     <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://tempuri.org/")>
     Public Enum eCFDDirection

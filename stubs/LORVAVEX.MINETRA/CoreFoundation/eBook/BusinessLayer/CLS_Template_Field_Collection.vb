@@ -11,6 +11,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Sort(Function(a, b) a.TabIndex.CompareTo(b.TabIndex))
         End Sub
 
+        ''' <summary>A copy of the given fields in tab order.</summary>
+        Public Shared Function SortFieldsByTabIndex(fields As CLS_Template_Field_Collection) As CLS_Template_Field_Collection
+            Dim r As New CLS_Template_Field_Collection
+            r.AddRange(fields.OrderBy(Function(f) f.TabIndex))
+            Return r
+        End Function
+
         ''' <summary>The base fields (BaseField 1, 2, ...) of the given fields, in that order.</summary>
         Public Shared Function getBaseFields(fields As CLS_Template_Field_Collection) As CLS_Template_Field_Collection
             Dim r As New CLS_Template_Field_Collection
