@@ -50,7 +50,6 @@ Namespace Cryptography.Components
                 .Active = DateTime.Now >= cert.NotBefore AndAlso DateTime.Now < cert.NotAfter
                 .PrivateKeyLength = rsa.KeySize
                 .ResultKeyFile = baseName & ".fbk"
-                .PfxFile = baseName & ".pfx"
             End With
             Try
                 Dim doc = New XElement("FirebirdKey",
@@ -66,8 +65,9 @@ Namespace Cryptography.Components
                 Dim store = New Pkcs12StoreBuilder().Build()
                 Dim bcCert = DotNetUtilities.FromX509Certificate(cert)
                 store.SetKeyEntry("key", New AsymmetricKeyEntry(key), {New X509CertificateEntry(bcCert)})
-                Using fs = File.Create(info.PfxFile)
-                    store.Save(fs, Password.ToCharArray(), New SecureRandom())
+                Using ms As New MemoryStream()
+                    store.Save(ms, Password.ToCharArray(), New SecureRandom())
+                    info.PfxFile = ms.ToArray()
                 End Using
             Catch
                 info.State = ProcessStatus.ProblemCreatingPfxFileWithCertificateAndPrivateKey

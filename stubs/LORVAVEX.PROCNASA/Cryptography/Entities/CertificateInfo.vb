@@ -10,7 +10,8 @@ Namespace Cryptography.Entities
         Public Property Active As Boolean
         ''' <summary>The signing-key file that EncryptData*/GetDateOfExpiry read.</summary>
         Public Property ResultKeyFile As String
-        Public Property PfxFile As String
+        ''' <summary>The certificate with its private key as PKCS#12 (pfx) bytes.</summary>
+        Public Property PfxFile As Byte()
         Public Property PrivateKeyLength As Integer
     End Class
 End Namespace

@@ -31,6 +31,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
             CLS_RecepcionPagos
             eFacturasRecibidas
             SAT_VALIDANET_FAC_REC_PAG
+            Pagos
+            Polizas
+            Proceso_De_Facturacion
+            RecepcionPagos
+            SubSets
+            pnFacturakNet
         End Enum
         Public Enum eSectionProgramName
             BaseCFDI
@@ -39,6 +45,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
             SPTPagos_Cliente
             SubsetSOR
             VpnClientes
+            EnviosFEMasivos
+            InternalBooksSubSets
+            PagosInterface
+            RecepcionePagosC
+            Subconjunto
+            pnt_Retenciones
         End Enum
         Public Property Id As Integer
         Public Property IdConfiguracion As Integer
