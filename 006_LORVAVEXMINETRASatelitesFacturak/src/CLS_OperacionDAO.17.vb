@@ -40,7 +40,7 @@ Partial Public Class CLS_OperacionDAO
 
         Dim cLetra As String
 
-        Dim myTemplateDAO As New CLS_Template
+        Dim myTemplateDAO As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template
 
         ' Turns True when this call inserts a CLS_TemplateFieldInfo definition, and is never reset
         ' afterward. ClaveProdServ, ClaveUnidad, DescuentoDET, IvaImporteDET and IvaPorcientoDET

@@ -72,6 +72,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Return Fields.Select(Function(f) f.Letter).Where(Function(l) Not String.IsNullOrEmpty(l)).DefaultIfEmpty("").Max()
         End Function
 
+        ''' <summary>The highest letter given to a field of the template stored under this id.</summary>
+        Public Function GetLastLetter(templateId As Integer) As String
+            Return New CLS_Template(templateId).GetLastLetter()
+        End Function
+
         ''' <summary>The template's key in dbCONF_DOC (0 when none was loaded).</summary>
         Public ReadOnly Property Cve_Doc As Integer
             Get

@@ -6,6 +6,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class CLS_ProductBAL
         Public Const BookName As String = "eProduct"
         Public Property ConnectionString As String = ""
+        ''' <summary>The data layer the product inserts go through.</summary>
+        Protected m_ProductDAL As New Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ProductDAO
 
         ''' <summary>The documents of eProduct matching the filter's given values.</summary>
         Public Function FindBy(filter As CLS_ProductInfo, Optional transaction As Object = Nothing) As List(Of CLS_ProductInfo)
