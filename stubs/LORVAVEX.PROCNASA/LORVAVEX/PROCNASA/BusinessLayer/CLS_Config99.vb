@@ -164,6 +164,8 @@ Namespace LORVAVEX.PROCNASA.BusinessLayer
                 SetValue("LicenseSerial", value)
             End Set
         End Property
+        ''' <summary>The licence object of the project in use (set with the project, not kept in the file).</summary>
+        Public Property LicenseObjectId As Integer
         Public Property ProjectCode As String
             Get
                 Return GetValue("ProjectCode")
