@@ -436,7 +436,7 @@ siguiente2:
                         End If
                         'Al final de cada ciclo aumentar el progress
                         If total <= 100 Then total += incremento
-                        ProgressTable(0)("Value") = total
+                        ProgressTable.Rows(0)("Value") = total
                     Next
                 End If
 

@@ -163,8 +163,8 @@ Namespace BusinessLayer.Interfaces
                 row = results.NewRow
                 ' Only the first Comprobante row is read; the result table never has more than one
                 ' row.
-                row("Certificado") = ds.Tables("Comprobante")(0)("NoCertificado").ToString
-                row("Subtotal") = CDbl(ds.Tables("Comprobante")(0)("Subtotal"))
+                row("Certificado") = ds.Tables("Comprobante").Rows(0)("NoCertificado").ToString
+                row("Subtotal") = CDbl(ds.Tables("Comprobante").Rows(0)("Subtotal"))
                 If ds.Tables.Contains("Impuestos") Then
                     ' Comprobante_Id is the key ReadXml infers for nested elements. A value of 0
                     ' picks the Impuestos under the first Comprobante.

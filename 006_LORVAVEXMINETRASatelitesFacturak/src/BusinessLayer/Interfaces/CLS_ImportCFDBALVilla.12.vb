@@ -284,7 +284,7 @@ Partial Public Class CLS_ImportCFDBALVilla
 
             'Regresar FindOCNHByKeyWord para reconsiderar resultado anteriores al desarrollo de OCR Data Improver
             'Implementacion de OCR Data Improver: Buscar y Remover saltos de linea (LF y CRLF). En estos casos, el texto empezará con espacios en blanco
-            Dim FixedContent As New Text.StringBuilder
+            Dim FixedContent As New System.Text.StringBuilder
             Dim InvalidCharsOnEndOrBegin() As String = {" ", vbLf, vbCrLf}
             For iChar As Integer = 0 To Content.Length - 1
                 Dim FixedChar As String = Content(iChar)

@@ -524,7 +524,7 @@ OriginalSkipped:
                     If pos <= 100 Then
                         pos = pos + incrementos
                     End If
-                    ProgressTable(0)("Value") = pos
+                    ProgressTable.Rows(0)("Value") = pos
 
                 Next
 

@@ -20,8 +20,8 @@ Namespace BusinessLayer.Interfaces
             ' Nothing is returned when the table or tax ID is absent or any exception occurs; an
             ' empty string only when the file has no tables.
             getRuta = Nothing
-            Dim dt As New Data.DataTable
-            Dim ds As Data.DataSet
+            Dim dt As New System.Data.DataTable
+            Dim ds As System.Data.DataSet
             Dim configFile As String = String.Empty
             Try
                 configFile = $"{Environment.CurrentDirectory}\EmpresasVILLAConfig.xml"
@@ -46,7 +46,7 @@ Namespace BusinessLayer.Interfaces
                         ' Single quotes are doubled so the tax ID stays one string literal inside
                         ' the Select filter; a Nothing tax ID becomes an empty string.
                         Dim rfcFilter As String = If(CStr(TrxI.Rfc), "").Replace("'", "''")
-                        Dim dr As Data.DataRow() = ds.Tables("ImportacionVillaCeroValidaNet").Select($"RFC ='{rfcFilter}'")
+                        Dim dr As System.Data.DataRow() = ds.Tables("ImportacionVillaCeroValidaNet").Select($"RFC ='{rfcFilter}'")
                         If dr.Count > 0 Then
                             ' Only the first matching row is used. For example, RutaFolder
                             ' "C:\Imp", project "P1" and tax ID "ABC" give

@@ -136,7 +136,7 @@ Partial Public Class CLS_ImportCFDBALVilla
                 ' Received invoices go under ProcessedDirectory\direction\supplier RFC\yyyyMM of
                 ' the current time; other directions leave the RFC segment empty. Nothing is moved
                 ' when ProcessedDirectory is empty.
-                Dim ProcFolder = IO.Path.Combine(ProcessedDirectory, String.Format("{0}\{1}\{2}", CFDDirection.ToString, IIf(CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, SupplierRFC, ""), Format(Now, "yyyyMM")))
+                Dim ProcFolder = IO.Path.Combine(ProcessedDirectory, String.Format("{0}\{1}\{2}", CFDDirection.ToString, IIf(CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, SupplierRFC, ""), Strings.Format(Now, "yyyyMM")))
 
                 If Not IO.Directory.Exists(ProcFolder) Then IO.Directory.CreateDirectory(ProcFolder)
                 CLS_FileAccess.MoveToDirectory(XMLPath, ProcFolder)

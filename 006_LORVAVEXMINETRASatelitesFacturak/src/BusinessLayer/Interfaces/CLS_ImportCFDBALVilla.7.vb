@@ -199,8 +199,8 @@ Namespace BusinessLayer.Interfaces
                 ' The row is added only after every field is read. Any failure inside the Try
                 ' therefore returns the three columns with zero rows.
                 xmlRow = xmlTable.NewRow()
-                xmlRow("Certificado") = dsCFD.Tables("Comprobante")(0)("NoCertificado").ToString()
-                xmlRow("Subtotal") = CDbl(dsCFD.Tables("Comprobante")(0)("Subtotal"))
+                xmlRow("Certificado") = dsCFD.Tables("Comprobante").Rows(0)("NoCertificado").ToString()
+                xmlRow("Subtotal") = CDbl(dsCFD.Tables("Comprobante").Rows(0)("Subtotal"))
 
                 If dsCFD.Tables.Contains("Impuestos") Then
                     ' Comprobante_Id is the key column ReadXml generates for nested elements; 0

@@ -478,7 +478,7 @@ Namespace BusinessLayer.Interfase
                             If Not theInterfaseInfo.IsError Then ex = New CoreException(ex.Message, info)
                             theInterfaseInfo.IsError = True
                             CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
-                            Me.SetNewMensaje(dr, 999, True, ex.Message)
+                            SetNewMensaje(dr, 999, True, ex.Message)
                             theInterfaseInfo.FacturakProcesado = True
                             theInterfaseInfo.IsError = True
                             theInterfaseInfo.FacturakErrorMessage = ex.Message
@@ -493,7 +493,7 @@ Namespace BusinessLayer.Interfase
                         Catch ex As Exception
                             CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
                             theInterfaseDAO.SimpleUpdate(theInterfaseInfo.Id)
-                            Me.SetNewMensaje(dr, 999, True, ex.Message)
+                            SetNewMensaje(dr, 999, True, ex.Message)
                         End Try
 
                     Next
@@ -1118,7 +1118,7 @@ Namespace BusinessLayer.Interfase
                                     If Not .IsError Then ex = New CoreException(ex.Message, info)
                                     .IsError = True
                                     CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
-                                    Me.SetNewMensaje(dr, 999, True, ex.Message)
+                                    SetNewMensaje(dr, 999, True, ex.Message)
                                     .FacturakProcesado = True
                                     .IsError = True
                                     .FacturakErrorMessage = ex.Message
@@ -1138,7 +1138,7 @@ Namespace BusinessLayer.Interfase
                             Catch ex As Exception
                                 CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
                                 theInterfaseDAO.SimpleUpdatePago(theInterfaseInfo.Id)
-                                Me.SetNewMensaje(dr, 999, True, ex.Message)
+                                SetNewMensaje(dr, 999, True, ex.Message)
                             End Try
                         Next
                     ElseIf (invoicesToProcessP IsNot Nothing AndAlso invoicesToProcessP.Rows.Count > 0) Then
@@ -1146,7 +1146,7 @@ Namespace BusinessLayer.Interfase
                         ' version is neither CFDI 3.3 nor 4.0. The exception that follows is
                         ' outside any per-row Try, so it ends the whole background process just
                         ' like the configuration checks above.
-                        Me.SetNewMensaje(dr, 999, True, "Solo se pueden timbrar pagos cuando se tenga configurado la versión CFDI 3.3.")
+                        SetNewMensaje(dr, 999, True, "Solo se pueden timbrar pagos cuando se tenga configurado la versión CFDI 3.3.")
                         Throw New Exception("Solo se pueden timbrar pagos cuando se tenga configurado la versión CFDI 3.3.")
                     End If
                     ' There is a 5-second pause between cycles.

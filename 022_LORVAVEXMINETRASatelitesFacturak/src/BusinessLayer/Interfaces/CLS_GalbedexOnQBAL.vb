@@ -1598,9 +1598,9 @@ Namespace BusinessLayer.Interfaces
                 Dim dtFechafinal As DateTime
 
                 If dtArchivoXMLResumen.Columns.Contains("arrival_date") Then
-                    If Not IsDBNull(dtArchivoXMLResumen(0)("arrival_date")) Then
-                        If IsDate(comprobarFechaInicial(Split(dtArchivoXMLResumen(0)("arrival_date").ToString.Trim, "/"))) Then
-                            dtfechainicial = comprobarFechaInicial(Split(dtArchivoXMLResumen(0)("arrival_date").ToString.Trim, "/"))
+                    If Not IsDBNull(dtArchivoXMLResumen.Rows(0)("arrival_date")) Then
+                        If IsDate(comprobarFechaInicial(Split(dtArchivoXMLResumen.Rows(0)("arrival_date").ToString.Trim, "/"))) Then
+                            dtfechainicial = comprobarFechaInicial(Split(dtArchivoXMLResumen.Rows(0)("arrival_date").ToString.Trim, "/"))
                         Else
                             dtfechainicial = Today
                         End If
@@ -1611,9 +1611,9 @@ Namespace BusinessLayer.Interfaces
                     dtfechainicial = Today
                 End If
                 If dtArchivoXMLResumen.Columns.Contains("departure_date") Then
-                    If Not IsDBNull(dtArchivoXMLResumen(0)("departure_date")) Then
-                        If IsDate(comprobarFechaFinal(Split(dtArchivoXMLResumen(0)("departure_date").ToString.Trim, "/"))) Then
-                            dtFechafinal = comprobarFechaFinal(Split(dtArchivoXMLResumen(0)("departure_date").ToString.Trim, "/"))
+                    If Not IsDBNull(dtArchivoXMLResumen.Rows(0)("departure_date")) Then
+                        If IsDate(comprobarFechaFinal(Split(dtArchivoXMLResumen.Rows(0)("departure_date").ToString.Trim, "/"))) Then
+                            dtFechafinal = comprobarFechaFinal(Split(dtArchivoXMLResumen.Rows(0)("departure_date").ToString.Trim, "/"))
                         Else
                             dtFechafinal = Today
                         End If

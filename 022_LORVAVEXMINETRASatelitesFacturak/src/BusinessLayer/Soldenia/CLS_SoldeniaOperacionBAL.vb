@@ -38,6 +38,15 @@ Public Class CLS_SoldeniaOperacionBAL
     End Function
 
     ''' <summary>
+    ''' Stores the operation read from an interface file through Save (insert, or update of the one with the same serie and
+    ''' folio) and returns its Id: the new one on insert, the stored one on update.
+    ''' </summary>
+    Public Function SaveOperacion(ByVal SerieInfo As CLS_SerieInfo, ByVal OperacionInfo As CLS_OperacionInfo) As Integer
+        Dim Result As Integer = Save(SerieInfo, OperacionInfo)
+        Return If(OperacionInfo.Id > 0, OperacionInfo.Id, Result)
+    End Function
+
+    ''' <summary>
     ''' Order of steps: validate the serie, open connections, check that folios are available, load
     ''' the certificate, build the comprobante, generate the XML, save it, then advance the folio
     ''' and mark the operation generated. Returns Nothing without error when TipoComprobante or the

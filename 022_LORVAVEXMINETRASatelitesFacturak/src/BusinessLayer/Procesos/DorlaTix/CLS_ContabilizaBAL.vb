@@ -278,7 +278,7 @@ Namespace BusinessLayer.Procesos.DorlaTix
 
                 '   [8.1.] CARGO -CLIENTE EXtranjero  (por TOTAL A PAGAR o Factura)
                 If Moneda = "MXN" Then
-                    PolizaInfo_List.Add(InsertaCargo(TipoMovto:="F", StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=CveCtaContable, nextPolizaFolio:=NextPolizaFolio))
+                    PolizaInfo_List.Add(InsertaCargo(TipoMovto:="F", StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=CveCtaContable, FolioPoliza:=NextPolizaFolio))
                 End If
 
                 If Moneda <> "MXN" Then
@@ -315,7 +315,7 @@ Namespace BusinessLayer.Procesos.DorlaTix
 
                         If Not ExcluirDelCFD Then
 
-                            PolizaConserto = Inserta_Concepto(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, rowConcepto:=Dr, numAsiento:=numAsiento, nextPolizaFolio:=NextPolizaFolio)
+                            PolizaConserto = Inserta_Concepto(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, rowConcepto:=Dr, numMovto:=numAsiento, FolioPoliza:=NextPolizaFolio)
                             PolizaInfo_List.Add(PolizaConserto)
                             numAsiento += 1
 

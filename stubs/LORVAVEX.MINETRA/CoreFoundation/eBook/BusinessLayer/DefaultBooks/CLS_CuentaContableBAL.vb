@@ -44,5 +44,30 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             If String.IsNullOrWhiteSpace(cveCtaContable) Then Return Nothing
             Return EntityBook.FindBy(BookName, New CLS_CuentaContableInfo With {.CveCtaContable = cveCtaContable.Trim()}, ConnectionString).FirstOrDefault()
         End Function
+
+        ''' <summary>Makes sure the chart holds the accounts the posting falls back on: the adjustment account 6300000002 that
+        ''' CxC writes into eConfigGral when none is set. A missing one is added as a level 8 account.</summary>
+        Public Sub VerifyCuentasContables()
+            For Each cta In {"6300000002"}
+                If GetCuentaInfo(cta) Is Nothing Then
+                    EntityBook.Save(BookName, New CLS_CuentaContableInfo With {.CveCtaContable = cta, .Descripcion = "AJUSTES", .Nivel = 8}, ConnectionString)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>The id of the help listing the level 8 accounts (the posting ones) of the book (eCuentaContable when not given),
+        ''' over the view v{header table}_Nivel8; view and help are made when missing.</summary>
+        Public Shared Function GetHelp_CuentaNivel8(Optional book As String = BookName) As Integer
+            Dim tbl = New CLS_Book("").GetBook(book)?.HeaderTableName
+            If String.IsNullOrEmpty(tbl) Then Return 0
+            Dim view = "v" & tbl & "_Nivel8"
+            If Not TableExists(view, "") Then Exec(String.Format("create view {0} as select * from {1} where NUM_DOC > 0 and Nivel = 8", view, tbl), "")
+            Dim help As New CoreFoundation.eBOOK.BusinessLayer.CLS_HELP
+            Dim description = "AYUDA-CuentaNivel8-" & book
+            Dim id = help.GetHelpId(description)
+            If id > 0 Then Return id
+            Return help.Save(New CoreFoundation.eBook.EntityObjects.CLS_TabEstInfo With {.Description = description, .Code = view, .TableName = view,
+                             .Field1 = "CveCtaContable", .Header1 = "Cuenta", .Field2 = "Descripcion", .Header2 = "Descripción"})
+        End Function
     End Class
 End Namespace

@@ -9,5 +9,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
         Public Property TipoCuenta As String = ""
         Public Property CveCtaEquivalencia As String = ""
         Public Property CategoriaCuenta As String = ""
+        ''' <summary>The level of the account in the chart (8: a posting account).</summary>
+        Public Property Nivel As Integer
     End Class
 End Namespace
