@@ -5,6 +5,12 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class CLS_CuentaContableBAL
         Public Const BookName As String = "eCuentaContable"
+        ''' <summary>The book of the chart of accounts (BookName), as the screens read it.</summary>
+        Public ReadOnly Property Book_Name As String
+            Get
+                Return BookName
+            End Get
+        End Property
         Public Property ConnectionString As String = ""
         ''' <summary>The accounts AltaCuenta_Automatica numbers against (filled by the caller from GetCuentasContablesExt).</summary>
         Public Property HelperDataTable As DataTable
