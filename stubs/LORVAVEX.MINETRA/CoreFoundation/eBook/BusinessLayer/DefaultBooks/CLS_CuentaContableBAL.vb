@@ -67,7 +67,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Dim tbl = New CLS_Book("").GetBook(book)?.HeaderTableName
             If String.IsNullOrEmpty(tbl) Then Return 0
             Dim view = "v" & tbl & "_Nivel8"
-            If Not TableExists(view, "") Then Exec(String.Format("create view {0} as select * from {1} where NUM_DOC > 0 and Nivel = 8", view, tbl), "")
+            ' A chart without the Nivel column can't tell the levels apart: the view then lists every account.
+            Dim nivel8 = If(Columns(tbl, "").Contains("Nivel"), " and Nivel = 8", "")
+            If Not TableExists(view, "") Then Exec(String.Format("create view {0} as select * from {1} where NUM_DOC > 0{2}", view, tbl, nivel8), "")
             Dim help As New CoreFoundation.eBOOK.BusinessLayer.CLS_HELP
             Dim description = "AYUDA-CuentaNivel8-" & book
             Dim id = help.GetHelpId(description)
