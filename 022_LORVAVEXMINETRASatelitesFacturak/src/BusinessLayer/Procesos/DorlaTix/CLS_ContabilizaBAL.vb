@@ -295,7 +295,7 @@ Namespace BusinessLayer.Procesos.DorlaTix
                 End If
 
                 '   [8.2.] ABONO: 14010001 IVA 16%
-                PolizaInfo_List.Add(Inserta_IVA(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=IIf(ComprobanteInfo("numIVA") = 16, ConfigGralCxCInfo.CveCtaIva16, ConfigGralCxCInfo.CveCtaIva11), nextPolizaFolio:=NextPolizaFolio))
+                PolizaInfo_List.Add(Inserta_IVA(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaIVA:=IIf(ComprobanteInfo("numIVA") = 16, ConfigGralCxCInfo.CveCtaIva16, ConfigGralCxCInfo.CveCtaIva11), FolioPoliza:=NextPolizaFolio))
 
                 '   [8.3.] CONCEPTOS
                 Dim ConceptosDataRows() As DataRow = FacturaBookDocument.dtDet.Select
@@ -329,7 +329,7 @@ Namespace BusinessLayer.Procesos.DorlaTix
                 NumDescuento = IIf(IsDBNull(ComprobanteInfo("Descuento")), 0, ComprobanteInfo("Descuento"))
                 ' The Double is tested as a Boolean, so any nonzero discount, negative included,
                 ' adds a discount charge to CveCtaDescuento. Null counts as zero.
-                If NumDescuento Then PolizaInfo_List.Add(InsertaCargo(TipoMovto:="D", StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaDescuento, nextPolizaFolio:=NextPolizaFolio))
+                If NumDescuento Then PolizaInfo_List.Add(InsertaCargo(TipoMovto:="D", StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaDescuento, FolioPoliza:=NextPolizaFolio))
 
                 '   [8.5.] ABONO: 22010002 INPUESTO SOBRE HOSPEDAJE
                 Dim NumISH As Double = IIf(IsDBNull(ComprobanteInfo("ISHimporte")), 0, ComprobanteInfo("ISHimporte"))
@@ -337,16 +337,16 @@ Namespace BusinessLayer.Procesos.DorlaTix
                     ' Tax, duty, withholding and tip lines are dated by the invoice date for "F"
                     ' and by CancelledOn for "C"; any other status adds none of them. The test is
                     ' nonzero, so negative amounts are posted too.
-                    If StatusFactura = "F" Then PolizaInfo_List.Add(Inserta_ISH(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaISH, fechaMovto:=ComprobanteInfo("InvoiceDate"), nextPolizaFolio:=NextPolizaFolio))
-                    If StatusFactura = "C" Then PolizaInfo_List.Add(Inserta_ISH(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaISH, fechaMovto:=ComprobanteInfo("CancelledOn"), nextPolizaFolio:=NextPolizaFolio))
+                    If StatusFactura = "F" Then PolizaInfo_List.Add(Inserta_ISH(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, cuenta_ISH:=ConfigGralCxCInfo.CveCtaISH, FhaPoliza:=ComprobanteInfo("InvoiceDate"), FolioPoliza:=NextPolizaFolio))
+                    If StatusFactura = "C" Then PolizaInfo_List.Add(Inserta_ISH(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, cuenta_ISH:=ConfigGralCxCInfo.CveCtaISH, FhaPoliza:=ComprobanteInfo("CancelledOn"), FolioPoliza:=NextPolizaFolio))
                 End If
 
                 '   [8.6.] ABONO: IMPUESTO SOBRE DERECHO APLICACIÓN
                 Dim NumImpDerecho As Double = IIf(IsDBNull(ComprobanteInfo("ImpLocTrasladoImporte")), 0, ComprobanteInfo("ImpLocTrasladoImporte"))
                 If NumImpDerecho <> 0 Then
 
-                    If StatusFactura = "F" Then PolizaInfo_List.Add(Inserta_ImpDerecho(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaImpDerecho, fechaMovto:=ComprobanteInfo("InvoiceDate"), nextPolizaFolio:=NextPolizaFolio))
-                    If StatusFactura = "C" Then PolizaInfo_List.Add(Inserta_ImpDerecho(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaImpDerecho, fechaMovto:=ComprobanteInfo("CancelledOn"), nextPolizaFolio:=NextPolizaFolio))
+                    If StatusFactura = "F" Then PolizaInfo_List.Add(Inserta_ImpDerecho(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, cuenta_ImpDerecho:=ConfigGralCxCInfo.CveCtaImpDerecho, FhaPoliza:=ComprobanteInfo("InvoiceDate"), FolioPoliza:=NextPolizaFolio))
+                    If StatusFactura = "C" Then PolizaInfo_List.Add(Inserta_ImpDerecho(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, cuenta_ImpDerecho:=ConfigGralCxCInfo.CveCtaImpDerecho, FhaPoliza:=ComprobanteInfo("CancelledOn"), FolioPoliza:=NextPolizaFolio))
 
                 End If
 
@@ -354,8 +354,8 @@ Namespace BusinessLayer.Procesos.DorlaTix
                 Dim importeISR As Double = IIf(IsDBNull(ComprobanteInfo("RetencionISR")), 0, ComprobanteInfo("RetencionISR"))
                 If importeISR <> 0 Then
 
-                    If StatusFactura = "F" Then PolizaInfo_List.Add(Inserta_ISR(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaISR, fechaMovto:=ComprobanteInfo("InvoiceDate"), nextPolizaFolio:=NextPolizaFolio))
-                    If StatusFactura = "C" Then PolizaInfo_List.Add(Inserta_ISR(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaISR, fechaMovto:=ComprobanteInfo("CancelledOn"), nextPolizaFolio:=NextPolizaFolio))
+                    If StatusFactura = "F" Then PolizaInfo_List.Add(Inserta_ISR(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, cuenta_ISR:=ConfigGralCxCInfo.CveCtaISR, FhaPoliza:=ComprobanteInfo("InvoiceDate"), FolioPoliza:=NextPolizaFolio))
+                    If StatusFactura = "C" Then PolizaInfo_List.Add(Inserta_ISR(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, cuenta_ISR:=ConfigGralCxCInfo.CveCtaISR, FhaPoliza:=ComprobanteInfo("CancelledOn"), FolioPoliza:=NextPolizaFolio))
 
                 End If
 
@@ -363,8 +363,8 @@ Namespace BusinessLayer.Procesos.DorlaTix
                 Dim NumPropina As Double = IIf(IsDBNull(ComprobanteInfo("Propina")), 0, ComprobanteInfo("Propina"))
                 If NumPropina <> 0 Then
 
-                    If StatusFactura = "F" Then PolizaInfo_List.Add(Inserta_PropinaFront(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaPropinaFront, fechaMovto:=ComprobanteInfo("InvoiceDate"), nextPolizaFolio:=NextPolizaFolio))
-                    If StatusFactura = "C" Then PolizaInfo_List.Add(Inserta_PropinaFront(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, CveCtaContable:=ConfigGralCxCInfo.CveCtaPropinaFront, fechaMovto:=ComprobanteInfo("CancelledOn"), nextPolizaFolio:=NextPolizaFolio))
+                    If StatusFactura = "F" Then PolizaInfo_List.Add(Inserta_PropinaFront(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, cuenta_Propina:=ConfigGralCxCInfo.CveCtaPropinaFront, FhaPoliza:=ComprobanteInfo("InvoiceDate"), FolioPoliza:=NextPolizaFolio))
+                    If StatusFactura = "C" Then PolizaInfo_List.Add(Inserta_PropinaFront(StatusFactura:=StatusFactura, rowFactura:=ComprobanteInfo, cuenta_Propina:=ConfigGralCxCInfo.CveCtaPropinaFront, FhaPoliza:=ComprobanteInfo("CancelledOn"), FolioPoliza:=NextPolizaFolio))
 
                 End If
 
