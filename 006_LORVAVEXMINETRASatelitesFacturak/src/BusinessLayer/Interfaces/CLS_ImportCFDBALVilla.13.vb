@@ -222,7 +222,7 @@ Namespace BusinessLayer.Interfaces
                 Next
 
                 Dim Timbre As CFDLib.Entities.TimbreFiscalDigitalEntity = Handler.GetTimbreFiscalDigital(Xml)
-                If Timbre IsNot Nothing Then
+                If Timbre IsNot Nothing AndAlso Not String.IsNullOrEmpty(Timbre.UUID) Then
                     .UUID = Timbre.UUID
                     .FechaTimbrado = Timbre.FechaTimbrado
                     .CertificadoSAT = Timbre.noCertificadoSAT
