@@ -52,5 +52,14 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
             Ensure(Cs())
             Exec("update CLIENT_CONFIG set OptionTypeId = null", Cs())
         End Sub
+
+        ''' <summary>Makes the image file the program's background: its path is kept in the client's configuration (BackgroundImage).</summary>
+        Public Sub InstallBackgroundImage(imageFile As String)
+            Ensure(Cs())
+            If Not Columns("CLIENT_CONFIG", Cs()).Contains("BackgroundImage") Then Exec("alter table CLIENT_CONFIG add BackgroundImage nvarchar(400) null", Cs())
+            Dim path = If(IO.Path.IsPathRooted(imageFile), imageFile, IO.Path.Combine(Application.StartupPath, imageFile))
+            If CInt(Scalar("select count(*) from CLIENT_CONFIG", Cs())) = 0 Then Save(New CLS_EstuderConfigurationInfo)
+            Exec("update CLIENT_CONFIG set BackgroundImage = @p0", Cs(), path)
+        End Sub
     End Class
 End Namespace

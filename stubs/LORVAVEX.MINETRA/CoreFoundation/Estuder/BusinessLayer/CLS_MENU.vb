@@ -67,5 +67,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
             Dim found = Scalar("select ID from MENU where ID = @p0", Cs(), optionId)
             Return If(found Is Nothing OrElse IsDBNull(found), 0, CInt(found))
         End Function
+
+        ''' <summary>The folder or option described by the menu row (parent, text, description, program code) and what it runs (kind,
+        ''' program, parameters); created when missing. Returns its id.</summary>
+        Public Function CreateMenuItem(menuConfig As CLS_MenuInfo, optionConfig As CLS_MenuOptionInfo) As Integer
+            If optionConfig Is Nothing Then Return CreateMenuItem(menuConfig.ParentId, menuConfig.OptionName, menuConfig.Descripcion, menuConfig.ProgramCode)
+            Return CreateMenuOption(menuConfig.ParentId, menuConfig.OptionName, menuConfig.Descripcion, If(optionConfig.ItemType, ""), If(optionConfig.FileFullPath, ""),
+                                    If(optionConfig.Parameters, ""), Nothing, "", menuConfig.ProgramCode, "")
+        End Function
     End Class
 End Namespace

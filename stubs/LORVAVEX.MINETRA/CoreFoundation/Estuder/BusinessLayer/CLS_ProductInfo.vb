@@ -18,7 +18,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
             Ensure(Cs())
             Dim t = Table("select ESTUDER_VERSION from PRODUCT_INFO", Cs())
             If t.Rows.Count = 0 Then Return Nothing
-            Return New EntityObjects.CLS_ProductInfo With {.EstuderVersion = Convert.ToString(t.Rows(0)(0))}
+            Return New EntityObjects.CLS_ProductInfo With {.Id = 1, .EstuderVersion = Convert.ToString(t.Rows(0)(0))}
         End Function
 
         ''' <summary>Stores the given version, or keeps the stored one (a row is written either way).</summary>

@@ -40,5 +40,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             EnsureTable()
             Exec("delete from dbFileFieldAttachment where " & Key, ConnectionString, bookId, section, recordId, fieldName)
         End Sub
+
+        ''' <summary>Stores the file in its field (replacing what the field held).</summary>
+        Public Sub Save(info As EntityObjects.CLS_FileFieldAttachInfo)
+            EnsureTable()
+            DeleteFile(info.BookId, info.SectionType, info.RowId, info.FieldName)
+            Exec("insert into dbFileFieldAttachment (BookId, Section, RecordId, FieldName, FileName, UserName, AttachDate, FileData) values (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)",
+                 ConnectionString, info.BookId, info.SectionType, info.RowId, info.FieldName, info.FileName, info.UserInitials, info.UploadDate, If(info.FileData, CObj(DBNull.Value)))
+        End Sub
     End Class
 End Namespace

@@ -38,7 +38,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Return id
         End Function
 
-        Private Function GetReport(reportId As Integer) As CLS_ReportInfo
+        Public Function GetReport(reportId As Integer) As CLS_ReportInfo
             EnsureTables()
             Return Load(Of CLS_ReportInfo)(Reports, "Id = @p0", ConnectionString, reportId).FirstOrDefault()
         End Function
@@ -68,6 +68,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 Next
             End If
             Return doc
+        End Function
+
+        ''' <summary>The rows the report's stored procedure (its SQLStatement) returns for these parameters (name -> value); Nothing
+        ''' when there is no report.</summary>
+        Public Function GetReportTableFromStoredProcedure(report As CLS_ReportInfo, parameters As Hashtable) As DataTable
+            If report Is Nothing OrElse String.IsNullOrWhiteSpace(report.SQLStatement) Then Return Nothing
+            Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.GetTableFromStoredProcedure(report.SQLStatement.Trim(), If(parameters, New Hashtable), BookDb.Cs(ConnectionString))
         End Function
     End Class
 End Namespace

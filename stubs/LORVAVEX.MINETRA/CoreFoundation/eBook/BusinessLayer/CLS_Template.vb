@@ -20,7 +20,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         ''' <summary>Loads the template of the book of this name.</summary>
         Public Sub New(bookName As String)
             Dim book = New CLS_Book().GetBook(bookName)
-            If book IsNot Nothing Then Load(book.TemplateId, "")
+            If book IsNot Nothing Then Load(book.TemplateId, "") : Return
+            ' No book of that name: the name is a view's (a template stored under its description).
+            EnsureCatalog("")
+            Dim id = Scalar("select max(CVE_DOC) from dbCONF_DOC where DESC_DOC = @p0", "", bookName)
+            If id IsNot Nothing AndAlso Not IsDBNull(id) Then Load(CInt(id), "")
         End Sub
 
         Friend Sub Load(templateId As Integer, connectionString As String)

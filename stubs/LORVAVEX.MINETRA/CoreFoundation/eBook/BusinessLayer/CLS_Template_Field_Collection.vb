@@ -32,5 +32,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Overloads Function Contains(fieldName As String) As Boolean
             Return Exists(Function(f) String.Equals(f.FieldName, fieldName, StringComparison.OrdinalIgnoreCase))
         End Function
+
+        ''' <summary>The fields of the template stored under this id in the section ("E" header, "D" detail; all when empty).</summary>
+        Public Shared Function getTemplateFields(templateId As Integer, section As String) As List(Of CLS_Template_Fields)
+            Dim tpl As New CLS_Template(templateId)
+            Return tpl.Fields.Where(Function(f) String.IsNullOrEmpty(section) OrElse f.SectionType = section(0)).ToList()
+        End Function
     End Class
 End Namespace

@@ -41,6 +41,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Property Definitive As Boolean
         Public Property IsEmail As Boolean
         Public Property isTotalizable As Boolean
+        ''' <summary>The value may not repeat in another document of the book.</summary>
+        Public Property Unique As Boolean
+        ''' <summary>The text field holds a time of day (hh:mm).</summary>
+        Public Property HourType As Boolean
 
         ''' <summary>The SQL Server column type of this field.</summary>
         Public Function SqlType() As String

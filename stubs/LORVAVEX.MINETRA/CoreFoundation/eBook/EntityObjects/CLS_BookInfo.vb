@@ -10,6 +10,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
             ConValores = Active
             Activo = Active
             Open = Active
+            Borrador = Draft
+            _activo = Active
+            ENABLE = Active
         End Enum
 
         Public Property Id As Integer

@@ -32,5 +32,11 @@ Namespace LORVAVEX.PROCNASA.BusinessLayer
         Public Shared Function XMLScape(Value As String) As String
             Return Security.SecurityElement.Escape(If(Value, ""))
         End Function
+
+        ''' <summary>The attribute of the document's root element with this qualified name (e.g. xsi:schemaLocation), Nothing when absent.</summary>
+        Public Function GetDocumentAttribute(Document As XmlDocument, AttributeName As String) As XmlAttribute
+            If Document Is Nothing OrElse Document.DocumentElement Is Nothing Then Return Nothing
+            Return Document.DocumentElement.Attributes(AttributeName)
+        End Function
     End Class
 End Namespace

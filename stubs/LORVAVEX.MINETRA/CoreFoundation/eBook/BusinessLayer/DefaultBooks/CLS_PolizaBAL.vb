@@ -25,5 +25,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
                 Return ex.Message
             End Try
         End Function
+
+        ''' <summary>The entry capture configuration of this key (e.g. PolizaCxC) for this book, kept in dbPolicyConfig; Nothing when
+        ''' none is configured.</summary>
+        Public Function GetCapturaPolizaCxC_CxP(clave As String) As EntityObjects.InternalBooks.CLS_PolicyConfigInfo
+            Ensure("dbPolicyConfig", GetType(EntityObjects.InternalBooks.CLS_PolicyConfigInfo), "Id int not null primary key", ConnectionString)
+            Return Load(Of EntityObjects.InternalBooks.CLS_PolicyConfigInfo)("dbPolicyConfig", "Clave = @p0 and (BookName = @p1 or BookName = '')", ConnectionString, clave, BookName).FirstOrDefault()
+        End Function
     End Class
 End Namespace

@@ -31,5 +31,20 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Function GetBindingTable(fieldName As String) As Integer
             Return New CLS_Book(ConnectionString).GetId(BookName)
         End Function
+        ''' <summary>Binds the product fields that take a framework catalogue to its help: Moneda to the currencies, Categoria to the
+        ''' product categories (fields the template lacks are skipped).</summary>
+        Public Sub VerifyHelpinFields()
+            CatalogBook.SetFieldHelp(BookName, "Moneda", "", CatalogBook.Help(CLS_Currency.BookName, "Moneda", ConnectionString))
+            CatalogBook.SetFieldHelp(BookName, "Categoria", "", CatalogBook.Help(CLS_ProductCategoryBAL.BookName, "Categoría", ConnectionString))
+        End Sub
+
+        ''' <summary>Creates the index over the product table's NUM_DOC and Clave when it is missing.</summary>
+        Public Sub CreateIndexProductosNUM_DOCAndClave(connectionString As String)
+            Dim tbl = New CLS_Book(connectionString).GetBook(BookName)?.HeaderTableName
+            If String.IsNullOrEmpty(tbl) OrElse Not Columns(tbl, connectionString).Contains("Clave") Then Return
+            Dim name = "IX_" & tbl & "_NUM_DOC_Clave"
+            If CInt(Scalar("select count(*) from sys.indexes where name = @p0", connectionString, name)) > 0 Then Return
+            Exec(String.Format("create index {0} on {1} (NUM_DOC, Clave)", name, tbl), connectionString)
+        End Sub
     End Class
 End Namespace

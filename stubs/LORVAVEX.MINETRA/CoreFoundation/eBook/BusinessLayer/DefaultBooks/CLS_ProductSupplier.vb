@@ -15,5 +15,15 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Function GetBookStructure(assemblyName As String) As CLS_BookStructure
             Return EntityBook.BookStructure(BookName, "Productos de Proveedores", assemblyName, GetType(CLS_ProductInfo), EntityBook.FieldsOf(GetType(CLS_ProductInfo)))
         End Function
+
+        ''' <summary>Widens the description column of the supplier products' table to nvarchar(max) when it is still limited.</summary>
+        Public Sub AltergProductSupplier()
+            Dim tbl = New CLS_Book(ConnectionString).GetBook(BookName)?.HeaderTableName
+            If String.IsNullOrEmpty(tbl) Then Return
+            For Each column In {"Descripcion", "Description"}
+                If CInt(Scalar("select count(*) from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = @p0 and COLUMN_NAME = @p1 and CHARACTER_MAXIMUM_LENGTH <> -1", ConnectionString, tbl, column)) = 0 Then Continue For
+                Exec(String.Format("alter table [{0}] alter column [{1}] nvarchar(max) null", tbl, column), ConnectionString)
+            Next
+        End Sub
     End Class
 End Namespace

@@ -2,6 +2,7 @@
 ' the default book eSupplier.
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class CLS_SupplierBAL
         Public Const BookName As String = "eSupplier"
@@ -32,6 +33,15 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         ''' <summary>The book (one field per entity property) for the assembly to create.</summary>
         Public Function GetBookStructure(assemblyName As String) As CLS_BookStructure
             Return EntityBook.BookStructure(BookName, "Proveedores", assemblyName, GetType(CLS_SupplierInfo), EntityBook.FieldsOf(GetType(CLS_SupplierInfo)))
+        End Function
+        ''' <summary>The structure of the default book eEndUserSupplier: the suppliers' portal users.</summary>
+        Public Function GetBookStructureSupplierUsers(assemblyName As String) As CLS_BookStructure
+            Return New EndUserSupplier With {.ConnectionString = ConnectionString}.GetBookStructure(assemblyName)
+        End Function
+
+        ''' <summary>The suppliers' default integrator (eIntegradorProveedores), made when missing.</summary>
+        Public Function GetOrCreateDefaultIntegrador() As CLS_IntegradorConfigInfo
+            Return DefaultIntegrador.GetOrCreate("eIntegradorProveedores", "Proveedores", BookName, ConnectionString)
         End Function
     End Class
 End Namespace

@@ -2,6 +2,7 @@
 ' the default book eClient.
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class Client
         Public Const BookName As String = "eClient"
@@ -37,5 +38,19 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Function GetClientsBookStructure(assemblyName As String) As CLS_BookStructure
             Return EntityBook.BookStructure(BookName, "Clientes", assemblyName, GetType(CLS_ClientInfo), EntityBook.FieldsOf(GetType(CLS_ClientInfo)))
         End Function
+        ''' <summary>The help listing the clients by RFC (with their business name); made when missing.</summary>
+        Public Shared Function GetOrCreateHelp() As Integer
+            Return GetOrCreateRFCHelp()
+        End Function
+
+        ''' <summary>The clients' default integrator (eIntegradorClientes), made when missing.</summary>
+        Public Function GetOrCreateDefaultIntegrador() As CLS_IntegradorConfigInfo
+            Return DefaultIntegrador.GetOrCreate("eIntegradorClientes", "Clientes", BookName, ConnectionString)
+        End Function
+
+        ''' <summary>Binds the client's accounting account field (CveCtaContable) to the accounts help AYUDA-eCuentas(Nivel8), when both exist.</summary>
+        Public Shared Sub cxcCampo_CveCtaContable()
+            CatalogBook.SetFieldHelp(BookName, "CveCtaContable", "AYUDA-eCuentas(Nivel8)")
+        End Sub
     End Class
 End Namespace

@@ -15,5 +15,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
             If Not TableExists("dbAPPEXT", ConnectionString) Then Return False
             Return CInt(Scalar("select count(*) from dbAPPEXT where ENSAMBLADO = @p0", ConnectionString, programCode)) > 0
         End Function
+
+        ''' <summary>Registers the book as one of the add-on's books (once per book).</summary>
+        Public Shared Sub RegisterBookStruct(assemblyName As String, bookId As Integer, bookStructure As CLS_BookStructure)
+            Dim cs = BookDb.Cs("")
+            If Not TableExists("dbAPPEXT", cs) Then Exec("create table dbAPPEXT (ENSAMBLADO nvarchar(200) not null, CVE_BLOQ int not null)", cs)
+            If CInt(Scalar("select count(*) from dbAPPEXT where ENSAMBLADO = @p0 and CVE_BLOQ = @p1", cs, assemblyName, bookId)) > 0 Then Return
+            Exec("insert into dbAPPEXT (ENSAMBLADO, CVE_BLOQ) values (@p0, @p1)", cs, assemblyName, bookId)
+        End Sub
     End Class
 End Namespace

@@ -1,0 +1,10 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_Template: the data access of the
+' templates (dbCONF_DOC, dbDOC_CVE02), the same rows as the business class CLS_Template. It is kept in a module so that files which
+' import both layers still reach the business class by its bare name.
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
+    Public Module TemplateDataLayer
+        Public Class CLS_Template
+            Inherits eBOOK.BusinessLayer.CLS_Template
+        End Class
+    End Module
+End Namespace

@@ -1,0 +1,19 @@
+' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Sinf.CLS_GeneralConfigInfo: the
+' accounting module's (SINF) general configuration, the document of the book eConfigGral: the accounts the invoice entries use.
+Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Sinf
+    Public Class CLS_GeneralConfigInfo
+        Public Property Id As Integer
+        Public Property CveCtaIva16 As String = ""
+        Public Property CveCtaIva11 As String = ""
+        Public Property CveCtaDescuento As String = ""
+        Public Property CveCtaRetencionlocal As String = ""
+        Public Property CveCtaISH As String = ""
+        Public Property CveCtaISR As String = ""
+        Public Property CveCtaIvaRetenido As String = ""
+        Public Property CveCtaPropinaFront As String = ""
+        Public Property CveCtaAjuste As String = ""
+        Public Property CveCtaImpDerecho As String = ""
+        ''' <summary>"S": dollar invoices are posted in pesos with a complementary entry.</summary>
+        Public Property FacturasAPolizasDolaresAsientoComplementaria As String = ""
+    End Class
+End Namespace
