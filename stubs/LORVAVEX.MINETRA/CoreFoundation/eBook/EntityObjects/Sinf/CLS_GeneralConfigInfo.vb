@@ -15,5 +15,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Sinf
         Public Property CveCtaImpDerecho As String = ""
         ''' <summary>"S": dollar invoices are posted in pesos with a complementary entry.</summary>
         Public Property FacturasAPolizasDolaresAsientoComplementaria As String = ""
+        ''' <summary>"S": the invoice entries also post the memo accounts (CtaClienteOrden, CtaDevengarOrden).</summary>
+        Public Property CxCContabilizaCtasOrden As String = ""
+        Public Property CtaClienteOrden As String = ""
+        Public Property CtaDevengarOrden As String = ""
     End Class
 End Namespace
