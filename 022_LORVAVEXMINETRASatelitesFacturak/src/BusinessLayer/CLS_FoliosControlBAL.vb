@@ -60,5 +60,17 @@ Namespace BusinessLayer
                 Return False
             End Try
         End Function
+
+        ''' <summary>
+        ''' The book of the stamping folios (CLS_FoliosControlDAO.BookName): the folios bought and
+        ''' consumed with their check key in the header, one detail row per purchase.
+        ''' </summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
+            Return Complementos.GetComplementoBookStructure(AssemblyName, CLS_FoliosControlDAO.BookName, "Control de Folios", "1.0.0.0", New String(,) {
+                {CLS_FoliosControlInfo.FieldNames.FolioConsumidos, "NUMERO", "10", "E", ""},
+                {CLS_FoliosControlInfo.FieldNames.FoliosComprados, "NUMERO", "10", "E", ""},
+                {CLS_FoliosControlInfo.FieldNames.SerialKeyENC, "TEXTO", "500", "E", "1"},
+                {"FechaCompra", "FECHA", "10", "D", ""}, {"Cantidad", "NUMERO", "10", "D", ""}, {"SerialKeyDET", "TEXTO", "500", "D", "1"}})
+        End Function
     End Class
 End Namespace
