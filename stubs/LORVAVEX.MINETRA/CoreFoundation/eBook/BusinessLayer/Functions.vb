@@ -18,7 +18,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 Dim cents = CInt(Math.Round((value - whole) * 100))
                 If cents = 100 Then whole += 1 : cents = 0
                 Dim text = If(whole = 0, "CERO", Words(whole))
-                Return String.Format("{0} {1} {2:00}/100 M.N.", text, If(whole = 1, "PESO", If(whole Mod 1000000 = 0, "DE PESOS", "PESOS")), cents)
+                Return String.Format("{0} {1} {2:00}/100 M.N.", text, If(whole = 1, "PESO", If(whole >= 1000000 AndAlso whole Mod 1000000 = 0, "DE PESOS", "PESOS")), cents)
             End Function
 
             Private Shared Function Words(n As Long) As String
