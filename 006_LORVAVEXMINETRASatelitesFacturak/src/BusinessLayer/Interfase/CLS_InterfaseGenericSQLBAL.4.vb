@@ -11,6 +11,7 @@ Namespace BusinessLayer.Interfase
         ''' </summary>
         Public Const ProgramName As String = "WelvoNia"
         Public Const SectionName As String = "ProcessFacturas"
+        Public Const DefaultBookPoliza As String = "ePoliza"
 
         Protected GenericSQLConn As CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo
         Protected GenericSQLConnectionString As String

@@ -71,7 +71,7 @@ Partial Public Class CLS_ContabilizaBAL
             Dim drEnc As DataRow
 
             Dim ComprobanteInfo As CLS_ComprobanteInfo
-            Dim TimbreFiscalDigitalInfo As CLS_TimbreFiscalDigitalInfo
+            Dim TimbreFiscalDigitalInfo As CFDLib.Entities.TimbreFiscalDigitalEntity
 
             drEnc = FacturaBookDocument.dtEnc.Rows(0)
 
