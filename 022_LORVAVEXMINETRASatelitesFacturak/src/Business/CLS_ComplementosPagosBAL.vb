@@ -613,12 +613,12 @@ Public Class CLS_ComplementosPagosBAL
                     .CfdiRelacionados.TipoRelacion = OperacionInfo.TipoRelacionCFDIRelacionado.Trim()
 
                     If OperacionInfo.UUIDCFDIRelacionado IsNot Nothing Then
-                        Dim _CfdiList As New List(Of Entities.Cfd33.CfdiRelacionado)
+                        Dim _CfdiList As New List(Of CFDLib.Entities.Cfd33.CfdiRelacionado)
                         Dim _ListRel As New List(Of String)
                         _ListRel = OperacionInfo.UUIDCFDIRelacionado.Split(","c).ToList
 
                         For Each _UUIDRel In _ListRel
-                            _CfdiList.Add(New Entities.Cfd33.CfdiRelacionado() With {.UUID = _UUIDRel.Trim()})
+                            _CfdiList.Add(New CFDLib.Entities.Cfd33.CfdiRelacionado() With {.UUID = _UUIDRel.Trim()})
                         Next
                         .CfdiRelacionados.CfdiRelacionado = _CfdiList
                     End If

@@ -4,6 +4,10 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
+Imports CLS_DoctoRelacionado = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado
+Imports CLS_Impuestos = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Impuestos
+Imports CLS_Retencion = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Retencion
+Imports CLS_Traslado = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Traslado
 Imports System.io
 Imports System.Xml
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Business

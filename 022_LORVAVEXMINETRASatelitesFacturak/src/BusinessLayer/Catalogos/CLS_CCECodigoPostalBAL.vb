@@ -19,7 +19,7 @@ Namespace BusinessLayer
 
         ''' <summary>Sets the catalogue's help on the foreign trade template.</summary>
         Public Sub GetorCreateHelp()
-            SetHelp(GetOrCreateHelp(m_BookName, "CodigoPostal", "Estado"), CLS_ComercioExteriorDAO.BookName, "E"c, "CodigoPostal", "CodigoPostalEmisor", "CodigoPostalReceptor")
+            SetHelp(CLS_CatalogoSATBAL.GetOrCreateHelp(m_BookName, "CodigoPostal", "Estado"), CLS_ComercioExteriorDAO.BookName, "E"c, "CodigoPostal", "CodigoPostalEmisor", "CodigoPostalReceptor")
         End Sub
     End Class
 End Namespace

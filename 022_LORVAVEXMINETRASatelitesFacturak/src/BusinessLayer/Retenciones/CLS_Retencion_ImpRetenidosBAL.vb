@@ -18,5 +18,16 @@ Namespace BusinessLayer
             ok = SetFieldHelp(BookName, "TipoPagoRet", (New CLS_TIpoPago_BAL).GetOrCreateHelp()) AndAlso ok
             Return ok
         End Function
+
+        ''' <summary>
+        ''' CFDI 4.0 (2022): the payment type is TipoPagoRetSAT, keyed on the SAT catalogue CFDITipoPagoRetenido,
+        ''' so that catalogue's help goes on it; Impuesto keeps its help. False when a field or its help is missing.
+        ''' </summary>
+        Public Function VerifyHelpInFieldsv_2022() As Boolean
+            Dim ok As Boolean = True
+            ok = SetFieldHelp(BookName, "Impuesto", (New CLS_TipoImpuesto_BAL).GetOrCreateHelp()) AndAlso ok
+            ok = SetFieldHelp(BookName, "TipoPagoRetSAT", MOD_RetencionBooks.GetOrCreateHelp("CFDITipoPagoRetenido", "AYUDA-CFDITipoPagoRetenido", "Descripcion")) AndAlso ok
+            Return ok
+        End Function
     End Class
 End Namespace
