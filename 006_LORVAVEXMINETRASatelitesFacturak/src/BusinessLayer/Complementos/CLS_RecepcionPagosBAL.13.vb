@@ -286,6 +286,14 @@ Namespace BusinessLayer.Complementos
             Return _RecepcionPagosDAO.GetComplementoByNumDocmMulti(Num_Doc, BookID)
         End Function
 
+        ''' <summary>
+        ''' The payments already recorded on an operation (OperacionId), each with its related
+        ''' documents and taxes; an empty list when there are none.
+        ''' </summary>
+        Public Function GetPreviousPagos(ByVal OperationId As Integer) As List(Of EntityObjects.Complementos.CLS_Pago)
+            Return _RecepcionPagosDAO.GetComplementoByOperationId2(OperationId)
+        End Function
+
 
         ''' <summary>
         ''' Creates or updates the report definition "Fact_Pagos-Subconjunto" and returns its id.

@@ -80,8 +80,8 @@ Namespace BusinessLayer.Complementos
                 End If
 
                 '-----------------DATOS DEL EMISOR----------------------------------
-                Dim nuevo_companiaBAL As New CLS_CompaniaBAL With {.ConnectionString = Me.ConnectionString}
-                Dim pCompaniaInfo As CLS_CompaniaInfo = nuevo_companiaBAL.GetCompaniaInfo
+                Dim nuevo_companiaBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = Me.ConnectionString}
+                Dim pCompaniaInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = nuevo_companiaBAL.GetCompaniaInfo
                 If pCompaniaInfo Is Nothing Then
                     Throw New Exception("No existen datos de la compañia. Favor de revisar su configuración.")
                 End If

@@ -28,7 +28,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             Dim ComprobanteBAL As New CLS_ComprobanteBAL With {
                 .ConnectionString = ConnectionString
             }
-            Dim EmisorObj As CLS_CompaniaInfo = Nothing
+            Dim EmisorObj As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = Nothing
             Dim StartupPath As String = String.Empty
             Dim SellarCfd As Boolean = True
             Dim ActualizarFoliosSql As Boolean = True
@@ -52,7 +52,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             End If
 
             'Obtiene la información de la compañía
-            EmisorObj = (New CLS_CompaniaBAL With {
+            EmisorObj = (New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {
                 .ConnectionString = ConnectionString
             }).GetCompaniaInfo()
 

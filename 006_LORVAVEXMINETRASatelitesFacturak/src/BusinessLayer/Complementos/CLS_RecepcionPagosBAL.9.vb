@@ -65,9 +65,9 @@ Namespace BusinessLayer.Complementos
                         ' These calls use Math.Round's default midpoint rounding to even, not the
                         ' AwayFromZero used for taxes. Balances keep 2 places and the paid amount
                         ' keeps 6.
-                        _doctoRelacionado.ImpSaldoAnt = Math.Round(d.ImpSaldoAnt, 2)
-                        _doctoRelacionado.ImpPagado = Math.Round(d.ImpPagado, 6)
-                        _doctoRelacionado.ImpSaldoInsoluto = Math.Round(d.ImpSaldoInsoluto, 2)
+                        _doctoRelacionado.ImpSaldoAnt = Math.Round(CDec(d.ImpSaldoAnt), 2)
+                        _doctoRelacionado.ImpPagado = Math.Round(CDec(d.ImpPagado), 6)
+                        _doctoRelacionado.ImpSaldoInsoluto = Math.Round(CDec(d.ImpSaldoInsoluto), 2)
                         'validar que tenga el objeto imp maximo 02 o 03
                         Dim _operationBAL As New CLS_OperacionBAL
                         Dim _comprobanteBAL As New CLS_ComprobanteBAL
@@ -118,8 +118,8 @@ Namespace BusinessLayer.Complementos
                             ' These totals are rounded to the configured decimals, half away from
                             ' zero, and added as the document reports them, without dividing by
                             ' TipoCambioDR.
-                            impuestos.TotalImpuestosRetenidos += Math.Round(d.ImpuestosDR.TotalImpuestosRetenidos, gGeneralConfig.NoDecimalesCFD, MidpointRounding.AwayFromZero)
-                            impuestos.TotalImpuestosTrasladados += Math.Round(d.ImpuestosDR.TotalImpuestosTraslados, gGeneralConfig.NoDecimalesCFD, MidpointRounding.AwayFromZero)
+                            impuestos.TotalImpuestosRetenidos += Math.Round(d.ImpuestosDR.TotalImpuestosRetenidos, CInt(gGeneralConfig.NoDecimalesCFD), MidpointRounding.AwayFromZero)
+                            impuestos.TotalImpuestosTrasladados += Math.Round(d.ImpuestosDR.TotalImpuestosTraslados, CInt(gGeneralConfig.NoDecimalesCFD), MidpointRounding.AwayFromZero)
 
 
                             'consolidar impuestos
