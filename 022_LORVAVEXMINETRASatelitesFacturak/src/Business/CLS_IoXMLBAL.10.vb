@@ -13,6 +13,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Data
 Imports CLS_gComprobanteInfo = LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_gComprobanteInfo
+Imports CLS_DoctoRelacionado = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos.CLS_RecepcionPagosBAL
 Imports LORVAVEX.PROCNASA.CORE

@@ -38,7 +38,7 @@ Partial Public Class CLS_RecepcionPagosBAL
         Dim ReporteDestino As Pshared.DiskFileDestinationOptions
         Dim cComprobante As New CLS_ComprobanteBAL
         Dim cRules As New CLS_EmailRulerBAL
-        Dim oMailTemplate As CLS_MailTemplateInfo
+        Dim oMailTemplate As EntityObjects.CLS_MailTemplateInfo
         Dim FullPDFFileName As String = ""
         Dim FullXMLFileName As String = ""
         Dim filePDF As String = ""

@@ -1082,7 +1082,7 @@ Namespace BusinessLayer.Interfaces
                         ' ClaveUnidad is set above only for CFDI 4.0, so in other versions the
                         ' unit name is looked up with whatever ClaveUnidad the detail already
                         ' holds.
-                        Dim nBALClaveUnidad As New Business.CLS_CFDIClaveUnidadBAL()
+                        Dim nBALClaveUnidad As New BusinessLayer.CLS_CFDIClaveUnidadBAL()
                         Dim Unidades As String = nBALClaveUnidad.GetNombre(Detalle.ClaveUnidad)
                         Detalle.Unidades = IIf(Not String.IsNullOrEmpty(Unidades), Unidades, "NO APLICA")
 
