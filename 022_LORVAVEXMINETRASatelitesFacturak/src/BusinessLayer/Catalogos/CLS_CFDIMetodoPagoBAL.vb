@@ -21,5 +21,10 @@ Namespace BusinessLayer
         Public Sub GetOrCreateMetodoPagoAyuda()
             SetHelpInSeries(New CLS_CFDIMetodoPagoDAL().GetMetodoPagoHelp(), "E"c, "MetododePago")
         End Sub
+
+        ''' <summary>Whether the payment-method key is in the catalogue book.</summary>
+        Public Function ExisteEnCatalogo(Clave As String) As Boolean
+            Return New CLS_CFDIMetodoPagoDAL().GetCatalogo().Select(String.Format("Clave = '{0}'", If(Clave, "").Replace("'", "''"))).Length > 0
+        End Function
     End Class
 End Namespace

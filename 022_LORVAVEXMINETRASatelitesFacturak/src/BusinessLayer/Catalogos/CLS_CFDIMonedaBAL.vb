@@ -25,5 +25,12 @@ Namespace BusinessLayer
         Public Function GetMonedas() As List(Of EntityObjects.CLS_CFDIMonedaInfo)
             Return New CLS_CFDIMonedaDAL().GetMonedas()
         End Function
+
+        ''' <summary>The decimals the SAT currency catalogue gives a currency key; 2 when the catalogue lacks the key.</summary>
+        Public Function Decimales(Moneda As String) As Integer
+            Dim found As EntityObjects.CLS_CFDIMonedaInfo = GetMonedas().Find(Function(m) String.Equals(If(m.Clave, "").Trim(), If(Moneda, "").Trim(), StringComparison.OrdinalIgnoreCase))
+            If found Is Nothing OrElse Not IsNumeric(found.Decimales) Then Return 2
+            Return CInt(found.Decimales)
+        End Function
     End Class
 End Namespace
