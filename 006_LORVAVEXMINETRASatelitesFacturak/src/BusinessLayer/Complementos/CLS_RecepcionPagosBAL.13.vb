@@ -4,6 +4,10 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.InternalBooks
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
+Imports CLS_DoctoRelacionado = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado
+Imports CLS_Impuestos = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Impuestos
+Imports CLS_Retencion = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Retencion
+Imports CLS_Traslado = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Traslado
 Imports System.io
 Imports System.Xml
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Business
@@ -280,6 +284,14 @@ Namespace BusinessLayer.Complementos
         ''' </summary>
         Public Function GetComplementoByNumDocMulti(ByVal Num_Doc As Integer, ByVal BookID As Integer) As List(Of EntityObjects.Complementos.CLS_Pago)
             Return _RecepcionPagosDAO.GetComplementoByNumDocmMulti(Num_Doc, BookID)
+        End Function
+
+        ''' <summary>
+        ''' The payments already recorded on an operation (OperacionId), each with its related
+        ''' documents and taxes; an empty list when there are none.
+        ''' </summary>
+        Public Function GetPreviousPagos(ByVal OperationId As Integer) As List(Of EntityObjects.Complementos.CLS_Pago)
+            Return _RecepcionPagosDAO.GetComplementoByOperationId2(OperationId)
         End Function
 
 
