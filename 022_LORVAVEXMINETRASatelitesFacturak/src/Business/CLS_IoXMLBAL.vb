@@ -215,7 +215,7 @@ Partial Public Class CLS_IoXMLBAL
                                 If ActualDataSet.Tables.Contains("TimbreFiscalDigital") Then
                                     vRow("FechaTimbrado") = ActualDataSet.Tables.Item("TimbreFiscalDigital").Rows(0)("FechaTimbrado")
 
-                                    vRow("UUID") = ActualDataSet.Tables.Item("TimbreFiscalDigital")(0)("UUID")
+                                    vRow("UUID") = ActualDataSet.Tables.Item("TimbreFiscalDigital").Rows(0)("UUID")
                                 Else
                                     Throw New Exception("El XML no tiene Timbre Fiscal Digital")
                                 End If
@@ -308,7 +308,7 @@ Partial Public Class CLS_IoXMLBAL
                                 If ActualDataSet.Tables.Contains("TimbreFiscalDigital") Then
                                     vRow("FechaTimbrado") = ActualDataSet.Tables.Item("TimbreFiscalDigital").Rows(0)("FechaTimbrado")
 
-                                    vRow("UUID") = ActualDataSet.Tables.Item("TimbreFiscalDigital")(0)("UUID")
+                                    vRow("UUID") = ActualDataSet.Tables.Item("TimbreFiscalDigital").Rows(0)("UUID")
                                 Else
                                     Throw New Exception("El XML no tiene Timbre Fiscal Digital")
                                 End If
@@ -357,7 +357,7 @@ Partial Public Class CLS_IoXMLBAL
                                 If ActualDataSet.Tables.Contains("TimbreFiscalDigital") Then
                                     vRow("FechaTimbrado") = ActualDataSet.Tables.Item("TimbreFiscalDigital").Rows(0)("FechaTimbrado")
 
-                                    vRow("UUID") = ActualDataSet.Tables.Item("TimbreFiscalDigital")(0)("UUID")
+                                    vRow("UUID") = ActualDataSet.Tables.Item("TimbreFiscalDigital").Rows(0)("UUID")
                                 Else
                                     Throw New Exception("El XML no tiene Timbre Fiscal Digital")
                                 End If
