@@ -59,7 +59,6 @@ Namespace Business
 
                         BitacoraRec = New CLS_BitacoraInfo
 
-                        SqlCommandTransaction = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
                         'Obtenemos los datos del Complementos de Pagos
                         If String.IsNullOrEmpty(UUID) = False Then
                             ' The complement counts as new when either lookup misses: no

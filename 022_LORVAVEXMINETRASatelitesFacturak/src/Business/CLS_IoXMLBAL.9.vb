@@ -290,7 +290,7 @@ Partial Public Class CLS_IoXMLBAL
                             ' CreategComprobanteObject, FillAdditionalBooks and LoadFromFile read
                             ' it, and each UUID overwrites the previous one's copy.
                             zDoc.Save(Path.Combine(System.Environment.CurrentDirectory, "FacturaPDF.xml"))
-                            Dim zDt As Data.DataTable = New Data.DataTable()
+                            Dim zDt As DataTable = New DataTable()
                             zDt.Columns.Add("FullFileName")
                             Dim zDr As DataRow = zDt.NewRow()
                             zDr("FullFileName") = Path.Combine(System.Environment.CurrentDirectory, "FacturaPDF.xml")
@@ -460,7 +460,7 @@ Partial Public Class CLS_IoXMLBAL
                         Dim zDoc As New XmlDocument
                         zDoc.LoadXml(objgMaestra.XML)
                         zDoc.Save(Path.Combine(System.Environment.CurrentDirectory, "FacturaPDF.xml"))
-                        Dim zDt As Data.DataTable = New Data.DataTable()
+                        Dim zDt As DataTable = New DataTable()
                         zDt.Columns.Add("FullFileName")
                         Dim zDr As DataRow = zDt.NewRow()
                         zDr("FullFileName") = Path.Combine(System.Environment.CurrentDirectory, "FacturaPDF.xml")

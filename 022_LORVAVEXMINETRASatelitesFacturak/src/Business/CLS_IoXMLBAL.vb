@@ -35,7 +35,7 @@ Partial Public Class CLS_IoXMLBAL
         End Set
     End Property
 
-    Public Property FacturakInfo As New CLS_CompaniaInfo
+    Public Property FacturakInfo As New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo
     Public Property CompanyList As New List(Of Entity.CLS_CompConInfo)
 
     ''' <summary>

@@ -658,8 +658,8 @@ Public Class CLS_Zalrevik
                         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                             ' Month and year come from the first matching row only. Other rows of
                             ' the same group are not checked.
-                            Dim strMes As String = dt(0)("Mes")
-                            Dim inAnio As Integer = dt(0)("Año")
+                            Dim strMes As String = dt.Rows(0)("Mes")
+                            Dim inAnio As Integer = dt.Rows(0)("Año")
                             row("MesGrupo") = obtenMes(strMes)
                             row("AnioGrupo") = inAnio
                         End If

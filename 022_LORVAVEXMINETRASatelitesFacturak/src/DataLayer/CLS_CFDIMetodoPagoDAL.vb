@@ -104,7 +104,7 @@ Public Class CLS_CFDIMetodoPagoDAL
         If Not String.IsNullOrEmpty(headerTableName) Then
             ' Rows whose id is not positive are skipped, and the result is ordered by the
             ' DB_CVE_KEY column.
-            Dim sSQL As String = String.Format("select {0}, {1}, {2} from {3} where {0} > 0 order by {1};", CLS_CFDIMetodoPagoInfo.DB_ID_KEY, CLS_CFDIMetodoPagoInfo.DB_CVE_KEY, CLS_CFDIMetodoPagoInfo.DB_DESC_KEY, headerTableName)
+            Dim sSQL As String = String.Format("select {0}, {1}, {2} from {3} where {0} > 0 order by {1};", CLS_CFDIMetdoPagoInfo.DB_ID_KEY, CLS_CFDIMetdoPagoInfo.DB_CVE_KEY, CLS_CFDIMetdoPagoInfo.DB_DESC_KEY, headerTableName)
             Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(sSQL, Me.ConnectionString)
         Else
             Throw New Exception(String.Format("No encontré la talba de encabezado del book [{0}]", Me.m_BookName))

@@ -9,5 +9,7 @@ Public Class CLS_CFDIMetdoPagoInfo
 		Public Const Clave As String = "Clave"
 		Public Const Descripcion As String = "Descripcion"
 	End Class
+	''' <summary>The same column names (and the book's key) under the names the catalogue DAL reads them by.</summary>
+	Public Const DB_ID_KEY As String = "NUM_DOC", DB_CVE_KEY As String = FieldName.Clave, DB_DESC_KEY As String = FieldName.Descripcion
 End Class
 End Namespace
