@@ -407,7 +407,7 @@ Namespace Business
                 ComprobanteInfo.IsInZalrevik = True
                 Select Case Origen
                     Case "Clientes"
-                        ComprobanteBAL.Save(ComprobanteInfo, Nothing)
+                        ComprobanteBAL.Save(ComprobanteInfo, CDate(Nothing))
 
                     Case "Proveedores"
                         ComprobanteBAL.Save(ComprobanteInfo, "eFact_ReceivedCFD")

@@ -145,7 +145,7 @@ Namespace Data
                     Dim renglon = 0
                     For Each d In Items(gComprobanteInfo, "Detalle")
                         renglon += 1
-                        Dim row = AddEntityRow("gComprobanteDET", d, comprobanteId, "ComprobanteId", comprobanteId)
+                        Dim row = AddEntityRow("gComprobanteDET", d, comprobanteId, Nothing, 0)
                         If row IsNot Nothing Then SetValue(row, "RENGLON", renglon)
                     Next
                     IdComprobante += 1
