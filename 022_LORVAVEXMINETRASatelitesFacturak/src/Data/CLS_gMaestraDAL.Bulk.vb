@@ -256,7 +256,7 @@ Namespace Data
                     ' Lines written apart from their header take the header's key.
                     If tables.ContainsKey("gComprobanteDET") AndAlso tables.ContainsKey("gComprobanteENC") Then
                         Dim cmd As New SqlClient.SqlCommand(String.Format("if col_length('{0}','CVE_ENC') is not null and col_length('{1}','CVE_ENC') is not null " &
-                            "exec('update D set CVE_ENC = H.CVE_ENC from [{0}] D inner join [{1}] H on H.NUM_DOC = D.NUM_DOC where D.CVE_ENC is null')",
+                            "exec('update D set CVE_ENC = H.CVE_ENC from {0} D inner join {1} H on H.NUM_DOC = D.NUM_DOC where D.CVE_ENC is null')",
                             tables("gComprobanteDET"), tables("gComprobanteENC")), conn, tx)
                         cmd.ExecuteNonQuery()
                     End If
@@ -274,7 +274,7 @@ Namespace Data
 
         ' The book's next free NUM_DOC: its folio, or past the highest number stored.
         Private Shared Function NextNumber(Book As String, Table As String, conn As SqlClient.SqlConnection, tx As SqlClient.SqlTransaction) As Integer
-            Dim cmd As New SqlClient.SqlCommand(String.Format("select (select isnull(max(FOL_ACT),0) from dbCONF_BLOQ where DES_BLOQ = @Book), (select isnull(max(NUM_DOC),0) + 1 from [{0}])", Table), conn, tx)
+            Dim cmd As New SqlClient.SqlCommand(String.Format("select (select isnull(max(FOL_ACT),0) from dbCONF_BLOQ where DES_BLOQ = @Book), (select isnull(max(NUM_DOC),0) + 1 from {0})", Table), conn, tx)
             cmd.Parameters.AddWithValue("@Book", Book)
             Using r = cmd.ExecuteReader()
                 r.Read()
