@@ -60,7 +60,6 @@ Namespace Business
 
                         BitacoraRec = New CLS_BitacoraInfo
 
-                        SqlCommandTransaction = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
                         'Obtenemos los datos del Complementos de Pagos
                         If String.IsNullOrEmpty(UUID) = False Then
                             ' The complement counts as new when either lookup misses: no
@@ -409,7 +408,7 @@ Namespace Business
                 ComprobanteInfo.IsInZalrevik = True
                 Select Case Origen
                     Case "Clientes"
-                        ComprobanteBAL.Save(ComprobanteInfo, Nothing)
+                        ComprobanteBAL.Save(ComprobanteInfo, CDate(Nothing))
 
                     Case "Proveedores"
                         ComprobanteBAL.Save(ComprobanteInfo, "eFact_ReceivedCFD")
