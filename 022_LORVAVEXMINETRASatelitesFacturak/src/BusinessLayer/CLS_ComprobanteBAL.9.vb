@@ -42,27 +42,27 @@ Partial Public Class CLS_ComprobanteBAL
                 ' Code and description are joined with a space, so a clave K becomes "K
                 ' <Descripcion>". The joined value overwrites the CFD row and is reused for the
                 ' 3.2 Emisor below. Without a CFD row it stays "".
-                RegimenFiscal = CStr(DS.Tables("CFD")(0)("RegimenFiscal") & " " & m_ComprobanteDAO.ReplaceByDescripcion("CFDIRegimenFiscal", "Clave", "Descripcion", DS.Tables("CFD")(0)("RegimenFiscal").ToString))
-                DS.Tables("CFD")(0)("RegimenFiscal") = RegimenFiscal
+                RegimenFiscal = CStr(DS.Tables("CFD").Rows(0)("RegimenFiscal") & " " & m_ComprobanteDAO.ReplaceByDescripcion("CFDIRegimenFiscal", "Clave", "Descripcion", DS.Tables("CFD").Rows(0)("RegimenFiscal").ToString))
+                DS.Tables("CFD").Rows(0)("RegimenFiscal") = RegimenFiscal
             End If
 
             'Se modifica el campo UsoCFDI para concatenar la clave y la descripcion
             If (Not DS.Tables("Book_Header") Is Nothing) AndAlso DS.Tables("Book_Header").Rows.Count > 0 Then
-                If DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" Then
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" Then
                     ' These lines append to the stored value. Running the method again on the same
                     ' DataSet sends the already joined text to the lookup and appends to it again.
-                    DS.Tables("Book_Header")(0)("FormaDePago") = DS.Tables("Book_Header")(0)("FormaDePago") & " " & m_ComprobanteDAO.ReplaceByDescripcion("CFDIFormaPago", "Clave", "Descripcion", DS.Tables("Book_Header")(0)("FormaDePago").ToString)
-                    DS.Tables("Book_Header")(0)("MetodoDePago") = DS.Tables("Book_Header")(0)("MetodoDePago") & " " & m_ComprobanteDAO.ReplaceByDescripcion("CFDIMetodoPago", "Clave", "Descripcion", DS.Tables("Book_Header")(0)("MetodoDePago").ToString)
+                    DS.Tables("Book_Header").Rows(0)("FormaDePago") = DS.Tables("Book_Header").Rows(0)("FormaDePago") & " " & m_ComprobanteDAO.ReplaceByDescripcion("CFDIFormaPago", "Clave", "Descripcion", DS.Tables("Book_Header").Rows(0)("FormaDePago").ToString)
+                    DS.Tables("Book_Header").Rows(0)("MetodoDePago") = DS.Tables("Book_Header").Rows(0)("MetodoDePago") & " " & m_ComprobanteDAO.ReplaceByDescripcion("CFDIMetodoPago", "Clave", "Descripcion", DS.Tables("Book_Header").Rows(0)("MetodoDePago").ToString)
 
                     ' claveUsoCFDI is set only here, so for 3.2 the Receptor gets "" as UsoCFDI.
-                    claveUsoCFDI = CStr(DS.Tables("Book_Header")(0)("UsoCFDI") & " " & m_ComprobanteDAO.ReplaceByDescripcion("CFDIUsoCfdi", "Clave", "Descripcion", DS.Tables("Book_Header")(0)("UsoCFDI").ToString))
-                    DS.Tables("Book_Header")(0)("UsoCFDI") = claveUsoCFDI
+                    claveUsoCFDI = CStr(DS.Tables("Book_Header").Rows(0)("UsoCFDI") & " " & m_ComprobanteDAO.ReplaceByDescripcion("CFDIUsoCfdi", "Clave", "Descripcion", DS.Tables("Book_Header").Rows(0)("UsoCFDI").ToString))
+                    DS.Tables("Book_Header").Rows(0)("UsoCFDI") = claveUsoCFDI
 
                     If Not DS.Tables("Book_Detail") Is Nothing AndAlso DS.Tables("Book_Detail").Rows.Count > 0 Then
                         For i As Integer = 0 To DS.Tables("Book_Detail").Rows.Count - 1
                             ' Every detail line gets its ClaveProdServ prefixed, including lines
                             ' marked ExcluirDelCFD.
-                            DS.Tables("Book_Detail")(i)("Descripcion") = DS.Tables("Book_Detail")(i)("ClaveProdServ") & " " & DS.Tables("Book_Detail")(i)("Descripcion")
+                            DS.Tables("Book_Detail").Rows(i)("Descripcion") = DS.Tables("Book_Detail").Rows(i)("ClaveProdServ") & " " & DS.Tables("Book_Detail").Rows(i)("Descripcion")
                         Next
                     End If
                 End If
@@ -70,7 +70,7 @@ Partial Public Class CLS_ComprobanteBAL
             End If
 
             If (Not DS.Tables("Comprobante") Is Nothing) AndAlso DS.Tables("Comprobante").Rows.Count > 0 Then
-                If DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" Then  ' Se agrego la Version CFDI 3.3
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" Then  ' Se agrego la Version CFDI 3.3
                     ' These columns are added empty. Only descuento is filled, from Book_Header.
                     If Not DS.Tables("Comprobante").Columns.Contains("formaDePago") Then
                         DS.Tables("Comprobante").Columns.Add("formaDePago", Type.[GetType]("System.String"))
@@ -89,12 +89,12 @@ Partial Public Class CLS_ComprobanteBAL
                     End If
                     ' This needs a Book_Header row. Without it the line throws and the rest of the
                     ' normalisation is skipped.
-                    DS.Tables("Comprobante")(0)("descuento") = DS.Tables("Book_Header")(0)("Descuento")
+                    DS.Tables("Comprobante").Rows(0)("descuento") = DS.Tables("Book_Header").Rows(0)("Descuento")
                 End If
             End If
 
             If (Not DS.Tables("Emisor") Is Nothing) AndAlso DS.Tables("Emisor").Rows.Count > 0 Then
-                If DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" Then ' Se agrego la Version CFDI 3.3
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" Then ' Se agrego la Version CFDI 3.3
                     ' Emisor_Id is added empty, and nothing in this method fills it.
                     If Not DS.Tables("Emisor").Columns.Contains("Emisor_Id") Then
                         DS.Tables("Emisor").Columns.Add("Emisor_Id", Type.[GetType]("System.String"))
@@ -102,16 +102,16 @@ Partial Public Class CLS_ComprobanteBAL
                 End If
                 ' For 3.2 the regime is copied from the CFD table onto Emisor, already joined with
                 ' its description.
-                If DS.Tables("Comprobante")(0)("Version") = "3.2" Then
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then
                     If Not DS.Tables("Emisor").Columns.Contains("RegimenFiscal") Then
                         DS.Tables("Emisor").Columns.Add("RegimenFiscal", Type.[GetType]("System.String"))
                     End If
-                    DS.Tables("Emisor")(0)("RegimenFiscal") = RegimenFiscal
+                    DS.Tables("Emisor").Rows(0)("RegimenFiscal") = RegimenFiscal
                 End If
             End If
 
             If Not DS.Tables("Receptor") Is Nothing AndAlso DS.Tables("Receptor").Rows.Count > 0 Then
-                If DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" Then  ' Se agrego la Version CFDI 3.3
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" Then  ' Se agrego la Version CFDI 3.3
                     If Not DS.Tables("Receptor").Columns.Contains("Receptor_Id") Then
                         DS.Tables("Receptor").Columns.Add("Receptor_Id", Type.[GetType]("System.String"))
                     End If
@@ -120,13 +120,13 @@ Partial Public Class CLS_ComprobanteBAL
                     End If
                     ' For 3.3 and 4.0 the Receptor receives the same joined UsoCFDI text written
                     ' to Book_Header.
-                    DS.Tables("Receptor")(0)("UsoCFDI") = claveUsoCFDI
+                    DS.Tables("Receptor").Rows(0)("UsoCFDI") = claveUsoCFDI
                 End If
-                If DS.Tables("Comprobante")(0)("Version") = "3.2" Then
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then
                     If Not DS.Tables("Receptor").Columns.Contains("UsoCFDI") Then
                         DS.Tables("Receptor").Columns.Add("UsoCFDI", Type.[GetType]("System.String"))
                     End If
-                    DS.Tables("Receptor")(0)("UsoCFDI") = claveUsoCFDI
+                    DS.Tables("Receptor").Rows(0)("UsoCFDI") = claveUsoCFDI
                 End If
             End If
 
@@ -134,7 +134,7 @@ Partial Public Class CLS_ComprobanteBAL
             ' For 3.2 the 3.3 catalogue columns are added empty, so code reading them finds DBNull
             ' instead of a missing column.
             If (Not DS.Tables("Concepto") Is Nothing) AndAlso DS.Tables("Concepto").Rows.Count > 0 Then
-                If DS.Tables("Comprobante")(0)("Version") = "3.2" Then ' Campos faltantes Version CFDI 3.2
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then ' Campos faltantes Version CFDI 3.2
                     If Not DS.Tables("Concepto").Columns.Contains("ClaveProdServ") Then
                         DS.Tables("Concepto").Columns.Add("ClaveProdServ", Type.[GetType]("System.String"))
                     End If
@@ -145,7 +145,7 @@ Partial Public Class CLS_ComprobanteBAL
             End If
 
             If (Not DS.Tables("Impuestos") Is Nothing) AndAlso DS.Tables("Impuestos").Rows.Count > 0 Then
-                If DS.Tables("Comprobante")(0)("Version") = "3.2" Then ' Campos faltantes Version CFDI 3.2
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then ' Campos faltantes Version CFDI 3.2
                     If Not DS.Tables("Impuestos").Columns.Contains("Concepto_Id") Then
                         DS.Tables("Impuestos").Columns.Add("Concepto_Id", Type.[GetType]("System.String"))
                     End If
@@ -158,12 +158,12 @@ Partial Public Class CLS_ComprobanteBAL
 
             If Not DS.Tables("Traslado") Is Nothing AndAlso DS.Tables("Traslado").Rows.Count > 0 Then
                 ' The tasa column is added empty for 3.3 and 4.0, and nothing here fills it.
-                If (DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0") AndAlso Not DS.Tables("Traslado").Columns.Contains("tasa") Then  ' Se agrego la Version CFDI 3.3
+                If (DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0") AndAlso Not DS.Tables("Traslado").Columns.Contains("tasa") Then  ' Se agrego la Version CFDI 3.3
                     DS.Tables("Traslado").Columns.Add("tasa", Type.[GetType]("System.Decimal"))
                 End If
                 ' For 3.2, Base, TipoFactor and TasaOCuota are added as empty columns. A newly
                 ' added Base holds DBNull, which decides how the IVA pass below behaves.
-                If DS.Tables("Comprobante")(0)("Version") = "3.2" Then ' Campos faltantes Version CFDI 3.2
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then ' Campos faltantes Version CFDI 3.2
                     If Not DS.Tables("Traslado").Columns.Contains("Base") Then
                         DS.Tables("Traslado").Columns.Add("Base", Type.[GetType]("System.Decimal"))
                     End If
@@ -180,10 +180,10 @@ Partial Public Class CLS_ComprobanteBAL
                 DS.Tables.Add("Traslado")
             End If
             If Not DS.Tables("Retencion") Is Nothing AndAlso DS.Tables("Retencion").Rows.Count > 0 Then
-                If (DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0") AndAlso Not DS.Tables("Retencion").Columns.Contains("tasa") Then  ' Se agrego la Version CFDI 3.3
+                If (DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0") AndAlso Not DS.Tables("Retencion").Columns.Contains("tasa") Then  ' Se agrego la Version CFDI 3.3
                     DS.Tables("Retencion").Columns.Add("tasa", Type.[GetType]("System.Decimal"))
                 End If
-                If DS.Tables("Comprobante")(0)("Version") = "3.2" Then ' Campos faltantes Version CFDI 3.2
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then ' Campos faltantes Version CFDI 3.2
                     If Not DS.Tables("Retencion").Columns.Contains("Base") Then
                         DS.Tables("Retencion").Columns.Add("Base", Type.[GetType]("System.Decimal"))
                     End If
@@ -197,7 +197,7 @@ Partial Public Class CLS_ComprobanteBAL
             End If
 
             If (Not DS.Tables("TimbreFiscalDigital") Is Nothing) AndAlso DS.Tables("TimbreFiscalDigital").Rows.Count > 0 Then
-                If DS.Tables("Comprobante")(0)("Version") = "3.2" Then
+                If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then
                     ' For 3.2 RfcProvCertif is added empty.
                     If Not DS.Tables("TimbreFiscalDigital").Columns.Contains("RfcProvCertif") Then
                         DS.Tables("TimbreFiscalDigital").Columns.Add("RfcProvCertif", Type.[GetType]("System.String"))
@@ -210,7 +210,7 @@ Partial Public Class CLS_ComprobanteBAL
             Dim drTemporal As DataRow
 
             'Insertar los datos generales requeridos por el micro servicio (Emisor.DomicilioFiscal y Emisor.ExpedidoEn)
-            If DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" Then
+            If DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" Then
                 'Información necesaria para el micro-servicio DomicilioFiscal
                 If Not DS.Tables.Contains("DomicilioFiscal") Then
                     DS.Tables.Add("DomicilioFiscal")
@@ -336,31 +336,31 @@ Partial Public Class CLS_ComprobanteBAL
 
                     ' DBNull source fields are skipped. A new row leaves those fields DBNull, and
                     ' an existing row keeps its earlier values for them.
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpCalle")) Then drTemporal("calle") = DS.Tables("Book_Header")(0)("ExpCalle")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpNoExterior")) Then drTemporal("noExterior") = DS.Tables("Book_Header")(0)("ExpNoExterior")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpNoInterior")) Then drTemporal("noInterior") = DS.Tables("Book_Header")(0)("ExpNoInterior")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpColonia")) Then drTemporal("colonia") = DS.Tables("Book_Header")(0)("ExpColonia")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpLocalidad")) Then drTemporal("localidad") = DS.Tables("Book_Header")(0)("ExpLocalidad")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpReferencia")) Then drTemporal("referencia") = DS.Tables("Book_Header")(0)("ExpReferencia")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpMunicipio")) Then drTemporal("municipio") = DS.Tables("Book_Header")(0)("ExpMunicipio")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpEstado")) Then drTemporal("estado") = DS.Tables("Book_Header")(0)("ExpEstado")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpPais")) Then drTemporal("pais") = DS.Tables("Book_Header")(0)("ExpPais")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpCodigoPostal")) Then drTemporal("codigoPostal") = DS.Tables("Book_Header")(0)("ExpCodigoPostal")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpCalle")) Then drTemporal("calle") = DS.Tables("Book_Header").Rows(0)("ExpCalle")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpNoExterior")) Then drTemporal("noExterior") = DS.Tables("Book_Header").Rows(0)("ExpNoExterior")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpNoInterior")) Then drTemporal("noInterior") = DS.Tables("Book_Header").Rows(0)("ExpNoInterior")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpColonia")) Then drTemporal("colonia") = DS.Tables("Book_Header").Rows(0)("ExpColonia")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpLocalidad")) Then drTemporal("localidad") = DS.Tables("Book_Header").Rows(0)("ExpLocalidad")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpReferencia")) Then drTemporal("referencia") = DS.Tables("Book_Header").Rows(0)("ExpReferencia")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpMunicipio")) Then drTemporal("municipio") = DS.Tables("Book_Header").Rows(0)("ExpMunicipio")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpEstado")) Then drTemporal("estado") = DS.Tables("Book_Header").Rows(0)("ExpEstado")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpPais")) Then drTemporal("pais") = DS.Tables("Book_Header").Rows(0)("ExpPais")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpCodigoPostal")) Then drTemporal("codigoPostal") = DS.Tables("Book_Header").Rows(0)("ExpCodigoPostal")
 
                     DS.Tables("ExpedidoEn").Rows.Add(drTemporal)
 
                 Else
 
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpCalle")) Then DS.Tables("ExpedidoEn").Rows(0)("calle") = DS.Tables("Book_Header")(0)("ExpCalle")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpNoExterior")) Then DS.Tables("ExpedidoEn").Rows(0)("noExterior") = DS.Tables("Book_Header")(0)("ExpNoExterior")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpNoInterior")) Then DS.Tables("ExpedidoEn").Rows(0)("noInterior") = DS.Tables("Book_Header")(0)("ExpNoInterior")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpColonia")) Then DS.Tables("ExpedidoEn").Rows(0)("colonia") = DS.Tables("Book_Header")(0)("ExpColonia")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpLocalidad")) Then DS.Tables("ExpedidoEn").Rows(0)("localidad") = DS.Tables("Book_Header")(0)("ExpLocalidad")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpReferencia")) Then DS.Tables("ExpedidoEn").Rows(0)("referencia") = DS.Tables("Book_Header")(0)("ExpReferencia")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpMunicipio")) Then DS.Tables("ExpedidoEn").Rows(0)("municipio") = DS.Tables("Book_Header")(0)("ExpMunicipio")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpEstado")) Then DS.Tables("ExpedidoEn").Rows(0)("estado") = DS.Tables("Book_Header")(0)("ExpEstado")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpPais")) Then DS.Tables("ExpedidoEn").Rows(0)("pais") = DS.Tables("Book_Header")(0)("ExpPais")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("ExpCodigoPostal")) Then DS.Tables("ExpedidoEn").Rows(0)("codigoPostal") = DS.Tables("Book_Header")(0)("ExpCodigoPostal")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpCalle")) Then DS.Tables("ExpedidoEn").Rows(0)("calle") = DS.Tables("Book_Header").Rows(0)("ExpCalle")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpNoExterior")) Then DS.Tables("ExpedidoEn").Rows(0)("noExterior") = DS.Tables("Book_Header").Rows(0)("ExpNoExterior")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpNoInterior")) Then DS.Tables("ExpedidoEn").Rows(0)("noInterior") = DS.Tables("Book_Header").Rows(0)("ExpNoInterior")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpColonia")) Then DS.Tables("ExpedidoEn").Rows(0)("colonia") = DS.Tables("Book_Header").Rows(0)("ExpColonia")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpLocalidad")) Then DS.Tables("ExpedidoEn").Rows(0)("localidad") = DS.Tables("Book_Header").Rows(0)("ExpLocalidad")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpReferencia")) Then DS.Tables("ExpedidoEn").Rows(0)("referencia") = DS.Tables("Book_Header").Rows(0)("ExpReferencia")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpMunicipio")) Then DS.Tables("ExpedidoEn").Rows(0)("municipio") = DS.Tables("Book_Header").Rows(0)("ExpMunicipio")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpEstado")) Then DS.Tables("ExpedidoEn").Rows(0)("estado") = DS.Tables("Book_Header").Rows(0)("ExpEstado")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpPais")) Then DS.Tables("ExpedidoEn").Rows(0)("pais") = DS.Tables("Book_Header").Rows(0)("ExpPais")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ExpCodigoPostal")) Then DS.Tables("ExpedidoEn").Rows(0)("codigoPostal") = DS.Tables("Book_Header").Rows(0)("ExpCodigoPostal")
 
                 End If
 
@@ -425,37 +425,37 @@ Partial Public Class CLS_ComprobanteBAL
 
                     drTemporal = DS.Tables("Domicilio").NewRow
 
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Calle")) Then drTemporal("calle") = DS.Tables("Book_Header")(0)("Calle")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("NoExterior")) Then drTemporal("noExterior") = DS.Tables("Book_Header")(0)("NoExterior")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("NoInterior")) Then drTemporal("noInterior") = DS.Tables("Book_Header")(0)("NoInterior")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Colonia")) Then drTemporal("colonia") = DS.Tables("Book_Header")(0)("Colonia")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Localidad")) Then drTemporal("localidad") = DS.Tables("Book_Header")(0)("Localidad")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Referencia")) Then drTemporal("referencia") = DS.Tables("Book_Header")(0)("Referencia")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Municipio")) Then drTemporal("municipio") = DS.Tables("Book_Header")(0)("Municipio")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Estado")) Then drTemporal("estado") = DS.Tables("Book_Header")(0)("Estado")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Pais")) Then drTemporal("pais") = DS.Tables("Book_Header")(0)("Pais")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("CodigoPostal")) Then drTemporal("codigoPostal") = DS.Tables("Book_Header")(0)("CodigoPostal")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Calle")) Then drTemporal("calle") = DS.Tables("Book_Header").Rows(0)("Calle")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("NoExterior")) Then drTemporal("noExterior") = DS.Tables("Book_Header").Rows(0)("NoExterior")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("NoInterior")) Then drTemporal("noInterior") = DS.Tables("Book_Header").Rows(0)("NoInterior")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Colonia")) Then drTemporal("colonia") = DS.Tables("Book_Header").Rows(0)("Colonia")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Localidad")) Then drTemporal("localidad") = DS.Tables("Book_Header").Rows(0)("Localidad")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Referencia")) Then drTemporal("referencia") = DS.Tables("Book_Header").Rows(0)("Referencia")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Municipio")) Then drTemporal("municipio") = DS.Tables("Book_Header").Rows(0)("Municipio")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Estado")) Then drTemporal("estado") = DS.Tables("Book_Header").Rows(0)("Estado")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Pais")) Then drTemporal("pais") = DS.Tables("Book_Header").Rows(0)("Pais")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("CodigoPostal")) Then drTemporal("codigoPostal") = DS.Tables("Book_Header").Rows(0)("CodigoPostal")
 
                     DS.Tables("Domicilio").Rows.Add(drTemporal)
 
                 Else
 
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Calle")) Then DS.Tables("Domicilio").Rows(0)("calle") = DS.Tables("Book_Header")(0)("Calle")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("NoExterior")) Then DS.Tables("Domicilio").Rows(0)("noExterior") = DS.Tables("Book_Header")(0)("NoExterior")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("NoInterior")) Then DS.Tables("Domicilio").Rows(0)("noInterior") = DS.Tables("Book_Header")(0)("NoInterior")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Colonia")) Then DS.Tables("Domicilio").Rows(0)("colonia") = DS.Tables("Book_Header")(0)("Colonia")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Localidad")) Then DS.Tables("Domicilio").Rows(0)("localidad") = DS.Tables("Book_Header")(0)("Localidad")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Referencia")) Then DS.Tables("Domicilio").Rows(0)("referencia") = DS.Tables("Book_Header")(0)("Referencia")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Municipio")) Then DS.Tables("Domicilio").Rows(0)("municipio") = DS.Tables("Book_Header")(0)("Municipio")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Estado")) Then DS.Tables("Domicilio").Rows(0)("estado") = DS.Tables("Book_Header")(0)("Estado")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("Pais")) Then DS.Tables("Domicilio").Rows(0)("pais") = DS.Tables("Book_Header")(0)("Pais")
-                    If Not IsDBNull(DS.Tables("Book_Header")(0)("CodigoPostal")) Then DS.Tables("Domicilio").Rows(0)("codigoPostal") = DS.Tables("Book_Header")(0)("CodigoPostal")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Calle")) Then DS.Tables("Domicilio").Rows(0)("calle") = DS.Tables("Book_Header").Rows(0)("Calle")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("NoExterior")) Then DS.Tables("Domicilio").Rows(0)("noExterior") = DS.Tables("Book_Header").Rows(0)("NoExterior")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("NoInterior")) Then DS.Tables("Domicilio").Rows(0)("noInterior") = DS.Tables("Book_Header").Rows(0)("NoInterior")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Colonia")) Then DS.Tables("Domicilio").Rows(0)("colonia") = DS.Tables("Book_Header").Rows(0)("Colonia")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Localidad")) Then DS.Tables("Domicilio").Rows(0)("localidad") = DS.Tables("Book_Header").Rows(0)("Localidad")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Referencia")) Then DS.Tables("Domicilio").Rows(0)("referencia") = DS.Tables("Book_Header").Rows(0)("Referencia")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Municipio")) Then DS.Tables("Domicilio").Rows(0)("municipio") = DS.Tables("Book_Header").Rows(0)("Municipio")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Estado")) Then DS.Tables("Domicilio").Rows(0)("estado") = DS.Tables("Book_Header").Rows(0)("Estado")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("Pais")) Then DS.Tables("Domicilio").Rows(0)("pais") = DS.Tables("Book_Header").Rows(0)("Pais")
+                    If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("CodigoPostal")) Then DS.Tables("Domicilio").Rows(0)("codigoPostal") = DS.Tables("Book_Header").Rows(0)("CodigoPostal")
 
                 End If
 
             End If
 
-            If DS.Tables("Comprobante")(0)("Version") = "3.2" Then
+            If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then
 
                 ' The id columns are added only to an existing Traslados table that has rows. A
                 ' missing or empty table stays as it is.
@@ -509,19 +509,19 @@ Partial Public Class CLS_ComprobanteBAL
                 If (Math.Abs(Math.Round(Convert.ToDouble(Convert.ToDecimal(DS.Tables("Book_Detail").Rows(vIx)("IvaImporteDET"))) / vTipoCambio, 0) - Convert.ToDouble(Math.Round(Convert.ToDecimal(DS.Tables("Traslado").Rows(vIx)("Importe")), 0))) <= 1) Then
                     ' Rows whose ExcluirDelCFD is not 0 keep their original Importe and
                     ' ValorUnitario, as do rows of any other version.
-                    If ((DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" OrElse DS.Tables("Comprobante")(0)("Version") = "3.2") AndAlso DS.Tables("Book_Detail").Rows(vIx)("ExcluirDelCFD") = 0) Then
+                    If ((DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "3.2") AndAlso DS.Tables("Book_Detail").Rows(vIx)("ExcluirDelCFD") = 0) Then
 
                         ' Amounts are rebuilt from Concepto in local currency using
                         ' Comprobante.TipoCambio, not Paridad. Example: Importe 100 with
                         ' TipoCambio 20 becomes 2000.
-                        DS.Tables("Book_Detail").Rows(vIx)("Importe") = DS.Tables("Concepto").Rows(vIx)("Importe") * DS.Tables("Comprobante")(0)("TipoCambio")
-                        DS.Tables("Book_Detail").Rows(vIx)("ValorUnitario") = DS.Tables("Concepto").Rows(vIx)("ValorUnitario") * DS.Tables("Comprobante")(0)("TipoCambio")
+                        DS.Tables("Book_Detail").Rows(vIx)("Importe") = DS.Tables("Concepto").Rows(vIx)("Importe") * DS.Tables("Comprobante").Rows(0)("TipoCambio")
+                        DS.Tables("Book_Detail").Rows(vIx)("ValorUnitario") = DS.Tables("Concepto").Rows(vIx)("ValorUnitario") * DS.Tables("Comprobante").Rows(0)("TipoCambio")
 
                         ' Only 3.2 sums IVA per detail line here. Versions 3.3 and 4.0 are summed
                         ' in the next loop, so adding them here as well would count their IVA
                         ' twice.
-                        If DS.Tables("Comprobante")(0)("Version") = "3.2" Then
-                            vTotalIvaTras += DS.Tables("Traslado").Rows(vIx)("Importe") * DS.Tables("Comprobante")(0)("TipoCambio")
+                        If DS.Tables("Comprobante").Rows(0)("Version") = "3.2" Then
+                            vTotalIvaTras += DS.Tables("Traslado").Rows(vIx)("Importe") * DS.Tables("Comprobante").Rows(0)("TipoCambio")
                         End If
 
                     End If
@@ -536,28 +536,28 @@ Partial Public Class CLS_ComprobanteBAL
                 ' And is used rather than AndAlso, so the Impuesto comparison also runs on rows
                 ' whose Base is DBNull.
                 If Not IsDBNull(DS.Tables("Traslado").Rows(vIx)("Base")) And DS.Tables("Traslado").Rows(vIx)("Impuesto") = "002" Then
-                    vTotalIvaTras += DS.Tables("Traslado").Rows(vIx)("Importe") * DS.Tables("Comprobante")(0)("TipoCambio")
+                    vTotalIvaTras += DS.Tables("Traslado").Rows(vIx)("Importe") * DS.Tables("Comprobante").Rows(0)("TipoCambio")
                 End If
             Next
 
-            If Not IsDBNull(DS.Tables("Book_Header")(0)("TotalAPagar")) AndAlso (DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" OrElse DS.Tables("Comprobante")(0)("Version") = "3.2") Then
+            If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("TotalAPagar")) AndAlso (DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "3.2") Then
                 ' Total and SubTotal are converted the same way: Total 116 with TipoCambio 20
                 ' gives TotalAPagar 2320. A DBNull TotalAPagar or TOT_Importe is left as it is.
-                DS.Tables("Book_Header").Rows(0)("TotalAPagar") = DS.Tables("Comprobante")(0)("Total") * DS.Tables("Comprobante")(0)("TipoCambio")
+                DS.Tables("Book_Header").Rows(0)("TotalAPagar") = DS.Tables("Comprobante").Rows(0)("Total") * DS.Tables("Comprobante").Rows(0)("TipoCambio")
             End If
 
-            If Not IsDBNull(DS.Tables("Book_Header")(0)("TOT_Importe")) AndAlso (DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" OrElse DS.Tables("Comprobante")(0)("Version") = "3.2") Then
-                DS.Tables("Book_Header").Rows(0)("TOT_Importe") = DS.Tables("Comprobante")(0)("SubTotal") * DS.Tables("Comprobante")(0)("TipoCambio")
+            If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("TOT_Importe")) AndAlso (DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "3.2") Then
+                DS.Tables("Book_Header").Rows(0)("TOT_Importe") = DS.Tables("Comprobante").Rows(0)("SubTotal") * DS.Tables("Comprobante").Rows(0)("TipoCambio")
             End If
 
-            If Not IsDBNull(DS.Tables("Book_Header")(0)("ISHImporte")) AndAlso (DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" OrElse DS.Tables("Comprobante")(0)("Version") = "3.2") Then
+            If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("ISHImporte")) AndAlso (DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "3.2") Then
                 ' This rounds half to even at two decimals, so a decimal 2.125 becomes 2.12 and
                 ' 2.135 becomes 2.14. Unlike the other header totals, it is not multiplied by
                 ' TipoCambio.
                 DS.Tables("Book_Header").Rows(0)("ISHImporte") = Math.Round(DS.Tables("Book_Header").Rows(0)("ISHImporte"), 2, MidpointRounding.ToEven)
             End If
 
-            If Not IsDBNull(DS.Tables("Book_Header")(0)("IvaCalculado")) AndAlso (DS.Tables("Comprobante")(0)("Version") = "3.3" OrElse DS.Tables("Comprobante")(0)("Version") = "4.0" OrElse DS.Tables("Comprobante")(0)("Version") = "3.2") Then
+            If Not IsDBNull(DS.Tables("Book_Header").Rows(0)("IvaCalculado")) AndAlso (DS.Tables("Comprobante").Rows(0)("Version") = "3.3" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "4.0" OrElse DS.Tables("Comprobante").Rows(0)("Version") = "3.2") Then
                 ' IvaCalculado is replaced only when it already holds a value, so a DBNull stays
                 ' DBNull. If no row qualified, it becomes 0.
                 DS.Tables("Book_Header").Rows(0)("IvaCalculado") = vTotalIvaTras
