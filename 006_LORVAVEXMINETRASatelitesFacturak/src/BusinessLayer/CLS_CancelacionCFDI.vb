@@ -11,6 +11,7 @@ Imports PROC = LORVAVEX.PROCNASA
 Imports SqlHelper = LORVAVEX.PROCNASA.DataAccess.SqlHelper
 Imports WsSmarter = CFDLib.PAC.WsSmarter
 Imports System.Data.OleDb
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 
 Namespace BusinessLayer
 Public Class CLS_CancelacionCFDI
