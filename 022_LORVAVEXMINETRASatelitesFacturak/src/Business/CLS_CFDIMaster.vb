@@ -666,7 +666,7 @@ Public Class CLS_CFDIMaster
 
     'METODO GENERICO DE ACTUALIZACION DE DEFINICION DE BOOKS 
     Private Sub UpdateBookOperType(ByVal Description As String, ByVal TypeId As TipoOperacion)
-        Dim _bal = New BusinessLayer.CLS_TipoComprobanteBAL
+        Dim _bal = New CLS_TipoComprobanteBAL
         Dim _info = _bal.GetTipoComprobanteByDescription(Description)
         If _info IsNot Nothing Then
             _info.TipoOperacion = TypeId

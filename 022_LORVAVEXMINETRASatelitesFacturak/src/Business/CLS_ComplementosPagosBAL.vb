@@ -289,7 +289,7 @@ Public Class CLS_ComplementosPagosBAL
         Dim linkedSerie As String = String.Empty
 
         Try
-            Dim comprobanteBAL As CLS_ComprobanteBAL = New CLS_ComprobanteBAL() With {.ConnectionString = Me.ConnectionString}
+            Dim comprobanteBAL As BusinessLayer.CLS_ComprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL() With {.ConnectionString = Me.ConnectionString}
             Dim deactivated_cfd As CLS_ComprobanteInfo = Nothing
 
             Dim sBasePath As String = System.Environment.CurrentDirectory
@@ -305,7 +305,7 @@ Public Class CLS_ComplementosPagosBAL
 
             'obtiene datos de configuración 
             If gGeneralConfig Is Nothing Then
-                Dim generalConfigBAL As New CLS_GeneralConfigBAL() With {.ConnectionString = Me.ConnectionString}
+                Dim generalConfigBAL As New BusinessLayer.CLS_GeneralConfigBAL() With {.ConnectionString = Me.ConnectionString}
                 gGeneralConfig = generalConfigBAL.LoadGeneralConfiguracion()
             End If
 
@@ -424,7 +424,7 @@ Public Class CLS_ComplementosPagosBAL
             Else
                 sourceCfd = Convert2Comprobante33(OperacionInfo, company)
                 If sourceCfd.Complemento Is Nothing Then sourceCfd.Complemento = New CFDLib.Entities.Cfd33.Complemento()
-                sourceCfd.Complemento.RecepcionPagos = New Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "1.0"}
+                sourceCfd.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "1.0"}
             End If
 
             'Se genera el CFD con CFDLib
@@ -551,7 +551,7 @@ Public Class CLS_ComplementosPagosBAL
                     End If
 
                     If insertIntoCfdTable Then 'Si esta configurado para que timbre la version 2.2 de CFD
-                        comprobanteBAL = New CLS_ComprobanteBAL() With {.ConnectionString = Me.ConnectionString}
+                        comprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL() With {.ConnectionString = Me.ConnectionString}
                         Dim ret As Integer = comprobanteBAL.Save(deactivated_cfd, Date.MinValue)
                         If ret <= 0 Then Throw New Exception(String.Format("No se ha podido guardar en la tabla de comprobantes el folio: {0}{1}Favor de hacer la importación del recibo.", folio_Int, vbNewLine))
                         If usesControlFolios Then bal_invoiceControl.SetAsProcessed(serie.Serie, CStr(folio_Int), serie.Rfc)

@@ -31,7 +31,7 @@ Namespace Business
                         ' versionNomina is set as soon as the Version column is found, before any
                         ' save. The caller sees "1.1" even when the method later returns Nothing.
                         versionNomina = "1.1"
-                        Dim nominaSet As BusinessLayer.CLS_BookDataset = GetNominaBookDataSet2_2(FileName, Comprobante, UUID)
+                        Dim nominaSet As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset = GetNominaBookDataSet2_2(FileName, Comprobante, UUID)
                         If nominaSet IsNot Nothing AndAlso nominaSet.HeaderTable.Rows.Count > 0 Then
                             ' With a transaction set, the update runs inside it, so this save
                             ' commits or rolls back with the caller's other work. Otherwise the

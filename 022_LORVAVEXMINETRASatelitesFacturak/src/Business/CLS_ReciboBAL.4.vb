@@ -74,7 +74,7 @@ Namespace Business
                 Dim oPayroll As New NominaEntity()
                 ' An empty or null path throws the "no access" message before any file is read.
                 If Not String.IsNullOrEmpty(FileName) Then
-                    Dim dsNomin As New Data.DataSet
+                    Dim dsNomin As New System.Data.DataSet
                     ' ReadXml infers one table per repeated or attributed element name, with
                     ' attributes as columns. Tables are named by element name across the whole
                     ' document, not per parent node.

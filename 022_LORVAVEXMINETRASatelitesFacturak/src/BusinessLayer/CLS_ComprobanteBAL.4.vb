@@ -343,6 +343,32 @@ Namespace BusinessLayer
             Return m_ComprobanteDAO.GetNotaVenta(filtro)
         End Function
 
+        ''' <summary>
+        ''' Los documentos relacionados (libro de documentos de relación) de la operación, como tabla:
+        ''' FolioSeries, FolioNumber, UUID, Total, Monto, TipoRelacion, ... de cada comprobante relacionado.
+        ''' </summary>
+        Public Function GetDocumentoRelacionTable(ByVal OperationBookId As Integer, ByVal OperationId As Integer) As DataTable
+            Dim Table As New DataTable("DocumentoRelacion")
+            Dim Props = GetType(CLS_DocumentoRelacionInfo).GetProperties()
+            For Each P In Props
+                Table.Columns.Add(P.Name, P.PropertyType)
+            Next
+            Dim Documentos = New CLS_DocumentoRelacionBAL With {.ConnectionString = ConnectionString}.GetDocumentoRelacionTable(OperationBookId, OperationId)
+            If Documentos IsNot Nothing Then
+                For Each Documento As CLS_DocumentoRelacionInfo In Documentos
+                    Table.Rows.Add(Props.Select(Function(P) If(P.GetValue(Documento), DBNull.Value)).ToArray())
+                Next
+            End If
+            Return Table
+        End Function
+
+        ''' <summary>El número de folio del comprobante con ese UUID; "" cuando no existe.</summary>
+        Public Function GetFolioxUUID(ByVal UUID As String) As String
+            Dim Comprobante As CLS_ComprobanteInfo = m_ComprobanteDAO.GetComprobante(UUID)
+            If Comprobante Is Nothing Then Return ""
+            Return Comprobante.FolioNumber
+        End Function
+
 #End Region
 
 #End Region

@@ -203,7 +203,7 @@ Namespace BusinessLayer
                             If Me.FaltanValoresEnComprobante(ComprobanteInfo) Then
 
                                 'si me faltaba informacion, lo actualizo
-                                Me.Save(ComprobanteInfo, Nothing)
+                                Me.Save(ComprobanteInfo)
 
                             End If
 

@@ -249,7 +249,7 @@ Namespace BusinessLayer
                                         If clientConfig.SmtpServer.ToLower = "smtp.sendgrid.net" Then
 
 
-                                            CLS_Email.SendEmailBySendGrid(clientConfig.SmtpServer.Trim, clientConfig.SmtpPort.Trim, clientConfig.SmtpLogin.Trim, clientConfig.SmtpPass.Trim, mailTemplate.Subject, mailTemplate.Body, mailTemplate.Email, mailTemplate.DisplayName, addresses, Cc, xmlPdfFiles)
+                                            CLS_Email.SendEmailBySendGrid(clientConfig.SmtpServer.Trim, clientConfig.SmtpPort, clientConfig.SmtpLogin.Trim, clientConfig.SmtpPass.Trim, mailTemplate.Subject, mailTemplate.Body, mailTemplate.Email, mailTemplate.DisplayName, addresses, Cc, xmlPdfFiles)
                                         Else
                                             ' The general configuration is reloaded right before
                                             ' reading SeEnviaCC so the latest setting is used.
@@ -260,9 +260,9 @@ Namespace BusinessLayer
                                             ' Otherwise only the first valid address receives the
                                             ' SMTP mail.
                                             If gGeneralConfig.SeEnviaCC Then
-                                                RetVal = CLS_Email.SendEmailMessage(clientConfig.SmtpServer.Trim, clientConfig.SmtpPort.Trim, clientConfig.SmtpLogin.Trim, clientConfig.SmtpPass.Trim, mailTemplate.Email, mailTemplate.DisplayName, addresses, mailTemplate.Subject, String.Format("{0} <BR><BR><FONT FACE=""verdana"" color=#BDBDBD size=1>{1} {2}", mailTemplate.Body, clientConfig.ClientName, clientConfig.AdministratorEmail), False, True, xmlPdfFiles, clientConfig.SmtpSSL, Cc)
+                                                RetVal = CLS_Email.SendEmailMessage(clientConfig.SmtpServer.Trim, clientConfig.SmtpPort, clientConfig.SmtpLogin.Trim, clientConfig.SmtpPass.Trim, mailTemplate.Email, mailTemplate.DisplayName, addresses, mailTemplate.Subject, String.Format("{0} <BR><BR><FONT FACE=""verdana"" color=#BDBDBD size=1>{1} {2}", mailTemplate.Body, clientConfig.ClientName, clientConfig.AdministratorEmail), False, True, xmlPdfFiles, clientConfig.SmtpSSL, Cc)
                                             Else
-                                                RetVal = CLS_Email.SendEmailMessage(clientConfig.SmtpServer.Trim, clientConfig.SmtpPort.Trim, clientConfig.SmtpLogin.Trim, clientConfig.SmtpPass.Trim, mailTemplate.Email, mailTemplate.DisplayName, addresses, mailTemplate.Subject, String.Format("{0} <BR><BR><FONT FACE=""verdana"" color=#BDBDBD size=1>{1} {2}", mailTemplate.Body, clientConfig.ClientName, clientConfig.AdministratorEmail), False, True, xmlPdfFiles, clientConfig.SmtpSSL)
+                                                RetVal = CLS_Email.SendEmailMessage(clientConfig.SmtpServer.Trim, clientConfig.SmtpPort, clientConfig.SmtpLogin.Trim, clientConfig.SmtpPass.Trim, mailTemplate.Email, mailTemplate.DisplayName, addresses, mailTemplate.Subject, String.Format("{0} <BR><BR><FONT FACE=""verdana"" color=#BDBDBD size=1>{1} {2}", mailTemplate.Body, clientConfig.ClientName, clientConfig.AdministratorEmail), False, True, xmlPdfFiles, clientConfig.SmtpSSL)
                                             End If
 
                                         End If

@@ -573,6 +573,16 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>
+        ''' The XML file GetReportDataSource writes the report data to (facturaPDF.xml in the
+        ''' temporary directory), read by the DevExpress reports through XmlDataPath.
+        ''' </summary>
+        Public ReadOnly Property XmlReportFile As String
+            Get
+                Return String.Format("{0}\facturaPDF.xml", gSystemConfig.TempDirectory)
+            End Get
+        End Property
+
+        ''' <summary>
         ''' Returns Nothing both when no header row matches num_doc = OperationId and when any error
         ''' occurs, so callers cannot tell the two apart.
         ''' </summary>

@@ -1362,6 +1362,21 @@ Namespace BusinessLayer
             Return m_GeneralConfigDAO.SendFoliosToCentral
         End Function
 
+        ''' <summary>
+        ''' Cuenta contable de baja para las facturas de costo extra (Aldevia): el campo CuentaBaja
+        ''' del documento 1 del libro ConfigCOPAContabiliz, el mismo que guarda CuentaFctPendCb.
+        ''' "" cuando no está configurada.
+        ''' </summary>
+        Public Function GetCtaBajaAldevia() As String
+            Dim Conn As String = If(String.IsNullOrEmpty(ConnectionString), CONFIG.SystemConnectionString, ConnectionString)
+            Dim Maestra As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Conn}
+            Dim Tabla As String = Maestra.GetHeaderTableName("ConfigCOPAContabiliz")
+            If String.IsNullOrEmpty(Tabla) Then Return ""
+            Dim Dt As DataTable = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("select top 1 * from {0} where NUM_DOC = 1;", Tabla), Conn)
+            If Dt Is Nothing OrElse Dt.Rows.Count = 0 OrElse Not Dt.Columns.Contains("CuentaBaja") Then Return ""
+            Return Dt.Rows(0)("CuentaBaja").ToString().Trim()
+        End Function
+
 #End Region
     End Class
 End Namespace

@@ -118,6 +118,15 @@ Namespace My
                 Return CType(Me("SiatSatUrl"),String)
             End Get
         End Property
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8080/ConsultaCFDI_ConsultaCFDIService/")>  _
+        Public ReadOnly Property ConsultaCFDI_ConsultaCFDIService() As String
+            Get
+                Return CType(Me("ConsultaCFDI_ConsultaCFDIService"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 

@@ -37,7 +37,7 @@ Namespace BusinessLayer.Complementos
                 ' Series name is compared ignoring case, and its receipt type must be Pago. The
                 ' first match wins.
                 If String.Compare(info.Serie, ConfiguracionInfo.SeriePAGDefault, True) = 0 AndAlso _
-                  (New LogicLayer.CLS_TipoComprobanteBAL).GetTipoComprobante(info.OperationType).TipoCfd = eCFD.TypeCFD.Pago Then
+                  (New CLS_TipoComprobanteBAL).GetTipoComprobante(info.OperationType).TipoCfd = eCFD.TypeCFD.Pago Then
                     SerieInfo = info
                     Exit For
                 End If
@@ -50,7 +50,7 @@ Namespace BusinessLayer.Complementos
                 Dim TipoOperacionBAL As New CLS_TipoOperacionBAL
                 Dim TipOperInfo As CLS_TipoOperacionInfo = TipoOperacionBAL.GetTipoOperacionByTypeCFD(eCFD.TypeCFD.Pago)
                 '3.- Si esta activa la opcion Facturacion Sin Serie y/o Folio debera buscar una serie que genere todo tipo de CFDI menos facturas
-                Dim TipoComprobanteBAL As New LogicLayer.CLS_TipoComprobanteBAL
+                Dim TipoComprobanteBAL As New CLS_TipoComprobanteBAL
                 Dim TipoComprobanteInfo As New CLS_TipoComprobanteInfo
                 TipoComprobanteInfo.TipoOperacion = TipOperInfo.Id
                 TipoComprobanteInfo.TipoCfd = eCFD.TypeCFD.Pago
@@ -97,7 +97,7 @@ Namespace BusinessLayer.Complementos
             ' kept in this header.
             Operacion.Moneda = "XXX"
             Operacion.TotalImporte = 0
-            Operacion.TipoComprobante = (New LogicLayer.CLS_TipoComprobanteBAL).GetTipoComprobante(SerieInfo.OperationType)
+            Operacion.TipoComprobante = (New CLS_TipoComprobanteBAL).GetTipoComprobante(SerieInfo.OperationType)
             Operacion.ExpedidoEn = New EntityObjects.CLS_SurcursalInfo
             ' OperacionFacturaInfo must not be Nothing. It is read here and in the receiver block,
             ' before the IsNot Nothing check further down.

@@ -330,11 +330,11 @@ Partial Public Class CLS_ImportCFDBALVilla
         Dim vTableBody As String = Nothing
 
         Try
-            Dim vBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces.CLS_SerieBAL
+            Dim vBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
             vBAL.ConnectionString = Me.ConnectionString
             Dim vSerieRecibida As String
             Dim oSerie As New CLS_SerieInfo
-            Dim vOperacionBAL As New Interfaces.CLS_OperacionBAL With {.ConnectionString = ConnectionString}
+            Dim vOperacionBAL As New CLS_OperacionBAL With {.ConnectionString = ConnectionString}
 
             oSerie = vBAL.GetSeriesBySerie("Recibidas")
 

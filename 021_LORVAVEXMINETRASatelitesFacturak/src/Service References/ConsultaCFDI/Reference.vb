@@ -1,5 +1,5 @@
-' Client of the SAT's CFDI status service (ConsultaCFDIService), as a service reference generates it; its address is
-' the host program's system.serviceModel/client endpoint for contract ConsultaCFDI.IConsultaCFDIService.
+' Client of the SAT's CFDI status service (ConsultaCFDIService), as a service reference generates it; built in the
+' Facturak lib (its one copy, linked there). Its address is the lib's setting ConsultaCFDI_ConsultaCFDIService.
 Imports System.Runtime.Serialization
 Imports System.ServiceModel
 
@@ -20,6 +20,11 @@ Namespace Global.LORVAVEX.MINETRA.Satelites.Facturak.ConsultaCFDI
     Public Class ConsultaCFDIServiceClient
         Inherits ClientBase(Of IConsultaCFDIService)
         Implements IConsultaCFDIService
+
+        Public Sub New()
+            MyBase.New(New BasicHttpBinding(If(My.Settings.ConsultaCFDI_ConsultaCFDIService.StartsWith("https", StringComparison.OrdinalIgnoreCase), BasicHttpSecurityMode.Transport, BasicHttpSecurityMode.None)),
+                       New EndpointAddress(My.Settings.ConsultaCFDI_ConsultaCFDIService))
+        End Sub
 
         Public Function Consulta(expresionImpresa As String) As Acuse Implements IConsultaCFDIService.Consulta
             Return Channel.Consulta(expresionImpresa)
