@@ -33,6 +33,22 @@ Namespace BusinessLayer
             Return m_DAO.GetFoliosControl(Transaction)
         End Function
 
+        ''' <summary>The book eFact_FoliosControl: bought and consumed counts with their key, and one detail line per purchase.</summary>
+        Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
+            Dim book As New CLS_BookInfo With {.ActualFolio = 1, .InitialFolio = 1, .LastUser = LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login,
+                .Name = CLS_FoliosControlDAO.BookName, .HeaderTableName = CLS_FoliosControlDAO.BookName, .DetailTableName = CLS_FoliosControlDAO.BookName & "_DET",
+                .IsForModule = True, .Description = "Control de folios"}
+            Dim defs = {({"FoliosComprados", "NUMERO", "Folios comprados", "E"}), ({"FoliosConsumidos", "NUMERO", "Folios consumidos", "E"}),
+                        ({"SerialKeyENC", "TEXTO", "Llave", "E"}), ({"FechaCompra", "FECHA", "Fecha de compra", "D"}),
+                        ({"Cantidad", "NUMERO", "Cantidad", "D"}), ({"SerialKeyDET", "TEXTO", "Llave de la compra", "D"})}
+            Dim fields As New CLS_Template_Field_Collection
+            For i As Integer = 0 To defs.Length - 1
+                fields.Add(New CLS_Template_Fields With {.FieldName = defs(i)(0), .FieldType = defs(i)(1), .Description = defs(i)(2), .Documentation = defs(i)(2),
+                    .Length = If(defs(i)(1) = "TEXTO", 500, 50), .SectionType = CChar(defs(i)(3)), .Coord_X = 5, .Coord_Y = 5 + 25 * i, .TabIndex = i, .Read_Only = True})
+            Next
+            Return New CLS_BookStructure(AssemblyName, book, book.Description, New CLS_Template With {.Description = CLS_FoliosControlDAO.BookName, .Fields = fields, .Version = "1.0.0.0"})
+        End Function
+
         Public Function SetFoliosControl() As CLS_FoliosControlInfo
             Return m_DAO.SetFoliosControl()
         End Function

@@ -604,6 +604,55 @@ Namespace BusinessLayer
         End Function
 #End Region
 
+#Region "Impresión"
+        ''' <summary>
+        ''' Imprime la prefactura: el origen de datos del reporte de la operación (como lo arma
+        ''' CLS_ComprobanteBAL.GetReportDataSource) con el formato publicado de su regla de impresión,
+        ''' o el de su tipo de comprobante, en la impresora de facturas (o la de la regla).
+        ''' </summary>
+        Public Sub PrintPrefactura(ByVal OperacionInfo As CLS_OperacionInfo)
+            Try
+                Dim SerieInfo As CLS_SerieInfo = OperacionInfo.Serie
+                If SerieInfo Is Nothing OrElse SerieInfo.BookId <= 0 Then
+                    SerieInfo = (New CLS_SerieBAL With {.ConnectionString = ConnectionString}).GetSeriesBySerie(OperacionInfo.FolioSerie)
+                End If
+                If SerieInfo Is Nothing Then Throw New Exception(String.Format("La serie especificada en Operacion.FolioSerie no se encontró {0}.", OperacionInfo.FolioSerie))
+
+                Dim ComprobanteInfo As New CLS_ComprobanteInfo With {
+                    .FolioSeries = SerieInfo.Serie, .FolioNumber = OperacionInfo.FolioNumber, .OperationId = OperacionInfo.Id,
+                    .OperationBookId = SerieInfo.BookId, .OperationType = SerieInfo.OperationType, .SerieId = SerieInfo.Id,
+                    .InvoiceDate = If(OperacionInfo.InvoiceDate = Date.MinValue, Now, OperacionInfo.InvoiceDate),
+                    .Impresiones = CInt(Val(OperacionInfo.Impresiones)), .IsEspecial = OperacionInfo.IsEspecial}
+
+                Dim ComprobanteBal As New CLS_ComprobanteBAL With {.ConnectionString = ConnectionString}
+                Dim Data As DataSet = ComprobanteBal.GetReportDataSource(ComprobanteInfo, SerieInfo)
+                If Data Is Nothing OrElse Data.Tables.Count = 0 Then Throw New Exception("No fue posible obtener el origen de datos del reporte.")
+
+                Dim PrintRuleInfo As CLS_RuleInfo = ComprobanteBal.GetComprobantePrintRuleEx(ComprobanteInfo, SerieInfo, Data)
+                Dim ReportName As String
+                If PrintRuleInfo IsNot Nothing AndAlso PrintRuleInfo.PrintTemplate IsNot Nothing Then
+                    ReportName = gSystemConfig.TempDirectory + New CLS_PrintTemplateBAL().LookForRPTPublished(PrintRuleInfo.PrintTemplate)
+                Else
+                    ReportName = gSystemConfig.TempDirectory + ComprobanteBal.LookForRPTPublished(ComprobanteInfo)
+                End If
+
+                Dim Rpt As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                Try
+                    Rpt.Load(ReportName)
+                    Rpt.SetDataSource(Data)
+                    Dim PrinterName As String = If(OperacionInfo.IsEspecial, gSystemConfig.PrinterNameFacturasAux, gSystemConfig.PrinterNameFacturas)
+                    If PrintRuleInfo IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(PrintRuleInfo.PrinterName) Then PrinterName = PrintRuleInfo.PrinterName
+                    If Not String.IsNullOrWhiteSpace(PrinterName) Then Rpt.PrintOptions.PrinterName = PrinterName.Trim()
+                    Rpt.PrintToPrinter(Math.Max(1, ComprobanteInfo.Impresiones), False, 0, 0)
+                Finally
+                    Rpt.Close()
+                End Try
+            Catch ex As Exception
+                Throw New Exception(String.Format("CLS_OperacionBAL.PrintPrefactura: {0}", ex.Message))
+            End Try
+        End Sub
+#End Region
+
 #Region "Book structure"
         ''' <summary>
         ''' Status semaforo de conciliación de pagos: puts the header field StatusSemaforo (text, 20)

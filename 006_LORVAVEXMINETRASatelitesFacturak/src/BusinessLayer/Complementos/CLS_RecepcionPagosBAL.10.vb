@@ -98,7 +98,7 @@ Namespace BusinessLayer.Complementos
             Operacion.Moneda = "XXX"
             Operacion.TotalImporte = 0
             Operacion.TipoComprobante = (New CLS_TipoComprobanteBAL).GetTipoComprobante(SerieInfo.OperationType)
-            Operacion.ExpedidoEn = New EntityObjects.CLS_SurcursalInfo
+            Operacion.ExpedidoEn = New CLS_SurcursalInfo
             ' OperacionFacturaInfo must not be Nothing. It is read here and in the receiver block,
             ' before the IsNot Nothing check further down.
             Operacion.ExpedidoEn.CodigoPostal = OperacionFacturaInfo.ExpedidoEn.CodigoPostal

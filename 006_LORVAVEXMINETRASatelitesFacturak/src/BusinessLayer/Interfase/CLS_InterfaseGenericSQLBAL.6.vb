@@ -272,7 +272,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 ' An unrecognised event leaves Descripcion unset, and Message reads "No".
                 Select Case Evento
                     Case "Genera CtaContable a Cliente"
-                        Dim ClienteBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ClienteBAL()
+                        Dim ClienteBAL As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ClienteBAL()
                         infoCliente = ClienteBAL.GetClienteByRfc(OperacionInfo.Receptor.Rfc)
                         If Not String.IsNullOrWhiteSpace(infoCliente.CveCtaContable) Then
                             tieneCuentaContable = True
@@ -288,7 +288,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                            String.Format("No se generó una cuenta contable al cliente: {0}",
                                                          OperacionInfo.Receptor.RazonSocial))
                     Case "Genera CtaContable a Producto"
-                        Dim ProductoBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ProductoBAL()
+                        Dim ProductoBAL As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ProductoBAL()
                         Dim dtProducto As DataTable = ProductoBAL.cxc_ObtenProductosByClave(OperacionInfo.Detalle(Position).Codigo)
                         ' A product code with no rows throws, and the error is swallowed like the
                         ' client case.
