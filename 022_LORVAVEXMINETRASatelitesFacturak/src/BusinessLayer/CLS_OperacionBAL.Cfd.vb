@@ -58,7 +58,7 @@ Namespace BusinessLayer
                     Throw New Exception("Operación no soportada para la versión de CFDI configurada. Verifique su configuración.")
                 End If
 
-                Dim CompaniaInfo As CLS_CompaniaInfo = (New CLS_CompaniaBAL With {.ConnectionString = ConnectionString}).GetCompaniaInfo()
+                Dim CompaniaInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = (New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = ConnectionString}).GetCompaniaInfo()
                 If CompaniaInfo Is Nothing Then
                     Throw New Exception("No existen datos de la compañia. Favor de revisar su configuración.")
                 End If
@@ -155,9 +155,9 @@ Namespace BusinessLayer
 
                 Dim ComprobanteXML As Object
                 If Es40 Then
-                    ComprobanteXML = Convert2Comprobante40(OperacionInfo, CompaniaInfo, Decimales)
+                    ComprobanteXML = Convert2Comprobante40(OperacionInfo, CompaniaInfo, AddendaInfo)
                 Else
-                    ComprobanteXML = Convert2Comprobante33(OperacionInfo, CompaniaInfo, Decimales)
+                    ComprobanteXML = Convert2Comprobante33(OperacionInfo, CompaniaInfo, AddendaInfo)
                 End If
                 ComprobanteXML.Serie = Serie.Serie
                 ComprobanteXML.Folio = CStr(Folio)
@@ -285,7 +285,7 @@ Namespace BusinessLayer
                 End With
 
                 If SaveComprobante Then
-                    If ComprobanteBal.Save(Comprobante, OperacionInfo.InvoiceDate) <= 0 Then
+                    If ComprobanteBal.Save(Comprobante, Date.MinValue) <= 0 Then
                         Throw New Exception(String.Format("No se ha podido guardar en la tabla de comprobantes el folio: {0}", Folio))
                     End If
                     If UserInvoiceControl Then InvoiceControlBal.SetAsProcessed(Serie.Serie, Folio, Serie.Rfc)
@@ -302,7 +302,14 @@ Namespace BusinessLayer
                     OperacionInfo.IsGenerated = True
                     OperacionInfo.BookId = Serie.BookId
                     OperacionInfo.Version = Comprobante.Version
-                    m_OperacionDAO.UpdateStatusGenerado(OperacionInfo, ConnectionString)
+                    If OperacionInfo.Id = 0 Then
+                        ' Una operación que no estaba guardada se guarda ahora y el comprobante se
+                        ' vuelve a guardar con su Id.
+                        Comprobante.OperationId = Save(Serie, OperacionInfo)
+                        ComprobanteBal.Save(Comprobante, Date.MinValue)
+                    Else
+                        m_OperacionDAO.UpdateStatusGenerado(OperacionInfo, ConnectionString)
+                    End If
 
                     CHKs.CloseWithCommit()
                     CHKs = Nothing
@@ -361,11 +368,18 @@ Namespace BusinessLayer
         ''' <summary>
         ''' Arma el comprobante CFDI 4.0 de la prefactura: emisor (compañia y régimen de la
         ''' configuración), receptor, un concepto por renglón del detalle (sin los excluidos del CFD)
-        ''' con sus traslados (IVA, IEPS) y retenciones (ISR, IVA), y el resumen de impuestos.
+        ''' con sus traslados (IVA, IEPS) y retenciones (ISR, IVA), y el resumen de impuestos, con
+        ''' los decimales de la configuración (NoDecimalesCFD, 2 por omisión). La addenda va aparte
+        ''' (GetAddendaToCfd), después de sellar.
         ''' </summary>
-        Public Function Convert2Comprobante40(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CLS_CompaniaInfo, Optional ByVal Decimales As Integer = 2) As CFDLib.Entities.Cfd40.Comprobante
+        Public Function Convert2Comprobante40(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo, Optional ByVal AddendaInfo As CLS_AddendaInfo = Nothing) As CFDLib.Entities.Cfd40.Comprobante
             Try
                 If OperacionInfo Is Nothing Then Throw New Exception("No recibí un objeto OperacionInfo")
+                If gGeneralConfig Is Nothing Then
+                    gGeneralConfig = (New CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}).LoadGeneralConfiguracion()
+                End If
+                Dim Decimales As Integer = CInt(Val(gGeneralConfig.NoDecimalesCFD))
+                If Decimales <= 0 Then Decimales = 2
                 Dim C As New CFDLib.Entities.Cfd40.Comprobante
                 With C
                     .Version = "4.0"
@@ -472,8 +486,8 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>El mismo comprobante en el esquema CFDI 3.3 (sin exportación, domicilio ni régimen del receptor).</summary>
-        Public Function Convert2Comprobante33(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CLS_CompaniaInfo, Optional ByVal Decimales As Integer = 2) As CFDLib.Entities.Cfd33.Comprobante
-            Dim C40 As CFDLib.Entities.Cfd40.Comprobante = Convert2Comprobante40(OperacionInfo, EmisorInfo, Decimales)
+        Public Function Convert2Comprobante33(ByVal OperacionInfo As CLS_OperacionInfo, ByVal EmisorInfo As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo, Optional ByVal AddendaInfo As CLS_AddendaInfo = Nothing) As CFDLib.Entities.Cfd33.Comprobante
+            Dim C40 As CFDLib.Entities.Cfd40.Comprobante = Convert2Comprobante40(OperacionInfo, EmisorInfo, AddendaInfo)
             Try
                 Dim C As New CFDLib.Entities.Cfd33.Comprobante With {
                     .Version = "3.3", .Fecha = C40.Fecha, .TipoDeComprobante = C40.TipoDeComprobante, .FormaPago = C40.FormaPago,
