@@ -45,7 +45,7 @@ Namespace Business
 
 
                 Dim bal As New CLS_AgrupacionesBAL
-                Dim oConfiguracionZalrevikInfo As CLS_AgrupacionesInfo = bal.GetAgrupacionSinClasificar("Clientes", "ingreso")
+                Dim oConfiguracionZalrevikInfo As Entity.CLS_AgrupacionesInfo = bal.GetAgrupacionSinClasificar("Clientes", "ingreso")
 
                 Dim oButtonBAL As New CLS_Button
                 Dim oButtonInfo As New CLS_ButtonInfo
@@ -188,7 +188,7 @@ Namespace Business
 
 
                 Dim bal As New CLS_AgrupacionesBAL
-                Dim oConfiguracionZalrevikInfo As CLS_AgrupacionesInfo = bal.GetAgrupacionSinClasificar("Proveedores", "ingreso")
+                Dim oConfiguracionZalrevikInfo As Entity.CLS_AgrupacionesInfo = bal.GetAgrupacionSinClasificar("Proveedores", "ingreso")
 
                 Dim oButtonBAL As New CLS_Button
                 Dim oButtonInfo As New CLS_ButtonInfo
@@ -314,7 +314,7 @@ Namespace Business
             Try
 
                 Dim bal As New CLS_AgrupacionesBAL
-                Dim oConfiguracionZalrevikInfo As CLS_AgrupacionesInfo = bal.GetAgrupacionSinClasificar("Clientes", "egreso")
+                Dim oConfiguracionZalrevikInfo As Entity.CLS_AgrupacionesInfo = bal.GetAgrupacionSinClasificar("Clientes", "egreso")
 
                 Dim oButtonBAL As New CLS_Button
                 Dim oButtonInfo As New CLS_ButtonInfo
