@@ -283,6 +283,7 @@ Namespace BusinessLayer
                     .PSECFDI = CStr(CInt(gGeneralConfig.PSECFDI))
                     If Not String.IsNullOrWhiteSpace(OperacionInfo.TipoRelacionCFDIRelacionado) Then .EstatusRelacion = True
                 End With
+                Comprobante = InfoAduanaInBookCFDs(Comprobante, OperacionInfo)
 
                 If SaveComprobante Then
                     If ComprobanteBal.Save(Comprobante, Date.MinValue) <= 0 Then
@@ -632,11 +633,8 @@ Namespace BusinessLayer
                 End If
                 If SerieInfo Is Nothing Then Throw New Exception(String.Format("La serie especificada en Operacion.FolioSerie no se encontró {0}.", OperacionInfo.FolioSerie))
 
-                Dim ComprobanteInfo As New CLS_ComprobanteInfo With {
-                    .FolioSeries = SerieInfo.Serie, .FolioNumber = OperacionInfo.FolioNumber, .OperationId = OperacionInfo.Id,
-                    .OperationBookId = SerieInfo.BookId, .OperationType = SerieInfo.OperationType, .SerieId = SerieInfo.Id,
-                    .InvoiceDate = If(OperacionInfo.InvoiceDate = Date.MinValue, Now, OperacionInfo.InvoiceDate),
-                    .Impresiones = CInt(Val(OperacionInfo.Impresiones)), .IsEspecial = OperacionInfo.IsEspecial}
+                OperacionInfo.Serie = SerieInfo
+                Dim ComprobanteInfo As CLS_ComprobanteInfo = GetFakeComprobante(OperacionInfo, Nothing)
 
                 Dim ComprobanteBal As New CLS_ComprobanteBAL With {.ConnectionString = ConnectionString}
                 Dim Data As DataSet = ComprobanteBal.GetReportDataSource(ComprobanteInfo, SerieInfo)
@@ -665,6 +663,51 @@ Namespace BusinessLayer
                 Throw New Exception(String.Format("CLS_OperacionBAL.PrintPrefactura: {0}", ex.Message))
             End Try
         End Sub
+
+        ''' <summary>
+        ''' El comprobante de la prefactura sin sellar ni timbrar, para la vista previa y la
+        ''' impresión: serie, folio, operación y libro, tipo, fecha, receptor, importes y datos de
+        ''' aduana de la operación (los de la addenda no cambian el comprobante). No se guarda.
+        ''' </summary>
+        Public Function GetFakeComprobante(ByVal OperacionInfo As CLS_OperacionInfo, ByVal AddendaInfo As CLS_AddendaInfo) As CLS_ComprobanteInfo
+            Dim SerieInfo As CLS_SerieInfo = OperacionInfo.Serie
+            If SerieInfo Is Nothing OrElse SerieInfo.BookId <= 0 Then
+                SerieInfo = (New CLS_SerieBAL With {.ConnectionString = ConnectionString}).GetSeriesBySerie(OperacionInfo.FolioSerie)
+            End If
+            If SerieInfo Is Nothing Then Throw New Exception(String.Format("La serie especificada en Operacion.FolioSerie no se encontró {0}.", OperacionInfo.FolioSerie))
+            If OperacionInfo.Paridad <= 0 Then OperacionInfo.Paridad = 1
+            Dim ComprobanteInfo As New CLS_ComprobanteInfo With {
+                .FolioSeries = SerieInfo.Serie, .FolioNumber = OperacionInfo.FolioNumber, .OperationId = OperacionInfo.Id,
+                .OperationBookId = SerieInfo.BookId, .OperationType = SerieInfo.OperationType, .SerieId = SerieInfo.Id,
+                .InvoiceDate = If(OperacionInfo.InvoiceDate = Date.MinValue, Now, OperacionInfo.InvoiceDate),
+                .Impresiones = CInt(Val(OperacionInfo.Impresiones)), .IsEspecial = OperacionInfo.IsEspecial, .IsCancelled = OperacionInfo.IsCancelled,
+                .SubTotal = OperacionInfo.Subtotal * OperacionInfo.Paridad, .Descuento = OperacionInfo.DescuentoImporte * OperacionInfo.Paridad,
+                .Iva = OperacionInfo.TotalIva * OperacionInfo.Paridad, .IvaRetenido = OperacionInfo.IvaRetenido, .IsrRetenido = OperacionInfo.IsrRetenido,
+                .Total = OperacionInfo.TotalImporte * OperacionInfo.Paridad, .Moneda = OperacionInfo.Moneda, .Paridad = OperacionInfo.Paridad,
+                .NumeroControl = OperacionInfo.NumeroControl, .NumeroOrden = OperacionInfo.NumeroOrden, .NumeroRemision = OperacionInfo.NumeroRemision,
+                .Departamento = OperacionInfo.Departamento, .IsPaid = (String.Compare(OperacionInfo.CondicionesPago, "CONTADO", True) = 0)}
+            If OperacionInfo.Receptor IsNot Nothing Then
+                ComprobanteInfo.ReceptorRfc = OperacionInfo.Receptor.Rfc
+                ComprobanteInfo.ReceptorName = OperacionInfo.Receptor.RazonSocial
+                ComprobanteInfo.Email = OperacionInfo.Receptor.Email
+                ComprobanteInfo.ClaveCliente = OperacionInfo.Receptor.ClaveCliente
+            End If
+            If OperacionInfo.IDCliente > 0 Then ComprobanteInfo.IDCliente = OperacionInfo.IDCliente
+            Return InfoAduanaInBookCFDs(ComprobanteInfo, OperacionInfo)
+        End Function
+
+        ''' <summary>
+        ''' Copia al comprobante el pedimento, su fecha y la aduana de la operación; sin ellos en el
+        ''' encabezado toma los de los conceptos (distintos, separados por coma).
+        ''' </summary>
+        Public Function InfoAduanaInBookCFDs(ByVal ComprobanteInfo As CLS_ComprobanteInfo, ByVal OperacionInfo As CLS_OperacionInfo) As CLS_ComprobanteInfo
+            Dim Lista = Function(Valores As IEnumerable(Of String)) String.Join(", ", Valores.Where(Function(v) Not String.IsNullOrWhiteSpace(v)).Select(Function(v) v.Trim()).Distinct())
+            Dim Detalle As IEnumerable(Of CLS_OperacionDetalleInfo) = If(OperacionInfo.Detalle, New List(Of CLS_OperacionDetalleInfo))
+            ComprobanteInfo.Pedimento = If(String.IsNullOrWhiteSpace(OperacionInfo.Pedimento), Lista(Detalle.Select(Function(d) d.Pedimento)), OperacionInfo.Pedimento.Trim())
+            ComprobanteInfo.FechaPedimento = If(String.IsNullOrWhiteSpace(OperacionInfo.FechaPedimento), Lista(Detalle.Select(Function(d) d.FhaPedimento)), OperacionInfo.FechaPedimento.Trim())
+            ComprobanteInfo.Aduana = If(String.IsNullOrWhiteSpace(OperacionInfo.Aduana), Lista(Detalle.Select(Function(d) d.AduanaPedimento)), OperacionInfo.Aduana.Trim())
+            Return ComprobanteInfo
+        End Function
 #End Region
 
 #Region "Book structure"
