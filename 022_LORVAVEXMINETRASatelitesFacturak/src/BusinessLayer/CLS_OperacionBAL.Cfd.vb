@@ -335,6 +335,15 @@ Namespace BusinessLayer
             End Try
         End Function
 
+        ''' <summary>
+        ''' Genera el CFDI de la prefactura como CreateCfdWithLorvavexLibrary2 y regresa el Id del
+        ''' comprobante guardado (0 cuando no se generó).
+        ''' </summary>
+        Public Function CreateCfdWithLorvavexLibrary(ByVal OperacionInfo As CLS_OperacionInfo, ByVal AddendaInfo As CLS_AddendaInfo) As Integer
+            Dim Comprobante As CLS_ComprobanteInfo = CreateCfdWithLorvavexLibrary2(OperacionInfo, AddendaInfo)
+            Return If(Comprobante Is Nothing, 0, Comprobante.Id)
+        End Function
+
         ''' <summary>Revisa que la prefactura tenga tipo de operación y conceptos, y que su subtotal cuadre con el detalle.</summary>
         Private Sub EsPrefacturaValida(ByVal OperacionInfo As CLS_OperacionInfo)
             Try
