@@ -362,6 +362,16 @@ Namespace BusinessLayer
             Return Table
         End Function
 
+        ''' <summary>Los comprobantes emitidos del mes con su tipo de operación (CLS_ComprobanteDAO).</summary>
+        Public Function GetComprobantesEmitidosTableOperationType(ByVal Anio As Integer, ByVal Mes As Integer) As DataTable
+            Return m_ComprobanteDAO.GetComprobantesEmitidosTableOperationType(Anio, Mes)
+        End Function
+
+        ''' <summary>Borra del mes los comprobantes de la lista de Ids (CLS_ComprobanteDAO).</summary>
+        Public Function DeleteComprobantes(ByVal Anio As Integer, ByVal Mes As Integer, ByVal ListIds As String) As Boolean
+            Return m_ComprobanteDAO.DeleteComprobantes(Anio, Mes, ListIds)
+        End Function
+
         ''' <summary>El número de folio del comprobante con ese UUID; "" cuando no existe.</summary>
         Public Function GetFolioxUUID(ByVal UUID As String) As String
             Dim Comprobante As CLS_ComprobanteInfo = m_ComprobanteDAO.GetComprobante(UUID)
