@@ -23,6 +23,21 @@ Namespace BusinessLayer
                                                       Optional ByVal VerifyExistingComprobante As Boolean = True,
                                                       Optional ByVal UserInvoiceControl As Boolean = True,
                                                       Optional ByVal RegresarComprobanteExistente As Boolean = True) As CLS_ComprobanteInfo
+            Return GenerarCfd(OperacionInfo, AddendaInfo, SaveComprobante, VerifyExistingComprobante, UserInvoiceControl, RegresarComprobanteExistente, True)
+        End Function
+
+        ''' <summary>
+        ''' El comprobante de la prefactura armado y sellado con el certificado activo, sin timbrar
+        ''' ni guardar ni reservar folio: el XML para la vista previa o el envío de la prefactura.
+        ''' </summary>
+        Public Function GetFakeComprobante(ByVal OperacionInfo As CLS_OperacionInfo, ByVal AddendaInfo As CLS_AddendaInfo) As CLS_ComprobanteInfo
+            Return GenerarCfd(OperacionInfo, AddendaInfo, False, False, False, True, False)
+        End Function
+
+        ''' <summary>CreateCfdWithLorvavexLibrary2; Timbrar False deja el comprobante sellado sin pasar por el PAC.</summary>
+        Private Function GenerarCfd(ByVal OperacionInfo As CLS_OperacionInfo, ByVal AddendaInfo As CLS_AddendaInfo, ByVal SaveComprobante As Boolean,
+                                    ByVal VerifyExistingComprobante As Boolean, ByVal UserInvoiceControl As Boolean,
+                                    ByVal RegresarComprobanteExistente As Boolean, ByVal Timbrar As Boolean) As CLS_ComprobanteInfo
             Dim CHKs As LORVAVEX.PROCNASA.Clases.CLS_CHKConnections = Nothing
             Dim ErrorAddenda As String = String.Empty
             Try
@@ -187,7 +202,7 @@ Namespace BusinessLayer
                 End Try
 
                 Dim PACInfo As CFDLib.PacService.CLS_Credentials_Info = Nothing
-                If Serie.TimbraFactura <> "N" Then
+                If Timbrar AndAlso Serie.TimbraFactura <> "N" Then
                     Dim SelloXml As String = CFD.CFDXML
                     PACInfo = CLS_PAC_BAL.GetPacCredentials(gGeneralConfig.PSECFDI)
                     If PACInfo Is Nothing Then Throw New Exception("No se han configurado credenciales de conexión [PAC].")
@@ -643,7 +658,7 @@ Namespace BusinessLayer
                 If SerieInfo Is Nothing Then Throw New Exception(String.Format("La serie especificada en Operacion.FolioSerie no se encontró {0}.", OperacionInfo.FolioSerie))
 
                 OperacionInfo.Serie = SerieInfo
-                Dim ComprobanteInfo As CLS_ComprobanteInfo = GetFakeComprobante(OperacionInfo, Nothing)
+                Dim ComprobanteInfo As CLS_ComprobanteInfo = ComprobanteDeOperacion(OperacionInfo)
 
                 Dim ComprobanteBal As New CLS_ComprobanteBAL With {.ConnectionString = ConnectionString}
                 Dim Data As DataSet = ComprobanteBal.GetReportDataSource(ComprobanteInfo, SerieInfo)
@@ -674,11 +689,10 @@ Namespace BusinessLayer
         End Sub
 
         ''' <summary>
-        ''' El comprobante de la prefactura sin sellar ni timbrar, para la vista previa y la
-        ''' impresión: serie, folio, operación y libro, tipo, fecha, receptor, importes y datos de
-        ''' aduana de la operación (los de la addenda no cambian el comprobante). No se guarda.
+        ''' El comprobante de la prefactura sin XML, para imprimirla: serie, folio, operación y
+        ''' libro, tipo, fecha, receptor, importes y datos de aduana de la operación. No se guarda.
         ''' </summary>
-        Public Function GetFakeComprobante(ByVal OperacionInfo As CLS_OperacionInfo, ByVal AddendaInfo As CLS_AddendaInfo) As CLS_ComprobanteInfo
+        Private Function ComprobanteDeOperacion(ByVal OperacionInfo As CLS_OperacionInfo) As CLS_ComprobanteInfo
             Dim SerieInfo As CLS_SerieInfo = OperacionInfo.Serie
             If SerieInfo Is Nothing OrElse SerieInfo.BookId <= 0 Then
                 SerieInfo = (New CLS_SerieBAL With {.ConnectionString = ConnectionString}).GetSeriesBySerie(OperacionInfo.FolioSerie)
