@@ -34,10 +34,39 @@ Namespace BusinessLayer
             Return GenerarCfd(OperacionInfo, AddendaInfo, False, False, False, True, False)
         End Function
 
-        ''' <summary>CreateCfdWithLorvavexLibrary2; Timbrar False deja el comprobante sellado sin pasar por el PAC.</summary>
+        ''' <summary>
+        ''' El comprobante de pago de un prepago (complemento de pagos 2.0 en CFDI 4.0, 1.0 en 3.3)
+        ''' armado y sellado, sin timbrar ni guardar, para su vista previa. Con p_ComprobanteInfo se
+        ''' arma con el folio de ese comprobante.
+        ''' </summary>
+        Public Function GetFakeComprobantePrepago(ByVal OperacionInfo As CLS_OperacionInfo, ByVal Pagos As List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago),
+                                                  ByVal AddendaInfo As CLS_AddendaInfo, ByVal p_ComprobanteInfo As CLS_ComprobanteInfo) As CLS_ComprobanteInfo
+            If p_ComprobanteInfo IsNot Nothing Then OperacionInfo.FolioNumber = p_ComprobanteInfo.FolioNumber
+            Dim PagosBal As New Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = ConnectionString}
+            Return GenerarCfd(OperacionInfo, AddendaInfo, False, False, False, True, False,
+                Function(Compania As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo) As Object
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_4_0 Then
+                        Dim C40 As CFDLib.Entities.Cfd40.Comprobante = PagosBal.Convert2Comprobante40(OperacionInfo, Compania)
+                        If C40.Complemento Is Nothing Then C40.Complemento = New CFDLib.Entities.Cfd40.Complemento
+                        C40.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos With {
+                            .Version = "2.0", .Totales = PagosBal.CalcularTotalesImpuestos(Pagos), .Pagos = Pagos}
+                        Return C40
+                    End If
+                    Dim C33 As CFDLib.Entities.Cfd33.Comprobante = PagosBal.Convert2Comprobante33(OperacionInfo, Compania)
+                    If C33.Complemento Is Nothing Then C33.Complemento = New CFDLib.Entities.Cfd33.Complemento
+                    C33.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos With {.Version = "1.0", .Pagos = Pagos}
+                    Return C33
+                End Function)
+        End Function
+
+        ''' <summary>
+        ''' CreateCfdWithLorvavexLibrary2; Timbrar False deja el comprobante sellado sin pasar por el PAC.
+        ''' Armar, cuando se da, arma el comprobante (de pago) en lugar de Convert2Comprobante40/33.
+        ''' </summary>
         Private Function GenerarCfd(ByVal OperacionInfo As CLS_OperacionInfo, ByVal AddendaInfo As CLS_AddendaInfo, ByVal SaveComprobante As Boolean,
                                     ByVal VerifyExistingComprobante As Boolean, ByVal UserInvoiceControl As Boolean,
-                                    ByVal RegresarComprobanteExistente As Boolean, ByVal Timbrar As Boolean) As CLS_ComprobanteInfo
+                                    ByVal RegresarComprobanteExistente As Boolean, ByVal Timbrar As Boolean,
+                                    Optional ByVal Armar As Func(Of CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo, Object) = Nothing) As CLS_ComprobanteInfo
             Dim CHKs As LORVAVEX.PROCNASA.Clases.CLS_CHKConnections = Nothing
             Dim ErrorAddenda As String = String.Empty
             Try
@@ -169,7 +198,9 @@ Namespace BusinessLayer
                 If OperacionInfo.Paridad <= 0 Then OperacionInfo.Paridad = 1
 
                 Dim ComprobanteXML As Object
-                If Es40 Then
+                If Armar IsNot Nothing Then
+                    ComprobanteXML = Armar(CompaniaInfo)
+                ElseIf Es40 Then
                     ComprobanteXML = Convert2Comprobante40(OperacionInfo, CompaniaInfo, AddendaInfo)
                 Else
                     ComprobanteXML = Convert2Comprobante33(OperacionInfo, CompaniaInfo, AddendaInfo)
