@@ -343,6 +343,42 @@ Namespace BusinessLayer
             Return m_ComprobanteDAO.GetNotaVenta(filtro)
         End Function
 
+        ''' <summary>
+        ''' Los documentos relacionados (libro de documentos de relación) de la operación, como tabla:
+        ''' FolioSeries, FolioNumber, UUID, Total, Monto, TipoRelacion, ... de cada comprobante relacionado.
+        ''' </summary>
+        Public Function GetDocumentoRelacionTable(ByVal OperationBookId As Integer, ByVal OperationId As Integer) As DataTable
+            Dim Table As New DataTable("DocumentoRelacion")
+            Dim Props = GetType(CLS_DocumentoRelacionInfo).GetProperties()
+            For Each P In Props
+                Table.Columns.Add(P.Name, P.PropertyType)
+            Next
+            Dim Documentos = New CLS_DocumentoRelacionBAL With {.ConnectionString = ConnectionString}.GetDocumentoRelacionTable(OperationBookId, OperationId)
+            If Documentos IsNot Nothing Then
+                For Each Documento As CLS_DocumentoRelacionInfo In Documentos
+                    Table.Rows.Add(Props.Select(Function(P) If(P.GetValue(Documento), DBNull.Value)).ToArray())
+                Next
+            End If
+            Return Table
+        End Function
+
+        ''' <summary>Los comprobantes emitidos del mes con su tipo de operación (CLS_ComprobanteDAO).</summary>
+        Public Function GetComprobantesEmitidosTableOperationType(ByVal Anio As Integer, ByVal Mes As Integer) As DataTable
+            Return m_ComprobanteDAO.GetComprobantesEmitidosTableOperationType(Anio, Mes)
+        End Function
+
+        ''' <summary>Borra del mes los comprobantes de la lista de Ids (CLS_ComprobanteDAO).</summary>
+        Public Function DeleteComprobantes(ByVal Anio As Integer, ByVal Mes As Integer, ByVal ListIds As String) As Boolean
+            Return m_ComprobanteDAO.DeleteComprobantes(Anio, Mes, ListIds)
+        End Function
+
+        ''' <summary>El número de folio del comprobante con ese UUID; "" cuando no existe.</summary>
+        Public Function GetFolioxUUID(ByVal UUID As String) As String
+            Dim Comprobante As CLS_ComprobanteInfo = m_ComprobanteDAO.GetComprobante(UUID)
+            If Comprobante Is Nothing Then Return ""
+            Return Comprobante.FolioNumber
+        End Function
+
 #End Region
 
 #End Region

@@ -271,7 +271,7 @@ Partial Public Class CLS_ConcentradorDAO
 
             '================= Si insertó el Mov de Prefactura, Registro el mov de Factura
             If doc_Id > 0 Then
-              Dim OperationBAL As New CLS_OperacionBAL
+              Dim OperationBAL As New BusinessLayer.CLS_OperacionBAL
               Dim PrefacturaInfo As New CLS_OperacionInfo
               Dim SerieBAL_Orig As New BusinessLayer.CLS_SerieBAL
               Dim order_id As Integer

@@ -20,6 +20,7 @@ namespace CFDlibSerializer.Entities.Cfd40
         [XmlAttribute] public decimal Total { get; set; }
         [XmlAttribute] public c_TipoDeComprobante TipoDeComprobante { get; set; }
         [XmlAttribute] public string MetodoPago { get; set; }
+        [XmlAttribute] public string CondicionesDePago { get; set; }
         [XmlAttribute] public string LugarExpedicion { get; set; }
         public ComprobanteEmisor Emisor { get; set; }
         public ComprobanteReceptor Receptor { get; set; }

@@ -22,5 +22,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks
         Public Function GetEntityObject(row As DataRow) As CLS_ProductInfo
             Return EntityBook.ToEntity(Of CLS_ProductInfo)(row)
         End Function
+
+        ''' <summary>The product of eProduct whose Code is the given one; Nothing when there is none.</summary>
+        Public Function GetEntityObject(code As String) As CLS_ProductInfo
+            Return EntityBook.FindBy(CLS_ProductBAL.BookName, New CLS_ProductInfo With {.Code = code}, ConnectionString).FirstOrDefault()
+        End Function
     End Class
 End Namespace
