@@ -13,7 +13,7 @@ Public Class xFEC500214_33
     ''' opens it for review.
     ''' </summary>
     Private Sub SimpleButtonGuardar_Click(sender As Object, e As EventArgs) Handles SimpleButtonGuardar.Click
-        Dim BOL As New CLS_OperacionBAL
+        Dim BOL As New BusinessLayer.CLS_OperacionBAL
         Dim OPE As New CLS_OperacionInfo
         Dim DET As New CLS_OperacionDetalleInfo
         Dim SERCON As New BusinessLayer.CLS_SerieBAL
@@ -109,7 +109,7 @@ Public Class xFEC500214_33
                     DET.Observaciones8 = boletos(j)
                     DET.ClaveProdServ = "78111807"
                     DET.ClaveUnidad = "E48"
-                    Dim objbal As New Business.CLS_CFDIClaveUnidadBAL
+                    Dim objbal As New BusinessLayer.CLS_CFDIClaveUnidadBAL
                     Dim nombre As String = objbal.GetNombre(DET.ClaveUnidad)
                     DET.Unidades = IIf(Not String.IsNullOrEmpty(nombre), nombre, "NO APLICA")
                     OPE.Detalle.Add(DET)

@@ -426,7 +426,7 @@ Public Class xFEC1130010
                 RecepcionPagosBAL.SaveMulti(PagoList)
 
                 'Se guarda la Cabecera del CFD
-                Dim classOperacion As New CLS_OperacionBAL
+                Dim classOperacion As New BusinessLayer.CLS_OperacionBAL
                 ' The operation header is saved with the ids of the operation created by stamping.
                 OperacionPago.Id = _objCFD.OperationId
                 OperacionPago.BookId = _objCFD.OperationBookId
@@ -628,7 +628,7 @@ Public Class xFEC1130010
 
         Dim SerieBL As New BusinessLayer.CLS_SerieBAL
         Dim ComprobanteBL As New BusinessLayer.CLS_ComprobanteBAL
-        Dim OperacionBL As New CLS_OperacionBAL
+        Dim OperacionBL As New BusinessLayer.CLS_OperacionBAL
         Dim objOperacionesList As New List(Of CLS_OperacionInfo)
         ' Obtenemos las facturas a pagar seleccionadas.
 

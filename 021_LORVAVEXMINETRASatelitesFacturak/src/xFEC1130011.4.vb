@@ -74,7 +74,7 @@ Partial Public Class xFEC1130011
                 If descIdValue > 0 Then
                     descIdValue = descIdValue - 1
                 End If
-                Dim listRemoverPagos = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_OperacionInfo)()
+                Dim listRemoverPagos = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo)()
                 If BUSCO_AUX Then
                     ' The renumbering of later complements runs only while payments remain.
                     ' Otherwise only the invoice totals are restored.

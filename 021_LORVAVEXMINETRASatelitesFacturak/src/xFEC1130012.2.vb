@@ -109,7 +109,7 @@ Partial Public Class xFEC1130012
 			End If
 
 			FormNameBarStaticItem.Caption = Me.Name
-			UserNameBarStaticItem.Caption = Username
+			UserNameBarStaticItem.Caption = PROCNASA.GLOBAL.CONFIG.Username
 
 		Catch ex As Exception
 			MessageBox.Show($"xFEC1130010_Load: {ex.Message}")

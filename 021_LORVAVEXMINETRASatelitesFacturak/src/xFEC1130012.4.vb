@@ -61,7 +61,7 @@ Partial Public Class xFEC1130012
                                         MessageBox.Show("El saldo insoluto del complemento 2 debe ser Cero", "Timbrar Pago", MessageBoxButtons.OK)
                                     Else
                                         Dim SerieBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
-                                        Dim OperationBAL As New CLS_OperacionBAL
+                                        Dim OperationBAL As New BusinessLayer.CLS_OperacionBAL
                                         Dim ComprobanteBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL
                                         Dim LastIdCliente As Integer
                                         ' At least one complement and one related document are
@@ -162,7 +162,7 @@ Partial Public Class xFEC1130012
                                                     Cfdi = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago40(PagoList), Nothing, Nothing)
                                                 End If
 
-                                                Dim objOperacionBAL As New CLS_OperacionBAL
+                                                Dim objOperacionBAL As New BusinessLayer.CLS_OperacionBAL
                                                 ' The stamped receipt's operation ids must be copied
                                                 ' before Save so the saved operation points at that
                                                 ' receipt.
@@ -281,7 +281,7 @@ Handles LugarExpedicionButtonEdit.Leave
     Private Function GetOperations() As List(Of CLS_OperacionInfo)
         Dim SerieBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
         Dim ComprobanteBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL
-        Dim OperationBAL As New CLS_OperacionBAL
+        Dim OperationBAL As New BusinessLayer.CLS_OperacionBAL
         Dim Operations As New List(Of CLS_OperacionInfo)
 
         For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1

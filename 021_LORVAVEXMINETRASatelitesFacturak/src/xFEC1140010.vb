@@ -250,7 +250,7 @@ Public Class xFEC1140010
                         Dim mRfc As String = OperInfo.Receptor.Rfc
                         Dim operacionIdAux2 As Integer = OperInfo.IDCliente
 
-                        Dim clrACCBal As New Business.CLS_CFDIMonedaBAL
+                        Dim clrACCBal As New BusinessLayer.CLS_CFDIMonedaBAL
 
                         frm.Monedas = clrACCBal.GetMonedas()
 

@@ -42,7 +42,7 @@ Public Class xFEC230110
       ' A Nothing result stops here without saving or closing the dialog.
       oCertificadoInfo = oCertificadoBAL.ProcessCertificatePrivateFile(oCertificadoInfo)
       If Not oCertificadoInfo Is Nothing Then
-          Dim oCompaniaInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = New CLS_CompaniaBAL().GetCompaniaInfo()
+          Dim oCompaniaInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL().GetCompaniaInfo()
           Dim ErrorMessage As String = ""
         Try
           ErrorMessage = oCertificadoBAL.CertificateIsValidForSAT(oCompaniaInfo.Rfc, oCertificadoInfo.SerialNumber, Now)

@@ -176,7 +176,7 @@ Public Class xFEC240110
 
             ' This is created after the lookups, so an exception above leaves m_SerieInfo as
             ' Nothing.
-            m_SerieInfo = New DataTransferObjects.CLS_SerieInfo
+            m_SerieInfo = New CLS_SerieInfo
         Catch ex As Exception
             MessageBox.Show(ex.Message & "")
         End Try

@@ -2,7 +2,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Business
 Imports CFDI32 = LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIMaster
-Imports CFDI33 = LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIMaster33
+Imports CFDI33 = LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIMaster
 Imports CFDI40 = LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIMaster40
 
 ''' <summary>
@@ -80,7 +80,7 @@ Public Class xFEC240112
             ' Ledger structures are updated only after the save succeeds. Only v40 and v33 get an
             ' update, but the success message is shown for any version.
             If ActivateFolioSerie(objCLS_SerieInfo) Then
-                Dim objCLS_GeneralConfigInfo As CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+                Dim objCLS_GeneralConfigInfo As CLS_GeneralConfigInfo = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
 
                 If objCLS_GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v40 Then
                     Dim CFDI40Obj40 As New CFDI40()

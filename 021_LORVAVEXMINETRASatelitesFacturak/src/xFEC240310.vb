@@ -120,7 +120,7 @@ Public Class xFEC240310
             Me.Cursor = Cursors.WaitCursor
             Try
                 SetProgramMessage("Generando archivo de excel...")
-                CLS_Excel.ExportAndOpenExcelFile(Me.GridControlListadoFolios)
+                WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(Me.GridControlListadoFolios)
             Catch ex As Exception
                 MessageBox.Show(String.Format("ExcelBarLargeButtonItem_ItemClick: {0}", ex.Message))
             Finally

@@ -50,7 +50,7 @@ Public Class xFEC250011
                     SendByOutlookCheckEdit.DataBindings.Add("Checked", EmailTemplate, "SendByOutlook")
                     ' The table is loaded only when the caller has not set dtOperationsType.
                     If (dtOperationsType Is Nothing) Then
-                        Dim BusinessObject As New BusinessLayer.CLS_TipoComprobanteBAL
+                        Dim BusinessObject As New CLS_TipoComprobanteBAL
                         dtOperationsType = BusinessObject.GetTiposComprobanteTable()
                     End If
                     With Me.OperationTypeLookUpEdit.Properties

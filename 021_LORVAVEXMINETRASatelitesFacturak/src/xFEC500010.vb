@@ -31,15 +31,15 @@ Public Class xFEC500010
         Next
         ' Runs after the column setup above. The layout restored here is the one saved on
         ' FormClosing.
-        RestoreDevexpressLayout(Me, Me.GridView1)
+        ModGlobal.RestoreDevexpressLayout(Me, Me.GridView1)
     End Sub
 
     Private Sub xFEC500010_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
-        SaveDevexpressLayout(Me, Me.GridView1)
+        ModGlobal.SaveDevexpressLayout(Me, Me.GridView1)
     End Sub
 
     Private Sub bbtnNuevo_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnNuevo.ItemClick
-        PerformMenuNuevaOperacionClick("", "")
+        ModGlobal.PerformMenuNuevaOperacionClick("", "")
         TempGridCheckMarksSelection.ClearSelection()
         InitData()
     End Sub
@@ -79,7 +79,7 @@ Public Class xFEC500010
 
                 Dim BALOperacion As New BusinessLayer.CLS_OperacionBAL
                 Dim BALSerie As New BusinessLayer.CLS_SerieBAL
-                Dim BALOperationType As New BusinessLayer.CLS_TipoComprobanteBAL
+                Dim BALOperationType As New CLS_TipoComprobanteBAL
 
                 Dim DResult As DialogResult
                 ' When the setting is off, no dialog is shown and the current time is used with an
@@ -166,7 +166,7 @@ Public Class xFEC500010
                     Dim iDocId As Integer = DirectCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), System.Data.DataRowView)("num_doc")
                     Dim sSerie As String = DirectCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), System.Data.DataRowView)("serie")
                     Dim BALSerie As New BusinessLayer.CLS_SerieBAL
-                    Dim BALOperationType As New BusinessLayer.CLS_TipoComprobanteBAL
+                    Dim BALOperationType As New CLS_TipoComprobanteBAL
                     Dim BALOperacion As New BusinessLayer.CLS_OperacionBAL
                     Dim SerieInfo As CLS_SerieInfo = BALSerie.GetSeriesBySerie(sSerie)
 

@@ -60,13 +60,13 @@ Public Class xFEC500011
                     Exit Sub
                 End If
 
-                Dim serieinfo As LORVAVEX.MINETRA.Satelites.Facturak.eFacturasCore.CLS_SerieInfo
-                Dim OperationInfo As eFacturasCore.CLS_OperacionInfo
+                Dim serieinfo As CLS_SerieInfo
+                Dim OperationInfo As CLS_OperacionInfo
 
                 Dim numdoc As Integer = CInt(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("num_doc"))
                 Dim serie As String = CStr(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("serie"))
                 serieinfo = New BusinessLayer.CLS_SerieBAL().GetSeriesBySerie(serie)
-                OperationInfo = New eFacturasCore.CLS_OperacionBAL().GetOperacion(serieinfo, numdoc)
+                OperationInfo = New BusinessLayer.CLS_OperacionBAL().GetOperacion(serieinfo, numdoc)
 
                 ' Editing needs both a series with a book and an existing operation. Either one
                 ' missing gives the same message.
@@ -104,8 +104,8 @@ Public Class xFEC500011
 
             Dim numdoc As Integer = CInt(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("num_doc"))
             Dim serie As String = CStr(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("serie"))
-            Dim seriInfo As eFacturasCore.CLS_SerieInfo = New BusinessLayer.CLS_SerieBAL().GetSeriesBySerie(serie)
-            Dim OperacionInfo As eFacturasCore.CLS_OperacionInfo = New eFacturasCore.CLS_OperacionBAL().GetOperacion(seriInfo, numdoc)
+            Dim seriInfo As CLS_SerieInfo = New BusinessLayer.CLS_SerieBAL().GetSeriesBySerie(serie)
+            Dim OperacionInfo As CLS_OperacionInfo = New BusinessLayer.CLS_OperacionBAL().GetOperacion(seriInfo, numdoc)
 
             ' When no operation is found, the click ends without a message.
             If OperacionInfo IsNot Nothing Then
@@ -161,15 +161,15 @@ Public Class xFEC500011
                     If TempGridCheckMarksSelection.SelectedCount > 0 Then
                         Dim numdoc As Integer = CInt(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("num_doc"))
                         Dim serie As String = CStr(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("serie"))
-                        Dim fa_serie As eFacturasCore.CLS_SerieInfo = New BusinessLayer.CLS_SerieBAL().GetSeriesBySerie(serie)
-                        Dim tc_info As eFacturasCore.CLS_TipoComprobanteInfo = New eFacturasCore.CLS_TipoComprobanteBAL().GetTipoComprobante(fa_serie.OperationType)
-                        Dim factura_info As eFacturasCore.CLS_OperacionInfo = New eFacturasCore.CLS_OperacionBAL().GetOperacion(fa_serie, numdoc)
+                        Dim fa_serie As CLS_SerieInfo = New BusinessLayer.CLS_SerieBAL().GetSeriesBySerie(serie)
+                        Dim tc_info As CLS_TipoComprobanteInfo = New CLS_TipoComprobanteBAL().GetTipoComprobante(fa_serie.OperationType)
+                        Dim factura_info As CLS_OperacionInfo = New BusinessLayer.CLS_OperacionBAL().GetOperacion(fa_serie, numdoc)
                         ' Must be set before SelectAddenda, which reads
                         ' TipoComprobante.TipoOperacion.
                         factura_info.TipoComprobante = tc_info
                         ' The enum is passed as its numeric text, e.g. a value of 1 becomes "1".
-                        Dim Addd As eFacturasCore.CLS_AddendaInfo = eFacturasCore.CLS_Addenda.SelectAddenda(factura_info.Receptor.Rfc, CStr(CInt(factura_info.TipoComprobante.TipoOperacion)), factura_info.NumeroOrden)
-                        eFacturasCore.CLS_Addenda.PerformAddendaEditForm(factura_info, Addd)
+                        Dim Addd As CLS_AddendaInfo = CLS_Addenda.SelectAddenda(factura_info.Receptor.Rfc, CStr(CInt(factura_info.TipoComprobante.TipoOperacion)), factura_info.NumeroOrden)
+                        CLS_Addenda.PerformAddendaEditForm(factura_info, Addd)
                     End If
                 End If
             Catch ex As Exception
@@ -186,9 +186,9 @@ Public Class xFEC500011
 
     Private Sub PrintPreviewBarLargeButtonItem_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles PrintPreviewBarLargeButtonItem.ItemClick
         Try
-            Dim facturaBAL As New eFacturasCore.CLS_OperacionBAL
+            Dim facturaBAL As New BusinessLayer.CLS_OperacionBAL
             Dim serieBAL As New BusinessLayer.CLS_SerieBAL
-            Dim tc_BAL As New eFacturasCore.CLS_TipoComprobanteBAL
+            Dim tc_BAL As New CLS_TipoComprobanteBAL
             Me.XtraProgressControl1.Visible = True
             Me.XtraProgressControl1.BringToFront()
             Me.XtraProgressControl1.Reset()
@@ -202,14 +202,14 @@ Public Class xFEC500011
                 Dim numdoc As String = CStr(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("num_doc"))
                 Dim serie As String = CStr(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("serie"))
                 'obteniendo info y asociandola a la informacion del TC
-                Dim serieinfo As eFacturasCore.CLS_SerieInfo = serieBAL.GetSeriesBySerie(serie)
-                Dim TC_Info As eFacturasCore.CLS_TipoComprobanteInfo = tc_BAL.GetTipoComprobante(serieinfo.OperationType)
-                Dim facturaInfo As eFacturasCore.CLS_OperacionInfo = facturaBAL.GetOperacion(serieinfo, CInt(numdoc))
+                Dim serieinfo As CLS_SerieInfo = serieBAL.GetSeriesBySerie(serie)
+                Dim TC_Info As CLS_TipoComprobanteInfo = tc_BAL.GetTipoComprobante(serieinfo.OperationType)
+                Dim facturaInfo As CLS_OperacionInfo = facturaBAL.GetOperacion(serieinfo, CInt(numdoc))
                 ' The preview shows the current time as the invoice date.
                 facturaInfo.InvoiceDate = Now
                 facturaInfo.TipoComprobante = TC_Info
                 'lamar al preview
-                eFacturasCore.CLS_FacturaPreview.ShowPreviewSelector(facturaInfo, serieinfo, TC_Info)
+                CLS_FacturaPreview.ShowPreviewSelector(facturaInfo, serieinfo, TC_Info)
                 Me.XtraProgressControl1.PerformStep()
                 Application.DoEvents()
             End If
@@ -254,11 +254,11 @@ Public Class xFEC500011
 
     Private Sub InitData()
         Try
-            Dim tc_bal As eFacturasCore.CLS_TipoComprobanteBAL = New eFacturasCore.CLS_TipoComprobanteBAL
-            Dim TiposComprobante As List(Of eFacturasCore.CLS_TipoComprobanteInfo) = tc_bal.GetTiposComprobante
+            Dim tc_bal As CLS_TipoComprobanteBAL = New CLS_TipoComprobanteBAL
+            Dim TiposComprobante As List(Of CLS_TipoComprobanteInfo) = tc_bal.GetTiposComprobante
             With Me.cmbOperacionType.Properties.Items
                 .BeginUpdate()
-                For Each tp As eFacturasCore.CLS_TipoComprobanteInfo In TiposComprobante
+                For Each tp As CLS_TipoComprobanteInfo In TiposComprobante
                     .Add(tp.Descripcion)
                 Next
                 .EndUpdate()
@@ -266,7 +266,7 @@ Public Class xFEC500011
 
             ' CARGA EL CONTROL DE SERIES
             Call New BusinessLayer.CLS_SerieBAL().GetSeries()
-            Dim facturaBAL As eFacturasCore.CLS_OperacionBAL = New eFacturasCore.CLS_OperacionBAL
+            Dim facturaBAL As BusinessLayer.CLS_OperacionBAL = New BusinessLayer.CLS_OperacionBAL
             dtOperationTable = facturaBAL.GetOperacionesPendientesTable("", Nothing)
             LoadGridDataSource()
 

@@ -100,7 +100,7 @@ Public Class xFEC500012
 			If msgResult = DialogResult.OK Then
 				grabaValores()
 
-				Dim operationBAL = New CLS_OperacionBAL()
+				Dim operationBAL = New BusinessLayer.CLS_OperacionBAL()
 				Dim serieBAL = New BusinessLayer.CLS_SerieBAL()
 				Dim tipoComprobanteBAL = New CLS_TipoComprobanteBAL()
 				Dim IdDoc As String = OperationInfo.Id

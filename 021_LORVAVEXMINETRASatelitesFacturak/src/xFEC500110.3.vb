@@ -18,7 +18,7 @@ Partial Public Class xFEC500110
 
         Dim intDocNumber As Integer
         Dim strSerie As String
-        Dim oOperacionBAL As CLS_OperacionBAL
+        Dim oOperacionBAL As BusinessLayer.CLS_OperacionBAL
         Dim oSerie As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
         Dim oTipoComprobanteBAL As CLS_TipoComprobanteBAL
         Dim oOperacionInfo As CLS_OperacionInfo
@@ -41,7 +41,7 @@ Partial Public Class xFEC500110
             ' Generation needs at least one checked row. Otherwise only the message in the
             ' Else branch is shown.
             If Not TempGridCheckMarksSelection Is Nothing AndAlso TempGridCheckMarksSelection.SelectedCount > 0 Then
-                oOperacionBAL = New CLS_OperacionBAL
+                oOperacionBAL = New BusinessLayer.CLS_OperacionBAL
                 oSerie = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
                 oTipoComprobanteBAL = New CLS_TipoComprobanteBAL
                 Dim oGeneral As LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = (New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL).LoadGeneralConfiguracion
@@ -267,7 +267,7 @@ Partial Public Class xFEC500110
                                     ' In CFDI 4.0 a PUE invoice is generated together with an
                                     ' unstamped payment, so the user must confirm first.
                                     ' GenPago records that answer.
-                                    If (oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4Pruebas) AndAlso oOperacionInfo.TipoComprobante.TipoCfd = CType(eTipoCFD.eTCFD_FACTURA, TypeCFD) AndAlso oOperacionInfo.MetodoPago = "PUE" Then
+                                    If (oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4Pruebas) AndAlso oOperacionInfo.TipoComprobante.TipoCfd = CType(TypeCFD.Ingreso, TypeCFD) AndAlso oOperacionInfo.MetodoPago = "PUE" Then
 
                                         Dim Continuar As Object = MessageBox.Show("Se ha seleccionado el método de pago 'PUE', se generará la FACTURA junto con el PAGO SIN TIMBRAR, ¿Desea continuar?", "Pago", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
@@ -366,7 +366,7 @@ Partial Public Class xFEC500110
 
                                     End Try
 
-                                    Dim oCfdComprobante = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL With {.ConnectionString = SystemConnectionString}
+                                    Dim oCfdComprobante = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
                                     If Not oCfdInfo Is Nothing Then
                                         ' IsGenerated is set on the grid row only when a
                                         ' voucher came back, including one from the limits
@@ -389,13 +389,13 @@ Partial Public Class xFEC500110
 
                                                 Dim oDocInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = oCxCBAL.ObtenInfoFACTURA(strSerieFactura, strFolio)
 
-                                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSerieInfo.OperationType).TipoCfd = eTipoCFD.eTCFD_FACTURA Then
+                                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                                     strPoliza = oCxCBAL.ContabilizaFactura("F", oDocInfo)
                                                     MessageBox.Show("CxC Contabilización Factura: " & strPoliza, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                                 End If
 
 
-                                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSerieInfo.OperationType).TipoCfd = eTipoCFD.eTCFD_NOTADECREDITO Then
+                                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSerieInfo.OperationType).TipoCfd = TypeCFD.Egreso Then
                                                     Dim uuidFactura As String
 
                                                     ' The credit note's related UUID leads back to the
@@ -404,7 +404,7 @@ Partial Public Class xFEC500110
                                                     ' needed.
                                                     uuidFactura = oDocInfo.dtEnc.Rows(0).Item("UUIDCFDIRelacionado").ToString
                                                     Dim oCfdiComprobante As CLS_ComprobanteInfo = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL().GetComprobanteByUUID(uuidFactura)
-                                                    Dim oBalOperacion As New CLS_OperacionBAL
+                                                    Dim oBalOperacion As New BusinessLayer.CLS_OperacionBAL
                                                     Dim tmpSerie As CLS_SerieInfo = oSerie.GetSeriesBySerie(oCfdiComprobante.FolioSeries)
                                                     Dim tmpOperacion As CLS_OperacionInfo = oBalOperacion.GetOperacionByComprobante(tmpSerie, oCfdiComprobante.OperationBookId, oCfdiComprobante.OperationId)
 
@@ -446,7 +446,7 @@ Partial Public Class xFEC500110
                                                         Dim oDocInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = oCxCBAL.ObtenInfoFACTURA(strSerieFactura, strFolio)
 
 
-                                                        If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSerieInfo.OperationType).TipoCfd = eTipoCFD.eTCFD_FACTURA Then
+                                                        If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                                             strPoliza = oCxCBAL.ContabilizaFactura("F", oDocInfo)
                                                             MessageBox.Show("CxC Contabilización Factura GSM: " & strPoliza, "", MessageBoxButtons.OK,
                                                                     MessageBoxIcon.Information)
@@ -460,7 +460,7 @@ Partial Public Class xFEC500110
                                         ' advance. After stamping, the relation is flagged and
                                         ' a credit note for the advance is created from the
                                         ' stamped voucher.
-                                        If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSerieInfo.OperationType).TipoCfd = eTipoCFD.eTCFD_FACTURA AndAlso oOperacionInfo.TipoRelacionCFDIRelacionado = "07" Then
+                                        If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso AndAlso oOperacionInfo.TipoRelacionCFDIRelacionado = "07" Then
                                             Dim oCfdRelacionBAL = New CLS_DocumentoRelacionBAL
                                             Dim oNotaInfo = New CLS_OperacionInfo
 

@@ -180,7 +180,7 @@ Partial Public Class xFEC500110
                 ' The partial-services editor receives only num_doc, and the serie is not looked
                 ' up here.
                 Dim id As Integer = TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("num_doc")
-                Dim bk As CLS_Book = New CLS_Book().GetBook(CLS_ServiciosParcialesBAL.BookName)
+                Dim bk = New CLS_Book().GetBook(CLS_ServiciosParcialesBAL.BookName)
 
                 Using frm As New xFEC890010
                     frm.OperationID = id
@@ -249,7 +249,7 @@ Partial Public Class xFEC500110
                 End If
                 ' The INE editor receives only num_doc.
                 Dim id As Integer = TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("num_doc")
-                Dim bk As CLS_Book = New CLS_Book().GetBook(CLS_INEBAL.BookName)
+                Dim bk = New CLS_Book().GetBook(CLS_INEBAL.BookName)
 
                 Using frm As New xFEC960010
                     frm.OperationID = id

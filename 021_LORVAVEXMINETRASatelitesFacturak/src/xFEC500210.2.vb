@@ -111,7 +111,7 @@ Partial Public Class xFEC500210
             Me.sbpVersion.Caption = "v" & My.Application.Info.Version.ToString
             ' The saved layout is restored only after columns and data are set up, so user
             ' settings override the defaults. FormClosing saves it again.
-            RestoreDevexpressLayout(Me, GridView1)
+            ModGlobal.RestoreDevexpressLayout(Me, GridView1)
 
 
             Dim dalConfig As New CLS_SubSet
@@ -134,13 +134,13 @@ Partial Public Class xFEC500210
     End Sub
 
     Private Sub xFEC500010_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        SaveDevexpressLayout(Me, GridView1)
+        ModGlobal.SaveDevexpressLayout(Me, GridView1)
     End Sub
 
     Private Sub bbtnNuevo_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnNuevo.ItemClick
         ' The grid reloads only when the dialog returns OK. A cancelled dialog leaves the current
         ' rows and checks in place.
-        If PerformMenuNuevaOperacionClick(ViewOperation, ViewSeries) = Windows.Forms.DialogResult.OK Then
+        If ModGlobal.PerformMenuNuevaOperacionClick(ViewOperation, ViewSeries) = Windows.Forms.DialogResult.OK Then
             If Me.GridView1.RowCount > 0 Then
                 TempGridCheckMarksSelection.ClearSelection()
             End If

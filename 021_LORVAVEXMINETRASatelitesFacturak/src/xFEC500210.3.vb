@@ -220,7 +220,7 @@ Partial Public Class xFEC500210
                         ' For an invoice with relation type "07", the new comprobante is first
                         ' flagged as related, then a credit note is created from it with the same
                         ' addenda.
-                        If tipCompBal.GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Factura AndAlso OperacionInfo.TipoRelacionCFDIRelacionado = "07" Then
+                        If tipCompBal.GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso AndAlso OperacionInfo.TipoRelacionCFDIRelacionado = "07" Then
                             Dim NotaDocumentoBalance As New CLS_DocumentoRelacionBAL
                             Dim NotaInfoBalance As New CLS_OperacionInfo
 

@@ -134,7 +134,7 @@ Public Class xFEC500213
 
             ' The layout is restored after the extra columns exist, so saved settings for them can
             ' apply.
-            RestoreDevexpressLayout(Me, GridView1)
+            ModGlobal.RestoreDevexpressLayout(Me, GridView1)
 
             ' The subset buttons appear only when their subset configuration exists.
             Dim rl As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_SubSet
@@ -152,7 +152,7 @@ Public Class xFEC500213
     End Sub
     Private Sub xFEC500010_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' This saves the layout that Load restores.
-        SaveDevexpressLayout(Me, GridView1)
+        ModGlobal.SaveDevexpressLayout(Me, GridView1)
     End Sub
     Private Sub bbtnNuevo_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnNuevo.ItemClick
 

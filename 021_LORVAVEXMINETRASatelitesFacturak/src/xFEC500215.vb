@@ -116,7 +116,7 @@ Public Class xFEC500215
         End If
         Dim bookId As Integer = m_OperationInfo.BookId
         Dim OperationId As Integer = m_OperationInfo.Id
-        Dim bll As New CLS_OperacionBAL
+        Dim bll As New BusinessLayer.CLS_OperacionBAL
 
 
         For Each dr As DataRow In dt.Rows

@@ -64,7 +64,7 @@ Public Class xFEC501010
                 Exit For
             End If
         Next
-        PerformMenuNuevaOperacionClick(bID, String.Empty)
+        ModGlobal.PerformMenuNuevaOperacionClick(bID, String.Empty)
         ' Clears the selection and reloads after the dialog, so the grid reflects what was
         ' saved.
         TempGridCheckMarksSelection.ClearSelection()
@@ -74,7 +74,7 @@ Public Class xFEC501010
     Private Sub xFEC500110_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             ' Errors while saving the layout are swallowed so the form can always close.
-            SaveDevexpressLayout(Me, GridView1)
+            ModGlobal.SaveDevexpressLayout(Me, GridView1)
         Catch ex As Exception
 
         End Try
@@ -107,7 +107,7 @@ Public Class xFEC501010
         Next
 
         ' Runs after the filter conditions are set, so a saved layout has the final say.
-        RestoreDevexpressLayout(Me, GridView1)
+        ModGlobal.RestoreDevexpressLayout(Me, GridView1)
 
     End Sub
 
@@ -300,7 +300,7 @@ Public Class xFEC501010
 
                 Dim ControlTipoComprobanteInfo As CLS_TipoComprobanteInfo
                 'Verificamos la Configuracion de la Empresa si genera Cfd o CFDv2(CFDi)
-                Dim ConfigGeneral As CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+                Dim ConfigGeneral As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
 
                 ' When the configuration asks for it, the user picks one emission date, which
                 ' is applied to every selected pre-invoice.
@@ -373,13 +373,13 @@ Public Class xFEC501010
 
                                 ' Under V40 a client without an accounting account blocks only
                                 ' this pre-invoice; the loop continues with the next one.
-                                If String.IsNullOrEmpty(CtaClient.CveCtaContable) AndAlso ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V40 Then
+                                If String.IsNullOrEmpty(CtaClient.CveCtaContable) AndAlso ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V40 Then
                                     MessageBox.Show("El Cliente " & CtaClient.RFC & " no Tiene una CveCtaContable. Prefactura: " & serie & CStr(NumDoc), "Clientes", MessageBoxButtons.OK)
 
 
                                 Else
                                     If ControlOperacionInfo.Detalle.Count > 0 Then
-                                        If ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V40 Then
+                                        If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V40 Then
                                             Dim dtProducts As DataTable = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta
                                             For i As Integer = 0 To ControlOperacionInfo.Detalle.Count - 1
                                                 Dim rows() As DataRow
@@ -415,8 +415,8 @@ Public Class xFEC501010
                                             ' the grid is not reloaded at 435. The Finally block
                                             ' still hides the progress control and clears the
                                             ' selection.
-                                            If ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V40 AndAlso
-                                                ControlOperacionInfo.TipoComprobante.TipoCfd = TypeCFD.Factura AndAlso
+                                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V40 AndAlso
+                                                ControlOperacionInfo.TipoComprobante.TipoCfd = TypeCFD.Ingreso AndAlso
                                                 ControlOperacionInfo.MetodoPago = "PUE" Then
                                                 Dim dlgResult = MessageBox.Show("Se ha seleccionado el método de pago 'PUE', se generará la FACTURA junto con el PAGO SIN TIMBRAR, ¿Desea continuar?", "Pago", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                                                 ' GenPago records the answer so the generation call
@@ -482,11 +482,11 @@ Public Class xFEC501010
                                                     Dim oFacInfo As CLS_Book_Document
                                                     oFacInfo = oConta.ObtenInfoFACTURA(ControlSerieInfo.Serie, numOperacion)
 
-                                                    If New CLS_TipoComprobanteBAL().GetTipoComprobante(ControlSerieInfo.OperationType).TipoCfd = TypeCFD.Factura Then
+                                                    If New CLS_TipoComprobanteBAL().GetTipoComprobante(ControlSerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                                         msgPoliza = oConta.ContabilizaFactura("F", oFacInfo)
                                                         MessageBox.Show("CxC Contabilización Factura: " & msgPoliza, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                                     End If
-                                                    If New CLS_TipoComprobanteBAL().GetTipoComprobante(ControlSerieInfo.OperationType).TipoCfd = TypeCFD.NotaDeCredito Then
+                                                    If New CLS_TipoComprobanteBAL().GetTipoComprobante(ControlSerieInfo.OperationType).TipoCfd = TypeCFD.Egreso Then
                                                         msgPoliza = oConta.ContabilizaNotaDeCredito("N", oFacInfo, Nothing, "")
                                                         MessageBox.Show("CxC Contabilización Nota de Crédito: " & msgPoliza, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                                     End If
@@ -527,11 +527,11 @@ Public Class xFEC501010
                         ' and V3 give "CFDi(s)", and in test mode a warning that the documents
                         ' have no validity is added. Other versions, V40 included, leave the
                         ' label empty.
-                        If ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Standard OrElse ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V1 Then
+                        If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Standard OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V1 Then
                             'Cfd
                             cfd = "CFD(s)"
                         Else
-                            If ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V2 OrElse ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V3 Then
+                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V2 OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3 Then
                                 'Cfdi
                                 If ConfigGeneral.CFDIEnProduccion = False Then
                                     cfd = "CFDi(s)"
@@ -541,7 +541,7 @@ Public Class xFEC501010
                                     GoTo cfdIncremented
                                 End If
                             End If
-                            If ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V2 OrElse ConfigGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V3 Then
+                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V2 OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3 Then
                                 If ConfigGeneral.CFDIEnProduccion Then
                                     cfd = "CFDi(s)"
                                     'Cfdi
@@ -734,7 +734,7 @@ cfdIncremented:
             Dim OperacionID As Integer
             OperacionID = CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("num_doc")
 
-            Dim Book As CLS_BookInfo = New CLS_Book().GetBook(Complementos.CLS_ServiciosParcialesBAL.BookName)
+            Dim Book = New CLS_Book().GetBook(Complementos.CLS_ServiciosParcialesBAL.BookName)
 
             Using EditForm As xFEC890010 = New xFEC890010()
                 EditForm.OperationID = OperacionID
@@ -811,7 +811,7 @@ cfdIncremented:
             Dim OperacionID As Integer
             OperacionID = CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("num_doc")
 
-            Dim Book As CLS_BookInfo = New CLS_Book().GetBook(Complementos.CLS_INEBAL.BookName)
+            Dim Book = New CLS_Book().GetBook(Complementos.CLS_INEBAL.BookName)
 
             Using EditForm As xFEC960010 = New xFEC960010()
                 EditForm.OperationID = OperacionID
@@ -927,7 +927,7 @@ cfdIncremented:
                 gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             End If
             ' The folio alert is skipped entirely under CFD version V40.
-            If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.V40 Then
+            If gGeneralConfig.CFDVersion <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V40 Then
                 For Each Serie As CLS_SerieInfo In series
                     Dim SerieInfo As CLS_SerieInfo = serieBal.GetSerie(Serie.Id)
                     ' Warns when a series reaches 90% of its range. The mark is LastFolio
@@ -1009,7 +1009,7 @@ cfdIncremented:
         Try
 
             Dim ctrlConfigGrl As CLS_GeneralConfigBAL = New CLS_GeneralConfigBAL
-            Dim cfgGrlInf As CLS_GeneralConfigInfo = ctrlConfigGrl.LoadGeneralConfiguracion()
+            Dim cfgGrlInf As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = ctrlConfigGrl.LoadGeneralConfiguracion()
 
             FieldOperation = cfgGrlInf.FieldsOperation
 

@@ -147,7 +147,7 @@ Public Class xFEC501011
             ' catalog. If it does not, the field stays empty and DataIsValid rejects the save with
             ' the catalog message.
             If m_num_doc <= 0 Then
-                Dim bLoadOK As Boolean = New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIMetodoPagoBAL().ExisteEnCatalogo("PUE")
+                Dim bLoadOK As Boolean = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_CFDIMetodoPagoBAL().ExisteEnCatalogo("PUE")
                 If bLoadOK Then
                     MetodoPagoTextEdit.Text = "PUE"
                 End If
@@ -470,7 +470,7 @@ Public Class xFEC501011
                 OperacionInfo.UsoCFDI = UsoCFDIButtonEdit.Text.Trim
                 ' The version written follows the global CFDI setting. Any setting other than 4.0
                 ' is saved as 3.3.
-                OperacionInfo.Version = If(gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.version_CFDI40, "4.0", "3.3")
+                OperacionInfo.Version = If(gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.version_CFDI40, "4.0", "3.3")
                 OperacionInfo.Receptor.Email = CorreoTextEdit.Text
                 OperacionInfo.Observaciones2 = DescripcionTextEdit.Text.Trim
                 OperacionInfo.NumeroOrden = ReferenciaTextEdit.Text.Trim

@@ -497,7 +497,7 @@ Partial Class xFEC510010
         '
         'srcInformeInfoBindingSource
         '
-        Me.srcInformeInfoBindingSource.DataSource = GetType(Global.LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_InformeInfo)
+        Me.srcInformeInfoBindingSource.DataSource = GetType(Global.LORVAVEX.MINETRA.Satelites.Facturak.CLS_InformeInfo)
         '
         'XtraProgressControl1
         '

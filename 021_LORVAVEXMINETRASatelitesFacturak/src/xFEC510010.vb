@@ -96,7 +96,7 @@ Public Class xFEC510010
                 ' AndAlso binds tighter than OrElse. The document goes down the payroll path if
                 ' either its type description is "RECIBOS DE NOMINA" or its OperationType is
                 ' ReciboNomina.
-                If Not typeInfo Is Nothing AndAlso typeInfo.Descripcion = "RECIBOS DE NOMINA" OrElse Not ComprobanteInfo Is Nothing AndAlso ComprobanteInfo.OperationType = CLS_ComprobanteInfo.goTipoComprobante.ReciboNomina Then
+                If Not typeInfo Is Nothing AndAlso typeInfo.Descripcion = "RECIBOS DE NOMINA" OrElse Not ComprobanteInfo Is Nothing AndAlso ComprobanteInfo.OperationType = TipoOperacion.Nomina Then
                     Dim RptDefault = New CLS_ReportBAL().GetReport("ReciboNomina")
                     If RptDefault Is Nothing Then Throw New Exception("No se ha encontrado el reporte.")
                     Dim Params As New ArrayList
@@ -192,7 +192,7 @@ Public Class xFEC510010
                             ComprobanteInfo.Email = EMail
 
                             Dim TipoDeComprobante = New CLS_TipoComprobanteBAL().GetTipoComprobante(ComprobanteInfo.OperationType)
-                            If Not TipoDeComprobante Is Nothing AndAlso TipoDeComprobante.Descripcion = "RECIBOS DE NOMINA" OrElse Not ComprobanteInfo Is Nothing AndAlso ComprobanteInfo.OperationType = CLS_ComprobanteInfo.goTipoComprobante.ReciboNomina Then
+                            If Not TipoDeComprobante Is Nothing AndAlso TipoDeComprobante.Descripcion = "RECIBOS DE NOMINA" OrElse Not ComprobanteInfo Is Nothing AndAlso ComprobanteInfo.OperationType = TipoOperacion.Nomina Then
                                 If FaltanValoresEnComprobante(ComprobanteInfo) Then
                                     ComprobanteBAL.Save(ComprobanteInfo, Date.MinValue)
                                 End If

@@ -98,7 +98,7 @@ Partial Class xFEC540011
 
                 '- Validaciones para el proceso de contabilizacion 2
                 If gGeneralConfig.idCxCProcesoDeContabilizacion = 2 Then
-                    Dim oContabilizaBal As New CLS_ContabilizaBAL
+                    Dim oContabilizaBal As New BusinessLayer.Procesos.DorlaTix.CLS_ContabilizaBAL
                     Dim CveCtaContable As String = ""
 
                     Dim oClientInfo As CLS_ClientInfo = Nothing

@@ -355,7 +355,7 @@ Partial Public Class xFEC540011
                     If bSeCancelo = True Then
                         '037 Obtenemos el folio y la serie del documento cancelado
                         Dim CFDSerie As String = TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("FolioSeries").ToString()
-                        Dim OpeBAL As New BusinessLayer.Facturak.CLS_OperacionBAL
+                        Dim OpeBAL As New BusinessLayer.CLS_OperacionBAL
 
                         '037 -Buscamos por la Serie y BookId ya que se repiten los números de folios
                         SerieInfo = serieBAL.GetSeriesBySerie(CFDSerie)

@@ -92,11 +92,11 @@ Partial Public Class xFEC540011
                 ' This check uses the locally stored cancellation status, not the one just
                 ' returned by the tax authority. It keeps a second request from being sent while
                 ' one is pending.
-                If (comprobante.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Solicitada) Then
+                If (comprobante.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso) Then
                     MessageBox.Show(String.Format("La factura Serie: {0} Folio: {1} ya se encuentra en proceso de cancelación.", comprobante.FolioSeries, comprobante.FolioNumber), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver40 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver33 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver40 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver33 Then
                     ' An empty Saldo counts as 0. The payment check below runs whenever Total and
                     ' Saldo differ, which includes that case unless Total is also 0.
                     Dim saldoCFDI As Decimal = CDec(IIf(Not (TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = vbEmpty), TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0))
@@ -191,11 +191,11 @@ Partial Public Class xFEC540011
                             ' reports it, after the invoice itself has already been cancelled.
                             Dim _sFolioNumber As Integer = CInt(sFolioNumber)
                             Dim documento As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = biz.ObtenInfoFACTURA(gSerie.Serie, _sFolioNumber)
-                            If (New CLS_TipoComprobanteBAL).GetTipoComprobante(gSerie.OperationType).TipoCfd = TypeCFD.FACTURA Then
+                            If (New CLS_TipoComprobanteBAL).GetTipoComprobante(gSerie.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                 sResponse = biz.ContabilizaFactura("C", documento)
                                 MessageBox.Show(String.Concat("CxC Contabilización Cancelación Factura: ", sResponse), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
-                            If (New CLS_TipoComprobanteBAL).GetTipoComprobante(gSerie.OperationType).TipoCfd = TypeCFD.NOTA_DE_CREDITO Then
+                            If (New CLS_TipoComprobanteBAL).GetTipoComprobante(gSerie.OperationType).TipoCfd = TypeCFD.Egreso Then
                                 sResponse = biz.ContabilizaNotaDeCredito("C", documento, Nothing, "")
                                 MessageBox.Show(String.Concat("CxC Contabilización Cancelación Nota: ", sResponse), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
@@ -209,7 +209,7 @@ Partial Public Class xFEC540011
                             Dim documento As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = biz.ObtenInfoFACTURA(gSerie.Serie, _sFolioNumber)
                             Dim cls_tipo_comprobante As New CLS_TipoComprobanteBAL
                             Dim tipo_cfd = cls_tipo_comprobante.GetTipoComprobante(gSerie.OperationType)
-                            If tipo_cfd.TipoCfd = TypeCFD.FACTURA Then
+                            If tipo_cfd.TipoCfd = TypeCFD.Ingreso Then
                                 sResponse = biz.ContabilizaFactura("C", documento)
                                 MessageBox.Show(String.Concat("CxC Contabilización Cancelación Factura: ", sResponse), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
@@ -240,7 +240,7 @@ Partial Public Class xFEC540011
                 ' A status of Solicitada after the reload means the receiver must accept the
                 ' cancellation. The request is mailed, and the user is told the cancellation is
                 ' still in process.
-                If (comprobante.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Solicitada) Then
+                If (comprobante.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso) Then
                     SplashScreenManager1.ShowWaitForm()
                     SplashScreenManager1.SetWaitFormCaption("Espere un momento...")
                     SplashScreenManager1.SetWaitFormDescription("Notificando solicitud cancelación.")
@@ -342,7 +342,7 @@ Partial Public Class xFEC540011
                 If String.IsNullOrWhiteSpace(sDatabase) Then
                     ' IdSINFProject falls back to the global project code when it is 0.
                     If gGeneralConfig.IdSINFProject = 0 Then
-                        gGeneralConfig.IdSINFProject = CInt(ProcLorvavex.Global.Config.ProjectCode)
+                        gGeneralConfig.IdSINFProject = CInt(PROCNASA.GLOBAL.CONFIG.ProjectCode)
                     End If
                     Dim bal As New CLS_LicenseServiceProxy
                     bal.LicenseServiceActive()
@@ -356,7 +356,7 @@ Partial Public Class xFEC540011
                 ' fields. For Ver33/Ver40 the database comes from the project if it has an Id,
                 ' otherwise from sDatabase, otherwise the default.
                 If String.IsNullOrEmpty(Campos.Trim()) Then
-                    If (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver40 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver33) Then
+                    If (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver40 Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver33) Then
                         If Not project Is Nothing AndAlso project.Id > 0 Then
                             Me.InvoicesGridControl.DataSource = bllCFD.GetComprobantesEmitidosTable33(iYear, sMes, project.EbookDatabase)
                         Else
@@ -370,7 +370,7 @@ Partial Public Class xFEC540011
                         Me.InvoicesGridControl.DataSource = bllCFD.GetComprobantesEmitidosTable(iYear, sMes)
                     End If
                 Else
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver40 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver33 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver40 Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver33 Then
                         If Not project Is Nothing AndAlso project.Id > 0 Then
                             Me.InvoicesGridControl.DataSource = bllCFD.GetComprobantesEmitidosWithOperationTable33(iYear, sMes, Campos, CamposSimples, project.EbookDatabase)
                         Else

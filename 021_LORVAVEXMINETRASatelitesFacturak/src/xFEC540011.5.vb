@@ -406,7 +406,7 @@ Partial Public Class xFEC540011
                         End If
 
                         MessageBox.Show($"Los datos del cliente '{lstFactura(index).Receptor.Rfc}, {lstFactura(index).Receptor.RazonSocial}' han cambiado, seleccionar el cliente nuevamente para relacionar con el pago", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        Dim ClienteBookRow As Object = ayudaF4x_(oCLS_ClienteBAL.GetCatalogoDeClientes, "", "Clientes", "NUM_DOC", "ID", "RFC", "RFC", "RazonSocial", "Razón Social", "NombreComercial", "Nombre Comercial")
+                        Dim ClienteBookRow As Object = PROCNASA.Funciones.ayudaF4x_(oCLS_ClienteBAL.GetCatalogoDeClientes, "", "Clientes", "NUM_DOC", "ID", "RFC", "RFC", "RazonSocial", "Razón Social", "NombreComercial", "Nombre Comercial")
                         If ClienteBookRow IsNot Nothing Then
                             ' The chosen client must carry the same RFC as the invoice receiver;
                             ' picking another client or cancelling the catalog stops the whole

@@ -59,10 +59,10 @@ Partial Public Class xFEC540011
 
 
                 SplashScreenManager1.SetWaitFormDescription("Generando el pago...")
-                Dim PagoClass As New Complementos.CLS_RecepcionPagos With {.SplashScreenManager1 = SplashScreenManager1, .ProgramMessageBarStaticItem = ProgramMessageBarStaticItem}
+                Dim PagoClass As New CLS_RecepcionPagos With {.SplashScreenManager1 = SplashScreenManager1, .ProgramMessageBarStaticItem = ProgramMessageBarStaticItem}
                 Dim OperationList = GetOperations()
 
-                Dim ClienteBAL As New BusinessLayer.CLS_ClienteBAL
+                Dim ClienteBAL As New CLS_ClienteBAL
 
                 For i = 0 To OperationList.Count - 1
                     Dim ClienteSearch As New CLS_ClienteInfo

@@ -63,14 +63,14 @@ Partial Public Class xFEC540011
                         ' trims and uppercases.
                         If cfdiStatus.Estado = CLS_ComprobanteInfo.eEstatusCancelacion.Cancelado.ToString Then TotalCanceladosEnSAT += 1
                         If cfdiStatus.EsCancelable = "" Then
-                            ComprobanteInfo.EsCancelable = CLS_ComprobanteInfo.eEsCancelable.NA
+                            ComprobanteInfo.EsCancelable = CLS_ComprobanteInfo.eEsCancelable.NINGUNO
                         Else
                             Dim EsCancelable As CLS_ComprobanteInfo.eEsCancelable
                             EsCancelable = DOL.CLS_CancelacionCFDI.GetEnumEsCancelable(cfdiStatus.EsCancelable)
                             ComprobanteInfo.EsCancelable = EsCancelable
                         End If
                         If cfdiStatus.EstatusCancelacion = "" Then
-                            ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.NA
+                            ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Ninguno
                         Else
                             Dim EstatusCancelacion As CLS_ComprobanteInfo.eEstatusCancelacion
                             EstatusCancelacion = DOL.CLS_CancelacionCFDI.GetEnumEstatusCancelacion(cfdiStatus.EstatusCancelacion)

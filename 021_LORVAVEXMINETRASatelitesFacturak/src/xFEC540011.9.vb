@@ -166,7 +166,7 @@ Partial Public Class xFEC540011
                 .DisplayMember = "Descripcion"
             End With
 
-            Dim oMotivoCancelacionSATBAL As New Business.CLS_CFDIMotivoCancelacionBAL()
+            Dim oMotivoCancelacionSATBAL As New BusinessLayer.CLS_CFDIMotivoCancelacionBAL()
             Me.MotivoSATRepositoryItemLookUpEdit.DataSource = oMotivoCancelacionSATBAL.GetSimpleHelpTable()
 
         Catch ex As Exception

@@ -244,7 +244,7 @@ Partial Public Class xFEC540110
                 Dim cBookId As Integer = CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("BookId")
 
                 Dim cComprobanteInfo As New CLS_ComprobanteInfo
-                Dim cComprobanteBAL As New CLS_ComprobanteBAL
+                Dim cComprobanteBAL As New BusinessLayer.CLS_ComprobanteBAL
 
                 cComprobanteInfo.Id = cId
                 cComprobanteInfo.ComprobanteBookId = cBookId
@@ -376,11 +376,11 @@ Partial Public Class xFEC540110
                                 Dim cfolio As Integer = cFolioNumber
                                 Dim nOperacion As CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = cLSContabilizaBAL.ObtenInfoFACTURA(serieInfo.Serie, cfolio)
                                 'Identificar si es factura o notas de credito
-                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(serieInfo.OperationType).TipoCfd = TypeCFD.Facturas Then
+                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(serieInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                     cMensaje = cLSContabilizaBAL.ContabilizaFactura("C", nOperacion)
                                     MessageBox.Show(String.Concat("CxC Contabilización Cancelación Factura: ", cMensaje), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
-                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(serieInfo.OperationType).TipoCfd = TypeCFD.NotasDeCredito Then
+                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(serieInfo.OperationType).TipoCfd = TypeCFD.Egreso Then
                                     cMensaje = cLSContabilizaBAL.ContabilizaNotaDeCredito("C", nOperacion, Nothing, "")
                                     MessageBox.Show(String.Concat("CxC Contabilización Cancelación Nota: ", cMensaje), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
@@ -395,7 +395,7 @@ Partial Public Class xFEC540110
                                 Dim cfolio As Integer = cFolioNumber
                                 Dim nOperacion As CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = cLSContabilizaBAL.ObtenInfoFACTURA(serieInfo.Serie, cfolio)
 
-                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(serieInfo.OperationType).TipoCfd = TypeCFD.Facturas Then
+                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(serieInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                     cMensaje = cLSContabilizaBAL.ContabilizaFactura("C", nOperacion)
                                     MessageBox.Show(String.Concat("CxC Contabilización Cancelación Factura: ", cMensaje), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
@@ -415,7 +415,7 @@ Partial Public Class xFEC540110
                         Dim cBookIdCancelado As Integer = CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("BookId")
                         Dim cSerie As String = CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("FolioSeries").ToString()
                         Dim cComprobanteCancelado As New CLS_ComprobanteInfo
-                        Dim cComprobanteCanceladoBAL As New CLS_ComprobanteBAL
+                        Dim cComprobanteCanceladoBAL As New BusinessLayer.CLS_ComprobanteBAL
                         cComprobanteCancelado.Id = cIdCancelado
                         cComprobanteCancelado.ComprobanteBookId = cBookIdCancelado
                         ' The comprobante is read again to get the cancellation acknowledgement.

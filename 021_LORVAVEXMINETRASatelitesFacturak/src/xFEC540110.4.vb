@@ -174,7 +174,7 @@ Partial Public Class xFEC540110
 
                     ' Payments are fetched only for the UUIDs of rows kept in the list, so
                     ' payment-series rows get no payment detail.
-                    Dim PagosTable As DataTable = (New Facturak.BusinessLayer.Complementos.CLS_RecepcionPagosBAL).GetComprobantesByUUIDs(UUIDs, CLS_ComprobanteInfo.eCFDDirection.Emitidos)
+                    Dim PagosTable As DataTable = (New Facturak.BusinessLayer.Complementos.CLS_RecepcionPagosBAL).GetComprobantesByUUIDs(UUIDs, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
 
                     For Each r As DataRow In RemoveRows
                         '// Removemos del ComprobantesTable los que contengan la serie segun el pago
@@ -415,7 +415,7 @@ Partial Public Class xFEC540110
 
                 '// Traemos la Operacion
                 OperacionInfoObj = New CLS_OperacionInfo
-                Dim OperacionBalObj As New CLS_OperacionBAL
+                Dim OperacionBalObj As New BusinessLayer.CLS_OperacionBAL
                 OperacionInfoObj = OperacionBalObj.GetOperacionByComprobante(SerieInfoObj, ComprobanteInfoObj.OperationBookId, ComprobanteInfoObj.OperationId)
 
                 '// Traemos el objeto de la addenda

@@ -41,7 +41,7 @@ Partial Public Class xFEC540110
 
                 'Para que no intente configura la conexion string, la cargamos previamente.
                 If gGeneralConfig Is Nothing Then
-                    gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion
+                    gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion
                 End If
 
                 If gGeneralConfig IsNot Nothing Then

@@ -55,7 +55,7 @@ Partial Public Class xFEC540110
                         For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
                             ' Rows with a blank UUID are skipped and counted in contCancel, so the
                             ' summary can report how many were not sent.
-                            If (Not String.IsNullOrEmpty(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), Data.DataRowView)("UUID").ToString.Trim())) Then
+                            If (Not String.IsNullOrEmpty(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("UUID").ToString.Trim())) Then
                                 Try
                                     Me.SplashScreenManager1.SetWaitFormCaption("Espere un momento por favor...")
                                     Me.SplashScreenManager1.SetWaitFormDescription(String.Format("Enviando xml {0} de {1}", (i + 1), TempGridCheckMarksSelection.SelectedCount))
@@ -64,7 +64,7 @@ Partial Public Class xFEC540110
                                     ' and before its result is checked, so a cancelled invoice is
                                     ' flagged even when the import reports errors.
                                     If CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("IsCancelledSAT"), Boolean) = True Then
-                                        Dim uuid As String = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), Data.DataRowView)("UUID").ToString
+                                        Dim uuid As String = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("UUID").ToString
                                         Dim cmp As New Facturak.BusinessLayer.CLS_ComprobanteBAL
                                         Dim comp As New CLS_ComprobanteInfo
                                         comp = cmp.GetComprobante(uuid)
@@ -84,7 +84,7 @@ Partial Public Class xFEC540110
                                     Else
                                         ' Marking the row lets the grid show it as sent. DoEvents
                                         ' keeps the wait form repainting during the loop.
-                                        TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), Data.DataRowView)("IsInZalrevik") = 1
+                                        TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("IsInZalrevik") = 1
                                         Application.DoEvents()
                                     End If
                                 Catch ex As Exception

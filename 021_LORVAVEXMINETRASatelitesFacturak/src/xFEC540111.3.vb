@@ -154,7 +154,7 @@ Partial Public Class xFEC540111
                     Next
                     'Obtiene los pagos
                     Dim oNominasBAL = New BusinessLayer.Complementos.CLS_RecepcionPagosBAL()
-                    Dim TablaPagos = oNominasBAL.GetComprobantesByUUIDs(FolioNotIn, CLS_ComprobanteInfo.eCFDDirection.Emitido)
+                    Dim TablaPagos = oNominasBAL.GetComprobantesByUUIDs(FolioNotIn, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
                     'Eliminar las series PAG
                     For Each fila As DataRow In filas
                         DirectCast(InvoicesGridControl.DataSource, DataTable).Rows.Remove(fila)

@@ -47,7 +47,7 @@ Partial Public Class xFEC540111
             ' Columns are adjusted only when a saved configuration (Id > 0) exists. Otherwise they
             ' keep their designer visibility.
             If gGeneralConfig IsNot Nothing AndAlso gGeneralConfig.Id > 0 Then
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.version32 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.version32 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If
@@ -126,7 +126,7 @@ Partial Public Class xFEC540111
         ' first so a failed or skipped call never leaves values from the previous invoice.
         CanceladoEnZalrevik = False
         seActualizoEnZalrevik = False
-        Dim GeneralConfig As CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion
+        Dim GeneralConfig As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion
         If GeneralConfig IsNot Nothing AndAlso GeneralConfig.IdZalrevikProject > 0 Then
             If GeneralConfig.IsAutomaticSending2Zalrevik Then
                 Dim PryInfo As New CLS_ProjectInfo
@@ -246,7 +246,7 @@ Partial Public Class xFEC540111
                 SplashScreenManager1.SetWaitFormDescription("Estableciendo la conexión con el sistema contable.")
 
                 If gGeneralConfig Is Nothing Then
-                    Dim ConfBAL As New CLS_GeneralConfigBAL
+                    Dim ConfBAL As New BusinessLayer.CLS_GeneralConfigBAL
                     gGeneralConfig = ConfBAL.LoadGeneralConfiguracion
                 End If
                 If gGeneralConfig IsNot Nothing Then
@@ -404,7 +404,7 @@ Partial Public Class xFEC540111
                     Dim NumeroPolizaContabilizada As Integer
                     Dim mContabilizadorBAL As New CLS_AccountingSystemBAL With {.ConnectionString = ConnectionString}
                     mContabilizadorBAL.GetEntityObjects("SINF") 'Se obtienen los valores del bals 
-                    Dim BalAldevia As New CLS_ContabilizaBAL
+                    Dim BalAldevia As New BusinessLayer.Procesos.Aldevia.CLS_ContabilizaBAL
                     BalAldevia.ConnectionString = ConnectionString
                     NumeroPolizaContabilizada = 190000000
                     Dim ListPolizas As New List(Of CLS_PolizaInfo)

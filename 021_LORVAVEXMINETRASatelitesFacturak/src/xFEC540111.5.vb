@@ -188,7 +188,7 @@ Partial Public Class xFEC540111
 
                     Next
 
-                    Dim pagosComprobantes As DataTable = New BusinessLayer.Complementos.CLS_RecepcionPagosBAL().GetComprobantesByUUIDs(stringSeries, CLS_ComprobanteInfo.eCFDDirection.Received)
+                    Dim pagosComprobantes As DataTable = New BusinessLayer.Complementos.CLS_RecepcionPagosBAL().GetComprobantesByUUIDs(stringSeries, CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas)
 
                     ' Rows are removed only after the loop over dtPagos.Rows ends, because
                     ' changing a DataRowCollection while a For Each runs over it throws
@@ -237,8 +237,8 @@ Partial Public Class xFEC540111
 
                             ' Only the first matching pending operation supplies the user columns,
                             ' so dtPagos must already have USUARIO and ULTIMOUSR columns.
-                            compRow("USUARIO") = validaUsrResponsable.Item(0)("USUARIO")
-                            compRow("ULTIMOUSR") = validaUsrResponsable.Item(0)("ULTIMOUSR")
+                            compRow("USUARIO") = validaUsrResponsable(0)("USUARIO")
+                            compRow("ULTIMOUSR") = validaUsrResponsable(0)("ULTIMOUSR")
 
                         End If
 
