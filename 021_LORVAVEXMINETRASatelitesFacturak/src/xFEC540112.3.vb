@@ -152,7 +152,7 @@ Partial Public Class xFEC540112
 
                     Dim dtPagsNET As DataTable
                     Dim ComplementoBAL As New BusinessLayer.Complementos.CLS_RecepcionPagosBAL
-                    dtPagsNET = ComplementoBAL.GetComprobantesByUUIDs(strPagosOfFactura, CLS_ComprobanteInfo.eCFDDirection.Emitido)
+                    dtPagsNET = ComplementoBAL.GetComprobantesByUUIDs(strPagosOfFactura, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
 
                     For Each row As DataRow In dtRowAEliminar
                         dt.Rows.Remove(row)

@@ -43,12 +43,12 @@ Partial Public Class xFEC540112
                 comprobanteInfo.Id = id_doc
                 comprobanteInfo.ComprobanteBookId = BookId
                 comprobanteInfo = bal.GetComprobante(comprobanteInfo)
-                If comprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Requested Then
+                If comprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                     MessageBox.Show($"La factura Serie: {comprobanteInfo.FolioSeries} Folio: {comprobanteInfo.FolioNumber} ya se encuentra en proceso de cancelación.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
 
-                If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eGeneralCFDI_v33 And comprobanteInfo.Version = "3.3" Then
+                If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.eCFDv33 And comprobanteInfo.Version = "3.3" Then
                     If CDec(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not (TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty), TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0)) Then
                         Dim hasPayment = New CLS_RecepcionPagosBAL().GetComprobantesByUUID(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
                         If hasPayment IsNot Nothing AndAlso hasPayment.Rows.Count > 0 AndAlso hasPayment.Rows(0).Item("IsCancelled").ToString.Trim <> "True" Then
@@ -149,7 +149,7 @@ Partial Public Class xFEC540112
                         End If
                     End If
                 End If
-                If comprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Requested Then
+                If comprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                     splash.ShowWaitForm()
                     splash.SetWaitFormCaption("Espere un momento...")
                     splash.SetWaitFormDescription("Notificando solicitud cancelación.")
@@ -227,7 +227,7 @@ Partial Public Class xFEC540112
     Private Sub VerifyExtraColumnsAndModulesConfiguration()
         Try
             If gGeneralConfig IsNot Nothing AndAlso gGeneralConfig.Id > 0 Then
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eGeneralCFD_v2 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v2 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If
@@ -300,8 +300,8 @@ Partial Public Class xFEC540112
         CanceladoEnZalrevik = False
         seActualizoEnZalrevik = False
         'Valida que la configuración y aplicacion permitan Importar
-        Dim generalConfigInfo As CLS_GeneralConfigInfo
-        Dim generalConfigBal As New CLS_GeneralConfigBAL
+        Dim generalConfigInfo As CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo
+        Dim generalConfigBal As New BusinessLayer.CLS_GeneralConfigBAL
         generalConfigInfo = generalConfigBal.LoadGeneralConfiguracion()
         If generalConfigInfo IsNot Nothing AndAlso generalConfigInfo.IdZalrevikProject > 0 AndAlso generalConfigInfo.IsAutomaticSending2Zalrevik Then
 

@@ -220,7 +220,7 @@ Partial Public Class xFEC540112
                         Next
                     End If
                     Dim xAccountingSystem As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_AccountingSystemBAL With {.ConnectionString = sCSBD}
-                    Dim EntityObjects As CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_EntityObjects = xAccountingSystem.GetEntityObjects("SINF")
+                    Dim EntityObjects As CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_AccountingSystemInfo = xAccountingSystem.GetEntityObjects("SINF")
 
                     Dim xContabilizaBAL As New Satelites.Facturak.BusinessLayer.Procesos.Aldevia.CLS_ContabilizaBAL With {.ConnectionString = sCSBD}
                     Dim FolioIniPoliza As Int32 = 190000000

@@ -1139,7 +1139,7 @@ Public Class xFEC570010
                         End If
                     End If
                 Next
-                Dim _DatosPagos As DataTable = New Complementos.CLS_RecepcionPagosBAL().GetComprobantesByUUIDs(_UUIDListNC, CLS_ComprobanteInfo.eCFDDirection.Emitidos)
+                Dim _DatosPagos As DataTable = New Complementos.CLS_RecepcionPagosBAL().GetComprobantesByUUIDs(_UUIDListNC, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
 
                 'Remove Pagos Datatable
                 For Each row As DataRow In _ListaRowPagos

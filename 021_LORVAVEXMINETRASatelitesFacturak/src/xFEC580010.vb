@@ -272,7 +272,7 @@ Public Class xFEC580010
                     gGeneralConfig = generalConfigBal.LoadGeneralConfiguracion
                 End If
 
-                Dim ImportCFDBal As New BusinessLayer.Interfaces.CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.Emission, gGeneralConfig.ImportedDirectory)
+                Dim ImportCFDBal As New BusinessLayer.Interfaces.CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas, gGeneralConfig.ImportedDirectory)
 
                 'Reemplazamos la ruta temporal de archivos.
                 ImportCFDBal.TempPath = tempCFDPath

@@ -54,7 +54,7 @@ Public Class xFEC590010
         fields = String.Format("{0},{0} + '-' + {1} as {1}", "Code", "Description")
 
 
-        Dim monedas = (New LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_CFDIMonedaBAL).GetMonedas()
+        Dim monedas = (New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_CFDIMonedaBAL).GetMonedas()
         Select Case Tipo
 
             Case TipoOperacion.NotaCredito
@@ -561,25 +561,25 @@ Public Class xFEC590010
 
             Select Case TipoRelacionLookUpEdit.EditValue
                 Case "01"
-                    Success = (tc.TipoCfd = TypeCFD.Factura)
+                    Success = (tc.TipoCfd = TypeCFD.Ingreso)
 
                 Case "02"
-                    Success = (tc.TipoCfd = TypeCFD.Factura)
+                    Success = (tc.TipoCfd = TypeCFD.Ingreso)
 
                 Case "03"
-                    Success = (tc.TipoCfd = TypeCFD.Factura) Or (tc.TipoCfd = TypeCFD.Traslado)
+                    Success = (tc.TipoCfd = TypeCFD.Ingreso) Or (tc.TipoCfd = TypeCFD.Traslado)
 
                 Case "04"
-                    Success = (tc.TipoCfd = TypeCFD.Factura) Or (tc.TipoCfd = TypeCFD.NotaCredito)
+                    Success = (tc.TipoCfd = TypeCFD.Ingreso) Or (tc.TipoCfd = TypeCFD.Egreso)
 
                 Case "05"
-                    Success = (tc.TipoCfd = TypeCFD.Factura) Or (tc.TipoCfd = TypeCFD.NotaCredito)
+                    Success = (tc.TipoCfd = TypeCFD.Ingreso) Or (tc.TipoCfd = TypeCFD.Egreso)
 
                 Case "06"
                     Success = (tc.TipoCfd = TypeCFD.Traslado)
 
                 Case "07"
-                    Success = (tc.TipoCfd = TypeCFD.Factura) Or (tc.TipoCfd = TypeCFD.NotaCredito)
+                    Success = (tc.TipoCfd = TypeCFD.Ingreso) Or (tc.TipoCfd = TypeCFD.Egreso)
 
             End Select
             If Success = False Then

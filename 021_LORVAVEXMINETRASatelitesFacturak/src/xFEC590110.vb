@@ -54,14 +54,14 @@ Public Class xFEC590110
 
             ' For these operation types the relation type is fixed and the lookup is locked.
             Select Case oTipInfo.TipoOperacion
-                Case TipoOperacion.PE, TipoOperacion.RetPE, TipoOperacion.ND
-                Case TipoOperacion.NC
+                Case TipoOperacion.Factura, TipoOperacion.Retencion, TipoOperacion.NotaCargo
+                Case TipoOperacion.NotaCredito
                     TipoRelacionLookUpEdit.EditValue = "01"
                     TipoRelacionLookUpEdit.Enabled = False
-                Case TipoOperacion.DevProv
+                Case TipoOperacion.NotaCredito
                     TipoRelacionLookUpEdit.EditValue = "02"
                     TipoRelacionLookUpEdit.Enabled = False
-                Case TipoOperacion.Anticipo
+                Case TipoOperacion.Anticipos
                     TipoRelacionLookUpEdit.EditValue = "05"
                     TipoRelacionLookUpEdit.Enabled = False
             End Select
@@ -179,12 +179,12 @@ Public Class xFEC590110
             ' Rows are fetched, each is passed to CheckEstatusRelacion, and the table is fetched
             ' again with the same filter so the grid reflects any status that check changed.
             Dim filter = "isnull(EstatusRelacion,0) = 0"
-            Dim dt = oCompBAL.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.ND, filter)
+            Dim dt = oCompBAL.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.NotaCargo, filter)
             For Each dr As DataRow In dt.Rows
                 oConfBAL.CheckEstatusRelacion(dr)
             Next
 
-            dt = oCompBAL.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.ND, filter)
+            dt = oCompBAL.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.NotaCargo, filter)
 
             ' Columns added by name alone are String columns, so Saldo and Monto hold text and the
             ' sums below rely on Visual Basic's implicit conversion to Double.

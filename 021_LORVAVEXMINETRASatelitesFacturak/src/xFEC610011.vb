@@ -71,7 +71,7 @@ Public Class xFEC610011
                 Me.Text = My.Resources.AssemblyName
                 StatusMinetraXtraStatusBar.FormName = Me.Name
                 Try
-                    ImportCFDBAL = New CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.Expedido, "")
+                    ImportCFDBAL = New CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas, "")
                     ' dtCFDin and dtInvoices must both exist before InitData binds them to the
                     ' grids.
                     dtCFDin = ImportCFDBAL.ImportCFDXMLTable

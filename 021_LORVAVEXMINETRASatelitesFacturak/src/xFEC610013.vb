@@ -142,7 +142,7 @@ Public Class xFEC610013
             bEnableEvents = False : Cursor = Cursors.WaitCursor
             Try
                 SetProgramMessage("Cargando archivo a validar...")
-                strArchivos = CLS_FileAccess.PerformOpenFileDialog(
+                strArchivos = WinForms.Common.Classes.CLS_FileAccess.PerformOpenFileDialog(
                 "Selecciona un archivo XML", "Comprobantes Fiscales Digitales (*.xml)|*.xml", "xml", True)
                 Dim FileInfo As FileInfo
                 Dim NewRow As DataRow
@@ -334,7 +334,7 @@ Public Class xFEC610013
                 SetProgramMessage("Eliminando registros...")
                 ' The combo holds enum names, so the status is compared against the name text of
                 ' Valido.
-                If Not dtCFDIn Is Nothing AndAlso dtCFDIn.Rows.Count > 0 AndAlso ComboBoxEditStatus.EditValue = eImportStatusCFD.Valido.ToString() Then
+                If Not dtCFDIn Is Nothing AndAlso dtCFDIn.Rows.Count > 0 AndAlso ComboBoxEditStatus.EditValue = eImportStatusCFD.Pendientes.ToString() Then
                     LocalImportCFD = New CLS_ImportCFD
                     Return_Delete = LocalImportCFD.DeleteInvalidSelection(Me.ImportCFDBAL.ImportCFDXMLTable, TempGridCheckMarksSelection, XtraProgressControl1)
                     If Return_Delete > 0 Then
@@ -439,7 +439,7 @@ Public Class xFEC610013
             Dim RowsImported() As DataRow
             RowsImported = ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 0 or Imported = 1", "", DataViewRowState.CurrentRows)
             'El boton de Envio de respuesta solo sirve para proveedores y solo cuando hay archivos importados
-            SendResponseBarLargeButtonItem.Enabled = (CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Emitidos AndAlso Not RowsImported Is Nothing AndAlso RowsImported.Length > 0)
+            SendResponseBarLargeButtonItem.Enabled = (CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas AndAlso Not RowsImported Is Nothing AndAlso RowsImported.Length > 0)
         End If
         ' An empty grid starts a new session, so closing the form will again check for unsaved
         ' changes.

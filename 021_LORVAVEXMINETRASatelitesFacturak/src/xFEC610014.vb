@@ -664,7 +664,7 @@ Public Class xFEC610014
 
                     ' Deletes only while the status filter shows Invalido. EditValue holds the
                     ' enum name as a string.
-                    If Me.ComboBoxEditStatus.EditValue = eImportStatusCFD.Invalido.ToString Then
+                    If Me.ComboBoxEditStatus.EditValue = eImportStatusCFD.ConError.ToString Then
                         Dim Eliminados As Int32 = Me.ImportCFD.DeleteInvalidSelection(Me.TempGridCheckMarksSelection, Me.XtraProgressControl1)
                         If Eliminados > 0 Then
                             If Not m_AutoProcess Then
@@ -795,11 +795,11 @@ Public Class xFEC610014
         Me.ValForBarButtonItem.Enabled = Me.XtraImportCFDGrid1.ValidateFilesGridView.DataRowCount > 0
 
         If Me.ImportCFDBAL IsNot Nothing AndAlso Me.ImportCFDBAL.ImportCFDXMLTable IsNot Nothing Then
-            Dim dtRows As DataRow() = Me.ImportCFDBAL.ImportCFDXMLTable.Select("IsValid = 0 or IsValid = 1", "", Data.DataViewRowState.CurrentRows)
+            Dim dtRows As DataRow() = Me.ImportCFDBAL.ImportCFDXMLTable.Select("IsValid = 0 or IsValid = 1", "", DataViewRowState.CurrentRows)
             Me.ImportBarLargeButtonItem.Enabled = dtRows IsNot Nothing AndAlso dtRows.Length > 0
 
-            Dim dtImportedRows As DataRow() = Me.ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 0 or Imported = 1", "", Data.DataViewRowState.CurrentRows)
-            Me.SendResponseBarLargeButtonItem.Enabled = Me.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibido AndAlso dtImportedRows IsNot Nothing AndAlso dtImportedRows.Length > 0
+            Dim dtImportedRows As DataRow() = Me.ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 0 or Imported = 1", "", DataViewRowState.CurrentRows)
+            Me.SendResponseBarLargeButtonItem.Enabled = Me.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas AndAlso dtImportedRows IsNot Nothing AndAlso dtImportedRows.Length > 0
         End If
         If Me.XtraImportCFDGrid1.ValidateFilesGridView.RowCount = 0 Then
             Me.SessionHasBeenSaved = False
@@ -1227,18 +1227,18 @@ Public Class xFEC610014
                                 Try
                                     ' Posting happens only for issued documents, and only when
                                     ' automatic receivables posting is on.
-                                    If gGeneralConfig.CxCContabilizaAutomatica AndAlso (Me.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Emitido) Then
+                                    If gGeneralConfig.CxCContabilizaAutomatica AndAlso (Me.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas) Then
                                         Dim varib As String = ""
 
                                         Dim contabiliza As New [LORVAVEX].MINETRA.Satelites.Facturak.BusinessLayer.Procesos.CLS_ContabilizaBAL
-                                        Dim operList As CLS_OperacionInfo = IOperacionBAL.GetOperacionByFolioNumber(SerieInfo, Row("Folio").ToString.Trim) 'Aqui se asigna información de Operation
+                                        Dim operList As String = IOperacionBAL.GetOperacionByFolioNumber(SerieInfo, Row("Folio").ToString.Trim) 'Aqui se asigna información de Operation
                                         Dim idBook As Integer = SerieInfo.BookId
 
                                         Dim ObtenInfo As CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = contabiliza.ObtenInfoFACTURA(SerieInfo.Serie, Row("Folio").ToString.Trim)
                                         ' The series' voucher type chooses what is posted. Emitido
                                         ' posts an invoice ("F"); Recibido posts a credit note
                                         ' ("N").
-                                        If New CLS_TipoComprobanteBAL().GetTipoComprobante(CInt(SerieInfo.OperationType)).TipoCfd = TypeCFD.Emitido Then
+                                        If New CLS_TipoComprobanteBAL().GetTipoComprobante(CInt(SerieInfo.OperationType)).TipoCfd = TypeCFD.Ingreso Then
                                             varib = contabiliza.ContabilizaFactura("F", ObtenInfo)
                                             If Not m_AutoProcess Then
                                                 MessageBox.Show("CxC Contabilización Factura: " + varib, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1246,7 +1246,7 @@ Public Class xFEC610014
 
                                         End If
 
-                                        If New CLS_TipoComprobanteBAL().GetTipoComprobante(CInt(SerieInfo.OperationType)).TipoCfd = TypeCFD.Recibido Then
+                                        If New CLS_TipoComprobanteBAL().GetTipoComprobante(CInt(SerieInfo.OperationType)).TipoCfd = TypeCFD.Egreso Then
                                             varib = contabiliza.ContabilizaNotaDeCredito("N", ObtenInfo, Nothing, "")
                                             If Not m_AutoProcess Then
                                                 MessageBox.Show("CxC Contabilización Nota de Crédito: " + varib, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1265,7 +1265,7 @@ Public Class xFEC610014
 
                                 ' Reached only after ImportCFD returned True and posting, when
                                 ' enabled, did not fail.
-                                Me.ImportCFDBAL.SetVerificationStatus(Row, eVerificationStatus.Importado, True, "Documento importado correctamente")
+                                Me.ImportCFDBAL.SetVerificationStatus(Row, eImportStatusCFD.Importado, True, "Documento importado correctamente")
 
                                 ' The Zalrevik step needs a project id above zero and automatic
                                 ' sending turned on. zalrevikSQLConnection is empty when the
@@ -1277,11 +1277,11 @@ Public Class xFEC610014
                                     Dim msgImportationG2000 As String = String.Empty
                                     Select Case Me.m_CFDDirection
 
-                                        Case CLS_ComprobanteInfo.eCFDDirection.Emitido
+                                        Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
 
                                             msgImportationG2000 = ZalrevikInvoice.Start(Row.Item("CFDFileName").ToString.Trim)
 
-                                        Case CLS_ComprobanteInfo.eCFDDirection.Recibido
+                                        Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
 
                                             msgImportationG2000 = ZalrevikInvoice.Start(Row.Item("CFDFileName").ToString.Trim)
 
@@ -1292,7 +1292,7 @@ Public Class xFEC610014
                                                 SetReceiptImportedToZalrevikByUUID(Row("UUID"))
                                             End If
 
-                                        Case CLS_ComprobanteInfo.eCFDDirection.ReciboNomina
+                                        Case CLS_ComprobanteInfo.eCFDDirection.RecibosEmitidos
 
                                             msgImportationG2000 = ZalrevikInvoice.Start(Row.Item("CFDFileName").ToString.Trim)
 
@@ -1310,11 +1310,11 @@ Public Class xFEC610014
                                             Dim eImpCancel2Zalrevik As New CLS_Interface2Zalrevik
 
                                             Select Case Me.m_CFDDirection
-                                                Case CLS_ComprobanteInfo.eCFDDirection.Emitido
+                                                Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
                                                     eImpCancel2Zalrevik.StartCancelacion(UUID, zalrevikSQLConnection, Me.SplashScreenManager1, "Clientes", 1)
-                                                Case CLS_ComprobanteInfo.eCFDDirection.Recibido
+                                                Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                                                     eImpCancel2Zalrevik.StartCancelacion(UUID, zalrevikSQLConnection, Me.SplashScreenManager1, "Proveedores", 1)
-                                                Case CLS_ComprobanteInfo.eCFDDirection.ReciboNomina
+                                                Case CLS_ComprobanteInfo.eCFDDirection.RecibosEmitidos
                                                     eImpCancel2Zalrevik.StartCancelacion(UUID, zalrevikSQLConnection, Me.SplashScreenManager1, "Recibos de Nómina", 1)
                                             End Select
 
@@ -1411,7 +1411,7 @@ Public Class xFEC610014
                 Catch ex As Exception
                     ' A failure anywhere in this row is recorded on the row as a failed import,
                     ' and the loop moves on to the next row.
-                    Me.ImportCFDBAL.SetVerificationStatus(Row, eVerificationStatus.Importado, False, $"Importación: {ex.Message}")
+                    Me.ImportCFDBAL.SetVerificationStatus(Row, eImportStatusCFD.Importado, False, $"Importación: {ex.Message}")
                 Finally
                     ' IsLastVisibleRow is read before MoveNext. On the last row MoveNext does not
                     ' move, so this flag is what ends the loop once that row has been processed.
@@ -1610,7 +1610,7 @@ Public Class xFEC610014
         Try
 
             Me.SetProgramMessage("Enviando acuse a proveedores...")
-            Dim dtRows As DataRow() = Me.ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 1 or Imported = 0", "", Data.DataViewRowState.CurrentRows)
+            Dim dtRows As DataRow() = Me.ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 1 or Imported = 0", "", DataViewRowState.CurrentRows)
             Dim ResponseSUP As Boolean = False
             If dtRows IsNot Nothing AndAlso dtRows.Length > 0 Then
                 ResponseSUP = True

@@ -547,7 +547,7 @@ Public Class xFEC610015
 
                     ' Combo items are enum names, so EditValue is compared with the name. Deletion
                     ' happens only under the PorImportar filter.
-                    If ComboBoxEditStatus.EditValue = eImportStatusCFD.PorImportar.ToString Then
+                    If ComboBoxEditStatus.EditValue = eImportStatusCFD.Pendientes.ToString Then
                         'Borra los que están seleccionados diferentes a Importados
                         If CLS_InvalidCFD.DeleteInvalidSelection(TempGridCheckMarksSelection, XtraProgressControl1) > 0 Then
 
@@ -674,7 +674,7 @@ Public Class xFEC610015
             'Solo Si es Recibidos
             Dim dtRowsOther() As DataRow = ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 0 or Imported = 1", "", DataViewRowState.CurrentRows)
             ' Supplier responses are offered only for received invoices.
-            SendResponseBarLargeButtonItem.Enabled = (CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibidos AndAlso dtRowsOther IsNot Nothing AndAlso dtRowsOther.Length > 0)
+            SendResponseBarLargeButtonItem.Enabled = (CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas AndAlso dtRowsOther IsNot Nothing AndAlso dtRowsOther.Length > 0)
 
         End If
 
@@ -1075,7 +1075,7 @@ Public Class xFEC610015
                             If ImportCFDBAL.ImportCFD(CFDFullName, ComprobanteVersion, r, "1", False, Nothing, False) = True Then
 
                                 'Import Factura to Zalrevik
-                                ImportCFDBAL.SetVerificationStatus(r, CType(eImportationStatuses.Imported, Short), True, "Documento importado correctamente")
+                                ImportCFDBAL.SetVerificationStatus(r, CType(eImportStatusCFD.Importado, Short), True, "Documento importado correctamente")
 
                                 ' Pushing to the archive happens only after a successful import,
                                 ' and only when a project id above 0 and automatic sending are
@@ -1087,15 +1087,15 @@ Public Class xFEC610015
                                         Dim CLS_ImportationBAL As New Business.Zalrevik.CLS_ImportationBAL(ConnectionString)
                                         Dim MsgResult As String = String.Empty
                                         Select Case m_CFDDirection
-                                            Case CLS_ComprobanteInfo.eCFDDirection.Enviados
+                                            Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
                                                 MsgResult = CLS_ImportationBAL.Start(r("CFDFileName").ToString.Trim)
-                                            Case CLS_ComprobanteInfo.eCFDDirection.Recibidos
+                                            Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                                                 MsgResult = CLS_ImportationBAL.Start(r("CFDFileName").ToString.Trim)
                                                 ' For received invoices, an empty result from Start
                                                 ' marks the stored comprobante as being in the
                                                 ' archive.
                                                 If String.IsNullOrEmpty(MsgResult) Then SetReceiptImportedToZalrevikByUUID(CType(r("UUID"), String))
-                                            Case CLS_ComprobanteInfo.eCFDDirection.RecibosNomina
+                                            Case CLS_ComprobanteInfo.eCFDDirection.RecibosEmitidos
                                                 MsgResult = CLS_ImportationBAL.Start(r("CFDFileName").ToString.Trim)
                                         End Select
                                         r("ResultMessage") = r("ResultMessage") & " " & MsgResult
@@ -1115,13 +1115,13 @@ Public Class xFEC610015
 
                                                 Dim M_Interface2Zalrevik As New CLS_Interface2Zalrevik
                                                 Select Case m_CFDDirection
-                                                    Case CLS_ComprobanteInfo.eCFDDirection.Enviados
+                                                    Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
                                                         Dim SeImporto As Integer = 1
                                                         M_Interface2Zalrevik.StartCancelacion(UUIDToImportInZalrevik, ConnectionString, SplashScreenManager1, "Clientes", SeImporto)
-                                                    Case CLS_ComprobanteInfo.eCFDDirection.Recibidos
+                                                    Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                                                         Dim SeImporto As Integer = 1
                                                         M_Interface2Zalrevik.StartCancelacion(UUIDToImportInZalrevik, ConnectionString, SplashScreenManager1, "Proveedores", SeImporto)
-                                                    Case CLS_ComprobanteInfo.eCFDDirection.RecibosNomina
+                                                    Case CLS_ComprobanteInfo.eCFDDirection.RecibosEmitidos
                                                         Dim SeImporto As Integer = 1
                                                         M_Interface2Zalrevik.StartCancelacion(UUIDToImportInZalrevik, ConnectionString, SplashScreenManager1, "Recibos de Nómina", SeImporto)
                                                 End Select
@@ -1224,7 +1224,7 @@ Public Class xFEC610015
                     End If
 
                 Catch exe As Exception
-                    ImportCFDBAL.SetVerificationStatus(r, CType(eImportationStatuses.Imported, Short), False, String.Format("Importación: {0}", exe.Message))
+                    ImportCFDBAL.SetVerificationStatus(r, CType(eImportStatusCFD.Importado, Short), False, String.Format("Importación: {0}", exe.Message))
                 Finally
                     ' This runs in Finally so a failing row still advances focus. Otherwise the
                     ' loop would revisit the same row forever.

@@ -600,7 +600,7 @@ Public Class xFEC610114
 
                 ' The combo holds enum names, so its text is compared with the name Validated. Any
                 ' other status does nothing here.
-                If ComboBoxEditStatus.EditValue = eImportStatusCFD.Validated.ToString Then
+                If ComboBoxEditStatus.EditValue = eImportStatusCFD.Pendientes.ToString Then
                     If ImportCFD.DeleteInvalidSelection(TempGridCheckMarksSelection, XtraProgressControl1) > 0 Then
                         If Not m_AutoProcess Then MessageBox.Show("XML eliminados correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else
@@ -715,7 +715,7 @@ Public Class xFEC610114
 
             Dim ImportedCFDRows() As DataRow = ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 0 or Imported = 1", "", DataViewRowState.CurrentRows)
             ' Respuesta is offered only for received documents that have an Imported value.
-            SendResponseBarLargeButtonItem.Enabled = CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibidos AndAlso Not (ImportedCFDRows Is Nothing) AndAlso ImportedCFDRows.Length > 0
+            SendResponseBarLargeButtonItem.Enabled = CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas AndAlso Not (ImportedCFDRows Is Nothing) AndAlso ImportedCFDRows.Length > 0
         End If
         'Si el tamaño de la validacion es 0, Cambia el estatus de la variable 
         '  para que pregunte si desea guardar cuando salga
@@ -814,7 +814,7 @@ Public Class xFEC610114
 
             SetProgramMessage("Se carga la configuración general...")
             If gGeneralConfig Is Nothing Then
-                gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+                gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             End If
             ProcessedPathButtonEdit.Text = gGeneralConfig.ImportedDirectory
 
@@ -860,7 +860,7 @@ Public Class xFEC610114
     Sub Validate()
 
         'Reemplazo el stored por la validacion via proxy de WCF
-        If gGeneralConfig Is Nothing Then gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        If gGeneralConfig Is Nothing Then gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
 
         ' With web-service validation off, the BAL validates the whole table and the grid walk
         ' below is skipped.
@@ -1020,7 +1020,7 @@ Public Class xFEC610114
         Try
             XtraImportCFDGrid1.ValidateFilesGridView.MoveFirst()
 
-            If gGeneralConfig Is Nothing Then gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion() 'Carga Configuración general
+            If gGeneralConfig Is Nothing Then gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion() 'Carga Configuración general
             Dim SerieBAL As New CLS_SerieBAL
             Dim OperacionBAL As New CLS_OperacionBAL
             Dim SerieInfo As CLS_SerieInfo
@@ -1107,7 +1107,7 @@ Public Class xFEC610114
                                     ' fixed message, and the outer handlers then mark the row with
                                     ' status 7 and False, even though ImportCFD has already
                                     ' returned True.
-                                    If gGeneralConfig.CxCContabilizaAutomatica AndAlso Me.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Emitidos Then
+                                    If gGeneralConfig.CxCContabilizaAutomatica AndAlso Me.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                                         Dim documentoResult As String = ""
                                         Dim CLS_Contabiliza As New CLS_ContabilizaBAL
 
@@ -1138,14 +1138,14 @@ Public Class xFEC610114
                                     Dim ImportZalrevikBAL As New Business.Zalrevik.CLS_ImportationBAL(ZalrevikConnectionString)
                                     Dim ProccessMessage As String = String.Empty
                                     Select Case Me.m_CFDDirection
-                                        Case CLS_ComprobanteInfo.eCFDDirection.Emitidos
+                                        Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
                                             ProccessMessage = ImportZalrevikBAL.Start(FocusedRow("CFDFileName").ToString.Trim)
-                                        Case CLS_ComprobanteInfo.eCFDDirection.Recibidos
+                                        Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                                             ProccessMessage = ImportZalrevikBAL.Start(FocusedRow("CFDFileName").ToString.Trim)
                                             ' Only received documents are flagged IsInZalrevik,
                                             ' and only when Start returned an empty message.
                                             If String.IsNullOrEmpty(ProccessMessage) Then SetReceiptImportedToZalrevikByUUID(FocusedRow("UUID"))
-                                        Case CLS_ComprobanteInfo.eCFDDirection.CteProv
+                                        Case CLS_ComprobanteInfo.eCFDDirection.RecibosEmitidos
                                             ProccessMessage = ImportZalrevikBAL.Start(FocusedRow("CFDFileName").ToString.Trim)
                                     End Select
                                     FocusedRow("ResultMessage") = FocusedRow("ResultMessage") & " " & ProccessMessage
@@ -1164,11 +1164,11 @@ Public Class xFEC610114
                                         If CLS_Invoices.GetSeCancelo() Then
                                             Dim CLS_Interface2Zalrevik As New CLS_Interface2Zalrevik
                                             Select Case Me.m_CFDDirection
-                                                Case CLS_ComprobanteInfo.eCFDDirection.Emitidos
+                                                Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
                                                     CLS_Interface2Zalrevik.StartCancelacion(UUID, ZalrevikConnectionString, SplashScreenManager1, "Clientes", 1)
-                                                Case CLS_ComprobanteInfo.eCFDDirection.Recibidos
+                                                Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                                                     CLS_Interface2Zalrevik.StartCancelacion(UUID, ZalrevikConnectionString, SplashScreenManager1, "Proveedores", 1)
-                                                Case CLS_ComprobanteInfo.eCFDDirection.CteProv
+                                                Case CLS_ComprobanteInfo.eCFDDirection.RecibosEmitidos
                                                     CLS_Interface2Zalrevik.StartCancelacion(UUID, ZalrevikConnectionString, SplashScreenManager1, "Recibos de Nómina", 1)
                                             End Select
 
@@ -1263,7 +1263,7 @@ Public Class xFEC610114
 
                         'SET ESTATUS INICIAL
                         Try
-                            Dim BAL As New CLS_ComprobanteBAL
+                            Dim BAL As New BusinessLayer.CLS_ComprobanteBAL
                             BAL.SetEstatusIni(Convert.ToInt32(FocusedRow("NUM_DOC")))
                         Catch ex As Exception
                         End Try
@@ -1301,7 +1301,7 @@ Public Class xFEC610114
 
     Private Sub SetReceiptImportedToZalrevikByUUID(uuid As String)
         Try
-            Dim BAL As New CLS_ComprobanteBAL
+            Dim BAL As New BusinessLayer.CLS_ComprobanteBAL
             Dim Comprobante As CLS_ComprobanteInfo = BAL.GetComprobante(uuid, "eFact_ReceivedCFD")
             If Not (Comprobante Is Nothing) Then
                 Comprobante.IsInZalrevik = True

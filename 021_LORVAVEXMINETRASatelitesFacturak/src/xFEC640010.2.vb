@@ -135,7 +135,7 @@ Partial Public Class xFEC640010
                 ' If validation fails, nothing is saved and the form stays open.
                 If (FormIsValid()) Then
                     'Save particular datasources...
-                    If (InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.All_Generador) Then
+                    If (InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL) Then
                         InterfaseCtrL_SQLDatabaseConnectionXtraUserControl.Save()
                     End If
 
@@ -251,24 +251,24 @@ Partial Public Class xFEC640010
                 ' SelectedIndex is compared with enum values, so the index-equals-value rule
                 ' applies here too. An index of -1 matches no case.
                 Select Case ImportProcessComboBoxEdit.SelectedIndex
-                    Case CLS_ConfiguracionInfo.eImportProcess.SAP
+                    Case CLS_ConfiguracionInfo.eImportProcess.SAPB1_To_Facturak
                         PerformSAPConnectionConfigForm()
 
                     ' A VB Case does not fall through, so MICROSIP, ADMINPAQ_CONTPAQI and
                     ' SAP_SEND_IT open no configuration form.
-                    Case CLS_ConfiguracionInfo.eImportProcess.MICROSIP
-                    Case CLS_ConfiguracionInfo.eImportProcess.ADMINPAQ_CONTPAQI
-                    Case CLS_ConfiguracionInfo.eImportProcess.SAP_SEND_IT
-                    Case CLS_ConfiguracionInfo.eImportProcess.ADMINPAQ_FISCAL
+                    Case CLS_ConfiguracionInfo.eImportProcess.None
+                    Case CLS_ConfiguracionInfo.eImportProcess.None
+                    Case CLS_ConfiguracionInfo.eImportProcess.None
+                    Case CLS_ConfiguracionInfo.eImportProcess.DBFContpaqAdminPaq_To_Facturak
                         PerformAdminPaqConfigForm()
-                    Case CLS_ConfiguracionInfo.eImportProcess.TACTICA_SERVER_DB
+                    Case CLS_ConfiguracionInfo.eImportProcess.Tactica_To_Facturak
                         PerformTacticaConnectionConfigForm()
-                    Case CLS_ConfiguracionInfo.eImportProcess.BRARARA_SQL
+                    Case CLS_ConfiguracionInfo.eImportProcess.AccessBrarara_To_Facturak
                         PerformBrararaConfigForm()
-                    Case CLS_ConfiguracionInfo.eImportProcess.XML_QR
+                    Case CLS_ConfiguracionInfo.eImportProcess.XMLOperaQR_To_Facturak
                         PerformXMLQRConfigForm()
 
-                    Case CLS_ConfiguracionInfo.eImportProcess.DradaLin
+                    Case CLS_ConfiguracionInfo.eImportProcess.DradaLins_To_Facturak
                         PerformDradaLinConfigForm()
 
                 End Select

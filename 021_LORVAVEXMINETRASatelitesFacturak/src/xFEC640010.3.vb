@@ -50,7 +50,7 @@ Partial Public Class xFEC640010
             ' valid data. Tactica needs nothing more. Any other value, including none chosen,
             ' fails. InterfazConfig must be set before this runs. Otherwise the exception handler
             ' reports the error and the form counts as invalid.
-            If InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.Archivos Then
+            If InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.File Then
                 If String.IsNullOrEmpty(InputDirectoryButtonEdit.Text) Then
                     MessageBox.Show("Debe indicar el directorio de entrada para la interfaz con archivos.")
                     InputDirectoryButtonEdit.Focus()
@@ -65,8 +65,8 @@ Partial Public Class xFEC640010
                     Return False
                 End If
 
-            ElseIf InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericaConSQL Or _
-               InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.Brarara Then
+            ElseIf InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL Or _
+               InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.Soldenia Then
 
                 ' Only the control's own DataIsValid result is used here. This method checks no
                 ' individual SQL field.
@@ -76,7 +76,7 @@ Partial Public Class xFEC640010
                     Return False
                 End If
 
-            ElseIf InterfazConfig.InterfaseType <> CLS_ConfiguracionInfo.eInterfaseType.Tactica Then
+            ElseIf InterfazConfig.InterfaseType <> CLS_ConfiguracionInfo.eInterfaseType.SendAddenda Then
                 MessageBox.Show("Debe elegir el tipo de interfaz a utilizar.")
                 InterfaseTypeComboBoxEdit.Focus()
 

@@ -138,9 +138,9 @@ Partial Public Class xFEC640110
                 ' The database connection is saved only for these three SQL-based interface types.
                 ' For any other type, the stored connection is left as it was, even if it was
                 ' edited on screen.
-                If InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.xFacturas_Alpha_v2_SQL_xNavision OrElse
-                    InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.xFacturas_Alpha_v3_SQL_xNavision_ProdServClave OrElse
-                    InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.xFacturas_Lorvavex_Alpha Then
+                If InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL OrElse
+                    InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.Soldenia OrElse
+                    InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL Then
                     ' The connection is saved before the settings. If this throws, the settings
                     ' are not saved and the form stays open with the error shown.
                     InterfaseCtrL_SQLDatabaseConnectionXtraUserControl.Save()

@@ -72,31 +72,31 @@ Partial Public Class xFEC640110
 				' SelectedIndex is compared directly with eImportProcess values, so the item order
 				' in ImportProcessComboBoxEdit must match the enum numbering.
 				Select Case ImportProcessComboBoxEdit.SelectedIndex
-					Case CLS_ConfiguracionInfo.eImportProcess.SAP
+					Case CLS_ConfiguracionInfo.eImportProcess.SAPB1_To_Facturak
 						PerformSAPConnectionConfigForm()
 
-					Case CLS_ConfiguracionInfo.eImportProcess.AdmPaq_Interfaz_Excel
+					Case CLS_ConfiguracionInfo.eImportProcess.DBFContpaqAdminPaq_To_Facturak
 						PerformAdminPaqConfigForm()
 
-					Case CLS_ConfiguracionInfo.eImportProcess.tactica
+					Case CLS_ConfiguracionInfo.eImportProcess.Tactica_To_Facturak
 						PerformTacticaConnectionConfigForm()
 
-					Case CLS_ConfiguracionInfo.eImportProcess.moneyor
+					Case CLS_ConfiguracionInfo.eImportProcess.AccessBrarara_To_Facturak
 						PerformBrararaConfigForm()
 
-					Case CLS_ConfiguracionInfo.eImportProcess.XML_QR
+					Case CLS_ConfiguracionInfo.eImportProcess.XMLOperaQR_To_Facturak
 						PerformXMLQRConfigForm()
 
-					Case CLS_ConfiguracionInfo.eImportProcess.DradaLin
+					Case CLS_ConfiguracionInfo.eImportProcess.DradaLins_To_Facturak
 						PerformDradaLinConfigForm()
 
-					Case CLS_ConfiguracionInfo.eImportProcess.StoreProcedure
+					Case CLS_ConfiguracionInfo.eImportProcess.GenericStoreProcedure_To_Facturak
 						PerformStoreProcedureConfigForm()
 
 					' These three import processes open no setup dialog.
-					Case CLS_ConfiguracionInfo.eImportProcess.Default
-					Case CLS_ConfiguracionInfo.eImportProcess.Excel_Gen_ADDA
-					Case CLS_ConfiguracionInfo.eImportProcess.Excel_Gen_AWEB
+					Case CLS_ConfiguracionInfo.eImportProcess.None
+					Case CLS_ConfiguracionInfo.eImportProcess.None
+					Case CLS_ConfiguracionInfo.eImportProcess.None
 				End Select
 			Catch ex As Exception
 				MessageBox.Show(String.Format("ImportProcessConfigSimpleButton_Click: {0}", ex.Message))
@@ -137,10 +137,10 @@ Partial Public Class xFEC640110
 				' SelectedIndex is compared with eFeedBackProcess values, so the combo order must
 				' follow the enum. Any other index opens nothing.
 				Select Case FeedBackProcessComboBoxEdit.SelectedIndex
-					Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_Fenrero_SOAP
+					Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Fenrero
 						PerformFacturakToFenrero_ConfigForm()
 
-					Case CLS_ConfiguracionInfo.eFeedBackProcess.VentaAnterior_MSDynamicGP
+					Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_MsDynamicsGP
 						PerformMsDynamicsGPConnectionConfigForm()
 
 				End Select
@@ -309,7 +309,7 @@ Partial Public Class xFEC640110
 
 			' Input and output directories are required only for the flat-file interface. The
 			' three SQL interface types need a complete connection control instead.
-			If InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.ArchivoPlano Then
+			If InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.File Then
 				If String.IsNullOrEmpty(InputDirectoryButtonEdit.Text) Then
 					MessageBox.Show("Debe indicar el directorio de entrada para la interfaz con archivos.")
 					InputDirectoryButtonEdit.Focus()
@@ -321,14 +321,14 @@ Partial Public Class xFEC640110
 					OutputDirectoryButtonEdit.Focus()
 					Return False
 				End If
-			ElseIf InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.BaseDatosGenericasQL Or InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.BaseDatosAlpha Or InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.BaseDatosDradaLin Then
+			ElseIf InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL Or InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.Soldenia Or InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL Then
 				With InterfaseCtrL_SQLDatabaseConnectionXtraUserControl
 					If Not .DataIsValid Then
 						MessageBox.Show("Debe completar los datos de la configuración de la interfase Generica con SQL.")
 						Return False
 					End If
 				End With
-			ElseIf InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.API Then
+			ElseIf InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.SendAddenda Then
 
 			Else
 				MessageBox.Show("Debe elegir el tipo de interfaz a utilizar.")

@@ -337,7 +337,7 @@ Public Class xFEC660010
                 xmlDoc.LoadXml(oComprobante.CFDXML.Trim)
                 xmlDoc.Save(Path.Combine(gSystemConfig.TempDirectory, oComprobante.FolioSeries & oComprobante.FolioNumber & ".xml"))
 
-                Dim importCFDBusiness = New BusinessLayer.Interfaces.CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.Emitido, gSystemConfig.TempDirectory)
+                Dim importCFDBusiness = New BusinessLayer.Interfaces.CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas, gSystemConfig.TempDirectory)
 
 
                 Dim cfdHandler = New CFDLib.Bussines.FacturaHandler
@@ -350,7 +350,7 @@ Public Class xFEC660010
 
                 ' CFD -> Direction -> Enviado...
                 Dim CfdDirection As Object
-                CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitido
+                CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
 
                 ' CFD -> Folio -> Folio... 
                 oOperacion.FolioNumber = cfdi.folio
@@ -485,7 +485,7 @@ Public Class xFEC660010
                 Dim odtTipoComprobante As New CLS_TipoComprobanteBAL
                 Dim oTipoComprobante As CLS_TipoComprobanteInfo = Nothing
 
-                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitido Then
+                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                     ' A type of invoice maps to clave "F" and a credit note maps to "CR". Any
                     ' other type leaves oTipoComprobante as Nothing, and that is what gets
                     ' assigned.
@@ -497,7 +497,7 @@ Public Class xFEC660010
                     End Select
                 Else
                     oTipoComprobante = New CLS_TipoComprobanteInfo
-                    oTipoComprobante.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibido
+                    oTipoComprobante.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
 
                     Dim lstTipoComp As List(Of CLS_TipoComprobanteInfo) = odtTipoComprobante.FindBy(oTipoComprobante)
 
@@ -514,7 +514,7 @@ Public Class xFEC660010
 
                 ' For emitted documents the series comes from the XML, not from the grid row, so
                 ' the operation is saved under the document's own series.
-                Dim strSerieFolio As String = IIf(CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitido, oOperacion.FolioSerie, "Recibidas")
+                Dim strSerieFolio As String = IIf(CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas, oOperacion.FolioSerie, "Recibidas")
                 oOperacion.Serie = odtSerie.GetSeriesBySerie(strSerieFolio)
                 ' An unregistered series throws before anything is written, and the message names
                 ' the series that was looked up.
@@ -523,7 +523,7 @@ Public Class xFEC660010
                     oOperacion.IsGenerated = True
 
                     Dim odtOperacionBAL As New CLS_OperacionBAL
-                    Dim odtOperacionDAO As New DataLayer.CLS_OperacionDAO
+                    Dim odtOperacionDAO As New CLS_OperacionDAO
                     odtOperacionDAO.Update(oOperacion.Serie, oOperacion)
                 Else
 

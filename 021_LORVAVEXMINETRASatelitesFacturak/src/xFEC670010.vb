@@ -65,7 +65,7 @@ Public Class xFEC670010
 
                     'LAs opciones poblaciones
                     Me.CFDVersionComboBoxEdit.SelectedIndex = CInt(GeneralConfigInfo.CFDVersion)
-                    Me.ImportProcessComboBoxEdit.SelectedIndex = GeneralConfigInfo.ImportProcessPrefacturas
+                    Me.ImportProcessComboBoxEdit.SelectedIndex = CInt(GeneralConfigInfo.ImportProcessPrefacturas)
                     'Campo de elegir Fecha de facturacion al emitir CFD
                     Me.FhaCFDsCheckEdit.DataBindings.Add("Checked", Me.GeneralConfigInfo, "MostrarFhaGenerarCFD")
                     'Campor de Modo Agencia Automotriz
@@ -202,7 +202,7 @@ Public Class xFEC670010
             ' The combo index is cast straight to the enum, relying on the index-to-value match
             ' made at load.
             GeneralConfigInfo.CFDVersion = CType(Me.CFDVersionComboBoxEdit.SelectedIndex, CLS_GeneralConfigInfo.eCFDVersion)
-            GeneralConfigInfo.ImportProcessPrefacturas = Me.ImportProcessComboBoxEdit.SelectedIndex
+            GeneralConfigInfo.ImportProcessPrefacturas = CStr(Me.ImportProcessComboBoxEdit.SelectedIndex)
             Me.ModoAgenciaAutoCheckEdit.DataBindings("Checked").BindingManagerBase.EndCurrentEdit()
             GeneralConfigInfo.PSECFDI = CType(Me.PSECFDIComboBoxEdit.SelectedIndex, CLS_GeneralConfigInfo.ePSECFDI)
             Me.EnProduccionCheckEdit.DataBindings("Checked").BindingManagerBase.EndCurrentEdit()

@@ -1,4 +1,6 @@
 Imports DevExpress.XtraEditors
+' xFEC670011's PAC registration dialog is 011's frmRegistro_SAT_Facturak (README).
+Imports xFEC670211 = LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.frmRegistro_SAT_Facturak
 Imports LORVAVEX.EVRERA.Funciones
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak
@@ -460,7 +462,7 @@ Partial Public Class xFEC670011
 
             ' Replaces gGeneralConfig with a fresh load, so the credentials checked come from the
             ' loaded configuration and not from the controls on this form.
-            gGeneralConfig = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion()
+            gGeneralConfig = (New BusinessLayer.CLS_GeneralConfigBAL).LoadGeneralConfiguracion()
             CLS_PAC_BAL.GetPacCredentials(gGeneralConfig.PSECFDI)
             ' Reached only if GetPacCredentials did not throw. A failed check ends in the Catch
             ' message instead.

@@ -72,7 +72,7 @@ Public Class xFEC710111
                     ' attachment lookup below.
                     m_TemplateInfo.Id = m_TemplateBAL.Save(m_TemplateInfo)
 
-                    Dim m_FileBAL As New BusinessLayer.CLS_FileAttach
+                    Dim m_FileBAL As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach
                     ' Attachments are keyed by the "PrintTemplate" entity name plus the template
                     ' Id. A Nothing result ends with the operation-type warning.
                     m_FileAttach = m_FileBAL.GetFileAttach("PrintTemplate", m_TemplateInfo.Id, False)

@@ -8,6 +8,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.Business
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.WinForms.eBook
 Imports LORVAVEX.PROCNASA
+Imports DevExpress.XtraWizard
 
 Public Class xFEC790010
     Dim m_TipoBAL As CLS_TipoComprobanteBAL
@@ -297,7 +298,7 @@ Public Class xFEC790010
 
 
             Dim bookId As Integer
-            Dim objDocument As CLS_BookDocumentBAL
+            Dim objDocument As CLS_CompaniaBAL
             Dim docNum As Integer
             Dim dataset As CLS_BookDataset
             Dim filter As String

@@ -147,7 +147,7 @@ Public Class xFEC800010
     ''' </summary>
     Private Function CloseChildForms() As Boolean
         If Me.MdiChildren IsNot Nothing AndAlso Me.MdiChildren.Count > 0 Then
-            For Each modal In Me.MdiChildren
+            For Each modal As Form In Me.MdiChildren
                 modal.Close()
             Next
         End If

@@ -359,7 +359,7 @@ Public Class xFEC810010
 
     Private Function GetOperacionInfoFromRow(ByVal Row As DataRow) As CLS_OperacionInfo
         Try
-            Dim newOperation As CLS_OperacionInfo = New Global.LORVAVEX.MINETRA.Satelites.Facturak.eFacturasLib.CLS_OperacionInfo()
+            Dim newOperation As CLS_OperacionInfo = New Global.LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo()
             ' Every operation is dated at the moment it is saved, not at export time.
             newOperation.FechaFactura = System.DateTime.Now
 

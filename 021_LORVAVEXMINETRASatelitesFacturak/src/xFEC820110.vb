@@ -150,13 +150,13 @@ Public Class xFEC820110
             ' received ones.
             Select Case Me._sourceFile
                 Case TypeSource.Facturak
-                    dt = New CLS_ComprobanteBAL().GetComprobantesTable(fechaInicio, fechaFinal, CLS_ComprobanteInfo.eCFDDirection.Emitidas)
+                    dt = New CLS_ComprobanteBAL().GetComprobantesTable(fechaInicio, fechaFinal, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
                 Case TypeSource.ValidaNET
-                    dt = New CLS_ComprobanteBAL().GetComprobantesTable(fechaInicio, fechaFinal, CLS_ComprobanteInfo.eCFDDirection.Recibidas)
+                    dt = New CLS_ComprobanteBAL().GetComprobantesTable(fechaInicio, fechaFinal, CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas)
                 Case TypeSource.ReciboNET
-                    dt = New CLS_ComprobanteBAL().GetComprobantesTable(fechaInicio, fechaFinal, CLS_ComprobanteInfo.eCFDDirection.Emitidas)
+                    dt = New CLS_ComprobanteBAL().GetComprobantesTable(fechaInicio, fechaFinal, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
                 Case Else
-                    dt = New CLS_ComprobanteBAL().GetComprobantesTable(fechaInicio, fechaFinal, CLS_ComprobanteInfo.eCFDDirection.Recibidas)
+                    dt = New CLS_ComprobanteBAL().GetComprobantesTable(fechaInicio, fechaFinal, CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas)
 
             End Select
 

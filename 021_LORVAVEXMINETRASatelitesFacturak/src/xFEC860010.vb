@@ -239,7 +239,7 @@ Not AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count = 
 
     Private m_OperaationId As Integer
     Private Sub LoadDatosOperacion()
-        DatosOperacion = New CLS_BookDataset(New CLS_DatosOperacionBAL().m_BookName, "OperationId = " & m_OperaationId & "")
+        DatosOperacion = New CLS_BookDataset(New BusinessLayer.CLS_DatosOperacionBAL().BookName, "OperationId = " & m_OperaationId & "")
         ' Values are copied only when a stored row exists. Otherwise the editors keep their
         ' designer defaults.
         If DatosOperacion.HeaderTable IsNot Nothing AndAlso Not DatosOperacion.HeaderTable.Rows.Count = 0 Then

@@ -173,7 +173,7 @@ Public Class xFEC920010
                         ' below shows the message.
                         Dim Id As Integer = CInt(EditingDataRowMercancia("NUM_DOC"))
                         Dim CompraFactory As CLS_Book = New CLS_Book()
-                        Dim MercanciaFactory As CLS_BookEntity = CompraFactory.GetBook(CLS_MercanciaBAL.BookName)
+                        Dim MercanciaFactory As CoreFoundation.eBook.EntityObjects.CLS_BookInfo = CompraFactory.GetBook(CLS_MercanciaBAL.BookName)
                         Using DescripcionesForm As xFEC940010 = New xFEC940010()
                             DescripcionesForm.OperationID = Id
                             DescripcionesForm.ShowDialog()

@@ -190,7 +190,7 @@ Public Class xFEC960010
                         Dim opcionId As Integer = CInt(row("NUM_DOC"))
 
                         Dim pCLSBook As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book()
-                        Dim linesBOOK As CoreFoundation.eBOOK.BusinessLayer.CLS_Book = pCLSBook.GetBook(CLS_EntidadBAL.BookName)
+                        Dim linesBOOK As CoreFoundation.eBOOK.EntityObjects.CLS_BookInfo = pCLSBook.GetBook(CLS_EntidadBAL.BookName)
                         Using xform As New xFEC980010
                             xform.OperationID = opcionId
                             xform.ShowDialog()

@@ -146,7 +146,7 @@ Public Class xFEP110010
             Try
                 SetProgramMessage("Exportando a Excel. Espere un momento por favor...")
 
-                CLS_Excel.ExportAndOpenExcelFile(GridControl1)
+                WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(GridControl1)
             Catch ex As Exception
                 MessageBox.Show(String.Format("ExportExcelBarLargeButtonItem_ItemClick: {0}", ex.Message))
             Finally

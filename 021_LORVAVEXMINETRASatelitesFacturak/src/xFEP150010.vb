@@ -76,7 +76,7 @@ Public Class xFEP150010
 
                     gSystemConfig.ModuleName = My.Resources.AssemblyName
 
-                    m_ImportCFDXMLBAL = New CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.cfdIn, gInterfaseBetaConfig.ProcessedPath)
+                    m_ImportCFDXMLBAL = New CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, gInterfaseBetaConfig.ProcessedPath)
 
                     XtraImportCFDGrid1.ValidatedFilesGridControl.DataSource = m_ImportCFDXMLBAL.ImportCFDXMLTable
 
@@ -221,7 +221,7 @@ Public Class xFEP150010
 
 
                     '...enviar los CFDIn al servicio de validación
-                    dtResult = m_Service.ValidateSATRequirementsWebService(CLS_ComprobanteInfo.eCFDDirection.cfdIn, ProcessedPathTextEdit.Text, FacturakService.eImportStatusCFD.Pending, dtCFDInRows)
+                    dtResult = m_Service.ValidateSATRequirementsWebService(CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, ProcessedPathTextEdit.Text, FacturakService.eImportStatusCFD.Pendientes, dtCFDInRows)
 
                     RefreshdtCFDIn(dtResult, CType(ImportCFDdtrow("FileName"), String))
 
@@ -310,7 +310,7 @@ Public Class xFEP150010
 
                 XtraImportCFDGrid1.ValidateFilesGridView.BestFitColumns()
 
-                CLS_Excel.ExportDx2ExcelFile(XtraImportCFDGrid1.ValidatedFilesGridControl, FileNameExcel)
+                WinForms.Common.Classes.CLS_Excel.ExportDx2ExcelFile(XtraImportCFDGrid1.ValidatedFilesGridControl, FileNameExcel)
 
                 XtraImportCFDGrid1.ValidatedFilesGridControl.ExportToHtml(FileNameHTML)
 

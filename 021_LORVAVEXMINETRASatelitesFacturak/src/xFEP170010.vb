@@ -112,7 +112,7 @@ Public Class xFEP170010
             bEnableEvents = False
             Cursor = Cursors.WaitCursor
             Try
-                Dim ComprobanteBAL As CLS_ComprobanteBAL = New CLS_ComprobanteBAL
+                Dim ComprobanteBAL As BusinessLayer.CLS_ComprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL
                 Dim Year As Integer = Convert.ToInt32(Me.YearSpinEdit.Value)
                 Dim Month As Integer = GetMesNumber(Me.MonthComboBoxEdit.Text)
                 ' The spin edit allows 2000 to 2100; this check also turns away 2000 to 2008.

@@ -36,7 +36,7 @@ Public Class xFolios
     Sub SolicitarFolios()
         Try
 
-            Dim F As New Controls.xFEC240110
+            Dim F As New xFEC240110
             F.ShowDialog(Me)
 
         Catch ex As Exception
@@ -71,7 +71,7 @@ Public Class xFolios
     Sub Listados()
         Try
 
-            Dim F As New Controls.xFEC240310
+            Dim F As New xFEC240310
             F.ShowDialog(Me)
             ' Reloads so the grid shows whatever the dialog changed.
             InitData()
@@ -87,7 +87,7 @@ Public Class xFolios
     Sub GenerarArchivoDeFolio()
         Try
 
-            Dim F As New Controls.xFEC240410
+            Dim F As New xFEC240410
             F.ShowDialog(Me)
             InitData()
 

@@ -55,7 +55,7 @@ Public Class xFEC830010
             FormNameBarStaticItem.Caption = MyBase.Name
             SetProgramMessage("Iniciando...")
 
-            CFDIMotivoCancelacionBAL = New Business.CLS_CFDIMotivoCancelacionBAL
+            CFDIMotivoCancelacionBAL = New BusinessLayer.CLS_CFDIMotivoCancelacionBAL
 
             ' OnlyBySustitution is read only here, so it must be set before the form loads. It
             ' forces reason "01" and locks the selector.
@@ -117,7 +117,7 @@ Public Class xFEC830010
 
     End Sub
 
-    Private CFDIMotivoCancelacionBAL As Business.CLS_CFDIMotivoCancelacionBAL
+    Private CFDIMotivoCancelacionBAL As BusinessLayer.CLS_CFDIMotivoCancelacionBAL
     Private Sub MotivoCancelacionButtonEdit_Click(sender As Object, e As EventArgs) Handles MotivoCancelacionButtonEdit.Click
 
         If Not bEnableEvents Then

@@ -349,8 +349,8 @@ Partial Public Class xFEC840111
                     PopContainerControl.Controls.Add(Me.CTRL_Replacetext)
                     Me.RepositoryItemPopupContainerEdit4.PopupControl = PopContainerControl
 
-                    AddHandler Me.CTRL_Replacetext.Acept, AddressOf CTRL_Replacetext_Acept
-                    AddHandler Me.CTRL_Replacetext.Cancel, AddressOf CTRL_Replacetext_Cancel
+                    AddHandler Me.CTRL_Replacetext.Acept, AddressOf Replacetext
+                    AddHandler Me.CTRL_Replacetext.Cancel, AddressOf CancelReplaceTetx
                     Me.CTRL_Replacetext.GridChekMarkSelection = CheckMarkGridSelection
                 End If
             End If

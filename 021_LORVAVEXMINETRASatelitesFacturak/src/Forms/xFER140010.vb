@@ -62,7 +62,7 @@ Public Class xFER140010
     Public Sub ListarBuzones()
         Try
             Dim oConfig As New CLS_GeneralConfigBAL()
-            Dim oConfigInfo As CLS_GeneralConfigInfo = oConfig.LoadGeneralConfiguracion()
+            Dim oConfigInfo As CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo = oConfig.LoadGeneralConfiguracion()
             AgrupationCheckedListBoxControl.ValueMember = "Id"
             AgrupationCheckedListBoxControl.DisplayMember = "Descripcion"
             If oConfigInfo IsNot Nothing AndAlso (Not String.IsNullOrEmpty(oConfigInfo.ImportInputDirectory.Trim())) Then
