@@ -179,12 +179,12 @@ Public Class xFEC590110
             ' Rows are fetched, each is passed to CheckEstatusRelacion, and the table is fetched
             ' again with the same filter so the grid reflects any status that check changed.
             Dim filter = "isnull(EstatusRelacion,0) = 0"
-            Dim dt = oCompBAL.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.NotaCargo, filter)
+            Dim dt = oCompBAL.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.Anticipos, filter)
             For Each dr As DataRow In dt.Rows
                 oConfBAL.CheckEstatusRelacion(dr)
             Next
 
-            dt = oCompBAL.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.NotaCargo, filter)
+            dt = oCompBAL.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.Anticipos, filter)
 
             ' Columns added by name alone are String columns, so Saldo and Monto hold text and the
             ' sums below rely on Visual Basic's implicit conversion to Double.

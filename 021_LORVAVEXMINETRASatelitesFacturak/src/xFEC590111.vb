@@ -274,7 +274,7 @@ Public Class xFEC590111
             ' Only notes whose EstatusRelacion is null or 0.
             Dim filter = "isnull(EstatusRelacion,0) = 0"
 
-            Dim m_DocumentosRelacionados As DataTable = comprobanteBal.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.NotaCredito, filter)
+            Dim m_DocumentosRelacionados As DataTable = comprobanteBal.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.Anticipos, filter)
 
             Dim rowFact As DataRow
             For Each rowFact In m_DocumentosRelacionados.Rows
@@ -289,7 +289,7 @@ Public Class xFEC590111
 
             ' Queried again after the status check so that notes whose EstatusRelacion changed
             ' drop out through the same filter.
-            m_DocumentosRelacionados = comprobanteBal.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.NotaCredito, filter)
+            m_DocumentosRelacionados = comprobanteBal.GetComprobantesEmitidos33Table(RFCLabelControl_1.Text, CONFIG.DbSystem, TipoOperacion.Anticipos, filter)
 
 
             ' These columns take the DataColumn default type of String, so the numeric use of
