@@ -534,6 +534,10 @@ Public Class CLS_DocumentoRelacionInfo
     Public Property TipoRelacion As String
     Public Property Monto As Double
     Public Property IsGenerated As Double
+    ''' <summary>
+    ''' What is still owed on the related invoice (its balance in the ledger), filled by the screen; not stored.
+    ''' </summary>
+    Public Property Saldo As Double
     Public Class FieldName
         Public Const Id As String = "NUM_DOC"
         Public Const ComprobanteBookId = "ComprobanteBookId"

@@ -23,6 +23,15 @@ Namespace BusinessLayer
         End Enum
 
         ''' <summary>
+        ''' Posiciones en CLS_PERMISOS de las acciones sobre los comprobantes emitidos que las pantallas nombran.
+        ''' </summary>
+        Public Enum eAction
+            ConsultarXML = 13
+            DescargarXML = 17
+            PagarFactura = 21
+        End Enum
+
+        ''' <summary>
         ''' Descripción de cada posición de CLS_PERMISOS que leen las pantallas; Nothing en las
         ''' posiciones que ninguna usa (no se registran y valen True).
         ''' </summary>

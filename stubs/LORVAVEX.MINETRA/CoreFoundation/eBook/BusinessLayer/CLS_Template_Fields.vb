@@ -91,5 +91,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Return New CLS_Template_Fields With {.FieldName = column.ColumnName, .Description = column.ColumnName, .FieldType = kind, .TabIndex = tabIndex,
                                                  .SectionType = If(section = Mod_Enums.eSectionType.Detail, "D"c, "E"c), .Length = If(column.MaxLength > 0, column.MaxLength, 50)}
         End Function
+        ''' <summary>Where a field's value comes from, as BaseField holds it (Source: from the source data).</summary>
+        Public Enum BaseFields
+            None = 0
+            Source = 1
+        End Enum
     End Class
 End Namespace

@@ -77,5 +77,29 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Return help.Save(New CoreFoundation.eBook.EntityObjects.CLS_TabEstInfo With {.Description = description, .Code = view, .TableName = view,
                              .Field1 = "CveCtaContable", .Header1 = "Cuenta", .Field2 = "Descripcion", .Header2 = "Descripción"})
         End Function
+        ''' <summary>The chart of accounts, every account of the book (the help the screens check new keys against).</summary>
+        Public Function GetSimpleHelpTable() As DataTable
+            Return GetCuentasContablesExt("CveCtaContable", "")
+        End Function
+
+        ''' <summary>Stores the account (new when its Id is 0) under its mayor account, whose category it takes when it has none;
+        ''' returns its id.</summary>
+        Public Function Save(info As CLS_CuentaContableInfo, mayor As CLS_CuentaContableInfo) As Integer
+            If mayor IsNot Nothing AndAlso String.IsNullOrEmpty(info.CategoriaCuenta) Then info.CategoriaCuenta = mayor.CategoriaCuenta
+            Return EntityBook.Save(BookName, info, ConnectionString)
+        End Function
+
+        ''' <summary>Opens the accounts a session (CLS_SESS_VARS) lists: each value's name is a client (its eClient document id) and
+        ''' its value the mayor account the client's own account opens under; the new key is written into the client. filter
+        ''' narrows the clients (a where condition) when given.</summary>
+        Public Sub AltaCuentaBySCR(sessionId As String, filter As String)
+            For Each v In CLS_SESS_VARS.GetVars(sessionId, ConnectionString)
+                Dim mayor = GetCuentaInfo(v.Value)
+                If mayor Is Nothing OrElse Not IsNumeric(v.Key) Then Continue For
+                Dim where = "NUM_DOC = " & CInt(v.Key).ToString() & If(String.IsNullOrWhiteSpace(filter), "", " and (" & filter & ")")
+                Dim clientBook As New CLS_BookDataset(Client.BookName, where, Nothing, ConnectionString)
+                AltaCuenta_Automatica(clientBook, mayor, CInt(v.Key), "RazonSocial", "Nombre", mayor.TipoCuenta, Nothing)
+            Next
+        End Sub
     End Class
 End Namespace

@@ -32,5 +32,27 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Ensure("dbPolicyConfig", GetType(EntityObjects.InternalBooks.CLS_PolicyConfigInfo), "Id int not null primary key", ConnectionString)
             Return Load(Of EntityObjects.InternalBooks.CLS_PolicyConfigInfo)("dbPolicyConfig", "Clave = @p0 and (BookName = @p1 or BookName = '')", ConnectionString, clave, BookName).FirstOrDefault()
         End Function
+        ''' <summary>The balance of an invoice on a client's account: its movements' charges minus credits in the book, matched by
+        ''' the folio (NumReferencia) and, when given, the series (SerieReferencia). 0 when the book has none.</summary>
+        Public Function GetSaldoFactura(cveCtaContable As String, folio As Object) As Double
+            Return Saldo(cveCtaContable, Nothing, folio)
+        End Function
+
+        Public Function GetSaldoFactura(cveCtaContable As String, serie As String, folio As Object) As Double
+            Return Saldo(cveCtaContable, If(serie, ""), folio)
+        End Function
+
+        Private Function Saldo(cveCtaContable As String, serie As String, folio As Object) As Double
+            Dim tbl = New CLS_Book(ConnectionString).GetBook(BookName)?.HeaderTableName
+            If String.IsNullOrEmpty(tbl) OrElse Not TableExists(tbl, ConnectionString) Then Return 0
+            Dim sql = String.Format("select isnull(sum(isnull(Cargo, 0)), 0) - isnull(sum(isnull(Credito, 0)), 0) from {0} where NUM_DOC > 0 and CveCtaContable = @p0 and NumReferencia = @p1", tbl)
+            Dim r As Object
+            If serie Is Nothing Then
+                r = Scalar(sql, ConnectionString, If(cveCtaContable, "").Trim(), Convert.ToString(folio))
+            Else
+                r = Scalar(sql & " and isnull(SerieReferencia, '') = @p2", ConnectionString, If(cveCtaContable, "").Trim(), Convert.ToString(folio), serie)
+            End If
+            Return If(r Is Nothing OrElse IsDBNull(r), 0, Convert.ToDouble(r))
+        End Function
     End Class
 End Namespace

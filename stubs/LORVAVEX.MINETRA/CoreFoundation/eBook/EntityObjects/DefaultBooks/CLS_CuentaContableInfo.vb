@@ -11,5 +11,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
         Public Property CategoriaCuenta As String = ""
         ''' <summary>The level of the account in the chart (8: a posting account).</summary>
         Public Property Nivel As Integer
+        ''' <summary>The bank account (CLABE) payments to this account are received in, for the payment complement.</summary>
+        Public Property CtaBeneficiario As String = ""
     End Class
 End Namespace

@@ -402,5 +402,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property ValidateXMLforWebService As Boolean
         Public Property IsPDFRequired As Boolean
         Public Property ValidarSoloEnSAT As Boolean
+        ''' <summary>The identifications (comma-separated) of the detail lines that are tips, kept apart from the payment's base.</summary>
+        Public Property CuentasPropinas As String = ""
     End Class
 End Namespace

@@ -19,5 +19,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Sinf
         Public Property CxCContabilizaCtasOrden As String = ""
         Public Property CtaClienteOrden As String = ""
         Public Property CtaDevengarOrden As String = ""
+        ''' <summary>The mayor accounts new clients' and products' accounts open under.</summary>
+        Public Property CveCtaMayorClientes As String = ""
+        Public Property CveCtaMayorProdcts As String = ""
+        ''' <summary>The exchange gain and loss accounts of foreign-currency payments.</summary>
+        Public Property CveCtaUtilidadUSD As String = ""
+        Public Property CveCtaPerdidaUSD As String = ""
     End Class
 End Namespace
