@@ -399,6 +399,36 @@ Public Class CLS_FacturakServiceProxy
         End Try
     End Function
 
+    ''' <summary>
+    ''' The last CFDI the service holds stamped for the issuer in this series (its Folio, UUID, FechaTimbrado).
+    ''' </summary>
+    Public Function GetLastCFD(ByVal EmisorRFC As String, ByVal Serie As String) As DataTable
+        Try
+            Using ws = New LORVAVEX.MINETRA.Satelites.Facturak.FacturakService.Service1
+                Return ws.GetLastCFD(EmisorRFC, Serie)
+            End Using
+        Catch ex As Exception
+            Dim sMsg = String.Format("CLS_FacturakServiceProxy.GetLastCFD: {0}", ex.Message)
+            Console.WriteLine(sMsg)
+            Throw New Exception(sMsg)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The CFDIs the service holds stamped for the issuer with this series and folio.
+    ''' </summary>
+    Public Function GetCFDXSerieFolio(ByVal EmisorRFC As String, ByVal Serie As String, ByVal Folio As Integer) As DataTable
+        Try
+            Using ws = New LORVAVEX.MINETRA.Satelites.Facturak.FacturakService.Service1
+                Return ws.GetCFDXSerieFolio(EmisorRFC, Serie, Folio)
+            End Using
+        Catch ex As Exception
+            Dim sMsg = String.Format("CLS_FacturakServiceProxy.GetCFDXSerieFolio: {0}", ex.Message)
+            Console.WriteLine(sMsg)
+            Throw New Exception(sMsg)
+        End Try
+    End Function
+
 
 #Region "Para validar el servicio que utiliza el cliente CFDI"
 

@@ -545,6 +545,18 @@ Namespace FacturakService
             Return CType(results(0),System.Data.DataTable)
         End Function
         
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetLastCFD", RequestNamespace:="http://tempuri.org/", ResponseNamespace:="http://tempuri.org/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function GetLastCFD(ByVal EmisorRFC As String, ByVal Serie As String) As System.Data.DataTable
+            Dim results() As Object = Me.Invoke("GetLastCFD", New Object() {EmisorRFC, Serie})
+            Return CType(results(0),System.Data.DataTable)
+        End Function
+        
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetCFDXSerieFolio", RequestNamespace:="http://tempuri.org/", ResponseNamespace:="http://tempuri.org/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function GetCFDXSerieFolio(ByVal EmisorRFC As String, ByVal Serie As String, ByVal Folio As Integer) As System.Data.DataTable
+            Dim results() As Object = Me.Invoke("GetCFDXSerieFolio", New Object() {EmisorRFC, Serie, Folio})
+            Return CType(results(0),System.Data.DataTable)
+        End Function
+        
         Public Overloads Sub GetCFDIsXFechasAsync(ByVal EmisorRFC As String, ByVal FechaInicio As Date, ByVal FechaFin As Date)
             Me.GetCFDIsXFechasAsync(EmisorRFC, FechaInicio, FechaFin, Nothing)
         End Sub

@@ -33,5 +33,20 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.BookD
             info.TableName = New DataLayer.CLS_MAESTRA().GetHeaderTableName(BookName)
             Return dal.Insert(info)
         End Function
+        ''' <summary>Fills the empty book from the SAT catalogue file of its name beside the program (Catalogos\{BookName}.csv, one
+        ''' "Clave;Descripcion" a line); a book that already holds rows, or a missing file, is left as it is. Returns the rows added.</summary>
+        Public Function FillHelpBook() As Integer
+            Dim file = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Catalogos", BookName & ".csv")
+            Dim tbl = New CLS_Book().GetBook(BookName)?.HeaderTableName
+            If String.IsNullOrEmpty(tbl) OrElse Not IO.File.Exists(file) Then Return 0
+            If CInt(Scalar(String.Format("select count(*) from {0} where NUM_DOC > 0", tbl), "")) > 0 Then Return 0
+            Dim lines = IO.File.ReadAllLines(file).Where(Function(l) l.Trim() <> "").Select(Function(l) l.Split(";"c)).ToList()
+            Dim rows(lines.Count - 1, 1) As String
+            For i = 0 To lines.Count - 1
+                rows(i, 0) = lines(i)(0).Trim()
+                rows(i, 1) = If(lines(i).Length > 1, lines(i)(1).Trim(), "")
+            Next
+            Return If(lines.Count = 0, 0, CatalogBook.VerifyRows(BookName, rows, ""))
+        End Function
     End Class
 End Namespace
