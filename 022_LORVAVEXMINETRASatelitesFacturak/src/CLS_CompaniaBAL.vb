@@ -3,6 +3,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.BookDeAyudas
 
 Public Class CLS_CompaniaBAL
+    Inherits CLS_BookDocumentBAL
 
 #Region "Atributos"
     ''' <summary>
@@ -65,7 +66,7 @@ Public Class CLS_CompaniaBAL
         End If
     End Function
 
-    Public Function GetDocumentNumber() As Integer
+    Public Overrides Function GetDocumentNumber() As Integer
         Return m_CompaniaDAO.GetDocumentNumber()
     End Function
 

@@ -38,6 +38,21 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>
+        ''' Adds folios to the bought ones (a negative amount gives them back): one purchase row of the
+        ''' amount today, and the tally's check key rebuilt, in a new tally when there is none yet.
+        ''' </summary>
+        Public Sub AddFolios(ByVal Cantidad As Double)
+            Dim Control As CLS_FoliosControlInfo = m_DAO.GetEntityObject()
+            Control.FoliosComprados += Cantidad
+            Control.Folios.Add(New CLS_FoliosControlDetalleInfo With {.FechaCompra = Now, .Cantidad = Cantidad})
+            If Control.Id > 0 Then
+                m_DAO.Update(Control)
+            Else
+                m_DAO.Insert(Control)
+            End If
+        End Sub
+
+        ''' <summary>
         ''' Once more than 80% of the bought folios are consumed, mails the administrator (at most
         ''' once a day, the day kept in the project variable Facturak/Folios/CantidadFolios).
         ''' </summary>

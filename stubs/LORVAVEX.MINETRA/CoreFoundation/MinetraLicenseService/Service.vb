@@ -14,5 +14,17 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService
         Public Function GetFoliosDescargados(licenseCode As String, projectCode As String) As DataTable
             Throw New Exception(Refused)
         End Function
+
+        Public Function GetLicense(licenseSerial As String) As CLS_LicenseInfo
+            Throw New Exception(Refused)
+        End Function
+
+        Public Function GetFoliosLicense(licenseCode As String) As Integer
+            Throw New Exception(Refused)
+        End Function
+
+        Public Function SetFoliosLicense(movement As CLS_FoliosControlInfo) As String
+            Throw New Exception(Refused)
+        End Function
     End Class
 End Namespace

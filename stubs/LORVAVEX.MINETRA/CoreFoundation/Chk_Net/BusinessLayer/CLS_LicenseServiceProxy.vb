@@ -38,6 +38,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
             Return New List(Of CLS_ProjectInfo)
         End Function
 
+        ''' <summary>The satellites' training material; the service lists none.</summary>
+        Public Function GetTrainingSatellites() As List(Of CLS_TrainingSatelliteInfo)
+            Return New List(Of CLS_TrainingSatelliteInfo)
+        End Function
+
         Public Function GetProject(projectId As Integer) As CLS_ProjectInfo
             Return Nothing
         End Function

@@ -186,5 +186,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Dim o = Scalar(String.Format("select min(NUM_DOC) from {0} where NUM_DOC > 0 and ({1})", b.HeaderTableName, filter), ConnectionString)
             Return If(o Is Nothing OrElse IsDBNull(o), 0, CInt(o))
         End Function
+        ''' <summary>The books as the lookups list them: cve_bloq (the id), des_bloq (the name) and descripcion, by name.</summary>
+        Public Function GetBookSimpleReport() As DataTable
+            EnsureCatalog(ConnectionString)
+            Return Table("select CVE_BLOQ as cve_bloq, DES_BLOQ as des_bloq, DESCRIPCION as descripcion from dbCONF_BLOQ order by DES_BLOQ", ConnectionString)
+        End Function
     End Class
 End Namespace

@@ -119,5 +119,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             End If
             Return numDoc
         End Function
+        ''' <summary>The loaded document's number (its header's NUM_DOC), 0 while none is loaded.</summary>
+        Public ReadOnly Property HDRId As Integer
+            Get
+                If dtEnc Is Nothing OrElse dtEnc.Rows.Count = 0 OrElse Not dtEnc.Columns.Contains("NUM_DOC") OrElse IsDBNull(dtEnc.Rows(0)("NUM_DOC")) Then Return NumDocto
+                Return CInt(dtEnc.Rows(0)("NUM_DOC"))
+            End Get
+        End Property
     End Class
 End Namespace

@@ -17,5 +17,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
             Update(help)
             Return help.Id
         End Function
+        ''' <summary>The rows the help lists: its table's rows under the filter (a where condition, all rows when empty); Nothing
+        ''' when there is no help.</summary>
+        Public Function GetHelpTable(help As CLS_TabEstInfo, filter As String) As DataTable
+            If help Is Nothing OrElse String.IsNullOrEmpty(help.TableName) Then Return Nothing
+            Return Table(String.Format("select * from {0}{1}", help.TableName, If(String.IsNullOrWhiteSpace(filter), "", " where " & filter)), ConnectionString)
+        End Function
     End Class
 End Namespace

@@ -15,5 +15,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Shared Sub VerifyData()
             CatalogBook.VerifyRows(BookName, Defaults, "")
         End Sub
+        ''' <summary>The currencies as the lookups list them: NUM_DOC, Descripcion (shown) and Clave (stored), in that order; an
+        ''' empty table while the book is missing.</summary>
+        Public Shared Function GetSimpleHelpTable() As DataTable
+            Dim tbl = New CLS_Book("").GetBook(BookName)?.HeaderTableName
+            If String.IsNullOrEmpty(tbl) Then Return New DataTable(BookName)
+            Return Table(String.Format("select NUM_DOC, Descripcion, Clave from {0} where NUM_DOC > 0 order by Clave", tbl), "")
+        End Function
     End Class
 End Namespace

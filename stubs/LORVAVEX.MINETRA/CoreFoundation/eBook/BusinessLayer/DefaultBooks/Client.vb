@@ -52,5 +52,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Shared Sub cxcCampo_CveCtaContable()
             CatalogBook.SetFieldHelp(BookName, "CveCtaContable", "AYUDA-eCuentas(Nivel8)")
         End Sub
+        ''' <summary>Every client of the book (all its columns); an empty table while the book is missing.</summary>
+        Public Function GetSimpleHelpTable() As DataTable
+            Dim tbl = New CLS_Book(ConnectionString).GetBook(BookName)?.HeaderTableName
+            If String.IsNullOrEmpty(tbl) Then Return New DataTable(BookName)
+            Return Table(String.Format("select * from {0} where NUM_DOC > 0", tbl), ConnectionString)
+        End Function
     End Class
 End Namespace
