@@ -9,6 +9,13 @@ Namespace BusinessLayer.Complementos
     Public Class CLS_AduanaTercerosBAL
         Private Const _Version As String = "1.1.0.0"
 
+        ''' <summary>The book of the parts' customs data (CLS_PorCuentadeTercerosDAO.BookName4).</summary>
+        Public Shared ReadOnly Property BookName As String
+            Get
+                Return CLS_PorCuentadeTercerosDAO.BookName4
+            End Get
+        End Property
+
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
             Return GetComplementoBookStructure(AssemblyName, CLS_PorCuentadeTercerosDAO.BookName4, "Información Aduanera Por Cuenta de Terceros", _Version, New String(,) {
                 {"Numero", "TEXTO", "21", "E", ""}, {"Fecha", "FECHA", "10", "E", ""}, {"Aduana", "TEXTO", "100", "E", ""},

@@ -10,6 +10,13 @@ Namespace BusinessLayer.Complementos
     ''' </summary>
     Public Class CLS_ImpuestosTercerosBAL
         Private Const _Version As String = "1.1.0.0"
+
+        ''' <summary>The book of the taxes (CLS_PorCuentadeTercerosDAO.BookName2).</summary>
+        Public Shared ReadOnly Property BookName As String
+            Get
+                Return CLS_PorCuentadeTercerosDAO.BookName2
+            End Get
+        End Property
         ''' <summary>The help of the tax kinds (retencion/traslado), filled by ImpuestosyTipos.</summary>
         Private Const _HelpDescription As String = "AYUDA-ImpuestosyTipos"
 

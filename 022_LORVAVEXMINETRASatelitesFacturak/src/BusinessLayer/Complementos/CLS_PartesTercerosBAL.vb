@@ -9,6 +9,13 @@ Namespace BusinessLayer.Complementos
     Public Class CLS_PartesTercerosBAL
         Private Const _Version As String = "1.1.0.0"
 
+        ''' <summary>The book of the parts (CLS_PorCuentadeTercerosDAO.BookName3).</summary>
+        Public Shared ReadOnly Property BookName As String
+            Get
+                Return CLS_PorCuentadeTercerosDAO.BookName3
+            End Get
+        End Property
+
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
             Return GetComplementoBookStructure(AssemblyName, CLS_PorCuentadeTercerosDAO.BookName3, "Partes Por Cuenta de Terceros", _Version, New String(,) {
                 {"Cantidad", "NUMERO", "10", "E", ""}, {"Unidad", "TEXTO", "50", "E", ""}, {"NoIdentificacion", "TEXTO", "100", "E", ""},

@@ -9,6 +9,13 @@ Namespace BusinessLayer.Complementos
     Public Class CLS_PorCuentadeTercerosBAL
         Private Const _Version As String = "1.1.0.0"
 
+        ''' <summary>The book of the complement (CLS_PorCuentadeTercerosDAO.BookName).</summary>
+        Public Shared ReadOnly Property BookName As String
+            Get
+                Return CLS_PorCuentadeTercerosDAO.BookName
+            End Get
+        End Property
+
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
             Return GetComplementoBookStructure(AssemblyName, CLS_PorCuentadeTercerosDAO.BookName, "Complemento Por Cuenta de Terceros", _Version, New String(,) {
                 {"Version", "TEXTO", "10", "E", "1"}, {"RFC", "TEXTO", "13", "E", ""}, {"Nombre", "TEXTO", "254", "E", ""},
@@ -18,6 +25,11 @@ Namespace BusinessLayer.Complementos
                 {"CodigoPostal", "TEXTO", "5", "E", ""}, {"NumeroPredial", "TEXTO", "150", "E", ""},
                 {"Numero", "TEXTO", "21", "E", ""}, {"Fecha", "FECHA", "10", "E", ""}, {"Aduana", "TEXTO", "100", "E", ""},
                 {"OperacionId", "NUMERO", "10", "E", "1"}, {"OperacionBookId", "NUMERO", "10", "E", "1"}, {"ConceptoId", "NUMERO", "10", "E", "1"}})
+        End Function
+
+        ''' <summary>The complement's rows of operation OperacionId of the serie's book.</summary>
+        Public Function GetComplementsByOperacionId(ByVal SerieInfo As CLS_SerieInfo, ByVal OperacionId As Integer) As List(Of EntityObjects.Complementos.CLS_PorCuentadeTercerosInfo)
+            Return (New CLS_PorCuentadeTercerosDAO).GetComplementsByOperacionId(SerieInfo.BookId, OperacionId)
         End Function
     End Class
 End Namespace

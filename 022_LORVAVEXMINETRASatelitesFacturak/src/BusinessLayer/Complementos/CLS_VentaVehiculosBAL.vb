@@ -9,6 +9,8 @@ Namespace BusinessLayer.Complementos
     Public Class CLS_VentaVehiculosBAL
         Public Const BookName As String = "VentaVehiculos"
         Private Const _Version As String = "1.1.0.0"
+        ''' <summary>The book's name, as the edit forms read it from an instance.</summary>
+        Public ReadOnly _BookName As String = BookName
 
         Public Function GetBookStructure(ByVal AssemblyName As String) As CLS_BookStructure
             Return GetComplementoBookStructure(AssemblyName, BookName, "Complemento Venta de Vehículos", _Version, New String(,) {
@@ -21,6 +23,30 @@ Namespace BusinessLayer.Complementos
                 {CLS_VentaVehiculosInfo.Fields.OperacionId, "NUMERO", "10", "E", "1"},
                 {CLS_VentaVehiculosInfo.Fields.OperacionBookId, "NUMERO", "10", "E", "1"},
                 {CLS_VentaVehiculosInfo.Fields.OperacionGenericId, "NUMERO", "10", "E", "1"}})
+        End Function
+
+        ''' <summary>
+        ''' The vehicle sale complement of the operation (its book and id), Nothing when it has none.
+        ''' </summary>
+        Public Function GetComplementoByOperationId(ByVal OperationBookId As Integer, ByVal OperationId As Integer) As CLS_VentaVehiculosInfo
+            Dim Book As New CLS_BookDataset(BookName, String.Format("{0} = {1} and {2} = {3}", CLS_VentaVehiculosInfo.Fields.OperacionBookId, CInt(OperationBookId), CLS_VentaVehiculosInfo.Fields.OperacionId, CInt(OperationId)))
+            If Book.HeaderTable Is Nothing OrElse Book.HeaderTable.Rows.Count = 0 Then Return Nothing
+            Dim Row As DataRow = Book.HeaderTable.Rows(0)
+            Dim Text = Function(Field As String) If(IsDBNull(Row(Field)), String.Empty, Row(Field).ToString())
+            Dim Info As New CLS_VentaVehiculosInfo
+            With Info
+                .Id = CInt(Row(CLS_VentaVehiculosInfo.Fields.ID))
+                .Version = Text(CLS_VentaVehiculosInfo.Fields.Version)
+                .ClaveVehicular = Text(CLS_VentaVehiculosInfo.Fields.ClaveVehicular)
+                .NIV = Text(CLS_VentaVehiculosInfo.Fields.NIV)
+                .AduanaNumero = Text(CLS_VentaVehiculosInfo.Fields.AduanaNumero)
+                If Not IsDBNull(Row(CLS_VentaVehiculosInfo.Fields.AduanaFecha)) Then .AduanaFecha = CDate(Row(CLS_VentaVehiculosInfo.Fields.AduanaFecha))
+                .Aduana = Text(CLS_VentaVehiculosInfo.Fields.Aduana)
+                .OperacionId = OperationId
+                .OperacionBookId = OperationBookId
+                If Not IsDBNull(Row(CLS_VentaVehiculosInfo.Fields.OperacionGenericId)) Then .OperacionGenericId = CInt(Row(CLS_VentaVehiculosInfo.Fields.OperacionGenericId))
+            End With
+            Return Info
         End Function
     End Class
 End Namespace
