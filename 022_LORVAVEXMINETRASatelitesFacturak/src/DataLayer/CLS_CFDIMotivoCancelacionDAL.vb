@@ -39,5 +39,15 @@ Namespace DataLayer
             End With
             Return oTableHelp.Insert(oTabEst)
         End Function
+
+        ''' <summary>
+        ''' The catalogue's reasons (Clave, Descripcion) by key, for the lookups; Nothing when the book is
+        ''' not registered.
+        ''' </summary>
+        Public Function GetSimpleHelpTable() As DataTable
+            Dim TableName As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(m_BookName)
+            If String.IsNullOrEmpty(TableName) Then Return Nothing
+            Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("select Clave, Descripcion from {0} where NUM_DOC > 0 order by Clave", TableName), ConnectionString)
+        End Function
     End Class
 End Namespace
