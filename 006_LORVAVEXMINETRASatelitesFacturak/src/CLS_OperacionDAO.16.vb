@@ -282,10 +282,13 @@ Partial Public Class CLS_OperacionDAO
         If schema Is Nothing OrElse schema.Columns.Count = 0 OrElse TemplateId <= 0 Then Return 0
         Dim added As New List(Of String)
         Dim position As Integer = schema.Columns.Count
-        For Each constant In GetType(CLS_OperacionInfo.FieldName.Header).GetFields()
-            Dim name As String = CStr(constant.GetValue(Nothing))
+        Dim fields = GetType(CLS_OperacionInfo.FieldName.Header).GetFields().Select(Function(c) Tuple.Create(c.Name, CStr(c.GetValue(Nothing)))).ToList()
+        ' Header columns Insert writes that have no constant: (the CLS_OperacionInfo property, the column).
+        fields.AddRange({Tuple.Create("LugarExpedicion", "ExpLugarExpedicion"), Tuple.Create("Anio", "AnioSAT"), Tuple.Create("RegimenFiscalReceptor", "RegimenFiscalReceptor")})
+        For Each constant In fields
+            Dim name As String = constant.Item2
             If name = CLS_OperacionInfo.FieldName.Header.Id Then Continue For
-            Dim prop = GetType(CLS_OperacionInfo).GetProperty(constant.Name)
+            Dim prop = GetType(CLS_OperacionInfo).GetProperty(constant.Item1)
             Dim kind As FieldType = FieldType.Texto, sqlType As String = "nvarchar(500)"
             Select Case Type.GetTypeCode(If(prop Is Nothing, GetType(String), If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType)))
                 Case TypeCode.Decimal, TypeCode.Double, TypeCode.Single, TypeCode.Int16, TypeCode.Int32, TypeCode.Int64
@@ -295,7 +298,7 @@ Partial Public Class CLS_OperacionDAO
                 Case TypeCode.Boolean
                     kind = FieldType.SINO : sqlType = "bit"
             End Select
-            If Not schema.Columns.Contains(name) Then added.Add(String.Format("[{0}] {1}", name, sqlType))
+            If Not schema.Columns.Contains(name) Then added.Add(String.Format("[{0}] {1}", name, sqlType)) : schema.Columns.Add(name)
             CheckFieldinTemplate(position, kind, name, TemplateId, "", 500)
             position += 1
         Next

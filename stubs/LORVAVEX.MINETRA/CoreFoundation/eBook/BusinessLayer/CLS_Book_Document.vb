@@ -55,7 +55,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Function Update() As Boolean
             If Not Save() Then Return False
             If dtDet Is Nothing Then Return True
-            Dim cols = dtDet.Columns.Cast(Of DataColumn)().Where(Function(c) Not c.ColumnName.Equals("CVE_DET", StringComparison.OrdinalIgnoreCase)).ToList()
+            Dim cols = dtDet.Columns.Cast(Of DataColumn)().Where(Function(c) Not c.ColumnName.Equals("idDet", StringComparison.OrdinalIgnoreCase)).ToList()
             For Each r As DataRow In dtDet.Rows.Cast(Of DataRow)().ToList()
                 Select Case r.RowState
                     Case DataRowState.Added
@@ -65,11 +65,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                         Exec(String.Format("insert into {0} ({1}) values ({2})", Book.DetailTableName, String.Join(", ", given.Select(Function(c) "[" & c.ColumnName & "]")),
                                            String.Join(", ", given.Select(Function(c, i) "@p" & i))), ConnectionString, given.Select(Function(c) r(c)).ToArray())
                     Case DataRowState.Modified
-                        Exec(String.Format("update {0} set {1} where CVE_DET = @p{2}", Book.DetailTableName,
+                        Exec(String.Format("update {0} set {1} where idDet = @p{2}", Book.DetailTableName,
                              String.Join(", ", cols.Select(Function(c, i) String.Format("[{0}] = @p{1}", c.ColumnName, i))), cols.Count), ConnectionString,
-                             cols.Select(Function(c) r(c)).Concat({r("CVE_DET")}).ToArray())
+                             cols.Select(Function(c) r(c)).Concat({r("idDet")}).ToArray())
                     Case DataRowState.Deleted
-                        Exec(String.Format("delete from {0} where CVE_DET = @p0", Book.DetailTableName), ConnectionString, r("CVE_DET", DataRowVersion.Original))
+                        Exec(String.Format("delete from {0} where idDet = @p0", Book.DetailTableName), ConnectionString, r("idDet", DataRowVersion.Original))
                 End Select
             Next
             dtDet.AcceptChanges()
@@ -111,7 +111,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 Dim dCols = Columns(target.DetailTableName, ConnectionString)
                 For Each d As DataRow In dtDet.Rows
                     If d.RowState = DataRowState.Deleted Then Continue For
-                    Dim dg = dtDet.Columns.Cast(Of DataColumn)().Where(Function(c) dCols.Contains(c.ColumnName) AndAlso Not {"CVE_DET", "CVE_ENC", "NUM_DOC"}.Contains(c.ColumnName.ToUpperInvariant()) AndAlso Not IsDBNull(d(c))).ToList()
+                    Dim dg = dtDet.Columns.Cast(Of DataColumn)().Where(Function(c) dCols.Contains(c.ColumnName) AndAlso Not {"IDDET", "CVE_ENC", "NUM_DOC"}.Contains(c.ColumnName.ToUpperInvariant()) AndAlso Not IsDBNull(d(c))).ToList()
                     Exec(String.Format("insert into {0} (CVE_ENC, NUM_DOC{1}) values (@p0, @p1{2})", target.DetailTableName,
                          String.Concat(dg.Select(Function(c) ", [" & c.ColumnName & "]")), String.Concat(dg.Select(Function(c, i) ", @p" & (i + 2)))),
                          ConnectionString, {CObj(key), numDoc}.Concat(dg.Select(Function(c) d(c))).ToArray())

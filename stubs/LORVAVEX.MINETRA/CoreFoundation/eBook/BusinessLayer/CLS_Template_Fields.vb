@@ -23,7 +23,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public Property HelpId As Integer
         Public Property BaseField As String = ""
         Public Property ActualizaChecka As Boolean
-        Public Property DisplayFormat As Boolean
+        Public Property DisplayFormat As String = ""
         Public Property isPassword As Boolean
         Public Property Validation As String = ""
         ''' <summary>The named check the editor runs on the value (e.g. PersonaFisica_RFC).</summary>

@@ -27,7 +27,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
             Dim given = header.FirstOrDefault(Function(f) f.FieldName.Equals("num_doc", StringComparison.OrdinalIgnoreCase))
             Dim fields = header.Where(Function(f) Not CLS_Book.Reserved(f.FieldName)).ToList()
             Dim user = If(CoreFoundation.Common.CurrentUser.Login(), "")
-            Dim key = InsertRow(info.HeaderTableName, {"CVE_BLOQ", "USUARIO", "FECHA"}, {CObj(info.Id), CObj(user), CObj(Now)}, fields, connectionString)
+            Dim key = InsertRow(info.HeaderTableName, {"CVE_BLOQ", "USUARIO", "FECHA", "FHA_ALTA"}, {CObj(info.Id), CObj(user), CObj(Now), CObj(Now)}, fields, connectionString)
             Dim id = If(given Is Nothing, key, CInt(given.Value))
             Exec(String.Format("update {0} set NUM_DOC = @p0 where CVE_ENC = @p1", info.HeaderTableName), connectionString, id, key)
             WriteDetails(info, key, id, details, connectionString)

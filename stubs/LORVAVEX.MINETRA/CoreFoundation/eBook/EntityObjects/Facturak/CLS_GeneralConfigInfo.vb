@@ -315,15 +315,15 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         End Enum
         Public Property CFDVersion As eCFDVersion
         Public Property IdZalrevikProject As String = ""
-        Public Property CFDIEnProduccion As String = ""
+        Public Property CFDIEnProduccion As Boolean
         Public Property Id As Integer
         Public Property SeriePAGDefault As String = ""
         Public Property IsAutomaticSending2Zalrevik As Boolean
         Public Property IsAutoSendAcuse As Boolean
-        Public Property SavePDFInDB As String = ""
+        Public Property SavePDFInDB As Boolean
         Public Property NoDecimalesCFD As String = ""
         Public Property PSECFDI As ePSECFDI
-        Public Property ImportProcessPrefacturas As String = ""
+        Public Property ImportProcessPrefacturas As Integer
         Public Property idCxCProcesoDeContabilizacion As eCxCProcesoDeContabilizacion
         Public Property TipoFecha As Date
         Public Property ImportInputDirectory As String = ""
@@ -331,11 +331,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property CuentaPagoDefault As String = ""
         Public Property FieldsOperation As String = ""
         Public Property TipoPagoClientes As eTipoClientePago
-        Public Property MostrarFhaGenerarCFD As String = ""
+        Public Property MostrarFhaGenerarCFD As Boolean
         Public Property IdSINFProject As String = ""
         Public Property SeEnviaAlGenerar As String = ""
         Public Property ImportProcessSortBy As eImportProcessSortBy
-        Public Property CxCContabilizaAutomatica As String = ""
+        Public Property CxCContabilizaAutomatica As Boolean
         Public Property ValInterna As String = ""
         Public Property IdVistaFacturasFijas As String = ""
         Public Property PSECFDIconsultas As ePSECFDI

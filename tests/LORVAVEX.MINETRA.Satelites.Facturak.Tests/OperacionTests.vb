@@ -1,0 +1,83 @@
+Imports System.Data.SqlClient
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
+Imports LORVAVEX.PROCNASA
+
+''' <summary>
+''' A pre-invoice operation saved in its series' book and read back, on the books the lib's own setup makes
+''' (CLS_eFacturacion's book structures and MOD_Funciones.VerifyDataBase), against the SQL Server stand-in.
+''' </summary>
+Public Class OperacionTests
+    Private Shared Function NewDatabase() As String
+        Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
+        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
+        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name}
+        [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "test"}
+        Return server & name
+    End Function
+
+    ''' <summary>
+    ''' The part of the lib's setup (CLS_eFacturacion.ExecuteAssemblyBookStructure) the job needs: the books of CFD types,
+    ''' operation types, series and general configuration from its GetDefaultBookStruct, a CFDI 4.0 configuration stored
+    ''' (without the configuration screen's push to the PAC service) and loaded into gGeneralConfig as the program does, MOD_Funciones.VerifyDataBase, the default CFD types.
+    ''' </summary>
+    Private Shared Sub SetUpFacturak(cs As String)
+        Dim book As New CLS_Book(cs)
+        book.VerifyBookStruct(New CLS_TipoComprobanteBAL().GetTipoOperacionBookStructure())
+        book.VerifyBookStruct(New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure())
+        book.VerifyBookStruct(New CLS_SerieBAL().GetSeriesBookStructure("Facturak"))
+        book.VerifyBookStruct(New CLS_GeneralConfigBAL().GetBookStructure("Facturak"))
+        Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion._40})
+        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        MOD_Funciones.VerifyDataBase()
+        Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
+    End Sub
+
+    Private Shared Function NewSerie(cs As String, serie As String) As CLS_SerieInfo
+        Dim info As New CLS_SerieInfo With {.Serie = serie, .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso, .FirstFolio = 1,
+            .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(info)
+        Return info
+    End Function
+
+    ''' <summary>A pre-invoice with one line saved in series A's book, then read back with its client, totals and line.</summary>
+    <Fact>
+    Public Sub SavesAPreInvoiceInItsSeriesBookAndReadsItBack()
+        Dim cs As String = NewDatabase()
+        SetUpFacturak(cs)
+        Dim serie As CLS_SerieInfo = NewSerie(cs, "A")
+        Assert.True(serie.BookId > 0)
+
+        Dim op As New CLS_OperacionInfo With {.FormaPago = "01", .MetodoPago = "PUE", .Moneda = "MXN", .UsoCFDI = "G03",
+            .Subtotal = 1000D, .TotalIva = 160D, .TotalImporte = 1160D, .Version = "4.0"}
+        With op.Receptor
+            .Rfc = "XAXX010101000"
+            .RazonSocial = "PUBLICO EN GENERAL"
+            .NombreComercial = "PUBLICO EN GENERAL"
+            .ClaveCliente = "C001"
+        End With
+        op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Servicio", .Cantidad = 2D, .Unidades = "Servicio",
+            .ValorUnitario = 500D, .Importe = 1000D, .IvaPorciento = 16D, .IvaImporte = 160D, .ClaveProdServ = "81111500", .ClaveUnidad = "E48", .ObjetoImp = "02"})
+
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim id As Integer = bal.Save(serie, op)
+        Assert.True(id > 0)
+
+        Dim back As CLS_OperacionInfo = bal.GetOperacion(serie, id)
+        Assert.Equal(id, back.Id)
+        Assert.Equal("XAXX010101000", back.Receptor.Rfc)
+        Assert.Equal("PUE", back.MetodoPago)
+        Assert.Equal(1160D, back.TotalImporte)
+        Assert.Equal(160D, back.TotalIva)
+        Assert.Equal(1, back.Detalle.Count)
+        Assert.Equal("Servicio", back.Detalle(0).Descripcion)
+        Assert.Equal(2D, back.Detalle(0).Cantidad)
+        Assert.Equal(1000D, back.Detalle(0).Importe)
+    End Sub
+End Class
