@@ -15,7 +15,7 @@ Partial Public Class CLS_OperacionDAO
     ''' <summary>
     ''' Regresa el nombre de libro para la factura
     ''' </summary>
-    Public Shared ReadOnly Property BookName As String
+    Public Shared ReadOnly Property BookName As String = m_BookNamePrefix
 
     ''' <summary>
     ''' Regresar las operaciones en el libro eFact_Comprobante. 

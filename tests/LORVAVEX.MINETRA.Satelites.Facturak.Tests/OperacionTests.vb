@@ -51,6 +51,7 @@ Public Class OperacionTests
     Public Sub SavesAPreInvoiceInItsSeriesBookAndReadsItBack()
         Dim cs As String = NewDatabase()
         SetUpFacturak(cs)
+        Assert.True(New CLS_Book(cs).ChkifBookExists("eFact_Doc"))
         Dim serie As CLS_SerieInfo = NewSerie(cs, "A")
         Assert.True(serie.BookId > 0)
 
