@@ -9,7 +9,7 @@ Imports LORVAVEX.PROCNASA
 ''' (CLS_eFacturacion's book structures and MOD_Funciones.VerifyDataBase), against the SQL Server stand-in.
 ''' </summary>
 Public Class OperacionTests
-    Private Shared Function NewDatabase() As String
+    Friend Shared Function NewDatabase() As String
         Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
         Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
         Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
@@ -26,7 +26,7 @@ Public Class OperacionTests
     ''' operation types, series and general configuration from its GetDefaultBookStruct, a CFDI 4.0 configuration stored
     ''' (without the configuration screen's push to the PAC service) and loaded into gGeneralConfig as the program does, MOD_Funciones.VerifyDataBase, the default CFD types.
     ''' </summary>
-    Private Shared Sub SetUpFacturak(cs As String)
+    Friend Shared Sub SetUpFacturak(cs As String)
         Dim book As New CLS_Book(cs)
         book.VerifyBookStruct(New CLS_TipoComprobanteBAL().GetTipoOperacionBookStructure())
         book.VerifyBookStruct(New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure())
@@ -38,10 +38,10 @@ Public Class OperacionTests
         Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
     End Sub
 
-    Private Shared Function NewSerie(cs As String, serie As String) As CLS_SerieInfo
-        Dim info As New CLS_SerieInfo With {.Serie = serie, .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso, .FirstFolio = 1,
-            .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
-            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}
+    Friend Shared Function NewSerie(cs As String, serie As String, Optional firstFolio As Long = 1) As CLS_SerieInfo
+        Dim info As New CLS_SerieInfo With {.Serie = serie, .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso, .FirstFolio = firstFolio,
+            .LastFolio = 1000, .NextFolio = firstFolio, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = firstFolio, .LastFolio = 1000, .ApprovalYear = 2026}}}
         Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(info)
         Return info
     End Function
