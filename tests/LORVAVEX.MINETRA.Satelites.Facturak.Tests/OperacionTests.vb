@@ -81,4 +81,31 @@ Public Class OperacionTests
         Assert.Equal(2D, back.Detalle(0).Cantidad)
         Assert.Equal(1000D, back.Detalle(0).Importe)
     End Sub
+
+    ''' <summary>A saved pre-invoice edited and saved again: the same document, its header changed and its lines replaced.</summary>
+    <Fact>
+    Public Sub SavingAgainUpdatesTheSamePreInvoice()
+        Dim cs As String = NewDatabase()
+        SetUpFacturak(cs)
+        Dim serie As CLS_SerieInfo = NewSerie(cs, "C")
+        Dim op As New CLS_OperacionInfo With {.FormaPago = "01", .MetodoPago = "PUE", .Moneda = "MXN", .Subtotal = 100D, .TotalIva = 16D, .TotalImporte = 116D}
+        op.Receptor.Rfc = "XAXX010101000"
+        op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Uno", .Cantidad = 1D, .ValorUnitario = 100D, .Importe = 100D})
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim id As Integer = bal.Save(serie, op)
+
+        Dim edit As CLS_OperacionInfo = bal.GetOperacion(serie, id)
+        edit.MetodoPago = "PPD"
+        edit.TotalImporte = 232D
+        edit.Detalle(0).Descripcion = "Dos"
+        edit.Detalle(0).Cantidad = 2D
+        bal.Save(serie, edit)
+
+        Dim back As CLS_OperacionInfo = bal.GetOperacion(serie, id)
+        Assert.Equal("PPD", back.MetodoPago)
+        Assert.Equal(232D, back.TotalImporte)
+        Assert.Equal(1, back.Detalle.Count)
+        Assert.Equal("Dos", back.Detalle(0).Descripcion)
+        Assert.Equal(2D, back.Detalle(0).Cantidad)
+    End Sub
 End Class
