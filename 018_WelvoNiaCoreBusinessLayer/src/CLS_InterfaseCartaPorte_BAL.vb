@@ -44,7 +44,7 @@ Inherits LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfase.CLS_Interfa
             Throw New Exception(String.Format("SaveCartaPorte: {0}", ex.Message), ex)
         End Try
     End Sub
-    Public Overrides Function CreateCfdWithLorvavexLibrary(OperacionBAL As CLS_OperacionBAL, OperacionInfo As CLS_OperacionInfo, AddendaInfo As CLS_AddendaInfo) As CLS_ComprobanteInfo
+    Public Overrides Function CreateCfdWithLorvavexLibrary(OperacionBAL As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_OperacionBAL, OperacionInfo As CLS_OperacionInfo, AddendaInfo As CLS_AddendaInfo) As CLS_ComprobanteInfo
         Try
 
             Dim cp_complemento_baL As New CLS_ComplementoCartaPorte_BAL()

@@ -93,7 +93,7 @@ Public Class CLS_CHK_BAL
         Dim busFolios As New Satelites.Facturak.BusinessLayer.CLS_FoliosControlBAL
         Result.Add(busFolios.GetBookStructure(Me.GetAssemblyName))
 
-        Dim busTipoRelacion As New Satelites.Facturak.CLS_TipoRelacionBAL
+        Dim busTipoRelacion As New Satelites.Facturak.BusinessLayer.CLS_TipoRelacionBAL
         Result.Add(busTipoRelacion.GetBookStructure(Me.GetAssemblyName))
 
         Dim busDocumentoRelacion As New Satelites.Facturak.CLS_DocumentoRelacionBAL
@@ -142,36 +142,36 @@ Public Class CLS_CHK_BAL
 
         '###### ============================================================== ###
         '### Catalagos
-        Dim busCFDI33CFDIAduana As New Satelites.Facturak.Business.CLS_CFDIAduanaBAL
-        Dim busCFDI33CFDIClaveProdServ As New Satelites.Facturak.Business.CLS_CFDIClaveProdServBAL
-        Dim busCFDI33CFDIClaveUnidad As New Satelites.Facturak.Business.CLS_CFDIClaveUnidadBAL
-        Dim busCFDI33CFDICodigoPostal As New Satelites.Facturak.Business.CLS_CFDICodigoPostalBAL
-        Dim busCFDI33CFDICodigoPostal2 As New Satelites.Facturak.Business.CLS_CFDICodigoPostal2BAL
-        Dim busCFDI33CFDIFormaPago As New Satelites.Facturak.Business.CLS_CFDIFormaPagoBAL
-        Dim busCFDI33CFDIImpuesto As New Satelites.Facturak.Business.CLS_CFDIImpuestoBAL
-        Dim busCFDI33CFDIMetodoPago As New Satelites.Facturak.Business.CLS_CFDIMetodoPagoBAL
-        Dim busCFDI33CFDIMoneda As New Satelites.Facturak.Business.CLS_CFDIMonedaBAL
-        Dim busCFDI33CFDINumPedimentoAduana As New Satelites.Facturak.Business.CLS_CFDINumPedimentoAduanaBAL
+        Dim busCFDI33CFDIAduana As New Satelites.Facturak.BusinessLayer.CLS_CFDIAduanaBAL
+        Dim busCFDI33CFDIClaveProdServ As New Satelites.Facturak.BusinessLayer.CLS_CFDIClaveProdServBAL
+        Dim busCFDI33CFDIClaveUnidad As New Satelites.Facturak.BusinessLayer.CLS_CFDIClaveUnidadBAL
+        Dim busCFDI33CFDICodigoPostal As New Satelites.Facturak.BusinessLayer.CLS_CFDICodigoPostalBAL
+        Dim busCFDI33CFDICodigoPostal2 As New Satelites.Facturak.BusinessLayer.CLS_CFDICodigoPostal2BAL
+        Dim busCFDI33CFDIFormaPago As New Satelites.Facturak.BusinessLayer.CLS_CFDIFormaPagoBAL
+        Dim busCFDI33CFDIImpuesto As New Satelites.Facturak.BusinessLayer.CLS_CFDIImpuestoBAL
+        Dim busCFDI33CFDIMetodoPago As New Satelites.Facturak.BusinessLayer.CLS_CFDIMetodoPagoBAL
+        Dim busCFDI33CFDIMoneda As New Satelites.Facturak.BusinessLayer.CLS_CFDIMonedaBAL
+        Dim busCFDI33CFDINumPedimentoAduana As New Satelites.Facturak.BusinessLayer.CLS_CFDINumPedimentoAduanaBAL
         Dim busCFDI33CFDIPais As New Satelites.Facturak.Business.CLS_CFDIPaisBAL
-        Dim busCFDI33CFDIPatenteAduanal As New Satelites.Facturak.Business.CLS_CFDIPatenteAduanalBAL
-        Dim busCFDI33CFDIRegimenFiscal As New Satelites.Facturak.Business.CLS_CFDIRegimenFiscalBAL
-        Dim busCFDI33CFDITipoComprobante As New Satelites.Facturak.Business.CLS_CFDITipoComprobanteBAL
-        Dim busCFDI33CFDITipoFactor As New Satelites.Facturak.Business.CLS_CFDITipoFactorBAL
-        Dim busCFDI33CFDITipoRelacion As New Satelites.Facturak.Business.CLS_CFDITipoRelacionBAL
-        Dim busCFDI33CFDIUsoCfdi As New Satelites.Facturak.Business.CLS_CFDIUsoCfdiBAL
+        Dim busCFDI33CFDIPatenteAduanal As New Satelites.Facturak.BusinessLayer.CLS_CFDIPatenteAduanalBAL
+        Dim busCFDI33CFDIRegimenFiscal As New Satelites.Facturak.BusinessLayer.CLS_CFDIRegimenFiscalBAL
+        Dim busCFDI33CFDITipoComprobante As New Satelites.Facturak.BusinessLayer.CLS_CFDITipoComprobanteBAL
+        Dim busCFDI33CFDITipoFactor As New Satelites.Facturak.BusinessLayer.CLS_CFDITipoFactorBAL
+        Dim busCFDI33CFDITipoRelacion As New Satelites.Facturak.BusinessLayer.CLS_CFDITipoRelacionBAL
+        Dim busCFDI33CFDIUsoCfdi As New Satelites.Facturak.BusinessLayer.CLS_CFDIUsoCfdiBAL
         Dim busCFDI33CFDIExportacion As New Satelites.Facturak.BusinessLayer.CLS_CFDIExportacionBAL
         Dim busCFDI33CFDIPeriodicidad As New Satelites.Facturak.BusinessLayer.CLS_CFDIPeriodicidadBAL
         Dim busCFDI33CFDIMeses As New Satelites.Facturak.BusinessLayer.CLS_CDFIMesesBAL
         Dim busCFDI33CFDIObjetoImpuesto As New Satelites.Facturak.Business.CLS_CFDIObjetoImpuestoBAL
 
-        Dim busCCEColonia As New Satelites.Facturak.Business.CLS_CCEColoniaBAL
-        Dim busCCEEstado As New Satelites.Facturak.Business.CLS_CCEEstadoBAL
-        Dim busCCEIncoterm As New Satelites.Facturak.Business.CLS_CCEIncotermBAL
-        Dim busCCELocalidad As New Satelites.Facturak.Business.CLS_CCELocalidadBAL
-        Dim busCCEMotivoTraslado As New Satelites.Facturak.Business.CLS_CCEMotivoTrasladoBAL
-        Dim busCCEMunicipio As New Satelites.Facturak.Business.CLS_CCEMunicipioBAL
-        Dim busCCEUnidadAduana As New Satelites.Facturak.Business.CLS_CCEUnidadAduanaBAL
-        Dim busCCEFraccionArancelaria As New Satelites.Facturak.Business.CLS_CCEFraccionArancelariaBAL
+        Dim busCCEColonia As New Satelites.Facturak.BusinessLayer.CLS_CCEColoniaBAL
+        Dim busCCEEstado As New Satelites.Facturak.BusinessLayer.CLS_CCEEstadoBAL
+        Dim busCCEIncoterm As New Satelites.Facturak.BusinessLayer.CLS_CCEIncotermBAL
+        Dim busCCELocalidad As New Satelites.Facturak.BusinessLayer.CLS_CCELocalidadBAL
+        Dim busCCEMotivoTraslado As New Satelites.Facturak.BusinessLayer.CLS_CCEMotivoTrasladoBAL
+        Dim busCCEMunicipio As New Satelites.Facturak.BusinessLayer.CLS_CCEMunicipioBAL
+        Dim busCCEUnidadAduana As New Satelites.Facturak.BusinessLayer.CLS_CCEUnidadAduanaBAL
+        Dim busCCEFraccionArancelaria As New Satelites.Facturak.BusinessLayer.CLS_CCEFraccionArancelariaBAL
 
 
         'CagaPorte
@@ -284,7 +284,7 @@ Public Class CLS_CHK_BAL
 
         Result.Add(New CLS_CP_QRCode_BAL().GetBookStructure(Me.GetAssemblyName))
 
-        Dim busCFDIMotivoCancel As New Satelites.Facturak.Business.CLS_CFDIMotivoCancelacionBAL
+        Dim busCFDIMotivoCancel As New Satelites.Facturak.BusinessLayer.CLS_CFDIMotivoCancelacionBAL
         Result.Add(busCFDIMotivoCancel.GetBookStructure(Me.GetAssemblyName))
 
         Return Result
@@ -372,7 +372,7 @@ Public Class CLS_CHK_BAL
 
             Satelites.Facturak.BusinessLayer.CLS_ConfiguracionPacBAL.DefaultValue()
 
-            Dim busRel = New Satelites.Facturak.CLS_TipoRelacionBAL
+            Dim busRel = New Satelites.Facturak.BusinessLayer.CLS_TipoRelacionBAL
             Call busRel.VerifyDefault()
 
 
@@ -391,7 +391,7 @@ Public Class CLS_CHK_BAL
 
             '### Motivo de cancelación
             Dim busCFDI33 = New Satelites.Facturak.Business.CLS_CFDIMaster40
-            Dim busMotCancel = New Satelites.Facturak.Business.CLS_CFDIMotivoCancelacionBAL
+            Dim busMotCancel = New Satelites.Facturak.BusinessLayer.CLS_CFDIMotivoCancelacionBAL
             ' The cancellation reasons returned by GetData are saved as the catalog named
             ' "MotivoCancelacion".
             busCFDI33.SaveCatalogo("MotivoCancelacion", busMotCancel.GetData)

@@ -793,55 +793,55 @@ Public Class CLS_Catalogos_BAL
             ' as an error.
             Select Case BookName
                 Case "CFDIAduana"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIAduanaBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIAduanaBAL().GetData
                 Case "CFDIClaveProdServ"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIClaveProdServBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIClaveProdServBAL().GetData
                 Case "CFDIClaveUnidad"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIClaveUnidadBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIClaveUnidadBAL().GetData
                 Case "CFDICodigoPostal"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDICodigoPostalBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDICodigoPostalBAL().GetData
                 Case "CFDICodigoPostal2"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDICodigoPostal2BAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDICodigoPostal2BAL().GetData
                 Case "CFDIFormaPago"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIFormaPagoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIFormaPagoBAL().GetData
                 Case "CFDIImpuesto"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIImpuestoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIImpuestoBAL().GetData
                 Case "CFDIMetodoPago"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIMetodoPagoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIMetodoPagoBAL().GetData
                 Case "CFDIMoneda"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIMonedaBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIMonedaBAL().GetData
                 Case "CFDINumPedimentoAduana"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDINumPedimentoAduanaBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDINumPedimentoAduanaBAL().GetData
                 Case "CFDIPais"
                     catalog_table = New Satelites.Facturak.Business.CLS_CFDIPaisBAL().GetData
                 Case "CFDIPatenteAduanal"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIPatenteAduanalBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIPatenteAduanalBAL().GetData
                 Case "CFDIRegimenFiscal"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIRegimenFiscalBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIRegimenFiscalBAL().GetData
                 Case "CFDITipoComprobante"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDITipoComprobanteBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDITipoComprobanteBAL().GetData
                 Case "CFDITipoFactor"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDITipoFactorBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDITipoFactorBAL().GetData
                 Case "CFDITipoRelacion"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDITipoRelacionBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDITipoRelacionBAL().GetData
                 Case "CFDIUsoCfdi"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIUsoCfdiBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIUsoCfdiBAL().GetData
                 Case "CCEColonia"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEColoniaBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEColoniaBAL().GetData
                 Case "CCEEstado"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEEstadoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEEstadoBAL().GetData
                 Case "CCEIncoterm"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEIncotermBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEIncotermBAL().GetData
                 Case "CCELocalidad"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCELocalidadBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCELocalidadBAL().GetData
                 Case "CCEMotivoTraslado"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEMotivoTrasladoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEMotivoTrasladoBAL().GetData
                 Case "CCEMunicipio"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEMunicipioBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEMunicipioBAL().GetData
                 Case "CCEUnidadAduana"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEUnidadAduanaBAL().GetData()
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEUnidadAduanaBAL().GetData()
                 Case "CCEFraccionArancelaria"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEFraccionArancelariaBAL().GetData()
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEFraccionArancelariaBAL().GetData()
             End Select
             catalogo_book_name = BookName
             ' A null or empty result is reported as an error, and SaveCatalogo is never called
@@ -884,57 +884,57 @@ Public Class CLS_Catalogos_BAL
             }})
             Select Case BookName
                 Case "CFDIAduana"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIAduanaBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIAduanaBAL().GetData
                 Case "CFDIClaveProdServ"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIClaveProdServBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIClaveProdServBAL().GetData
                 Case "CFDIClaveUnidad"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIClaveUnidadBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIClaveUnidadBAL().GetData
                 Case "CFDICodigoPostal"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDICodigoPostalBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDICodigoPostalBAL().GetData
                 Case "CFDICodigoPostal2"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDICodigoPostal2BAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDICodigoPostal2BAL().GetData
                 Case "CFDIFormaPago"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIFormaPagoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIFormaPagoBAL().GetData
                 Case "CFDIImpuesto"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIImpuestoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIImpuestoBAL().GetData
                 Case "CFDIMetodoPago"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIMetodoPagoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIMetodoPagoBAL().GetData
                 Case "CFDIMoneda"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIMonedaBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIMonedaBAL().GetData
                 Case "CFDINumPedimentoAduana"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDINumPedimentoAduanaBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDINumPedimentoAduanaBAL().GetData
                 Case "CFDIPais"
                     catalog_table = New Satelites.Facturak.Business.CLS_CFDIPaisBAL().GetData
                 Case "CFDIPatenteAduanal"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIPatenteAduanalBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIPatenteAduanalBAL().GetData
                 Case "CFDIRegimenFiscal"
                     ' RegimenFiscal, TipoRelacion and UsoCfdi read GetData40 here, while the other
                     ' books use the same loaders as 3.3.
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIRegimenFiscalBAL().GetData40
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIRegimenFiscalBAL().GetData40
                 Case "CFDITipoComprobante"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDITipoComprobanteBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDITipoComprobanteBAL().GetData
                 Case "CFDITipoFactor"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDITipoFactorBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDITipoFactorBAL().GetData
                 Case "CFDITipoRelacion"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDITipoRelacionBAL().GetData40
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDITipoRelacionBAL().GetData40
                 Case "CFDIUsoCfdi"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CFDIUsoCfdiBAL().GetData40
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIUsoCfdiBAL().GetData40
                 Case "CCEColonia"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEColoniaBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEColoniaBAL().GetData
                 Case "CCEEstado"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEEstadoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEEstadoBAL().GetData
                 Case "CCEIncoterm"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEIncotermBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEIncotermBAL().GetData
                 Case "CCELocalidad"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCELocalidadBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCELocalidadBAL().GetData
                 Case "CCEMotivoTraslado"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEMotivoTrasladoBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEMotivoTrasladoBAL().GetData
                 Case "CCEMunicipio"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEMunicipioBAL().GetData
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEMunicipioBAL().GetData
                 Case "CCEUnidadAduana"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEUnidadAduanaBAL().GetData()
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEUnidadAduanaBAL().GetData()
                 Case "CCEFraccionArancelaria"
-                    catalog_table = New Satelites.Facturak.Business.CLS_CCEFraccionArancelariaBAL().GetData()
+                    catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CCEFraccionArancelariaBAL().GetData()
                 Case "CFDIExportacion"
                     catalog_table = New Satelites.Facturak.BusinessLayer.CLS_CFDIExportacionBAL().GetData()
                 Case "CFDIPeriodicidad"

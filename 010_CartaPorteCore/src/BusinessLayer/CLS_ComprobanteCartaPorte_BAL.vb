@@ -873,8 +873,8 @@ Namespace BusinessLayer
                                 If GeneralConfigurationInfo.SavePDFInDB Then
                                     FileFieldAttachmentBAL.DeleteFile(ComprobanteInfo.ComprobanteBookId, "E", ComprobanteInfo.Id, "PDFFile")
                                 End If
-                                If ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.NoDefinido AndAlso Not GeneralConfigCPInfo.EnProduccion Then
-                                    ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Prueba
+                                If ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Ninguno AndAlso Not GeneralConfigCPInfo.EnProduccion Then
+                                    ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Cancelado
                                 End If
                                 m_ComprobanteDAO.UpdateStatusCancelado(ComprobanteInfo)
 
@@ -969,8 +969,8 @@ Namespace BusinessLayer
                         ' whatever an earlier call set.
                         CanceloDocumento = CStr(True)
 
-                        If ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.NoDefinido AndAlso Not GeneralConfigurationInfo.EnProduccion Then
-                            ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Prueba
+                        If ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Ninguno AndAlso Not GeneralConfigurationInfo.EnProduccion Then
+                            ComprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Cancelado
                         End If
                         ' The first write uses the CancelledOnSAT that came back. It is written
                         ' again below with the local time, after the operation has been updated.
@@ -1207,7 +1207,7 @@ Namespace BusinessLayer
                 ' that happens after the commit.
                 Dim Cancelable As Boolean = True
                 If CfdiStatusInfo IsNot Nothing Then
-                    If CLS_CancelacionCFDI.GetEnumEsCancelable(CfdiStatusInfo.EsCancelable) = CLS_ComprobanteInfo.eEsCancelable.FALSE Then
+                    If CLS_CancelacionCFDI.GetEnumEsCancelable(CfdiStatusInfo.EsCancelable) = CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE Then
                         Cancelable = False
                     End If
                     ComprobanteFacturakBAL.SetComprobanteEstatusCancelacion(ComprobanteInfo, Status, GeneralConfigCPInfo.PSECFDI)

@@ -102,7 +102,7 @@ Namespace BusinessLayer
                 ' check below and the configuration save after the provider lookup see this value.
                 config_general.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.CFDiD
 
-                Dim companiabal As New CLS_CompaniaBAL()
+                Dim companiabal As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL()
                 companiabal.ConnectionString = ConnectionString
                 ' Se obtiene la compañia
                 Dim compania As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo = companiabal.GetCompaniaInfo()
@@ -182,7 +182,7 @@ Namespace BusinessLayer
                 End If
 
                 'Establecer el numero de decimales por tipo de moneda que se va a mostrar en el CFD
-                Dim decimales_moneda As Integer = New Business.CLS_CFDIMonedaBAL().Decimales(operacion_info.Moneda)
+                Dim decimales_moneda As Integer = New CLS_CFDIMonedaBAL().Decimales(operacion_info.Moneda)
 
                 'Establecer el numero de decimales a nivel tabla de configuración que se va a mostrar en el CFD
                 Dim decimales_config As Integer = config_general.NoDecimalesCFD

@@ -52,7 +52,7 @@ Namespace BusinessLayer
                 Next
 
                 'Validacion 1: Subtotal
-                If OperacionInfo.TipoComprobante.TipoOperacion <> TipoOperacion.RemisionTraslado Then
+                If OperacionInfo.TipoComprobante.TipoOperacion <> TipoOperacion.Traslado Then
                     Dim mSubTotalDifs As Decimal = Math.Abs(mSubtotal - OperacionInfo.Subtotal)
 
                     ' Tolerance is 0.09 in either direction. Transfer waybills (RemisionTraslado)

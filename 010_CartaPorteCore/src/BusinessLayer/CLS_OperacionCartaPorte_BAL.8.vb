@@ -1,5 +1,6 @@
 Imports System.Data.SqlClient
 Imports LORVAVEX.MINETRA.Satelites.Facturak
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.PROCNASA.DataAccess
 Imports CartaPorteCore.EntityObjects
 

@@ -1,3 +1,5 @@
+Imports CLS_Mercancia = LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Mercancia
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports System.Globalization
 Imports System.Threading
 Imports System.Windows.Forms
@@ -297,7 +299,7 @@ Namespace BusinessLayer
                             End If
 
                             ' PUE invoices set GenPago before stamping.
-                            If OperacionInfo.TipoComprobante.TipoCfd = TypeCFD.Factura Then
+                            If OperacionInfo.TipoComprobante.TipoCfd = TypeCFD.Ingreso Then
                                 If OperacionInfo.MetodoPago = "PUE" Then
                                     OperacionInfo.GenPago = True
                                 End If
@@ -362,12 +364,12 @@ Namespace BusinessLayer
 
                                             ' Only invoices and credit notes get an accounting
                                             ' entry; other types pass through without one.
-                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSeriesInfo.OperationType).TipoCfd = TypeCFD.Factura Then
+                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSeriesInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                                 Dim DF_Book_Doc As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = DFContaBAL.ObtenInfoFACTURA(oSeriesInfo.Serie, DFNum_Doc)
                                                 oPolizaInfo = DFContaBAL.ContabilizaFactura(DFNum_Doc, DF_Book_Doc)
                                             End If
 
-                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSeriesInfo.OperationType).TipoCfd = TypeCFD.NotaCredito Then
+                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSeriesInfo.OperationType).TipoCfd = TypeCFD.Egreso Then
                                                 Dim DF_Book_Doc As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = DFContaBAL.ObtenInfoFACTURA(oSeriesInfo.Serie, DFNum_Doc)
                                                 oPolizaInfo = DFContaBAL.ContabilizaNotaDeCredito(DFNum_Doc, DF_Book_Doc)
                                             End If
@@ -391,7 +393,7 @@ Namespace BusinessLayer
                                             ' A cancellation awaiting acceptance only changes the
                                             ' message. The accounting reversal and the related
                                             ' payment cancellations still run.
-                                            If comprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Enviado Then
+                                            If comprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                                                 SetNewMensaje(currentRowMsj, 888, False, "Cancelación en proceso, requiere aceptación.")
                                             End If
 
@@ -513,7 +515,7 @@ Namespace BusinessLayer
                                 Dim TypeComprobanteInfo As CLS_TipoComprobanteInfo = TypeComprobante.GetTipoComprobante(comprobanteInfo.OperationType)
 
                                 Select Case TypeComprobanteInfo.TipoCfd
-                                    Case TypeCFD.Factura
+                                    Case TypeCFD.Ingreso
                                         ' One copy or fewer falls back to the configured count for
                                         ' invoices; more than one keeps the requested number.
                                         If OperacionInfo.Impresiones <= 1 Then
@@ -525,7 +527,7 @@ Namespace BusinessLayer
                                         oComprobanteBL.SendByMail3(comprobanteInfo, OperacionInfo, MOD_General.gSystemConfig.AutomaticSendToMailFactura,
                                                 MOD_General.gSystemConfig.AutomaticSendToPrinterFactura, MOD_General.gSystemConfig.PrinterNameFacturas,
                                                 MOD_General.gSystemConfig.PrinterNameFacturasAux, "", "")
-                                    Case TypeCFD.NotaCredito
+                                    Case TypeCFD.Egreso
                                         If OperacionInfo.Impresiones <= 1 Then
                                             comprobanteInfo.Impresiones = MOD_General.gSystemConfig.NumberOfCopiesNotas
                                         Else

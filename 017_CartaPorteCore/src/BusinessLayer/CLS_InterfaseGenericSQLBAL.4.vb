@@ -247,7 +247,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                 lOperacion.IDCliente = lCliente.Id
                             End If
                         End If
-                        Dim oOperacionBAL As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL
+                        Dim oOperacionBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_OperacionBAL
                         ' Save returns the new operation id. Id and Serie are assigned only after
                         ' saving, and later steps (related documents, extra fields, complement,
                         ' cancellation lookup by lID) depend on both.
@@ -349,7 +349,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
                         ' GenPago is set only for a Factura with MetodoPago "PUE". Every other
                         ' combination keeps whatever value the operation already had.
-                        If lOperacion.TipoComprobante.TipoCfd = TypeCFD.Factura Then
+                        If lOperacion.TipoComprobante.TipoCfd = TypeCFD.Ingreso Then
                             If lOperacion.MetodoPago = "PUE" Then
                                 lOperacion.GenPago = True
                             End If
@@ -400,11 +400,11 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                 Dim oPolizasBAL As New CLS_ContabilizaBAL
                                 Dim lSerieId As Integer = lSerie.BookId
                                 Dim lFolio As String = lOperacion.FolioNumber
-                                If (New CLS_TipoComprobanteBAL()).GetTipoComprobante(lSerie.OperationType).TipoCfd = TypeCFD.Factura Then
+                                If (New CLS_TipoComprobanteBAL()).GetTipoComprobante(lSerie.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                     Dim uxComprobanteInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = oPolizasBAL.ObtenInfoFACTURA(lSerie.Serie, lFolio)
                                     strMensajeCont = oPolizasBAL.ContabilizaFactura(lFolio, uxComprobanteInfo)
                                 End If
-                                If (New CLS_TipoComprobanteBAL()).GetTipoComprobante(lSerie.OperationType).TipoCfd = TypeCFD.NotaCredito Then
+                                If (New CLS_TipoComprobanteBAL()).GetTipoComprobante(lSerie.OperationType).TipoCfd = TypeCFD.Egreso Then
                                     Dim uxComprobanteInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = oPolizasBAL.ObtenInfoFACTURA(lSerie.Serie, lFolio)
                                     strMensajeCont = oPolizasBAL.ContabilizaNotaDeCredito(lFolio, uxComprobanteInfo)
                                 End If
@@ -513,14 +513,14 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                         ' Example: Impresiones 3 prints 3 copies, while Impresiones 1 with
                         ' NumberOfCopiesFactura 2 prints 2.
                         Select Case (New CLS_TipoComprobanteBAL()).GetTipoComprobante(lComprobante.OperationType).TipoCfd
-                            Case TypeCFD.Factura
+                            Case TypeCFD.Ingreso
                                 If (lOperacion.Impresiones > 1) Then
                                     lComprobante.Impresiones = lOperacion.Impresiones
                                 Else
                                     lComprobante.Impresiones = gSystemConfig.NumberOfCopiesFactura
                                 End If
                                 oComprobanteBAL.SendByMail3(lComprobante, lOperacion, gSystemConfig.AutomaticSendToMailFactura, gSystemConfig.AutomaticSendToPrinterFactura, gSystemConfig.PrinterNameFacturas, gSystemConfig.PrinterNameFacturasAux, strReimprimir, itemRow("FacturakFileNameTXT").ToString)
-                            Case TypeCFD.NotaCredito
+                            Case TypeCFD.Egreso
                                 If (lOperacion.Impresiones > 1) Then
                                     lComprobante.Impresiones = lOperacion.Impresiones
                                 Else

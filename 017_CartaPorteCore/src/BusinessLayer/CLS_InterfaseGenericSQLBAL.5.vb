@@ -193,118 +193,118 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
             ' Others are rebuilt on every call. Most take GenericSQLConnectionString, so
             ' VerifyInterfaseConnection has to run first.
             Select Case gSystemConfig.ImportProcess
-                Case CLS_ConfiguracionInfo.eImportProcess.CFDIvsPOVs
-                Case CLS_ConfiguracionInfo.eImportProcess.SAPBusinessOne
+                Case CLS_ConfiguracionInfo.eImportProcess.AlmacenDeDrogas_To_Facturak
+                Case CLS_ConfiguracionInfo.eImportProcess.SAPB1_To_Facturak
                     If SAPImportDAO Is Nothing Then
                         SAPImportDAO = New CLS_SAPB1DAO(Me.GenericSQLConnectionString)
                     End If
                     SAPImportDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.XMLAlleTix
+                Case CLS_ConfiguracionInfo.eImportProcess.XMLAlleTix_To_Facturak
                     XMLAlleTixDAO = New CLS_XMLAlleTixDAO(Me.GenericSQLConnectionString)
                     XMLAlleTixDAO.ImportDocumentsEx()
-                Case CLS_ConfiguracionInfo.eImportProcess.FilesIxlaRa
+                Case CLS_ConfiguracionInfo.eImportProcess.IxlaRa_To_Facturak
                     FileIxlaRaDAO = New CLS_FilesIxlaRaDAO(Me.GenericSQLConnectionString)
                     FileIxlaRaDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.FilesGeneric
+                Case CLS_ConfiguracionInfo.eImportProcess.GenericFiles_To_Facturak
                     FileGenericDAO = New CLS_FilesGenericDAO(Me.GenericSQLConnectionString)
                     FileGenericDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.DBFContpaqAdminPaq
+                Case CLS_ConfiguracionInfo.eImportProcess.DBFContpaqAdminPaq_To_Facturak
                     DBFContpaqAdminPaq = New CLS_DBFContpaqAdminPaq(Me.GenericSQLConnectionString)
                     DBFContpaqAdminPaq.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.Tactica
+                Case CLS_ConfiguracionInfo.eImportProcess.Tactica_To_Facturak
                     If TacticaImportDAO Is Nothing Then
                         TacticaImportDAO = New CLS_TacticaDAO(Me.GenericSQLConnectionString)
                     End If
                     TacticaImportDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.Brarara
+                Case CLS_ConfiguracionInfo.eImportProcess.AccessBrarara_To_Facturak
                     If BrararaImportDAO Is Nothing Then
                         BrararaImportDAO = New CLS_InterfaseBrararaDAO(Me.GenericSQLConnectionString)
                     End If
                     BrararaImportDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.XMLQR
+                Case CLS_ConfiguracionInfo.eImportProcess.XMLOperaQR_To_Facturak
                     If XMLQRDAO Is Nothing Then
                         XMLQRDAO = New CLS_XMLQRDAO(Me.GenericSQLConnectionString)
                     End If
                     XMLQRDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.JaltaNor
+                Case CLS_ConfiguracionInfo.eImportProcess.JaltaNor_To_Facturak
                     If JaltaNorDAO Is Nothing Then
                         JaltaNorDAO = New CLS_JaltaNorDAO(Me.GenericSQLConnectionString)
                     End If
                     JaltaNorDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.MelvaTra2012
+                Case CLS_ConfiguracionInfo.eImportProcess.MelvaTra2012_To_Facturak
                     If MelvaTra2012DAO Is Nothing Then
                         MelvaTra2012DAO = New CLS_MelvaTra2012DAO(Me.GenericSQLConnectionString)
                     End If
                     MelvaTra2012DAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.XMLHotelQuariLin
+                Case CLS_ConfiguracionInfo.eImportProcess.XMLHotelQuariLin_To_Facturak
                     If HotelQuariLinDAO Is Nothing Then
                         HotelQuariLinDAO = New CLS_XMLHotelQuariLinDAO(Me.GenericSQLConnectionString)
                     End If
                     HotelQuariLinDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.ZalviTor
+                Case CLS_ConfiguracionInfo.eImportProcess.ZalviTor_To_Facturak
                     If ZalviTorDAO Is Nothing Then
                         ZalviTorDAO = New CLS_ZalviTorDAO(Me.GenericSQLConnectionString)
                     End If
                     ZalviTorDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.GrupoBribeRa
-                Case CLS_ConfiguracionInfo.eImportProcess.DradaLin
+                Case CLS_ConfiguracionInfo.eImportProcess.PDFHolidayInn_To_Facturak
+                Case CLS_ConfiguracionInfo.eImportProcess.DradaLins_To_Facturak
                     If DradaLinDAO Is Nothing Then
                         DradaLinDAO = New CLS_InterfazDradaLinDAO()
                     End If
                     DradaLinDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.XMLPelriVia
+                Case CLS_ConfiguracionInfo.eImportProcess.PelriVia_To_Facturak
                     XMLPelriViaDAO = New CLS_XMLPelriViaDAO(Me.GenericSQLConnectionString)
                     XMLPelriViaDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.SoldeniaInterfaseSales
+                Case CLS_ConfiguracionInfo.eImportProcess.AlmacenDeDrogasSales_To_Facturak
                     If SoldeniaInterfaseSalesDAO Is Nothing Then
                         SoldeniaInterfaseSalesDAO = New CLS_SoldeniaInterfaseSalesDAO()
                     End If
                     SoldeniaInterfaseSalesDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.XMLCFDElralix
+                Case CLS_ConfiguracionInfo.eImportProcess.XmlCFD_To_Facturak
                     XMLCfd = New CLS_XmlCfdV22(Me.GenericSQLConnectionString)
                     XMLCfd.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.XMLCFDIElralix
+                Case CLS_ConfiguracionInfo.eImportProcess.XmlCFDI_To_Facturak
                     XMLCfdi = New CLS_XmlCfdV32(Me.GenericSQLConnectionString)
                     XMLCfdi.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.InterfazStoreProcedure
+                Case CLS_ConfiguracionInfo.eImportProcess.GenericStoreProcedure_To_Facturak
                     If StoreProcedureDAO Is Nothing Then
                         StoreProcedureDAO = New CLS_InterfazStoreProcedureDAO(Me.GenericSQLConnectionString)
                     End If
                     StoreProcedureDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.Orthopedics
+                Case CLS_ConfiguracionInfo.eImportProcess.XMLOrthodontics_To_Facturak
                     Me.XMLOrthopedicsDAO = New CLS_XMLOrthopedicsDAO(Me.GenericSQLConnectionString)
                     XMLOrthopedicsDAO.ImportDocuments_CFDIv33()
-                Case CLS_ConfiguracionInfo.eImportProcess.MsDynamicsGP
-                Case CLS_ConfiguracionInfo.eImportProcess.ZenroZo
+                Case CLS_ConfiguracionInfo.eImportProcess.PDFAlleTix_To_Facturak
+                Case CLS_ConfiguracionInfo.eImportProcess.ZenroZo_To_Facturak
                     If ZenroZoDAO Is Nothing Then
                         ZenroZoDAO = New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_ZenroZoDAO(Me.GenericSQLConnectionString)
                     End If
                     ZenroZoDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.GrupoVelbeRo
+                Case CLS_ConfiguracionInfo.eImportProcess.GrupoVelbeRo_To_Facturak
                     If GrupoKelQDAO Is Nothing Then
                         GrupoKelQDAO = New CLS_GrupoVelberoDAO(Me.GenericSQLConnectionString)
                     End If
                     GrupoKelQDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.Fenmeren
+                Case CLS_ConfiguracionInfo.eImportProcess.Fenmeren_To_Facturak
                     Me.FenmerenDAO = New CLS_InterfaseFenmerenDAO(Me.GenericSQLConnectionString)
                     FenmerenDAO.ImportDocuments()
                     ' Only this branch sets m_conv, copying the DAO's conversion table after the
                     ' import. Other branches leave whatever value it held before.
                     m_conv = FenmerenDAO.conv
-                Case CLS_ConfiguracionInfo.eImportProcess.Velrazo
+                Case CLS_ConfiguracionInfo.eImportProcess.VelrazoSAP_To_Facturak
                     If VelrazoSapDAO Is Nothing Then
                         VelrazoSapDAO = New CLS_VelrazoDAO(Me.GenericSQLConnectionString)
                     End If
                     VelrazoSapDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.Veldavik
+                Case CLS_ConfiguracionInfo.eImportProcess.Veldavik_To_Facturak
                     Me.VeldavikDAO = New CLS_VeldavikDAO()
                     Me.VeldavikDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.TordeLix
+                Case CLS_ConfiguracionInfo.eImportProcess.TordeLix_To_Facturak
                     If Me.TordeLixDAO Is Nothing Then
                         TordeLixDAO = New CLS_TordeLixDAO(Me.GenericSQLConnectionString)
                     End If
                     TordeLixDAO.ImportDocuments()
-                Case CLS_ConfiguracionInfo.eImportProcess.FilesGenericCSV
+                Case CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak
                     FileGenericDAO = New CLS_FilesGenericDAO(Me.GenericSQLConnectionString)
                     ' p is Nothing when no list was passed, or when the list is not a List(Of
                     ' CLS_ConfiguracionInfo) as that name resolves in this file. ImportDocuments
@@ -324,30 +324,30 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
     Protected Sub ExecuteFeedBackProcess(ByVal GenericSQLOperation As CLS_InterfaseGenericOperationInfo, ByVal Comprobante As CLS_ComprobanteInfo, Optional ByVal ListFileRes As List(Of String) = Nothing)
         Try
             Select Case gSystemConfig.FeedBackProcess
-                Case CLS_ConfiguracionInfo.eFeedBackProcess.SAPBusinessOne
+                Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_SAPB1
                     If SAPImportDAO Is Nothing Then
                         SAPImportDAO = New CLS_SAPB1DAO(Me.GenericSQLConnectionString)
                     End If
                     SAPImportDAO.ExecuteFeedBackProcess(GenericSQLOperation, Comprobante)
-                Case CLS_ConfiguracionInfo.eFeedBackProcess.Fenrero
+                Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Fenrero
                     CLS_InterfazFenreroBAL.SaveFiles_PDF_XML_Repository(GenericSQLOperation, Comprobante)
-                Case CLS_ConfiguracionInfo.eFeedBackProcess.GrupoDalmelio
+                Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_GrupoDalmelio
                     CLS_IntefazGrupoDalmelioBAL.SaveFile_XML_InputDirectory(GenericSQLOperation, Comprobante)
-                Case CLS_ConfiguracionInfo.eFeedBackProcess.CalriLia
+                Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_SimpleDirectory
                     CLS_InterfaseBetaBAL.SaveFile_XML_InputDirectory(GenericSQLOperation, Comprobante)
-                Case CLS_ConfiguracionInfo.eFeedBackProcess.MsDynamicsGP
+                Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_MsDynamicsGP
                     Dim objInterfaceBAL As New CLS_InterfazMsDynamicsGPBAL
                     objInterfaceBAL.Guardar_MsDynamicsGP_CLT(GenericSQLOperation, Comprobante)
-                Case CLS_ConfiguracionInfo.eFeedBackProcess.Velrazo
+                Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_VelrazoSAP
                     If VelrazoSapDAO Is Nothing Then
                         VelrazoSapDAO = New CLS_VelrazoDAO(Me.GenericSQLConnectionString)
                     End If
                     VelrazoSapDAO.ExecuteFeedBackProcess(GenericSQLOperation, Comprobante)
-                Case CLS_ConfiguracionInfo.eFeedBackProcess.FilesGeneric
+                Case CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor
                     Dim FilesGenericDao = New CLS_FilesGenericDAO(Me.GenericSQLConnectionString)
                     ' The list needs at least seven entries. Nothing or a shorter list fails here,
                     ' and the error is rewrapped below.
-                    FilesGenericDao.CreateFileSolviDex(ListFileRes(0).ToString(),
+                    FilesGenericDao.CreateFileCodWelrolor(ListFileRes(0).ToString(),
                                                        ListFileRes(1).ToString(),
                                                        ListFileRes(2).ToString(),
                                                        ListFileRes(3).ToString(),
@@ -373,7 +373,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 SQLOperacionInfo.FolioSerie = Serie.Serie
                 SQLOperacionInfo.Serie = Serie
             Else
-                If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.FilesGenericCSV Then
+                If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
                     ' The entries are positional and map to the seven arguments of
                     ' CreateFileSolviDex in this order: file name, empty, series, folio, code
                     ' "008", message, empty.

@@ -19,7 +19,7 @@ Namespace BusinessLayer
         ''' Copies the import row onto the operation and derives the payment account, receptor email
         ''' and related UUIDs.
         ''' </summary>
-        Public Sub SetValuesToOperation(ByVal SQLOperacionInfo As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo) Implements IFacturakGenericSQLInterfase.SetValuesToOperation
+        Public Sub SetValuesToOperation(ByVal SQLOperacionInfo As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo)
             OperationInfo.FolioSerie = SQLOperacionInfo.FolioSerie
             OperationInfo.FolioNumber = SQLOperacionInfo.FolioNumber
             OperationInfo.InvoiceDate = SQLOperacionInfo.FechaFactura

@@ -87,7 +87,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
     End Sub
 
 
-    Public Function GetRecordsFromInterfazTable(ByVal FechaInicial As Date, ByVal FechaFinal As Date) As DataTable Implements LORVAVEX.MINETRA.Satelites.Facturak.IFacturakGenericSQLInterfase.GetRecordsFromInterfazTable
+    Public Function GetRecordsFromInterfazTable(ByVal FechaInicial As Date, ByVal FechaFinal As Date) As DataTable
         Try
             ' The interface connection is verified before the connection string is handed to a new
             ' DAO on every call.
@@ -103,7 +103,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
     End Function
 
 
-    Public Function GetRecordsFromInterfazPagoTable(ByVal FechaInicial As Date, ByVal FechaFinal As Date) As DataTable Implements LORVAVEX.MINETRA.Satelites.Facturak.IFacturakGenericSQLInterfase.GetRecordsFromInterfazPagoTable
+    Public Function GetRecordsFromInterfazPagoTable(ByVal FechaInicial As Date, ByVal FechaFinal As Date) As DataTable
         Try
             VerifyInterfaseConnection()
             Dim dao As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_InterfaseDAO
@@ -132,7 +132,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 ' "ABC010101XY1". The configured RfcCompany is only trimmed.
                 Rfc = Replace(Rfc, " ", "")
                 Rfc = Replace(Rfc, "-", "")
-                For Each config In ProjectList
+                For Each config As CartaPorteCore.EntityObjects.CLS_ConfiguracionInfo In ProjectList
                     If Rfc.Trim() = config.RfcCompany.Trim Then
                         SystemConfig = config
                         Exit For
@@ -178,8 +178,8 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
         Else
             ' With no receiver-specific addenda, this falls back to a general addenda of the
             ' issuing company for the same voucher type.
-            Dim c_bal As New CLS_CompaniaBAL
-            Dim comp As CLS_CompaniaInfo
+            Dim c_bal As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_CompaniaBAL
+            Dim comp As LORVAVEX.MINETRA.Satelites.Facturak.CLS_CompaniaInfo
             comp = c_bal.GetCompaniaInfo
             ' The same search object is reused, so the receiver RFC is overwritten here before the
             ' second search.
@@ -418,7 +418,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
         Dim serieBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL
         Dim serieInfo As LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo = serieBAL.GetSeriesBySerie(SerieStr)
 
-        Dim operacionBAL As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionBAL
+        Dim operacionBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_OperacionBAL
         Dim operacion As LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo
 
         ' In VB a Nothing UUID also compares equal to "", so it goes to the folio-number lookup
@@ -524,7 +524,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 Rfc = row("EmisorRFC").ToString()
                 Rfc = Replace(Rfc, " ", "")
                 Rfc = Replace(Rfc, "-", "")
-                For Each config In ProjectList
+                For Each config As CartaPorteCore.EntityObjects.CLS_ConfiguracionInfo In ProjectList
                     If Rfc.Trim() = config.RfcCompany.Trim Then
                         SystemConfig = config
                         Exit For

@@ -1,3 +1,4 @@
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports System.Windows.Forms
 Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.PROCNASA.DataLayer
@@ -24,7 +25,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
     ''' <param name="SQLOperacionInfo">Tipo <see cref="CLS_InterfaseGenericOperationInfo">CLS_InterfaseGenericOperationInfo</see></param>
     ''' <param name="OperationInfo">Tipo <see cref="CLS_OperacionInfo">CLS_OperacionInfo</see></param>
     ''' <returns>Objeto Tipo <see cref="CLS_OperacionInfo">CLS_OperacionInfo</see> con los datos Convertidos</returns>
-    Public Function SetValuesToOperationEventos(ByVal SQLOperacionInfo As CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo) As CLS_OperacionInfo Implements IFacturakGenericSQLInterfase.SetValuesToOperationEventos
+    Public Function SetValuesToOperationEventos(ByVal SQLOperacionInfo As CLS_InterfaseGenericOperationInfo, ByVal OperationInfo As CLS_OperacionInfo) As CLS_OperacionInfo
         Dim lImpuestoInfo As CLS_ImpuestoInfo
         Dim GeneralConfigBAL As New CLS_GeneralConfigBAL
         Dim GeneralConfigInfo As New CLS_GeneralConfigInfo
@@ -212,7 +213,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
     ''' PrintPrefactura or Save therefore leaves the feedback flagged as processed. PagoList must
     ''' hold at least one item. The m_InterfaseDAO parameter shadows the class field.
     ''' </summary>
-    Public Function SavePrePago(ByVal m_GenericOperationInfo As CLS_InterfaseGenericOperationInfo, ByVal m_InterfaseDAO As CartaPorteCore.DataLayer.CLS_GenericSQLInterfaseDAO, ByVal m_OperationBAL As CLS_OperacionBAL, ByVal PagoList As List(Of CLS_Pago), RecepcionPagosBAL As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos.CLS_RecepcionPagosBAL, ByVal OperationPago As CLS_OperacionInfo, ByVal MessageRow As DataRow, ByVal ID_Op_Pago As Integer)
+    Public Function SavePrePago(ByVal m_GenericOperationInfo As CLS_InterfaseGenericOperationInfo, ByVal m_InterfaseDAO As CartaPorteCore.DataLayer.CLS_GenericSQLInterfaseDAO, ByVal m_OperationBAL As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_OperacionBAL, ByVal PagoList As List(Of CLS_Pago), RecepcionPagosBAL As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos.CLS_RecepcionPagosBAL, ByVal OperationPago As CLS_OperacionInfo, ByVal MessageRow As DataRow, ByVal ID_Op_Pago As Integer)
         '   Actualizamos pago
         m_GenericOperationInfo.IsError = False
         m_GenericOperationInfo.FacturakProcesado = True

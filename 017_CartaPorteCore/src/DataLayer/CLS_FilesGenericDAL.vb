@@ -1,3 +1,4 @@
+Imports CLS_ConfiguracionBAL = CartaPorteCore.BusinessLayer.CLS_ConfiguracionBAL
 Imports System.IO
 Imports System.Data.SqlClient
 Imports System.Text
@@ -58,7 +59,7 @@ Namespace DataLayer
                         If files IsNot Nothing AndAlso files.Length > 0 Then
                             ' The series table is read once per run and only in WELROLOR mode;
                             ' otherwise dtseries stays Nothing.
-                            If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                            If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                 dtseries = GetSeriesWelrolor()
                             End If
                             For Each mFilePath As String In files
@@ -127,7 +128,7 @@ Namespace DataLayer
                                                     ' separately below.
                                                     mFileDigString = mStreamReaderDig.ReadToEnd()
 
-                                                    If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                                                    If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                                         ' Counts lines that are neither empty nor a single
                                                         ' space. A second such line makes the file fail with
                                                         ' code 025.
@@ -160,7 +161,7 @@ Namespace DataLayer
                                                             ' IIf evaluates both arguments, so
                                                             ' GetCompanyEmisorRfc and its database read run even
                                                             ' when the RFC comes from field 2 of the file.
-                                                            mOperacionDigInfo.RfcEmisor = CType(IIf(mConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.CONTPAQi_Comercial,
+                                                            mOperacionDigInfo.RfcEmisor = CType(IIf(mConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa,
                                                                      GetStringValue(mFilesDigString, 2), GetCompanyEmisorRfc()), String)
 
                                                             mOperacionDigInfo.Version = GetStringValue(mFilesDigString, 1)
@@ -171,7 +172,7 @@ Namespace DataLayer
                                                             ' response reports.
                                                             mOperacionDigInfo.FolioNumber = GetDecimalValue(mFilesDigString, 4)
 
-                                                            If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                                                            If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                                                 If Count > 1 Then
                                                                     ' The catch below picks the response code by
                                                                     ' matching this exact text with Contains. Changing
@@ -227,7 +228,7 @@ Namespace DataLayer
 
                                                             mOperacionDigInfo.Moneda = GetStringValue(mFilesDigString, 12)
 
-                                                            If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                                                            If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                                                 If GetStringValue(mFilesDigString, 12) = "MXN" Then
                                                                     ' WELROLOR rule: MXN with a zero or empty rate gets
                                                                     ' 1. Any other currency with a zero rate is rejected
@@ -1076,7 +1077,7 @@ Namespace DataLayer
 
 
                                                                         '' Creamos Mercancia para asignar objetos
-                                                                        .Mercancias = New List(Of Facturak.EntityObjects.Complementos.CLS_Mercancia)()
+                                                                        .Mercancias = New List(Of Facturak.Entity.CLS_Mercancia)()
 
                                                                         ' Goods blocks start at position 55, and positions
                                                                         ' 53 and 54 are not read. Each block advances 12
@@ -1086,7 +1087,7 @@ Namespace DataLayer
                                                                         ' Iteramos mientras haya suficientes elementos para un Mercancia y sus DescripcionesEspecificas
                                                                         While mFilesDetalleComString.Count() >= index + 1
                                                                             ' Creamos un nuevo Mercancia y le asignamos sus propiedades desde las posiciones correctas
-                                                                            Dim mercancia As New Facturak.EntityObjects.Complementos.CLS_Mercancia()
+                                                                            Dim mercancia As New Facturak.Entity.CLS_Mercancia()
                                                                             mercancia.NoIdentificacion = mFilesDetalleComString(index).Trim
                                                                             mercancia.FraccionArancelaria = mFilesDetalleComString(index + 1).Trim  '56
                                                                             mercancia.CantidadAduana = CType(IIf(Not String.IsNullOrEmpty(mFilesDetalleComString(index + 2).Trim), mFilesDetalleComString(index + 2).Trim, 0), Decimal) '57
@@ -1094,9 +1095,9 @@ Namespace DataLayer
                                                                             mercancia.ValorUnitarioAduana = CType(IIf(Not String.IsNullOrEmpty(mFilesDetalleComString(index + 4).Trim), mFilesDetalleComString(index + 4).Trim, 0), Decimal)  '59
                                                                             mercancia.ValorDolares = CType(IIf(Not String.IsNullOrEmpty(mFilesDetalleComString(index + 5).Trim), mFilesDetalleComString(index + 5).Trim, 0), Decimal)  '60
 
-                                                                            mercancia.DescripcionesEspecificas = New List(Of Facturak.EntityObjects.Complementos.CLS_DescripcionEspecifica)()
+                                                                            mercancia.DescripcionesEspecificas = New List(Of Facturak.Entity.CLS_DescripcionEspecifica)()
 
-                                                                            Dim descripcionEspecifica As New Facturak.EntityObjects.Complementos.CLS_DescripcionEspecifica()
+                                                                            Dim descripcionEspecifica As New Facturak.Entity.CLS_DescripcionEspecifica()
                                                                             descripcionEspecifica.Marca = mFilesDetalleComString(index + 6).Trim
                                                                             descripcionEspecifica.Modelo = mFilesDetalleComString(index + 7).Trim
                                                                             descripcionEspecifica.SubModelo = mFilesDetalleComString(index + 8).Trim
@@ -1238,7 +1239,7 @@ Namespace DataLayer
                                             mStreamReaderCom.Dispose()
                                         End If
 
-                                        If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                                        If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                             Dim HeaderFile() As String
                                             Dim Cont As Integer = 0
                                             Dim Message = ""
@@ -1371,11 +1372,11 @@ Namespace DataLayer
                                                             ' any other prefix is ignored.
                                                             If mFilesString(0) = "H" Then
 
-                                                                If MOD_General.gSystemConfig.FeedBackProcess = CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                                                                If MOD_General.gSystemConfig.FeedBackProcess = CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                                                     ' If() short-circuits here, unlike the IIf used
                                                                     ' elsewhere, so the company RFC is read only when
                                                                     ' the interface is not CONTPAQi_Comercial.
-                                                                    Dim FillList = ListRFcsInterface.FindAll(Function(p) p.RfcCompany = If(mConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.CONTPAQi_Comercial, GetStringValue(mFilesString, 4), GetCompanyEmisorRfc()))
+                                                                    Dim FillList = ListRFcsInterface.FindAll(Function(p) p.RfcCompany = If(mConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(mFilesString, 4), GetCompanyEmisorRfc()))
                                                                     If FillList Is Nothing Or FillList.Count = 0 Then
                                                                         Throw New Exception("Error en RFC Emisor del Layout.")
                                                                     End If
@@ -1420,7 +1421,7 @@ Namespace DataLayer
 
                                                                 .CuentaPago = GetStringValue(mFilesString, 3)
 
-                                                                .EmisorRFC = CType(IIf(mConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.CONTPAQi_Comercial,
+                                                                .EmisorRFC = CType(IIf(mConfiguracion.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa,
                                                                                        GetStringValue(mFilesString, 4), GetCompanyEmisorRfc()), String)
 
                                                                 .RFC = GetStringValue(mFilesString, 5)
@@ -1435,7 +1436,7 @@ Namespace DataLayer
 
                                                                 .MonedaP = GetStringValue(mFilesString, 10)
 
-                                                                If MOD_General.gSystemConfig.FeedBackProcess = CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                                                                If MOD_General.gSystemConfig.FeedBackProcess = CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                                                     If GetStringValue(mFilesString, 10) = "MXN" Then
                                                                         ' Stored as text, so the decimal is formatted with
                                                                         ' the current culture. A zero rate is allowed only
@@ -1568,7 +1569,7 @@ Namespace DataLayer
 
                                                                         .MetodoDePagoDR = GetStringValue(mFilesString, 6)
 
-                                                                        If MOD_General.gSystemConfig.FeedBackProcess = CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                                                                        If MOD_General.gSystemConfig.FeedBackProcess = CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                                                             If GetStringValue(mFilesString, 5) = "MXN" Then
                                                                                 ' Same rule as the payment rate: MXN with 0 becomes
                                                                                 ' 1, and the value is stored as culture-formatted
@@ -1690,7 +1691,7 @@ Namespace DataLayer
                                             mStreamReaderPag.Dispose()
 
                                         End If
-                                        If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.COD_WELROLOR Then
+                                        If MOD_General.gSystemConfig.FeedBackProcess = Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor Then
                                             Dim HeaderFile() As String
                                             Dim Cont As Integer = 0
                                             Dim Message = ""
@@ -1841,19 +1842,19 @@ Namespace DataLayer
 
             Select Case Encoding
 
-                Case CLS_ConfiguracionInfo.eEncoding.Default 'ANSI
+                Case CLS_ConfiguracionInfo.eEncodingType._Default 'ANSI
 
                     Return System.Text.Encoding.Default
 
-                Case CLS_ConfiguracionInfo.eEncoding.ASCII
+                Case CLS_ConfiguracionInfo.eEncodingType.ASCII
 
                     Return System.Text.Encoding.ASCII
 
-                Case CLS_ConfiguracionInfo.eEncoding.UTF7
+                Case CLS_ConfiguracionInfo.eEncodingType.UTF7
 
                     Return System.Text.Encoding.UTF7
 
-                Case CLS_ConfiguracionInfo.eEncoding.UTF8
+                Case CLS_ConfiguracionInfo.eEncodingType.UTF8
 
                     Return System.Text.Encoding.UTF8
 

@@ -1,3 +1,5 @@
+Imports CLS_Mercancia = LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Mercancia
+Imports CLS_DescripcionEspecifica = LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_DescripcionEspecifica
 Imports System.Text
 Imports CartaPorteCore.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Facturak.DataAccess

@@ -191,7 +191,7 @@ Namespace DataLayer
                         ' FechaFolioFiscalOriginal. Otherwise it uses FechaFactura. In both cases
                         ' an unset Date (Nothing, i.e. Date.MinValue) falls back to the current
                         ' local time.
-                        If GLOBAL.CONFIG.LicenseSerial = "LICENSE-SERIAL-PLACEHOLDER" Then
+                        If [GLOBAL].CONFIG.LicenseSerial = "LICENSE-SERIAL-PLACEHOLDER" Then
                             If .FechaFolioFiscalOriginal <> Nothing Then
                                 ' The "/" and ":" in this custom format are the current culture's
                                 ' date and time separators. The month-first text is then read by

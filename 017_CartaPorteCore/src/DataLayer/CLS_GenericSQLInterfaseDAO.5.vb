@@ -201,7 +201,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
 				Dim MySqlBuilder As New StringBuilder
 				With SQLOperationInfo
 					MySqlBuilder.Append("update FacturaEncabezado set ")
-					MySqlBuilder.Append(String.Format("{0} = '{1}', ", "TipoDocumento", IIf(DirectCast(SQLOperationInfo, LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo).TipoComprobante.TipoCfd = LORVAVEX.MINETRA.Satelites.Facturak.TypeCFD.CFDFactura, "F", "CR")))
+					MySqlBuilder.Append(String.Format("{0} = '{1}', ", "TipoDocumento", IIf(DirectCast(SQLOperationInfo, LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo).TipoComprobante.TipoCfd = LORVAVEX.MINETRA.Satelites.Facturak.TypeCFD.Ingreso, "F", "CR")))
 					MySqlBuilder.Append(String.Format("{0} = '{1}', ", "NoFacturaFolio", SqlTextValue(DirectCast(SQLOperationInfo, LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo).FolioNumber)))
 					MySqlBuilder.Append(String.Format("{0} = '{1}', ", "Serie", Funciones.sqlEscape(DirectCast(SQLOperationInfo, LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo).FolioSerie)))
 					MySqlBuilder.Append(String.Format("{0} = '{1}', ", "ClaveSucursal", SqlTextValue(DirectCast(SQLOperationInfo, LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo).Sucursal.Id)))

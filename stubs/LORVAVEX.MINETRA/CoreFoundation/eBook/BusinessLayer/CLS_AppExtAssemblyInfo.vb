@@ -5,16 +5,36 @@ Imports System.Reflection
 
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
     Public Class CLS_AppExtAssemblyInfo
-        ''' <summary>For each add-on registered in dbSATELITES, loads &lt;ProgramCode&gt;.dll/.exe from the program folder and runs its ExecuteAssemblyBookStructure.</summary>
+        ''' <summary>For each add-on registered in dbSATELITES, loads &lt;ProgramCode&gt;.dll/.exe from the program folder and runs its
+        ''' ExecuteAssemblyBookStructure (or, when that program holds none, the structure named &lt;ProgramCode&gt; in the folder's
+        ''' libraries), handing it the check's progress table.</summary>
         Public Shared Sub VerifyInstalledAssemblies(Optional progressTable As LORVAVEX.PROCNASA.Data.GeneralTables.ProgressTableDataTable = Nothing)
             Dim dir = AppDomain.CurrentDomain.BaseDirectory
             For Each s In New Chk_Net.BusinessLayer.CLS_SatelliteBAL().GetSatellites()
                 Dim file = {".dll", ".exe"}.Select(Function(x) Path.Combine(dir, s.ProgramCode & x)).FirstOrDefault(AddressOf IO.File.Exists)
-                If file Is Nothing Then Continue For
-                For Each t In Assembly.LoadFrom(file).GetTypes().Where(Function(x) GetType(CLS_AssemblyStructure).IsAssignableFrom(x) AndAlso Not x.IsAbstract)
-                    CType(Activator.CreateInstance(t), CLS_AssemblyStructure).ExecuteAssemblyBookStructure()
+                Dim structures = StructuresIn(file).ToList()
+                ' The add-on's program (e.g. CartaPorte.exe) often keeps its structure in a library beside it: the structure
+                ' whose GetAssemblyName is the add-on's code, found in the program folder's assemblies.
+                If structures.Count = 0 Then structures = Directory.GetFiles(dir, "*.dll").SelectMany(AddressOf StructuresIn).Where(Function(x) String.Equals(x.GetAssemblyName(), s.ProgramCode, StringComparison.OrdinalIgnoreCase)).ToList()
+                For Each st In structures
+                    st.ProgressTable = progressTable
+                    st.ExecuteAssemblyBookStructure()
                 Next
             Next
         End Sub
+
+        Private Shared Function StructuresIn(file As String) As IEnumerable(Of CLS_AssemblyStructure)
+            Dim types As Type()
+            If file Is Nothing Then Return {}
+            Try
+                types = Assembly.LoadFrom(file).GetTypes()
+            Catch ex As ReflectionTypeLoadException
+                types = ex.Types.Where(Function(x) x IsNot Nothing).ToArray()
+            Catch ex As BadImageFormatException
+                Return {}
+            End Try
+            Return types.Where(Function(x) GetType(CLS_AssemblyStructure).IsAssignableFrom(x) AndAlso Not x.IsAbstract AndAlso x.GetConstructor(Type.EmptyTypes) IsNot Nothing) _
+                        .Select(Function(x) CType(Activator.CreateInstance(x), CLS_AssemblyStructure)).ToList()
+        End Function
     End Class
 End Namespace

@@ -8,6 +8,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public MustOverride Function GetAssemblyUrl() As String
         Public MustOverride Function GetDefaultBookStruct() As List(Of CLS_BookStructure)
 
+        ''' <summary>The progress table of the project check that runs this structure (its first row's Message shows the step).</summary>
+        Public Property ProgressTable As LORVAVEX.PROCNASA.Data.GeneralTables.ProgressTableDataTable
+
         ''' <summary>Creates each declared book that is missing and adds the fields the stored ones lack; returns the number of changes.</summary>
         Public Overridable Function ExecuteAssemblyBookStructure() As Integer
             Dim changes = 0

@@ -26,6 +26,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
                 .FileData = If(withData AndAlso Not IsDBNull(r("FileData")), CType(r("FileData"), Byte()), Nothing)}
         End Function
 
+        ''' <summary>The last file attached to this section and row (lastOnly: the newest one, which is what the three-argument form
+        ''' gives as well).</summary>
+        Public Function GetFileAttach(programSec As String, idSec As Integer, withData As Boolean, lastOnly As Boolean) As CLS_FileAttachInfo
+            Return GetFileAttach(programSec, idSec, withData)
+        End Function
+
         ''' <summary>The stored bytes of attachment id; Nothing when there are none.</summary>
         Public Function GetFileData(id As Integer) As Byte()
             Ensure()

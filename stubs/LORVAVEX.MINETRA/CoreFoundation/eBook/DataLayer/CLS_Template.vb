@@ -5,6 +5,14 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
     Public Module TemplateDataLayer
         Public Class CLS_Template
             Inherits eBOOK.BusinessLayer.CLS_Template
+
+            Public Sub New()
+            End Sub
+
+            ''' <summary>Loads the template of the book of this name.</summary>
+            Public Sub New(bookName As String)
+                MyBase.New(bookName)
+            End Sub
         End Class
     End Module
 End Namespace
