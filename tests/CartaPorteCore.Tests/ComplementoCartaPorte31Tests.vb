@@ -1,6 +1,3 @@
-' Waits for the lib's CLS_OperacionInfo/CLS_ComprobanteInfo, which CLS_EDICartaPorte_BAL and CLS_OperacionCartaPorte_BAL need before
-' they come into the build (the EDI test also for the framework stand-in's detail rows to carry idDet): then drop the #If.
-#If False Then
 Imports System.Xml
 Imports CartaPorteCore.BusinessLayer
 Imports CartaPorteCore.BusinessLayer.Catalogos
@@ -82,4 +79,3 @@ Public Class ComplementoCartaPorte31Tests
         Assert.Contains("Peso Bruto Vehicular", Assert.ThrowsAny(Of Exception)(Function() bal.ConvertToComprobanteCartaPorte31(sinPeso)).Message)
     End Sub
 End Class
-#End If

@@ -1,6 +1,3 @@
-' Waits for the lib's CLS_OperacionInfo/CLS_ComprobanteInfo, which CLS_EDICartaPorte_BAL and CLS_OperacionCartaPorte_BAL need before
-' they come into the build (the EDI test also for the framework stand-in's detail rows to carry idDet): then drop the #If.
-#If False Then
 Imports System.Data.SqlClient
 Imports CartaPorteCore.BusinessLayer
 Imports CartaPorteCore.EntityObjects
@@ -69,4 +66,3 @@ Public Class EDICartaPorteTests
         Assert.Equal("CCC010101CCC", unidad.TipoFigura.Single().S_RFCFigura)
     End Sub
 End Class
-#End If
