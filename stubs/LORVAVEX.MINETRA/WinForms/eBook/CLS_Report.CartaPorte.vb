@@ -4,11 +4,6 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace LORVAVEX.MINETRA.WinForms.eBook
     Partial Public Class CLS_Report
-        ''' <summary>Opens the .rpt file with the given parameter values (name -> value).</summary>
-        Public Shared Function LoadRPT(filePath As String, parameters As Hashtable) As CrystalDecisions.CrystalReports.Engine.ReportDocument
-            Return CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL.LoadRPT(filePath, parameters)
-        End Function
-
         ''' <summary>The answers of the report's questions (variables): each question's name with the value at its position in
         ''' values, or its default value when values has none. canContinue turns False when a mandatory question is left without
         ''' a value (the report can't run); owner is the window that would ask the user, unused when every value is given.</summary>

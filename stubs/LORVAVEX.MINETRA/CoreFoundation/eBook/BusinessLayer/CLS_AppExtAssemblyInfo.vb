@@ -7,7 +7,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
     Public Class CLS_AppExtAssemblyInfo
         ''' <summary>For each add-on registered in dbSATELITES, loads &lt;ProgramCode&gt;.dll/.exe from the program folder and runs its
         ''' ExecuteAssemblyBookStructure (or, when that program holds none, the structure named &lt;ProgramCode&gt; in the folder's
-        ''' libraries), handing it the check's progress table.</summary>
+        ''' libraries), its progress shown on the check's progress table.</summary>
         Public Shared Sub VerifyInstalledAssemblies(Optional progressTable As LORVAVEX.PROCNASA.Data.GeneralTables.ProgressTableDataTable = Nothing)
             Dim dir = AppDomain.CurrentDomain.BaseDirectory
             For Each s In New Chk_Net.BusinessLayer.CLS_SatelliteBAL().GetSatellites()
@@ -17,7 +17,15 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 ' whose GetAssemblyName is the add-on's code, found in the program folder's assemblies.
                 If structures.Count = 0 Then structures = Directory.GetFiles(dir, "*.dll").SelectMany(AddressOf StructuresIn).Where(Function(x) String.Equals(x.GetAssemblyName(), s.ProgramCode, StringComparison.OrdinalIgnoreCase)).ToList()
                 For Each st In structures
-                    st.ProgressTable = progressTable
+                    ' The structure's progress row (Maximum, Value, Message) is followed on the check's own progress row.
+                    If progressTable IsNot Nothing AndAlso progressTable.Rows.Count > 0 Then
+                        Dim target = progressTable.Rows(0)
+                        AddHandler st.ProgressTable.RowChanged, Sub(sender, e)
+                                                                    For Each c In {"Maximum", "Value", "Message"}
+                                                                        If e.Row.Table.Columns.Contains(c) Then target(c) = e.Row(c)
+                                                                    Next
+                                                                End Sub
+                    End If
                     st.ExecuteAssemblyBookStructure()
                 Next
             Next

@@ -6,7 +6,6 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class Client
         Public Const BookName As String = "eClient"
-        Public Const DefaultSubsetCode As String = "Subset_Clientes"
         Public Property ConnectionString As String = ""
 
         ''' <summary>The documents of eClient matching the filter's given values.</summary>
@@ -53,21 +52,5 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Shared Sub cxcCampo_CveCtaContable()
             CatalogBook.SetFieldHelp(BookName, "CveCtaContable", "AYUDA-eCuentas(Nivel8)")
         End Sub
-
-        ''' <summary>The default listing (subset) of the clients over eClient, made or refreshed; 0 when the book is not registered.</summary>
-        Public Function GetOrCreateDefaultSubset() As Integer
-            Dim subSet As New InternalBooks.CLS_SubSet
-            Dim info As CLS_SubsetInfo = subSet.GetSubSetConfiguration(DefaultSubsetCode)
-            Dim bookId = New CLS_Book(ConnectionString).GetId(BookName)
-            If bookId <= 0 Then Return 0
-            If info Is Nothing Then info = New CLS_SubsetInfo
-            With info
-                .Code = DefaultSubsetCode : .Title = "Clientes registrados"
-                .AllowEdit = True : .AllowNew = True : .AllowDelete = True
-                .DisplayEmailButton = False : .DisplayExcelButton = False : .DisplayPreviewButton = False
-                .SourceId = bookId : .SourceType = CLS_SubsetInfo.eSubSetSourceType.eBook
-            End With
-            Return subSet.Save(info)
-        End Function
     End Class
 End Namespace
