@@ -122,7 +122,6 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Exec(String.Format("create table {0} (CVE_ENC int identity(1,1) not null primary key, NUM_DOC int null, CVE_BLOQ int null, USUARIO nvarchar(100) null, FECHA datetime null, FHA_ALTA datetime null, FHA_CAMBIO datetime null{1})",
                                info.HeaderTableName, cols(Function(f) f.SectionType <> "D"c AndAlso Not Reserved(f.FieldName))), ConnectionString)
             Exec(String.Format("create table {0} (idDet int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null{1})",
-            Exec(String.Format("create table {0} (CVE_DET int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null, idDet int null{1})",
                                info.DetailTableName, cols(Function(f) f.SectionType = "D"c AndAlso Not Reserved(f.FieldName))), ConnectionString)
             Return info.Id
         End Function
@@ -130,7 +129,6 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         ''' <summary>The columns every book table has.</summary>
         Friend Shared Function Reserved(name As String) As Boolean
             Return {"CVE_ENC", "idDet", "NUM_DOC", "CVE_BLOQ", "USUARIO", "FECHA", "FHA_ALTA", "FHA_CAMBIO", "RENGLON"}.Contains(name, StringComparer.OrdinalIgnoreCase)
-            Return {"CVE_ENC", "CVE_DET", "NUM_DOC", "CVE_BLOQ", "USUARIO", "FECHA", "RENGLON", "idDet"}.Contains(name, StringComparer.OrdinalIgnoreCase)
         End Function
 
         Public Function GetBookName(bookId As Integer) As String
@@ -177,7 +175,6 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             End If
             If Not TableExists(b.DetailTableName, ConnectionString) Then
                 Exec(String.Format("create table {0} (idDet int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null{1})", b.DetailTableName, cols(True)), ConnectionString)
-                Exec(String.Format("create table {0} (CVE_DET int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null, idDet int null{1})", b.DetailTableName, cols(True)), ConnectionString)
                 n += 1
             End If
             Return n

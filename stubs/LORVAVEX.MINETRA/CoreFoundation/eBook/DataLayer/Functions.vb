@@ -58,14 +58,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
         Private Sub WriteDetails(info As EntityObjects.CLS_BookInfo, key As Integer, id As Integer, details As List(Of List(Of CLS_FieldValues)), connectionString As String)
             If details Is Nothing Then Return
             Dim ren = 0
-            ' A detail row carries its own key as idDet, the column the parts read a detail row's id from (tables made before the
-            ' column was added have none).
-            Dim idDet = Columns(info.DetailTableName, connectionString).Contains("idDet")
             For Each row In details
                 ren += 1
-                Dim det = InsertRow(info.DetailTableName, {"CVE_ENC", "NUM_DOC", "RENGLON"}, {CObj(key), CObj(id), CObj(ren)},
+                InsertRow(info.DetailTableName, {"CVE_ENC", "NUM_DOC", "RENGLON"}, {CObj(key), CObj(id), CObj(ren)},
                           row.Where(Function(f) Not CLS_Book.Reserved(f.FieldName)).ToList(), connectionString)
-                If idDet Then Exec(String.Format("update {0} set idDet = @p0 where CVE_DET = @p0", info.DetailTableName), connectionString, det)
             Next
         End Sub
 

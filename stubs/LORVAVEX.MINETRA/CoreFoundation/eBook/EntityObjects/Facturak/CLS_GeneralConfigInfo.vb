@@ -323,7 +323,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property SavePDFInDB As Boolean
         Public Property NoDecimalesCFD As String = ""
         Public Property PSECFDI As ePSECFDI
-        Public Property ImportProcessPrefacturas As Integer
+        Public Property ImportProcessPrefacturas As String = "0"
         Public Property idCxCProcesoDeContabilizacion As eCxCProcesoDeContabilizacion
         Public Property TipoFecha As Date
         Public Property ImportInputDirectory As String = ""
