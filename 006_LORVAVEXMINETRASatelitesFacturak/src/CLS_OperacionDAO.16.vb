@@ -295,7 +295,8 @@ Partial Public Class CLS_OperacionDAO
                 Case TypeCode.Boolean
                     kind = FieldType.SINO : sqlType = "bit"
             End Select
-            If Not schema.Columns.Contains(name) Then added.Add(String.Format("[{0}] {1}", name, sqlType))
+            ' Two constants can name one column (IepsPorcentaje and IepsPorciento): it is added once.
+            If Not schema.Columns.Contains(name) Then added.Add(String.Format("[{0}] {1}", name, sqlType)) : schema.Columns.Add(name)
             CheckFieldinTemplate(position, kind, name, TemplateId, "", 500)
             position += 1
         Next

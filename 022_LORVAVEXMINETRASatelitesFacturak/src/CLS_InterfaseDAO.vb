@@ -6,6 +6,18 @@ Public Class CLS_InterfaseDAO
         MyBase.New()
     End Sub
 
+    ''' <summary>
+    ''' Creates the interface files queue (dbFilesProcessed) from the resource script when it is missing.
+    ''' </summary>
+    Public Shared Function CreateFilesProcessedTable() As Boolean
+        Try
+            PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.CreateFilesProcessedTable, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            Return True
+        Catch ex As Exception
+            Throw New Exception(String.Format("CLS_InterfaseDAO.CreateFilesProcessedTable: {0}", ex.Message))
+        End Try
+    End Function
+
     Public Function Insert(ByVal FileInfo As CLS_FileInfo) As Integer
         Try
 

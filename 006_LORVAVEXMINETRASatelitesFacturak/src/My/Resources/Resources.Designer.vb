@@ -624,6 +624,15 @@ Namespace My.Resources
                 Return ResourceManager.GetString("CreateInvoiceControlTable", resourceCulture)
             End Get
         End Property
+
+        '''<summary>
+        '''  Looks up a localized resource of type System.String.
+        '''</summary>
+        Friend ReadOnly Property CreateFilesProcessedTable() As String
+            Get
+                Return ResourceManager.GetString("CreateFilesProcessedTable", resourceCulture)
+            End Get
+        End Property
         
         '''<summary>
         '''  Looks up a localized string.

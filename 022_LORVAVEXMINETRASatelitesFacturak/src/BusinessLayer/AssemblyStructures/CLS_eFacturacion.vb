@@ -287,6 +287,9 @@ Public Class CLS_eFacturacion
             'Tabla de carátula de control de facturas
             CLS_InvoiceControlBAL.CreateInvoiceControlTable()
 
+            'Cola de archivos de la interfase (WelvoNia)
+            CLS_InterfaseDAO.CreateFilesProcessedTable()
+
             'agrenado la actualizacion de la tabla Factura */modificando*/ la vista
             Dim updateInvoice = New CLS_SpecificScriptsDAO()
             updateInvoice.ExecuteFinalScriptUpdate()
