@@ -300,6 +300,13 @@ Partial Public Class CLS_OperacionDAO
             CheckFieldinTemplate(position, kind, name, TemplateId, "", 500)
             position += 1
         Next
+        ' Columns Insert writes under names the constants spell otherwise (or lack).
+        For Each extra In {"MetododePago", "FormadePago", "NodeOrden", "ExpLugarExpedicion", "AnioSAT", "RegimenFiscalReceptor"}
+            Dim kind As FieldType = If(extra = "AnioSAT", FieldType.Numero, FieldType.Texto)
+            If Not schema.Columns.Contains(extra) Then added.Add(String.Format("[{0}] {1}", extra, If(extra = "AnioSAT", "float", "nvarchar(500)"))) : schema.Columns.Add(extra)
+            CheckFieldinTemplate(position, kind, extra, TemplateId, "", 500)
+            position += 1
+        Next
         If added.Count > 0 Then
             Dim master As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             ExecuteNonQuery(String.Format("alter table {0} add {1}", master.GetHeaderTableName(BookName), String.Join(", ", added)), Nothing, Nothing)

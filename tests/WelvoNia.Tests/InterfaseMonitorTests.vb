@@ -23,7 +23,7 @@ Public Class InterfaseMonitorTests
                 cmd.ExecuteNonQuery()
             End Using
         End Using
-        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name}
+        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name, .ProjectCode = "WELVONIA"}
         [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "LORVAVEX"}
         Dim book As New CLS_Book()
         For Each s In {New CLS_TipoComprobanteBAL().GetTipoOperacionBookStructure(), New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure("Facturak"),
@@ -46,36 +46,73 @@ Public Class InterfaseMonitorTests
         gSystemConfig = New CLS_ConfiguracionBAL().LoadConfiguracionInterfase()
     End Sub
 
-    ''' <summary>Runs the worker as the monitor's Iniciar does until the file's row in the log says it is done (or failed).</summary>
-    Private Shared Function RunWorkerUntil(fileName As String, done As Func(Of DataRow, Boolean)) As DataRow
-        InitMessageLogTable()
-        Dim worker As New Thread(AddressOf New CLS_InterfaseBAL().ProcessFacturas) With {.IsBackground = True}
-        worker.Start()
+    ''' <summary>Opens the monitor (xFEC900010), clicks Iniciar and waits until the file's row in the message grid is done.</summary>
+    Private Shared Function RunMonitorUntilDone(fileName As String) As DataRow
         Dim row As DataRow = Nothing
-        Dim limit = Date.Now.AddSeconds(60)
-        While Date.Now < limit
-            SyncLock dtMENSAJES
+        Using monitor As New LORVAVEX.MINETRA.Satelites.Facturak.xFEC900010()
+            monitor.Show()
+            Dim member = Function(name As String) GetType(LORVAVEX.MINETRA.Satelites.Facturak.xFEC900010).GetMember(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Single()
+            CType(CType(member("bbtnIniciar"), Reflection.PropertyInfo).GetValue(monitor), DevExpress.XtraBars.BarItem).PerformClick()
+            Dim worker = CType(CType(member("m_ThreadFacturak"), Reflection.FieldInfo).GetValue(monitor), Thread)
+            Dim limit = Date.Now.AddSeconds(60)
+            While Date.Now < limit
+                Application.DoEvents()
                 row = dtMENSAJES.Select("Archivo='" & fileName & "'").FirstOrDefault()
-            End SyncLock
-            If row IsNot Nothing AndAlso done(row) Then Exit While
-            Thread.Sleep(200)
-        End While
-        worker.Abort()
+                If row IsNot Nothing AndAlso (CStr(row("Proceso")).StartsWith("Procesado") OrElse CStr(row("Proceso")).StartsWith("Error")) Then Exit While
+                Thread.Sleep(100)
+            End While
+            worker.Abort()
+            worker.Join(5000)
+        End Using
         Return row
     End Function
 
+    Private Shared Function QueueRow(fileName As String) As DataRow
+        Return DataAccess.SqlHelper.ExecuteDatatable("select * from dbFilesProcessed where fileName='" & fileName & "'", [GLOBAL].CONFIG.SystemConnectionString).Rows(0)
+    End Function
+
+    ''' <summary>
+    ''' A header/detail pair of the flat-file layout ("|"-separated: header field 1 the voucher type, 3 the serie, 4 the
+    ''' branch, 15-29 the customer, 34-41 the amounts, 53 = 1 a pre-invoice) dropped into the input folder: the worker
+    ''' queues it, reads it and saves the operation in serie A's book; each step goes to the message grid.
+    ''' </summary>
     <Fact>
     Public Sub DroppedFileBecomesAnOperation()
         PrepareDatabase()
-        Dim header = String.Join("|", Enumerable.Range(0, 54).Select(Function(i) ""))
-        Dim f = header.Split("|"c)
+        Dim f(53) As String
         f(1) = "F" : f(2) = "0" : f(3) = "A" : f(4) = "1" : f(6) = "01" : f(8) = "PUE" : f(10) = "MXN" : f(11) = "1"
         f(15) = "C1" : f(16) = "XAXX010101000" : f(17) = "Cliente" : f(18) = "Cliente SA" : f(28) = "64000"
         f(34) = "100" : f(39) = "16" : f(40) = "16" : f(41) = "116" : f(53) = "1"
         File.WriteAllText(Path.Combine(InputDirectory, "F0001.dig"), String.Join("|", f))
         File.WriteAllText(Path.Combine(InputDirectory, "F0001.cpo"), "||1|PZA|P1|P1|Producto|100|0|0|16|16|100|obs" & vbCrLf)
 
-        Dim row = RunWorkerUntil("F0001", Function(r) CStr(r("Proceso")).StartsWith("Procesado") OrElse CStr(r("Proceso")).StartsWith("Error"))
-        Console.WriteLine("ROW " & String.Join(" | ", row.ItemArray))
+        Dim row = RunMonitorUntilDone("F0001")
+
+        Assert.NotNull(row)
+        Assert.True(CBool(row("Guardado")), CStr(row("Proceso")))
+        Dim serie = New CLS_SerieBAL().GetSeriesBySerie("A")
+        Dim operation = DataAccess.SqlHelper.ExecuteDatatable("select * from " & New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(serie.BookId), [GLOBAL].CONFIG.SystemConnectionString)
+        Assert.Equal(1, operation.Rows.Count)
+        Assert.Equal("XAXX010101000", operation.Rows(0)("RFC").ToString())
+        Assert.Equal(116.0, CDbl(operation.Rows(0)("TotalaPagar")))
+        Assert.Equal("A", QueueRow("F0001")("FolioSerie").ToString())
+    End Sub
+
+    ''' <summary>A header with too few fields: logged as an error, queued as failed and moved to the input folder's error\.</summary>
+    <Fact>
+    Public Sub MalformedFileIsLoggedAndMovedToTheErrorFolder()
+        PrepareDatabase()
+        File.WriteAllText(Path.Combine(InputDirectory, "BAD01.dig"), "|F|0|A")
+        File.WriteAllText(Path.Combine(InputDirectory, "BAD01.cpo"), "||1|PZA")
+
+        Dim row = RunMonitorUntilDone("BAD01")
+
+        Assert.NotNull(row)
+        Assert.True(CBool(row("Error")))
+        Assert.Equal("Error: Encabezado contiene 4 col, se requiere 46 col.", CStr(row("Proceso")))
+        Assert.True(CBool(QueueRow("BAD01")("Error")))
+        Assert.False(File.Exists(Path.Combine(InputDirectory, "BAD01.dig")))
+        Assert.True(File.Exists(Path.Combine(InputDirectory, "error", "BAD01.dig")))
+        Assert.True(File.Exists(Path.Combine(InputDirectory, "error", "BAD01.cpo")))
     End Sub
 End Class
