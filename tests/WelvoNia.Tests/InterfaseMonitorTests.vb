@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.Threading
 Imports LORVAVEX.MINETRA.Satelites.Facturak
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
-Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfase
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.PROCNASA
 
