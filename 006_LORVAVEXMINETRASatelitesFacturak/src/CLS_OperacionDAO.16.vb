@@ -283,8 +283,6 @@ Partial Public Class CLS_OperacionDAO
         Dim added As New List(Of String)
         Dim position As Integer = schema.Columns.Count
         Dim fields = GetType(CLS_OperacionInfo.FieldName.Header).GetFields().Select(Function(c) Tuple.Create(c.Name, CStr(c.GetValue(Nothing)))).ToList()
-        ' Header columns Insert writes that have no constant: (the CLS_OperacionInfo property, the column).
-        fields.AddRange({Tuple.Create("LugarExpedicion", "ExpLugarExpedicion"), Tuple.Create("Anio", "AnioSAT"), Tuple.Create("RegimenFiscalReceptor", "RegimenFiscalReceptor")})
         For Each constant In fields
             Dim name As String = constant.Item2
             If name = CLS_OperacionInfo.FieldName.Header.Id Then Continue For
@@ -298,8 +296,16 @@ Partial Public Class CLS_OperacionDAO
                 Case TypeCode.Boolean
                     kind = FieldType.SINO : sqlType = "bit"
             End Select
+            ' Two constants can name one column (IepsPorcentaje and IepsPorciento): it is added once.
             If Not schema.Columns.Contains(name) Then added.Add(String.Format("[{0}] {1}", name, sqlType)) : schema.Columns.Add(name)
             CheckFieldinTemplate(position, kind, name, TemplateId, "", 500)
+            position += 1
+        Next
+        ' Columns Insert writes under names the constants spell otherwise (or lack).
+        For Each extra In {"MetododePago", "FormadePago", "NodeOrden", "ExpLugarExpedicion", "AnioSAT", "RegimenFiscalReceptor"}
+            Dim kind As FieldType = If(extra = "AnioSAT", FieldType.Numero, FieldType.Texto)
+            If Not schema.Columns.Contains(extra) Then added.Add(String.Format("[{0}] {1}", extra, If(extra = "AnioSAT", "float", "nvarchar(500)"))) : schema.Columns.Add(extra)
+            CheckFieldinTemplate(position, kind, extra, TemplateId, "", 500)
             position += 1
         Next
         If added.Count > 0 Then
