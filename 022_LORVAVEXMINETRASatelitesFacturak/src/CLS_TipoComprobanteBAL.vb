@@ -537,4 +537,20 @@ Public Class CLS_TipoComprobanteBAL
     End Function
 
 
+    ''' <summary>
+    ''' Replicates the file attached to one section and row (the RPT just published for a type of
+    ''' comprobante) onto another one (a report of dbCONF_REPORTES): the target's attachment takes its
+    ''' name and content, and is created when it has none. Nothing happens when the source has no file.
+    ''' </summary>
+    Public Sub ActualizaReporte(ByVal ProgramSecOrigen As String, ByVal IdSecOrigen As Integer, ByVal ProgramSecDestino As String, ByVal IdSecDestino As Integer)
+        Dim FileAttachBAL As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_FileAttach
+        Dim Origen As CLS_FileAttachInfo = FileAttachBAL.GetFileAttach(ProgramSecOrigen, IdSecOrigen, True)
+        If Origen Is Nothing OrElse Origen.Id <= 0 OrElse Origen.FileData Is Nothing Then Exit Sub
+        Dim Destino As CLS_FileAttachInfo = FileAttachBAL.GetFileAttach(ProgramSecDestino, IdSecDestino, False)
+        Destino.FileName = Origen.FileName
+        Destino.FileData = Origen.FileData
+        Destino.ContentType = Origen.ContentType
+        Destino.AttachDate = Now
+        FileAttachBAL.Save(Destino)
+    End Sub
 End Class

@@ -5,5 +5,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
         Public Property Id As Integer
         Public Property Code As String
         Public Property Name As String
+        ''' <summary>The key of the program section the system is opened for (e.g. Polizas).</summary>
+        Public Property Clave As String
     End Class
 End Namespace
