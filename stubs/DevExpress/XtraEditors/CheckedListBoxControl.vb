@@ -21,10 +21,14 @@ Namespace DevExpress.XtraEditors
             CheckOnClick = True
         End Sub
 
-        Protected Overrides Sub OnItemCheck(ice As ItemCheckEventArgs)
+        ''' <summary>An item's check state has changed (DevExpress's arguments: the item's index and its new state).</summary>
+        Public Shadows Event ItemCheck As DevExpress.XtraEditors.Controls.ItemCheckEventHandler
+
+        Protected Overrides Sub OnItemCheck(ice As System.Windows.Forms.ItemCheckEventArgs)
             MyBase.OnItemCheck(ice)
             Dim it = TryCast(Items(ice.Index), CheckedListBoxItem)
             If it IsNot Nothing Then it.CheckState = ice.NewValue
+            RaiseEvent ItemCheck(Me, New DevExpress.XtraEditors.Controls.ItemCheckEventArgs(ice.Index, ice.NewValue))
         End Sub
 
         Public Function GetDisplayItemValue(index As Integer) As Object

@@ -62,6 +62,11 @@ Namespace LORVAVEX.MINETRA.WinForms
             StatusMinetraXtraStatusBar.Refresh()
         End Sub
 
+        ''' <summary>Clears the form's status bar message.</summary>
+        Public Sub SetProgramMessage()
+            SetProgramMessage("")
+        End Sub
+
         Private Sub ExitBarButtonItem_ItemClick(sender As Object, e As ItemClickEventArgs) Handles ExitBarButtonItem.ItemClick
             Close()
         End Sub

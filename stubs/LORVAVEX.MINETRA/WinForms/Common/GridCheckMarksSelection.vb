@@ -9,6 +9,10 @@ Namespace LORVAVEX.MINETRA.WinForms.Common
         Private ReadOnly Selection As New List(Of Object)
         Public ReadOnly Property CheckMarkColumn As GridColumn
 
+        ''' <summary>A selection not yet attached to a view: nothing is selected (a screen replaces it once its grid exists).</summary>
+        Public Sub New()
+        End Sub
+
         Public Sub New(view As GridView)
             Me.View = view
             CheckMarkColumn = view.Columns.AddField("CheckMarkSelection")

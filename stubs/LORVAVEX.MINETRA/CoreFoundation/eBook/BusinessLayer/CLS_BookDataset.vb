@@ -30,10 +30,17 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Tables.Add(t)
         End Sub
 
-        Public ReadOnly Property HeaderTable As DataTable
+        ''' <summary>The header rows; a table set here (e.g. the rows of a view of the book) takes their place.</summary>
+        Public Property HeaderTable As DataTable
             Get
                 Return Tables(0)
             End Get
+            Set(value As DataTable)
+                Tables.RemoveAt(0)
+                If value.DataSet IsNot Nothing Then value = value.Copy()
+                value.TableName = Book.HeaderTableName
+                Tables.Add(value)
+            End Set
         End Property
 
         ''' <summary>The header table (the framework's other name for it).</summary>
