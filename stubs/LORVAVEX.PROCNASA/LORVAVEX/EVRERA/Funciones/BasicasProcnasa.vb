@@ -16,8 +16,9 @@ Namespace LORVAVEX.EVRERA.Funciones
         Public Function Decodifica_(Value As String) As String
             Return PROCNASA.Funciones.BasicasProcnasa.Decodifica_(Value)
         End Function
-        Public Function ayudaF4x_(Table As DataTable, Filter As String, Title As String, Field1 As String, Caption1 As String, Field2 As String, Caption2 As String,
-                                  Field3 As String, Caption3 As String, Field4 As String, Caption4 As String) As DataRow
+        Public Function ayudaF4x_(Table As DataTable, Optional Filter As String = "", Optional Title As String = "", Optional Field1 As String = "", Optional Caption1 As String = "",
+                                  Optional Field2 As String = "", Optional Caption2 As String = "", Optional Field3 As String = "", Optional Caption3 As String = "",
+                                  Optional Field4 As String = "", Optional Caption4 As String = "") As DataRow
             Return PROCNASA.Funciones.BasicasProcnasa.ayudaF4x_(Table, Filter, Title, Field1, Caption1, Field2, Caption2, Field3, Caption3, Field4, Caption4)
         End Function
     End Module

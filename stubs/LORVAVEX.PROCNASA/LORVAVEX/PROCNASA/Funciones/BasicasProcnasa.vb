@@ -42,9 +42,10 @@ Namespace LORVAVEX.PROCNASA.Funciones
             Return PROCNASA.BusinessLayer.CLS_Encryption.AES256_Decrypt(Value)
         End Function
 
-        ''' <summary>F4 help: shows the rows of Table (filtered by Filter) with up to three Field/Caption columns; returns the row chosen, or Nothing.</summary>
-        Public Function ayudaF4x_(Table As DataTable, Filter As String, Title As String, Field1 As String, Caption1 As String, Field2 As String, Caption2 As String,
-                                  Field3 As String, Caption3 As String, Field4 As String, Caption4 As String) As DataRow
+        ''' <summary>F4 help: shows the rows of Table (filtered by Filter) with up to four Field/Caption columns (those given); returns the row chosen, or Nothing.</summary>
+        Public Function ayudaF4x_(Table As DataTable, Optional Filter As String = "", Optional Title As String = "", Optional Field1 As String = "", Optional Caption1 As String = "",
+                                  Optional Field2 As String = "", Optional Caption2 As String = "", Optional Field3 As String = "", Optional Caption3 As String = "",
+                                  Optional Field4 As String = "", Optional Caption4 As String = "") As DataRow
             Dim view As New DataView(Table) With {.RowFilter = If(Filter, "")}
             Using f As New Form With {.Text = Title, .Width = 640, .Height = 420, .StartPosition = FormStartPosition.CenterParent},
                   g As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .AutoGenerateColumns = False, .DataSource = view}
