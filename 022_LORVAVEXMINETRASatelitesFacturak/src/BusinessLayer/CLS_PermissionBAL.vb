@@ -26,7 +26,9 @@ Namespace BusinessLayer
         ''' Posiciones en CLS_PERMISOS de las acciones sobre los comprobantes emitidos que las pantallas nombran.
         ''' </summary>
         Public Enum eAction
+            VistaPreliminarCFDI = 10
             ConsultarXML = 13
+            RetryCancelCFDI = 15
             DescargarXML = 17
             PagarFactura = 21
         End Enum
