@@ -331,7 +331,7 @@ Public Class CLS_Execute
                             End If
 
                             'REALIZAR PROCESO DE COMPROBANTE DE TRASLADO
-                            If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_33 Then
+                            If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                 Dim serie_ As CLS_SerieInfo
                                 Dim SerieBAL As New CLS_SerieBAL
                                 serie_ = SerieBAL.GetSerie(_Form.cboSerie.SelectedValue)
@@ -632,7 +632,7 @@ Public Class CLS_Execute
         ' when it executes.
         Dim _Form
         ' CFDI 3.3 and 4.0 get xFEC240012. Every other version falls back to xFEC240011.
-        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_40 Then 'IAAD6-TICKET: 130
+        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then 'IAAD6-TICKET: 130
             _Form = New xFEC240012
         Else
             _Form = New xFEC240011
@@ -738,7 +738,7 @@ Public Class CLS_Execute
         Dim _Form
         ' Same version rule as the series menu. Older versions open xFEC240011, the same form
         ' the series menu uses for them.
-        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_40 Then
+        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
             _Form = New xFEC260010
         Else
             _Form = New xFEC240011
@@ -804,7 +804,7 @@ Public Class CLS_Execute
                     MOD_General.gGeneralConfig = _GeneralConfigBal.LoadGeneralConfiguracion()
                 End If
 
-                If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_40 Then 'IAAD6-TICKET: 130
+                If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then 'IAAD6-TICKET: 130
                     Using _Form = New xFEC260010
                         _Form.ShowDialog()
                     End Using
@@ -908,7 +908,7 @@ Public Class CLS_Execute
             Dim generalbal = New CLS_GeneralConfigBAL
             Dim gconfig = generalbal.LoadGeneralConfiguracion
             If gconfig IsNot Nothing Then
-                If gconfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_31 Then
+                If gconfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     MessageBox.Show("Esta opción no puede ser utilizada para CFDIs", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Return False
                 End If

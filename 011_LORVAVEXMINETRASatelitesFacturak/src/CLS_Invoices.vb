@@ -670,7 +670,7 @@ Public Class CLS_Invoices
                         Dim TempGeneralConfigInfo As GeneralConfigInfo = TempGeneralConfigBAL.LoadGeneralConfiguracion
                         ' This message depends on the configured CFD version, not on the invoice's
                         ' own version.
-                        If (TempGeneralConfigInfo.CFDVersion = GeneralConfigInfo.eCFDVersion.Version3_2 OrElse TempGeneralConfigInfo.CFDVersion = GeneralConfigInfo.eCFDVersion.Version3_3 OrElse TempGeneralConfigInfo.CFDVersion = GeneralConfigInfo.eCFDVersion.Version4_0) AndAlso ResultadoProceso > 0 Then
+                        If (TempGeneralConfigInfo.CFDVersion = GeneralConfigInfo.eCFDVersion.CFDI32 OrElse TempGeneralConfigInfo.CFDVersion = GeneralConfigInfo.eCFDVersion.CFDI33 OrElse TempGeneralConfigInfo.CFDVersion = GeneralConfigInfo.eCFDVersion.CFDI40) AndAlso ResultadoProceso > 0 Then
                             MessageBox.Show("Comprobante CFDI Cancelado correctamente en el sistema y en el SAT", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         Else
                             MessageBox.Show("Comprobante Cancelado correctamente en el sistema.", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)

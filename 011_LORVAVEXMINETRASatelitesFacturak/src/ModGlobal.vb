@@ -87,7 +87,7 @@ Public Class ModGlobal
 
                     ' Only CFD version Tres_tres adds the extra step. Other versions go straight
                     ' to the document with proceder still True.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Tres_tres Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                         Dim serieTmp As CLS_SerieInfo
                         serieTmp = New BusinessLayer.CLS_SerieBAL().GetSerie(ctrl.cboSerie.SelectedValue)

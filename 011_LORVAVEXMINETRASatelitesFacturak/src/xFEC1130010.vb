@@ -151,7 +151,7 @@ Public Class xFEC1130010
                     ' Query order for version 3.3: the project's database if a project with Id > 0
                     ' was found, then the Sinf database name, then the query that takes no
                     ' database.
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V33 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If ProjectoSinf IsNot Nothing AndAlso ProjectoSinf.Id > 0 Then
                             Comprobantes = ComprobanteBAL.GetComprobantesEmitidosTable33(Year, CInt(Mes), ProjectoSinf.EbookDatabase)
                         Else
@@ -165,7 +165,7 @@ Public Class xFEC1130010
                         Comprobantes = ComprobanteBAL.GetComprobantesEmitidosTable(Year, CInt(Mes))
                     End If
                 Else
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V33 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                         If ProjectoSinf IsNot Nothing AndAlso ProjectoSinf.Id > 0 Then
                             Comprobantes = ComprobanteBAL.GetComprobantesEmitidosWithOperationTable33(Year, CInt(Mes), Me.Campos, Me.CamposSimples, ProjectoSinf.EbookDatabase)

@@ -78,7 +78,7 @@ Public Class xFEC240112
 
                 ' The CFDI 3.3 records are refreshed only after the save succeeded, and only when
                 ' the general configuration is on version 3.3.
-                If _GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_3 Then
+                If _GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     Dim somNegocio As New CLS_CFDIMaster()
                     somNegocio.ActualizarBooksCFDI33(Me)
                 End If

@@ -123,7 +123,7 @@ Partial Public Class xFEC500110
                                 ' Only CFDI 4.0 requires the receiver's tax regime. Under other
                                 ' versions an empty regime is copied onto the receiver as is.
                                 If String.IsNullOrEmpty(clienteInfo.RegimenFiscalReceptor) AndAlso
-                                   configurationInfo.CFDVersion = eCFDVersion.V40 Then
+                                   configurationInfo.CFDVersion = eCFDVersion.CFDI40 Then
 
                                     MessageBox.Show("El Cliente " + clienteInfo.RFC + " no tiene configurado el Régimen fiscal. Prefactura: " _
                                                                    + serie + CStr(operationId), "Clientes",
@@ -160,7 +160,7 @@ Partial Public Class xFEC500110
                                     If configurationInfo.idCxCProcesoDeContabilizacion = CLS_GeneralConfigInfo.eCxCProcesoDeContabilizacion.LORVAVEX Then
 
                                         If (String.IsNullOrEmpty(clienteInfo.CveCtaContable) AndAlso
-                                           (configurationInfo.CFDVersion = eCFDVersion.V33 Or gGeneralConfig.CFDVersion = eCFDVersion.V40)) AndAlso ContabilizaAutomaticaFiltrar Then
+                                           (configurationInfo.CFDVersion = eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = eCFDVersion.CFDI40)) AndAlso ContabilizaAutomaticaFiltrar Then
 
                                             MessageBox.Show("El Cliente " + clienteInfo.RFC + " no Tiene una CveCtaContable. Prefactura: " _
                                                             + serie + CStr(operationId), "Clientes", MessageBoxButtons.OK)
@@ -168,8 +168,8 @@ Partial Public Class xFEC500110
                                         End If
 
                                         'Valida que productos no tengan cuentaCXC o CtaIta.
-                                        If (configurationInfo.CFDVersion = eCFDVersion.V33 Or
-                                           gGeneralConfig.CFDVersion = eCFDVersion.V40) AndAlso ContabilizaAutomaticaFiltrar Then
+                                        If (configurationInfo.CFDVersion = eCFDVersion.CFDI33 Or
+                                           gGeneralConfig.CFDVersion = eCFDVersion.CFDI40) AndAlso ContabilizaAutomaticaFiltrar Then
                                             dtProductoSinCta = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta()
 
                                             For j As Integer = 0 To OperationInfo.Detalle.Count - 1
@@ -211,7 +211,7 @@ Partial Public Class xFEC500110
                                         'Cuenta de Cliente para facturas en pesos
                                         If OperationInfo.Moneda = "MXN" Then
                                             If (String.IsNullOrEmpty(clienteInfo.CveCtaContable) AndAlso
-                                               configurationInfo.CFDVersion = eCFDVersion.V33) Or (gGeneralConfig.CFDVersion = eCFDVersion.V40 AndAlso ContabilizaAutomaticaFiltrar) Then
+                                               configurationInfo.CFDVersion = eCFDVersion.CFDI33) Or (gGeneralConfig.CFDVersion = eCFDVersion.CFDI40 AndAlso ContabilizaAutomaticaFiltrar) Then
                                                 MessageBox.Show("El Cliente " + clienteInfo.RFC + " no Tiene una CveCtaContable. Prefactura: " _
                                                                 + serie + CStr(operationId), "Clientes", MessageBoxButtons.OK)
                                                 Continue For
@@ -258,7 +258,7 @@ Partial Public Class xFEC500110
                                         ' Only PUE invoices with posting enabled check that the
                                         ' customer account exists and offer to create the payment
                                         ' along with the invoice.
-                                        If (configurationInfo.CFDVersion = eCFDVersion.V33 Or gGeneralConfig.CFDVersion = eCFDVersion.V40) AndAlso
+                                        If (configurationInfo.CFDVersion = eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = eCFDVersion.CFDI40) AndAlso
                                            OperationInfo.TipoComprobante.TipoCfd = TypeCFD.Factura AndAlso OperationInfo.MetodoPago = "PUE" AndAlso ContabilizaAutomaticaFiltrar Then
 
                                             If configurationInfo.idCxCProcesoDeContabilizacion = CLS_GeneralConfigInfo.eCxCProcesoDeContabilizacion.LORVAVEX Then
@@ -515,13 +515,13 @@ Partial Public Class xFEC500110
                             ' Only versions 2.0, 2.2, 3.0 and 3.2 set tipo. For V33 and V40 it
                             ' stays empty and the message begins with the title. The test-mode
                             ' warning appears only for 3.0 and 3.2 outside production.
-                            If configurationInfo.CFDVersion = eCFDVersion.V20 OrElse
-                               configurationInfo.CFDVersion = eCFDVersion.V22 Then
+                            If configurationInfo.CFDVersion = eCFDVersion.CFD OrElse
+                               configurationInfo.CFDVersion = eCFDVersion.CFDI22 Then
                                 tipo = "CFD(s)"
-                            ElseIf (configurationInfo.CFDVersion = eCFDVersion.V30 OrElse configurationInfo.CFDVersion = eCFDVersion.V32) AndAlso Not configurationInfo.CFDIEnProduccion Then
+                            ElseIf (configurationInfo.CFDVersion = eCFDVersion.CFDI OrElse configurationInfo.CFDVersion = eCFDVersion.CFDI32) AndAlso Not configurationInfo.CFDIEnProduccion Then
                                 tipo = "CFDi(s)"
                                 msgAdicional = "ESTE DOCUMENTO NO TIENE VALIDEZ PORQUE SE GENERÓ EN MODO DE PRUEBAS."
-                            ElseIf (configurationInfo.CFDVersion = eCFDVersion.V30 OrElse configurationInfo.CFDVersion = eCFDVersion.V32) AndAlso configurationInfo.CFDIEnProduccion Then
+                            ElseIf (configurationInfo.CFDVersion = eCFDVersion.CFDI OrElse configurationInfo.CFDVersion = eCFDVersion.CFDI32) AndAlso configurationInfo.CFDIEnProduccion Then
                                 tipo = "CFDi(s)"
                             End If
 

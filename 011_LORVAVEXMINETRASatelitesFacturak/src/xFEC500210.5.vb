@@ -371,7 +371,7 @@ Partial Public Class xFEC500210
                 If SerieInfo.BookId > 0 And Not OperationInfo Is Nothing Then
                     Dim XFE500211 As Object
                     ' Every version other than 3.3 uses xFEC500211. Only 3.3 gets xFEC500211_33.
-                    If GeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.v3_3 Then
+                    If GeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         XFE500211 = New xFEC500211
                     Else
                         XFE500211 = New xFEC500211_33

@@ -375,7 +375,7 @@ Public Class xFEC501010
 
                         ' Under V4 the client must have an accounting key. Otherwise this document
                         ' is skipped with a message and the rest continue.
-                        If String.IsNullOrEmpty(clienteInfo.CveCtaContable) AndAlso GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V4 Then
+                        If String.IsNullOrEmpty(clienteInfo.CveCtaContable) AndAlso GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             MessageBox.Show("El Cliente " & clienteInfo.RFC & " no Tiene una CveCtaContable. Prefactura: " & Serie & NumDoc, "Clientes", MessageBoxButtons.OK)
                             Continue For
                         End If
@@ -386,7 +386,7 @@ Public Class xFEC501010
                         If TPCOperacion.Detalle.Count > 0 Then
 
                             ' Validar los productos x Cuenta Contable
-                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V4 Then
+                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                 ' The list of products without a receivable account is read once
                                 ' per document. Every detail line is checked, so CveProd ends with
                                 ' the key of the last offending line.
@@ -416,7 +416,7 @@ Public Class xFEC501010
                                 ' whole handler. The remaining ticked documents are not processed,
                                 ' the grid is not reloaded and no summary appears. Finally still
                                 ' hides the progress control and clears the ticks.
-                                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V4 AndAlso TPCOperacion.TipoComprobante.TipoCfd = TypeCFD.CFDI AndAlso TPCOperacion.MetodoPago = "PUE" Then
+                                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso TPCOperacion.TipoComprobante.TipoCfd = TypeCFD.CFDI AndAlso TPCOperacion.MetodoPago = "PUE" Then
                                     Dim dialogResult As Object = MessageBox.Show("Se ha seleccionado el método de pago 'PUE', se generará la FACTURA junto con el PAGO SIN TIMBRAR, ¿Desea continuar?",
                                         "Pago",
                                         MessageBoxButtons.YesNo,
@@ -911,7 +911,7 @@ Public Class xFEC501010
             End If
 
             ' The folio warning is skipped entirely when the configured CFD version is V4.
-            If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.V4 Then
+            If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                 For Each SerieComprobante As CLS_SerieInfo In lstSeriesComprobante
                     Dim serieInfo As CLS_SerieInfo = SeriesBusinessLayer.GetSerie(SerieComprobante.Id)
 

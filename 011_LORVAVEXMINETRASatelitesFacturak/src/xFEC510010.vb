@@ -551,7 +551,7 @@ Public Class xFEC510010
             If Not GeneralConfigInfo Is Nothing AndAlso GeneralConfigInfo.Id > 0 Then
                 ' For CFD version 3.3 the UUID and stamp date columns are hidden. A missing
                 ' configuration or an Id of 0 leaves them visible.
-                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_3 Then
+                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If

@@ -173,7 +173,7 @@ Partial Public Class xFEC540011
                 Info = Bal.GetComprobante(Info)
                 ' The payment check only runs when both the configuration and the invoice are
                 ' version 3.3.
-                If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V3_3 And Info.Version = "3.3" Then
+                If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And Info.Version = "3.3" Then
                     ' A balance that differs from the total means something was applied. For
                     ' example, Total 1160.00 with Saldo 1160.00 skips the lookup, while Saldo
                     ' 400.00 looks up payments. A Saldo of zero compares as 0.

@@ -92,7 +92,7 @@ Partial Class xFEC540011
 
                     ' The payment check runs only when the system issues version 4.0 and this
                     ' invoice is version 3.3.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4_0 And comprobanteInfo.Version = "3.3" Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And comprobanteInfo.Version = "3.3" Then
                         ' A balance that differs from the total means payments were applied. An
                         ' empty Saldo is read as 0.
                         If CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString <> CType(IIf(Not CType(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo"), VariantType) = VariantType.Empty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString, 0), Decimal) Then
@@ -346,7 +346,7 @@ Partial Class xFEC540011
             If String.IsNullOrEmpty(Campos.Trim) Then
                 ' For 4.0 the "33" queries run against the project's database, or against the Sinf
                 ' name when there is no project, and otherwise against the generic query.
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4_0 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4_0_Final Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     If ProjectInfo IsNot Nothing AndAlso ProjectInfo.Id > 0 Then
                         ComprobantesData = comprobantesBAL.GetComprobantesEmitidosTable33(año, CInt(mes), CStr(ProjectInfo.EbookDatabase))
                     Else
@@ -360,7 +360,7 @@ Partial Class xFEC540011
                     ComprobantesData = comprobantesBAL.GetComprobantesEmitidosTable(año, CInt(mes))
                 End If
             Else
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4_0 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4_0_Final Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     If ProjectInfo IsNot Nothing AndAlso ProjectInfo.Id > 0 Then
                         ComprobantesData = comprobantesBAL.GetComprobantesEmitidosWithOperationTable33(año, CInt(mes), Campos, CamposSimples, ProjectInfo.EbookDatabase)
                     Else

@@ -606,7 +606,7 @@ Partial Public Class xFEC540011
                                 End If
                                 ' Under CFDI 3.3 or 4.0 none of these branches match, so the
                                 ' document-type text stays empty.
-                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD_Autonumerico Then
+                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
                                     msgTipoDoc = "CFD"
                                 ElseIf (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32) AndAlso Not gGeneralConfig.CFDIEnProduccion Then
                                     msgTipoDoc = "CFDi"

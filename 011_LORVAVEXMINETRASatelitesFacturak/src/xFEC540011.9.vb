@@ -322,7 +322,7 @@ Partial Public Class xFEC540011
         Try
             If gGeneralConfig IsNot Nothing Then
                 If gGeneralConfig.Id > 0 Then
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version32 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                         UUIDGridColumn.Visible = False
                         FechaTimbradoGridColumn.Visible = False
                         ZalrevikRibbonPageGroup.Visible = False

@@ -393,7 +393,7 @@ Partial Public Class xFEC540011
                         ' 4.0. Under other versions the empty account is kept and used for the
                         ' balance lookup.
                         If OperacionesGSM(i).Moneda = "MXN" Then
-                            If String.IsNullOrEmpty(oClienteSordPrivirio.CveCtaContable) AndAlso (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v40 Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v33) Then
+                            If String.IsNullOrEmpty(oClienteSordPrivirio.CveCtaContable) AndAlso (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Then
                                 Throw New Exception("El Cliente " & oClienteSordPrivirio.RFC & " no Tiene una CveCtaContable. Prefactura: " & OperacionesGSM(i).FolioSerie & OperacionesGSM(i).FolioNumber)
                             Else
                                 CveCtaContable = oClienteSordPrivirio.CveCtaContable

@@ -150,7 +150,7 @@ Partial Public Class xFEC540110
             oComprobanteInfo = oComprobanteBAL.GetComprobante(oComprobanteInfo)
 
             '20170628
-            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33 And oComprobanteInfo.Version = "3.3" Then
+            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And oComprobanteInfo.Version = "3.3" Then
                 ' The payment lookup runs only when the row's Total differs from its Saldo; a
                 ' Saldo equal to vbEmpty is taken as 0. For example, Total 1160 with Saldo 1160
                 ' skips the lookup, while Total 1160 with Saldo 400 checks for payments.
@@ -474,7 +474,7 @@ Partial Public Class xFEC540110
             Dim facturasDT As DataTable
             ' An empty Campos selects the queries without operation fields.
             If String.IsNullOrEmpty(Campos.Trim()) Then
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                     ' The data source is chosen in this order: a project found with an Id above 0,
                     ' then the connection string, then the current database.
@@ -495,7 +495,7 @@ Partial Public Class xFEC540110
                 End If
             Else
 
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                     If Not pInfo Is Nothing AndAlso pInfo.Id > 0 Then
                         'Aqui debe utilizar el proyecto localgRoup

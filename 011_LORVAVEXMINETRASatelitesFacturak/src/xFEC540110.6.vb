@@ -42,7 +42,7 @@ Partial Public Class xFEC540110
         If gGeneralConfig.Id > 0 Then
           ' For this format version the UUID and stamp-date columns are hidden, and the
           ' document-control group is hidden with them.
-          If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv22 Then
+          If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
             UUIDGridColumn.Visible = False
             FechaTimbradoGridColumn.Visible = False
             ZalrevikRibbonPageGroup.Visible = False

@@ -49,7 +49,7 @@ Partial Public Class xFEC540111
             ' column keeps its default visibility.
             If gGeneralConfig IsNot Nothing AndAlso gGeneralConfig.Id > 0 Then
                 ' With CFD version 3.3 the UUID and stamping-date columns are hidden.
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_3 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If

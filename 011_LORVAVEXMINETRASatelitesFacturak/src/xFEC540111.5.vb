@@ -61,7 +61,7 @@ Partial Public Class xFEC540111
             ' An empty Campos selects the plain query, passed as "N". Otherwise the query that
             ' includes operation fields from Campos is used, passed as "C".
             If (String.IsNullOrEmpty(Campos.Trim)) Then
-                If (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD40) Then
+                If (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                     ' The database is chosen in this order: the project's EbookDatabase when a
                     ' project with Id > 0 was found, then the Sinf name, then an empty string.
                     ' An empty name makes ObtenComprobantesAnio use the queries without a
@@ -80,7 +80,7 @@ Partial Public Class xFEC540111
 
                 End If
             Else
-                If (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD40) Then
+                If (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
 
                     If (objProjectInfo IsNot Nothing AndAlso objProjectInfo.Id > 0) Then
                         eListaComprobantes = ObtenComprobantesAnio(anio, objProjectInfo.EbookDatabase, "C")
@@ -348,7 +348,7 @@ Partial Public Class xFEC540111
                     eCliente = ContaMgr.GetClient(operations.Item(i).Receptor.Rfc, operations.Item(i).Receptor.NombreComercial)
                     Dim CveCtaContable As String = ""
                     If operations.Item(i).Moneda = "MXN" Then
-                        If String.IsNullOrEmpty(eCliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD40 Then
+                        If String.IsNullOrEmpty(eCliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             Throw New Exception("El Cliente " & eCliente.RFC & " no Tiene una CveCtaContable. " &
                                "Prefactura: " & operations.Item(i).FolioSerie & operations.Item(i).FolioNumber)
                         Else

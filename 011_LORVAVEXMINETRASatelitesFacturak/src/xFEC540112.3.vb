@@ -79,7 +79,7 @@ Partial Public Class xFEC540112
                 If String.IsNullOrEmpty(Campos.Trim) Then
                     ' Only CFD version 3.3 uses the project database; it prefers the resolved
                     ' project, then the Sinf database name, and otherwise uses the default query.
-                    If gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_3_3 Then
+                    If gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If _Project IsNot Nothing AndAlso _Project.Id > 0 Then
                             BindingList = ComboBillBalance.GetComprobantesEmitidosTable33(iYear, iMonth, _Project.EbookDatabase)
                         Else
@@ -94,7 +94,7 @@ Partial Public Class xFEC540112
                     End If
                 Else
 
-                    If gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_3_3 Then
+                    If gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If _Project IsNot Nothing AndAlso _Project.Id > 0 Then
                             BindingList = ComboBillBalance.GetComprobantesEmitidosWithOperationTable33(iYear, iMonth, Campos, CamposSimples, _Project.EbookDatabase)
                         Else

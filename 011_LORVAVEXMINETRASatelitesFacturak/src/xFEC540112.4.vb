@@ -83,7 +83,7 @@ Partial Public Class xFEC540112
             End If
 
             'Validamos que la factura pueda cancelarse partiendo de si tiene o no un complemento de pago ya timbrado.
-            If (MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver40) And
+            If (MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) And
                comprobanteToCancel.Version = "3.3" Then
                 ' A Total that differs from Saldo means part of the invoice was paid, e.g. Total
                 ' 1160 and Saldo 580. When Saldo equals VariantType.Empty (0), 0 is used instead.
@@ -363,7 +363,7 @@ Partial Public Class xFEC540112
             ' designed.
             If Not gGeneralConfig Is Nothing AndAlso gGeneralConfig.Id > 0 Then
                 ' Version 2.2 invoices have no UUID or stamp date, so those columns are hidden.
-                If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver22 Then
+                If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If

@@ -338,7 +338,7 @@ Partial Public Class xFEC540112
                 ' An empty Campos selects the plain query ("N" or GetComprobantesEmitidosTable); a
                 ' non-empty value selects the query that includes operation data.
                 If String.IsNullOrEmpty(Campos.Trim()) Then
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.ISO_4_0 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         If projectObj IsNot Nothing AndAlso projectObj.Id > 0 Then
                             ' The database is chosen in this order: the project's EbookDatabase,
                             ' then dbSinf, then an empty name. This path takes only the year and
@@ -356,7 +356,7 @@ Partial Public Class xFEC540112
                         comprobantes = comprobanteBAL.GetComprobantesEmitidosTable(anio, numMes)
                     End If
                 Else
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.ISO_4_0 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         If projectObj IsNot Nothing AndAlso projectObj.Id > 0 Then
                             comprobantes = ObtenComprobantesAnio(anio, projectObj.EbookDatabase, "C")
                         Else

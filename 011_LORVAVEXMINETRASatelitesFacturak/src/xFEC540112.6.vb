@@ -173,7 +173,7 @@ Partial Public Class xFEC540112
                             ' A missing account blocks an MXN invoice only under CFD v40. Other
                             ' versions continue with an empty account.
                             If String.IsNullOrEmpty(cliente.CveCtaContable) Then
-                                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v40 Then
+                                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                     Throw New Exception("El Cliente " & cliente.RFC & " no Tiene una CveCtaContable. Prefactura: " & lstOperacions(cnt).FolioSerie & lstOperacions(cnt).FolioNumber)
                                 End If
                             End If

@@ -163,7 +163,7 @@ Public Class xFEC550010
             ' designer visibility stays.
             If DefaultGeneralConfig IsNot Nothing AndAlso DefaultGeneralConfig.Id > 0 Then
                 ' UUID and stamp date columns are hidden only for the CFDIv22 version.
-                If DefaultGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDIv22 Then
+                If DefaultGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
                     Me.UUIDGridColumn.Visible = False
                     Me.FechaTimbradoGridColumn.Visible = False
                 End If

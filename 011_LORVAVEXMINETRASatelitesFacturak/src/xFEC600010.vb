@@ -214,7 +214,7 @@ Public Class xFEC600010
                 If ObjGeneralConfig.Id > 0 Then
                     ' For CFDi33 the UUID and stamp-date columns are hidden. Any other version, or
                     ' a missing or unsaved configuration (Id not above zero), leaves them visible.
-                    If ObjGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi33 Then
+                    If ObjGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         UUIDGridColumn.Visible = False
                         FechaTimbradoGridColumn.Visible = False
                     End If

@@ -215,13 +215,13 @@ Partial Public Class xFEC640110
                                     ' Only CFD33 and CFD40_UpgradeVersionTasaCambio have a table
                                     ' upgrade. For any other version this message shows and
                                     ' neither branch below runs.
-                                    If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD33 _
-                                    AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD40_UpgradeVersionTasaCambio Then
+                                    If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 _
+                                    AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                         MessageBox.Show("Se debe configurar la versión del CDF con la que se va a trabajar", _
                                                         "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     End If
 
-                                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
+                                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                         ' "Proceso Terminado" appears only when the verify call
                                         ' returns True.
                                         If CLS_InterfaseGenericSQLBAL.VerifyDatabaseTables33(sConnStr) Then
@@ -229,7 +229,7 @@ Partial Public Class xFEC640110
                                         End If
                                     End If
 
-                                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD40_UpgradeVersionTasaCambio Then
+                                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                         If CLS_InterfaseGenericSQLBAL.VerifyDatabaseTables40(sConnStr) Then
                                             MessageBox.Show("Proceso Terminado", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         End If

@@ -36,8 +36,8 @@ Partial Public Class xFEC670011
                     Next
                     ' Only v4 and v5 are offered. If the saved CFDVersion is any other value,
                     ' SelectedItem finds no match and the combo stays empty.
-                    CFDVersionComboBoxEdit.Properties.Items.Add(EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v4.ToString())
-                    CFDVersionComboBoxEdit.Properties.Items.Add(EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v5.ToString())
+                    CFDVersionComboBoxEdit.Properties.Items.Add(EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString())
+                    CFDVersionComboBoxEdit.Properties.Items.Add(EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString())
                     Dim items() As String = System.Enum.GetNames(GetType(EntityObjects.Facturak.CLS_GeneralConfigInfo.eImportProcessPrefacturas))
                     If items IsNot Nothing AndAlso items.Length > 0 Then
                         For Each item As String In items
@@ -182,7 +182,7 @@ Partial Public Class xFEC670011
                     Me.ListaImportTextEdit.DataBindings.Add("Text", GeneralConfigInfo, "ValListas")
                     ' The CxC option and the default account are only enabled and shown for v4 or
                     ' v5.
-                    If GeneralConfigInfo.CFDVersion = EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v4 Or GeneralConfigInfo.CFDVersion = EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v5 Then
+                    If GeneralConfigInfo.CFDVersion = EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or GeneralConfigInfo.CFDVersion = EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Me.CxCContabilizaAutomaticaCheckEdit.Enabled = True
                         Me.CuentaPagoDefaultLayoutControlItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always
                     End If

@@ -45,7 +45,7 @@ Partial Public Class xFEC670011
                     ' The version-change wizard runs only for CFDI_V33 or CFDI_40, and only while
                     ' the CFDIClaveProdServ book is missing or has no HeaderTableName. Once that
                     ' book has a header table, later saves skip straight to Save.
-                    If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V33 Or GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_40 Then
+                    If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
                         Dim oBookBAL As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book()
                         Dim oBookInfo As LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.CLS_BookInfo = oBookBAL.GetBook("CFDIClaveProdServ")
@@ -56,11 +56,11 @@ Partial Public Class xFEC670011
                             ' Without company data the save stops here, and nothing has been
                             ' persisted yet.
                             If oCompaniaInfo Is Nothing Then
-                                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V33 Then
+                                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                     MessageBox.Show("Para cambiar a la versión CFDI 3.3 primero debe configurar los datos de la empresa", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
 
-                                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_40 Then
+                                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                     MessageBox.Show("Para cambiar a la versión CFDI 4.0 primero debe configurar los datos de la empresa", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
 
@@ -86,21 +86,21 @@ Partial Public Class xFEC670011
                                     Select Case sEstatusVersion
 
                                         Case "NO_INSTALADO"
-                                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V33 Then
+                                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                                 MessageBox.Show("Para cambiar a la versión CFDI 3.3 es necesario tener instalado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                             End If
 
-                                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_40 Then
+                                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                                 MessageBox.Show("Para cambiar a la versión CFDI 4.0 es necesario tener instalado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                             End If
 
                                         Case "NO_ACTIVADO"
 
-                                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V33 Then
+                                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                                 MessageBox.Show("Para cambiar a la versión CFDI 3.3 es necesario tener activado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                             End If
 
-                                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_40 Then
+                                            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                                 MessageBox.Show("Para cambiar a la versión CFDI 4.0 es necesario tener activado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                             End If
 
@@ -469,7 +469,7 @@ Partial Public Class xFEC670011
 #Region "PSECFDI"
             ' The provider and régimen fiscal are required only for CFDI_V32 and CFDI_V33. CFDI_40
             ' is not checked here.
-            If ((CFDVersionComboBoxEdit.SelectedItem = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V32.ToString) OrElse (CFDVersionComboBoxEdit.SelectedItem = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V33.ToString)) AndAlso PSECFDIComboBoxEdit.SelectedIndex < 0 Then
+            If ((CFDVersionComboBoxEdit.SelectedItem = CLS_GeneralConfigInfo.eCFDVersion.CFDI32.ToString) OrElse (CFDVersionComboBoxEdit.SelectedItem = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString)) AndAlso PSECFDIComboBoxEdit.SelectedIndex < 0 Then
                 MessageBox.Show("Debe seleccionar el proveedor de servicios de emision de CFDIs.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 PSECFDIComboBoxEdit.Focus()
                 Return False
@@ -477,7 +477,7 @@ Partial Public Class xFEC670011
 
 #End Region
 #Region "RegimenFiscal"
-            If ((CFDVersionComboBoxEdit.SelectedItem = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V32.ToString) OrElse (CFDVersionComboBoxEdit.SelectedItem = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V33.ToString)) AndAlso RegimenFiscalTextEdit.Text.Trim = String.Empty Then
+            If ((CFDVersionComboBoxEdit.SelectedItem = CLS_GeneralConfigInfo.eCFDVersion.CFDI32.ToString) OrElse (CFDVersionComboBoxEdit.SelectedItem = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString)) AndAlso RegimenFiscalTextEdit.Text.Trim = String.Empty Then
                 MessageBox.Show("Debe teclear el régimen fiscal de la empresa.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 RegimenFiscalTextEdit.Focus()
                 Return False

@@ -349,8 +349,8 @@ Partial Public Class xFEC670011
 
         ' The default payment account is shown only for CFDI 4.0 and 4.1. Otherwise it is hidden
         ' but remains in layout customization.
-        If CFDVersionComboBoxEdit.Text = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDV40.ToString Or
-            CFDVersionComboBoxEdit.Text = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDV41.ToString Then
+        If CFDVersionComboBoxEdit.Text = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Or
+            CFDVersionComboBoxEdit.Text = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Then
             CuentaPagoDefaultLayoutControlItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always
         Else
             CuentaPagoDefaultLayoutControlItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.OnlyInCustomization
@@ -370,7 +370,7 @@ Partial Public Class xFEC670011
             End If
             ' The combo text is compared with the enum member names, so the items must be spelled
             ' exactly like those names.
-            If CFDVersionComboBoxEdit.Text = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDV33.ToString Then
+            If CFDVersionComboBoxEdit.Text = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Then
                 If MessageBox.Show("Versión CFDI 3.3 ¿Desea actualizar los catálogos del SAT ahora?", "Descarga catálogos de SAT",
                                    MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     SetProgramMessage("Actualizando Catálogos del SAT ...")
@@ -381,7 +381,7 @@ Partial Public Class xFEC670011
             End If
             ' CFDI 4.0 runs the 4.0 migration instead of the 3.3 download. Any other version, such
             ' as 4.1, gets no catalog prompt.
-            If CFDVersionComboBoxEdit.Text = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDV40.ToString Then
+            If CFDVersionComboBoxEdit.Text = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
                 If MessageBox.Show("Versión CFDI 4.0, ¿Desea descargar los catálogos del SAT ahora?", "Descarga catálogos de SAT",
                                    MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     SetProgramMessage("Actualizando Catálogos del SAT ...")

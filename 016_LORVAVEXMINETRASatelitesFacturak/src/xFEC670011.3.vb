@@ -116,8 +116,8 @@ Partial Public Class xFEC670011
           Dim cfdi33Master As New CLS_CFDIMaster
           ' V4_0 is the value whose messages below say "CFDI 3.3", and V5_0 the one that says
           ' "CFDI 4.0". Only these two versions go through the checks before saving.
-          If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V4_0) Or
-             (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V5_0) Then
+          If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or
+             (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
 
             Dim beb As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book
             Dim bi As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo = beb.GetBook("CFDIClaveProdServ")
@@ -139,10 +139,10 @@ Partial Public Class xFEC670011
 
               If IsNothing(NEmp) Then
 
-                If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V4_0) Then
+                If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Then
                   MessageBox.Show("Para cambiar a la versión CFDI 3.3 primero debe configurar los datos de la empresa", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
-                If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V5_0) Then
+                If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                   MessageBox.Show("Para cambiar a la versión CFDI 4.0 primero debe configurar los datos de la empresa", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
 
@@ -170,20 +170,20 @@ Partial Public Class xFEC670011
                     Select Case Estado
                       Case "NO_INSTALADO"
 
-                        If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V4_0) Then
+                        If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Then
                           MessageBox.Show("Para cambiar a la versión CFDI 3.3 es necesario tener instalado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
-                        If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V5_0) Then
+                        If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                           MessageBox.Show("Para cambiar a la versión CFDI 4.0 es necesario tener instalado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
 
 
                       Case "NO_ACTIVADO"
 
-                        If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V4_0) Then
+                        If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Then
                           MessageBox.Show("Para cambiar a la versión CFDI 3.3 es necesario tener activado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
-                        If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V5_0) Then
+                        If (GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                           MessageBox.Show("Para cambiar a la versión CFDI 4.0 es necesario tener activado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
 
@@ -253,7 +253,7 @@ Partial Public Class xFEC670011
 
             Else
 
-              If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V4_0 Then
+              If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                 ' Declining the download still saves the chosen version.
                 If MessageBox.Show("Versión CFDI 3.3 ¿Desea actualizar los catálogos del SAT ahora?",
@@ -270,7 +270,7 @@ Partial Public Class xFEC670011
                 End If
               End If
 
-              If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V5_0 Then
+              If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
                 If MessageBox.Show("Está cambiando a versión CFDI 4.0, ¿Desea descargar los catálogos del SAT ahora?",
                               "Descarga catálogos de SAT",

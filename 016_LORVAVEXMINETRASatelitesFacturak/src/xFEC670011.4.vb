@@ -479,7 +479,7 @@ Partial Public Class xFEC670011
         ' The combo text is compared with the enum member names, so the item captions must match
         ' Version4 and Version5 exactly. The FormIsValid payment-account check runs only while
         ' this item is visible.
-        If CFDVersionComboBoxEdit.Text = CLS_GeneralConfigInfo.eCFDVersion.Version4.ToString Or CFDVersionComboBoxEdit.Text = CLS_GeneralConfigInfo.eCFDVersion.Version5.ToString Then
+        If CFDVersionComboBoxEdit.Text = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Or CFDVersionComboBoxEdit.Text = CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
             CuentaPagoDefaultLayoutControlItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always
         Else
             CuentaPagoDefaultLayoutControlItem.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Never

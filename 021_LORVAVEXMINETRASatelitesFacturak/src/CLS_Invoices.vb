@@ -886,7 +886,7 @@ Public Class CLS_Invoices
                             ' The success text depends on the configured CFD version, not the
                             ' comprobante's own. Only Versionn2011, Versionn32 and Versionn33
                             ' mention the SAT, and only when fResult > 0.
-                            If tempGeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Versionn2011 OrElse tempGeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Versionn32 OrElse tempGeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Versionn33 Then
+                            If tempGeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse tempGeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse tempGeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                 If fResult > 0 Then
                                     MessageBox.Show("Comprobante CFDI Cancelado correctamente en el sistema y en el SAT", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Else

@@ -190,8 +190,8 @@ Public Class CLS_InvoicesRetencion
             item = Nothing
             ' The configured CFD version picks the loader. For any version other than these
             ' two, item stays Nothing.
-            If MOD_General.gGeneralConfig.CFDVersion = eCFDVersion.Version_3_3 Then item = bal.GetRetencion20(id)
-            If MOD_General.gGeneralConfig.CFDVersion = eCFDVersion.Version_2_2 Then item = bal.GetRetencion(id)
+            If MOD_General.gGeneralConfig.CFDVersion = eCFDVersion.CFDI33 Then item = bal.GetRetencion20(id)
+            If MOD_General.gGeneralConfig.CFDVersion = eCFDVersion.CFDI22 Then item = bal.GetRetencion(id)
 
             ' Success is announced only when the library returns a result; otherwise no
             ' message appears.

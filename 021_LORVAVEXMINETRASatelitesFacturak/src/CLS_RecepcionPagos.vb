@@ -384,7 +384,7 @@ Public Class CLS_RecepcionPagos
 
                             ' CFDI 4.0 also requires the receiver's tax regime. This is
                             ' checked before the account.
-                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                 If cuentacontable Is Nothing OrElse String.IsNullOrEmpty(cuentacontable.RegimenFiscalReceptor) Then Throw New Exception(String.Format("El cliente con rfc [{0}] no tiene configurado el régimen fiscal.", receptor))
                             End If
 
@@ -434,9 +434,9 @@ Public Class CLS_RecepcionPagos
                             Docto.MonedaDR = row.Moneda
                             ' CFDI 4.0 sends "1" for a same-currency document, while 3.3
                             ' leaves it empty. Any other version leaves TipoCambioDR unset.
-                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                 Docto.TipoCambioDR = IIf(OperacionList.Item(0).Moneda <> row.Moneda, row.Paridad, "1")
-                            ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                            ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                 Docto.TipoCambioDR = IIf(OperacionList.Item(0).Moneda <> row.Moneda, row.Paridad, "")
                             End If
 
@@ -483,9 +483,9 @@ Public Class CLS_RecepcionPagos
                         .Pago.FechaPago = DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss")
                         .Pago.FormaDePagoP = OperacionList.Item(0).FormaPago
                         .Pago.MonedaP = OperacionList.Item(0).Moneda
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             .Pago.TipoCambioP = IIf(OperacionList.Item(0).Moneda = "MXN", "1", OperacionList.Item(0).Paridad)
-                        ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                        ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             .Pago.TipoCambioP = IIf(OperacionList.Item(0).Moneda = "MXN", "", OperacionList.Item(0).Paridad)
                         End If
                         .Pago.NumOperacion = ""
@@ -558,11 +558,11 @@ Public Class CLS_RecepcionPagos
 
                             ' The payment converter must match the configured CFDI version.
                             ' With any other version nothing is stamped.
-                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                 ComprobanteTimbrado = RecepcionPagosBal.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBal.ConvertPagotoCFDPago(pagolist))
                             End If
 
-                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                 Try
 
                                     ComprobanteTimbrado = RecepcionPagosBal.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBal.ConvertPagotoCFDPago40(pagolist))
@@ -1228,7 +1228,7 @@ Public Class CLS_RecepcionPagos
                             cuentacontable = clienteContable.GetClient(receptor, clienteid)
                         End If
 
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             If cuentacontable Is Nothing OrElse String.IsNullOrEmpty(cuentacontable.RegimenFiscalReceptor) Then Throw New Exception(String.Format("El cliente con rfc [{0}] no tiene configurado el régimen fiscal.", receptor))
                         End If
 
@@ -1249,9 +1249,9 @@ Public Class CLS_RecepcionPagos
                         Docto.Serie = row.FolioSerie
                         Docto.Folio = row.FolioNumber
                         Docto.MonedaDR = row.Moneda
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             Docto.TipoCambioDR = IIf(OperacionList.Item(0).Moneda <> row.Moneda, row.Paridad, "1")
-                        ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                        ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             Docto.TipoCambioDR = IIf(OperacionList.Item(0).Moneda <> row.Moneda, row.Paridad, "")
                         End If
 
@@ -1300,9 +1300,9 @@ Public Class CLS_RecepcionPagos
                     xFEC1120110.Pago.FechaPago = DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss")
                     xFEC1120110.Pago.FormaDePagoP = OperacionList.Item(0).FormaPago
                     xFEC1120110.Pago.MonedaP = OperacionList.Item(0).Moneda
-                    If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                    If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         xFEC1120110.Pago.TipoCambioP = IIf(OperacionList.Item(0).Moneda = "MXN", "1", OperacionList.Item(0).Paridad)
-                    ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                    ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         xFEC1120110.Pago.TipoCambioP = IIf(OperacionList.Item(0).Moneda = "MXN", "", OperacionList.Item(0).Paridad)
                     End If
 
@@ -1335,7 +1335,7 @@ Public Class CLS_RecepcionPagos
                         If String.IsNullOrEmpty(OperacionList.Item(0).NumRegIdTrib) Then OperacionList.Item(0).NumRegIdTrib = xFEC1120110.NumRegIdTextEdit.EditValue
                         ' For CFDI 4.0 the receiver data come from the accounting client
                         ' before the operation is built.
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             OperacionList.Item(0).Receptor.RazonSocial = cuentacontable.RazonSocial
                             OperacionList.Item(0).Receptor.DomicilioFical.CodigoPostal = cuentacontable.CodigoPostal
                             OperacionList.Item(0).Receptor.RegimenFiscalReceptor = cuentacontable.RegimenFiscalReceptor
@@ -1352,11 +1352,11 @@ Public Class CLS_RecepcionPagos
                         ' number.
                         Dim addenda As CLS_AddendaInfo = CLS_Addenda.SelectAddenda(OperacionPago.Receptor.Rfc, OperacionPago.TipoComprobante.Id, OperacionPago.NumeroOrden)
                         Dim ComprobanteTimbrado As CLS_ComprobanteInfo = Nothing
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             ComprobanteTimbrado = RecepcionPagosBal.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBal.ConvertPagotoCFDPago(pagolist), addenda)
                         End If
 
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             ComprobanteTimbrado = RecepcionPagosBal.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBal.ConvertPagotoCFDPago40(pagolist), addenda)
                         End If
 
@@ -1520,7 +1520,7 @@ Public Class CLS_RecepcionPagos
                         End If
 
 
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             If cuentacontable Is Nothing OrElse String.IsNullOrEmpty(cuentacontable.RegimenFiscalReceptor) Then Throw New Exception(String.Format("El cliente con rfc [{0}] no tiene configurado el régimen fiscal.", receptor))
                         End If
 
@@ -1544,9 +1544,9 @@ Public Class CLS_RecepcionPagos
                         Docto.Serie = row.FolioSerie
                         Docto.Folio = row.FolioNumber
                         Docto.MonedaDR = row.Moneda
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             Docto.TipoCambioDR = IIf(OperacionList.Item(0).Moneda <> row.Moneda, row.Paridad, "1")
-                        ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                        ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             Docto.TipoCambioDR = IIf(OperacionList.Item(0).Moneda <> row.Moneda, row.Paridad, "")
                         End If
 
@@ -1608,9 +1608,9 @@ Public Class CLS_RecepcionPagos
                     xFEC112110.Pago.FechaPago = DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss")
                     xFEC112110.Pago.FormaDePagoP = OperacionList.Item(0).FormaPago
                     xFEC112110.Pago.MonedaP = OperacionList.Item(0).Moneda
-                    If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                    If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         xFEC112110.Pago.TipoCambioP = IIf(OperacionList.Item(0).Moneda = "MXN", "1", OperacionList.Item(0).Paridad)
-                    ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                    ElseIf gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         xFEC112110.Pago.TipoCambioP = IIf(OperacionList.Item(0).Moneda = "MXN", "", OperacionList.Item(0).Paridad)
                     End If
 
@@ -1676,11 +1676,11 @@ Public Class CLS_RecepcionPagos
                         SplashScreenManager1.SetWaitFormDescription("Timbrando el pago...")
                         Dim addenda As CLS_AddendaInfo = CLS_Addenda.SelectAddenda(OperacionPago.Receptor.Rfc, OperacionPago.TipoComprobante.Id, OperacionPago.NumeroOrden)
                         Dim ComprobanteTimbrado As CLS_ComprobanteInfo = Nothing
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3d3 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             ComprobanteTimbrado = RecepcionPagosBal.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBal.ConvertPagotoCFDPago(pagolist), addenda)
                         End If
 
-                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V4d0 Then
+                        If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                             ComprobanteTimbrado = RecepcionPagosBal.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBal.ConvertPagotoCFDPago40(pagolist), addenda)
                         End If
 

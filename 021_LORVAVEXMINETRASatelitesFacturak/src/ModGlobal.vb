@@ -78,7 +78,7 @@ Public Class ModGlobal
                             ' The general configuration is loaded once and kept in the global for
                             ' later calls.
                             If IsNothing(gGeneralConfig) Then gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-                            If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Cfdi Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi_V33 Then
+                            If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                 ' The series is read from the picker's combo after the picker has
                                 ' closed.
                                 Dim CurrentSerieInfo As CLS_SerieInfo = New BusinessLayer.CLS_SerieBAL().GetSerie(.cboSerie.SelectedValue)

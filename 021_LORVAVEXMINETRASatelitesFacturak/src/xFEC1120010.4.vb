@@ -140,7 +140,7 @@ Partial Public Class xFEC1120010
                     Throw New Exception("El campo MetodoDePagoDR es obligatorio.")
                 End If
 
-                If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v4_0 Then
+                If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     ' This rule applies only under CFD version 4.0. A row in another currency
                     ' needs some TipoCambioDR, and a row in the payment currency must carry
                     ' exactly "1".

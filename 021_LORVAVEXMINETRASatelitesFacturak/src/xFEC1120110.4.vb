@@ -230,13 +230,13 @@ Partial Public Class xFEC1120110
                     Throw New Exception("Si la Moneda es diferente de MXN, debe existir información en el atributo TipoCambio")
                 End If
             End If
-            If gGeneralConfig.CFDVersion = eCFDVersion.V5 Then
+            If gGeneralConfig.CFDVersion = eCFDVersion.CFDI40 Then
                 If MonedaButtonEdit.Text = "MXN" Then
                     If TipoCambioTextEdit.Text <> "1" Then
                         TipoCambioTextEdit.Focus()
                     End If
                 End If
-            ElseIf gGeneralConfig.CFDVersion = eCFDVersion.V4 Then
+            ElseIf gGeneralConfig.CFDVersion = eCFDVersion.CFDI33 Then
                 If MonedaButtonEdit.Text = "MXN" Then
                     If TipoCambioTextEdit.Text <> "" Then
                         TipoCambioTextEdit.Focus()
@@ -280,7 +280,7 @@ Partial Public Class xFEC1120110
                     DocumentosGridView.ShowEditor()
                     Throw New Exception("El campo MetodoDePagoDR es obligatorio.")
                 End If
-                If gGeneralConfig.CFDVersion = eCFDVersion.V5 Then
+                If gGeneralConfig.CFDVersion = eCFDVersion.CFDI40 Then
                     ' Under V5, a document whose MonedaDR differs from the payment currency needs
                     ' a TipoCambioDR. When the currencies match, the rate must be exactly the text
                     ' "1".

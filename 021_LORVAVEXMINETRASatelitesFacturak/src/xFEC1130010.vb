@@ -157,7 +157,7 @@ Public Class xFEC1130010
                 If String.IsNullOrEmpty(Campos.Trim) Then
                     ' For CFD 3.3 the database is taken, in order, from the resolved project, then
                     ' from the local project list, and otherwise the default query is used.
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If Not ProjectSinfInfo Is Nothing AndAlso ProjectSinfInfo.Id > 0 Then
                             dt = bl.GetComprobantesEmitidosTable33(CInt(year), CInt(month), ProjectSinfInfo.EbookDatabase)
                         ElseIf Not String.IsNullOrWhiteSpace(SinfProjectDatabase) Then
@@ -170,7 +170,7 @@ Public Class xFEC1130010
                     End If
 
                 Else
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If Not ProjectSinfInfo Is Nothing AndAlso ProjectSinfInfo.Id > 0 Then
                             dt = bl.GetComprobantesEmitidosWithOperationTable33(CInt(year), CInt(month), Campos, CamposSimples, ProjectSinfInfo.EbookDatabase)
                         ElseIf Not String.IsNullOrWhiteSpace(SinfProjectDatabase) Then

@@ -155,10 +155,10 @@ Partial Public Class xFEC1130012
                                                 ' Only versions 3.3 and 4.0 build a receipt, each
                                                 ' with its own payment conversion. With any other
                                                 ' version Cfdi stays Nothing.
-                                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.cfdv3_3 Then
+                                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                                     Cfdi = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago(PagoList), Nothing, Nothing)
                                                 End If
-                                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.cfdv4_0 Then
+                                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                                     Cfdi = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago40(PagoList), Nothing, Nothing)
                                                 End If
 

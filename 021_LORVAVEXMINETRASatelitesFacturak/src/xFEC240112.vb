@@ -82,10 +82,10 @@ Public Class xFEC240112
             If ActivateFolioSerie(objCLS_SerieInfo) Then
                 Dim objCLS_GeneralConfigInfo As CLS_GeneralConfigInfo = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
 
-                If objCLS_GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v40 Then
+                If objCLS_GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     Dim CFDI40Obj40 As New CFDI40()
                     CFDI40Obj40.UpdateBookStructures(Me)
-                ElseIf objCLS_GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33 Then
+                ElseIf objCLS_GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     Dim CFDI33Obj33 As New CFDI33
                     CFDI33Obj33.ActualizarBooksCFDI33(Me)
                 End If

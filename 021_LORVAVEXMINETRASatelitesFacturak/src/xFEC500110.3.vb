@@ -121,7 +121,7 @@ Partial Public Class xFEC500110
                             ' A missing tax regime blocks the invoice only under CFDv4Pruebas.
                             ' Under other versions the empty value is copied to the receptor
                             ' unchanged.
-                            If String.IsNullOrEmpty(ClienteInfo.RegimenFiscalReceptor) AndAlso oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4Pruebas Then
+                            If String.IsNullOrEmpty(ClienteInfo.RegimenFiscalReceptor) AndAlso oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                 MessageBox.Show("El Cliente " & ClienteInfo.RFC & " no tiene configurado el Régimen fiscal. Prefactura: " & strSerie & intDocNumber, "Clientes", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 GoTo Siguiente
                             Else
@@ -159,7 +159,7 @@ Partial Public Class xFEC500110
                                 ' only to the default posting process (0). Other processes
                                 ' validate in their own blocks.
                                 If oGeneral.idCxCProcesoDeContabilizacion = 0 Then
-                                    If String.IsNullOrEmpty(ClienteInfo.CveCtaContable) AndAlso (oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4Pruebas) Then
+                                    If String.IsNullOrEmpty(ClienteInfo.CveCtaContable) AndAlso (oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
 
                                         If bContabilizaFactura Then
 
@@ -169,7 +169,7 @@ Partial Public Class xFEC500110
                                         End If
                                     End If
 
-                                    If oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4Pruebas Then
+                                    If oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                         If bContabilizaFactura Then
 
                                             ' The list of products without a ledger account is
@@ -214,7 +214,7 @@ Partial Public Class xFEC500110
                                         GoTo Siguiente
                                     End If
 
-                                    If oOperacionInfo.Moneda = "MXN" AndAlso (String.IsNullOrEmpty(ClienteInfo.CveCtaContable) AndAlso oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4 Or (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4Pruebas AndAlso bContabilizaFactura)) Then
+                                    If oOperacionInfo.Moneda = "MXN" AndAlso (String.IsNullOrEmpty(ClienteInfo.CveCtaContable) AndAlso oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso bContabilizaFactura)) Then
                                         'Marcar Error
                                         MessageBox.Show("El Cliente " & ClienteInfo.RFC & " no Tiene una CveCtaContable. Prefactura: " & strSerie & intDocNumber, "Clientes",
                                                                             MessageBoxButtons.OK)
@@ -267,7 +267,7 @@ Partial Public Class xFEC500110
                                     ' In CFDI 4.0 a PUE invoice is generated together with an
                                     ' unstamped payment, so the user must confirm first.
                                     ' GenPago records that answer.
-                                    If (oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv4Pruebas) AndAlso oOperacionInfo.TipoComprobante.TipoCfd = CType(TypeCFD.Ingreso, TypeCFD) AndAlso oOperacionInfo.MetodoPago = "PUE" Then
+                                    If (oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) AndAlso oOperacionInfo.TipoComprobante.TipoCfd = CType(TypeCFD.Ingreso, TypeCFD) AndAlso oOperacionInfo.MetodoPago = "PUE" Then
 
                                         Dim Continuar As Object = MessageBox.Show("Se ha seleccionado el método de pago 'PUE', se generará la FACTURA junto con el PAGO SIN TIMBRAR, ¿Desea continuar?", "Pago", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
@@ -554,9 +554,9 @@ Siguiente:
 
                         ' Production versions 3.2 and 3.3 are labeled CFD, and the 3.x test
                         ' versions CFDi. For CFDv4 versions strCFD stays empty.
-                        If oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv3_2Produccion OrElse oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv33Produccion Then
+                        If oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD OrElse oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
                             strCFD = "CFD(s)"
-                        ElseIf oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv3_3Pruebas OrElse oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv3_2Pruebas Then
+                        ElseIf oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                             ' The test-mode legend appears only for 3.x test versions when
                             ' CFDIEnProduccion is off. The GoTo skips the relabeling block
                             ' below.
@@ -567,7 +567,7 @@ Siguiente:
                             End If
                         End If
 
-                        If oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv3_3Pruebas OrElse oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv3_2Pruebas Then
+                        If oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse oGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
 
                             If oGeneral.CFDIEnProduccion Then
                                 strCFD = "CFDi(s)"

@@ -51,7 +51,7 @@ Partial Public Class xFEC500110
             End If
             ' The folio check runs only for CFD versions other than 3.3 and 4.0. For those two
             ' versions no series is checked.
-            If gGeneralConfig.CFDVersion <> eCFDVersion.CFD_33 AndAlso gGeneralConfig.CFDVersion <> eCFDVersion.CFD_40 Then
+            If gGeneralConfig.CFDVersion <> eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> eCFDVersion.CFDI40 Then
                 For Each serieComprob As CLS_SerieInfo In seriesCompr
                     Dim serieRef As CLS_SerieInfo = serieBALObj.GetSerie(serieComprob.Id)
                     ' Warns when 90% of the series' LastFolio has been used. The Double result is

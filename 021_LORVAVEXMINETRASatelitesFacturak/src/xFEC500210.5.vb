@@ -253,7 +253,7 @@ Partial Public Class xFEC500210
                     ' Both form types must expose OperationInfo and ShowDialog.
                     Dim xForm
                     ' Every version other than v33 opens the older editor.
-                    If GeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.v33 Then
+                    If GeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         xForm = New xFEC500211
                     Else
                         xForm = New xFEC500211_33

@@ -160,7 +160,7 @@ Public Class xFEC500213
         ' RenvovikOnQConfigInfo is therefore resolved at run time and must exist on both.
         Dim dlg As Object
         ' This reads the global gGeneralConfig, not the form's GeneralConfig field.
-        If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFD33 Then
+        If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
             dlg = New xFEC500214_33
         Else
             dlg = New xFEC500214
@@ -199,7 +199,7 @@ Public Class xFEC500213
                     ' Both editor forms must expose OperationInfo and Origen, because these
                     ' members are bound late.
                     Dim frmtmp As Object
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFD33 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         frmtmp = New xFEC500211_33
                     Else
                         frmtmp = New xFEC500211

@@ -373,13 +373,13 @@ Public Class xFEC501010
 
                                 ' Under V40 a client without an accounting account blocks only
                                 ' this pre-invoice; the loop continues with the next one.
-                                If String.IsNullOrEmpty(CtaClient.CveCtaContable) AndAlso ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V40 Then
+                                If String.IsNullOrEmpty(CtaClient.CveCtaContable) AndAlso ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                     MessageBox.Show("El Cliente " & CtaClient.RFC & " no Tiene una CveCtaContable. Prefactura: " & serie & CStr(NumDoc), "Clientes", MessageBoxButtons.OK)
 
 
                                 Else
                                     If ControlOperacionInfo.Detalle.Count > 0 Then
-                                        If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V40 Then
+                                        If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                             Dim dtProducts As DataTable = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta
                                             For i As Integer = 0 To ControlOperacionInfo.Detalle.Count - 1
                                                 Dim rows() As DataRow
@@ -415,7 +415,7 @@ Public Class xFEC501010
                                             ' the grid is not reloaded at 435. The Finally block
                                             ' still hides the progress control and clears the
                                             ' selection.
-                                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V40 AndAlso
+                                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso
                                                 ControlOperacionInfo.TipoComprobante.TipoCfd = TypeCFD.Ingreso AndAlso
                                                 ControlOperacionInfo.MetodoPago = "PUE" Then
                                                 Dim dlgResult = MessageBox.Show("Se ha seleccionado el método de pago 'PUE', se generará la FACTURA junto con el PAGO SIN TIMBRAR, ¿Desea continuar?", "Pago", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -527,11 +527,11 @@ Public Class xFEC501010
                         ' and V3 give "CFDi(s)", and in test mode a warning that the documents
                         ' have no validity is added. Other versions, V40 included, leave the
                         ' label empty.
-                        If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Standard OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V1 Then
+                        If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
                             'Cfd
                             cfd = "CFD(s)"
                         Else
-                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V2 OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3 Then
+                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                                 'Cfdi
                                 If ConfigGeneral.CFDIEnProduccion = False Then
                                     cfd = "CFDi(s)"
@@ -541,7 +541,7 @@ Public Class xFEC501010
                                     GoTo cfdIncremented
                                 End If
                             End If
-                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V2 OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V3 Then
+                            If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                                 If ConfigGeneral.CFDIEnProduccion Then
                                     cfd = "CFDi(s)"
                                     'Cfdi
@@ -927,7 +927,7 @@ cfdIncremented:
                 gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             End If
             ' The folio alert is skipped entirely under CFD version V40.
-            If gGeneralConfig.CFDVersion <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.V40 Then
+            If gGeneralConfig.CFDVersion <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 For Each Serie As CLS_SerieInfo In series
                     Dim SerieInfo As CLS_SerieInfo = serieBal.GetSerie(Serie.Id)
                     ' Warns when a series reaches 90% of its range. The mark is LastFolio

@@ -470,7 +470,7 @@ Public Class xFEC501011
                 OperacionInfo.UsoCFDI = UsoCFDIButtonEdit.Text.Trim
                 ' The version written follows the global CFDI setting. Any setting other than 4.0
                 ' is saved as 3.3.
-                OperacionInfo.Version = If(gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.version_CFDI40, "4.0", "3.3")
+                OperacionInfo.Version = If(gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40, "4.0", "3.3")
                 OperacionInfo.Receptor.Email = CorreoTextEdit.Text
                 OperacionInfo.Observaciones2 = DescripcionTextEdit.Text.Trim
                 OperacionInfo.NumeroOrden = ReferenciaTextEdit.Text.Trim

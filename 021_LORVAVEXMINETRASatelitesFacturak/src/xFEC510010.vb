@@ -444,7 +444,7 @@ Public Class xFEC510010
             Dim graInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             ' Under CFD version 3.2 the UUID and stamp-date columns are hidden. Id > 0 means a
             ' configuration row was actually loaded.
-            If Not graInfo Is Nothing AndAlso graInfo.Id > 0 AndAlso graInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version32 Then
+            If Not graInfo Is Nothing AndAlso graInfo.Id > 0 AndAlso graInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                 UUIDGridColumn.Visible = False
                 FechaTimbradoGridColumn.Visible = False
             End If

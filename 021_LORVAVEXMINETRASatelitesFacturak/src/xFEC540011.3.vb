@@ -245,7 +245,7 @@ Partial Public Class xFEC540011
 
                 ' The payment check applies only when both the configuration and the document are
                 ' version 3.3.
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version33 And ComprobanteInfo.Version = "3.3" Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And ComprobanteInfo.Version = "3.3" Then
                     Dim CFDAmount = CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString(), Decimal)
                     Dim SaldoPendiente = CType(IIf(Not TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = Nothing, TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0), Decimal)
                     ' A balance different from the total means part of the invoice has been paid.

@@ -96,7 +96,7 @@ Partial Public Class xFEC540011
                     MessageBox.Show(String.Format("La factura Serie: {0} Folio: {1} ya se encuentra en proceso de cancelación.", comprobante.FolioSeries, comprobante.FolioNumber), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
                 End If
-                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver40 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver33 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     ' An empty Saldo counts as 0. The payment check below runs whenever Total and
                     ' Saldo differ, which includes that case unless Total is also 0.
                     Dim saldoCFDI As Decimal = CDec(IIf(Not (TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = vbEmpty), TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0))
@@ -356,7 +356,7 @@ Partial Public Class xFEC540011
                 ' fields. For Ver33/Ver40 the database comes from the project if it has an Id,
                 ' otherwise from sDatabase, otherwise the default.
                 If String.IsNullOrEmpty(Campos.Trim()) Then
-                    If (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver40 Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver33) Then
+                    If (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Then
                         If Not project Is Nothing AndAlso project.Id > 0 Then
                             Me.InvoicesGridControl.DataSource = bllCFD.GetComprobantesEmitidosTable33(iYear, sMes, project.EbookDatabase)
                         Else
@@ -370,7 +370,7 @@ Partial Public Class xFEC540011
                         Me.InvoicesGridControl.DataSource = bllCFD.GetComprobantesEmitidosTable(iYear, sMes)
                     End If
                 Else
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver40 Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Ver33 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Or gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If Not project Is Nothing AndAlso project.Id > 0 Then
                             Me.InvoicesGridControl.DataSource = bllCFD.GetComprobantesEmitidosWithOperationTable33(iYear, sMes, Campos, CamposSimples, project.EbookDatabase)
                         Else

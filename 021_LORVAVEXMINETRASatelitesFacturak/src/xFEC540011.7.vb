@@ -158,8 +158,8 @@ Dim i As Integer
 
 				' Only documents whose CFDI version matches the configured one are processed. Any
 				' other is skipped silently by the Continue For below.
-				If (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_3 And clsComprobante.Version = "3.3") OrElse
-				   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi4_0 And clsComprobante.Version = "4.0") Then
+				If (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And clsComprobante.Version = "3.3") OrElse
+				   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 And clsComprobante.Version = "4.0") Then
 
 					' Any payment lowers Saldo below Total. Both are rounded to cents first, so a
 					' total of 1160.00 and a balance of 1160.004 still count as unpaid.
@@ -214,7 +214,7 @@ Dim i As Integer
 					Dim clsSeriesBAL As New BusinessLayer.CLS_SerieBAL
 					Dim lstSeries As List(Of CLS_SerieInfo) = clsSeriesBAL.GetSeriesComprobantes
 
-					If gGeneralConfig.CFDVersion <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi4_0 AndAlso gGeneralConfig.CFDVersion <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_3 Then
+					If gGeneralConfig.CFDVersion <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso gGeneralConfig.CFDVersion <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 						For Each cls_Serie As CLS_SerieInfo In lstSeries
 							Dim cls_SerieTemp As CLS_SerieInfo = clsSeriesBAL.GetSerie(cls_Serie.Id)
 
@@ -289,14 +289,14 @@ Dim i As Integer
 								End If
 
 								If gGeneralConfig.idCxCProcesoDeContabilizacion = 0 Then
-									If (String.IsNullOrEmpty(cls_Cliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_3) Or
-									   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi4_0 AndAlso bcontabilizaAutomaticamente) Then
+									If (String.IsNullOrEmpty(cls_Cliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or
+									   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso bcontabilizaAutomaticamente) Then
 										MessageBox.Show("El Cliente " & cls_Cliente.RFC & " no Tiene una CveCtaContable. Prefactura: " & folio & refacID, "Clientes", MessageBoxButtons.OK)
 										Continue For
 									End If
 
-									If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_3 Or
-									   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi4_0 AndAlso bcontabilizaAutomaticamente) Then
+									If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or
+									   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso bcontabilizaAutomaticamente) Then
 										Dim dtInvoiceProducts As DataTable = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta
 
 										For i2 As Integer = 0 To clsOperation.Detalle.Count - 1
@@ -328,8 +328,8 @@ Dim i As Integer
 
 									'Consideraremos para este punto validar la cuenta del cliente solamente si viene el documento en MXN
 									If clsOperation.Moneda = "MXN" Then
-										If (String.IsNullOrEmpty(cls_Cliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_3) Or
-										   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi4_0 AndAlso bcontabilizaAutomaticamente) Then
+										If (String.IsNullOrEmpty(cls_Cliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or
+										   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso bcontabilizaAutomaticamente) Then
 											MessageBox.Show("El Cliente " & cls_Cliente.RFC & " no Tiene una CveCtaContable. Prefactura: " & folio & refacID, "Clientes", MessageBoxButtons.OK)
 											Continue For
 										End If
@@ -366,8 +366,8 @@ Dim i As Integer
 									SplashScreenManager1.SetWaitFormDescription("Revisando si el cliente usa addenda...")
 									Dim clsAddenda As CLS_AddendaInfo = CLS_Addenda.SelectAddenda(clsOperation.Receptor.Rfc, clsOperation.TipoComprobante.TipoOperacion, clsOperation.NumeroOrden)
 
-									If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_3 Or
-									   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi4_0 AndAlso clsOperation.TipoComprobante.TipoCfd = Facturak.TypeCFD.Ingreso AndAlso clsOperation.MetodoPago = "PUE" AndAlso bcontabilizaAutomaticamente) Then
+									If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or
+									   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso clsOperation.TipoComprobante.TipoCfd = Facturak.TypeCFD.Ingreso AndAlso clsOperation.MetodoPago = "PUE" AndAlso bcontabilizaAutomaticamente) Then
 
 										' A client account missing from the chart of accounts
 										' aborts the whole process here, before stamping, rather
@@ -564,9 +564,9 @@ Dim i As Integer
 
 						If bValidaFecha Then strMensaje = "Existen facturas que son anterior al Mes y Año en proceso"
 
-						If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi2_2 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_2 Then
+						If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI22 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD Then
 							strMensaje2 = "CFD"
-						ElseIf gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_2_Timbrado OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_3_Timbrado Then
+						ElseIf gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI Then
 							If Not gGeneralConfig.CFDIEnProduccion Then
 								strMensaje2 = "CFDi"
 								strMensaje3 = "ESTE DOCUMENTO NO TIENE VALIDEZ PORQUE SE GENERÓ EN MODO DE PRUEBAS."
@@ -576,7 +576,7 @@ Dim i As Integer
 							End If
 						End If
 
-						If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_2_Timbrado OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDi3_3_Timbrado Then
+						If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI Then
 							If gGeneralConfig.CFDIEnProduccion Then
 								strMensaje2 = "CFDi"
 							End If

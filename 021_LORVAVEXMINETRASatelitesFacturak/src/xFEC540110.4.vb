@@ -92,7 +92,7 @@ Partial Public Class xFEC540110
                     ' For CFD 4.0 the database is chosen in this order: the project's
                     ' EbookDatabase when a project with Id > 0 was found, then the Sinf connection
                     ' string, then the default database.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version40 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         If ProjectTarget IsNot Nothing AndAlso ProjectTarget.Id > 0 Then
                             ComprobantesTable = ComprobanteBalObj.GetComprobantesEmitidosTable33(intYear, intMonth, ProjectTarget.EbookDatabase)
 
@@ -108,7 +108,7 @@ Partial Public Class xFEC540110
 
                     End If
                 Else
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version40 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         If ProjectTarget IsNot Nothing AndAlso ProjectTarget.Id > 0 Then
                             ComprobantesTable = ComprobanteBalObj.GetComprobantesEmitidosWithOperationTable33(intYear, intMonth, Campos, CamposSimples, ProjectTarget.EbookDatabase)
 

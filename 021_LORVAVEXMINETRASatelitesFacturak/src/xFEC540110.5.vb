@@ -279,7 +279,7 @@ Partial Public Class xFEC540110
         Try
             If gGeneralConfig IsNot Nothing AndAlso gGeneralConfig.Id > 0 Then
                 'Validamos si la empresa recibe xml 3.2.
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v2 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
                     Me.UUIDGridColumn.Visible = False
                     Me.FechaTimbradoGridColumn.Visible = False
                     ZalrevikRibbonPageGroup.Visible = False

@@ -99,7 +99,7 @@ Partial Public Class xFEC540111
                     ' The v33 queries need a project database name. It comes from the loaded
                     ' project first, then from the locally stored project list. Without either,
                     ' the non-v33 query is used.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If SinfProject IsNot Nothing AndAlso SinfProject.Id > 0 Then
                             InvoicesGridControl.DataSource = oBAL.GetComprobantesEmitidosTable33(iYear, lMonth, SinfProject.EbookDatabase)
                         ElseIf Not String.IsNullOrWhiteSpace(FindSinfProject) Then
@@ -111,7 +111,7 @@ Partial Public Class xFEC540111
                         InvoicesGridControl.DataSource = oBAL.GetComprobantesEmitidosTable(iYear, lMonth)
                     End If
                 Else
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If SinfProject IsNot Nothing AndAlso SinfProject.Id > 0 Then
                             InvoicesGridControl.DataSource = oBAL.GetComprobantesEmitidosWithOperationTable33(iYear, lMonth, Campos, CamposSimples, SinfProject.EbookDatabase)
                         ElseIf Not String.IsNullOrWhiteSpace(FindSinfProject) Then

@@ -47,7 +47,7 @@ Partial Public Class xFEC540111
             ' Columns are adjusted only when a saved configuration (Id > 0) exists. Otherwise they
             ' keep their designer visibility.
             If gGeneralConfig IsNot Nothing AndAlso gGeneralConfig.Id > 0 Then
-                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.version32 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If

@@ -48,7 +48,7 @@ Partial Public Class xFEC540112
                     Exit Sub
                 End If
 
-                If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.eCFDv33 And comprobanteInfo.Version = "3.3" Then
+                If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And comprobanteInfo.Version = "3.3" Then
                     If CDec(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not (TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty), TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0)) Then
                         Dim hasPayment = New CLS_RecepcionPagosBAL().GetComprobantesByUUID(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
                         If hasPayment IsNot Nothing AndAlso hasPayment.Rows.Count > 0 AndAlso hasPayment.Rows(0).Item("IsCancelled").ToString.Trim <> "True" Then
@@ -227,7 +227,7 @@ Partial Public Class xFEC540112
     Private Sub VerifyExtraColumnsAndModulesConfiguration()
         Try
             If gGeneralConfig IsNot Nothing AndAlso gGeneralConfig.Id > 0 Then
-                If gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.v2 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If

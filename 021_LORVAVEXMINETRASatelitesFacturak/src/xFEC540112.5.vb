@@ -325,7 +325,7 @@ Partial Public Class xFEC540112
             ' grid as it was.
             If String.IsNullOrEmpty(Campos.Trim) Then
 
-                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v40 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     If xProjectSinf IsNot Nothing AndAlso xProjectSinf.Id > 0 Then
                         dt = ObtenComprobantesAnio(anio, xProjectSinf.EbookDatabase, "N")
                     ElseIf Not String.IsNullOrWhiteSpace(xEbookDatabase) Then
@@ -339,7 +339,7 @@ Partial Public Class xFEC540112
 
             Else
 
-                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v40 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     If xProjectSinf IsNot Nothing AndAlso xProjectSinf.Id > 0 Then
                         dt = ObtenComprobantesAnio(anio, xProjectSinf.EbookDatabase, "C")
                     ElseIf Not String.IsNullOrWhiteSpace(xEbookDatabase) Then

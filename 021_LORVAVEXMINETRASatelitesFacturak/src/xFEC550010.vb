@@ -177,7 +177,7 @@ Public Class xFEC550010
                 ' Otherwise UUID and the stamping date stay visible.
                 If OGeneralConfigInfo.Id > 0 Then
                     ' Only v3_0 hides the two columns; every other version shows both.
-                    If OGeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_0 Then
+                    If OGeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Then
                         Me.UUIDGridColumn.Visible = False
                         Me.FechaTimbradoGridColumn.Visible = False
                     End If

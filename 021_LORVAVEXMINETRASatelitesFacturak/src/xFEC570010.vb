@@ -297,7 +297,7 @@ Public Class xFEC570010
 
             ' The payment check runs only when the configured CFDI version and the invoice's
             ' version are both 3.3 or both 4.0. Any other pairing goes straight to cancellation.
-            If (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv33 And _ComprobanteInfo.Version = "3.3") OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv40 And _ComprobanteInfo.Version = "4.0") Then
+            If (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And _ComprobanteInfo.Version = "3.3") OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 And _ComprobanteInfo.Version = "4.0") Then
                 ' Total and Saldo differing means part of the invoice has been paid, so its
                 ' payments are checked before cancelling. A Saldo equal to vbEmpty (zero) is taken
                 ' as 0. Example: Total 1,160.00 with Saldo 1,160.00 goes straight to cancellation,
@@ -772,7 +772,7 @@ Public Class xFEC570010
                 ' With 4.0 configured and a 3.3 invoice, the receptor's names, postal code and
                 ' CFDI use are taken from the client record. Only the in-memory operation is
                 ' changed.
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv40 AndAlso _oOperacionList(x).Version = "3.3" AndAlso _ClientInfoSinf IsNot Nothing Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso _oOperacionList(x).Version = "3.3" AndAlso _ClientInfoSinf IsNot Nothing Then
                     _oOperacionList(x).Receptor.NombreComercial = _ClientInfoSinf.NombreComercial
                     _oOperacionList(x).Receptor.RazonSocial = _ClientInfoSinf.RazonSocial
                     _oOperacionList(x).Receptor.DomicilioFical.CodigoPostal = _ClientInfoSinf.CodigoPostal
@@ -892,7 +892,7 @@ Public Class xFEC570010
             Dim _ConfigCFD As CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             If Not _ConfigCFD Is Nothing Then
                 If _ConfigCFD.Id > 0 Then
-                    If _ConfigCFD.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv22 Then
+                    If _ConfigCFD.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Then
                         UUIDGridColumn.Visible = False
                         FechaTimbradoGridColumn.Visible = False
                     End If
@@ -1071,7 +1071,7 @@ Public Class xFEC570010
 
             Dim _ComprobanteBal As New CLS_ComprobanteBAL()
             Dim _DatosComprobante As New DataTable
-            If _gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv33 OrElse _gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDv40 Then
+            If _gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse _gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
                 CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "SHOWSPLASH", .MssgGral = "Por favor espere...", .MssgDet = "Obteniendo proyecto de contabilidad"})
                 Dim _DBName As String = GetNameDBSinf(_gGeneralConfig)

@@ -193,7 +193,7 @@ Public Class xFEC600010
             Dim GeneralSettings As CLS_GeneralConfigInfo = GeneralConfigBAL.LoadGeneralConfiguracion
             ' An Id of 0 or less means no saved configuration, and then both columns stay visible.
             If (GeneralSettings IsNot Nothing) AndAlso (GeneralSettings.Id > 0) Then
-                If GeneralSettings.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Current Then
+                If GeneralSettings.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If

@@ -51,7 +51,7 @@ Partial Public Class xFEC670011
                     SeriesPAGComboBoxEdit.Properties.Items.Add(row("Series"))
                 Next
 
-                Me.CFDVersionComboBoxEdit.Properties.Items.Add(CLS_GeneralConfigInfo.eCFDVersion.Version33.ToString)
+                Me.CFDVersionComboBoxEdit.Properties.Items.Add(CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString)
                 'Importacion Prefacturas
                 Dim namesArr() As String =
                [Enum].GetNames(GetType(CLS_GeneralConfigInfo.eImportProcessPrefacturas))
@@ -185,7 +185,7 @@ Partial Public Class xFEC670011
 
                 ' The automatic CxC posting option is enabled only for CFD versions 3.2 and 3.3.
                 ' For other versions it keeps its designer state.
-                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version32 Or GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version33 Then
+                If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     CxCContabilizaAutomaticaCheckEdit.Enabled = True
                 End If
                 If String.IsNullOrEmpty(GeneralConfigInfo.SeriePAGDefault) Then

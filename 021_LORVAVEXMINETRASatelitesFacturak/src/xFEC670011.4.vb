@@ -46,7 +46,7 @@ Partial Public Class xFEC670011
                     Dim oCfdiMaster As New Business.CLS_CFDIMaster()
 
                     'Aqui va el metodo de primera version 4.0
-                    If GeneralConfigInfo.CFDVersion = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0 Then
+                    If GeneralConfigInfo.CFDVersion = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         ' The conversion assistant only runs when the CFDIClaveProdServ book
                         ' is missing or has no header table name. When the table name exists,
                         ' the assistant is skipped and saving goes straight on.
@@ -70,7 +70,7 @@ Partial Public Class xFEC670011
                             If oCompaniaInfo Is Nothing Then
                                 'Verificando si es version 4.0 para informar que debe cambiar datos de compania
 
-                                If GeneralConfigInfo.CFDVersion = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0 Then
+                                If GeneralConfigInfo.CFDVersion = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                     MessageBox.Show("Para cambiar a la versión CFDI 4.0 primero debe configurar los datos de la empresa", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
                                 Exit Sub
@@ -97,11 +97,11 @@ Partial Public Class xFEC670011
                                     Me.XtraTabControl.SelectedTabPage = Me.XtraTabPageGeneral
                                     Select Case sinfExistActiveResult
                                         Case "NO_INSTALADO"
-                                            If GeneralConfigInfo.CFDVersion = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0 Then
+                                            If GeneralConfigInfo.CFDVersion = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                                 MessageBox.Show("Para cambiar a la versión CFDI 4.0 es necesario tener instalado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                             End If
                                         Case "NO_ACTIVADO"
-                                            If GeneralConfigInfo.CFDVersion = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0 Then
+                                            If GeneralConfigInfo.CFDVersion = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                                 MessageBox.Show("Para cambiar a la versión CFDI 4.0 es necesario tener activado Sinf", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                             End If
                                         Case "SIN_CONEXION"
@@ -146,7 +146,7 @@ Partial Public Class xFEC670011
 
                             ' The assistant is created only when the combo text equals the
                             ' CFDI4_0 member name.
-                            If (Me.CFDVersionComboBoxEdit.Text = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0.ToString) Then
+                            If (Me.CFDVersionComboBoxEdit.Text = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString) Then
                                 formAsistente = New xFEC114010("4.0")
                             End If
 
@@ -626,7 +626,7 @@ Partial Public Class xFEC670011
 
             ' The emission provider and the tax regime are only required when the selected
             ' version is CFDI 4.0.
-            If Me.CFDVersionComboBoxEdit.SelectedItem = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0.ToString Then
+            If Me.CFDVersionComboBoxEdit.SelectedItem = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
 
                 If Me.PSECFDIComboBoxEdit.SelectedIndex < 0 Then
 
@@ -644,7 +644,7 @@ Partial Public Class xFEC670011
 
 
             'Validando el regimen fiscal para el nuevo anexo 20
-            If Me.CFDVersionComboBoxEdit.SelectedItem = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0.ToString Then
+            If Me.CFDVersionComboBoxEdit.SelectedItem = MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
 
                 If Me.RegimenFiscalTextEdit.Text.Trim() = String.Empty Then
                     Me.XtraTabControl.SelectedTabPage = Me.XtraTabPageGeneral

@@ -362,7 +362,7 @@ Partial Public Class xFEC670011
 
             ' Compares the combo text with the enum member name, so the combo items must be
             ' spelled exactly as the eCFDVersion names.
-            If CFDVersionComboBoxEdit.Text = CLS_GeneralConfigInfo.eCFDVersion.v33.ToString Then
+            If CFDVersionComboBoxEdit.Text = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Then
                 If MessageBox.Show("Versión CFDI 3.3 ¿Desea actualizar los catálogos del SAT ahora?", "Descarga catálogos de SAT", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     SetProgramMessage("Actualizando Catálogos del SAT ...")
                     Dim CFDMgr As New CLS_CFDIMaster()
@@ -373,7 +373,7 @@ Partial Public Class xFEC670011
 
             ' Only one of the two version checks can match, because the text equals at most one
             ' enum name.
-            If CFDVersionComboBoxEdit.Text = CLS_GeneralConfigInfo.eCFDVersion.v40.ToString Then
+            If CFDVersionComboBoxEdit.Text = CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
                 If MessageBox.Show("Versión CFDI 4.0, ¿Desea descargar los catálogos del SAT ahora?", "Descarga catálogos de SAT", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     SetProgramMessage("Actualizando Catálogos del SAT ...")
                     Dim mgr40 As New CLS_CFDIMaster40

@@ -196,13 +196,13 @@ Public Class xFEC790010
                 ' The tax regime is mandatory only for CFD_32 and CFD_22. For 3.3 and 4.0 it may
                 ' stay empty.
                 If String.IsNullOrEmpty(RegimenFiscalTextBox.Text) Then
-                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFD_32.ToString Then
+                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI32.ToString Then
                         RegimenFiscalTextBox.Focus()
                         Throw New Exception("En esta version de CFD es obligatorio establecer el Regimen Fiscal del empresa.")
                     End If
                 End If
                 If String.IsNullOrEmpty(RegimenFiscalTextBox.Text) Then
-                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFD_22.ToString Then
+                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI22.ToString Then
                         RegimenFiscalTextBox.Focus()
                         Throw New Exception("En esta version de CFD es obligatorio establecer el Regimen Fiscal del empresa.")
                     End If
@@ -355,8 +355,8 @@ Public Class xFEC790010
 
 
             ' The items are added once, because Load runs this only once per form.
-            CFDVersionComboBoxEdit.Properties.Items.Add(CLS_GeneralConfigInfo.eCFDVersion.CFD_33.ToString)
-            CFDVersionComboBoxEdit.Properties.Items.Add(CLS_GeneralConfigInfo.eCFDVersion.CFD_40.ToString)
+            CFDVersionComboBoxEdit.Properties.Items.Add(CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString)
+            CFDVersionComboBoxEdit.Properties.Items.Add(CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString)
             GeneralConfigInfo = GeneralConfigBal.LoadGeneralConfiguracion()
 
             CFDVersionComboBoxEdit.SelectedItem = GeneralConfigInfo.CFDVersion.ToString
@@ -476,7 +476,7 @@ Public Class xFEC790010
 
             ' True for CFD_33 or CFD_40. For those versions the 3.3-style folio pages are shown
             ' and the classic folio pages are hidden.
-            Dim cfdI4 As Boolean = GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD_33 OrElse GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD_40
+            Dim cfdI4 As Boolean = GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40
             FoliosWizardPage.Visible = Not cfdI4
             AddFoliosWizardPage.Visible = Not cfdI4
             Folios33WizardPage.Visible = cfdI4
@@ -487,11 +487,11 @@ Public Class xFEC790010
 
             ' The captions are set for both 3.3 and 4.0, so switching from 4.0 back to 3.3
             ' restores the 3.3 captions.
-            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD_40 Then
+            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 Folios33WizardPage.Text = "Configuración de Folios CFD 4.0"
                 AddFolios33WizardPage.Text = "Configuración de folios CFDI 4.0"
             End If
-            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD_33 Then
+            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                 Folios33WizardPage.Text = "Configuración de Folios CFD 3.3"
                 AddFolios33WizardPage.Text = "Configuración de folios CFDI 3.3"
             End If
@@ -553,20 +553,20 @@ Public Class xFEC790010
         Try
             Dim pageName As String = GeneralWizardControl.SelectedPage.Name
 
-            If pageName = "GeneralConfigWizardPage" AndAlso CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFD_33.ToString Then
+            If pageName = "GeneralConfigWizardPage" AndAlso CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Then
                 If MessageBox.Show("Está cambiando a versión CFDI 3.3, ¿Desea descargar los catálogos del SAT ahora?", "Descarga catálogos de SAT", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                     Dim cfdiMaster As New CLS_CFDIMaster
                     cfdiMaster.DescargarCatalogosCfdi33(Me)
                 End If
                 ' The folio counters are refreshed whether the user answers Yes or No.
                 InitDataFoliosControl()
-            ElseIf pageName = "GeneralConfigWizardPage" AndAlso CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFD_40.ToString Then
+            ElseIf pageName = "GeneralConfigWizardPage" AndAlso CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
                 If MessageBox.Show("Está cambiando a versión CFDI 4.0, ¿Desea descargar los catálogos del SAT ahora?", "Descarga catálogos de SAT", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                     Dim cfdiMaster As New CLS_CFDIMaster40
                     cfdiMaster.MigrateToCFDI40(Me)
                 End If
                 InitDataFoliosControl()
-            ElseIf CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFD_33.ToString Then
+            ElseIf CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Then
                 Dim bal As New CLS_CFDIRegimenFiscalBAL
                 bal.GetData()
             End If

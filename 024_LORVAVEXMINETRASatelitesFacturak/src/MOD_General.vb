@@ -405,7 +405,7 @@ Module MOD_General
 
     Private Function IsCFDI33o40() As Boolean
         SetInitialParamters()
-        Return gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_33 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_VERSION_40
+        Return gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40
     End Function
 
     Private Sub PerformSeriesForm(ByVal Form As Object, ByVal Parent As Form, ByVal e As ApplicationServices.StartupEventArgs)
@@ -1928,7 +1928,7 @@ Module MOD_General
 
             ' Returns False only for version 3.3, after telling the user. A missing configuration
             ' returns True, and an exception yields the default False.
-            If Not ginfo Is Nothing AndAlso ginfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Ver_3_3 Then
+            If Not ginfo Is Nothing AndAlso ginfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                 MessageBox.Show("Esta opción no puede ser utilizada para CFDIs", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return False
             Else

@@ -409,7 +409,7 @@ Public Class xFEC510010
             ' Otherwise UUID and stamp date stay visible.
             If generalinfo IsNot Nothing AndAlso generalinfo.Id > 0 Then
                 ' CFD 3.2 invoices carry no UUID or stamp date, so those columns are hidden.
-                If generalinfo.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.cfd_32 Then
+                If generalinfo.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                     Me.UUIDGridColumn.Visible = False
                     Me.FechaTimbradoGridColumn.Visible = False
                 End If

@@ -372,7 +372,7 @@ Public Class xFEC540010
             If GeneralConfig IsNot Nothing Then
                 ' Id > 0 means a stored configuration exists. Only the Cfd20Client version hides
                 ' the UUID and stamp-date columns. Any other version leaves them visible.
-                If GeneralConfig.Id > 0 AndAlso GeneralConfig.CFDVersion = (CLS_GeneralConfigInfo.eCFDVersion.Cfd20Client) Then
+                If GeneralConfig.Id > 0 AndAlso GeneralConfig.CFDVersion = (CLS_GeneralConfigInfo.eCFDVersion.CFD) Then
                     Me.UUIDGridColumn.Visible = False
                     Me.FechaTimbradoGridColumn.Visible = False
                 End If

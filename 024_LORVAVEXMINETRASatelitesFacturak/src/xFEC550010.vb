@@ -214,7 +214,7 @@ Public Class xFEC550010
             ' stamping-date columns stay visible.
             If objGeneralConfiguration IsNot Nothing AndAlso objGeneralConfiguration.Id > 0 Then
                 ' The stamping columns are hidden for v3_2 only.
-                If objGeneralConfiguration.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_2 Then
+                If objGeneralConfiguration.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                     UUIDGridColumn.Visible = False
                     FechaTimbradoGridColumn.Visible = False
                 End If

@@ -32,7 +32,7 @@ Public Class OperacionTests
         book.VerifyBookStruct(New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure())
         book.VerifyBookStruct(New CLS_SerieBAL().GetSeriesBookStructure("Facturak"))
         book.VerifyBookStruct(New CLS_GeneralConfigBAL().GetBookStructure("Facturak"))
-        Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion._40})
+        Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40})
         MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
         MOD_Funciones.VerifyDataBase()
         Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()

@@ -442,7 +442,7 @@ Namespace Business
 
                 'Si es una CFD v3 entonces controlamos los folios comprados, por consiguiente, el control de folios en consecuencia.
                 'En caso de seguir con v2.0... no hay control de folios
-                If gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDIv4 Or gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDIv5 Then
+                If gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDI40 Then
                     oFoliosControlInfo = oFoliosControlBAL.GetFoliosControl()
                     If oFoliosControlInfo.FolioConsumidos > oFoliosControlInfo.FoliosComprados Then
                         Throw New Exception(String.Format("No hay folios disponibles. Favor de verificar", OperacionInfo.FolioSerie))
@@ -524,7 +524,7 @@ Namespace Business
                 End If
                 Dim comprobante As Object = Nothing
                 Dim Cfd As CFDLib.Entities.CfdEntity = Nothing
-                If gGeneralConfig.CFDVersion <> gGeneralConfig.eCFDVersion.CFDIv5 Then
+                If gGeneralConfig.CFDVersion <> gGeneralConfig.eCFDVersion.CFDI40 Then
                     comprobante = Convert2Comprobante33(OperacionInfo, oCompaniaInfo)
                     If comprobante.Complemento Is Nothing Then comprobante.Complemento = New CFDLib.Entities.Cfd33.Complemento
                     comprobante.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "1.0"}
@@ -534,20 +534,20 @@ Namespace Business
                     Dim KeyFile = oCert.ResultKeyFile
                     Dim certFile = String.Format("{0}\factura.xml", TempPath)
                     Select Case gGeneralConfig.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDIv4
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                             Cfd = New CFDLib.CFD33().GeneraFacturaEx(Certificado, Folios, comprobante, KeyFile, certFile, ConfiguracionCFD, gGeneralConfig.CFDIEnProduccion)
-                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDIv5
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             Cfd = New CFDLib.CFD40().GeneraFacturaEx(Certificado, Folios, comprobante, KeyFile, certFile, ConfiguracionCFD, gGeneralConfig.CFDIEnProduccion)
                     End Select
                     Cfd.Fecha = comprobante.Fecha
-                    If (gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDIv4 OrElse
-                        gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDIv5) Then
+                    If (gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDI33 OrElse
+                        gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDI40) Then
 
                         Dim _ObjCFD As Object = Nothing
                         Select Case gGeneralConfig.CFDVersion
-                            Case CLS_GeneralConfigInfo.eCFDVersion.CFDIv4
+                            Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                                 _ObjCFD = New CFDLib.CFD33
-                            Case CLS_GeneralConfigInfo.eCFDVersion.CFDIv5
+                            Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                                 _ObjCFD = New CFDLib.CFD40
                         End Select
 
@@ -635,10 +635,10 @@ Namespace Business
                             .Paridad = OperacionInfo.Paridad
                             .UUID = Cfd.TimbreFiscalDigital.UUID
                             .FechaTimbrado = Cfd.TimbreFiscalDigital.FechaTimbrado
-                            If gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDv2 _
-                            Or gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDIv3 _
-                            Or gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDIv4 _
-                            Or gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDIv5 Then
+                            If gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDI22 _
+                            Or gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDI32 _
+                            Or gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDI33 _
+                            Or gGeneralConfig.CFDVersion = gGeneralConfig.eCFDVersion.CFDI40 Then
                                 Select Case gGeneralConfig.PSECFDI
                                     Case CLS_GeneralConfigInfo.ePSECFDI.EDICOM
                                         .PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.EDICOM
@@ -718,7 +718,7 @@ Namespace Business
 
                 With _comprobante
                     Select Case gGeneralConfig.CFDVersion
-                        Case gGeneralConfig.eCFDVersion.CFDIv4
+                        Case gGeneralConfig.eCFDVersion.CFDI33
                             .Version = "3.3"
                         'Se corrige el error cuando se quiere emitir un comprobante de pago desde la pantalla de importar pago. Estaba con fecha y hora del día 01/01/1700 00:00:00
                         'Dentro de estelibro pueden existir registros con la versión anterior a Abril 2022 y las nuevas versiones ya que los complementos de pago funcionan para ambos casos. Si se toma la fecha de la operación en lugar del reloj del servidor, Primero con la versión 3.3 se generarían complementos de pagos retroactivos a la versión 4.0 que no dejarían facturar el complemento de pago normal con CFDI. Y el receptor podría decir que no tiene toda la información conforme a las leyes aduaneras lo cual sería irreparable.

@@ -855,7 +855,7 @@ Public Class CLS_CancelacionCFDI
             ' Folio availability is checked only for CFD versions 3.3 and Paquetes. Equal consumed
             ' and purchased counts still pass; the check fails only once consumed exceeds
             ' purchased, e.g. 101 consumed of 100 purchased.
-            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_3 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Paquetes Then
+            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 Dim koFoliosControlInfo As CLS_FoliosControlInfo = koFoliosControl.GetFoliosControl
                 If koFoliosControlInfo Is Nothing OrElse (koFoliosControlInfo.FolioConsumidos > koFoliosControlInfo.FoliosComprados) Then
                     Throw New Exception("No hay folios disponibles. Favor de verificar.")
@@ -1347,7 +1347,7 @@ Public Class CLS_CancelacionCFDI
 
             ' Here folio availability depends on the CFD version, not on production mode as in the
             ' supplier query.
-            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_3 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Paquetes Then
+            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 foliocontrol_info = foliocontrol_bal.GetFoliosControl
                 If (foliocontrol_info Is Nothing) OrElse (foliocontrol_info.FolioConsumidos > foliocontrol_info.FoliosComprados) Then Throw New Exception(String.Format("No hay folios disponibles. Favor de verificar.", SeriesDefault.RecibidasCancelacion))
                 folios_consumidos_info = folio_consumido_bal.CreateNewObject(CompaniaInfo.Rfc, CompaniaInfo.RazonSocial, "CANCELACION", "CANCELACION_ACEPTADA")
@@ -1502,7 +1502,7 @@ Public Class CLS_CancelacionCFDI
             Dim foliocontrol_bal As New CLS_FoliosControlBAL() With {.ConnectionString = Me.ConnectionString}
             Dim foliocontrol_info As New CLS_FoliosControlInfo
 
-            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_3 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Paquetes Then
+            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 foliocontrol_info = foliocontrol_bal.GetFoliosControl
                 If (foliocontrol_info Is Nothing) OrElse (foliocontrol_info.FolioConsumidos > foliocontrol_info.FoliosComprados) Then Throw New Exception(String.Format("No hay folios disponibles. Favor de verificar.", SeriesDefault.RecibidasConsultasCancelacion))
                 folios_consumidos_info = folio_consumido_bal.CreateNewObject(CompaniaInfo.Rfc, CompaniaInfo.RazonSocial, "CANCELACION", "CANCELACION_RECHAZADA")

@@ -108,7 +108,7 @@ Namespace BusinessLayer
                 Dim foliosControlBAL As New CLS_FoliosControlBAL() With {.ConnectionString = Me.ConnectionString}
                 Dim foliosControlInfo As New CLS_FoliosControlInfo
 
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD40 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     foliosControlInfo = foliosControlBAL.GetFoliosControl()
                     If foliosControlInfo Is Nothing OrElse foliosControlInfo.FolioConsumidos > foliosControlInfo.FoliosComprados Then
                         Throw New Exception(String.Format("No hay folios disponibles. Favor de verificar", OperacionInfo.Retenciones.Serie))
@@ -184,7 +184,7 @@ Namespace BusinessLayer
                     .Serie = SerieInfo.Serie
                 End With
 
-                If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD40 Then
+                If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     If cfdFolios.NextFolio > cfdFolios.LastFolio Then
                         Throw New Exception(String.Format("No hay folios disponibles para la serie [{0}]. Favor de verificar su serie.", SerieInfo.Serie))
                     End If
@@ -199,18 +199,18 @@ Namespace BusinessLayer
                     Dim xmlFilePath As String = String.Format("{0}\retencion.xml", TempPath)
                     Dim myCFD As CFDLib.Entities.CfdEntity = Nothing
                     Dim RetencionHandler As New CFDLib.Bussines.RetencionHandler
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         myCFD = RetencionHandler.GeneraFacturaEx(pacCert, cfdFolios, OperacionInfo, CertKeyFilePath, xmlFilePath, pacConfig)
-                    ElseIf gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD40 Then
+                    ElseIf gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         myCFD = RetencionHandler.GeneraFacturaEx20(pacCert, cfdFolios, OperacionInfo, CertKeyFilePath, xmlFilePath, pacConfig)
                     End If
 
                     '----------- Obtener version del Comprobante Comprobante.
                     Dim pacHandler As Object
                     Select Case gGeneralConfig.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion.CFD33
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                             pacHandler = New CFDLib.CFD33()
-                        Case CLS_GeneralConfigInfo.eCFDVersion.CFD40
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             pacHandler = New CFDLib.CFD40()
                         Case Else
                             pacHandler = New CFDLib.CFD3()
@@ -282,7 +282,7 @@ Namespace BusinessLayer
                             QRCodeBAL.BuildAndInsertQRCode(OperacionInfo)
 
                             '........ Actualizar el control de folios.
-                            If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD40 Then
+                            If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                 serieBAL.NotifyCantidadFolios(folio, SerieInfo, EstuderConfigInfo)
                             Else
                                 foliosControlBAL.NotifyCantidadFolios(foliosControlInfo, EstuderConfigInfo)

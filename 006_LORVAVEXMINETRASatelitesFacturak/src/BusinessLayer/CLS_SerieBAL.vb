@@ -648,8 +648,8 @@ Public Class CLS_SerieBAL
             gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion
         End If
 
-        If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion._3_2Liverpool Or _
-            gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion._3_3NoSerie Then
+        If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or _
+            gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
             Dim FoliosControlBal As New CLS_FoliosControlBAL
             Dim FoliosControlInfo As New CLS_FoliosControlInfo()
             Dim ResultPct As Double

@@ -9,7 +9,7 @@ Public Class CLS_SpecificScriptsDAO
         Try
             SqlHelper.ExecuteNonQuery(My.Resources.ScriptFinalUpdate, CONFIG.SystemConnectionString)
 
-            If Not (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD_32) Then
+            If Not (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32) Then
                 Dim sqlScript As String = My.Resources.AyudaDeMetodosDePago
                 SqlHelper.ExecuteNonQuery(sqlScript, CONFIG.SystemConnectionString)
             End If

@@ -139,8 +139,8 @@ Namespace BusinessLayer
 				Dim folios_control_bal = New CLS_FoliosControlBAL() With {.ConnectionString = Me.ConnectionString}
 				Dim ifolio_control_info = New CLS_FoliosControlInfo()
 
-				If general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_3 OrElse
-				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_4_0 Then
+				If general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse
+				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
 					ifolio_control_info = folios_control_bal.GetFoliosControl(o_dac)
 
@@ -234,8 +234,8 @@ Namespace BusinessLayer
 
 				' The folio range is enforced only for versions other than 3.3 and 4.0. Those two
 				' are limited by the purchased-folio count above.
-				If general_config_info.CFDVersion <> eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_3 AndAlso
-				general_config_info.CFDVersion <> eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_4_0 AndAlso
+				If general_config_info.CFDVersion <> eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso
+				general_config_info.CFDVersion <> eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso
 				folios_entity.NextFolio > folios_entity.LastFolio Then
 					Throw New Exception($"No hay folios disponibles para la serie [{serie_info.Serie}]. Favor de verificar su serie.")
 				End If
@@ -252,7 +252,7 @@ Namespace BusinessLayer
 				Dim oCFD As Object = Nothing
 
 				Select Case general_config_info.CFDVersion
-					Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_3
+					Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33
 						oCFD = operacion_bal.Convert2Comprobante33(operacion_info, compania_info, addenda_info)
 						Dim c_comp = CType(oCFD, CFDLib.Entities.Cfd33.Comprobante)
 						c_comp.Emisor.RegimenFiscal = general_config_info.RegimenFiscal
@@ -264,7 +264,7 @@ Namespace BusinessLayer
 							c_comp.Complemento.CartaPorte20 = ConvertToComprobanteCartaPorte20(comprobante_carta_porte)
 						End If
 
-					Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_4_0
+					Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40
 						oCFD = operacion_bal.Convert2Comprobante40(operacion_info, compania_info, addenda_info)
 						Dim c_comp = CType(oCFD, CFDLib.Entities.Cfd40.Comprobante)
 						c_comp.Emisor.RegimenFiscal = general_config_info.RegimenFiscal
@@ -295,11 +295,11 @@ Namespace BusinessLayer
 					Dim result As CFDLib.Entities.CfdEntity = Nothing
 
 					Select Case general_config_info.CFDVersion
-						Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_3
+						Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33
 							Dim cfd_generador As New CFDLib.CFD33()
 							result = cfd_generador.GeneraFacturaEx(certificado_entity, folios_entity, CType(oCFD, CFDLib.Entities.Cfd33.Comprobante), source_key_file, output_xml, configuracion_info, general_config_info.EnProduccion)
 
-						Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_4_0
+						Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40
 							Dim cfd_generador As New CFDLib.CFD40()
 							result = cfd_generador.GeneraFacturaEx(certificado_entity, folios_entity, CType(oCFD, CFDLib.Entities.Cfd40.Comprobante), source_key_file, output_xml, configuracion_info, general_config_info.EnProduccion)
 
@@ -360,16 +360,16 @@ Namespace BusinessLayer
 
 						Dim cfdi = result.CFDXML
 
-						If general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.eCFDI_1_0 Or
-				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_2 Or
-				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_3 Or
-				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_4_0 Then
+						If general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI Or
+				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or
+				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or
+				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 							Dim cfd_lib = Nothing
 
 							Select Case general_config_info.CFDVersion
-								Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_4_0
+								Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40
 									cfd_lib = New CFDLib.CFD40()
-								Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_3
+								Case eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33
 									cfd_lib = New CFDLib.CFD33()
 								Case Else
 									cfd_lib = New CFDLib.CFD3()
@@ -461,10 +461,10 @@ Namespace BusinessLayer
 						comprobante_info = operacion_bal.InfoAduanaInBookCFDs(comprobante_info, operacion_info)
 
 						If Not result.TimbreFiscalDigital Is Nothing AndAlso
-				(general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.eCFDI_1_0 OrElse
-						 general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_2 OrElse
-						 general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_3 OrElse
-						 general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_4_0) Then
+				(general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse
+						 general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse
+						 general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse
+						 general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
 
 
 							'Agrega los datos del PSECFDI.
@@ -486,10 +486,10 @@ Namespace BusinessLayer
 							comprobante_info.IDCliente = operacion_info.IDCliente
 						End If
 
-						If general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.eCFDI_1_0 OrElse
-				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_2 OrElse
-				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_3_3 OrElse
-				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_4_0 Then
+						If general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse
+				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse
+				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse
+				general_config_info.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
 							'Envio a PSECFDI.
 							Select Case general_config_info.PSECFDI

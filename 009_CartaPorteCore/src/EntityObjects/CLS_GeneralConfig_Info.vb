@@ -11,7 +11,7 @@ Namespace EntityObjects
         ''' <summary>
         ''' New configurations default to CFDI version 3.3.
         ''' </summary>
-        Public Property CFDVersion As eCFDVersion = eCFDVersion.v33
+        Public Property CFDVersion As eCFDVersion = eCFDVersion.CFDI33
 
         Public Property EnProduccion As Boolean
 

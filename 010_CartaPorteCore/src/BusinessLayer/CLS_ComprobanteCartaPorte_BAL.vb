@@ -820,7 +820,7 @@ Namespace BusinessLayer
                     Dim IsReceived As Boolean = IsInvoiceReceived(ComprobanteInfo.OperationBookId)
                     ' Only CFDI 2.0, 3.0 and 3.3 configurations are handled. Any other version
                     ' returns 0 and changes neither the operation nor the comprobante.
-                    If GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Cfdi20 OrElse GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Cfdi30 OrElse GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Cfdi33 Then
+                    If GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD OrElse GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         Dim ComprobanteCancelledWithError As Boolean = False
 
                         Try
@@ -950,9 +950,9 @@ Namespace BusinessLayer
             Dim GeneralConfigurationBAL = New CLS_GeneralConfig_BAL
             Dim GeneralConfigurationInfo As CartaPorteCore.EntityObjects.CLS_GeneralConfig_Info = GeneralConfigurationBAL.GetGeneralConfig()
             Dim CancelStatus As Integer
-            If GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Cfdi20 OrElse
-                GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Cfdi30 OrElse
-                GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Cfdi33 Then
+            If GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD OrElse
+                GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse
+                GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                 Dim estaCancelado As Boolean = False
 
                 Try
@@ -1130,7 +1130,7 @@ Namespace BusinessLayer
 
                 Dim FoliosCBAL As CLS_FoliosControlBAL = New CLS_FoliosControlBAL With {.ConnectionString = Me.ConnectionString}
                 Dim Folios As CLS_FoliosControlInfo
-                If GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Cfdi33 Then
+                If GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     ' Bloquear el consumo de folios 
                     Folios = FoliosCBAL.GetFoliosControl(tr)
                     ' Fails only when the consumed folios exceed the purchased ones; consumed
@@ -1167,7 +1167,7 @@ Namespace BusinessLayer
                                                                     ComprobanteInfo.EmisorRFC, ComprobanteInfo.ReceptorRfc, ComprobanteInfo.UUID, Total,
                                                                     CertificadoInfo.PfxFile, CertificadoInfo.PfxPassword, Motivo, FolioSustitucion)
                     Case CLS_GeneralConfigInfo.ePSECFDI.NAMPAC
-                        If GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Cfdi33 Then
+                        If GeneralConfigCPInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             ' The schema name sent with the request. Version "3.3" gives
                             ' "cfdi3.3"; retention documents use "reten1.0" instead.
                             Dim schema As String = If(TipoComprobanteInfo.IsRetencion, "reten1.0", $"cfdi{ComprobanteInfo.Version}")

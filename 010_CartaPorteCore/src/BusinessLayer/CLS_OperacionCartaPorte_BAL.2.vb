@@ -153,7 +153,7 @@ Namespace BusinessLayer
                 Dim __FoliosControlBAL As New CLS_FoliosControlBAL
                 __FoliosControlBAL.ConnectionString = ConnectionString
                 Dim foliosInfo As New CLS_FoliosControlInfo
-                If config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0 OrElse config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0_1 Then
+                If config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     foliosInfo = __FoliosControlBAL.GetFoliosControl(sql_command_with_transaction)
                     ' Generation fails only when consumed folios exceed purchased ones. With 100
                     ' purchased, 100 consumed still passes and 101 fails.
@@ -251,7 +251,7 @@ Namespace BusinessLayer
                     ' The series range check applies only outside the two 4.0 versions, where the
                     ' purchased-folio pool above governs instead. With LastFolio 500, folio 501
                     ' fails.
-                    If config_general.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.v4_0 AndAlso config_general.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.v4_0_1 Then
+                    If config_general.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso config_general.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         If .NextFolio > .LastFolio Then
                             Throw New Exception(String.Format("No hay folios disponibles para la serie [{0}]. Favor de verificar su serie.", serie_info.Serie))
                         End If
@@ -270,7 +270,7 @@ Namespace BusinessLayer
                 'Validar la versión del CFDI que esta definida en la configuración
                 Dim comprobante As Object
                 Select Case config_general.CFDVersion
-                    Case CLS_GeneralConfigInfo.eCFDVersion.v4_0
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         comprobante = operacion_bal.Convert2Comprobante33(operacion_info, compania, addenda_info)
 
                         ' The regime from the general configuration replaces whatever the
@@ -286,7 +286,7 @@ Namespace BusinessLayer
                             CType(comprobante, CFDLib.Entities.Cfd33.Comprobante).Complemento.CartaPorte20 = ConvertToComprobanteCartaPorte20(info_carta_porte)
                         End If
 
-                    Case CLS_GeneralConfigInfo.eCFDVersion.v4_0_1
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                         comprobante = operacion_bal.Convert2Comprobante40(operacion_info, compania, addenda_info)
 
                         CType(comprobante, CFDLib.Entities.Cfd40.Comprobante).Emisor.RegimenFiscal = config_general.RegimenFiscal
@@ -319,10 +319,10 @@ Namespace BusinessLayer
                     Dim cfd_info As CFDLib.Entities.CfdEntity = Nothing
 
                     Select Case config_general.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion.v4_0
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                             cfd_info = New CFDLib.CFD33().GeneraFacturaEx(certificado_facturak_info, foliosEntity, CType(comprobante, CFDLib.Entities.Cfd33.Comprobante),
                                                                       key_file, xml_file, factura_facturak_config_info, config_general.EnProduccion)
-                        Case CLS_GeneralConfigInfo.eCFDVersion.v4_0_1
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             cfd_info = New CFDLib.CFD40().GeneraFacturaEx(certificado_facturak_info, foliosEntity, CType(comprobante, CFDLib.Entities.Cfd40.Comprobante),
                                                                       key_file, xml_file, factura_facturak_config_info, config_general.EnProduccion)
 
@@ -403,12 +403,12 @@ Namespace BusinessLayer
                         ' replaces cfd_info, and the splice below needs this earlier copy.
                         xml = cfd_info.CFDXML
 
-                        If (config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_2 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0_1) Then
+                        If (config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                             Dim tmpObject As Object
                             Select Case config_general.CFDVersion
-                                Case CLS_GeneralConfigInfo.eCFDVersion.v4_0
+                                Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                                     tmpObject = New CFDLib.CFD33
-                                Case CLS_GeneralConfigInfo.eCFDVersion.v4_0_1
+                                Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                                     tmpObject = New CFDLib.CFD40
                                 Case Else
                                     tmpObject = New CFDLib.CFD3()
@@ -519,7 +519,7 @@ Namespace BusinessLayer
                         With comprobante_info
                             If cfd_info.TimbreFiscalDigital IsNot Nothing Then
 
-                                If config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_2 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0_1 Then
+                                If config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
                                     .UUID = cfd_info.TimbreFiscalDigital.UUID
                                     .FechaTimbrado = cfd_info.TimbreFiscalDigital.FechaTimbrado
@@ -550,7 +550,7 @@ Namespace BusinessLayer
                                 .IDCliente = operacion_info.IDCliente
                             End If
 
-                            If config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_2 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0_1 Then
+                            If config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or config_general.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
                                 ' Only the listed providers are copied to the voucher. Other
                                 ' values, such as InvoiceOne, leave its provider at the default.

@@ -490,11 +490,11 @@ Namespace DataLayer
                     ' v32.
                     Select Case VersionDelArchivo
                         Case "4.0"
-                            gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v40
+                            gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                         Case "3.3"
-                            gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33
+                            gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         Case Else
-                            gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v32
+                            gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32
                     End Select
 
                 End If

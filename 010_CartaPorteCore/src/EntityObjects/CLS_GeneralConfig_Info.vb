@@ -22,7 +22,7 @@ Namespace EntityObjects
         ''' <summary>
         ''' Every new instance starts at v4_0. The other settings start at False, 0 or Nothing.
         ''' </summary>
-        Public Property CFDVersion As CLS_GeneralConfigInfo.eCFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0
+        Public Property CFDVersion As CLS_GeneralConfigInfo.eCFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33
         Public Property EnProduccion As Boolean
         Public Property NoDecimalesCFD As Integer
         Public Property HideExchangeRateXML As Boolean

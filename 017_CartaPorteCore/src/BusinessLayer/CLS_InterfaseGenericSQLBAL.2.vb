@@ -169,7 +169,7 @@ Namespace BusinessLayer
                                 ' An account is created automatically only for version 4 and only
                                 ' for clients without one. Failures are logged and the invoice
                                 ' continues.
-                                If String.IsNullOrEmpty(oCliente.CveCtaContable) AndAlso CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4 Then
+                                If String.IsNullOrEmpty(oCliente.CveCtaContable) AndAlso CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                                     Dim cveCliente As Integer = oCliente.Id
                                     Dim TipoBookClie As String = "C"
@@ -212,7 +212,7 @@ Namespace BusinessLayer
                             'Se agrega cuenta contable automatica al momento de generar la factura
                             Dim dtProdSinCuenta As DataTable = Nothing
                             If OperacionInfo.Detalle.Count > 0 Then
-                                If CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4 Then
+                                If CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                     ' Products without an account are read once per invoice, and
                                     ' each detail line is matched on Clave.
                                     dtProdSinCuenta = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta()
@@ -629,7 +629,7 @@ Namespace BusinessLayer
 
                     ' And does not short-circuit, so CP_gGeneralConfig.CFDVersion is read even
                     ' when there are no payments.
-                    If DTPagos IsNot Nothing AndAlso DTPagos.Rows.Count > 0 And CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4 Then
+                    If DTPagos IsNot Nothing AndAlso DTPagos.Rows.Count > 0 And CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                         Dim ErrorMessage As String = ""
                         Dim IdSinf As Integer

@@ -132,8 +132,8 @@ Public Class CLS_InvoicesCartaPorte
                     Dim lGeneralConfig As CartaPorteCore.EntityObjects.CLS_GeneralConfig_Info
                     lGeneralConfig = bllParams.GetGeneralConfig()
 
-                    If lGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version3_2 OrElse
-                        lGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version3_3 OrElse lGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version4_0 Then
+                    If lGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse
+                        lGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse lGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         If ret > 0 Then
                             MessageBox.Show("Comprobante CFDI Cancelado correctamente en el sistema y en el SAT",
                                             "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)

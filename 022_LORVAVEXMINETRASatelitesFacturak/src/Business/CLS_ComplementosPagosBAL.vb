@@ -340,7 +340,7 @@ Public Class CLS_ComplementosPagosBAL
 
             Dim bal_foliosControl = New CLS_FoliosControlBAL()
             Dim folioControl As New CLS_FoliosControlInfo
-            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv33 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv40 Then
+            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 folioControl = bal_foliosControl.GetFoliosControl()
                 If folioControl.FolioConsumidos > folioControl.FoliosComprados Then
                     Throw New Exception(String.Format("No hay folios disponibles. Favor de verificar", OperacionInfo.FolioSerie))
@@ -419,7 +419,7 @@ Public Class CLS_ComplementosPagosBAL
 
             Dim sourceCfd = Nothing
 
-            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv40 Then
+            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
             Else
                 sourceCfd = Convert2Comprobante33(OperacionInfo, company)
@@ -428,8 +428,8 @@ Public Class CLS_ComplementosPagosBAL
             End If
 
             'Se genera el CFD con CFDLib
-            If (MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv22 OrElse
-               MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv32) AndAlso Not MOD_General.gGeneralConfig.CFDIEnProduccion Then
+            If (MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI22 OrElse
+               MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32) AndAlso Not MOD_General.gGeneralConfig.CFDIEnProduccion Then
             End If
 
             Try
@@ -438,22 +438,22 @@ Public Class CLS_ComplementosPagosBAL
                 Dim _cfd As CFDLib.Entities.CfdEntity = Nothing
 
                 Select Case MOD_General.gGeneralConfig.CFDVersion
-                    Case CLS_GeneralConfigInfo.eCFDVersion.eCFDv33
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         Dim _cfd33 As New CFDLib.CFD33()
                         _cfd = _cfd33.GeneraFacturaEx(CertificadoEntity, FolioEntity, sourceCfd, _FileXml, _PathXml, ConfigCFDEntity, MOD_General.gGeneralConfig.CFDIEnProduccion)
-                    Case CLS_GeneralConfigInfo.eCFDVersion.eCFDv40
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                         Dim _cfd40 As New CFDLib.CFD40()
                         _cfd = _cfd40.GeneraFacturaEx(CertificadoEntity, FolioEntity, sourceCfd, _FileXml, _PathXml, ConfigCFDEntity, MOD_General.gGeneralConfig.CFDIEnProduccion)
                 End Select
                 _cfd.Fecha = sourceCfd.Fecha
 
                 'Selector del PAC para el timbrado
-                If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv33 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv40 Then
+                If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     Dim _mycfd As Object = Nothing
                     Select Case MOD_General.gGeneralConfig.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion.eCFDv33
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                             _mycfd = New CFDLib.CFD33
-                        Case CLS_GeneralConfigInfo.eCFDVersion.eCFDv40
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             _mycfd = New CFDLib.CFD40
                     End Select
 
@@ -526,10 +526,10 @@ Public Class CLS_ComplementosPagosBAL
                                                     .UUID = _cfd.TimbreFiscalDigital.UUID,
                                                     .FechaTimbrado = _cfd.TimbreFiscalDigital.FechaTimbrado
                                             }
-                    If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv22 Or
-                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv32 Or
-                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv33 Or
-                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDv40 Then
+                    If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI22 Or
+                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or
+                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or
+                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Select Case MOD_General.gGeneralConfig.PSECFDI
                             Case CLS_GeneralConfigInfo.ePSECFDI.eMinetra
                                 deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eMinetra
@@ -597,7 +597,7 @@ Public Class CLS_ComplementosPagosBAL
             With _cfdi
                 ' Set Header information
                 Select Case gGeneralConfig.CFDVersion
-                    Case CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.eCFDv33
+                    Case CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         .Version = "3.3"
                 End Select
 

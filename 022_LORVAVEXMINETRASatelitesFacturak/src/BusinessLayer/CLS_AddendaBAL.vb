@@ -1180,7 +1180,7 @@ Public Class CLS_AddendaBAL
                 ' Unprefixed addenda elements appended under a namespaced parent are written with
                 ' xmlns="". This drops that declaration and, for CFDi 3.0 and 3.2, gives the
                 ' Addenda tag the cfdi prefix.
-                CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Addenda xmlns="""">", IIf(gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_0 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_2, "<cfdi:Addenda>", "<Addenda>"))
+                CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Addenda xmlns="""">", IIf(gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32, "<cfdi:Addenda>", "<Addenda>"))
 
                 If Addenda.Rfc = "CSU090415RC2" Then
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("ap:ap xmlns:ap=""http://www.tiendasneto.com/ap"" schemaLocation=""http://www.tiendasneto.com/ap addenda_prov.xsd"" ", "ap:ap ")
@@ -1210,7 +1210,7 @@ Public Class CLS_AddendaBAL
 
                 If Addenda.Rfc = "OFU910626UQ0" Then
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("Addenda xmlns:alsuper=""http://proveedores.alsuper.com/CFD""", "Addenda")
-                    CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Addenda xmlns="""">", IIf(gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_0 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_2, "<cfdi:Addenda>", "<Addenda>"))
+                    CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Addenda xmlns="""">", IIf(gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32, "<cfdi:Addenda>", "<Addenda>"))
                 End If
 
                 If Not (Addenda.Rfc <> "MME9710313Z4" _
@@ -1240,45 +1240,45 @@ Public Class CLS_AddendaBAL
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Pedido", "<cfdi:Pedido")
                 End If
 
-                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_0 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_2 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_3) _
-                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_4_0) Then
+                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33) _
+                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                     ' For CFDi 3.0, 3.2, 3.3 and 4.0, unprefixed Addenda and Complemento tags get
                     ' the cfdi prefix as plain text. "<Addenda>" and "<Addenda " are handled
                     ' separately to cover tags without and with attributes.
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Addenda>", "<cfdi:Addenda>")
                 End If
-                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_0 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_2 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_3) _
-                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_4_0) Then
+                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33) _
+                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Addenda ", "<cfdi:Addenda ")
                 End If
-                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_0 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_2 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_3) _
-                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_4_0) Then
+                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33) _
+                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("</Addenda>", "</cfdi:Addenda>")
                 End If
-                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_0 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_2 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_3) _
-                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_4_0) Then
+                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33) _
+                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                     ' "<Complemento" covers start tags both with and without attributes.
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Complemento", "<cfdi:Complemento")
                 End If
-                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_0 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_2 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_3) _
-                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_4_0) _
+                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33) _
+                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) _
                     AndAlso (Addenda.Rfc = "DLI931201MI9") Then
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Complemento>", "<cfdi:Complemento>")
                 End If
-                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_0 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_2 _
-                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDi_3_3) _
-                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDi_4_0) _
+                If Not (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 _
+                       AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33) _
+                    OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) _
                     AndAlso (Addenda.Rfc = "DLI931201MI9") Then
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("</Complemento>", "</cfdi:Complemento>")
                 End If

@@ -644,7 +644,7 @@ Namespace BusinessLayer
                 Dim consumidosInfo As CLS_FoliosConsumidos_Info = Nothing
                 Dim fcbal As New CLS_FoliosControlBAL With {.ConnectionString = Me.ConnectionString}
                 Dim fcInfo As New CLS_FoliosControlInfo
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version_3_3 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version_4_0 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     'Validar que haya Folios disponibles para generar esta cancelación
                     fcInfo = fcbal.GetFoliosControl
                     ' Only consumed greater than purchased blocks. With 100 purchased and 100
@@ -826,7 +826,7 @@ Namespace BusinessLayer
                 Dim consumidosInfo As CLS_FoliosConsumidos_Info = Nothing
                 Dim fcbal As New CLS_FoliosControlBAL With {.ConnectionString = Me.ConnectionString}
                 Dim fcInfo As CLS_FoliosControlInfo
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version_3_3 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version_4_0 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     'Validar que haya Folios disponibles para generar esta cancelación
                     fcInfo = fcbal.GetFoliosControl
                     If fcInfo Is Nothing OrElse (fcInfo.FolioConsumidos > fcInfo.FoliosComprados) Then
@@ -1199,7 +1199,7 @@ Namespace BusinessLayer
                 Dim consumidosInfo As CLS_FoliosConsumidos_Info = Nothing
                 Dim fcbal As New CLS_FoliosControlBAL() With {.ConnectionString = Me.ConnectionString}
                 Dim fcInfo As New CLS_FoliosControlInfo()
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version_3_3 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version_4_0 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     'Validar que haya Folios disponibles para generar esta cancelación
                     fcInfo = fcbal.GetFoliosControl()
                     If fcInfo Is Nothing OrElse (fcInfo.FolioConsumidos > fcInfo.FoliosComprados) Then
@@ -1362,7 +1362,7 @@ Namespace BusinessLayer
                 Dim consumidosInfo As CLS_FoliosConsumidos_Info = Nothing
                 Dim fcbal As New CLS_FoliosControlBAL() With {.ConnectionString = Me.ConnectionString}
                 Dim fcInfo As New CLS_FoliosControlInfo()
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version_3_3 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version_4_0 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     'Validar que haya Folios disponibles para generar esta cancelación
                     fcInfo = fcbal.GetFoliosControl()
                     If fcInfo Is Nothing OrElse (fcInfo.FolioConsumidos > fcInfo.FoliosComprados) Then

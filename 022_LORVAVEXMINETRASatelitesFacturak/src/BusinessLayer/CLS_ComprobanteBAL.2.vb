@@ -297,7 +297,7 @@ Partial Public Class CLS_ComprobanteBAL
                 If generalConfig IsNot Nothing AndAlso Not generalConfig.CFDIEnProduccion Then
                     Throw New Exception("El proyecto está configurado en modo Prueba la cancelación solo se realiza en el Sistema.")
                 Else
-                    If (generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_1_1 Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_3_2) Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_3_3 Then
+                    If (generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32) Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         Try
                             ' Received invoices skip the CFDI call, and the literal "Recibidas"
                             ' counts as a non-empty acknowledgment, so they are marked cancelled
@@ -397,7 +397,7 @@ Partial Public Class CLS_ComprobanteBAL
 
                 ' Only CFDI versions 1.1, 3.2 and 3.3 get the SAT-cancelled marks. Other versions
                 ' return the local update count.
-                If (generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_1_1 Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_3_2) Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_3_3 Then
+                If (generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32) Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     Try
                         Cancelado = 1
                         OperacionInfo.IsCancelledonSAT = True

@@ -275,7 +275,7 @@ Partial Public Class CLS_ComprobanteBAL
         Dim iResult As Integer
         Dim genconfig As New CLS_GeneralConfigBAL(), gcInfo As CLS_GeneralConfigInfo = genconfig.LoadGeneralConfiguracion()
         'CFDI 3.3
-        If Not (gcInfo.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD32 AndAlso gcInfo.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 AndAlso gcInfo.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33) OrElse gcInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
+        If Not (gcInfo.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 AndAlso gcInfo.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI32 AndAlso gcInfo.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33) OrElse gcInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
             Try
                 ' A payment with no UUID returns 0 before any provider call or status change.
                 If EsPago AndAlso String.IsNullOrEmpty(ComprobanteInfo.UUID) Then

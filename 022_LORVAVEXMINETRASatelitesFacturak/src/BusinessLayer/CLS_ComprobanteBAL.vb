@@ -271,7 +271,7 @@ Partial Public Class CLS_ComprobanteBAL
             Dim invoiceReceived = IsInvoiceReceived(ComprobanteInfo.OperationBookId)
 
             Select Case generalConfigInfo.CFDVersion
-                Case CLS_GeneralConfigInfo.eCFDVersion.CFDI, CLS_GeneralConfigInfo.eCFDVersion.CFDI33, CLS_GeneralConfigInfo.eCFDVersion.RVOE, CLS_GeneralConfigInfo.eCFDVersion.CFDI40
+                Case CLS_GeneralConfigInfo.eCFDVersion.CFDI, CLS_GeneralConfigInfo.eCFDVersion.CFDI33, CLS_GeneralConfigInfo.eCFDVersion.CFDI32, CLS_GeneralConfigInfo.eCFDVersion.CFDI40
 
                     Dim wasCancelledInSAT As Boolean = False
                     Try
@@ -404,7 +404,7 @@ Partial Public Class CLS_ComprobanteBAL
         Dim inInfo = inBal.LoadGeneralConfiguracion()
 
         Select Case inInfo.CFDVersion
-            Case CLS_GeneralConfigInfo.eCFDVersion.CFDI, CLS_GeneralConfigInfo.eCFDVersion.CFDI33, CLS_GeneralConfigInfo.eCFDVersion.RVOE
+            Case CLS_GeneralConfigInfo.eCFDVersion.CFDI, CLS_GeneralConfigInfo.eCFDVersion.CFDI33, CLS_GeneralConfigInfo.eCFDVersion.CFDI32
 
                 Dim wasCancelledInSAT As Boolean = False
                 Try
@@ -630,7 +630,7 @@ Partial Public Class CLS_ComprobanteBAL
             Dim foliosConsumidosBal As New CLS_FoliosConsumidos_BAL()
             Dim foliosConsumidosInfo As CLS_FoliosConsumidos_Info = Nothing
             Dim foliosConsumidosDAO As New CLS_FoliosControlBAL With {.ConnectionString = ConnectionString}
-            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.RVOE Then
+            If GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
 
                 Dim foliosControlInfo As CLS_FoliosControlInfo = foliosConsumidosDAO.GetFoliosControl()
 

@@ -45,7 +45,7 @@ Namespace BusinessLayer
             Dim PagosBal As New Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = ConnectionString}
             Return GenerarCfd(OperacionInfo, AddendaInfo, False, False, False, True, False,
                 Function(Compania As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo) As Object
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_4_0 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Dim C40 As CFDLib.Entities.Cfd40.Comprobante = PagosBal.Convert2Comprobante40(OperacionInfo, Compania)
                         If C40.Complemento Is Nothing Then C40.Complemento = New CFDLib.Entities.Cfd40.Complemento
                         C40.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos With {
@@ -97,8 +97,8 @@ Namespace BusinessLayer
                 If gGeneralConfig Is Nothing Then
                     gGeneralConfig = (New CLS_GeneralConfigBAL With {.ConnectionString = ConnectionString}).LoadGeneralConfiguracion()
                 End If
-                Dim Es40 As Boolean = (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_4_0)
-                If Not Es40 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.V_3_3 Then
+                Dim Es40 As Boolean = (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40)
+                If Not Es40 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     Throw New Exception("Operación no soportada para la versión de CFDI configurada. Verifique su configuración.")
                 End If
 

@@ -93,7 +93,7 @@ Namespace BusinessLayer
 
                 Dim FoliosBal As New CLS_FoliosControlBAL With {.ConnectionString = Me.ConnectionString}
                 Dim FoliosInfo As New CLS_FoliosControlInfo
-                If (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33_Ingresos OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_40_Pagos) Then
+                If (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
 
                     FoliosInfo = FoliosBal.GetFoliosControl
                     If FoliosInfo Is Nothing OrElse FoliosInfo.FolioConsumidos > FoliosInfo.FoliosComprados Then Throw New Exception(String.Format("No hay folios disponibles. Favor de verificar", OperacionInfo.Retenciones.Serie))
@@ -129,7 +129,7 @@ Namespace BusinessLayer
 
                 Dim cfdCertificado As New CFDLib.Entities.CertificadoEntity With {.Active = certificadoInfo.Active, .Data = certificadoInfo.Data, .SerialNumber = certificadoInfo.SerialNumber, .ValidFrom = certificadoInfo.ValidFrom, .ValidTo = certificadoInfo.ValidTo, .PrivateKeyLength = certificadoInfo.PrivateKeyLength}
                 Dim FolioInfo As New CFDLib.Entities.FoliosEntity With {.ApprovalNumber = serieInfo.ApprovalNumber, .ApprovalYear = serieInfo.ApprovalYear, .FirstFolio = serieInfo.FirstFolio, .LastFolio = serieInfo.LastFolio, .NextFolio = siguienteFolio, .Rfc = serieInfo.Rfc, .SerialKey = serieInfo.SerialKey, .Serie = serieInfo.Serie}
-                If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.v33_Ingresos AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.v4_40_Pagos Then
+                If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     If FolioInfo.NextFolio > FolioInfo.LastFolio Then Throw New Exception(String.Format("No hay folios disponibles para la serie [{0}]. Favor de verificar su serie.", serieInfo.Serie))
                 End If
 
@@ -141,17 +141,17 @@ Namespace BusinessLayer
                     Dim cfdXMLResult As CFDLib.Entities.CfdEntity = Nothing
                     Dim fachand As New CFDLib.Bussines.RetencionHandler()
 
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33_Ingresos Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         cfdXMLResult = fachand.GeneraFacturaEx(cfdCertificado, FolioInfo, OperacionInfo, keyFilePath, xmlFile, ConfigurationEntity)
-                    ElseIf gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_40_Pagos Then
+                    ElseIf gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         cfdXMLResult = fachand.GeneraFacturaEx20(cfdCertificado, FolioInfo, OperacionInfo, keyFilePath, xmlFile, ConfigurationEntity)
                     End If
 
                     Dim newFacHand As Object
                     Select Case gGeneralConfig.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion.v33_Ingresos
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                             newFacHand = New CFDLib.CFD33()
-                        Case CLS_GeneralConfigInfo.eCFDVersion.v4_40_Pagos
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             newFacHand = New CFDLib.CFD40()
                         Case Else
                             newFacHand = New CFDLib.CFD3()
@@ -210,7 +210,7 @@ Namespace BusinessLayer
                             Dim qrCodeBal As New CLS_QRCodeBAL With {.ConnectionString = Me.ConnectionString}
                             qrCodeBal.BuildAndInsertQRCode(OperacionInfo)
 
-                            If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.v33_Ingresos AndAlso Not gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_40_Pagos Then
+                            If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso Not gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                 serieBal.NotifyCantidadFolios(siguienteFolio, serieInfo, clientConfigInfo)
                             Else
                                 FoliosBal.NotifyCantidadFolios(FoliosInfo, clientConfigInfo)

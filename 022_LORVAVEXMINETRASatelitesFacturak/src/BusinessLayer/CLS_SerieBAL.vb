@@ -755,7 +755,7 @@ Namespace BusinessLayer
                 MOD_General.gGeneralConfig = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion
             End If
 
-            If MOD_General.gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.e2011 Or MOD_General.gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.e2012 Then
+            If MOD_General.gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI Or MOD_General.gGeneralConfig.CFDVersion = eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Then
                 Dim oFoliosControlBAL As New CLS_FoliosControlBAL
                 Dim oFoliosControlInfo As New CLS_FoliosControlInfo
                 oFoliosControlInfo = oFoliosControlBAL.GetEntityObject

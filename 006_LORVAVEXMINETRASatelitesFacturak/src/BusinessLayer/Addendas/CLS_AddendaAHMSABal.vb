@@ -293,16 +293,16 @@ Namespace BusinessLayer.Addendas
                     ' Only the exact tag "<Addenda>" with no attributes is renamed. The opening
                     ' and closing tags are replaced under the same condition so that they stay
                     ' paired.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version1 OrElse
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version2OrV4 OrElse
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VersionPreCfd OrElse
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VersionRetenciones Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("<Addenda>", "<cfdi:Addenda>")
                     End If
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version1 OrElse
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.Version2OrV4 OrElse
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VersionPreCfd OrElse
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VersionRetenciones Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI OrElse
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("</Addenda>", "</cfdi:Addenda>")
                     End If
                 End If

@@ -333,14 +333,14 @@ Namespace BusinessLayer.AssemblyStructures
                     ' 3.3 updates the client and product books separately, while 4.0 updates all
                     ' structures in one call. Both then drop fields that are no longer used.
                     Select Case gGeneralConfig.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion._33
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                             Dim bal34 As New CLS_CFDIMaster
                             bal34.ActualizarBooksCFDI33(New Form)
                             bal34.ActualizarBookClientesCfdi333()
                             bal34.ActualizarBookProductosCfdi333()
                             bal30.DeleteUnnecessaryFieldsFromTable()
                             bal30.DeleteUnnecessaryFieldsFromTemplate()
-                        Case CLS_GeneralConfigInfo.eCFDVersion._40
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             Dim bal34 As New CLS_CFDIMaster40
                             bal34.UpdateBookStructures(New Form)
                             bal30.DeleteUnnecessaryFieldsFromTable()

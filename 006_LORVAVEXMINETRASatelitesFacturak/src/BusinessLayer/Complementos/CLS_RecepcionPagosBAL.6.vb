@@ -128,7 +128,7 @@ Namespace BusinessLayer.Complementos
                 Dim nuevo_FoliosConsumidos_Info As CLS_FoliosConsumidos_Info = Nothing
                 Dim nuevo_FoliosControlBAL As New CLS_FoliosControlBAL
                 Dim nuevo_FoliosControlInfo As New CLS_FoliosControlInfo
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_3_3 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_4_0 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     nuevo_FoliosControlInfo = nuevo_FoliosControlBAL.GetFoliosControl
                     ' The check throws only when consumed is strictly greater than purchased. With
                     ' 100 purchased and 100 consumed, stamping still goes ahead.
@@ -200,7 +200,7 @@ Namespace BusinessLayer.Complementos
                     folio.Serie = .Serie
                 End With
                 ''----------------------CFD-------------------------------------
-                If folio.NextFolio > folio.LastFolio And Not gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_3_3 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.V_4_0 Then
+                If folio.NextFolio > folio.LastFolio And Not gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     Throw New Exception(String.Format("No hay folios disponibles para la serie [{0}]. Favor de verificar su serie.", nuevo_serieInfo.Serie))
                 End If
 
@@ -208,7 +208,7 @@ Namespace BusinessLayer.Complementos
                 ' Version 4.0 gets payment complement 2.0 with tax totals computed from the
                 ' payments. Any other version is converted as 3.3 and gets complement 1.0 without
                 ' totals.
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_4_0 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     objComprobante = Convert2Comprobante40(nuevo_cfdiOperacion, pCompaniaInfo)
                     If objComprobante.Complemento Is Nothing Then objComprobante.Complemento = New CFDLib.Entities.Cfd40.Complemento
                     objComprobante.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {
@@ -251,22 +251,22 @@ Namespace BusinessLayer.Complementos
                     Dim nuevo_CFD As CFDLib.Entities.CfdEntity = Nothing
                     '------------------Certificar Cfd-----------------------------------------------------------------
                     Select Case gGeneralConfig.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion.V_3_3
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                             nuevo_CFD = New CFDLib.CFD33().GeneraFacturaEx(certificate, folio, DirectCast(objComprobante, CFDLib.Entities.Cfd33.Comprobante), nuevo_pathKeyFile, pathXmlFile, cfdConfig, gGeneralConfig.CFDIEnProduccion)
-                        Case CLS_GeneralConfigInfo.eCFDVersion.V_4_0
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             nuevo_CFD = New CFDLib.CFD40().GeneraFacturaEx(certificate, folio, DirectCast(objComprobante, CFDLib.Entities.Cfd40.Comprobante), nuevo_pathKeyFile, pathXmlFile, cfdConfig, gGeneralConfig.CFDIEnProduccion)
                     End Select
 
                     ' The date after the time zone conversion is copied onto the stamped result,
                     ' so that is the date saved as InvoiceDate.
                     nuevo_CFD.Fecha = objComprobante.Fecha
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_3_3 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_4_0 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Dim nuevo_pacCred As CFDLib.PacService.CLS_Credentials_Info
                         Dim nuevo_CFD_BAL As Object
                         Select Case gGeneralConfig.CFDVersion
-                            Case CLS_GeneralConfigInfo.eCFDVersion.V_3_3
+                            Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                                 nuevo_CFD_BAL = New CFDLib.CFD33
-                            Case CLS_GeneralConfigInfo.eCFDVersion.V_4_0
+                            Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                                 nuevo_CFD_BAL = New CFDLib.CFD40
                             Case Else
                                 nuevo_CFD_BAL = New CFDLib.CFD3
@@ -369,7 +369,7 @@ Namespace BusinessLayer.Complementos
                             ' value set from the operation a few lines above.
                             .OperationType = nuevo_serieInfo.OperationType
 
-                            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_2_0 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_3_2 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_3_3 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V_4_0 Then
+                            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                 ' The stored codes do not follow the order of the enum names:
                                 ' Konesh is 1 and ComercioDigital is 2. A provider with no case
                                 ' here leaves PSECFDI unchanged.

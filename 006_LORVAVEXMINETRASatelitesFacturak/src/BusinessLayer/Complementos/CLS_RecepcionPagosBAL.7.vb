@@ -137,7 +137,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             FoliosEntity.Serie = SerieInfo.Serie
 
             Dim ComprobanteNt As Object
-            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.ver40 Then
+            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 ComprobanteNt = Convert2Comprobante40(OperacionInfo, EmisorObj)
                 If ComprobanteNt.Complemento Is Nothing Then
                     ComprobanteNt.Complemento = New CFDLib.Entities.Cfd40.Complemento
@@ -162,9 +162,9 @@ Partial Public Class CLS_RecepcionPagosBAL
                 Dim comprobanteResult As CFDLib.Entities.CfdEntity = Nothing
 
                 Select Case MOD_General.gGeneralConfig.CFDVersion
-                    Case CLS_GeneralConfigInfo.eCFDVersion.ver32
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         comprobanteResult = New CFDLib.CFD33().GeneraFacturaEx(CertificadoEnt, FoliosEntity, ComprobanteNt, KeyFileName, xmlfile, Config, MOD_General.gGeneralConfig.CFDIEnProduccion)
-                    Case CLS_GeneralConfigInfo.eCFDVersion.ver40
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                         comprobanteResult = New CFDLib.CFD40().GeneraFacturaEx(CertificadoEnt, FoliosEntity, ComprobanteNt, KeyFileName, xmlfile, Config, MOD_General.gGeneralConfig.CFDIEnProduccion)
                 End Select
 
@@ -214,10 +214,10 @@ Partial Public Class CLS_RecepcionPagosBAL
                         ComprobanteInfo.FechaTimbrado = comprobanteResult.TimbreFiscalDigital.FechaTimbrado
                     End If
 
-                    If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.ver11 Or
-                            MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.ver20 Or
-                            MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.ver32 Or
-                            MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.ver40 Then
+                    If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or
+                            MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD Or
+                            MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or
+                            MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Select Case MOD_General.gGeneralConfig.PSECFDI
                             Case CLS_GeneralConfigInfo.ePSECFDI.Alfasig
                                 ComprobanteInfo.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Alfasig
@@ -308,7 +308,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             ComprobanteObj = New CFDLib.Entities.Cfd33.Comprobante()
             With ComprobanteObj
                 Select Case MOD_General.gGeneralConfig.CFDVersion
-                    Case CLS_GeneralConfigInfo.eCFDVersion.ver32
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         .Version = "3.3"
                 End Select
 

@@ -23,7 +23,7 @@ Namespace BusinessLayer.Complementos
                 Dim XComprobante As New CFDLib.Entities.Cfd40.Comprobante()
                 With XComprobante
                     ' Under any other configured version, Version keeps the entity's default.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDVer4_0 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         .Version = "4.0"
                     End If
 
@@ -154,12 +154,12 @@ Namespace BusinessLayer.Complementos
                 CfdPago.FechaPago = pPago.FechaPago
                 CfdPago.FormaDePagoP = pPago.FormaDePagoP
                 CfdPago.MonedaP = pPago.MonedaP
-                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDVer4_0 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     ' This writes the normalised rate back into the caller's pPago, so the input
                     ' list is changed. For MXN the rate is forced to "1" under 4.0 and to empty
                     ' under 3.3. Under any other configured version the stored value is kept.
                     pPago.TipoCambioP = If(pPago.MonedaP = "MXN", "1", pPago.TipoCambioP)
-                ElseIf gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDVer3_3 Then
+                ElseIf gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     pPago.TipoCambioP = If(pPago.MonedaP = "MXN", "", pPago.TipoCambioP)
                 End If
                 CfdPago.TipoCambioP = pPago.TipoCambioP
@@ -183,12 +183,12 @@ Namespace BusinessLayer.Complementos
                     CfdDoctoRel.Serie = pDoctoRelacionado.Serie
                     CfdDoctoRel.Folio = pDoctoRelacionado.Folio
                     CfdDoctoRel.MonedaDR = pDoctoRelacionado.MonedaDR
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDVer4_0 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         ' When the document's currency code equals the payment's, the rate is
                         ' fixed: "1" under 4.0, empty under 3.3. Otherwise the stored rate is
                         ' copied. The codes are compared as exact, case-sensitive strings.
                         CfdDoctoRel.TipoCambioDR = If(CfdPago.MonedaP <> CfdDoctoRel.MonedaDR, pDoctoRelacionado.TipoCambioDR, "1")
-                    ElseIf gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDVer3_3 Then
+                    ElseIf gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         CfdDoctoRel.TipoCambioDR = If(CfdPago.MonedaP <> CfdDoctoRel.MonedaDR, pDoctoRelacionado.TipoCambioDR, "")
                     End If
                     ' "01" is used only when both tax lists are Nothing and both totals are zero.

@@ -345,9 +345,9 @@ Namespace BusinessLayer.Complementos
             _operacionInfo.NumRegIdTrib = NumRegIdTrib
 
             ' For any other version, UsoCFDI and ExportacionSAT are left unset here.
-            If GeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.VersionNueva Then
+            If GeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                 _operacionInfo.UsoCFDI = "P01"
-            ElseIf GeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Cfdi40 Then
+            ElseIf GeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 _operacionInfo.UsoCFDI = "CP01"
                 _operacionInfo.ExportacionSAT = "01"
             End If

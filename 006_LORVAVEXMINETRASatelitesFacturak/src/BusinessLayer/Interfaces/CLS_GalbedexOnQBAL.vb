@@ -972,7 +972,7 @@ Namespace BusinessLayer.Interfaces
                         }
 
                         If MOD_General.gGeneralConfig Is Nothing Then MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-                        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD40 OrElse MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD41 Then
+                        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 OrElse MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             ' Product and unit codes are filled only for CFD 4.0 and 4.1, with
                             ' fixed fallbacks when the catalog columns are null. Other versions
                             ' leave both codes unset.
@@ -1764,7 +1764,7 @@ Namespace BusinessLayer.Interfaces
                     ' gGeneralConfig must already be loaded at this point. In this class it is
                     ' loaded only inside AddInvoiceDetail, when a line matches a catalog entry
                     ' that becomes a detail line.
-                    If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD40 OrElse MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD41 Then
+                    If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 OrElse MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         'La Forma de Pago son los Importes que fueron pagados: 99 = Otros (Por Definir)
                         'El Metodo de Pago son las formas o medios en que pagaron: EFECTIVO, TARJETA DE CREDITO, TARJETA DE DEBITO, VISA, MASTERCAR, AMEX, ETC) Tipo de Catalogo -> catMetodoPago
                         Dim sFormaPago As String = oPrefactura.FormaPago

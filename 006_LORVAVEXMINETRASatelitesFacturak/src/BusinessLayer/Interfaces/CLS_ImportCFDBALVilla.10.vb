@@ -396,12 +396,12 @@ Namespace BusinessLayer.Interfaces
                     Dim GeneralConfigurationBAL As New CLS_GeneralConfigBAL
                     Dim GeneralConfigurationInfo As CLS_GeneralConfigInfo = GeneralConfigurationBAL.LoadGeneralConfiguracion()
 
-                    If GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_3 Then
+                    If GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         Dim ComprobanteBAL As New CLS_CFDIMaster
                         Call ComprobanteBAL.ActualizarBooksCFDI33(New System.Windows.Forms.Form)
                     End If
 
-                    If GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0 Then
+                    If GeneralConfigurationInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Dim ComprobanteBAL As New CLS_CFDIMaster40
                         Call ComprobanteBAL.MigrateToCFDI40(New System.Windows.Forms.Form)
                     End If

@@ -143,7 +143,7 @@ Namespace BusinessLayer.Interfase
                                     ' For this RFC under CFDI 4.0 with AnioSAT above 2000, the
                                     ' receptor name is taken upper-cased from the catalog,
                                     ' together with its UsoCFDI.
-                                    If theOperationInfo.Receptor.Rfc = "XAXX010101000" AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0 _
+                                    If theOperationInfo.Receptor.Rfc = "XAXX010101000" AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 _
                                             AndAlso theOperationInfo.Anio > 2000 Then
                                         theOperationInfo.Receptor.RazonSocial = theClienteInfo.RazonSocial.ToUpper()
                                         theOperationInfo.Receptor.UsoCFDI = theClienteInfo.UsoCFDI
@@ -173,7 +173,7 @@ Namespace BusinessLayer.Interfase
                                 ' Under CFDI 3.3 an account is generated only for clients without
                                 ' one. Under 4.0 it is always attempted. A failure is logged and
                                 ' does not stop the invoice.
-                                If (String.IsNullOrEmpty(theClienteInfo.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI3_3) Or (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0) Then
+                                If (String.IsNullOrEmpty(theClienteInfo.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                                     Dim IdClientee As Integer = theClienteInfo.Id
                                     Dim strTipo As String = "C"
                                     Try
@@ -208,7 +208,7 @@ Namespace BusinessLayer.Interfase
                             If InterfaseModule <> CLS_ConfiguracionInfo.eInterfaseModule.CARTA_PORTE Then
                                 Dim tblWithOutAccount As DataTable = Nothing
                                 If theOperationInfo.Detalle.Count > 0 Then
-                                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI3_3 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0 Then
+                                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                         tblWithOutAccount = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta
                                         For count = 0 To theOperationInfo.Detalle.Count - 1
                                             Dim rows() As DataRow = tblWithOutAccount.Select("Clave='" & theOperationInfo.Detalle(count).Identificacion.ToString() & "'")
@@ -520,7 +520,7 @@ Namespace BusinessLayer.Interfase
                     Dim myDaoInterfase As New CLS_GenericSQLInterfaseDAO(Me.GenericSQLConnectionString)
                     Dim invoicesToProcessP = myDaoInterfase.GetInvoicesToProcessPago()
                     If (invoicesToProcessP IsNot Nothing AndAlso invoicesToProcessP.Rows.Count > 0) _
-                        And gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI3_3 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI4_0 Then
+                        And gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         If Not gGeneralConfig Is Nothing Then
                             ' This check and the one below sit outside the per-row Try, so the
                             ' exception escapes the Do loop and reaches the final Catch. The
@@ -802,7 +802,7 @@ Namespace BusinessLayer.Interfase
                                         Try
                                             ' CFDI 3.3 uses the 3.3 payment converter. Any other
                                             ' version uses the 4.0 converter.
-                                            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI3_3 Then
+                                            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                                 ListaPagosCFD40 = recepcionPagosBAL.ConvertPagotoCFDPago(theDoctos)
                                             Else
                                                 ListaPagosCFD40 = recepcionPagosBAL.ConvertPagotoCFDPago40(theDoctos)

@@ -287,8 +287,8 @@ Namespace BusinessLayer.Interfase
                                 ' The parentheses tie the empty-account test to CFDI 3.3 only.
                                 ' Under CFDI 4.0 the account routine runs for every client found,
                                 ' even one that already has an account.
-                                If (String.IsNullOrEmpty(objCliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V3_3_PAC_V4) Or
-                                    gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V4_0_PAC_V4 Then
+                                If (String.IsNullOrEmpty(objCliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or
+                                    gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                     Dim IdCliente As Integer = objCliente.Id
                                     Dim EsCteOProveedor As String = "C"
                                     ' A failure to create the client's account is written to the
@@ -327,7 +327,7 @@ Namespace BusinessLayer.Interfase
                             ' products without an account. Errors here are ignored, so they never
                             ' stop the invoice.
                             If Operaciones.Detalle.Count > 0 Then
-                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V3_3_PAC_V4 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V4_0_PAC_V4 Then
+                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                     tableProductos = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta()
                                     For indiceProducto As Integer = 0 To Operaciones.Detalle.Count - 1
                                         ' Single quotes are doubled because DataTable.Select
@@ -761,11 +761,11 @@ Namespace BusinessLayer.Interfase
 
                                     ' Payments can only be stamped under CFDI 3.3 or 4.0 with PAC
                                     ' v4; any other version fails the row.
-                                    If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI_V3_3_PAC_V4 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI_V4_0_PAC_V4 Then
+                                    If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                         Throw New Exception(String.Format("El proyecto de Facturak para la empresa {0} no tiene CFDI versión 3.3", row("EmisorRFC")))
                                     End If
 
-                                    If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI_V3_3_PAC_V4 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI_V4_0_PAC_V4 Then
+                                    If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                         Continue For
                                     End If
 
@@ -1178,10 +1178,10 @@ Namespace BusinessLayer.Interfase
                                                 ' The version check above ensures one of these two
                                                 ' branches runs; each version has its own converter
                                                 ' for the payment complement.
-                                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V3_3_PAC_V4 Then
+                                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                                     CfdPago = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(Operaciones, RecepcionPagosBAL.ConvertPagotoCFDPago(lstArgs), Nothing, Nothing)
                                                 End If
-                                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI_V4_0_PAC_V4 Then
+                                                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                                     CfdPago = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(Operaciones, RecepcionPagosBAL.ConvertPagotoCFDPago40(lstArgs), Nothing, Nothing)
                                                 End If
                                             Catch ex As Exception

@@ -362,10 +362,10 @@ Namespace BusinessLayer.Interfase
 
                                 ' Payments are handled only when the company's CFD version is 3.3
                                 ' or 4.0. Otherwise the row fails with the message below.
-                                If Not ((gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33) OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v40)) Then
+                                If Not ((gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40)) Then
                                     Throw New Exception(String.Format("El proyecto de Facturak para la empresa {0} no tiene CFDI versión 3.3", drPagos("EmisorRFC")))
                                 Else
-                                    If ((gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33) OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v40)) Then
+                                    If ((gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40)) Then
                                         Dim serieDefaultStr As String
                                         Dim pago As Facturak.EntityObjects.Complementos.CLS_Pago
                                         Dim sucursalInfo As New CLS_SurcursalInfo
@@ -561,10 +561,10 @@ Namespace BusinessLayer.Interfase
                                                 Dim seriePago As CLS_SerieInfo
                                                 Try
                                                     'Aqui toma el pago y lo crea, corta y timbra en el PAC
-                                                    If versionCFDI = CLS_GeneralConfigInfo.eCFDVersion.v33 Then
+                                                    If versionCFDI = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                                         comprobante = pagoBAL.CreateCfdWithLorvavexLibrary2(operacionInfo, pagoBAL.ConvertPagotoCFDPago(ListaPagos), Nothing, Nothing)
                                                     End If
-                                                    If versionCFDI = CLS_GeneralConfigInfo.eCFDVersion.v40 Then
+                                                    If versionCFDI = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                                         comprobante = pagoBAL.CreateCfdWithLorvavexLibrary2(operacionInfo, pagoBAL.ConvertPagotoCFDPago40(ListaPagos), Nothing, Nothing)
                                                     End If
                                                 Catch ex As Exception

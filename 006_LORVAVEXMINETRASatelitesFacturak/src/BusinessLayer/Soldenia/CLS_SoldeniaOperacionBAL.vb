@@ -95,7 +95,7 @@ Namespace BusinessLayer.Soldenia
                     Dim FoliosConfig = New CLS_FoliosControlInfo
                     ' With version 3.3 the limit is the purchased folio quota. Other versions are
                     ' limited by the series range instead.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v33 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         'Validar FOLIOS (ControlFolios)
                         FoliosConfig = BAL_Config.GetFoliosControl()
                         If (FoliosConfig Is Nothing) OrElse (FoliosConfig.FolioConsumidos > FoliosConfig.FoliosComprados) Then

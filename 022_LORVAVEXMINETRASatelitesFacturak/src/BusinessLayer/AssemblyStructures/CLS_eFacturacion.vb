@@ -321,7 +321,7 @@ Public Class CLS_eFacturacion
             If gGeneralConfig IsNot Nothing Then
                 If gGeneralConfig.Id > 0 Then
 
-                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_CFDI_33 Then
+                    If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                         Dim cfdiMaster = New CLS_CFDIMaster()
                         ' A new Form instance is passed where the call needs a form.
@@ -331,7 +331,7 @@ Public Class CLS_eFacturacion
                         Call clsProducto.DeleteUnnecessaryFieldsFromTable()
                         Call clsProducto.DeleteUnnecessaryFieldsFromTemplate()
 
-                    ElseIf gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.Version_CFDI_40 Then
+                    ElseIf gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
                         Call New CLS_CFDIMaster40().UpdateBookStructures(New Form())
                         Call clsProducto.DeleteUnnecessaryFieldsFromTable()

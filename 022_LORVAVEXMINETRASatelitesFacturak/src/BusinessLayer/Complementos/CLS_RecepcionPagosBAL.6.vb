@@ -158,7 +158,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             Dim FolioControl_BAL As New CLS_FoliosControlBAL
             Dim FolioControl_Info As New CLS_FoliosControlInfo
 
-            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD40 Then
+            If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 FolioControl_Info = FolioControl_BAL.GetFoliosControl
 
                 ' Stamping is refused only once consumed folios exceed purchased ones. Equal
@@ -267,7 +267,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 .Serie = serie.Serie
                 ' The first/last folio range is enforced only for versions other than 3.3 and 4.0.
                 ' Those two rely on the purchased-folio count checked at 148 instead.
-                If (.NextFolio > .LastFolio And (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFD40)) Then
+                If (.NextFolio > .LastFolio And (gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40)) Then
                     Throw New Exception(String.Format("No hay folios disponibles para la serie [{0}]. Favor de verificar su serie.", serie.Serie))
                 End If
             End With
@@ -275,7 +275,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             Dim ComprobanteXML As Object
             ' Version 4.0 gets payments complement 2.0 with tax totals; every other version gets
             ' 1.0 without totals.
-            If (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD40) Then
+            If (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                 ComprobanteXML = Convert2Comprobante40(Operacion, CompaniaInfo)
 
                 If ComprobanteXML.Complemento Is Nothing Then
@@ -333,7 +333,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                 ' Only 3.3 and 4.0 are generated and certified here.
                 Select Case gGeneralConfig.CFDVersion
-                    Case CLS_GeneralConfigInfo.eCFDVersion.CFD33
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         Dim CFD33 As New CFDLib.CFD33
                         CFD = CFD33.GeneraFacturaEx(
                                                     Certificado,
@@ -344,7 +344,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                                                     Configuration,
                                                     gGeneralConfig.CFDIEnProduccion)
 
-                    Case CLS_GeneralConfigInfo.eCFDVersion.CFD40
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                         Dim CFD40 As New CFDLib.CFD40
                         CFD = CFD40.GeneraFacturaEx(
                                                     Certificado,
@@ -359,13 +359,13 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ' Overwrites the date the library put on the CFD with the date computed above.
                 CFD.Fecha = CDate(ComprobanteXML.Fecha)
 
-                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD40 Then
+                If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     Dim ComprobanteXMLObject As Object
 
                     Select Case gGeneralConfig.CFDVersion
-                        Case CLS_GeneralConfigInfo.eCFDVersion.CFD40
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             ComprobanteXMLObject = New CFDLib.CFD40
-                        Case CLS_GeneralConfigInfo.eCFDVersion.CFD33
+                        Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                             ComprobanteXMLObject = New CFDLib.CFD33
                         Case Else
                             ComprobanteXMLObject = New CFDLib.CFD3
@@ -532,7 +532,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                     ' PSECFDI is stored as the enum's numeric value in text form. Providers not
                     ' listed leave it unset.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD32 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD3 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD40 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Select Case gGeneralConfig.PSECFDI
                             Case CLS_GeneralConfigInfo.ePSECFDI.EDICOM
                                 Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.EDICOM)

@@ -113,7 +113,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             }
 
             Dim iCFD As Object
-            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0 Then
+            If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 iCFD = Convert2Comprobante40(OperacionInfo, InfoEmpresa)
                 If iCFD.Complemento Is Nothing Then
                     iCFD.Complemento = New Entities.Cfd40.Complemento
@@ -139,10 +139,10 @@ Partial Public Class CLS_RecepcionPagosBAL
                 Dim PathXML As String = String.Format("{0}\factura.xml", PathBase)
                 Dim csResult As CfdEntity
                 Select Case MOD_General.gGeneralConfig.CFDVersion
-                    Case CLS_GeneralConfigInfo.eCFDVersion.v3_3
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         Dim cfds As New CFDLib.CFD33
                         csResult = cfds.GeneraFacturaEx(iCertificado, iFolios, TryCast(iCFD, Entities.Cfd33.Comprobante), rutaLlave, PathXML, iConfiguracion, MOD_General.gGeneralConfig.CFDIEnProduccion)
-                    Case CLS_GeneralConfigInfo.eCFDVersion.v4_0
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                         Dim cfds As New CFDLib.CFD40
                         csResult = cfds.GeneraFacturaEx(iCertificado, iFolios, TryCast(iCFD, Entities.Cfd40.Comprobante), rutaLlave, PathXML, iConfiguracion, MOD_General.gGeneralConfig.CFDIEnProduccion)
                 End Select
@@ -190,10 +190,10 @@ Partial Public Class CLS_RecepcionPagosBAL
                         cfdiInfo.FechaTimbrado = csResult.TimbreFiscalDigital.FechaTimbrado
                     End If
 
-                    If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v2_0 Or
-                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_2 Or
-                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v3_3 Or
-                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.v4_0 Then
+                    If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFD Or
+                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 Or
+                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or
+                        MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Select Case MOD_General.gGeneralConfig.PSECFDI
                             Case CLS_GeneralConfigInfo.ePSECFDI.No
                                 cfdiInfo.PSECFDI = 0
@@ -285,7 +285,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             With Convertido
 
                 Select Case MOD_General.gGeneralConfig.CFDVersion
-                    Case CLS_GeneralConfigInfo.eCFDVersion.v3_3
+                    Case CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                         .Version = "3.3"
                     Case Else
                         'No se hace nada

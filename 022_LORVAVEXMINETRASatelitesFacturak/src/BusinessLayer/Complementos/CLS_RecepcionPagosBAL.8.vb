@@ -17,7 +17,7 @@ Namespace BusinessLayer.Complementos
                     ' Version is set only when the configured version is CFD40. Any other setting
                     ' leaves it as the Comprobante object has it.
                     Select Case (gGeneralConfig.CFDVersion)
-                        Case CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFD40
+                        Case CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                             .Version = "4.0"
                     End Select
 

@@ -1032,7 +1032,7 @@ Namespace BusinessLayer.Interfaces
                         ' Loaded once and kept in the shared gGeneralConfig for later lines and
                         ' for ImportXML.
                         If IsNothing(gGeneralConfig) Then gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-                        If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_40 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_42_42 Then
+                        If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                             ' The fallback codes apply only when the column is DBNull; an empty
                             ' string is kept as it is.
                             Detalle.ClaveProdServ = IIf(Not IsDBNull(drProducts(0)("ClaveProdServ")), drProducts(0)("ClaveProdServ").ToString.Trim, "90111801")
@@ -1802,7 +1802,7 @@ Namespace BusinessLayer.Interfaces
                     ' gGeneralConfig is loaded lazily by AddInvoiceDetail's catalogued-line
                     ' branch. If no earlier code loaded it, this line relies on at least one
                     ' catalogued line having been processed.
-                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_40 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_42_42 Then
+                    If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 OrElse gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         Dim claveFormaPago As String = Prefactura.FormaPago
                         Dim claveMetododepago As String = Prefactura.MetodoPago
                         ' Under CFDI 4.0 the payment key collected in MetodoPago moves to

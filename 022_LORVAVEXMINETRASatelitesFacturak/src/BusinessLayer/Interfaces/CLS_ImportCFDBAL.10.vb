@@ -332,12 +332,12 @@ Partial Public Class CLS_ImportCFDBAL
                 Dim oGeneralConfigBAL As New CLS_GeneralConfigBAL()
                 Dim configGeneral = oGeneralConfigBAL.LoadGeneralConfiguracion()
 
-                If configGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_33 Then
+                If configGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     Dim oCFDIMaster As New CLS_CFDIMaster
                     oCFDIMaster.ActualizarBooksCFDI33(New Form)
                 End If
 
-                If configGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_40 Then
+                If configGeneral.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
                     Dim oCFDIMaster As New CLS_CFDIMaster40
                     oCFDIMaster.MigrateToCFDI40(New Form)

@@ -263,7 +263,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                             ' With 3.3 an account is generated only for a client without
                             ' CveCtaContable; with 4.0 it is attempted for every client. A failure
                             ' is written to the event log and does not fail the row.
-                            If (String.IsNullOrEmpty(oCliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v33) Or (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v40) Then
+                            If (String.IsNullOrEmpty(oCliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                                 Dim iNum_Doc As Integer = oCliente.Id
                                 Dim sTipo As String = "C"
                                 Try
@@ -296,7 +296,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
                         If oOperacion.Detalle.Count > 0 Then
                             'Generando Cuenta contable de producto en automático
-                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v33 OrElse gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v40 Then
+                            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
 
                                 ' Products without an account are fetched once per row, and each
                                 ' detail line is matched by Identificacion against Clave.
@@ -702,9 +702,9 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                             Dim odocGeneralConfigBal As New CLS_GeneralConfigBAL With {.ConnectionString = sCadenaConexion}
                             gGeneralConfig = odocGeneralConfigBal.LoadGeneralConfiguracion()
                             ' Payments are stamped only for CFDI 3.3 or 4.0 projects.
-                            If gGeneralConfig.CFDVersion <> LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v33 AndAlso gGeneralConfig.CFDVersion <> LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v40 Then
+                            If gGeneralConfig.CFDVersion <> LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                 Throw New Exception($"El proyecto de Facturak para la empresa {oDtPagoRow("EmisorRFC")} no tiene CFDI versión 3.3")
-                            ElseIf (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v33 OrElse gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI_v40) Then
+                            ElseIf (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                                 ' IsDBNull is tested first and OrElse short-circuits, so the "C"
                                 ' comparison never sees DBNull. A null or any status other than
                                 ' "C" stamps a new payment; "C" goes to the cancellation branch.

@@ -108,7 +108,7 @@ Public Class CLS_SoldeniaOperacionBAL
                     ' Under CFDI 3.3, availability is judged by purchased against consumed stamp
                     ' counts rather than by the serie range. In other versions NextFolio must not
                     ' pass LastFolio, for example NextFolio 101 with LastFolio 100 throws.
-                    If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.eCFDIV3_3 Then
+                    If MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         'busca los folios disponibles
                         FolioControlInfo = FolioControlBAL.GetFoliosControl
                         If FolioControlInfo Is Nothing OrElse FolioControlInfo.FolioConsumidos > FolioControlInfo.FoliosComprados Then

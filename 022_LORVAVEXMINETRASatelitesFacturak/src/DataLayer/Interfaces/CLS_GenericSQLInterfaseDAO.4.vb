@@ -269,11 +269,11 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 ' or "3.30", selects version 3.2.
                 Select Case VersionDelArchivo
                     Case "4.0"
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V40
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40
                     Case "3.3"
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V33
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33
                     Case Else
-                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.V32
+                        gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32
                 End Select
             End If
         End If
