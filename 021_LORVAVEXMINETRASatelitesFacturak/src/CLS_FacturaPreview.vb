@@ -473,7 +473,7 @@ Public Class CLS_FacturaPreview
                     Data = New CLS_ComprobanteBAL With {.ConnectionString = CONFIG.SystemConnectionString}
                     DataTemplate = Data.GetComprobantePrintRule(ComprobanteInfo)
                     Dim RptCRXPath As String, aver As New CLS_ClientConfiguration
-                    aver = aver.GetConfig()
+                    aver.GetConfig()
                     Dim rptCRX As New ReportDocument
                     Dim ds2 As DataSet = Nothing
                     Dim dRP As DiskFileDestinationOptions
@@ -511,7 +511,7 @@ Public Class CLS_FacturaPreview
                     rptCRX.ExportOptions.DestinationOptions = dRP
                     rptCRX.Export()
                     Dim aver1 = New CLS_GeneralConfigBAL
-                    Dim av11 As CLS_GeneralConfigInfo = aver1.LoadGeneralConfiguracion()
+                    Dim av11 As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = aver1.LoadGeneralConfiguracion()
                     ' The PDF is uploaded to the book only when the general configuration asks for
                     ' it and the comprobante has no PDF recorded yet. The upload uses the file
                     ' just exported.

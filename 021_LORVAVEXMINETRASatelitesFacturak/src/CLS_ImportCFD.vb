@@ -46,7 +46,7 @@ Public Class CLS_ImportCFD
                         Dim TipoComprobante As String = System.Text.RegularExpressions.Regex.Match(ImportCFDXMLRow("CFDXMLString").ToString().Trim(), "TipoDeComprobante=""(\w)""").Groups(1).Value
                         Dim EmailTemplate As eBook.EntityObjects.InternalBooks.CLS_EmailTemplateInfo = New eBook.BusinessLayer.InternalBooks.CLS_EmailTemplate().GetEmailTemplate("ResultSupplierEmail")
                         If (Not String.IsNullOrEmpty(EmisorRFC)) Then
-                            Dim NewCFDVoucherRows As DataRow() = (ImportCFDXMLTable.Select(String.Format("EmisorRFC = '{0}'", EmisorRFC.Replace("'", "''")), "", Data.DataViewRowState.CurrentRows))
+                            Dim NewCFDVoucherRows As DataRow() = (ImportCFDXMLTable.Select(String.Format("EmisorRFC = '{0}'", EmisorRFC.Replace("'", "''")), "", DataViewRowState.CurrentRows))
                             Dim Email As String = NewCFDVoucherRows(0)("EmisorEmail").ToString().Trim()
                             If (EmailTemplate IsNot Nothing AndAlso EmailTemplate.Id > 0) Then
                                     If (Not String.IsNullOrEmpty(Email)) Then
@@ -223,7 +223,7 @@ Public Class CLS_ImportCFD
                         Dim TipoComprobante As String = System.Text.RegularExpressions.Regex.Match(ImportCFDXMLRow("CFDXMLString").ToString().Trim(), "TipoDeComprobante=""(\w)""").Groups(1).Value
                         Dim EmailTemplate As eBook.EntityObjects.InternalBooks.CLS_EmailTemplateInfo = New eBook.BusinessLayer.InternalBooks.CLS_EmailTemplate().GetEmailTemplate("ResultSupplierEmail")
                         If (Not String.IsNullOrEmpty(EmisorRFC)) Then
-                            Dim NewCFDVoucherRows As DataRow() = (ImportCFDXMLTable.Select(String.Format("EmisorRFC = '{0}'", EmisorRFC.Replace("'", "''")), "", Data.DataViewRowState.CurrentRows))
+                            Dim NewCFDVoucherRows As DataRow() = (ImportCFDXMLTable.Select(String.Format("EmisorRFC = '{0}'", EmisorRFC.Replace("'", "''")), "", DataViewRowState.CurrentRows))
                             Dim Email As String = NewCFDVoucherRows(0)("EmisorEmail").ToString().Trim()
                             If (EmailTemplate IsNot Nothing AndAlso EmailTemplate.Id > 0) Then
                                     If (Not String.IsNullOrEmpty(Email)) Then

@@ -70,7 +70,7 @@ Public Class CLS_Interface2Zalrevik
             'cliente, producto, etc. debera de ser actualizado en el sistema.
             Dim GeneralConfigBAL As New CLS_GeneralConfigBAL
             GeneralConfigBAL.ConnectionString = ConnectionString
-            Dim GeneralConfigInfo As New CLS_GeneralConfigInfo
+            Dim GeneralConfigInfo As New Entity.CLS_GeneralConfigInfo
             GeneralConfigInfo = GeneralConfigBAL.GetGeneralConfig
             ' The configuration is read once per run, not once per invoice. The six flags
             ' carry only positions, no names (client, supplier, worker, products, supplier
@@ -98,7 +98,7 @@ Public Class CLS_Interface2Zalrevik
                         Try
                             Dim seriesInfo As CLS_SerieInfo = (New Satelites.Facturak.BusinessLayer.CLS_SerieBAL).GetSeriesBySerie(ComprobanteInfo.FolioSeries)
                             If Not seriesInfo Is Nothing Then
-                                Dim operacionInfo As CLS_OperacionInfo = (New CLS_OperacionBAL).GetOperacion(seriesInfo, ComprobanteInfo.OperationId)
+                                Dim operacionInfo As CLS_OperacionInfo = (New BusinessLayer.CLS_OperacionBAL).GetOperacion(seriesInfo, ComprobanteInfo.OperationId)
                                 If Not operacionInfo Is Nothing Then
                                     vFormaPago = operacionInfo.FormaPago
                                     vMetodoPago = operacionInfo.MetodoPago

@@ -74,7 +74,7 @@ Public Class CLS_Invoices
                     TempComprobanteInfo.FolioSeries = Serie
                     TempComprobanteInfo = TempComprobanteBAL.GetComprobante(TempComprobanteInfo)
 
-                    CLS_FacturaPreview.ShowPreviewSelector(TempComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.Emitidos)
+                    CLS_FacturaPreview.ShowPreviewSelector(TempComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
                 End If
             End If
 
@@ -130,7 +130,7 @@ Public Class CLS_Invoices
                         End If
 
 
-                        CLS_FacturaPreview.ShowPreviewSelector(TempComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.Emitidos)
+                        CLS_FacturaPreview.ShowPreviewSelector(TempComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
 
                     End If
                 End If
@@ -164,7 +164,7 @@ Public Class CLS_Invoices
                 TempComprobanteInfo.FolioSeries = Serie
                 TempComprobanteInfo = TempComprobanteBAL.GetComprobante(TempComprobanteInfo)
 
-                CLS_FacturaPreview.ShowPreviewSelector(TempComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.Emitidos)
+                CLS_FacturaPreview.ShowPreviewSelector(TempComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
             End If
 
             fIsOK = True
@@ -819,7 +819,7 @@ Public Class CLS_Invoices
                             ' When the SAT status query returns NoCancelableByMotivo, the dialog
                             ' is limited to cancellation by substitution. The query runs before
                             ' the dialog for this reason.
-                            xfec83010.OnlyBySustitution = (cancelEnum = CLS_ComprobanteInfo.eEsCancelable.NoCancelableByMotivo)
+                            xfec83010.OnlyBySustitution = (cancelEnum = CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE)
                             ' Closing the dialog ends the method before anything is sent; Finally
                             ' still hides the progress control.
                             If xfec83010.ShowDialog <> DialogResult.OK Then
@@ -977,7 +977,7 @@ Public Class CLS_Invoices
                         Dim MotivoCancelacion As String
                         Dim UUID As String
                         Using xfec83010 As New xFEC830010()
-                            xfec83010.OnlyBySustitution = cancelEnum = CLS_ComprobanteInfo.eEsCancelable.NoCancelableByMotivo
+                            xfec83010.OnlyBySustitution = cancelEnum = CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE
                             If xfec83010.ShowDialog <> DialogResult.OK Then
                                 MessageBox.Show("Proceso de cancelación de comprobante cancelado por el usuario", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Return False
@@ -1451,7 +1451,7 @@ Public Class CLS_Invoices
     ''' Defaults to issued comprobantes.
     ''' </summary>
     Public Function ExportPDF(TempGridCheckMarksSelection As GridCheckMarksSelection) As Boolean
-        Return ExportPDF(TempGridCheckMarksSelection, CLS_ComprobanteInfo.eCFDDirection.Emitidos)
+        Return ExportPDF(TempGridCheckMarksSelection, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
     End Function
 
     ''' <summary>
@@ -1501,14 +1501,14 @@ Public Class CLS_Invoices
 
                                 Dim TempSerieBAL As New CLS_SerieBAL
                                 TempSerieInfo = New CLS_SerieInfo
-                                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitidos Then
+                                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                                     TempSerieInfo = TempSerieBAL.GetSeriesBySerie(Serie)
                                 Else
                                     ' All received comprobantes use the serie "Recibidas".
                                     TempSerieInfo = TempSerieBAL.GetSeriesBySerie("Recibidas")
                                 End If
 
-                                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Recibidos Then
+                                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas Then
                                     Dim TempFileFieldAttachmentBAL As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileFieldAttachmentBAL
                                     Dim TempFileNamePDF As String = TempFileFieldAttachmentBAL.GetFileName(TempComprobanteInfo.OperationBookId, "E", TempComprobanteInfo.OperationId, "PDFFile")
 
@@ -1549,7 +1549,7 @@ Public Class CLS_Invoices
                                         ' Missing values are saved only for issued comprobantes.
                                         ' Received ones are rendered as loaded.
                                         If TempComprobanteBAL.FaltanValoresEnComprobante(TempComprobanteInfo) Then
-                                            If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitidos Then
+                                            If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                                                 TempComprobanteBAL.Save(TempComprobanteInfo, Date.MinValue)
                                             End If
                                         End If
@@ -1645,13 +1645,13 @@ Public Class CLS_Invoices
 
                                 Dim TempSerieBAL As New CLS_SerieBAL
                                 TempSerieInfo = New CLS_SerieInfo
-                                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitidos Then
+                                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                                     TempSerieInfo = TempSerieBAL.GetSeriesBySerie(Serie)
                                 Else
                                     TempSerieInfo = TempSerieBAL.GetSeriesBySerie("Recibidas")
                                 End If
 
-                                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Recibidos Then
+                                If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas Then
                                     Dim TempFileFieldAttachmentBAL As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileFieldAttachmentBAL
                                     Dim TempFileNamePDF As String = TempFileFieldAttachmentBAL.GetFileName(TempComprobanteInfo.OperationBookId, "E", TempComprobanteInfo.OperationId, "PDFFile")
 
@@ -1686,7 +1686,7 @@ Public Class CLS_Invoices
                                         Dim nombreArchivo As String = ""
 
                                         If TempComprobanteBAL.FaltanValoresEnComprobante(TempComprobanteInfo) Then
-                                            If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.Emitidos Then
+                                            If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                                                 TempComprobanteBAL.Save(TempComprobanteInfo, Date.MinValue)
                                             End If
                                         End If
@@ -2555,7 +2555,7 @@ Public Class CLS_Invoices
                                     If Not String.IsNullOrWhiteSpace(nombre.Trim) Then
                                         CLS_FacturaPreview.ShowPreviewPDF(ComprobanteInfo, False)
                                     Else
-                                        CLS_FacturaPreview.ShowPreviewSelector(ComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.Emitidos)
+                                        CLS_FacturaPreview.ShowPreviewSelector(ComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
                                     End If
 
                                 Else
@@ -2591,7 +2591,7 @@ Public Class CLS_Invoices
                                     If Not String.IsNullOrWhiteSpace(nombre.Trim) Then
                                         CLS_FacturaPreview.ShowPreviewPDF(ComprobanteInfo, False)
                                     Else
-                                        CLS_FacturaPreview.ShowPreviewSelector(ComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.Emitidos)
+                                        CLS_FacturaPreview.ShowPreviewSelector(ComprobanteInfo, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
                                     End If
 
                                 Else

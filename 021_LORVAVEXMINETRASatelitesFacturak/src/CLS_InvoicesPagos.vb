@@ -421,7 +421,7 @@ Public Class CLS_InvoicesPagos
                 ' UUID decides whether the reason form forces cancellation by substitution.
                 Dim CancelacionEnum As CLS_ComprobanteInfo.eEsCancelable = CLS_CancelacionCFDI.GetEnumEsCancelable(CLS_ComprobanteBAL.GetCfdiStatus(EOComprobante.EmisorRFC, EOComprobante.ReceptorRfc, CDbl(EOComprobante.Total), EOComprobante.UUID).EsCancelable)
                 Using FormCancel As Forms.xFEC830010 = New Forms.xFEC830010
-                    FormCancel.OnlyBySustitution = (CancelacionEnum = CLS_ComprobanteInfo.eEsCancelable.IsCancelableOnlyBySubstitution)
+                    FormCancel.OnlyBySustitution = (CancelacionEnum = CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE)
                     ' Closing the reason form without OK stops before any cancellation call, so
                     ' nothing is posted, sent or e-mailed.
                     If FormCancel.ShowDialog() <> DialogResult.OK Then
@@ -1002,7 +1002,7 @@ Public Class CLS_InvoicesPagos
         Dim respuesta As DialogResult = DialogResult.Yes
         ' For substitution-only payments this question is asked even when Pregunta is False, and
         ' No ends the method.
-        If esCancelable = CLS_ComprobanteInfo.eEsCancelable.IsCancelableOnlyBySubstitution Then
+        If esCancelable = CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE Then
             respuesta = MessageBox.Show($"La factura Serie: {EOComprobante.FolioSeries} Folio: {EOComprobante.FolioNumber} solo se puede Cancelar por un motivo 01 'Comprobantes emitidos con errores con relación' relacionando el UUID que sustituye (nuevo), esto al tener un estatus de No Cancelable.¿Desea continuar?",
                            "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Information)
             If respuesta <> DialogResult.Yes Then Exit Sub
@@ -1010,7 +1010,7 @@ Public Class CLS_InvoicesPagos
 
         ' A payment already in cancellation process is rejected before any table is built or form
         ' shown.
-        If EOComprobante.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Process Then
+        If EOComprobante.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
             MessageBox.Show($"El pago Serie: {EOComprobante.FolioSeries} Folio: {EOComprobante.FolioNumber} ya se encuentra en proceso de cancelación.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If

@@ -68,6 +68,14 @@ Public Class CTRL_GeneralAgrupaciones
 
 
 #Region "PivotChart"
+    ' Fills the chart-type combo with the chart's view types; the designer's "Line" is the one selected.
+    Private Sub LoadComboInformation()
+        For Each type As DevExpress.XtraCharts.ViewType In [Enum].GetValues(GetType(DevExpress.XtraCharts.ViewType))
+            comboChartType.Properties.Items.Add(type)
+        Next
+        comboChartType.SelectedItem = DevExpress.XtraCharts.ViewType.Line
+    End Sub
+
     Private Sub comboBoxEdit2_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles comboChartType.SelectedIndexChanged
 
         Try

@@ -102,7 +102,7 @@ Partial Public Class FC210010
                     If .SelectedValue IsNot Nothing AndAlso IsNumeric(.SelectedValue) = True AndAlso CInt(.SelectedValue) > 0 Then
                         iOperation = CInt(.SelectedValue)
                         If (cboSerie.DataSource IsNot Nothing AndAlso _
-                            GetType(Data.DataTable).Equals(cboSerie.DataSource.GetType) = True) Then
+                            GetType(DataTable).Equals(cboSerie.DataSource.GetType) = True) Then
                             If Not String.IsNullOrEmpty(ViewSeries) AndAlso ViewSeries.Trim <> "" Then
                                 ' ViewSeries goes into the DataView filter text as it is. It must
                                 ' already be a valid comma-separated value list for the Series
@@ -144,7 +144,7 @@ Partial Public Class FC210010
                         ' If the selected series is not a DataRowView, the click does nothing and
                         ' shows no message.
                         If cboSerie.SelectedItem IsNot Nothing AndAlso _
-                            GetType(Data.DataRowView).Equals(cboSerie.SelectedItem.GetType) = True Then
+                            GetType(DataRowView).Equals(cboSerie.SelectedItem.GetType) = True Then
 
                             Dim operationType As New CLS_TipoComprobanteBAL
                             Dim item As New CLS_TipoComprobanteInfo

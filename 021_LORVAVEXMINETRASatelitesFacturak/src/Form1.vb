@@ -33,10 +33,10 @@ Public Class Form1
 			Dim PFXFilename As String = OpenFileDialog1.FileName
 			If Not String.IsNullOrEmpty(PFXFilename) Then
 				Dim filecontent AS string = LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.ReadTextFile(PFXFilename)
-				Dim CertificadoBAL AS DTOLayer.Concrete.CLS_CertificadoBAL = New DTOLayer.Concrete.CLS_CertificadoBAL()
+				Dim CertificadoBAL AS CLS_CertificadoBAL = New CLS_CertificadoBAL()
 				' The active certificate is chosen by the current local date and time, not by the
 				' file's contents.
-				Dim Certificado AS BusinessLayer.CLS_CertificadoBAL = CertificadoBAL.GetCertificadoActivo(Now())
+				Dim Certificado AS CLS_CertificadoInfo = CertificadoBAL.GetCertificadoActivo(Now())
 			end if          
 		Catch ex As Exception
 			' The handler name in the message tells which button failed.

@@ -530,7 +530,7 @@ Public Class xCUS010010
             Dim TempArray() As DataRow = ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 0 or Imported = 1", "", DataViewRowState.CurrentRows)
             ' Sending responses is offered only for supplier invoices and only once some row has
             ' Imported set.
-            SendResponseBarLargeButtonItem.Enabled = (CFDDirection = Facturak.CLS_ComprobanteInfo.eCFDDirection.Proveedor) AndAlso Not TempArray Is Nothing AndAlso TempArray.Length > 0
+            SendResponseBarLargeButtonItem.Enabled = (CFDDirection = Facturak.CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas) AndAlso Not TempArray Is Nothing AndAlso TempArray.Length > 0
         End If
 
         ' An empty grid clears the saved flag, so the next batch gets the unsaved-session prompt
@@ -954,7 +954,7 @@ Public Class xCUS010010
                         importRESULT = ImportCFDBAL.ImportCFD_MultiRFC(sFileName, sVersion, dr)
 
                         If importRESULT Then
-                            ImportCFDBAL.SetVerificationStatus(dr, Common.eImportStatusCFD.Importado, True, "Documento importado correctamente")
+                            ImportCFDBAL.SetVerificationStatus(dr, Facturak.eImportStatusCFD.Importado, True, "Documento importado correctamente")
 
                             ' Sending to Zalrevik needs a project ID greater than 0 and automatic
                             ' sending switched on. Otherwise the import result alone is recorded.
@@ -965,10 +965,10 @@ Public Class xCUS010010
                                 Msg = String.Empty
 
                                 Select Case m_CFDDirection
-                                    Case CLS_ComprobanteInfo.eCFDDirection.Cliente
+                                    Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
                                         Msg = iCas.Start(dr("CFDFileName").ToString.Trim)
 
-                                    Case CLS_ComprobanteInfo.eCFDDirection.Proveedor
+                                    Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                                         Msg = iCas.Start(dr("CFDFileName").ToString.Trim)
 
                                         ' An empty message from Start is taken as success. Only
@@ -978,7 +978,7 @@ Public Class xCUS010010
                                             SetReceiptImportedToZalrevikByUUID(dr("UUID"))
                                         End If
 
-                                    Case CLS_ComprobanteInfo.eCFDDirection.ReciboDeNomina
+                                    Case CLS_ComprobanteInfo.eCFDDirection.RecibosEmitidos
                                         Msg = iCas.Start(dr("CFDFileName").ToString.Trim)
                                 End Select
 
@@ -1000,11 +1000,11 @@ Public Class xCUS010010
                                         Dim CancelZalrevikCore As New CLS_Interface2ZalrevikCore()
                                         Dim Interface2Zalrevik As New CLS_Interface2Zalrevik()
                                         Select Case m_CFDDirection
-                                            Case CLS_ComprobanteInfo.eCFDDirection.Cliente
+                                            Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
                                                 Interface2Zalrevik.StartCancelacion(uuid, strZalrevikConnectionString, SplashScreenManager1, "Clientes", 1)
-                                            Case CLS_ComprobanteInfo.eCFDDirection.Proveedor
+                                            Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                                                 Interface2Zalrevik.StartCancelacion(uuid, strZalrevikConnectionString, SplashScreenManager1, "Proveedores", 1)
-                                            Case CLS_ComprobanteInfo.eCFDDirection.ReciboDeNomina
+                                            Case CLS_ComprobanteInfo.eCFDDirection.RecibosEmitidos
                                                 Interface2Zalrevik.StartCancelacion(uuid, strZalrevikConnectionString, SplashScreenManager1, "Recibos de Nómina", 1)
                                         End Select
 
@@ -1093,7 +1093,7 @@ Public Class xCUS010010
                 ' This catch also receives exceptions from SetReceiptImportedToZalrevikByUUID and
                 ' the Zalrevik steps. A row already marked imported is then overwritten with a
                 ' failure status.
-                ImportCFDBAL.SetVerificationStatus(dr, Common.eImportStatusCFD.Importado, False, String.Format("Importación: {0}", ex.Message))
+                ImportCFDBAL.SetVerificationStatus(dr, Facturak.eImportStatusCFD.Importado, False, String.Format("Importación: {0}", ex.Message))
             Finally
 
                 ' IsLast is read before MoveNext for the same reason as in Validate, so the last

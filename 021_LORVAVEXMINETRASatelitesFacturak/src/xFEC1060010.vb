@@ -97,7 +97,7 @@ Public Class xFEC1060010
                         BookDataset.HeaderTable.Rows.Add(LR)
                         BookDataset.Update()
                         ComplementoGridView.RefreshData()
-                        Application.DoEvents()
+                        Windows.Forms.Application.DoEvents()
                     End If
                 End Using
             Catch ex As Exception
@@ -127,7 +127,7 @@ Public Class xFEC1060010
                                 ' push the changes already made to it.
                                 BookDataset.Update()
                                 ComplementoGridView.RefreshData()
-                                Application.DoEvents()
+                                Windows.Forms.Application.DoEvents()
                             End If
                         End Using
                     End If
@@ -156,7 +156,7 @@ Public Class xFEC1060010
                             LR.Delete()
                             BookDataset.Update()
                             ComplementoGridView.RefreshData()
-                            Application.DoEvents()
+                            Windows.Forms.Application.DoEvents()
                         End If
                     End If
                 End If
