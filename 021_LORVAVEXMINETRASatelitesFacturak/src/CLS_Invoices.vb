@@ -815,7 +815,7 @@ Public Class CLS_Invoices
                         Dim cancelEnum As CLS_ComprobanteInfo.eEsCancelable = CLS_CancelacionCFDI.GetEnumEsCancelable(CLS_ComprobanteBAL.GetCfdiStatus(TempComprobanteInfo.EmisorRFC, TempComprobanteInfo.ReceptorRfc, TempComprobanteInfo.Total, TempComprobanteInfo.UUID).EsCancelable)
                         Dim MotivoCancelacion As String
                         Dim UUID As String
-                        Using xfec83010 As New xFEC830010()
+                        Using xfec83010 As New Forms.xFEC830010()
                             ' When the SAT status query returns NoCancelableByMotivo, the dialog
                             ' is limited to cancellation by substitution. The query runs before
                             ' the dialog for this reason.
@@ -976,7 +976,7 @@ Public Class CLS_Invoices
                         Dim cancelEnum As CLS_ComprobanteInfo.eEsCancelable = CLS_CancelacionCFDI.GetEnumEsCancelable(CLS_ComprobanteBAL.GetCfdiStatus(TempComprobanteInfo.EmisorRFC, TempComprobanteInfo.ReceptorRfc, TempComprobanteInfo.Total, TempComprobanteInfo.UUID).EsCancelable)
                         Dim MotivoCancelacion As String
                         Dim UUID As String
-                        Using xfec83010 As New xFEC830010()
+                        Using xfec83010 As New Forms.xFEC830010()
                             xfec83010.OnlyBySustitution = cancelEnum = CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE
                             If xfec83010.ShowDialog <> DialogResult.OK Then
                                 MessageBox.Show("Proceso de cancelación de comprobante cancelado por el usuario", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)

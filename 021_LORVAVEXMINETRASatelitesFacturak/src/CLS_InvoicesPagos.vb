@@ -8,6 +8,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports LORVAVEX.PROCNASA.BusinessLayer
 Imports DevExpress.XtraGrid
 Imports DevExpress.XtraGrid.Columns
@@ -169,7 +170,7 @@ Public Class CLS_InvoicesPagos
                 Try
                     Dim EOPrintTemplate As CLS_PrintTemplateInfo = BALComprobante.GetComprobantePrintRule(EOComprobante)
                     Dim EOFigure As CLS_SerieInfo = New CLS_SerieBAL().GetSeriesBySerie(EOComprobante.FolioSeries)
-                    Dim ReportTypeCom As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_TipoComprobanteBAL = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_TipoComprobanteBAL
+                    Dim ReportTypeCom As LORVAVEX.MINETRA.Satelites.Facturak.CLS_TipoComprobanteBAL = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_TipoComprobanteBAL
                     Dim EOTipoComprobante As CLS_TipoComprobanteInfo = ReportTypeCom.GetTipoComprobante(EOComprobante.OperationType)
                     Dim strTypeReportCom As String = ""
                     If EOTipoComprobante IsNot Nothing Then
@@ -1594,7 +1595,7 @@ Public Class CLS_InvoicesPagos
             If NUM_DOC > 0 Then
                 Dim DAO As DataLayer.Complementos.CLS_RecepcionPagosDAO = New DataLayer.Complementos.CLS_RecepcionPagosDAO()
                 Dim BALCom As CLS_ComprobanteBAL = New CLS_ComprobanteBAL()
-                Dim EOComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_ComprobanteInfo = New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_ComprobanteInfo()
+                Dim EOComprobante As LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo()
                 Dim BOOK = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book() With {
                     .ConnectionString = LORVAVEX.PROCNASA.[GLOBAL].CONFIG.SystemConnectionString
                }

@@ -1,5 +1,7 @@
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
+Imports CLS_GeneralConfigBAL = LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
+Imports CLS_ComprobanteBAL = LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Procesos.DorlaTix
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Business
 Imports DevExpress.XtraSplashScreen

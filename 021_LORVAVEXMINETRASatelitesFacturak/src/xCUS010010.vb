@@ -24,6 +24,8 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
 Imports DevExpress.XtraEditors.Controls
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
+Imports CLS_GeneralConfigBAL = LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
+Imports CLS_ComprobanteBAL = LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Business.CLS_IoXMLBAL
 

@@ -57,7 +57,7 @@ Partial Public Class xFEC1120010
 
             gGeneralConfig = GeneraConfigBAL.LoadGeneralConfiguracion()
             SetProgramMessage("Obteniendo los metodos de pago...")
-            dtMetodosDePago = New CLS_CFDIMetodoPagoBAL().GetSimpleHelpTable()
+            dtMetodosDePago = New BusinessLayer.CLS_CFDIMetodoPagoBAL().GetSimpleHelpTable()
             RecepcionDePagos = New CLS_RecepcionPagos With {.ProgramMessageBarStaticItem = ProgramMessageBarStaticItem}
 
             ' The connection string is fetched only when it is not already set. If it is still
@@ -71,7 +71,7 @@ Partial Public Class xFEC1120010
             End If
 
             SetProgramMessage("Cargando la configuración general de CxC...")
-            Dim oCLS_GeneralConfigBAL As New CLS_GeneralConfigBAL() With {.ConnectionString = gSinfConnectionString}
+            Dim oCLS_GeneralConfigBAL As New CoreFoundation.eBOOK.BusinessLayer.Sinf.CLS_GeneralConfigBAL() With {.ConnectionString = gSinfConnectionString}
             gSinfGeneralConfig = oCLS_GeneralConfigBAL.GetEntityObject()
             ' An Id of zero or less counts as no configuration loaded.
             If gSinfGeneralConfig Is Nothing OrElse gSinfGeneralConfig.Id <= 0 Then

@@ -344,7 +344,7 @@ Partial Public Class xFEC1120010
         Dim GetMonedaInfo As CLS_CFDIMonedaInfo
         Decimales = 2
         GetMonedaInfo = New CLS_CFDIMonedaInfo
-        GetMonedaInfo = Monedas.Where(Function(m) m.Moneda = Moneda).FirstOrDefault()
+        GetMonedaInfo = Monedas.Where(Function(m) m.Clave = Moneda).FirstOrDefault()
         If GetMonedaInfo IsNot Nothing Then
             Decimales = GetMonedaInfo.Decimales
         End If

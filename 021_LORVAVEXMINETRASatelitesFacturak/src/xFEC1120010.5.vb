@@ -12,11 +12,12 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.Catalogos
 Imports System.ComponentModel
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 Imports LORVAVEX.PROCNASA
+Imports LORVAVEX.PROCNASA.Funciones
 
 Partial Public Class xFEC1120010
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
-    Dim gSinfGeneralConfig As CLS_GeneralConfigInfo
+    Dim gSinfGeneralConfig As CoreFoundation.eBook.EntityObjects.Sinf.CLS_GeneralConfigInfo
 
     Private Sub CargarAyuda(sender As Object, BookName As String, HeaderFields As CLS_Template_Field_Collection)
 

@@ -16,6 +16,12 @@ Partial Public Class xFEC1120010
 
     Private ErrorMessage As String = Nothing
 
+    ' The payment-method catalogue the documents grid's MetodoDePagoDR column looks up (loaded on Load).
+    Private dtMetodosDePago As DataTable
+
+    ' The invoices CLS_RecepcionPagos sends along with the documents of the payment.
+    Public Property OperacionListPropina As List(Of CLS_OperacionInfo)
+
 
     Protected PredefinedFilter As String = ""
 

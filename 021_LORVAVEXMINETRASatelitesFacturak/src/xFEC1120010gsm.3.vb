@@ -52,7 +52,7 @@ Partial Public Class xFEC1120010gsm
 
             SetProgramMessage("Obteniendo los metodos de pago...", , )
 
-            dtMetodosDePago = (New CLS_CFDIMetodoPagoBAL).GetSimpleHelpTable
+            dtMetodosDePago = (New BusinessLayer.CLS_CFDIMetodoPagoBAL).GetSimpleHelpTable
 
             RecepcionDePagos = New CLS_RecepcionPagos()
             RecepcionDePagos.ProgramMessageBarStaticItem = ProgramMessageBarStaticItem
@@ -67,7 +67,7 @@ Partial Public Class xFEC1120010gsm
             End If
 
             SetProgramMessage("Cargando la configuración general de CxC...", , )
-            Dim sinfgeneralConfig As New CLS_GeneralConfigBAL
+            Dim sinfgeneralConfig As New CoreFoundation.eBOOK.BusinessLayer.Sinf.CLS_GeneralConfigBAL
             sinfgeneralConfig.ConnectionString = gSinfConnectionString
             gSinfGeneralConfig = sinfgeneralConfig.GetEntityObject
             ' A configuration with Id of zero or below counts as not loaded.

@@ -291,7 +291,7 @@ Partial Public Class xFEC1120010gsm
         Dim cComprobanteInfo As New CLS_ComprobanteInfo
 
         Dim cComprobanteDAO As New CLS_ComprobanteDAO
-        Dim lOperacionBAL As New CLS_OperacionBAL
+        Dim lOperacionBAL As New BusinessLayer.CLS_OperacionBAL
 
         ' Most columns are strings so that empty text and numeric text can share a column, and the
         ' checks compare them against "". TipoCambioHOY and MontoPagoMXN are not filled from the

@@ -12,6 +12,16 @@ Partial Public Class xFEC1120010gsm
 
     Private ErrorMessage As String = Nothing
 
+    ' The payment-method catalogue the documents grid's MetodoDePagoDR column looks up (loaded on Load).
+    Private dtMetodosDePago As DataTable
+
+    ' The invoices CLS_RecepcionPagos sends along with the documents of the payment.
+    Public Property OperacionListPropina As List(Of CLS_OperacionInfo)
+
+    Private RecepcionDePagos As CLS_RecepcionPagos
+
+    Private gSinfGeneralConfig As CoreFoundation.eBook.EntityObjects.Sinf.CLS_GeneralConfigInfo
+
     Public gGeneralConfig As New CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 
     Public GeneraConfigBAL As New CLS_GeneralConfigBAL

@@ -21,7 +21,7 @@ Partial Public Class xFEC1120110
             gGeneralConfig = GeneraConfigBAL.LoadGeneralConfiguracion()
 
             SetProgramMessage("Obteniendo los metodos de pago...")
-            dtMetodosDePago = (New CLS_CFDIMetodoPagoBAL()).GetSimpleHelpTable()
+            dtMetodosDePago = (New BusinessLayer.CLS_CFDIMetodoPagoBAL()).GetSimpleHelpTable()
 
             RecepcionDePagos = New CLS_RecepcionPagos() With {
             .ProgramMessageBarStaticItem = Me.ProgramMessageBarStaticItem

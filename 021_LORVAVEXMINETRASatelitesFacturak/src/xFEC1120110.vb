@@ -13,6 +13,12 @@ Partial Public Class xFEC1120110
 
     Dim CuentaContableCliente As String = ""
     Dim ErrorMessage As String = Nothing
+
+    ' The payment-method catalogue the documents grid's MetodoDePagoDR column looks up (loaded on Load).
+    Private dtMetodosDePago As DataTable
+
+    ' The invoices CLS_RecepcionPagos sends along with the documents of the payment.
+    Public Property OperacionListPropina As List(Of CLS_OperacionInfo)
     Public gGeneralConfig As New CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
     Public GeneraConfigBAL As New CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL
     ''' <summary>
