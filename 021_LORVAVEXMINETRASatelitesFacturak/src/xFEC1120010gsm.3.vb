@@ -50,7 +50,7 @@ Partial Public Class xFEC1120010gsm
 
             gGeneralConfig = GeneraConfigBAL.LoadGeneralConfiguracion()
 
-            SetProgramMessage("Obteniendo los metodos de pago...", , )
+            SetProgramMessage("Obteniendo los metodos de pago...")
 
             dtMetodosDePago = (New BusinessLayer.CLS_CFDIMetodoPagoBAL).GetSimpleHelpTable
 
@@ -66,7 +66,7 @@ Partial Public Class xFEC1120010gsm
                 Throw New Exception("No fue posible obtener el string de conexión del proyecto de CxC.")
             End If
 
-            SetProgramMessage("Cargando la configuración general de CxC...", , )
+            SetProgramMessage("Cargando la configuración general de CxC...")
             Dim sinfgeneralConfig As New CoreFoundation.eBOOK.BusinessLayer.Sinf.CLS_GeneralConfigBAL
             sinfgeneralConfig.ConnectionString = gSinfConnectionString
             gSinfGeneralConfig = sinfgeneralConfig.GetEntityObject
