@@ -50,9 +50,9 @@ Partial Public Class xFEC1120010gsm
 
             gGeneralConfig = GeneraConfigBAL.LoadGeneralConfiguracion()
 
-            SetProgramMessage("Obteniendo los metodos de pago...", , )
+            SetProgramMessage("Obteniendo los metodos de pago...")
 
-            dtMetodosDePago = (New CLS_CFDIMetodoPagoBAL).GetSimpleHelpTable
+            dtMetodosDePago = (New BusinessLayer.CLS_CFDIMetodoPagoBAL).GetSimpleHelpTable
 
             RecepcionDePagos = New CLS_RecepcionPagos()
             RecepcionDePagos.ProgramMessageBarStaticItem = ProgramMessageBarStaticItem
@@ -66,8 +66,8 @@ Partial Public Class xFEC1120010gsm
                 Throw New Exception("No fue posible obtener el string de conexión del proyecto de CxC.")
             End If
 
-            SetProgramMessage("Cargando la configuración general de CxC...", , )
-            Dim sinfgeneralConfig As New CLS_GeneralConfigBAL
+            SetProgramMessage("Cargando la configuración general de CxC...")
+            Dim sinfgeneralConfig As New CoreFoundation.eBOOK.BusinessLayer.Sinf.CLS_GeneralConfigBAL
             sinfgeneralConfig.ConnectionString = gSinfConnectionString
             gSinfGeneralConfig = sinfgeneralConfig.GetEntityObject
             ' A configuration with Id of zero or below counts as not loaded.
