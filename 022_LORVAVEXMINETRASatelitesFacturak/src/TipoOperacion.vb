@@ -11,4 +11,6 @@ Public Enum TipoOperacion
     Pago
     Retencion
     Anticipos
+    ''' <summary>Sale notes (9): the series whose operation book opens in xFEC590010.</summary>
+    Notas_de_Venta
 End Enum

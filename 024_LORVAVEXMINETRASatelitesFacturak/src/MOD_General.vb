@@ -1221,8 +1221,8 @@ Module MOD_General
         Form.Text = "eFacturas"
         Form.InstructionsLabelControl.Text = "Seleccione bajo que esquema desea realizar la importación de documentos."
         Form.LabelControl.Text = "Dirección:"
-        Form.ComboBoxEdit.Properties.Items.Add(CLS_ComprobanteInfo.eCFDDirection.Emitidos)
-        Form.ComboBoxEdit.Properties.Items.Add(CLS_ComprobanteInfo.eCFDDirection.Ambos)
+        Form.ComboBoxEdit.Properties.Items.Add(CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
+        Form.ComboBoxEdit.Properties.Items.Add(CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas)
         If Form.ShowDialog = Windows.Forms.DialogResult.OK Then
             If Form.ComboBoxEdit.SelectedIndex >= 0 Then
                 ' The selected index, 0 or 1, is passed as the direction by its numeric value. The
@@ -1287,7 +1287,7 @@ Module MOD_General
 
 
         ' Direction is always Recibidos here, whatever AutoProcess is.
-        Form.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibidos
+        Form.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
 
         If Parent IsNot Nothing Then
 
@@ -1305,7 +1305,7 @@ Module MOD_General
         Dim Form As New eFacturasWinForms.xFEC610014
         ' Always auto-processes received documents. An empty path is passed through as given.
         Form.AutoProcess = True
-        Form.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibidos
+        Form.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
         Form.Path = path
         Form.ActivarFTP = ActivarFTP
         If Parent IsNot Nothing Then
@@ -2155,7 +2155,7 @@ Module MOD_General
            MessageBox.Show(String.Format("CON ESTE PROCESO SU PREFACTURA PASA A SER FACTURA EMITIDA SIN TIMBRAR. ¿DESEA CONTINUAR?", VbCrLf), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation)
             If result = DialogResult.Yes Then
                 Dim bal As New BusinessLayer.CLS_ComprobanteBAL
-                Dim dal As New DataLayer.CLS_ComprobanteDAO
+                Dim dal As New CLS_ComprobanteDAO
                 Dim tbNotaVenta As New DataTable
                 Dim rowComprobante As New CLS_ComprobanteInfo
 
@@ -2354,7 +2354,7 @@ Module MOD_General
                     With oQR
                         .ComprobanteBookId = rInfo.Retenciones.BookId
                         .ComprobanteId = rInfo.Retenciones.Id
-                        .Direction = CLS_ComprobanteInfo.eCFDDirection.Emitidos
+                        .Direction = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
                         .QRCode = bbal.BuildQRCode(rInfo)
                     End With
                     ' The QR code is saved only when BuildQRCode produced one. The report opens
@@ -2626,7 +2626,7 @@ Module MOD_General
                 ' message.
                 Cb.SelectAll()
                 Dim fact As New eFacturasWinForms.CLS_Invoices
-                fact.ExportPDF(Cb, CLS_ComprobanteInfo.eCFDDirection.Recibidos)
+                fact.ExportPDF(Cb, CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -3211,7 +3211,7 @@ Module MOD_General
 
             Dim cinfo As New CLS_ComprobanteInfo
             Dim cbal As New BusinessLayer.CLS_ComprobanteBAL
-            Dim cdal As New DataLayer.CLS_ComprobanteDAO
+            Dim cdal As New CLS_ComprobanteDAO
             Dim cInfoGeneral As CLS_GeneralConfigInfo = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             ' A single date is expected here, because FechaAlta goes straight into CDate without
             ' the comma split the other payment methods use.
@@ -3233,7 +3233,7 @@ Module MOD_General
                         Call BusinessLayer.CLS_CancelacionCFDI.CancelarEnZalrevik(cinfo, cInfoGeneral.IdZalrevikProject, False)
                     End If
 
-                    Dim opDAL As New DataLayer.CLS_OperacionDAO
+                    Dim opDAL As New CLS_OperacionDAO
                     ' The operation id is looked up again by folio, UUID and serie before the
                     ' operation is loaded, and that value replaces the stored OperationId.
                     cinfo.OperationId = cbal.GetOperationIdByPoliza(cinfo.FolioNumber, cinfo.UUID, serieinfo, opDAL)
@@ -3468,7 +3468,7 @@ Module MOD_General
     ''' </summary>
     Public Sub GenerarPedidoDesdeFacturaFija(ByVal IDFacturaFija As Integer, Optional ByVal RFC As String = "")
         Try
-            Dim ffDAL As New DataLayer.CLS_FacturasFijasDAL
+            Dim ffDAL As New CLS_FacturasFijasDAL
             If IDFacturaFija = 0 Then
                 Dim Help As New CoreFoundation.eBOOK.BusinessLayer.CLS_HELP
                 Dim x As New CoreFoundation.eBOOK.EntityObjects.CLS_TabEstInfo
@@ -3507,7 +3507,7 @@ Module MOD_General
 
     Public Sub PedidoAndValidations(ByVal IDFacturaFija As Integer)
         Try
-            Dim ffDAL As New DataLayer.CLS_FacturasFijasDAL
+            Dim ffDAL As New CLS_FacturasFijasDAL
             Dim BookFF As CoreFoundation.eBook.EntityObjects.CLS_BookInfo = (New CoreFoundation.eBOOK.BusinessLayer.CLS_Book).GetBook("eFact_FacturasFijas")
             'Generar el pedido desde la factura fija
             Dim FFBD As New CoreFoundation.eBook.BusinessLayer.CLS_Book_Document(BookFF)

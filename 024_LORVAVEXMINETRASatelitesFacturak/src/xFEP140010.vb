@@ -20,7 +20,7 @@ Public Class xFEP140010
             MyBase.bEnableEvents = False
             Me.Cursor = Cursors.WaitCursor
             Try
-                Dim mBAL_COM As New CLS_ComprobanteBAL
+                Dim mBAL_COM As New BusinessLayer.CLS_ComprobanteBAL
                 Dim mYear As Int32 = CInt(Me.YearBarEditItem.EditValue)
                 Dim mMonth As Int32 = GetMesNumber(Me.MonthBarEditItem.EditValue.ToString())
 
@@ -88,7 +88,7 @@ Public Class xFEP140010
                             Dim folioSeries As String = TryCast(Me.CheckMarkSelection.GetSelectedRow(index), DataRowView).Item("FolioSeries").ToString()
                             Dim operationId As Integer = TryCast(Me.CheckMarkSelection.GetSelectedRow(index), DataRowView).Item("OperationId").ToString()
                             Dim operationbookId As Integer = TryCast(Me.CheckMarkSelection.GetSelectedRow(index), DataRowView).Item("OperationBookId").ToString()
-                            Dim oCFDIComprobanteBAL As New CLS_ComprobanteBAL()
+                            Dim oCFDIComprobanteBAL As New BusinessLayer.CLS_ComprobanteBAL()
                             Dim oCFDIComprobanteInfo As New CLS_ComprobanteInfo()
 
                             oCFDIComprobanteInfo.Id = num_doc
