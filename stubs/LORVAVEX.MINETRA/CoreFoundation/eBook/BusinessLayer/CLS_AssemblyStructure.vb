@@ -8,30 +8,40 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public MustOverride Function GetAssemblyUrl() As String
         Public MustOverride Function GetDefaultBookStruct() As List(Of CLS_BookStructure)
 
-        ''' <summary>One row (Maximum, Value, Message) that ExecuteAssemblyBookStructure moves on each book it verifies.</summary>
-        Public ReadOnly Property ProgressTable As New LORVAVEX.PROCNASA.Data.GeneralTables.ProgressTableDataTable
-        ''' <summary>Raised with the percentage done after each book verified.</summary>
-        Public Event ProgressPercent(ByVal Percent As Integer)
-
-        Protected Sub ReportProgress(ByVal Value As Integer, ByVal Maximum As Integer, ByVal Message As String)
-            If ProgressTable.Rows.Count = 0 Then ProgressTable.Rows.Add(ProgressTable.NewProgressTableRow())
-            Dim row = CType(ProgressTable.Rows(0), LORVAVEX.PROCNASA.Data.GeneralTables.ProgressTableRow)
-            row.Maximum = Maximum : row.Value = Value : row.Message = Message
-            RaiseEvent ProgressPercent(If(Maximum > 0, CInt(Value * 100 / Maximum), 100))
-        End Sub
-
         ''' <summary>Creates each declared book that is missing and adds the fields the stored ones lack; returns the number of changes.</summary>
         Public Overridable Function ExecuteAssemblyBookStructure() As Integer
             Dim changes = 0
             Dim book As New CLS_Book()
             Dim structs = GetDefaultBookStruct()
+            Progress(structs.Count, 0, "Verificando books...")
             For Each s In structs
                 If s Is Nothing Then Continue For
                 If String.IsNullOrEmpty(s.AssemblyName) Then s.AssemblyName = GetAssemblyName()
+                Progress(structs.Count, structs.IndexOf(s) + 1, String.Format("Verificando book {0}...", If(s.Book Is Nothing, "", s.Book.Name)))
                 changes += book.VerifyBookStruct(s)
-                ReportProgress(structs.IndexOf(s) + 1, structs.Count, s.Book.Name)
             Next
             Return changes
         End Function
+
+        ''' <summary>The progress of the structure's verification, one row (Maximum, Value, Message) that a progress window
+        ''' (xFrmProgress) follows.</summary>
+        Public ReadOnly Property ProgressTable As DataTable = NewProgressTable()
+
+        Private Shared Function NewProgressTable() As DataTable
+            Dim t As New DataTable("ProgressTable")
+            t.Columns.Add("Maximum", GetType(Integer))
+            t.Columns.Add("Value", GetType(Integer))
+            t.Columns.Add("Message", GetType(String))
+            t.Rows.Add(0, 0, "")
+            Return t
+        End Function
+
+        ''' <summary>Writes the progress row.</summary>
+        Protected Sub Progress(maximum As Integer, value As Integer, message As String)
+            Dim r = ProgressTable.Rows(0)
+            r("Maximum") = maximum
+            r("Value") = value
+            r("Message") = message
+        End Sub
     End Class
 End Namespace
