@@ -15,7 +15,7 @@ Partial Public Class CLS_OperacionDAO
     ''' <summary>
     ''' Regresa el nombre de libro para la factura
     ''' </summary>
-    Public Shared ReadOnly Property BookName As String
+    Public Shared ReadOnly Property BookName As String = m_BookNamePrefix
 
     ''' <summary>
     ''' Regresar las operaciones en el libro eFact_Comprobante. 
@@ -282,10 +282,11 @@ Partial Public Class CLS_OperacionDAO
         If schema Is Nothing OrElse schema.Columns.Count = 0 OrElse TemplateId <= 0 Then Return 0
         Dim added As New List(Of String)
         Dim position As Integer = schema.Columns.Count
-        For Each constant In GetType(CLS_OperacionInfo.FieldName.Header).GetFields()
-            Dim name As String = CStr(constant.GetValue(Nothing))
+        Dim fields = GetType(CLS_OperacionInfo.FieldName.Header).GetFields().Select(Function(c) Tuple.Create(c.Name, CStr(c.GetValue(Nothing)))).ToList()
+        For Each constant In fields
+            Dim name As String = constant.Item2
             If name = CLS_OperacionInfo.FieldName.Header.Id Then Continue For
-            Dim prop = GetType(CLS_OperacionInfo).GetProperty(constant.Name)
+            Dim prop = GetType(CLS_OperacionInfo).GetProperty(constant.Item1)
             Dim kind As FieldType = FieldType.Texto, sqlType As String = "nvarchar(500)"
             Select Case Type.GetTypeCode(If(prop Is Nothing, GetType(String), If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType)))
                 Case TypeCode.Decimal, TypeCode.Double, TypeCode.Single, TypeCode.Int16, TypeCode.Int32, TypeCode.Int64
@@ -295,8 +296,16 @@ Partial Public Class CLS_OperacionDAO
                 Case TypeCode.Boolean
                     kind = FieldType.SINO : sqlType = "bit"
             End Select
-            If Not schema.Columns.Contains(name) Then added.Add(String.Format("[{0}] {1}", name, sqlType))
+            ' Two constants can name one column (IepsPorcentaje and IepsPorciento): it is added once.
+            If Not schema.Columns.Contains(name) Then added.Add(String.Format("[{0}] {1}", name, sqlType)) : schema.Columns.Add(name)
             CheckFieldinTemplate(position, kind, name, TemplateId, "", 500)
+            position += 1
+        Next
+        ' Columns Insert writes under names the constants spell otherwise (or lack).
+        For Each extra In {"MetododePago", "FormadePago", "NodeOrden", "ExpLugarExpedicion", "AnioSAT", "RegimenFiscalReceptor"}
+            Dim kind As FieldType = If(extra = "AnioSAT", FieldType.Numero, FieldType.Texto)
+            If Not schema.Columns.Contains(extra) Then added.Add(String.Format("[{0}] {1}", extra, If(extra = "AnioSAT", "float", "nvarchar(500)"))) : schema.Columns.Add(extra)
+            CheckFieldinTemplate(position, kind, extra, TemplateId, "", 500)
             position += 1
         Next
         If added.Count > 0 Then
