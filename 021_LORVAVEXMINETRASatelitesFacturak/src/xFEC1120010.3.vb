@@ -53,7 +53,7 @@ Partial Public Class xFEC1120010
 
                 ' gGeneralConfig must be set before the user can change the currency, because it
                 ' is read here without a null check.
-                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.version40 Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     If Not String.IsNullOrEmpty(e.NewValue) Then
                         ' This comparison is case-sensitive, unlike the one above. The rate is
                         ' forced to 1 and locked only for exactly "MXN" under CFD version 4.0.
