@@ -741,7 +741,7 @@ Partial Public Class xFEM100011
 
         ' The three Albedor connector buttons open the same form and differ only in this
         ' SourceDataFrom value, which is set before ShowDialog.
-        form.SourceDataFrom = eFacturasWinForms.xFEC820110.TypeSource.InvoicesProcessedValidaNet
+        form.SourceDataFrom = eFacturasWinForms.xFEC820110.TypeSource.ValidaNET
 
         form.ShowDialog()
 
@@ -755,7 +755,7 @@ Partial Public Class xFEM100011
         Dim form As New eFacturasWinForms.xFEC820110
 
         ' Same form as the ValidaNET connector, with the source switched to Invoices_Tier_1.
-        form.SourceDataFrom = eFacturasWinForms.xFEC820110.TypeSource.Invoices_Tier_1
+        form.SourceDataFrom = eFacturasWinForms.xFEC820110.TypeSource.Facturak
 
         form.ShowDialog()
 
@@ -770,7 +770,7 @@ Partial Public Class xFEM100011
         Dim form As New eFacturasWinForms.xFEC820110
 
         ' Same form again, with the source switched to Invoices_Tier_2.
-        form.SourceDataFrom = eFacturasWinForms.xFEC820110.TypeSource.Invoices_Tier_2
+        form.SourceDataFrom = eFacturasWinForms.xFEC820110.TypeSource.ReciboNET
 
         form.ShowDialog()
 

@@ -12,6 +12,15 @@ Namespace DevExpress.XtraBars.Ribbon
         Public ReadOnly Property ImageOptions As Object = New OptionBag()
         Public ReadOnly Property Appearance As Object = New OptionBag()
         Friend Event Changed As EventHandler
+        Private _category As RibbonPageCategory
+
+        ''' <summary>The page's category; a page put in none is in the ribbon's default category (here one of its own).</summary>
+        Public ReadOnly Property Category As RibbonPageCategory
+            Get
+                If _category Is Nothing Then _category = New RibbonPageCategory()
+                Return _category
+            End Get
+        End Property
 
         Public Sub New()
             AddHandler Groups.Changed, Sub() RaiseEvent Changed(Me, EventArgs.Empty)
