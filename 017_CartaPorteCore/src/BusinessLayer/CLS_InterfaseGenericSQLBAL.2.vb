@@ -1,3 +1,5 @@
+Imports CLS_Mercancia = LORVAVEX.MINETRA.Satelites.Facturak.Entity.CLS_Mercancia
+Imports CLS_GeneralConfigInfo = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo
 Imports System.Globalization
 Imports System.Threading
 Imports System.Windows.Forms
@@ -167,7 +169,7 @@ Namespace BusinessLayer
                                 ' An account is created automatically only for version 4 and only
                                 ' for clients without one. Failures are logged and the invoice
                                 ' continues.
-                                If String.IsNullOrEmpty(oCliente.CveCtaContable) AndAlso CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4 Then
+                                If String.IsNullOrEmpty(oCliente.CveCtaContable) AndAlso CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                                     Dim cveCliente As Integer = oCliente.Id
                                     Dim TipoBookClie As String = "C"
@@ -210,7 +212,7 @@ Namespace BusinessLayer
                             'Se agrega cuenta contable automatica al momento de generar la factura
                             Dim dtProdSinCuenta As DataTable = Nothing
                             If OperacionInfo.Detalle.Count > 0 Then
-                                If CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4 Then
+                                If CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                     ' Products without an account are read once per invoice, and
                                     ' each detail line is matched on Clave.
                                     dtProdSinCuenta = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta()
@@ -297,7 +299,7 @@ Namespace BusinessLayer
                             End If
 
                             ' PUE invoices set GenPago before stamping.
-                            If OperacionInfo.TipoComprobante.TipoCfd = TypeCFD.Factura Then
+                            If OperacionInfo.TipoComprobante.TipoCfd = TypeCFD.Ingreso Then
                                 If OperacionInfo.MetodoPago = "PUE" Then
                                     OperacionInfo.GenPago = True
                                 End If
@@ -362,12 +364,12 @@ Namespace BusinessLayer
 
                                             ' Only invoices and credit notes get an accounting
                                             ' entry; other types pass through without one.
-                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSeriesInfo.OperationType).TipoCfd = TypeCFD.Factura Then
+                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSeriesInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                                 Dim DF_Book_Doc As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = DFContaBAL.ObtenInfoFACTURA(oSeriesInfo.Serie, DFNum_Doc)
                                                 oPolizaInfo = DFContaBAL.ContabilizaFactura(DFNum_Doc, DF_Book_Doc)
                                             End If
 
-                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSeriesInfo.OperationType).TipoCfd = TypeCFD.NotaCredito Then
+                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(oSeriesInfo.OperationType).TipoCfd = TypeCFD.Egreso Then
                                                 Dim DF_Book_Doc As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = DFContaBAL.ObtenInfoFACTURA(oSeriesInfo.Serie, DFNum_Doc)
                                                 oPolizaInfo = DFContaBAL.ContabilizaNotaDeCredito(DFNum_Doc, DF_Book_Doc)
                                             End If
@@ -391,7 +393,7 @@ Namespace BusinessLayer
                                             ' A cancellation awaiting acceptance only changes the
                                             ' message. The accounting reversal and the related
                                             ' payment cancellations still run.
-                                            If comprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.Enviado Then
+                                            If comprobanteInfo.EstatusCancelacion = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso Then
                                                 SetNewMensaje(currentRowMsj, 888, False, "Cancelación en proceso, requiere aceptación.")
                                             End If
 
@@ -513,7 +515,7 @@ Namespace BusinessLayer
                                 Dim TypeComprobanteInfo As CLS_TipoComprobanteInfo = TypeComprobante.GetTipoComprobante(comprobanteInfo.OperationType)
 
                                 Select Case TypeComprobanteInfo.TipoCfd
-                                    Case TypeCFD.Factura
+                                    Case TypeCFD.Ingreso
                                         ' One copy or fewer falls back to the configured count for
                                         ' invoices; more than one keeps the requested number.
                                         If OperacionInfo.Impresiones <= 1 Then
@@ -525,7 +527,7 @@ Namespace BusinessLayer
                                         oComprobanteBL.SendByMail3(comprobanteInfo, OperacionInfo, MOD_General.gSystemConfig.AutomaticSendToMailFactura,
                                                 MOD_General.gSystemConfig.AutomaticSendToPrinterFactura, MOD_General.gSystemConfig.PrinterNameFacturas,
                                                 MOD_General.gSystemConfig.PrinterNameFacturasAux, "", "")
-                                    Case TypeCFD.NotaCredito
+                                    Case TypeCFD.Egreso
                                         If OperacionInfo.Impresiones <= 1 Then
                                             comprobanteInfo.Impresiones = MOD_General.gSystemConfig.NumberOfCopiesNotas
                                         Else
@@ -627,7 +629,7 @@ Namespace BusinessLayer
 
                     ' And does not short-circuit, so CP_gGeneralConfig.CFDVersion is read even
                     ' when there are no payments.
-                    If DTPagos IsNot Nothing AndAlso DTPagos.Rows.Count > 0 And CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.VERSION_4 Then
+                    If DTPagos IsNot Nothing AndAlso DTPagos.Rows.Count > 0 And CP_gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
 
                         Dim ErrorMessage As String = ""
                         Dim IdSinf As Integer

@@ -1,151 +1,14 @@
 ' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
     Public Class CLS_GeneralConfigInfo
+        ' The stored integer codes (CFDVersion is saved as an integer).
         Public Enum eCFDVersion
-            CFD
-            CFD3
-            CFD32
-            CFD33
-            CFD40
-            CFD40_UpgradeVersionTasaCambio
-            CFD41
-            Cfdi
-            CFDI22
-            CFDI32
-            Cfdi33
-            CFDi3_3
-            Cfdi40
-            CFDi4_0
-            CFDI_33
-            CFDi_3_2
-            CFDi_3_3
-            CFDI_40
-            CFDi_4_0
-            CFDI_V32
-            CFDi_V33
-            CFDI_V3_3_PAC_V4
-            CFDI_V4_0_PAC_V4
-            CFDI_VERSION_31
-            CFDI_VERSION_33
-            CFDI_VERSION_40
-            CFDI_v40
-            CFDIv22
-            CFDIv4
-            CFDIv5
-            CFDv33
-            CFDv40
-            CFDV41
-            CFDVer3_3
-            CFDVer4_0
-            CFD_22
-            cfd_32
-            CFD_33
-            CFD_4
-            CFD_40
-            CFD_5
-            CFD_Autonumerico
-            CFD_v4
-            CFD_v5
-            CFDi2_2
-            CFDi3_2
-            CFDi3_2_Timbrado
-            CFDi3_3_Timbrado
-            CFDi_2_0
-            CFDi_2_2
-            CFDi_3_0
-            CFDv22
-            CFDv33Produccion
-            CFDv3_2Produccion
-            CFDv3_2Pruebas
-            CFDv3_3Pruebas
-            CFDv4
-            CFDv4Pruebas
-            CFDv5
-            Cfd20Client
-            Cfdi20
-            Cfdi30
-            Current
-            ISO_4_0
-            Paquetes
-            RVOE
-            Standard
-            Tres_tres
-            V1
-            v2
-            v3
-            v32
-            v33
-            v3_3
-            V3d3
-            v4
-            v40
-            v4_0
-            V4d0
-            V5_0
-            VERSION_1_1
-            VERSION_33
-            VERSION_3_2
-            Version_3_3
-            Version_2_2
-            VERSION_4
-            VERSION_40
-            VERSION_42_42
-            Version_4_0
-            VERSION_4_0_Final
-            V_2_0
-            V_3_2
-            V_3_3
-            V_4_0
-            Ver22
-            Ver33
-            Ver3_3
-            Ver3_3_Acuse
-            ver40
-            Ver_3_3
-            Version1
-            Version2OrV4
-            version32
-            Version33
-            Version3_2
-            Version3_3
-            Version4
-            version40
-            Version4_0
-            Version5
-            VersionNueva
-            VersionPreCfd
-            VersionRetenciones
-            Version_CFDI_33
-            Version_CFDI_40
-            Versionn2011
-            Versionn32
-            Versionn33
-            _33
-            _3_2Liverpool
-            _3_3NoSerie
-            _40
-            cfdv3_3
-            cfdv4_0
-            e2011
-            e2012
-            eCFD33
-            eCFDIV3_3
-            eCFDI_1_0
-            eCFDv22
-            eCFDv32
-            eCFDv33
-            eCFDv40
-            v2_0
-            v33_Ingresos
-            v3_0
-            v3_2
-            v4_0_1
-            v4_40_Pagos
-            v5
-            ver11
-            ver20
-            ver32
-            version_CFDI40
+            CFD = 0      ' CFD 2.0
+            CFDI = 1     ' CFDI 3.0
+            CFDI22 = 2   ' CFD 2.2
+            CFDI32 = 3   ' CFDI 3.2
+            CFDI33 = 4   ' CFDI 3.3
+            CFDI40 = 5   ' CFDI 4.0
         End Enum
         Public Enum ePSECFDI
             AdaptarOpenPax
@@ -315,15 +178,15 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         End Enum
         Public Property CFDVersion As eCFDVersion
         Public Property IdZalrevikProject As String = ""
-        Public Property CFDIEnProduccion As String = ""
+        Public Property CFDIEnProduccion As Boolean
         Public Property Id As Integer
         Public Property SeriePAGDefault As String = ""
         Public Property IsAutomaticSending2Zalrevik As Boolean
         Public Property IsAutoSendAcuse As Boolean
-        Public Property SavePDFInDB As String = ""
+        Public Property SavePDFInDB As Boolean
         Public Property NoDecimalesCFD As String = ""
         Public Property PSECFDI As ePSECFDI
-        Public Property ImportProcessPrefacturas As String = ""
+        Public Property ImportProcessPrefacturas As String = "0"
         Public Property idCxCProcesoDeContabilizacion As eCxCProcesoDeContabilizacion
         Public Property TipoFecha As Date
         Public Property ImportInputDirectory As String = ""
@@ -331,11 +194,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property CuentaPagoDefault As String = ""
         Public Property FieldsOperation As String = ""
         Public Property TipoPagoClientes As eTipoClientePago
-        Public Property MostrarFhaGenerarCFD As String = ""
+        Public Property MostrarFhaGenerarCFD As Boolean
         Public Property IdSINFProject As String = ""
         Public Property SeEnviaAlGenerar As String = ""
         Public Property ImportProcessSortBy As eImportProcessSortBy
-        Public Property CxCContabilizaAutomatica As String = ""
+        Public Property CxCContabilizaAutomatica As Boolean
         Public Property ValInterna As String = ""
         Public Property IdVistaFacturasFijas As String = ""
         Public Property PSECFDIconsultas As ePSECFDI
