@@ -84,7 +84,7 @@ Partial Public Class xFEC1130012
                     filter = CStr(IIf(PredefinedFilter.Trim() <> String.Empty, "(" & PredefinedFilter & ") AND ", ""))
                     ' Non-superusers who hold facRelFactPagos see only invoices created under
                     ' their own login. Everyone else sees every invoice with num_doc > 0.
-                    If gUsuario.Permisos(CInt(Profile_Operation_Codes.SUPERUSUARIO)) = False AndAlso gUsuario.Permisos(Profile_Operation_Codes.facRelFactPagos) Then
+                    If gUsuario.Permisos(CInt(eFXPermisos.USUARIO_TODAS_SUCURSALES)) = False AndAlso gUsuario.Permisos(eFXPermisos.USUARIO_ES_PREFACTURISTA) Then
                         ' Quotes in the login are doubled so the value stays inside the string
                         ' literal.
                         filter &= "usuario = '" & Replace(gUsuario.Login, "'", "''") & "' and num_doc > 0"

@@ -133,7 +133,7 @@ Partial Public Class xFEC500110
                 Dim xmlVersion = factHandler.GetDocumentAttribute(xmlDocument, "version")
                 dtb.Rows.Add(rowTmp)
 
-                If cfdXmlBal.ImportCFD(rutaXmlDoc, xmlVersion, rowTmp, "1", revalidate, Nothing, True) Then
+                If cfdXmlBal.ImportCFD(rutaXmlDoc, xmlVersion, rowTmp, "1", revalidate, Nothing) Then
                     MessageBox.Show("Documento Importado Correctamente", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             End If

@@ -640,7 +640,7 @@ Public Class xFEC500213
                         GalbedexOnQBAL.GetDataXLSTampico(FileInfo)
                     ElseIf RenvovikOnQConfigInfo.TipoInterfaz = 2 Then
                         'Interface Garberex
-                        GalbedexOnQBAL.GetDataXLSGarberex(FileInfo)
+                        GalbedexOnQBAL.GetDataXLSHilton(FileInfo)
                     Else
                         MessageBox.Show("No existe este tipo de proceso, verifique la Configuración del OnQ.", "LORVAVEX")
                         Exit For

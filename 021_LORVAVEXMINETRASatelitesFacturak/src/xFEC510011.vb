@@ -68,7 +68,7 @@ Public Class xFEC510011
 
 
             Dim bkEngine As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book
-            Dim cnfFacturasConcentrador As IBook = bkEngine.GetBook("ConcentradorCfg")
+            Dim cnfFacturasConcentrador As CoreFoundation.eBook.EntityObjects.CLS_BookInfo = bkEngine.GetBook("ConcentradorCfg")
             ' Nothing is sent unless the header table of the hub configuration book exists.
             Dim exist As Boolean = chkifTableExists(cnfFacturasConcentrador.HeaderTableName)
             If exist Then

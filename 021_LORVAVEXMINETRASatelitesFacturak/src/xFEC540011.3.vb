@@ -284,7 +284,7 @@ Partial Public Class xFEC540011
 
                 ' Any status other than No_Cancelable proceeds. A Nothing result from the status
                 ' query falls through to the "No Cancelable" message.
-                If cancelable IsNot Nothing AndAlso cancelable.EsCancelable <> eCFDIStatusCode.No_Cancelable Then
+                If cancelable IsNot Nothing AndAlso BusinessLayer.CLS_CancelacionCFDI.GetEnumEsCancelable(cancelable.EsCancelable) <> CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE Then
                     SetProgramMessage("Intentando cancelar la factura seleccionada...")
                     bSeCancelo = InvoiceFunctions.Cancel(TempGridCheckMarksSelection, XtraProgressControl1, pagoCancelado, False)
 

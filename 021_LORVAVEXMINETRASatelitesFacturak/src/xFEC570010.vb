@@ -568,10 +568,10 @@ Public Class xFEC570010
     ''' Obtencion de RFC Proyectos Siaf y Zalrevik 
     ''' </summary> 
     Public Function FindProjectSinfZalrevik(ByVal Proyecto As String) As String
-        Dim ProjectsEnlace As List(Of CHK_NET.EntityObjects.CLS_ProjectInfo)
+        Dim ProjectsEnlace As List(Of CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo)
         Dim RfcProyect As String = Nothing
         Try
-            Dim _ProjectBAL As New CHK_NET.BusinessLayer.CLS_Project()
+            Dim _ProjectBAL As New CoreFoundation.CHK_NET.BusinessLayer.CLS_Project()
             ProjectsEnlace = _ProjectBAL.DeserializeProjects()
 
             If ProjectsEnlace IsNot Nothing AndAlso ProjectsEnlace.Count > 0 Then
@@ -1226,15 +1226,15 @@ Public Class xFEC570010
     ''' lookup finds a name.
     ''' </summary>
     Private Function GetNameDBSinf(_gGeneralConfig As CLS_GeneralConfigInfo) As String
-        Dim _Proyect As New CHK_NET.EntityObjects.CLS_ProjectInfo
+        Dim _Proyect As New CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo
         Dim hasSinf As String = FindProjectSinfZalrevik("Sinf")
         If String.IsNullOrWhiteSpace(hasSinf) Then
             If _gGeneralConfig.IdSINFProject = 0 Then
                 _gGeneralConfig.IdSINFProject = CONFIG.ProjectCode
             End If
-            Dim licenseSvcProxy As New CHK_NET.BusinessLayer.CLS_LicenseServiceProxy()
+            Dim licenseSvcProxy As New CoreFoundation.CHK_NET.BusinessLayer.CLS_LicenseServiceProxy()
             licenseSvcProxy.LicenseServiceActive()
-            _Proyect = (New CHK_NET.BusinessLayer.CLS_Project()).GetProjectFromSys(_gGeneralConfig.IdSINFProject)
+            _Proyect = (New CoreFoundation.CHK_NET.BusinessLayer.CLS_Project()).GetProjectFromSys(_gGeneralConfig.IdSINFProject)
             If _Proyect Is Nothing Then
                 _Proyect = licenseSvcProxy.GetProject(_gGeneralConfig.IdSINFProject)
             End If

@@ -299,7 +299,7 @@ Public Class xFEC580010
                         'Get Version
                         xmlFileRow("Version") = facturaHandler.GetDocumentAttribute(xmlFilesXMLDocument, "version")
 
-                        If ImportCFDBal.ImportCFD(xmlFileRow("CFDFileName").ToString.Trim, xmlFileRow("Version").ToString.Trim, xmlFileRow, "1", False, Nothing, False) Then
+                        If ImportCFDBal.ImportCFD(xmlFileRow("CFDFileName").ToString.Trim, xmlFileRow("Version").ToString.Trim, xmlFileRow, "1", False, Nothing) Then
                             importedCFDs += 1
                         End If
 

@@ -176,8 +176,8 @@ Public Class xFEC600010
             FacturakPermissions = PermissionBL.GetUserPermissionsOverFacturak()
             ' If no permissions come back, both buttons keep their designer state.
             If FacturakPermissions IsNot Nothing Then
-                bbtnVistaPrevia.Enabled = FacturakPermissions(eModules.VistaPreliminarCFDI)
-                RetryCancelBarLargeButtonItem.Enabled = FacturakPermissions(eModules.RetryCancelCFDI)
+                bbtnVistaPrevia.Enabled = FacturakPermissions(CLS_PermissionBAL.eAction.VistaPreliminarCFDI)
+                RetryCancelBarLargeButtonItem.Enabled = FacturakPermissions(CLS_PermissionBAL.eAction.RetryCancelCFDI)
             End If
         Catch ex As Exception
             MessageBox.Show(String.Format("LoadUserPermissions: {0}", ex.Message))

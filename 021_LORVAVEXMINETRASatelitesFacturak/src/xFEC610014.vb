@@ -1220,7 +1220,7 @@ Public Class xFEC610014
                             ' When ImportCFD returns False, nothing in this block runs. The
                             ' follow-up steps after it (ValInterna, RFC lists, SAT check, initial
                             ' status) still run, because they sit outside this If.
-                            If Me.ImportCFDBAL.ImportCFD(FileName, Version, Row, "1", IsValidForImport, Me, False) Then
+                            If Me.ImportCFDBAL.ImportCFD(FileName, Version, Row, "1", IsValidForImport, Me) Then
                                 SerieInfo = SerieBAL.GetSeriesBySerie(Row("Serie").ToString.Trim)
 
                                 'Se contabiliza el comprobante

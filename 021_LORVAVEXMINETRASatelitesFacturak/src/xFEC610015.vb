@@ -1072,7 +1072,7 @@ Public Class xFEC610015
                                 PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(CFDFullName, New System.Text.UTF8Encoding().GetBytes(CFDFullName))
                             End If
 
-                            If ImportCFDBAL.ImportCFD(CFDFullName, ComprobanteVersion, r, "1", False, Nothing, False) = True Then
+                            If ImportCFDBAL.ImportCFD(CFDFullName, ComprobanteVersion, r, "1", False, Nothing) = True Then
 
                                 'Import Factura to Zalrevik
                                 ImportCFDBAL.SetVerificationStatus(r, CType(eImportStatusCFD.Importado, Short), True, "Documento importado correctamente")

@@ -6,7 +6,7 @@ Namespace Forms
 Public Class xCNC250010
     Inherits DevExpress.XtraEditors.XtraForm
 
-    Friend InstructionsLabelControl As New DevExpress.XtraEditors.LabelControl With {.Location = New Point(12, 12), .AutoSize = True}
+    Public InstructionsLabelControl As New DevExpress.XtraEditors.LabelControl With {.Location = New Point(12, 12), .AutoSize = True}
     Friend DemoRadioButton As New RadioButton With {.Text = "Instalar versión demo", .Location = New Point(12, 40), .AutoSize = True, .Checked = True}
     Friend WithEvents SerialKeyRadioButton As New RadioButton With {.Text = "Instalar con licencia", .Location = New Point(12, 64), .AutoSize = True}
     Public ValidateSatelliteSerialKeyXtraUserControl1 As New Controls.ValidateSatelliteSerialKeyXtraUserControl With {.Location = New Point(30, 88), .Size = New Size(301, 55), .Enabled = False}

@@ -205,4 +205,16 @@ Public Class CLS_GalbedexOnQInfo
         Public Const TipoCuenta As String = "TipoCuenta"
     End Class
 End Class
+
+''' <summary>Values of CLS_GeneralConfigInfo.ImportProcessPrefacturas that the pre-invoice screens test.</summary>
+Public Enum EnumImportProcessPrefacturas
+    ''' <summary>The OnQ pre-invoice import (CLS_GalbedexOnQBAL).</summary>
+    FacturacionQNew = 2
+End Enum
+
+''' <summary>Values of CLS_GalbedexOnQInfo.TipoInterfaz that the pre-invoice screens test.</summary>
+Public Enum EnumTipoInterFaz
+    ''' <summary>OnQ s4: the files come as XML (ImportXMLOnQ) instead of CSV.</summary>
+    OnQs4 = 4
+End Enum
 End Namespace

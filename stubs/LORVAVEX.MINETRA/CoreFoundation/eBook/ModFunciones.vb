@@ -15,5 +15,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook
             Next
             Return System.Text.RegularExpressions.Regex.Replace(sb.ToString(), " {2,}", " ").Trim()
         End Function
+
+        ''' <summary>True when the system database (GLOBAL.CONFIG) has a table of that name, e.g. a book's header table.</summary>
+        Public Function chkifTableExists(table_name As String) As Boolean
+            Return BookDb.TableExists(table_name, "")
+        End Function
     End Module
 End Namespace

@@ -19,5 +19,12 @@ Namespace LORVAVEX.MINETRA.WinForms.Common.Classes
             grid.ExportToXlsx(fileName)
             Process.Start(New ProcessStartInfo(fileName) With {.UseShellExecute = True})
         End Sub
+
+        ''' <summary>Exports the grid to that Excel file (.xlsx by its extension, .xls otherwise), creating its folder when missing.</summary>
+        Public Shared Sub ExportDx2ExcelFile(grid As DevExpress.XtraGrid.GridControl, fileName As String)
+            Dim folder = IO.Path.GetDirectoryName(fileName)
+            If folder <> "" AndAlso Not IO.Directory.Exists(folder) Then IO.Directory.CreateDirectory(folder)
+            If fileName.EndsWith(".xlsx", StringComparison.OrdinalIgnoreCase) Then grid.ExportToXlsx(fileName) Else grid.ExportToXls(fileName)
+        End Sub
     End Class
 End Namespace
