@@ -1336,7 +1336,7 @@ Public Class CLS_Invoices
                                 TempXmlDocument.LoadXml(TempComprobanteInfo.CFDXML.Trim())
                                 Dim ArchivoGuardado As String = ""
 
-                                ArchivoGuardado = String.Format("{0}.xml", TempComprobanteBAL.GetComprobanteOutputFileName2(TempComprobanteInfo))
+                                ArchivoGuardado = String.Format("{0}.xml", TempComprobanteBAL.GetComprobanteOutputFileName(TempComprobanteInfo))
 
                                 'GUARDANDO EL XML
                                 If Not System.IO.File.Exists(directory & ArchivoGuardado) Then

@@ -32,7 +32,7 @@ Partial Public Class xFEC1120010
                 Me.Cursor = Cursors.WaitCursor
 
                 Dim lBook As New CLS_BookDataset(TemplateDs_Category.Book, BookName)
-                Dim sTableName As String = lBook.HeaderTable
+                Dim sTableName As String = lBook.HeaderTableName
 
                 Dim oTabEstInfo As New CLS_TabEstInfo
                 With oTabEstInfo

@@ -14,6 +14,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Me.New(New CLS_Book(connectionString).GetBook(bookName), filter, transaction, connectionString, bookName)
         End Sub
 
+        ''' <summary>A template of the given category by name; Book is the only category: the book so named.</summary>
+        Public Sub New(category As TemplateDs_Category, bookName As String, Optional filter As String = "")
+            Me.New(bookName, filter)
+        End Sub
+
         Public Sub New(bookId As Integer, Optional filter As String = "", Optional transaction As Object = Nothing, Optional connectionString As String = "")
             Me.New(New CLS_Book(connectionString).GetBook(bookId), filter, transaction, connectionString, bookId)
         End Sub
