@@ -54,10 +54,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
             Return Exec("delete from dbSATELITES where PROGRAM_CODE = @p0", ConnectionString, programCode) > 0
         End Function
 
-        ''' <summary>True while the add-on is registered, active and before its expiry date.</summary>
+        ''' <summary>Whether the add-on's licence is current. Its expiry date comes only from the licence service, whose stand-in
+        ''' refuses: no add-on is current here, whatever the local table holds.</summary>
         Public Function VerifyProductExpiration(programCode As String) As Boolean
-            Dim s = GetSatellite(programCode)
-            Return s IsNot Nothing AndAlso s.IsActive AndAlso s.ExpirationDate >= Date.Today
+            Return False
         End Function
     End Class
 End Namespace
