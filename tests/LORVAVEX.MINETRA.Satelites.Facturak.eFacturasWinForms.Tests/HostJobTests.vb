@@ -1,12 +1,16 @@
 Imports System.Data.SqlClient
 Imports System.IO
 Imports LORVAVEX.EVRERA.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
+Imports LORVAVEX.MINETRA.Satelites.Facturak
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
 
 ' The outside host's job through CLS_Execute (003): "login password option" and the configuration folder, against the
 ' SQL Server stand-in (127.0.0.1,1433).
 Public Class HostJobTests
-    Private Shared Function NewFolder() As String
+    Private Shared Function NewFolder(Optional books As Boolean = False) As String
         Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
         Dim name = "efw_host_" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
@@ -15,6 +19,25 @@ Public Class HostJobTests
         Using cn As New SqlConnection(server & name), cmd As New SqlCommand("CREATE TABLE USUARIOS (CVE_ENC int, LOGIN varchar(50), PASSWORD varchar(50), NOMBRE varchar(100), INICPW varchar(10), EMAIL varchar(100), GROUPID int, CVEPUESS int, PERMISOS varchar(200)); INSERT INTO USUARIOS VALUES (1, 'ana', 'secreta', 'Ana', 'AN', '', 1, 1, '11111111111111111111')", cn)
             cn.Open() : cmd.ExecuteNonQuery()
         End Using
+        If books Then
+            ' Facturak's books as its setup makes them (option DC), a stored CFDI 4.0 configuration and one series.
+            Dim cs = server & name
+            LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+            LORVAVEX.EVRERA.[GLOBAL].gUsuario = New LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ana"}
+            Dim book As New CLS_Book(cs)
+            book.VerifyBookStruct(New CLS_TipoComprobanteBAL().GetTipoOperacionBookStructure())
+            book.VerifyBookStruct(New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure())
+            book.VerifyBookStruct(New CLS_SerieBAL().GetSeriesBookStructure("Facturak"))
+            book.VerifyBookStruct(New CLS_GeneralConfigBAL().GetBookStructure("Facturak"))
+            book.VerifyBookStruct(New CLS_CFDIMotivoCancelacionBAL().GetBookStructure("Facturak"))
+            Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40})
+            MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+            MOD_Funciones.VerifyDataBase()
+            Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
+            Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso,
+                .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+                .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}})
+        End If
         Dim folder = Path.Combine(Path.GetTempPath(), name)
         Directory.CreateDirectory(folder)
         File.WriteAllText(Path.Combine(folder, "Lorvavex.sys"), String.Format("<Lorvavex><Config><Server>127.0.0.1,1433</Server><Username>sa</Username><Password>sa</Password><DbSystem>{0}</DbSystem><DbPass>{0}</DbPass><DbEstuder>{0}</DbEstuder></Config></Lorvavex>", name))
@@ -31,28 +54,61 @@ Public Class HostJobTests
         Assert.Contains("El usuario especificado no existe", r.Description)
     End Sub
 
-    ' Option AD (certificates) opens xFEC230011 for the user who logged in; the response is OK once it closes.
-    <Fact>
-    Public Sub OptionAD_OpensTheCertificatesScreen()
-        Dim folder = NewFolder()
-        Dim opened As String = Nothing
-        ' The screen opens modally: every form this thread shows is closed at the next idle; the first one is recorded.
+    ' An option opens its screen (AD certificates xFEC230011, CCB issued invoices xFEC540011) for the user who logged in,
+    ' with no message over it; the response is OK once it closes.
+    <Theory>
+    <InlineData("AD", "xFEC230011")>
+    <InlineData("CCB", "xFEC540011")>
+    Public Sub Option_OpensItsScreen(code As String, screen As String)
+        Dim folder = NewFolder(True)
+        Dim shown As New List(Of String)
+        ' The screen opens modally: every form this thread shows is closed at the next idle and recorded.
         Dim closer As EventHandler = Sub(s, e)
                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                              If f.Visible AndAlso Not f.InvokeRequired Then
-                                                 If opened Is Nothing Then opened = f.GetType().Name
+                                                 shown.Add(f.GetType().Name)
                                                  f.Close()
                                              End If
                                          Next
                                      End Sub
         AddHandler Application.Idle, closer
         Try
-            Dim r = CType(New CLS_Execute().ExecuteOption("", "ana secreta AD", folder), CLS_ServerZeroClient.Response)
+            Dim r = CType(New CLS_Execute().ExecuteOption("", "ana secreta " & code, folder), CLS_ServerZeroClient.Response)
             Assert.True(r.OK, r.Description)
         Finally
             RemoveHandler Application.Idle, closer
         End Try
-        Assert.Equal("xFEC230011", opened)
+        Assert.Equal({screen}, shown)
         Assert.Equal("ana", LORVAVEX.EVRERA.[GLOBAL].gUsuario.Login)
+    End Sub
+
+    ' xFEC540011 opened by option CCB: its HEB button ("Mandar a HEB") runs the BRIDATO handler, which with no invoice
+    ' ticked reads none and shows nothing (no message, no addenda picker); the screen closes with an OK response.
+    <Fact>
+    Public Sub OptionCCB_HebButtonRunsItsHandler()
+        Dim folder = NewFolder(True)
+        Dim shown As New List(Of String)
+        Dim clicked As Boolean = False
+        Dim clicker As EventHandler = Sub(s, e)
+                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                              If Not f.Visible OrElse f.InvokeRequired Then Continue For
+                                              shown.Add(f.GetType().Name)
+                                              If TypeOf f Is xFEC540011 AndAlso Not clicked Then
+                                                  clicked = True
+                                                  CType(GetType(xFEC540011).GetProperty("BarButtonItemHEB", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                              Else
+                                                  f.Close()
+                                              End If
+                                          Next
+                                      End Sub
+        AddHandler Application.Idle, clicker
+        Try
+            Dim r = CType(New CLS_Execute().ExecuteOption("", "ana secreta CCB", folder), CLS_ServerZeroClient.Response)
+            Assert.True(r.OK, r.Description)
+        Finally
+            RemoveHandler Application.Idle, clicker
+        End Try
+        Assert.True(clicked)
+        Assert.Equal({"xFEC540011", "xFEC540011"}, shown)
     End Sub
 End Class

@@ -177,7 +177,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
             NuevoPago
         End Enum
         Public Property CFDVersion As eCFDVersion
-        Public Property IdZalrevikProject As String = ""
+        Public Property IdZalrevikProject As Integer
         Public Property CFDIEnProduccion As Boolean
         Public Property Id As Integer
         Public Property SeriePAGDefault As String = ""
