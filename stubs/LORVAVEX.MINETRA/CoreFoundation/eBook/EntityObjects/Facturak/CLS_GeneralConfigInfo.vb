@@ -195,7 +195,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property FieldsOperation As String = ""
         Public Property TipoPagoClientes As eTipoClientePago
         Public Property MostrarFhaGenerarCFD As Boolean
-        Public Property IdSINFProject As String = ""
+        Public Property IdSINFProject As Integer
         Public Property SeEnviaAlGenerar As String = ""
         Public Property ImportProcessSortBy As eImportProcessSortBy
         Public Property CxCContabilizaAutomatica As Boolean
