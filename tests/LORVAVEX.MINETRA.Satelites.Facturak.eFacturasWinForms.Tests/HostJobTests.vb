@@ -40,7 +40,7 @@ Public Class HostJobTests
         End If
         Dim folder = Path.Combine(Path.GetTempPath(), name)
         Directory.CreateDirectory(folder)
-        File.WriteAllText(Path.Combine(folder, "Lorvavex.sys"), String.Format("<Lorvavex><Config><Server>127.0.0.1,1433</Server><Username>sa</Username><Password>sa</Password><DbSystem>{0}</DbSystem><DbPass>{0}</DbPass><DbEstuder>{0}</DbEstuder></Config></Lorvavex>", name))
+        File.WriteAllText(Path.Combine(folder, "Lorvavex.sys"), String.Format("<Lorvavex><Config><Server>127.0.0.1,1433</Server><Username>sa</Username><Password>sa</Password><DbSystem>{0}</DbSystem><DbPass>{0}</DbPass><DbEstuder>{0}</DbEstuder><ProjectCode>1</ProjectCode></Config></Lorvavex>", name))
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
         Return folder
     End Function
@@ -82,23 +82,40 @@ Public Class HostJobTests
         Assert.Equal("ana", LORVAVEX.EVRERA.[GLOBAL].gUsuario.Login)
     End Sub
 
-    ' xFEC540011 opened by option CCB: its HEB button ("Mandar a HEB") runs the BRIDATO handler, which with no invoice
-    ' ticked reads none and shows nothing (no message, no addenda picker); the screen closes with an OK response.
+    ' xFEC540011 opened by option CCB: the month's search lists an issued invoice; with it ticked, the HEB button
+    ' ("Mandar a HEB") runs the BRIDATO handler, which reads the invoice's operation and asks which of its client's two
+    ' addendas to use (the picker xFEC620010); the screen closes with an OK response.
     <Fact>
     Public Sub OptionCCB_HebButtonRunsItsHandler()
         Dim folder = NewFolder(True)
+        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        Dim serie = New CLS_SerieBAL().GetSerie(1)
+        Dim op As New CLS_OperacionInfo With {.Moneda = "MXN", .TotalImporte = 116D}
+        op.Receptor.Rfc = "XAXX010101000"
+        Dim opId = New CLS_OperacionBAL With {.ConnectionString = cs}.Save(serie, op)
+        Call New CLS_ComprobanteBAL().Save(New CLS_ComprobanteInfo With {.FolioSeries = "A", .FolioNumber = "1", .InvoiceDate = Date.Today,
+            .SerieId = serie.Id, .OperationBookId = serie.BookId, .OperationId = opId, .ReceptorRfc = "XAXX010101000"})
+        Call New CLS_Book(cs).VerifyBookStruct(New CLS_AddendaBAL().GetBookStructure("Facturak"))
+        For Each name In {"HEB", "Soriana"}
+            Call New CLS_AddendaBAL().Save(New CLS_AddendaInfo With {.Rfc = "XAXX010101000", .TipoComprobante = CStr(CInt(TypeCFD.Ingreso)), .Addenda = name})
+        Next
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
         Dim shown As New List(Of String)
         Dim clicked As Boolean = False
+        Dim member = Function(f As Form, name As String) f.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
         Dim clicker As EventHandler = Sub(s, e)
                                           For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                              If Not f.Visible OrElse f.InvokeRequired Then Continue For
+                                              If Not f.Visible OrElse f.InvokeRequired OrElse (clicked AndAlso TypeOf f Is xFEC540011) Then Continue For
                                               shown.Add(f.GetType().Name)
-                                              If TypeOf f Is xFEC540011 AndAlso Not clicked Then
+                                              If TypeOf f Is xFEC540011 Then
                                                   clicked = True
-                                                  CType(GetType(xFEC540011).GetProperty("BarButtonItemHEB", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), DevExpress.XtraBars.BarButtonItem).PerformClick()
-                                              Else
-                                                  f.Close()
+                                                  CType(member(f, "MonthComboBoxEdit"), DevExpress.XtraEditors.ComboBoxEdit).SelectedIndex = Date.Today.Month - 1
+                                                  CType(member(f, "SearchSimpleButton"), DevExpress.XtraEditors.SimpleButton).PerformClick()
+                                                  CType(GetType(xFEC540011).GetField("TempGridCheckMarksSelection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection).SelectRow(0, True)
+                                                  CType(member(f, "BarButtonItemHEB"), DevExpress.XtraBars.BarButtonItem).PerformClick()
                                               End If
+                                              f.Close()
                                           Next
                                       End Sub
         AddHandler Application.Idle, clicker
@@ -109,6 +126,6 @@ Public Class HostJobTests
             RemoveHandler Application.Idle, clicker
         End Try
         Assert.True(clicked)
-        Assert.Equal({"xFEC540011", "xFEC540011"}, shown)
+        Assert.Equal({"xFEC540011", "xFEC620010"}, shown)
     End Sub
 End Class

@@ -13,7 +13,7 @@ Imports System.Windows.Forms
 Namespace BusinessLayer.Complementos
 Partial Public Class CLS_RecepcionPagosBAL
 #Region "Globals"
-    Private _RecepcionPagosDAO As CLS_RecepcionPagosDAO
+    Private _RecepcionPagosDAO As New CLS_RecepcionPagosDAO
     ''' <summary>
     ''' The subset configurations are found by these codes. Changing a code makes the GetOrCreate
     ''' methods build a new configuration instead of finding the stored one.

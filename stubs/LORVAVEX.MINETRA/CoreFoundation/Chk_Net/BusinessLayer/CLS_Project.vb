@@ -198,7 +198,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
         ''' <summary>The project that the configuration (Lorvavex.sys) holds, when it is the one asked for.</summary>
         Public Function GetProjectFromSys(projectId As Integer) As CLS_ProjectInfo
             Dim c As New CLS_Config99("Lorvavex")
-            c.Read()
+            If IO.File.Exists(c.FullFileName) Then c.Read()
             If c.ProjectCode <> CStr(projectId) Then Return Nothing
             Return New CLS_ProjectInfo With {.Id = projectId, .Name = c.ProjectName, .LicenseSerial = c.LicenseSerial, .EbookServer = c.Server, .EbookUser = c.Username, .EbookPassword = c.Password,
                 .EbookDatabase = c.DbSystem, .PasswordServer = c.Server, .PasswordUser = c.Username, .PasswordPassword = c.Password, .PasswordDatabase = c.DbPass,

@@ -119,7 +119,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                  info.InitialFolio, Math.Max(info.ActualFolio, info.InitialFolio), info.TemplateId, struct.AssemblyName, info.LastUser)
             Exec("insert into dbMAESTRA (CVE_BLOQ, TAB_ENC, TAB_DET) values (@p0, @p1, @p2)", ConnectionString, info.Id, info.HeaderTableName, info.DetailTableName)
             Dim cols = Function(sec As Func(Of CLS_Template_Fields, Boolean)) String.Concat(tpl.Fields.Where(sec).GroupBy(Function(f) f.FieldName.ToUpperInvariant()).Select(Function(g) String.Format(", [{0}] {1} null", g.First().FieldName, g.First().SqlType())))
-            Exec(String.Format("create table {0} (CVE_ENC int identity(1,1) not null primary key, NUM_DOC int null, CVE_BLOQ int null, USUARIO nvarchar(100) null, FECHA datetime null, FHA_ALTA datetime null, FHA_CAMBIO datetime null{1})",
+            Exec(String.Format("create table {0} (CVE_ENC int identity(1,1) not null primary key, NUM_DOC int null, CVE_BLOQ int null, USUARIO nvarchar(100) null, ULTIMOUSR nvarchar(100) null, FECHA datetime null, FHA_ALTA datetime null, FHA_CAMBIO datetime null{1})",
                                info.HeaderTableName, cols(Function(f) f.SectionType <> "D"c AndAlso Not Reserved(f.FieldName))), ConnectionString)
             Exec(String.Format("create table {0} (idDet int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null{1})",
                                info.DetailTableName, cols(Function(f) f.SectionType = "D"c AndAlso Not Reserved(f.FieldName))), ConnectionString)
@@ -170,7 +170,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Dim cols = Function(detail As Boolean) String.Concat(fields.Where(Function(f) (f.SectionType = "D"c) = detail AndAlso Not Reserved(f.FieldName)).GroupBy(Function(f) f.FieldName.ToUpperInvariant()).Select(Function(g) String.Format(", [{0}] {1} null", g.First().FieldName, g.First().SqlType())))
             Dim n = 0
             If Not TableExists(b.HeaderTableName, ConnectionString) Then
-                Exec(String.Format("create table {0} (CVE_ENC int identity(1,1) not null primary key, NUM_DOC int null, CVE_BLOQ int null, USUARIO nvarchar(100) null, FECHA datetime null, FHA_ALTA datetime null, FHA_CAMBIO datetime null{1})", b.HeaderTableName, cols(False)), ConnectionString)
+                Exec(String.Format("create table {0} (CVE_ENC int identity(1,1) not null primary key, NUM_DOC int null, CVE_BLOQ int null, USUARIO nvarchar(100) null, ULTIMOUSR nvarchar(100) null, FECHA datetime null, FHA_ALTA datetime null, FHA_CAMBIO datetime null{1})", b.HeaderTableName, cols(False)), ConnectionString)
                 n += 1
             End If
             If Not TableExists(b.DetailTableName, ConnectionString) Then
