@@ -76,5 +76,18 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             If report Is Nothing OrElse String.IsNullOrWhiteSpace(report.SQLStatement) Then Return Nothing
             Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.GetTableFromStoredProcedure(report.SQLStatement.Trim(), If(parameters, New Hashtable), BookDb.Cs(ConnectionString))
         End Function
+
+        ''' <summary>The registered reports with the name of the filter (all of them when it has none).</summary>
+        Public Function FindBy(filter As CLS_ReportInfo) As List(Of CLS_ReportInfo)
+            EnsureTables()
+            If filter Is Nothing OrElse String.IsNullOrEmpty(filter.Name) Then Return Load(Of CLS_ReportInfo)(Reports, "1 = 1", ConnectionString)
+            Return Load(Of CLS_ReportInfo)(Reports, "Name = @p0", ConnectionString, filter.Name)
+        End Function
+
+        ''' <summary>The report's questions (its variables), in the order their values are given.</summary>
+        Public Function GetReportVariables(reportId As Integer) As List(Of CLS_ReportQuestionInfo)
+            EnsureTables()
+            Return Load(Of CLS_ReportQuestionInfo)(Questions, "ReportId = @p0", ConnectionString, reportId).OrderBy(Function(q) q.Id).ToList()
+        End Function
     End Class
 End Namespace

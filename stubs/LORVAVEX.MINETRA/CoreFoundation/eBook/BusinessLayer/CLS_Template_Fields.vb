@@ -96,5 +96,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             None = 0
             Source = 1
         End Enum
+
+        ''' <summary>The field of this template whose value filters the help.</summary>
+        Public Property ParentField As String = ""
+        ''' <summary>The help's column that ParentField's value is compared with.</summary>
+        Public Property FilterField As String = ""
+        ''' <summary>The help picks several rows.</summary>
+        Public Property Multiple As Boolean
     End Class
 End Namespace
