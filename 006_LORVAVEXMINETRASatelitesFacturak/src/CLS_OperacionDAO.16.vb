@@ -308,6 +308,14 @@ Partial Public Class CLS_OperacionDAO
             CheckFieldinTemplate(position, kind, extra, TemplateId, "", 500)
             position += 1
         Next
+        ' The customer's fields: RFC takes the client book's help, and they all take the client picked there (client bindings).
+        Dim customer = {"RFC", "ClaveCliente", "NombreComercial", "RazonSocial", "Calle", "NoExterior", "NoInterior", "Referencia", "Colonia", "Localidad", "Municipio", "Estado", "Pais", "CodigoPostal", "Email"}
+        For Each f In LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields.FindBy(New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields With {.TemplateId = TemplateId, .SectionType = "E"c}).Where(Function(x) customer.Contains(x.FieldName) AndAlso x.BindingTable = 0)
+            If f.FieldName = "RFC" Then f.HelpId = New CLS_ClienteDAO().GetClientHelp()
+            f.BindingField = f.FieldName
+            f.BindingTable = CLS_ClienteDAO.GetBindingClient(f.FieldName, f.FieldName)
+            f.Save()
+        Next
         If added.Count > 0 Then
             Dim master As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             ExecuteNonQuery(String.Format("alter table {0} add {1}", master.GetHeaderTableName(BookName), String.Join(", ", added)), Nothing, Nothing)

@@ -1,5 +1,7 @@
 ' Stands in for the maker's framework form LORVAVEX.MINETRA.WinForms.eBook.xEBC110014, the generic book editor: it shows a
-' book's documents (or the one DocumentNumber), lets the user add, change and delete them, and saves them to the book's table.
+' book's documents (or the one DocumentNumber), lets the user add, change and delete them (header fields typed or picked through
+' their help, detail lines added, changed and deleted, a detail field's help on double click), and saves them to the book's tables.
+Imports LORVAVEX.MINETRA.CoreFoundation
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 
 Namespace LORVAVEX.MINETRA.WinForms.eBook
@@ -17,16 +19,20 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
         Public ReadOnly Property ParameterValues As New Dictionary(Of String, Object)
 
         Friend WithEvents Tools As New ToolStrip With {.Dock = DockStyle.Top}
+        Friend WithEvents NewButton As New ToolStripButton("Nuevo")
         Friend WithEvents SaveButton As New ToolStripButton("Guardar")
         Friend WithEvents DeleteButton As New ToolStripButton("Borrar")
         Friend WithEvents HeaderGrid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = True}
-        Friend WithEvents DetailGrid As New DataGridView With {.Dock = DockStyle.Bottom, .Height = 150, .ReadOnly = True}
+        Friend WithEvents DetailGrid As New DataGridView With {.Dock = DockStyle.Bottom, .Height = 150}
+        ' The detail rows of each document opened in this session, kept until they are saved.
+        Private ReadOnly Documents As New Dictionary(Of DataRow, CLS_Book_Document)
+        Private DetailFields As List(Of CLS_Template_Fields)
         Private Data As CLS_BookDataset
         Private Book As CoreFoundation.eBook.EntityObjects.CLS_BookInfo
 
         Public Sub New()
             Text = "Libro"
-            Tools.Items.AddRange(New ToolStripItem() {SaveButton, DeleteButton})
+            Tools.Items.AddRange(New ToolStripItem() {NewButton, SaveButton, DeleteButton})
             ClientPanel.Controls.Add(HeaderGrid)
             ClientPanel.Controls.Add(DetailGrid)
             ClientPanel.Controls.Add(Tools)
@@ -62,6 +68,7 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             ClientPanel.Controls.Add(panel)
             objDocumentUI = New CLS_DocumentUI(panel, New CLS_Template(Book.TemplateId).Fields.Where(Function(f) f.SectionType <> "D"c).ToList())
             objDocumentUI.SetDocumentNumber(Data.HeaderTable)
+            HeaderGrid_SelectionChanged(Nothing, EventArgs.Empty)
         End Sub
 
         Private Sub LoadData()
@@ -97,6 +104,10 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
 
         Private Sub HeaderGrid_SelectionChanged(sender As Object, e As EventArgs) Handles HeaderGrid.SelectionChanged
             Dim row = TryCast(HeaderGrid.CurrentRow?.DataBoundItem, DataRowView)
+            If objDocumentUI IsNot Nothing Then
+                ShowDocument(If(row Is Nothing OrElse row.Row.RowState = DataRowState.Detached, If(OnlyOneDocument AndAlso Data.HeaderTable.Rows.Count > 0, Data.HeaderTable.Rows(0), Nothing), row.Row))
+                Return
+            End If
             If row Is Nothing OrElse Book Is Nothing OrElse IsDBNull(row("NUM_DOC")) OrElse row.Row.RowState = DataRowState.Added Then
                 DetailGrid.DataSource = Nothing
                 Return
@@ -106,13 +117,73 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             DetailGrid.DataSource = doc.dtDet
         End Sub
 
+        ''' <summary>The current document (header row): the header editors show it and the detail grid its lines.</summary>
+        Private Sub ShowDocument(row As DataRow)
+            If objDocumentUI IsNot Nothing AndAlso objDocumentUI.Row IsNot row Then objDocumentUI.Row = row
+            If row Is Nothing OrElse Book Is Nothing OrElse Not TableExists(Book.DetailTableName, ConnectionString) Then DetailGrid.DataSource = Nothing : Return
+            Dim doc As CLS_Book_Document = Nothing
+            If Not Documents.TryGetValue(row, doc) Then
+                doc = New CLS_Book_Document(Book, ConnectionString)
+                doc.SetNumDocto(If(row.RowState = DataRowState.Added OrElse IsDBNull(row("NUM_DOC")), -1, CInt(row("NUM_DOC"))))
+                Documents(row) = doc
+            End If
+            If DetailGrid.DataSource Is doc.dtDet Then Return
+            DetailGrid.DataSource = doc.dtDet
+            If DetailFields Is Nothing Then DetailFields = New CLS_Template(Book.TemplateId).Fields.Where(Function(f) f.SectionType = "D"c).ToList()
+            For Each c As DataGridViewColumn In DetailGrid.Columns
+                Dim f = DetailFields.FirstOrDefault(Function(x) x.FieldName.Equals(c.DataPropertyName, StringComparison.OrdinalIgnoreCase))
+                c.Visible = Not CLS_Book.Reserved(c.DataPropertyName) AndAlso (f Is Nothing OrElse Not f.Hide)
+                If f IsNot Nothing Then c.HeaderText = If(f.Description <> "", f.Description, f.FieldName) : c.ReadOnly = f.Read_Only
+            Next
+        End Sub
+
+        ' A double click on a detail field with a help opens it; the row picked fills the line's bound fields.
+        Private Sub DetailGrid_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DetailGrid.CellDoubleClick
+            Dim t = TryCast(DetailGrid.DataSource, DataTable)
+            If t Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse DetailFields Is Nothing Then Return
+            Dim f = DetailFields.FirstOrDefault(Function(x) x.FieldName.Equals(DetailGrid.Columns(e.ColumnIndex).DataPropertyName, StringComparison.OrdinalIgnoreCase))
+            If f Is Nothing OrElse CLS_DocumentUI.HelpOf(f) Is Nothing Then Return
+            DetailGrid.EndEdit()
+            Dim view = TryCast(DetailGrid.Rows(e.RowIndex).DataBoundItem, DataRowView)
+            Dim line = If(view Is Nothing OrElse view.Row.RowState = DataRowState.Detached, Nothing, view.Row)
+            If view IsNot Nothing AndAlso line Is Nothing Then view.CancelEdit()
+            If line Is Nothing Then line = t.NewRow()
+            If CLS_DocumentUI.PickFor(f, DetailFields, line) AndAlso line.RowState = DataRowState.Detached Then t.Rows.Add(line)
+        End Sub
+
+        Private Sub NewButton_Click(sender As Object, e As EventArgs) Handles NewButton.Click
+            If Data Is Nothing OrElse OnlyOneDocument Then Return
+            Dim r = Data.HeaderTable.NewRow()
+            Data.HeaderTable.Rows.Add(r)
+            HeaderGrid.CurrentCell = HeaderGrid.Rows(HeaderGrid.Rows.Cast(Of DataGridViewRow).First(Function(x) TryCast(x.DataBoundItem, DataRowView)?.Row Is r).Index).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+            ShowDocument(r)
+        End Sub
+
         ''' <summary>Writes the changes to the book.</summary>
         Public Function Save() As Integer
             HeaderGrid.EndEdit()
+            DetailGrid.EndEdit()
             BindingContext(Data.HeaderTable).EndCurrentEdit()
+            If TypeOf DetailGrid.DataSource Is DataTable Then BindingContext(DetailGrid.DataSource).EndCurrentEdit()
+            Dim current = If(objDocumentUI Is Nothing, Nothing, objDocumentUI.Row)
             Dim n = Data.Update()
+            ' Each document's detail lines go with its header (new ones numbered after the last).
+            For Each p In Documents.Where(Function(x) x.Key.RowState <> DataRowState.Detached AndAlso x.Value.dtDet.GetChanges() IsNot Nothing).ToList()
+                Dim saved As New CLS_Book_Document(Book, ConnectionString)
+                saved.SetNumDocto(CInt(p.Key("NUM_DOC")))
+                Dim det = p.Value.dtDet
+                Dim last = det.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted AndAlso Not IsDBNull(r("RENGLON"))).Select(Function(r) CInt(r("RENGLON"))).DefaultIfEmpty(0).Max()
+                For Each r In det.Rows.Cast(Of DataRow).Where(Function(x) x.RowState = DataRowState.Added AndAlso IsDBNull(x("RENGLON")))
+                    last += 1 : r("RENGLON") = last
+                Next
+                saved.dtDet = det
+                saved.Update()
+            Next
+            If OnlyOneDocument AndAlso current IsNot Nothing AndAlso current.RowState <> DataRowState.Detached Then DocumentNumber = CInt(current("NUM_DOC"))
+            Documents.Clear()
+            DetailGrid.DataSource = Nothing
             LoadData()
-            If objDocumentUI IsNot Nothing Then objDocumentUI.SetDocumentNumber(Data.HeaderTable)
+            If objDocumentUI IsNot Nothing Then objDocumentUI.SetDocumentNumber(Data.HeaderTable) : HeaderGrid_SelectionChanged(Nothing, EventArgs.Empty)
             SetProgramMessage(String.Format("{0} documento(s) guardado(s)", n))
             Return n
         End Function

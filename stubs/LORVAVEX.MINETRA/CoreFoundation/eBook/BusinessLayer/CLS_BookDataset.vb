@@ -67,7 +67,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             End Get
         End Property
 
-        ''' <summary>Writes the header table's changes to the book; new rows get CVE_BLOQ and, when missing, NUM_DOC = CVE_ENC. Returns the rows written.</summary>
+        ''' <summary>Writes the header table's changes to the book (a deleted document takes its detail rows along); new rows get CVE_BLOQ and,
+        ''' when missing, NUM_DOC = CVE_ENC, and keep their keys. Returns the rows written.</summary>
         Public Overloads Function Update(Optional transaction As Object = Nothing) As Integer
             Dim n = 0
             Dim cols = HeaderTable.Columns.Cast(Of DataColumn)().Where(Function(c) Not c.ColumnName.Equals("CVE_ENC", StringComparison.OrdinalIgnoreCase)).ToList()
@@ -81,13 +82,16 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                                           ConnectionString, given.Select(Function(c) row(c)).ToArray()))
                         If HeaderTable.Columns.Contains("NUM_DOC") AndAlso (IsDBNull(row("NUM_DOC")) OrElse CInt(row("NUM_DOC")) = 0) Then
                             Exec(String.Format("update {0} set NUM_DOC = CVE_ENC where CVE_ENC = @p0", Book.HeaderTableName), ConnectionString, key)
+                            row("NUM_DOC") = key
                         End If
+                        If HeaderTable.Columns.Contains("CVE_ENC") Then HeaderTable.Columns("CVE_ENC").ReadOnly = False : row("CVE_ENC") = key
                         n += 1
                     Case DataRowState.Modified
                         Dim vals = cols.Select(Function(c) row(c)).Concat({row("CVE_ENC", DataRowVersion.Original)}).ToArray()
                         n += Exec(String.Format("update {0} set {1} where CVE_ENC = @p{2}", Book.HeaderTableName,
                                   String.Join(", ", cols.Select(Function(c, i) String.Format("[{0}] = @p{1}", c.ColumnName, i))), cols.Count), ConnectionString, vals)
                     Case DataRowState.Deleted
+                        If TableExists(Book.DetailTableName, ConnectionString) Then Exec(String.Format("delete from {0} where CVE_ENC = @p0", Book.DetailTableName), ConnectionString, row("CVE_ENC", DataRowVersion.Original))
                         n += Exec(String.Format("delete from {0} where CVE_ENC = @p0", Book.HeaderTableName), ConnectionString, row("CVE_ENC", DataRowVersion.Original))
                 End Select
             Next

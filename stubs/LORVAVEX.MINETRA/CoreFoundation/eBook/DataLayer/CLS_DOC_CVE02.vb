@@ -20,7 +20,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
                 .FieldType = "CLAVE", .Length = info.Length, .isMandatory = info.IsMandatory, .Hide = info.Hide, .Coord_X = info.Coord_X,
                 .Coord_Y = info.Coord_Y, .Width = info.Width, .TabIndex = info.TabIndex, .HelpId = info.HelpId,
                 .SectionType = If(info.SectionType = Nothing, "E"c, info.SectionType), .Documentation = info.Documentation,
-                .BaseField = info.BindingField, .ActualizaChecka = info.ActualizaChecka})
+                .BaseField = info.BindingField, .ActualizaChecka = info.ActualizaChecka,
+                .BindingField = info.BindingField, .BindingTable = info.BindingTable})
             Return info.Id
         End Function
     End Class

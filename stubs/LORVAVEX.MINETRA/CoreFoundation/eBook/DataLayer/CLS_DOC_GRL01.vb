@@ -45,7 +45,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
                 .FieldName = Nombre, .Description = If(String.IsNullOrEmpty(Dato_Gen), Nombre, Dato_Gen), .FieldType = "TEXTO", .Length = Longitud,
                 .isMandatory = Flag(O_Dato), .Read_Only = Flag(SoloLectura), .Hide = Flag(Oculto), .Coord_X = Coord_X, .Coord_Y = Coord_Y,
                 .Width = Width, .TabIndex = Idx_Tab, .HelpId = C_Dato, .SectionType = If(String.IsNullOrEmpty(Tipo_Sec), "E"c, Tipo_Sec(0)),
-                .Documentation = Documentacion, .DefaultValue = DefValue, .BaseField = CmpBase, .ActualizaChecka = ActualizaChecka})
+                .Documentation = Documentacion, .DefaultValue = DefValue, .BaseField = CmpBase, .ActualizaChecka = ActualizaChecka,
+                .BindingField = Cmp_Binding, .BindingTable = Tab_Bng})
             Return Id
         End Function
     End Class

@@ -49,7 +49,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
                 .isMandatory = Flag(O_Num), .Read_Only = Flag(SoloLectura), .Hide = Flag(Oculto), .Coord_X = Coord_X, .Coord_Y = Coord_Y,
                 .Width = Width, .TabIndex = Idx_Tab, .HelpId = C_Num, .SectionType = If(String.IsNullOrEmpty(Tipo_Sec), "E"c, Tipo_Sec(0)),
                 .Letter = Letra, .Documentation = Documentacion, .DefaultValue = DefValue, .BaseField = CmpBase, .Validation = Valida,
-                .ActualizaChecka = ActualizaChecka})
+                .ActualizaChecka = ActualizaChecka, .BindingField = Cmp_Binding, .BindingTable = Tab_Bng})
             Return Id
         End Function
     End Class
