@@ -10,7 +10,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
 ' The outside host's job through CLS_Execute (003): "login password option" and the configuration folder, against the
 ' SQL Server stand-in (127.0.0.1,1433).
 Public Class HostJobTests
-    Private Shared Function NewFolder(Optional books As Boolean = False) As String
+    Private Shared Function NewFolder(Optional books As Integer = 0) As String
         Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
         Dim name = "efw_host_" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
@@ -19,7 +19,7 @@ Public Class HostJobTests
         Using cn As New SqlConnection(server & name), cmd As New SqlCommand("CREATE TABLE USUARIOS (CVE_ENC int, LOGIN varchar(50), PASSWORD varchar(50), NOMBRE varchar(100), INICPW varchar(10), EMAIL varchar(100), GROUPID int, CVEPUESS int, PERMISOS varchar(200)); INSERT INTO USUARIOS VALUES (1, 'ana', 'secreta', 'Ana', 'AN', '', 1, 1, '11111111111111111111')", cn)
             cn.Open() : cmd.ExecuteNonQuery()
         End Using
-        If books Then
+        If books > 0 Then
             ' Facturak's books as its setup makes them (option DC), a stored CFDI 4.0 configuration and one series.
             Dim cs = server & name
             LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
@@ -30,14 +30,23 @@ Public Class HostJobTests
             book.VerifyBookStruct(New CLS_SerieBAL().GetSeriesBookStructure("Facturak"))
             book.VerifyBookStruct(New CLS_GeneralConfigBAL().GetBookStructure("Facturak"))
             book.VerifyBookStruct(New CLS_CFDIMotivoCancelacionBAL().GetBookStructure("Facturak"))
+            book.VerifyBookStruct(New DefaultBooks.CLS_CompaniaBAL().GetCompanyInfoBookStructure("Facturak"))
+            book.VerifyBookStruct(New DefaultBooks.Client().GetClientsBookStructure("Facturak"))
+            book.VerifyBookStruct(New DefaultBooks.CLS_ProductBAL().GetBookStructure("Facturak"))
+            book.VerifyBookStruct(New CLS_UserSerieBAL().GetBookStructure("Facturak"))
             Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40})
             MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             MOD_Funciones.VerifyDataBase()
             Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
+            If books = 2 Then Return WriteFolder(name)
             Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso,
                 .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
                 .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}})
         End If
+        Return WriteFolder(name)
+    End Function
+
+    Private Shared Function WriteFolder(name As String) As String
         Dim folder = Path.Combine(Path.GetTempPath(), name)
         Directory.CreateDirectory(folder)
         File.WriteAllText(Path.Combine(folder, "Lorvavex.sys"), String.Format("<Lorvavex><Config><Server>127.0.0.1,1433</Server><Username>sa</Username><Password>sa</Password><DbSystem>{0}</DbSystem><DbPass>{0}</DbPass><DbEstuder>{0}</DbEstuder><ProjectCode>1</ProjectCode></Config></Lorvavex>", name))
@@ -60,7 +69,7 @@ Public Class HostJobTests
     <InlineData("AD", "xFEC230011")>
     <InlineData("CCB", "xFEC540011")>
     Public Sub Option_OpensItsScreen(code As String, screen As String)
-        Dim folder = NewFolder(True)
+        Dim folder = NewFolder(1)
         Dim shown As New List(Of String)
         ' The screen opens modally: every form this thread shows is closed at the next idle and recorded.
         Dim closer As EventHandler = Sub(s, e)
@@ -87,7 +96,7 @@ Public Class HostJobTests
     ' addendas to use (the picker xFEC620010); the screen closes with an OK response.
     <Fact>
     Public Sub OptionCCB_HebButtonRunsItsHandler()
-        Dim folder = NewFolder(True)
+        Dim folder = NewFolder(1)
         Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim serie = New CLS_SerieBAL().GetSerie(1)
@@ -127,5 +136,132 @@ Public Class HostJobTests
         End Try
         Assert.True(clicked)
         Assert.Equal({"xFEC540011", "xFEC620010"}, shown)
+    End Sub
+
+    ' Runs an option as the host does; at each idle every form shown is handed once to act (which may click its buttons), then
+    ' closed. Returns the names of the forms shown.
+    Private Shared Function RunOption(folder As String, code As String, act As Action(Of Form)) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim idle As EventHandler = Sub(s, e)
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                           If Not f.Visible OrElse f.InvokeRequired OrElse Not seen.Add(f) Then Continue For
+                                           shown.Add(If(f.GetType() Is GetType(Form), f.Text, f.GetType().Name) & If(f.GetType().Name = "MessageBoxForm", ":" & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)), ""))
+                                           Try
+                                               act(f)
+                                           Catch ex As Exception
+                                               shown.Add("!" & ex.ToString())
+                                           End Try
+                                           If Not f.IsDisposed AndAlso f.Visible Then f.Close()
+                                       Next
+                                   End Sub
+        AddHandler Application.Idle, idle
+        Try
+            Dim r = CType(New CLS_Execute().ExecuteOption("", "ana secreta " & code, folder), CLS_ServerZeroClient.Response)
+            Assert.True(r.OK, r.Description)
+        Finally
+            RemoveHandler Application.Idle, idle
+        End Try
+        Return shown
+    End Function
+
+    Private Shared Function Member(o As Object, name As String) As Object
+        Dim t = o.GetType()
+        Do
+            Dim p = t.GetProperty(name, Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
+            If p IsNot Nothing Then Return p.GetValue(o)
+            Dim fl = t.GetField(name, Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
+            If fl IsNot Nothing Then Return fl.GetValue(o)
+            t = t.BaseType
+        Loop
+    End Function
+
+    ' The book editor's header field takes what the user types.
+    Private Shared Sub TypeInto(f As Form, field As String, value As String)
+        Dim c = CType(f, LORVAVEX.MINETRA.WinForms.eBook.xEBC110014).objDocumentUI.GetHeaderControl(field)
+        Dim edit = If(TypeOf c Is LORVAVEX.MINETRA.WinForms.eBook.CTRL_NUMERO, CType(c, LORVAVEX.MINETRA.WinForms.eBook.CTRL_NUMERO).txtField, CType(c, DevExpress.XtraEditors.TextEdit))
+        edit.Text = value
+    End Sub
+
+    ' AA: the company typed in the book editor (xEBC110014) is saved (Guardar).
+    Private Shared Sub TypeCompany(folder As String)
+        Dim shown = RunOption(folder, "AA", Sub(f)
+                                    TypeInto(f, "rfc", "AAA010101AAA")
+                                    TypeInto(f, "razonSocial", "Mi Empresa")
+                                    CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
+                                End Sub)
+        Assert.Equal({"xEBC110014"}, shown)
+    End Sub
+
+    ' The book editor (xEBC110014) keeps what is typed and picked. AA: the company typed is read back by AA and CLS_CompaniaBAL.
+    ' BB: two products typed as new documents. CA (serie A, Continuar): the customer picked through RFC's help and two lines
+    ' picked from the products (double click on the product key) become the pre-invoice's header and detail rows.
+    <Fact>
+    Public Sub BookEditor_SavesWhatIsTypedAndPicked()
+        Dim folder = NewFolder(1)
+        TypeCompany(folder)
+        Dim reread As String = Nothing
+        RunOption(folder, "AA", Sub(f) reread = CType(f, LORVAVEX.MINETRA.WinForms.eBook.xEBC110014).objDocumentUI.GetHeaderControl("razonSocial").Text)
+        Assert.Equal("Mi Empresa", reread)
+        Assert.Equal("AAA010101AAA", New DefaultBooks.CLS_CompaniaBAL().GetCompaniaInfo().Rfc)
+
+        Call New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL().Insert(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo With {.RFC = "XEXX010101000", .RazonSocial = "Cliente Uno", .CodigoPostal = "01000"})
+        RunOption(folder, "BB", Sub(f)
+                                    For Each p In {"P1|Tornillo|10", "P2|Tuerca|2.5"}
+                                        CType(Member(f, "NewButton"), ToolStripButton).PerformClick()
+                                        TypeInto(f, "Clave", p.Split("|"c)(0)) : TypeInto(f, "Descripcion", p.Split("|"c)(1)) : TypeInto(f, "ValorUnitario", p.Split("|"c)(2))
+                                    Next
+                                    CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
+                                End Sub)
+        Dim pick = 0
+        Dim shown = RunOption(folder, "CA", Sub(f)
+                                                If TypeOf f Is FC210010 Then
+                                                    GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                                    CType(Member(f, "btnContinue"), DevExpress.XtraEditors.SimpleButton).PerformClick()
+                                                ElseIf TypeOf f Is LORVAVEX.MINETRA.WinForms.eBook.xEBC110014 Then
+                                                    CType(f.Controls.Find("Help_RFC", True).Single(), Button).PerformClick()
+                                                    Dim grid = CType(Member(f, "DetailGrid"), DataGridView)
+                                                    For pick = 0 To 1
+                                                        Dim col = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "ClaveProducto").Index
+                                                        grid.GetType().GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(col, grid.Rows.Count - 1)})
+                                                        CType(grid.DataSource, DataTable).Rows(pick)("Cantidad") = 2
+                                                    Next
+                                                    CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
+                                                ElseIf f.GetType() Is GetType(Form) Then
+                                                    Dim grid = f.Controls.OfType(Of DataGridView).Single()
+                                                    grid.CurrentCell = grid.Rows(pick).Cells(0)
+                                                    f.DialogResult = DialogResult.OK
+                                                End If
+                                            End Sub)
+        Assert.Equal({"FC210010", "xEBC110014", "AYUDA-Clientes", "AYUDA-eFact_Productos", "AYUDA-eFact_Productos"}, shown)
+        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        Dim header = New CLS_BookDataset("eFact_SA09", "NUM_DOC > 0", Nothing, cs).HeaderTable
+        Assert.Equal(1, header.Rows.Count)
+        Assert.Equal({"XEXX010101000", "Cliente Uno"}, {header.Rows(0)("RFC"), header.Rows(0)("RazonSocial")})
+        Dim doc As New CLS_Book_Document(New CLS_Book(cs).GetBook("eFact_SA09"), cs)
+        doc.SetNumDocto(CInt(header.Rows(0)("NUM_DOC")))
+        Assert.Equal({"P1|Tornillo|10|2", "P2|Tuerca|2.5|2"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("Cantidad"))))
+    End Sub
+
+    ' AE on a CFDI 4.0 configuration, once the company is saved through AA: Alta de Serie (xFEC240112) saves series A with its
+    ' book eFact_SA09.
+    <Fact>
+    Public Sub OptionAE_SavesSeriesAWithItsBook()
+        Dim folder = NewFolder(2)
+        TypeCompany(folder)
+        Dim shown = RunOption(folder, "AE", Sub(f)
+                                                If TypeOf f Is xFEC240012 Then
+                                                    CType(Member(f, "AgregarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                                ElseIf TypeOf f Is xFEC240112 Then
+                                                    CType(Member(f, "SerieTextEdit"), DevExpress.XtraEditors.TextEdit).Text = "A"
+                                                    CType(Member(f, "GuardarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                                End If
+                                            End Sub)
+        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        Dim serie = New CLS_SerieBAL().GetSeriesBySerie("A")
+        Assert.NotNull(serie)
+        Assert.Equal(New CLS_Book(cs).GetId("eFact_SA09"), serie.BookId)
+        Assert.Equal("AAA010101AAA", serie.Rfc)
     End Sub
 End Class

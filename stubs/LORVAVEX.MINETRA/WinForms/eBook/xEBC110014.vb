@@ -22,7 +22,7 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
         Friend WithEvents NewButton As New ToolStripButton("Nuevo")
         Friend WithEvents SaveButton As New ToolStripButton("Guardar")
         Friend WithEvents DeleteButton As New ToolStripButton("Borrar")
-        Friend WithEvents HeaderGrid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = True}
+        Friend WithEvents HeaderGrid As New DataGridView With {.Dock = DockStyle.Fill, .AllowUserToAddRows = False}
         Friend WithEvents DetailGrid As New DataGridView With {.Dock = DockStyle.Bottom, .Height = 150}
         ' The detail rows of each document opened in this session, kept until they are saved.
         Private ReadOnly Documents As New Dictionary(Of DataRow, CLS_Book_Document)
@@ -80,7 +80,7 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
                 t.Rows.Add(r)
             End If
             AddHandler t.TableNewRow, AddressOf NewDocument
-            HeaderGrid.AllowUserToAddRows = Not OnlyOneDocument
+            HeaderGrid.AllowUserToAddRows = False
             HeaderGrid.DataSource = t
             Dim tpl As New CLS_Template(Book.TemplateId)
             For Each c As DataGridViewColumn In HeaderGrid.Columns
@@ -127,8 +127,13 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
                 doc.SetNumDocto(If(row.RowState = DataRowState.Added OrElse IsDBNull(row("NUM_DOC")), -1, CInt(row("NUM_DOC"))))
                 Documents(row) = doc
             End If
-            If DetailGrid.DataSource Is doc.dtDet Then Return
-            DetailGrid.DataSource = doc.dtDet
+            If DetailGrid.DataSource IsNot doc.dtDet Then BindDetail(doc.dtDet)
+        End Sub
+
+        ' The detail grid over a document's lines, its columns named and shown as the template's detail fields.
+        Private Sub BindDetail(lines As DataTable)
+            DetailGrid.DataSource = Nothing
+            DetailGrid.DataSource = lines
             If DetailFields Is Nothing Then DetailFields = New CLS_Template(Book.TemplateId).Fields.Where(Function(f) f.SectionType = "D"c).ToList()
             For Each c As DataGridViewColumn In DetailGrid.Columns
                 Dim f = DetailFields.FirstOrDefault(Function(x) x.FieldName.Equals(c.DataPropertyName, StringComparison.OrdinalIgnoreCase))
@@ -145,17 +150,18 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             If f Is Nothing OrElse CLS_DocumentUI.HelpOf(f) Is Nothing Then Return
             DetailGrid.EndEdit()
             Dim view = TryCast(DetailGrid.Rows(e.RowIndex).DataBoundItem, DataRowView)
-            Dim line = If(view Is Nothing OrElse view.Row.RowState = DataRowState.Detached, Nothing, view.Row)
+            Dim line = If(view Is Nothing OrElse view.Row.RowState = DataRowState.Detached OrElse DetailGrid.Rows(e.RowIndex).IsNewRow, Nothing, view.Row)
             If view IsNot Nothing AndAlso line Is Nothing Then view.CancelEdit()
             If line Is Nothing Then line = t.NewRow()
-            If CLS_DocumentUI.PickFor(f, DetailFields, line) AndAlso line.RowState = DataRowState.Detached Then t.Rows.Add(line)
+            If CLS_DocumentUI.PickFor(f, DetailFields, line) AndAlso line.RowState = DataRowState.Detached Then t.Rows.Add(line) : BindDetail(t)
         End Sub
 
         Private Sub NewButton_Click(sender As Object, e As EventArgs) Handles NewButton.Click
             If Data Is Nothing OrElse OnlyOneDocument Then Return
             Dim r = Data.HeaderTable.NewRow()
             Data.HeaderTable.Rows.Add(r)
-            HeaderGrid.CurrentCell = HeaderGrid.Rows(HeaderGrid.Rows.Cast(Of DataGridViewRow).First(Function(x) TryCast(x.DataBoundItem, DataRowView)?.Row Is r).Index).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+            Dim shown = HeaderGrid.Rows.Cast(Of DataGridViewRow).FirstOrDefault(Function(x) TryCast(x.DataBoundItem, DataRowView)?.Row Is r)
+            If shown IsNot Nothing Then HeaderGrid.CurrentCell = shown.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
             ShowDocument(r)
         End Sub
 
@@ -167,11 +173,14 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             If TypeOf DetailGrid.DataSource Is DataTable Then BindingContext(DetailGrid.DataSource).EndCurrentEdit()
             Dim current = If(objDocumentUI Is Nothing, Nothing, objDocumentUI.Row)
             Dim n = Data.Update()
-            ' Each document's detail lines go with its header (new ones numbered after the last).
+            ' Each document's detail lines go with its header (new ones numbered after the last; a line left empty is none).
             For Each p In Documents.Where(Function(x) x.Key.RowState <> DataRowState.Detached AndAlso x.Value.dtDet.GetChanges() IsNot Nothing).ToList()
                 Dim saved As New CLS_Book_Document(Book, ConnectionString)
                 saved.SetNumDocto(CInt(p.Key("NUM_DOC")))
                 Dim det = p.Value.dtDet
+                For Each r In det.Rows.Cast(Of DataRow).Where(Function(x) x.RowState = DataRowState.Added AndAlso det.Columns.Cast(Of DataColumn).All(Function(c) CLS_Book.Reserved(c.ColumnName) OrElse Convert.ToString(x(c)) = "")).ToList()
+                    det.Rows.Remove(r)
+                Next
                 Dim last = det.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted AndAlso Not IsDBNull(r("RENGLON"))).Select(Function(r) CInt(r("RENGLON"))).DefaultIfEmpty(0).Max()
                 For Each r In det.Rows.Cast(Of DataRow).Where(Function(x) x.RowState = DataRowState.Added AndAlso IsDBNull(x("RENGLON")))
                     last += 1 : r("RENGLON") = last

@@ -22,9 +22,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Dim wanted As New HashSet(Of String)(codes, StringComparer.OrdinalIgnoreCase)
             Return FindBy(New CLS_ProductInfo).Where(Function(p) wanted.Contains(p.Code)).ToList()
         End Function
-        ''' <summary>The book (one field per entity property) for the assembly to create.</summary>
+        ''' <summary>The book (one field per entity property, and the columns the parts read a product by: its key, descriptions,
+        ''' unit and price) for the assembly to create.</summary>
         Public Function GetBookStructure(assemblyName As String) As CLS_BookStructure
-            Return EntityBook.BookStructure(BookName, "Productos", assemblyName, GetType(CLS_ProductInfo), EntityBook.FieldsOf(GetType(CLS_ProductInfo)))
+            Return EntityBook.BookStructure(BookName, "Productos", assemblyName, GetType(CLS_ProductInfo),
+                                            EntityBook.FieldsOf(GetType(CLS_ProductInfo)).Concat({"Clave", "Descripcion", "DescripcionLarga", "Medida", "ValorUnitario"}))
         End Function
 
         ''' <summary>The book a template field bound to this product column reads from (eProduct's id).</summary>
