@@ -80,6 +80,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
                 "dbMAESTRA|CVE_BLOQ int not null, TAB_ENC nvarchar(100), TAB_DET nvarchar(100)",
                 "dbCONF_DOC|CVE_DOC int not null primary key, DESC_DOC nvarchar(200), VERSION nvarchar(50), PLANTILLAPADRE int",
                 "dbDOC_CVE02|ID_CVE02 int not null primary key, CVE_DOC int, TIPO_SEC char(1), CLAVE nvarchar(100), NOM_COL nvarchar(100), NOMBRE nvarchar(200), TIPO nvarchar(30), LONGITUD int, LETRA nvarchar(10), OBLIGATORIO int, SOLO_LECTURA int, COORD_X int, COORD_Y int, ANCHO int, TAB_INDEX int, TAB_ID int, VISIBLE int",
+                "dbDOC_GRL01|CVE_DOC int, DATO_GEN nvarchar(200), O_DATO int, C_DATO int, TIPO int, COORD_X int, COORD_Y int, TIPO_SEC char(1), LONGITUD int, ANCHO int, ANCHO_ETIQ int, NOMBRE nvarchar(100), DOCUMENTACION nvarchar(400), F_OBS nvarchar(400), PLANTILLA int, CMP_BINDING nvarchar(100), LLAVE nvarchar(10), TAB_BNG int, REL_DEF int, OCULTO nvarchar(10), ID_EXT1 int, ID_EXT2 int, SOLO_LECTURA nvarchar(10), ID_EXT3 int, ID_EXT4 int, CMPBASE nvarchar(100), DESCRIPCION nvarchar(400), FORMATO nvarchar(100), MASCARA nvarchar(100), ACTUALIZA_CHECKA nvarchar(10), DEF_VALUE nvarchar(400), ID_EXT5 int, ID_EXT6 int, ID_EXT7 int, ID_EXT8 int, TEXTO1 nvarchar(400), TEXTO2 nvarchar(400), TEXTO3 nvarchar(400), VISIBLE nvarchar(10)",
                 "dbTAB_EST|TAB_ID int not null primary key, DESCRIP nvarchar(200), CVE_BLOQ int, CAMPO_CLAVE nvarchar(100), CAMPO_DESC nvarchar(100)",
                 "dbMENU|ID_MENU int not null primary key, ENSAMBLADO nvarchar(200), CLAVE nvarchar(50), DESCRIPCION nvarchar(200), PADRE nvarchar(50), PROGRAMA nvarchar(400), PARAMETROS nvarchar(400), ORDEN int",
                 "dbCONF_REPORTES|ID_REPORTE int not null primary key, NOMBRE nvarchar(200), DESCRIPCION nvarchar(400), ENSAMBLADO nvarchar(200), CVE_BLOQ int, ARCHIVO nvarchar(400)",
@@ -92,6 +93,19 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
             SyncLock Checked
                 Checked.Add(c)
             End SyncLock
+        End Sub
+
+        ' What the framework's project creation puts in a project's databases (refused here with the licence), made when the
+        ' system database of CONFIG is first used: the catalogue, the client configuration row and the Estuder version row.
+        Friend Sub EnsureProject()
+            Dim c = LORVAVEX.PROCNASA.GLOBAL.CONFIG
+            If c Is Nothing OrElse String.IsNullOrEmpty(c.SystemConnectionString) Then Return
+            EnsureCatalog(c.SystemConnectionString)
+            If String.IsNullOrEmpty(c.EstuderConnectionString) Then Return
+            Dim client As New Estuder.BusinessLayer.CLS_ClientConfiguration With {.ConnectionString = c.EstuderConnectionString}
+            If client.GetConfig() Is Nothing Then client.Save(New Estuder.EntityObjects.CLS_EstuderConfigurationInfo)
+            Dim product As New Estuder.BusinessLayer.CLS_ProductInfo With {.ConnectionString = c.EstuderConnectionString}
+            If product.GetEntityObject() Is Nothing Then product.Save(New Estuder.EntityObjects.CLS_ProductInfo With {.EstuderVersion = "5.2.7.2"})
         End Sub
 
         ' Next key of a catalogue table (the framework numbers its own rows).

@@ -1,5 +1,5 @@
 ' Stands in for the maker's licence web service LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService.Service (licences, stamp credits).
-' That service can't be had: this stand-in always refuses. Its address is the setting MinetraLicenseService (appSettings), on this machine.
+' That service can't be had: this stand-in answers each call with its refusal (no licence, no project, no folios). Its address is the setting MinetraLicenseService (appSettings), on this machine.
 Namespace LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService
     Public Class Service
         Private Const Refused As String = "El servicio de licencias no está disponible."
@@ -8,23 +8,23 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.MinetraLicenseService
         Public Property AuthSoapHdValue As AuthSoapHd
 
         Public Function SaveInfoCambioCFDI33(inputs As String) As Integer
-            Throw New Exception(Refused)
+            Return 0
         End Function
 
         Public Function GetFoliosDescargados(licenseCode As String, projectCode As String) As DataTable
-            Throw New Exception(Refused)
+            Return New DataTable
         End Function
 
         Public Function GetLicense(licenseSerial As String) As CLS_LicenseInfo
-            Throw New Exception(Refused)
+            Return Nothing
         End Function
 
         Public Function GetFoliosLicense(licenseCode As String) As Integer
-            Throw New Exception(Refused)
+            Return 0
         End Function
 
         Public Function SetFoliosLicense(movement As CLS_FoliosControlInfo) As String
-            Throw New Exception(Refused)
+            Return Refused
         End Function
     End Class
 End Namespace

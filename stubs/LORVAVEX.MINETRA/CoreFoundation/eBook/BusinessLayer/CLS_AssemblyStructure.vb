@@ -8,6 +8,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Public MustOverride Function GetAssemblyUrl() As String
         Public MustOverride Function GetDefaultBookStruct() As List(Of CLS_BookStructure)
 
+        ''' <summary>A part's structure is made on the project's system database: what project creation puts there is made first.</summary>
+        Public Sub New()
+            EnsureProject()
+        End Sub
+
         ''' <summary>Creates each declared book that is missing and adds the fields the stored ones lack; returns the number of changes.</summary>
         Public Overridable Function ExecuteAssemblyBookStructure() As Integer
             Dim changes = 0

@@ -1,5 +1,5 @@
 ' Stand-in for the maker's LORVAVEX.PROCNASA.BusinessLayer.CLS_Encryption: AES-256 (CBC, PKCS7) with the
-' stand-in's own key. Text it did not encrypt itself (the product's encrypted literals) does not decrypt.
+' stand-in's own key. Text it did not encrypt itself (the product's encrypted literals) decrypts to the empty text.
 Imports System.Security.Cryptography
 Imports System.Text
 
@@ -25,10 +25,14 @@ Namespace LORVAVEX.PROCNASA.BusinessLayer
 
         Public Shared Function AES256_Decrypt(CipherText As String) As String
             If String.IsNullOrEmpty(CipherText) Then Return ""
-            Using a = CreateAes(), t = a.CreateDecryptor()
-                Dim b = Convert.FromBase64String(CipherText)
-                Return Encoding.UTF8.GetString(t.TransformFinalBlock(b, 0, b.Length))
-            End Using
+            Try
+                Using a = CreateAes(), t = a.CreateDecryptor()
+                    Dim b = Convert.FromBase64String(CipherText)
+                    Return Encoding.UTF8.GetString(t.TransformFinalBlock(b, 0, b.Length))
+                End Using
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is CryptographicException
+                Return ""
+            End Try
         End Function
 
         Public Shared Function Encrypt(PlainText As String) As String
