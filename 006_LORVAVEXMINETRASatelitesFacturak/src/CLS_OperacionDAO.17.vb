@@ -1818,6 +1818,7 @@ Partial Public Class CLS_OperacionDAO
                 ' "0" otherwise. The value is fixed when the definition is inserted. A later
                 ' change of CFDVersion does not reach definitions that already exist, because they
                 ' are never rewritten.
+                If gGeneralConfig Is Nothing Then gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
                 theTemplateFieldGRL01.O_Dato = IIf(gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40, "1", "0")
                 ' newFieldName can only be True at this point if ClaveProducto was inserted
                 ' earlier in this same call, because that is the only block above that sets it. So
@@ -1867,6 +1868,7 @@ Partial Public Class CLS_OperacionDAO
                 theTemplateFieldGRL01.Nombre = fieldName
                 ' Same rule as for ClaveProdServ: "1" only under Ver3_3 or Ver3_3_Acuse, fixed at
                 ' insert time.
+                If gGeneralConfig Is Nothing Then gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
                 theTemplateFieldGRL01.O_Dato = IIf(gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40, "1", "0")
                 ' Visible only when ClaveProducto was inserted earlier in this call, as for
                 ' ClaveProdServ.
