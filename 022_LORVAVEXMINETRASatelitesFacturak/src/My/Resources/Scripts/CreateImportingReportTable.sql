@@ -1,0 +1,38 @@
+IF OBJECT_ID('dbImportCFDXML') IS NULL
+BEGIN
+    CREATE TABLE dbImportCFDXML (
+        NUM_DOC int IDENTITY(1,1) NOT NULL PRIMARY KEY,
+        CreationDate datetime NULL,
+        CfdFileName nvarchar(1000) NULL,
+        CFDStruct bit NULL,
+        OriginalString bit NULL,
+        [Certificate] bit NULL,
+        Folios bit NULL,
+        DigitalSeal bit NULL,
+        BasicContent bit NULL,
+        IsValid bit NULL,
+        ResultMessage nvarchar(4000) NULL,
+        Version nvarchar(50) NULL,
+        Imported bit NULL,
+        InvoiceDate datetime NULL,
+        EmisorClave nvarchar(50) NULL,
+        EmisorRFC nvarchar(50) NULL,
+        EmisorRazonSocial nvarchar(300) NULL,
+        EmisorEmail nvarchar(500) NULL,
+        ReceptorRFC nvarchar(50) NULL,
+        ReceptorRazonSocial nvarchar(300) NULL,
+        Serie nvarchar(50) NULL,
+        Folio nvarchar(50) NULL,
+        UUID nvarchar(100) NULL,
+        TotalAmount decimal(18,6) NULL,
+        Currency nvarchar(50) NULL,
+        IsActive bit NULL,
+        IsResultSent bit NULL,
+        CFDDirection bit NULL,
+        FileName nvarchar(1000) NULL,
+        CFDXMLString nvarchar(max) NULL,
+        TipoDeComprobante nvarchar(max) NULL,
+        AgrupacionId int NULL,
+        Complemento nvarchar(max) NULL
+    )
+END
