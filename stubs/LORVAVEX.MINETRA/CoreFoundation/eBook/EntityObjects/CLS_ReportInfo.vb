@@ -33,7 +33,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
         Public Property SQLStatement As String = ""
         Public Property ReportType As eReportType
         Public Property Description As String = ""
-        Public Property ActualizarPorChk As String = ""
+        ''' <summary>True while the setup may store the report again (a new report is saved).</summary>
+        Public Property ActualizarPorChk As Boolean = True
         Public Property FilterName As String = ""
         Public Property FilterPrompt As String = ""
         Public Property FieldType As String = ""
