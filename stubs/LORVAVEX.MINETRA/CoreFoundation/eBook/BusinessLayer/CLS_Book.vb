@@ -1,5 +1,5 @@
 ' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book: finds books and
-' creates/verifies them as real tables (dbENC<id> header, dbDET<id> detail) registered in dbCONF_BLOQ and dbMAESTRA.
+' creates/verifies them as real tables (the header and detail tables its structure names, else dbENC<id>/dbDET<id>) registered in dbCONF_BLOQ and dbMAESTRA.
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects
 
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
@@ -112,8 +112,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             info.TemplateId = tpl.Insert(ConnectionString)
             info.Id = NextId("dbCONF_BLOQ", "CVE_BLOQ", ConnectionString)
             tpl.BookId = info.Id
-            info.HeaderTableName = "dbENC" & info.Id
-            info.DetailTableName = "dbDET" & info.Id
+            If String.IsNullOrEmpty(info.HeaderTableName) Then info.HeaderTableName = "dbENC" & info.Id
+            If String.IsNullOrEmpty(info.DetailTableName) Then info.DetailTableName = "dbDET" & info.Id
             Exec("insert into dbCONF_BLOQ (CVE_BLOQ, DES_BLOQ, DESCRIPCION, ESTATUS, FOL_INI, FOL_ACT, CVE_DOC, ENSAMBLADO, USUARIO) values (@p0, @p1, @p2, 'A', @p3, @p4, @p5, @p6, @p7)",
                  ConnectionString, info.Id, info.Name, If(String.IsNullOrEmpty(info.Description), struct.Description, info.Description),
                  info.InitialFolio, Math.Max(info.ActualFolio, info.InitialFolio), info.TemplateId, struct.AssemblyName, info.LastUser)
@@ -121,7 +121,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Dim cols = Function(sec As Func(Of CLS_Template_Fields, Boolean)) String.Concat(tpl.Fields.Where(sec).GroupBy(Function(f) f.FieldName.ToUpperInvariant()).Select(Function(g) String.Format(", [{0}] {1} null", g.First().FieldName, g.First().SqlType())))
             Exec(String.Format("create table {0} (CVE_ENC int identity(1,1) not null primary key, NUM_DOC int null, CVE_BLOQ int null, USUARIO nvarchar(100) null, ULTIMOUSR nvarchar(100) null, FECHA datetime null, FHA_ALTA datetime null, FHA_CAMBIO datetime null{1})",
                                info.HeaderTableName, cols(Function(f) f.SectionType <> "D"c AndAlso Not Reserved(f.FieldName))), ConnectionString)
-            Exec(String.Format("create table {0} (idDet int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null{1})",
+            Exec(String.Format("create table {0} (idDet int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null, cont_det int null{1})",
                                info.DetailTableName, cols(Function(f) f.SectionType = "D"c AndAlso Not Reserved(f.FieldName))), ConnectionString)
             Return info.Id
         End Function
@@ -174,7 +174,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 n += 1
             End If
             If Not TableExists(b.DetailTableName, ConnectionString) Then
-                Exec(String.Format("create table {0} (idDet int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null{1})", b.DetailTableName, cols(True)), ConnectionString)
+                Exec(String.Format("create table {0} (idDet int identity(1,1) not null primary key, CVE_ENC int null, NUM_DOC int null, RENGLON int null, cont_det int null{1})", b.DetailTableName, cols(True)), ConnectionString)
                 n += 1
             End If
             Return n
