@@ -1,6 +1,6 @@
 ' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button: the buttons
 ' parts install in program sections, kept as rows of dbButton (icons as file-field attachments), written under one transaction
-' between BeginTransaction and CommitTransaction/RollBackTransaction.
+' between BeginTransaction and CommitTransaction/RollBackTransaction (an open shared transaction is joined, and its owner ends it).
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Imports LORVAVEX.PROCNASA.Clases
 Imports LORVAVEX.PROCNASA.DataAccess
@@ -28,7 +28,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks
             Return New CLS_FileFieldAttachmentBAL With {.ConnectionString = ConnectionString}.UploadFile(0, "B", buttonId, "Icon", userName, filePath)
         End Function
 
+        ''' <summary>Joins the open shared transaction (SqlHelper.CHKConnections, e.g. a setup's) or begins one of its own.</summary>
         Public Sub BeginTransaction()
+            If SqlHelper.CHKConnections IsNot Nothing AndAlso SqlHelper.CHKConnections.ConnectionEbook IsNot Nothing Then Return
             Work = New CLS_CHKConnections
             Work.StartConnectionsAndTransactions()
             SqlHelper.CHKConnections = Work
