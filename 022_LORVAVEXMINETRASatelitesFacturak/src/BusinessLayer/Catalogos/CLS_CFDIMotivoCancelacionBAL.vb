@@ -6,7 +6,7 @@ Namespace BusinessLayer
     Public Class CLS_CFDIMotivoCancelacionBAL
         Inherits CLS_CatalogoSATBAL
 
-        Public Const m_BookName As String = "CFDIMotivoCancelacion"
+        Public Const m_BookName As String = "MotivoCancelacion"
 
         Protected Overrides ReadOnly Property BookName As String = m_BookName
         Protected Overrides ReadOnly Property Description As String = "Motivo Cancelacion CFDI"

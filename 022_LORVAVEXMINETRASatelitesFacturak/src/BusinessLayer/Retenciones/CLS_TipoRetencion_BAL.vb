@@ -19,9 +19,9 @@ Namespace BusinessLayer
             Return MOD_RetencionBooks.GetOrCreateHelp(BookName, "AYUDA-" & BookName, "Retención")
         End Function
 
-        ''' <summary>The table a field bound to this catalogue reads its values from (the field is one of its columns).</summary>
-        Public Function GetBindingTable(ByVal BindingField As String) As String
-            Return (New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA).GetHeaderTableName(BookName)
+        ''' <summary>The binding (help over the catalogue's Clave and Descripcion) a field bound to this catalogue reads its values through.</summary>
+        Public Function GetBindingTable(ByVal BindingField As String) As Integer
+            Return (New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_TAB_EST).GetBindingId(BookName, "Clave", "Descripcion")
         End Function
     End Class
 End Namespace
