@@ -13,15 +13,16 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
             End If
         End Sub
 
+        ''' <summary>The ribbon's items under the names the parts read (Id, ParentId, Description, ProgramCode, ...).</summary>
         Public Function GetSimpleTable() As DataTable
             Ensure()
-            Return Table("select * from RIBBON order by ORDEN, ID", Menu.Cs())
+            Return Table("select ID as Id, PARENT_ID as ParentId, ITEM_TYPE as ItemType, DESCRIPCION as Description, MENU_OPTION_ID as MenuOptionId, ORDEN as Orden, PROGRAM_CODE as ProgramCode from RIBBON order by ORDEN, ID", Menu.Cs())
         End Function
 
-        ''' <summary>The menu options a ribbon button can point at.</summary>
+        ''' <summary>The menu options a ribbon button can point at: id, option (Opcion) and program code.</summary>
         Public Function GetOptionMenu() As DataTable
             Ensure()
-            Return Table("select ID, OPTION_NAME, PROGRAM_CODE from MENU where ITEM_TYPE <> 'MENU'", Menu.Cs())
+            Return Table("select ID, OPTION_NAME as Opcion, PROGRAM_CODE as ProgramCode from MENU where ITEM_TYPE <> 'MENU'", Menu.Cs())
         End Function
 
         Private Function Insert(parentId As Integer, type As CLS_RibbonConfigurationInfo.eItemTypes, description As String, menuOptionId As Integer, order As Integer, programCode As String) As Integer
