@@ -67,6 +67,8 @@ Partial Public Class Engine
               CREATE TEMP VIEW ""sys.columns_"" AS SELECT p.name AS name, o.id AS object_id, p.cid + 1 AS column_id, m.name AS table_name, p.type AS type,
                 p.""notnull"" AS nn, p.dflt_value AS dflt FROM main.sqlite_master m JOIN pragma_table_info(m.name) p JOIN sysobjects o ON o.name = m.name WHERE m.type = 'table';
               CREATE TEMP VIEW ""sys.columns"" AS SELECT name, object_id, column_id FROM ""sys.columns_"";
+              CREATE TEMP VIEW ""sys.default_constraints"" AS SELECT 'DF_' || table_name || '_' || name AS name, object_id AS parent_object_id,
+                column_id AS parent_column_id, dflt AS definition FROM ""sys.columns_"" WHERE dflt IS NOT NULL;
               CREATE TEMP VIEW syscolumns AS SELECT name, object_id AS id, column_id AS colid FROM ""sys.columns_"";
               CREATE TEMP VIEW ""INFORMATION_SCHEMA.TABLES"" AS SELECT " & Q(name) & " AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME,
                 CASE xtype WHEN 'V' THEN 'VIEW' ELSE 'BASE TABLE' END AS TABLE_TYPE FROM sysobjects WHERE xtype IN ('U','V') AND id < 200000;

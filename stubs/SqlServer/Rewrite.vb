@@ -165,6 +165,7 @@ Partial Public Class Engine
             Case "SCOPE_IDENTITY" : Return "last_insert_rowid()"
             Case "IDENT_CURRENT" : Return "(SELECT seq FROM sqlite_sequence WHERE name = " & ObjName(arg(0)) & ")"
             Case "OBJECT_ID" : Return "(SELECT id FROM sysobjects WHERE name = " & ObjName(arg(0)) & ")"
+            Case "COL_NAME" : Return "(SELECT name FROM ""sys.columns"" WHERE object_id = " & arg(0) & " AND column_id = " & arg(1) & ")"
             Case "DB_NAME" : Return Q(Db)
             Case "SERVERPROPERTY"
                 Return "(CASE upper(" & arg(0) & ") WHEN 'PRODUCTVERSION' THEN '14.0.1000.169' WHEN 'PRODUCTLEVEL' THEN 'RTM' WHEN 'SERVERNAME' THEN 'SqlServer' WHEN 'MACHINENAME' THEN 'SqlServer' END)"
