@@ -224,7 +224,7 @@ Public Class HostJobTests
                                                     For pick = 0 To 1
                                                         Dim col = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "ClaveProducto").Index
                                                         grid.GetType().GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(col, grid.Rows.Count - 1)})
-                                                        CType(grid.DataSource, DataTable).Rows(pick)("Cantidad") = 2
+                                                        grid.Rows(pick).Cells("Cantidad").Value = 2
                                                     Next
                                                     CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
                                                 ElseIf f.GetType() Is GetType(Form) Then
@@ -241,6 +241,7 @@ Public Class HostJobTests
         Dim doc As New CLS_Book_Document(New CLS_Book(cs).GetBook("eFact_SA09"), cs)
         doc.SetNumDocto(CInt(header.Rows(0)("NUM_DOC")))
         Assert.Equal({"P1|Tornillo|10|2", "P2|Tuerca|2.5|2"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("Cantidad"))))
+        Assert.All(doc.dtDet.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(header.Rows(0)("NUM_DOC"), r("NUM_DOC")))
     End Sub
 
     ' AE on a CFDI 4.0 configuration, once the company is saved through AA: Alta de Serie (xFEC240112) saves series A with its

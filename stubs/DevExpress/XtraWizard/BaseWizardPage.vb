@@ -23,8 +23,10 @@ Namespace DevExpress.XtraWizard
             End Set
         End Property
 
+        ' Every page is made with the wizard (its controls load with the form, as the screens read them); the shown one is on top.
         Friend Sub Display(show As Boolean)
-            MyBase.Visible = show
+            MyBase.Visible = True
+            If show Then BringToFront()
         End Sub
 
         Friend Function Validate(direction As Direction) As WizardPageValidatingEventArgs

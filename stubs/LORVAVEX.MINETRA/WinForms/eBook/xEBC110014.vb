@@ -148,11 +148,14 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             If t Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse DetailFields Is Nothing Then Return
             Dim f = DetailFields.FirstOrDefault(Function(x) x.FieldName.Equals(DetailGrid.Columns(e.ColumnIndex).DataPropertyName, StringComparison.OrdinalIgnoreCase))
             If f Is Nothing OrElse CLS_DocumentUI.HelpOf(f) Is Nothing Then Return
+            ' On the grid's new line a new line is picked (into the empty one the grid may have just added); on a line, that line.
+            Dim isNew = DetailGrid.Rows(e.RowIndex).IsNewRow
+            Dim view = If(isNew, Nothing, TryCast(DetailGrid.Rows(e.RowIndex).DataBoundItem, DataRowView))
             DetailGrid.EndEdit()
-            Dim view = TryCast(DetailGrid.Rows(e.RowIndex).DataBoundItem, DataRowView)
-            Dim line = If(view Is Nothing OrElse view.Row.RowState = DataRowState.Detached OrElse DetailGrid.Rows(e.RowIndex).IsNewRow, Nothing, view.Row)
-            If view IsNot Nothing AndAlso line Is Nothing Then view.CancelEdit()
-            If line Is Nothing Then line = t.NewRow()
+            BindingContext(t).EndCurrentEdit()
+            Dim last = t.Rows.Cast(Of DataRow).LastOrDefault(Function(r) r.RowState = DataRowState.Added)
+            If isNew AndAlso last IsNot Nothing AndAlso t.Columns.Cast(Of DataColumn).All(Function(c) CLS_Book.Reserved(c.ColumnName) OrElse Convert.ToString(last(c)) = "") Then view = t.DefaultView.Cast(Of DataRowView).First(Function(v) v.Row Is last)
+            Dim line = If(view Is Nothing OrElse view.Row.RowState = DataRowState.Detached, t.NewRow(), view.Row)
             If CLS_DocumentUI.PickFor(f, DetailFields, line) AndAlso line.RowState = DataRowState.Detached Then t.Rows.Add(line) : BindDetail(t)
         End Sub
 
@@ -182,8 +185,9 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
                     det.Rows.Remove(r)
                 Next
                 Dim last = det.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted AndAlso Not IsDBNull(r("RENGLON"))).Select(Function(r) CInt(r("RENGLON"))).DefaultIfEmpty(0).Max()
-                For Each r In det.Rows.Cast(Of DataRow).Where(Function(x) x.RowState = DataRowState.Added AndAlso IsDBNull(x("RENGLON")))
-                    last += 1 : r("RENGLON") = last
+                For Each r In det.Rows.Cast(Of DataRow).Where(Function(x) x.RowState = DataRowState.Added).ToList()
+                    r("CVE_ENC") = p.Key("CVE_ENC") : r("NUM_DOC") = p.Key("NUM_DOC")
+                    If IsDBNull(r("RENGLON")) Then last += 1 : r("RENGLON") = last
                 Next
                 saved.dtDet = det
                 saved.Update()
