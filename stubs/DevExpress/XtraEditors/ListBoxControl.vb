@@ -15,5 +15,16 @@ Namespace DevExpress.XtraEditors
         Public ReadOnly Property LookAndFeel As Object = New OptionBag()
         Public Property StyleController As Object
 
+        ' A data-bound list keeps an item selected (the first) when its display or value member is set after its data source.
+        Protected Overrides Sub OnValueMemberChanged(e As EventArgs)
+            MyBase.OnValueMemberChanged(e)
+            If SelectedIndex < 0 AndAlso DataSource IsNot Nothing AndAlso Items.Count > 0 Then SelectedIndex = 0
+        End Sub
+
+        Protected Overrides Sub OnDisplayMemberChanged(e As EventArgs)
+            MyBase.OnDisplayMemberChanged(e)
+            If SelectedIndex < 0 AndAlso DataSource IsNot Nothing AndAlso Items.Count > 0 Then SelectedIndex = 0
+        End Sub
+
     End Class
 End Namespace
