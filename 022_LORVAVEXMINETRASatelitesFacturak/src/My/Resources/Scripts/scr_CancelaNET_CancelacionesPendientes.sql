@@ -1,0 +1,1 @@
+EXEC SP_CancelaNet_CancelacionesPendientes @TIPO, @ONLYINPROCESS, @UUIDS
