@@ -12,6 +12,7 @@ Public Class CLS_SpecificScriptsDAO
             DataAccess.SqlHelper.ExecuteNonQuery(scriptSql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
 
             ' Payment-method help is loaded only for CFD versions other than CFD_4 and CFD_5.
+            If gGeneralConfig Is Nothing Then gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             If gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI33 AndAlso gGeneralConfig.CFDVersion <> CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                 'Agrega los métodos de pago de SAT
                 scriptSql = My.Resources.AyudaDeMetodosDePago

@@ -76,7 +76,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
                 If Checked.Contains(c) Then Return
             End SyncLock
             Dim ddl() As String = {
-                "dbCONF_BLOQ|CVE_BLOQ int not null primary key, DES_BLOQ nvarchar(200), DESCRIPCION nvarchar(400), ESTATUS char(1), FOL_INI int, FOL_ACT int, CVE_DOC int, ENSAMBLADO nvarchar(200), USUARIO nvarchar(100), TIPO int",
+                "dbCONF_BLOQ|CVE_BLOQ int not null primary key, DES_BLOQ nvarchar(200), DESCRIPCION nvarchar(400), ESTATUS char(1), FOL_INI int, FOL_ACT int, CVE_DOC int, ENSAMBLADO nvarchar(200), USUARIO nvarchar(100), TIPO int, BLQxMES nvarchar(2)",
                 "dbMAESTRA|CVE_BLOQ int not null, TAB_ENC nvarchar(100), TAB_DET nvarchar(100)",
                 "dbCONF_DOC|CVE_DOC int not null primary key, DESC_DOC nvarchar(200), VERSION nvarchar(50), PLANTILLAPADRE int",
                 "dbDOC_CVE02|ID_CVE02 int not null primary key, CVE_DOC int, TIPO_SEC char(1), CLAVE nvarchar(100), NOM_COL nvarchar(100), NOMBRE nvarchar(200), TIPO nvarchar(30), LONGITUD int, LETRA nvarchar(10), OBLIGATORIO int, SOLO_LECTURA int, COORD_X int, COORD_Y int, ANCHO int, TAB_INDEX int, TAB_ID int, VISIBLE int",
