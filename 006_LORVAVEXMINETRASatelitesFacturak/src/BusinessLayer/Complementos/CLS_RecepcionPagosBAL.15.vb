@@ -39,8 +39,8 @@ Namespace BusinessLayer.Complementos
                 Return DataLayer.Complementos.CLS_RecepcionPagosDAO.BookName6
             End Get
         End Property
-        Private _BookName As String
-        Private _BookName2 As String
+        Private _BookName As String = BookName
+        Private _BookName2 As String = BookName2
         ''' <summary>
         ''' Registers the drug-warehouse invoice report and returns its Id. When the report is new
         ''' and not saved, it returns 0.

@@ -32,11 +32,11 @@ Partial Public Class CLS_RecepcionPagosBAL
     ''' <summary>
     ''' Name of the related-documents book, also used as its template description.
     ''' </summary>
-    Private _BookName3 As String
+    Private _BookName3 As String = BookName3
     ''' <summary>
     ''' Name of the taxes book, also used as its template description.
     ''' </summary>
-    Private _BookName4 As String
+    Private _BookName4 As String = BookName4
 #End Region
 
     ''' <summary>

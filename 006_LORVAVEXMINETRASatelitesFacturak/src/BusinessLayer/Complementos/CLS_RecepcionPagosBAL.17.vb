@@ -12,9 +12,9 @@ Namespace BusinessLayer.Complementos
 
 #Region "Retencion"
 
-      Private _BookName5 As String
+      Private _BookName5 As String = BookName5
 
-      Private _BookName6 As String
+      Private _BookName6 As String = BookName6
 
       ''' <summary>
       ''' Builds the book definition for the withheld-tax lines of the payment receipt complement,

@@ -10,6 +10,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer
             Ensure()
             info.FileSize = If(info.FileData Is Nothing, 0, info.FileData.Length)
             Dim data As Object = If(info.FileData Is Nothing, CObj(DBNull.Value), info.FileData)
+            ' A record's file of the same name is replaced.
+            Dim same = Scalar("select max(Id) from dbFilesAttach where ProgramSec = @p0 and IdSec = @p1 and FileName = @p2", ConnectionString, info.ProgramSec, info.IdSec, info.FileName)
+            If info.Id <= 0 AndAlso same IsNot Nothing AndAlso Not IsDBNull(same) Then info.Id = CInt(same)
             If info.Id <= 0 Then
                 info.Id = NextId("dbFilesAttach", "Id", ConnectionString)
                 Exec("insert into dbFilesAttach (Id, ProgramSec, IdSec, FileName, AttachDate, ContentType, FileSize, FileData) values (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7)",

@@ -45,6 +45,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                     .Read_Only = Int(r("SOLO_LECTURA")) <> 0, .Coord_X = Int(r("COORD_X")), .Coord_Y = Int(r("COORD_Y")), .Width = Int(r("ANCHO")),
                     .TabIndex = Int(r("TAB_INDEX")), .HelpId = Int(r("TAB_ID")), .Hide = Int(r("VISIBLE")) = 0})
             Next
+            ' Text fields the parts' own SQL keeps in dbDOC_GRL01 (FixCFDIv40) are the template's too.
+            For Each r As DataRow In Table("select * from dbDOC_GRL01 where CVE_DOC = @p0", connectionString, templateId).Rows
+                Fields.Add(New CLS_Template_Fields With {.TemplateId = templateId, .SectionType = CChar(Convert.ToString(r("TIPO_SEC")) & "E"),
+                    .FieldName = Convert.ToString(r("NOMBRE")), .Description = Convert.ToString(r("DATO_GEN")), .FieldType = "TEXTO", .Length = Int(r("LONGITUD")),
+                    .Coord_X = Int(r("COORD_X")), .Coord_Y = Int(r("COORD_Y")), .Width = Int(r("ANCHO")), .HelpId = Int(r("C_DATO"))})
+            Next
         End Sub
 
         Private Shared Function Int(o As Object) As Integer

@@ -24,7 +24,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         End Function
         ''' <summary>The book (one field per entity property) for the assembly to create.</summary>
         Public Function GetBookStructure(assemblyName As String) As CLS_BookStructure
-            Return EntityBook.BookStructure(BookName, "Productos", assemblyName, GetType(CLS_ProductInfo), EntityBook.FieldsOf(GetType(CLS_ProductInfo)))
+            Return EntityBook.BookStructure(BookName, "Productos", assemblyName, GetType(CLS_ProductInfo), EntityBook.FieldsOf(GetType(CLS_ProductInfo)).Concat({"Clave"}))
         End Function
 
         ''' <summary>The book a template field bound to this product column reads from (eProduct's id).</summary>

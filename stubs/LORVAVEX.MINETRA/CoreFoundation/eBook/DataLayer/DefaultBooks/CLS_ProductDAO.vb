@@ -1,5 +1,5 @@
 ' Stands in for the maker's framework class LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ProductDAO: writes and
-' reads the products of the default book eProduct.
+' reads the products of the default book eProduct (a product's Code is also its key Clave, the column the parts read).
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 
@@ -10,12 +10,14 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks
         ''' <summary>Adds the product as a new document; returns its NUM_DOC.</summary>
         Public Function Insert(info As CLS_ProductInfo) As Integer
             info.Id = 0
-            Return EntityBook.Save(CLS_ProductBAL.BookName, info, ConnectionString)
+            Return Update(info)
         End Function
 
         ''' <summary>Rewrites product document info.Id; returns it.</summary>
         Public Function Update(info As CLS_ProductInfo) As Integer
-            Return EntityBook.Save(CLS_ProductBAL.BookName, info, ConnectionString)
+            Dim id = EntityBook.Save(CLS_ProductBAL.BookName, info, ConnectionString)
+            EntityBook.UpdateColumn(CLS_ProductBAL.BookName, id, "Clave", info.Code, ConnectionString)
+            Return id
         End Function
 
         ''' <summary>The product held by a row of eProduct.</summary>
