@@ -10,7 +10,7 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
 ' The outside host's job through CLS_Execute (003): "login password option" and the configuration folder, against the
 ' SQL Server stand-in (127.0.0.1,1433).
 Public Class HostJobTests
-    Private Shared Function NewFolder(Optional books As Integer = 0) As String
+    Private Shared Function NewFolder(Optional books As Boolean = False) As String
         Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
         Dim name = "efw_host_" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
@@ -19,7 +19,7 @@ Public Class HostJobTests
         Using cn As New SqlConnection(server & name), cmd As New SqlCommand("CREATE TABLE USUARIOS (CVE_ENC int, LOGIN varchar(50), PASSWORD varchar(50), NOMBRE varchar(100), INICPW varchar(10), EMAIL varchar(100), GROUPID int, CVEPUESS int, PERMISOS varchar(200)); INSERT INTO USUARIOS VALUES (1, 'ana', 'secreta', 'Ana', 'AN', '', 1, 1, '11111111111111111111')", cn)
             cn.Open() : cmd.ExecuteNonQuery()
         End Using
-        If books > 0 Then
+        If books Then
             ' Facturak's books as its setup makes them (option DC), a stored CFDI 4.0 configuration and one series.
             Dim cs = server & name
             LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
@@ -30,20 +30,31 @@ Public Class HostJobTests
             book.VerifyBookStruct(New CLS_SerieBAL().GetSeriesBookStructure("Facturak"))
             book.VerifyBookStruct(New CLS_GeneralConfigBAL().GetBookStructure("Facturak"))
             book.VerifyBookStruct(New CLS_CFDIMotivoCancelacionBAL().GetBookStructure("Facturak"))
-            book.VerifyBookStruct(New DefaultBooks.CLS_CompaniaBAL().GetCompanyInfoBookStructure("Facturak"))
-            book.VerifyBookStruct(New DefaultBooks.Client().GetClientsBookStructure("Facturak"))
-            book.VerifyBookStruct(New DefaultBooks.CLS_ProductBAL().GetBookStructure("Facturak"))
-            book.VerifyBookStruct(New CLS_UserSerieBAL().GetBookStructure("Facturak"))
             Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40})
             MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             MOD_Funciones.VerifyDataBase()
             Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
-            If books = 2 Then Return WriteFolder(name)
-            Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso,
-                .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
-                .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}})
+            SaveSerieA(cs)
         End If
         Return WriteFolder(name)
+    End Function
+
+    Private Shared Sub SaveSerieA(cs As String)
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso,
+                .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+                .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}})
+    End Sub
+
+    ' A project made by Facturak's setup (option DC, answered Yes), with a stored CFDI 4.0 configuration (AAK's job).
+    Private Shared Function SetupFolder() As String
+        Dim folder = NewFolder()
+        Dim shown = RunOption(folder, "DC", Sub(f) If f.GetType().Name = "MessageBoxForm" Then f.DialogResult = DialogResult.Yes)
+        Assert.Equal("MessageBoxForm:Proceso de verificación terminado correctamente.", shown.Last())
+        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40})
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
+        Return folder
     End Function
 
     Private Shared Function WriteFolder(name As String) As String
@@ -69,7 +80,7 @@ Public Class HostJobTests
     <InlineData("AD", "xFEC230011")>
     <InlineData("CCB", "xFEC540011")>
     Public Sub Option_OpensItsScreen(code As String, screen As String)
-        Dim folder = NewFolder(1)
+        Dim folder = NewFolder(True)
         Dim shown As New List(Of String)
         ' The screen opens modally: every form this thread shows is closed at the next idle and recorded.
         Dim closer As EventHandler = Sub(s, e)
@@ -96,7 +107,7 @@ Public Class HostJobTests
     ' addendas to use (the picker xFEC620010); the screen closes with an OK response.
     <Fact>
     Public Sub OptionCCB_HebButtonRunsItsHandler()
-        Dim folder = NewFolder(1)
+        Dim folder = NewFolder(True)
         Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim serie = New CLS_SerieBAL().GetSerie(1)
@@ -183,6 +194,19 @@ Public Class HostJobTests
         edit.Text = value
     End Sub
 
+    ' AE, Alta de Serie (xFEC240112): series A typed and saved (Guardar).
+    Private Shared Sub AddSerieA(folder As String)
+        Dim shown = RunOption(folder, "AE", Sub(f)
+                                                If TypeOf f Is xFEC240012 Then
+                                                    CType(Member(f, "AgregarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                                ElseIf TypeOf f Is xFEC240112 Then
+                                                    CType(Member(f, "SerieTextEdit"), DevExpress.XtraEditors.TextEdit).Text = "A"
+                                                    CType(Member(f, "GuardarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                                End If
+                                            End Sub)
+        Assert.Contains("MessageBoxForm:La serie ha sido generada.", shown)
+    End Sub
+
     ' AA: the company typed in the book editor (xEBC110014) is saved (Guardar).
     Private Shared Sub TypeCompany(folder As String)
         Dim shown = RunOption(folder, "AA", Sub(f)
@@ -198,14 +222,15 @@ Public Class HostJobTests
     ' picked from the products (double click on the product key) become the pre-invoice's header and detail rows.
     <Fact>
     Public Sub BookEditor_SavesWhatIsTypedAndPicked()
-        Dim folder = NewFolder(1)
+        Dim folder = SetupFolder()
         TypeCompany(folder)
         Dim reread As String = Nothing
         RunOption(folder, "AA", Sub(f) reread = CType(f, LORVAVEX.MINETRA.WinForms.eBook.xEBC110014).objDocumentUI.GetHeaderControl("razonSocial").Text)
         Assert.Equal("Mi Empresa", reread)
         Assert.Equal("AAA010101AAA", New DefaultBooks.CLS_CompaniaBAL().GetCompaniaInfo().Rfc)
 
-        Call New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL().Insert(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo With {.RFC = "XEXX010101000", .RazonSocial = "Cliente Uno", .CodigoPostal = "01000"})
+        AddSerieA(folder)
+        Call New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL().Insert(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo With {.RFC = "CUN010101AB1", .RazonSocial = "Cliente Uno", .CodigoPostal = "01000"})
         RunOption(folder, "BB", Sub(f)
                                     For Each p In {"P1|Tornillo|10", "P2|Tuerca|2.5"}
                                         CType(Member(f, "NewButton"), ToolStripButton).PerformClick()
@@ -213,7 +238,7 @@ Public Class HostJobTests
                                     Next
                                     CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
                                 End Sub)
-        Dim pick = 0
+        Dim want = "CUN010101AB1"
         Dim shown = RunOption(folder, "CA", Sub(f)
                                                 If TypeOf f Is FC210010 Then
                                                     GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
@@ -221,15 +246,16 @@ Public Class HostJobTests
                                                 ElseIf TypeOf f Is LORVAVEX.MINETRA.WinForms.eBook.xEBC110014 Then
                                                     CType(f.Controls.Find("Help_RFC", True).Single(), Button).PerformClick()
                                                     Dim grid = CType(Member(f, "DetailGrid"), DataGridView)
-                                                    For pick = 0 To 1
+                                                    For Each p In {"P1", "P2"}
+                                                        want = p
                                                         Dim col = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "ClaveProducto").Index
                                                         grid.GetType().GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DataGridViewCellEventArgs(col, grid.Rows.Count - 1)})
-                                                        grid.Rows(pick).Cells("Cantidad").Value = 2
+                                                        grid.Rows(Array.IndexOf({"P1", "P2"}, p)).Cells("Cantidad").Value = 2
                                                     Next
                                                     CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
                                                 ElseIf f.GetType() Is GetType(Form) Then
                                                     Dim grid = f.Controls.OfType(Of DataGridView).Single()
-                                                    grid.CurrentCell = grid.Rows(pick).Cells(0)
+                                                    grid.CurrentCell = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) Equals(r.Cells(0).Value, want)).Cells(0)
                                                     f.DialogResult = DialogResult.OK
                                                 End If
                                             End Sub)
@@ -237,7 +263,7 @@ Public Class HostJobTests
         Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
         Dim header = New CLS_BookDataset("eFact_SA09", "NUM_DOC > 0", Nothing, cs).HeaderTable
         Assert.Equal(1, header.Rows.Count)
-        Assert.Equal({"XEXX010101000", "Cliente Uno"}, {header.Rows(0)("RFC"), header.Rows(0)("RazonSocial")})
+        Assert.Equal({"CUN010101AB1", "Cliente Uno"}, {header.Rows(0)("RFC"), header.Rows(0)("RazonSocial")})
         Dim doc As New CLS_Book_Document(New CLS_Book(cs).GetBook("eFact_SA09"), cs)
         doc.SetNumDocto(CInt(header.Rows(0)("NUM_DOC")))
         Assert.Equal({"P1|Tornillo|10|2", "P2|Tuerca|2.5|2"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("Cantidad"))))
@@ -248,16 +274,9 @@ Public Class HostJobTests
     ' book eFact_SA09.
     <Fact>
     Public Sub OptionAE_SavesSeriesAWithItsBook()
-        Dim folder = NewFolder(2)
+        Dim folder = SetupFolder()
         TypeCompany(folder)
-        Dim shown = RunOption(folder, "AE", Sub(f)
-                                                If TypeOf f Is xFEC240012 Then
-                                                    CType(Member(f, "AgregarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
-                                                ElseIf TypeOf f Is xFEC240112 Then
-                                                    CType(Member(f, "SerieTextEdit"), DevExpress.XtraEditors.TextEdit).Text = "A"
-                                                    CType(Member(f, "GuardarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
-                                                End If
-                                            End Sub)
+        AddSerieA(folder)
         Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim serie = New CLS_SerieBAL().GetSeriesBySerie("A")
