@@ -54,9 +54,8 @@ Public Class ComplementosTests
     ''' <summary>The used-vehicle complement: saved for an operation and found again by that operation only.</summary>
     <Fact>
     Public Sub VehiculoUsadoIsFoundByItsOperation()
-        Dim cs As String = NewDatabase()
+        Dim cs As String = Server & FacturakDatabase()
         Dim bal As New CLS_VehiculosUsadosBAL
-        Call New CLS_Book(cs).CreateBook(bal.GetBookStructure("Facturak"))
         Dim dao As New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Complementos.CLS_VehiculosUsadosDAO With {.ConnectionString = cs}
         dao.Insert(New CLS_VehiculoUsadoInfo With {.OperacionBookId = 5, .OperacionId = 9, .Marca = "Nissan", .NIV = "3N1AB7AP5KY000001", .MontoAdquisicion = 120000D})
 

@@ -6,51 +6,21 @@ Imports LORVAVEX.PROCNASA
 
 ''' <summary>
 ''' A pre-invoice operation saved in its series' book and read back, on the books the lib's own setup makes
-''' (CLS_eFacturacion's book structures and MOD_Funciones.VerifyDataBase), against the SQL Server stand-in.
+''' (CLS_eFacturacion.ExecuteAssemblyBookStructure, run once: FacturakSetup), against the SQL Server stand-in.
 ''' </summary>
 Public Class OperacionTests
-    Friend Shared Function NewDatabase() As String
-        Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name}
-        [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "test"}
-        Return server & name
-    End Function
-
-    ''' <summary>
-    ''' The part of the lib's setup (CLS_eFacturacion.ExecuteAssemblyBookStructure) the job needs: the books of CFD types,
-    ''' operation types, series and general configuration from its GetDefaultBookStruct, a CFDI 4.0 configuration stored
-    ''' (without the configuration screen's push to the PAC service) and loaded into gGeneralConfig as the program does, MOD_Funciones.VerifyDataBase, the default CFD types.
-    ''' </summary>
-    Friend Shared Sub SetUpFacturak(cs As String)
-        Dim book As New CLS_Book(cs)
-        book.VerifyBookStruct(New CLS_TipoComprobanteBAL().GetTipoOperacionBookStructure())
-        book.VerifyBookStruct(New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure())
-        book.VerifyBookStruct(New CLS_SerieBAL().GetSeriesBookStructure("Facturak"))
-        book.VerifyBookStruct(New CLS_GeneralConfigBAL().GetBookStructure("Facturak"))
-        Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40})
-        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-        MOD_Funciones.VerifyDataBase()
-        Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
-    End Sub
-
     Friend Shared Function NewSerie(cs As String, serie As String, Optional firstFolio As Long = 1) As CLS_SerieInfo
         Dim info As New CLS_SerieInfo With {.Serie = serie, .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso, .FirstFolio = firstFolio,
             .LastFolio = 1000, .NextFolio = firstFolio, .Active = True, .TimbraFactura = "1",
             .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = firstFolio, .LastFolio = 1000, .ApprovalYear = 2026}}}
-        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(info)
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(info, True)
         Return info
     End Function
 
     ''' <summary>A pre-invoice with one line saved in series A's book, then read back with its client, totals and line.</summary>
     <Fact>
     Public Sub SavesAPreInvoiceInItsSeriesBookAndReadsItBack()
-        Dim cs As String = NewDatabase()
-        SetUpFacturak(cs)
+        Dim cs As String = Server & FacturakDatabase()
         Assert.True(New CLS_Book(cs).ChkifBookExists("eFact_Doc"))
         Dim serie As CLS_SerieInfo = NewSerie(cs, "A")
         Assert.True(serie.BookId > 0)
@@ -85,8 +55,7 @@ Public Class OperacionTests
     ''' <summary>A saved pre-invoice edited and saved again: the same document, its header changed and its lines replaced.</summary>
     <Fact>
     Public Sub SavingAgainUpdatesTheSamePreInvoice()
-        Dim cs As String = NewDatabase()
-        SetUpFacturak(cs)
+        Dim cs As String = Server & FacturakDatabase()
         Dim serie As CLS_SerieInfo = NewSerie(cs, "C")
         Dim op As New CLS_OperacionInfo With {.FormaPago = "01", .MetodoPago = "PUE", .Moneda = "MXN", .Subtotal = 100D, .TotalIva = 16D, .TotalImporte = 116D}
         op.Receptor.Rfc = "XAXX010101000"

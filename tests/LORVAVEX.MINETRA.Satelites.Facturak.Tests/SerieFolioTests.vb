@@ -8,8 +8,7 @@ Public Class SerieFolioTests
     ''' </summary>
     <Fact>
     Public Sub HandsOutTheNextFolioOrTheOneGivenAndMovesOn()
-        Dim cs As String = OperacionTests.NewDatabase()
-        OperacionTests.SetUpFacturak(cs)
+        Dim cs As String = Server & FacturakDatabase()
         Call OperacionTests.NewSerie(cs, "B", 101)
         Dim bal As New CLS_SerieBAL With {.ConnectionString = cs}
 

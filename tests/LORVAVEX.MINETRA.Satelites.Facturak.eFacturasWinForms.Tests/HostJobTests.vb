@@ -10,34 +10,18 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
 ' The outside host's job through CLS_Execute (003): "login password option" and the configuration folder, against the
 ' SQL Server stand-in (127.0.0.1,1433).
 Public Class HostJobTests
+    ' Facturak's books as its setup makes them (option DC, FacturakSetup), a stored CFDI 4.0 configuration and one series,
+    ' made once for the tests that open screens on them.
+    Private Shared ReadOnly FacturakBooks As New Lazy(Of String)(Function()
+                                                              Dim name = FacturakDatabase()
+                                                              Call New CLS_SerieBAL With {.ConnectionString = Server & name}.Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso,
+                                                                  .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+                                                                  .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, True)
+                                                              Return name
+                                                          End Function)
+
     Private Shared Function NewFolder(Optional books As Boolean = False) As String
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Dim name = "efw_host_" & Guid.NewGuid().ToString("N").Substring(0, 8)
-        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
-            cn.Open() : cmd.ExecuteNonQuery()
-        End Using
-        Using cn As New SqlConnection(server & name), cmd As New SqlCommand("CREATE TABLE USUARIOS (CVE_ENC int, LOGIN varchar(50), PASSWORD varchar(50), NOMBRE varchar(100), INICPW varchar(10), EMAIL varchar(100), GROUPID int, CVEPUESS int, PERMISOS varchar(200)); INSERT INTO USUARIOS VALUES (1, 'ana', 'secreta', 'Ana', 'AN', '', 1, 1, '11111111111111111111')", cn)
-            cn.Open() : cmd.ExecuteNonQuery()
-        End Using
-        If books Then
-            ' Facturak's books as its setup makes them (option DC), a stored CFDI 4.0 configuration and one series.
-            Dim cs = server & name
-            LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
-            LORVAVEX.EVRERA.[GLOBAL].gUsuario = New LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ana"}
-            Dim book As New CLS_Book(cs)
-            book.VerifyBookStruct(New CLS_TipoComprobanteBAL().GetTipoOperacionBookStructure())
-            book.VerifyBookStruct(New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure())
-            book.VerifyBookStruct(New CLS_SerieBAL().GetSeriesBookStructure("Facturak"))
-            book.VerifyBookStruct(New CLS_GeneralConfigBAL().GetBookStructure("Facturak"))
-            book.VerifyBookStruct(New CLS_CFDIMotivoCancelacionBAL().GetBookStructure("Facturak"))
-            Call New DataLayer.CLS_GeneralConfigDAO().Insert(New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40})
-            MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-            MOD_Funciones.VerifyDataBase()
-            Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
-            Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso,
-                .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
-                .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}})
-        End If
+        Dim name = If(books, FacturakBooks.Value, NewProjectDatabase("efw_host"))
         Dim folder = Path.Combine(Path.GetTempPath(), name)
         Directory.CreateDirectory(folder)
         File.WriteAllText(Path.Combine(folder, "Lorvavex.sys"), String.Format("<Lorvavex><Config><Server>127.0.0.1,1433</Server><Username>sa</Username><Password>sa</Password><DbSystem>{0}</DbSystem><DbPass>{0}</DbPass><DbEstuder>{0}</DbEstuder><ProjectCode>1</ProjectCode></Config></Lorvavex>", name))
