@@ -10,38 +10,27 @@ Imports LORVAVEX.PROCNASA
 ''' configured input folder, against the SQL Server stand-in (127.0.0.1,1433), in a database of its own.
 ''' </summary>
 Public Class InterfaseMonitorTests
-    Private ReadOnly InputDirectory As String = Path.Combine(Path.GetTempPath(), "WelvoNia_" & Guid.NewGuid().ToString("N"))
+    Private Shared ReadOnly InputDirectory As String = Path.Combine(Path.GetTempPath(), "WelvoNia_" & Guid.NewGuid().ToString("N"))
 
-    ''' <summary>The books the worker reads, the queue table, a branch, the invoice types, serie A and the configuration.</summary>
+    ''' <summary>What the monitor's user sets up on Facturak's books (made by its setup, FacturakSetup): branch 1, serie A and the
+    ''' interface configuration with the input folder; once for the tests.</summary>
+    Private Shared ReadOnly Prepared As New Lazy(Of Boolean)(Function()
+                                                                  Dim sucursales As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("eFact_Sucursales")
+                                                                  DataAccess.SqlHelper.ExecuteNonQuery("insert into " & sucursales & " (num_doc, Nombre, Calle, CodigoPostal, Estado, Pais) values (1, 'Matriz', 'Juarez 1', '64000', 'Nuevo Leon', 'Mexico')", [GLOBAL].CONFIG.SystemConnectionString)
+                                                                  Call New CLS_SerieBAL().Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True}, True)
+                                                                  Directory.CreateDirectory(InputDirectory)
+                                                                  Dim config As New CLS_ConfiguracionInfo With {.SucursalPrefix = "A", .InputDirectory = InputDirectory & "\", .OutputDirectory = InputDirectory & "\", .TempDirectory = InputDirectory & "\"}
+                                                                  Call New CLS_ConfiguracionBAL().Save(config)
+                                                                  Return True
+                                                              End Function)
+
+    ''' <summary>The project database with Facturak's books, as the monitor logs in to it (user LORVAVEX, project WELVONIA).</summary>
     Private Sub PrepareDatabase()
-        Dim name As String = "WelvoNia_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master")
-            cn.Open()
-            Using cmd As New SqlCommand("CREATE DATABASE " & name, cn)
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name, .ProjectCode = "WELVONIA"}
+        FacturakDatabase()
+        [GLOBAL].CONFIG.ProjectCode = "WELVONIA"
         [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "LORVAVEX"}
-        Dim book As New CLS_Book()
-        For Each s In {New CLS_TipoComprobanteBAL().GetTipoOperacionBookStructure(), New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure("Facturak"),
-                       New CLS_SucursalBAL().GetSucursalesBookStructure("Facturak"), New CLS_SerieBAL().GetSeriesBookStructure("Facturak"),
-                       New CLS_ConfiguracionBAL().GetBookStructure("Facturak"), New CLS_CertificadoBAL().GetCertificateBookStructure("Facturak"),
-                       New CLS_GeneralConfigBAL().GetBookStructure("Facturak")}
-            book.VerifyBookStruct(s)
-        Next
         gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-        Call New CLS_OperacionBAL().CreateOperacionBook()
-        Call New CLS_ComprobanteBAL().VerifyComprobanteBook()
-        CLS_InterfaseDAO.CreateFilesProcessedTable()
-        Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
-        Dim sucursales As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("eFact_Sucursales")
-        DataAccess.SqlHelper.ExecuteNonQuery("insert into " & sucursales & " (num_doc, Nombre, Calle, CodigoPostal, Estado, Pais) values (1, 'Matriz', 'Juarez 1', '64000', 'Nuevo Leon', 'Mexico')", [GLOBAL].CONFIG.SystemConnectionString)
-        Call New CLS_SerieBAL().Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True}, True)
-        Directory.CreateDirectory(InputDirectory)
-        Dim config As New CLS_ConfiguracionInfo With {.SucursalPrefix = "A", .InputDirectory = InputDirectory & "\", .OutputDirectory = InputDirectory & "\", .TempDirectory = InputDirectory & "\"}
-        Call New CLS_ConfiguracionBAL().Save(config)
+        Dim ready = Prepared.Value
         gSystemConfig = New CLS_ConfiguracionBAL().LoadConfiguracionInterfase()
     End Sub
 
