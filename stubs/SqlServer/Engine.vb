@@ -257,6 +257,7 @@ Partial Public Class Engine
                 End If
                 If sev > 10 Then Throw New SqlFault(CStr(msg), 50000, CByte(Math.Min(sev, 18)))
             Case "CREATE", "ALTER", "DROP" : Ddl(s.Toks)
+            Case "BACKUP", "RESTORE" : BackupRestore(s.Toks)
             Case "TRUNCATE"
                 Dim target = s.Toks.Last(Function(x) x.Kind = "q"c OrElse x.Kind = "w"c).Text
                 Exec("DELETE FROM " & Tr(s.Toks.Skip(2).ToList()))
@@ -566,6 +567,53 @@ Partial Public Class Engine
             Case Else
                 Exec(Tr(t))
         End Select
+    End Sub
+
+    ' BACKUP DATABASE x TO DISK = 'file' copies the database's SQLite file there; RESTORE DATABASE x FROM DISK = 'file' copies
+    ' it back (the options after WITH are not read). A relative file is in DATADIR, the server's backup folder. Over a database
+    ' that exists, the backup's tables, rows and procedures take the place of its own inside its file, so the sessions that hold
+    ' it open go on with the restored contents.
+    Private Sub BackupRestore(t As List(Of Tok))
+        Dim db = If(t(2).Kind = "v"c, AsText(Eval(t.GetRange(2, 1))), t(2).Text), f = FileOf(db)
+        Dim at = t.FindIndex(Function(x) x.Is_("DISK")) + 2, upto = t.FindIndex(at, Function(x) x.Is_("WITH"))
+        Dim disk = Path.Combine(DataDir, AsText(Eval(t.GetRange(at, If(upto < 0, t.Count, upto) - at))))
+        If t(0).Is_("BACKUP") AndAlso Not File.Exists(f) Then Throw New SqlFault("Database '" & db & "' does not exist. Make sure that the name is entered correctly.", 911)
+        If t(0).Is_("RESTORE") AndAlso Not File.Exists(disk) Then Throw New SqlFault("Cannot open backup device '" & disk & "'. Operating system error 2(The system cannot find the file specified.).", 3201)
+        If t(0).Is_("RESTORE") AndAlso Not File.Exists(f) Then File.Copy(disk, f) : Return
+        Using c As New SqliteConnection("Data Source=" & f & ";Journal Mode=WAL")
+            c.Open()
+            Dim run = Function(sql As String, read As Boolean)
+                          Using cmd = c.CreateCommand()
+                              cmd.CommandText = sql
+                              cmd.Parameters.Add(New SqliteParameter("@disk", disk))
+                              Return Wrap(sql, Function()
+                                                   If Not read Then cmd.ExecuteNonQuery() : Return New List(Of Object())
+                                                   Dim rows As New List(Of Object())
+                                                   Using r = cmd.ExecuteReader()
+                                                       While r.Read() : rows.Add({r.GetValue(0), r.GetValue(1), r.GetValue(2)}) : End While
+                                                   End Using
+                                                   Return rows
+                                               End Function)
+                          End Using
+                      End Function
+            run("PRAGMA busy_timeout = 15000", False)
+            If t(0).Is_("BACKUP") Then File.Delete(disk) : run("VACUUM INTO @disk", False) : Return
+            run("ATTACH DATABASE @disk AS bak", False)
+            run("BEGIN IMMEDIATE", False)
+            For Each o In run("SELECT type, name, NULL FROM main.sqlite_master WHERE type IN ('table', 'view') AND name NOT LIKE 'sqlite%'", True)
+                run("DROP " & CStr(o(0)).ToUpperInvariant() & " IF EXISTS main." & Name(CStr(o(1))), False)
+            Next
+            For Each o In run("SELECT type, name, sql FROM bak.sqlite_master WHERE sql IS NOT NULL AND name NOT LIKE 'sqlite%' ORDER BY CASE type WHEN 'table' THEN 0 WHEN 'index' THEN 1 ELSE 2 END", True)
+                run(CStr(o(2)), False)
+                If CStr(o(0)) = "table" Then run("INSERT INTO main." & Name(CStr(o(1))) & " SELECT * FROM bak." & Name(CStr(o(1))), False)
+            Next
+            If run("SELECT name, NULL, NULL FROM bak.sqlite_master WHERE name = 'sqlite_sequence'", True).Count > 0 Then
+                run("DELETE FROM main.sqlite_sequence", False)
+                run("INSERT INTO main.sqlite_sequence SELECT * FROM bak.sqlite_sequence", False)
+            End If
+            run("COMMIT", False)
+            run("DETACH DATABASE bak", False)
+        End Using
     End Sub
 
     ' SQL Server stores the text 'True'/'False' given to a bit column as 1/0: triggers do it here after each insert and update.

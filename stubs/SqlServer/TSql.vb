@@ -168,7 +168,7 @@ Public Module TSql
                     If k.Is_("SELECT") AndAlso (((first = "INSERT" AndAlso Not r.Any(Function(x) x.Is_("VALUES", "EXEC", "EXECUTE")) OrElse first = "WITH" OrElse first = "CREATE") AndAlso Not seenSelect) OrElse
                         pu = "UNION" OrElse pu = "ALL" OrElse pu = "EXCEPT" OrElse pu = "INTERSECT" OrElse pu = "FOR") Then stops = False : seenSelect = True
                     If k.Is_("SET") AndAlso first = "UPDATE" AndAlso Not seenSet Then stops = False : seenSet = True
-                    If k.Is_("WITH") AndAlso i + 1 < t.Count AndAlso t(i + 1).Is_("(") Then stops = False
+                    If k.Is_("WITH") AndAlso (i + 1 < t.Count AndAlso t(i + 1).Is_("(") OrElse first = "BACKUP" OrElse first = "RESTORE") Then stops = False
                     If k.Is_("INSERT", "UPDATE", "DELETE", "SELECT") AndAlso first = "WITH" AndAlso Not seenDml Then stops = False : seenDml = True
                     If k.Is_("EXEC", "EXECUTE") AndAlso first = "INSERT" Then stops = False
                     If k.Is_("DELETE", "UPDATE") AndAlso pu = "ON" Then stops = False

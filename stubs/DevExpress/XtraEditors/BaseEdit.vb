@@ -123,7 +123,7 @@ Namespace DevExpress.XtraEditors
 
         Public Overrides Property Text As String
             Get
-                Return Inner.Text
+                Return If(Inner Is Nothing, "", Inner.Text)
             End Get
             Set(value As String)
                 EditValue = value

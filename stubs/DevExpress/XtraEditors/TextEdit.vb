@@ -6,7 +6,10 @@ Namespace DevExpress.XtraEditors
         Inherits BaseEdit
 
         Public Sub New()
-            AddHandler Inner.TextChanged, Sub() If Not TypeOf Inner Is ComboBox Then UserChanged(Inner.Text)
+            AddHandler Inner.TextChanged, Sub()
+                                              If Not TypeOf Inner Is ComboBox Then UserChanged(Inner.Text)
+                                              OnTextChanged(EventArgs.Empty)
+                                          End Sub
         End Sub
 
         Protected Overrides Function CreateProperties() As RepositoryItem
