@@ -8,7 +8,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.CHK_NET.EntityObjects
 ''' </summary>
 <Collection("CONFIG")>
 Public Class CLS_ProjectTests
-    Private Shared Function NewDatabases() As String()
+    Friend Shared Function NewDatabases() As String()
         Dim suffix = Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim names = {"EBOOK_" & suffix, "PASSWORDS_" & suffix, "ESTUDER_" & suffix}
         Using cn As New SqlConnection("Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=master")
