@@ -51,11 +51,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer
 
         Private Shared Function CreateDatabase(server As String, user As String, password As String, database As String) As Boolean
             Dim master = SqlHelper.BuildSQLConnectionString(server, user, password, "master")
-            Try
-                SqlHelper.ExecuteScalar("select 1", SqlHelper.BuildSQLConnectionString(server, user, password, database))
-                Return True
-            Catch
-            End Try
+            If SqlHelper.VerifyDatabaseConnection(server, user, password, database) Then Return True
             SqlHelper.ExecuteNonQuery(String.Format("create database [{0}]", database.Replace("]", "]]")), master)
             Return True
         End Function

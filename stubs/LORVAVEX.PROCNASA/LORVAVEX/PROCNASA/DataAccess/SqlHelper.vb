@@ -159,7 +159,8 @@ Namespace LORVAVEX.PROCNASA.DataAccess
 
         Public Shared Function VerifyDatabaseConnection(ConnectionString As String) As Boolean
             Try
-                Using cn As New SqlConnection(ConnectionString)
+                ' Unpooled: a database that doesn't exist yet leaves no error in the pool for the connections made once it is created.
+                Using cn As New SqlConnection(New SqlConnectionStringBuilder(ConnectionString) With {.Pooling = False}.ConnectionString)
                     cn.Open()
                 End Using
                 Return True
