@@ -35,8 +35,6 @@ Module MOD_General
     ''' </summary>
     Private namedPipeClientStream As NamedPipeClientStream
     Private Const Server As String = "ConnectionServer"
-    ' The lib's MOD_General holds the same name, which this module hides here.
-    Public gGeneralConfig As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo
 
     Public Sub PerformMenuCompaniaClick(ByVal e As Microsoft.VisualBasic.ApplicationServices.StartupEventArgs)
         Try
