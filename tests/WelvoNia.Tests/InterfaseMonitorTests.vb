@@ -40,7 +40,8 @@ Public Class InterfaseMonitorTests
         DataAccess.SqlHelper.ExecuteNonQuery("insert into " & sucursales & " (num_doc, Nombre, Calle, CodigoPostal, Estado, Pais) values (1, 'Matriz', 'Juarez 1', '64000', 'Nuevo Leon', 'Mexico')", [GLOBAL].CONFIG.SystemConnectionString)
         Call New CLS_SerieBAL().Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True}, True)
         Directory.CreateDirectory(InputDirectory)
-        Dim config As New CLS_ConfiguracionInfo With {.SucursalPrefix = "A", .InputDirectory = InputDirectory & "\", .OutputDirectory = InputDirectory & "\", .TempDirectory = InputDirectory & "\"}
+        ' The input folder ends in this system's separator: Mono's file watcher follows no folder named with "\".
+        Dim config As New CLS_ConfiguracionInfo With {.SucursalPrefix = "A", .InputDirectory = InputDirectory & Path.DirectorySeparatorChar, .OutputDirectory = InputDirectory & "\", .TempDirectory = InputDirectory & "\"}
         Call New CLS_ConfiguracionBAL().Save(config)
         gSystemConfig = New CLS_ConfiguracionBAL().LoadConfiguracionInterfase()
     End Sub
@@ -67,13 +68,41 @@ Public Class InterfaseMonitorTests
     End Function
 
     Private Shared Function QueueRow(fileName As String) As DataRow
-        Return DataAccess.SqlHelper.ExecuteDatatable("select * from dbFilesProcessed where fileName='" & fileName & "'", [GLOBAL].CONFIG.SystemConnectionString).Rows(0)
+        Using da As New SqlDataAdapter("select * from dbFilesProcessed where fileName=@fileName", [GLOBAL].CONFIG.SystemConnectionString)
+            da.SelectCommand.Parameters.AddWithValue("@fileName", fileName)
+            Dim rows As New DataTable()
+            da.Fill(rows)
+            Return rows.Rows.Cast(Of DataRow)().FirstOrDefault()
+        End Using
     End Function
 
     ''' <summary>
+    ''' Opens the watcher screen that Facturak's ribbon opens (xFEC650010, eFacturasWatcherBarButtonItem), clicks Iniciar
+    ''' (its message box closed as a user would) and drops the pair into the input folder: the screen queues it.
+    ''' </summary>
+    Private Sub DropThroughWatcher(fileName As String, header As String, detail As String)
+        Using watcher As New LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.xFEC650010()
+            watcher.Show()
+            Dim closer As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot watcher).ToList().ForEach(Sub(f) f.Close())
+            closer.Start()
+            CType(watcher.GetType().GetProperty("bbtnIniciar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(watcher), DevExpress.XtraBars.BarItem).PerformClick()
+            closer.Stop()
+            File.WriteAllText(Path.Combine(InputDirectory, fileName & ".cpo"), detail)
+            Thread.Sleep(1000)
+            File.WriteAllText(Path.Combine(InputDirectory, fileName & ".dig"), header)
+            Dim limit = Date.Now.AddSeconds(10)
+            While QueueRow(fileName) Is Nothing AndAlso Date.Now < limit
+                Application.DoEvents()
+                Thread.Sleep(100)
+            End While
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A header/detail pair of the flat-file layout ("|"-separated: header field 1 the voucher type, 3 the serie, 4 the
-    ''' branch, 15-29 the customer, 34-41 the amounts, 53 = 1 a pre-invoice) dropped into the input folder: the worker
-    ''' queues it, reads it and saves the operation in serie A's book; each step goes to the message grid.
+    ''' branch, 15-29 the customer, 34-41 the amounts, 53 = 1 a pre-invoice) dropped into the input folder: the watcher
+    ''' screen queues it, the worker reads it and saves the operation in serie A's book; each step goes to the message grid.
     ''' </summary>
     <Fact>
     Public Sub DroppedFileBecomesAnOperation()
@@ -82,8 +111,7 @@ Public Class InterfaseMonitorTests
         f(1) = "F" : f(2) = "0" : f(3) = "A" : f(4) = "1" : f(6) = "01" : f(8) = "PUE" : f(10) = "MXN" : f(11) = "1"
         f(15) = "C1" : f(16) = "XAXX010101000" : f(17) = "Cliente" : f(18) = "Cliente SA" : f(28) = "64000"
         f(34) = "100" : f(39) = "16" : f(40) = "16" : f(41) = "116" : f(53) = "1"
-        File.WriteAllText(Path.Combine(InputDirectory, "F0001.dig"), String.Join("|", f))
-        File.WriteAllText(Path.Combine(InputDirectory, "F0001.cpo"), "||1|PZA|P1|P1|Producto|100|0|0|16|16|100|obs" & vbCrLf)
+        DropThroughWatcher("F0001", String.Join("|", f), "||1|PZA|P1|P1|Producto|100|0|0|16|16|100|obs" & vbCrLf)
 
         Dim row = RunMonitorUntilDone("F0001")
 
@@ -101,8 +129,7 @@ Public Class InterfaseMonitorTests
     <Fact>
     Public Sub MalformedFileIsLoggedAndMovedToTheErrorFolder()
         PrepareDatabase()
-        File.WriteAllText(Path.Combine(InputDirectory, "BAD01.dig"), "|F|0|A")
-        File.WriteAllText(Path.Combine(InputDirectory, "BAD01.cpo"), "||1|PZA")
+        DropThroughWatcher("BAD01", "|F|0|A", "||1|PZA")
 
         Dim row = RunMonitorUntilDone("BAD01")
 

@@ -31,8 +31,6 @@ Public Class CLS_InterfaseBAL
             m_InterfaseDAO = New CLS_InterfaseDAO
             While (True)
 
-                RegisterInputFiles()
-
                 'Aqui se retorna archivos en estatus procesados = 0 (archivos que aun no se procesan)....
                 strFiles = m_InterfaseDAO.GetFilesToProcesses
                 For Each oFileRow In strFiles.Rows
@@ -155,24 +153,6 @@ Public Class CLS_InterfaseBAL
         Catch ex As Exception
             Throw
         End Try
-    End Sub
-
-    ''' <summary>
-    ''' Queues each header (.dig) of the input folder that has its detail (.cpo) and is not queued yet
-    ''' (dbFilesProcessed, by file name), so that files dropped into the folder are processed.
-    ''' </summary>
-    Private Sub RegisterInputFiles()
-        For Each fileEnc As String In IO.Directory.GetFiles(gSystemConfig.InputDirectory, "*.dig")
-            Dim fileDet As String = IO.Path.ChangeExtension(fileEnc, ".cpo")
-            If Not IO.File.Exists(fileDet) Then Continue For
-            Dim newFile As New CLS_FileInfo
-            newFile.FileName = IO.Path.GetFileNameWithoutExtension(fileEnc)
-            newFile.FileEncabezado = fileEnc
-            newFile.FileDetalle = fileDet
-            newFile.FileCCE = IO.Path.ChangeExtension(fileEnc, ".com")
-            newFile.Fecha = Date.Now
-            If m_InterfaseDAO.GetFileInfoByName(newFile).Rows.Count = 0 Then m_InterfaseDAO.Insert(newFile)
-        Next
     End Sub
 
     Public Function GetInfoFromFile(ByVal FileInfo As CLS_FileInfo) As Integer Implements IFacturakFilesInterfase.GetInfoFromFile
