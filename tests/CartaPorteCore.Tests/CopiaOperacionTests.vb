@@ -39,14 +39,23 @@ Public Class CopiaOperacionTests
         Dim nuevo = CInt(resultado.Rows(0)(0))
         Assert.Equal(id + 1, nuevo)
         Dim maestra As New CLS_MAESTRA With {.ConnectionString = cs}
-        Dim copia = SqlHelper.ExecuteDatatable("select * from " & maestra.GetHeaderTableName("eFact_SA01") & " where NUM_DOC = " & nuevo, cs).Rows.Cast(Of DataRow).Single()
+        Dim copia = Rows("select * from " & maestra.GetHeaderTableName("eFact_SA01") & " where NUM_DOC = @Id", cs, nuevo).Single()
         Assert.Equal("AAA010101AAA", copia("RFC"))
         Assert.Equal("CAPTURA", copia("USUARIO"))
         Assert.Equal(0, CInt(copia("IsGenerated")))
         Assert.True(IsDBNull(copia("UUID")))
-        Dim renglones = SqlHelper.ExecuteDatatable("select * from " & maestra.GetDetailTableName("eFact_SA01") & " where NUM_DOC = " & nuevo & " order by RENGLON", cs).Rows.Cast(Of DataRow).ToList()
+        Dim renglones = Rows("select * from " & maestra.GetDetailTableName("eFact_SA01") & " where NUM_DOC = @Id order by RENGLON", cs, nuevo)
         Assert.Equal({"Flete", "Maniobra"}, renglones.Select(Function(r) CStr(r("Descripcion"))))
         Assert.Equal({2.0, 1.0}, renglones.Select(Function(r) CDbl(r("Cantidad"))))
-        Assert.Equal(2, SqlHelper.ExecuteDatatable("select * from " & maestra.GetDetailTableName("eFact_SA01") & " where NUM_DOC = " & id, cs).Rows.Count)
+        Assert.Equal(2, Rows("select * from " & maestra.GetDetailTableName("eFact_SA01") & " where NUM_DOC = @Id", cs, id).Count)
     End Sub
+
+    Private Shared Function Rows(sql As String, cs As String, id As Integer) As List(Of DataRow)
+        Using da As New SqlDataAdapter(sql, cs)
+            da.SelectCommand.Parameters.AddWithValue("@Id", id)
+            Dim t As New DataTable
+            da.Fill(t)
+            Return t.Rows.Cast(Of DataRow).ToList()
+        End Using
+    End Function
 End Class

@@ -34,7 +34,11 @@ Namespace BusinessLayer
         ''' <summary>Adds the image column that holds the code (the book's template has no image field type).</summary>
         Public Shared Sub AlterTableFieldQRCode()
             Dim table As String = New CLS_MAESTRA().GetHeaderTableName(BookName)
-            SqlHelper.ExecuteNonQuery(String.Format("if not exists(select 1 from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = '{0}' and COLUMN_NAME = 'QRCode') alter table {0} add QRCode image", table), LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            Using cn As New SqlConnection(LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString), cmd As New SqlCommand(String.Format("if not exists(select 1 from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = @Table and COLUMN_NAME = 'QRCode') alter table {0} add QRCode image", table), cn)
+                cmd.Parameters.AddWithValue("@Table", table)
+                cn.Open()
+                cmd.ExecuteNonQuery()
+            End Using
         End Sub
 
         ''' <summary>The text of the code, from the stored CFDI of a voucher with the Carta Porte complement.</summary>
@@ -59,7 +63,11 @@ Namespace BusinessLayer
             Try
                 If ComprobanteBookId <= 0 OrElse ComprobanteId <= 0 Then Throw New Exception("No recibí los parámetros necesarios para ejecutar esta función.")
                 Dim maestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
-                Dim voucher As DataTable = SqlHelper.ExecuteDatatable(String.Format("select CFDXML from {0} where NUM_DOC = {1}", maestra.GetHeaderTableName(ComprobanteBookId), ComprobanteId), ConnectionString)
+                Dim voucher As New DataTable
+                Using da As New SqlDataAdapter(String.Format("select CFDXML from {0} where NUM_DOC = @Id", maestra.GetHeaderTableName(ComprobanteBookId)), ConnectionString)
+                    da.SelectCommand.Parameters.AddWithValue("@Id", ComprobanteId)
+                    da.Fill(voucher)
+                End Using
                 If voucher.Rows.Count = 0 Then Throw New Exception(String.Format("No se encontró el comprobante {0} del book {1}.", ComprobanteId, ComprobanteBookId))
                 Dim code As Byte() = BuildQRCode(voucher.Rows(0)(0).ToString().Trim().TrimStart("?"c))
                 DeleteQRCode(ComprobanteBookId, ComprobanteId)
@@ -79,7 +87,12 @@ Namespace BusinessLayer
 
         Public Function DeleteQRCode(ComprobanteBookId As Integer, ComprobanteId As Integer) As Integer
             Dim table As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-            Return SqlHelper.ExecuteNonQuery(String.Format("delete from {0} where ComprobanteBookId = {1} and ComprobanteId = {2}", table, ComprobanteBookId, ComprobanteId), ConnectionString)
+            Using cn As New SqlConnection(ConnectionString), cmd As New SqlCommand(String.Format("delete from {0} where ComprobanteBookId = @BookId and ComprobanteId = @Id", table), cn)
+                cmd.Parameters.AddWithValue("@BookId", ComprobanteBookId)
+                cmd.Parameters.AddWithValue("@Id", ComprobanteId)
+                cn.Open()
+                Return cmd.ExecuteNonQuery()
+            End Using
         End Function
     End Class
 End Namespace

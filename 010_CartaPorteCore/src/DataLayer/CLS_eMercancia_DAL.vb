@@ -18,7 +18,11 @@ Namespace DataLayer
             Try
                 Dim HeaderTable As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
                 If String.IsNullOrWhiteSpace(HeaderTable) Then Throw New Exception(String.Format("No se ha cargado el nombre de la tabla encabezado del book <{0}>", BookName))
-                Dim dt As DataTable = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("select top 1 * from {0} where NUM_DOC > 0 and NUM_DOC = {1}", HeaderTable, Id), ConnectionString)
+                Dim dt As New DataTable
+                Using da As New SqlClient.SqlDataAdapter(String.Format("select top 1 * from {0} where NUM_DOC > 0 and NUM_DOC = @Id", HeaderTable), ConnectionString)
+                    da.SelectCommand.Parameters.AddWithValue("@Id", Id)
+                    da.Fill(dt)
+                End Using
                 If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then Return GetEntityHeader(dt.Rows(0))
                 Return Nothing
             Catch ex As Exception

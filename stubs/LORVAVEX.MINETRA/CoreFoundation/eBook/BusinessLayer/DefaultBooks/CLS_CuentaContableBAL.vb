@@ -96,8 +96,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             For Each v In CLS_SESS_VARS.GetVars(sessionId, ConnectionString)
                 Dim mayor = GetCuentaInfo(v.Value)
                 If mayor Is Nothing OrElse Not IsNumeric(v.Key) Then Continue For
-                Dim where = "NUM_DOC = " & CInt(v.Key).ToString() & If(String.IsNullOrWhiteSpace(filter), "", " and (" & filter & ")")
-                Dim clientBook As New CLS_BookDataset(Client.BookName, where, Nothing, ConnectionString)
+                Dim clientBook As New CLS_BookDataset(Client.BookName, "1 = 0", Nothing, ConnectionString)
+                clientBook.HeaderTable = Table(String.Format("select * from {0} where NUM_DOC = @p0{1}", clientBook.HeaderTableName,
+                                               If(String.IsNullOrWhiteSpace(filter), "", " and (" & filter & ")")), ConnectionString, CInt(v.Key))
                 AltaCuenta_Automatica(clientBook, mayor, CInt(v.Key), "RazonSocial", "Nombre", mayor.TipoCuenta, Nothing)
             Next
         End Sub
