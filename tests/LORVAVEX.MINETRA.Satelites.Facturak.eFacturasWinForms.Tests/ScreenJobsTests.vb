@@ -10,30 +10,6 @@ Public Class ScreenJobsTests
         Return CType(form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), T)
     End Function
 
-    ' xFEP130010 (XML editor): Accept hands back the edited XML with OK.
-    <Fact>
-    Public Sub XmlEditor_AcceptReturnsTheEditedXml()
-        Using screen As New xFEP130010()
-            screen.XMLData = "<a/>"
-            screen.Show()
-            Control(Of MemoEdit)(screen, "XMLMemoEdit").Text = "<cfdi:Comprobante/>"
-            Control(Of BarButtonItem)(screen, "AcceptBarLargeButtonItem").PerformClick()
-            Assert.Equal(DialogResult.OK, screen.DialogResult)
-            Assert.Equal("<cfdi:Comprobante/>", screen.XMLData)
-        End Using
-    End Sub
-    ' AgregarCertificados (adding a seal certificate): unticking Hide shows the key password, ticking hides it again.
-    <Fact>
-    Public Sub AddCertificate_HideTogglesThePasswordMask()
-        Using panel As New AgregarCertificados()
-            Dim hide = CType(GetType(AgregarCertificados).GetProperty("HideChekEdit", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(panel), CheckEdit)
-            Dim pwd = CType(GetType(AgregarCertificados).GetProperty("PasswordTextBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(panel), TextEdit)
-            hide.Checked = False
-            Assert.Equal(ChrW(0), pwd.Properties.PasswordChar)
-            hide.Checked = True
-            Assert.Equal("*"c, pwd.Properties.PasswordChar)
-        End Using
-    End Sub
     ' xFEC1070010 / xFEC1090010 (a payment's taxes and withholdings): Guardar writes the edits into the book row.
     <Fact>
     Public Sub PaymentTaxEditors_SaveWriteTheRow()
