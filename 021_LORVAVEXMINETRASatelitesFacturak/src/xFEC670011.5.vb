@@ -1,5 +1,5 @@
 Imports DevExpress.XtraEditors
-' xFEC670011's PAC registration dialog is 011's frmRegistro_SAT_Facturak (README).
+' xFEC670011's PAC registration dialog is 011's frmRegistro_SAT_Facturak.
 Imports xFEC670211 = LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.frmRegistro_SAT_Facturak
 Imports LORVAVEX.EVRERA.Funciones
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook

@@ -754,7 +754,7 @@ Partial Public Class xFEM100011
 
         Dim form As New eFacturasWinForms.xFEC820110
 
-        ' Same form as the ValidaNET connector, with the source switched to Invoices_Tier_1.
+        ' Same form as the ValidaNET connector, with the source switched to Facturak.
         form.SourceDataFrom = eFacturasWinForms.xFEC820110.TypeSource.Facturak
 
         form.ShowDialog()
@@ -769,7 +769,7 @@ Partial Public Class xFEM100011
 
         Dim form As New eFacturasWinForms.xFEC820110
 
-        ' Same form again, with the source switched to Invoices_Tier_2.
+        ' Same form again, with the source switched to ReciboNET.
         form.SourceDataFrom = eFacturasWinForms.xFEC820110.TypeSource.ReciboNET
 
         form.ShowDialog()

@@ -4,7 +4,7 @@ namespace CFDLib
 {
     // Addresses of the stamping providers' and the maker's web services. Each comes from the
     // appSettings key "<Namespace>.<Class>.Url" (for example "CFDIEdicom.CFDiService.Url"); without
-    // the setting a client points at this machine (README, "CFDLib service addresses").
+    // the setting a client points at this machine.
     internal static class PacEndpoints
     {
         internal static string Url(string service)
