@@ -1,7 +1,10 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 
-''' <summary>The totals and taxes of a pre-invoice's CFDI 4.0 (CLS_OperacionBAL.Convert2Comprobante40, before sealing).</summary>
+''' <summary>
+''' The totals and taxes of a pre-invoice's CFDI 4.0: the pre-invoice saved in its series' book and read back, converted as
+''' CreateCfdWithLorvavexLibrary2 converts it under a CFDI 4.0 configuration (Convert2Comprobante40, before sealing).
+''' </summary>
 Public Class ComprobanteTotalesTests
     Private Shared Function Linea(importe As Decimal, iva As Decimal, Optional descuento As Decimal = 0D) As CLS_OperacionDetalleInfo
         Return New CLS_OperacionDetalleInfo With {.Codigo = "P", .Descripcion = "Concepto", .Cantidad = 1D, .Unidades = "Pieza", .ValorUnitario = importe,
@@ -16,7 +19,10 @@ Public Class ComprobanteTotalesTests
     ''' </summary>
     <Fact>
     Public Sub SumsLinesGroupsTaxesByRateAndTotals()
-        MOD_General.gGeneralConfig = New CLS_GeneralConfigInfo With {.RegimenFiscal = "601 General de Ley"}
+        Dim cs As String = OperacionTests.NewDatabase()
+        OperacionTests.SetUpFacturak(cs)
+        MOD_General.gGeneralConfig.RegimenFiscal = "601 General de Ley"
+        Dim serie As CLS_SerieInfo = OperacionTests.NewSerie(cs, "T")
         Dim op As New CLS_OperacionInfo With {.FormaPago = "03 Transferencia", .MetodoPago = "PUE", .Moneda = "MXN", .UsoCFDI = "S01 Sin efectos",
             .ExpedidoEn = New CLS_SurcursalInfo With {.CodigoPostal = "64000"}, .TipoComprobante = New CLS_TipoComprobanteInfo With {.TipoCfd = TypeCFD.Ingreso}}
         op.Receptor.Rfc = "XAXX010101000"
@@ -35,7 +41,10 @@ Public Class ComprobanteTotalesTests
         excluida.ExcluirDelCFD = True
         op.Detalle.Add(excluida)
 
-        Dim c = New CLS_OperacionBAL().Convert2Comprobante40(op, New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo With {.Rfc = "AAA010101AAA", .RazonSocial = "EMISOR"})
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim back As CLS_OperacionInfo = bal.GetOperacion(serie, bal.Save(serie, op))
+
+        Dim c = bal.Convert2Comprobante40(back, New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo With {.Rfc = "AAA010101AAA", .RazonSocial = "EMISOR"})
 
         Assert.Equal(5, c.Conceptos.Concepto.Count)
         Assert.Equal(2050D, c.SubTotal)
