@@ -441,8 +441,8 @@ namespace CFDLib
                                 CfdiWriteAttribute(generar_cadena, writer, "IDOrigen", cantidadTransporta.IDOrigen);
                                 CfdiWriteAttribute(generar_cadena, writer, "IDDestino", cantidadTransporta.IDDestino);
                                 // CvesTransporte is added only when there are several goods and
-                                // CantidadTransporte(comprobante) returns more than 1.
-                                if (comprobante.Complemento.CartaPorte31.Mercancias.Mercancia.Length > 1 && CantidadTransporte(comprobante) > 1)
+                                // CantidadTransporte31(comprobante) returns more than 1.
+                                if (comprobante.Complemento.CartaPorte31.Mercancias.Mercancia.Length > 1 && CantidadTransporte31(comprobante) > 1)
                                 {
                                     CfdiWriteAttribute(generar_cadena, writer, "CvesTransporte", cantidadTransporta.CvesTransporte);
                                 }

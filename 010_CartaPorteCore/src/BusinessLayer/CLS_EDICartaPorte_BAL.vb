@@ -634,10 +634,8 @@ Namespace BusinessLayer
                             End If
                         End With
 
-                        Dim oDomicilio = origen.Domicilio
+                        Dim oDomicilio = oCCartaPorteUbicacion.Domicilio
                         oEDIRutaorigen.DatoContacto = New Domicilio
-                        ' Every stop's contact address, destinations included, is built from the
-                        ' origin's Domicilio.
                         oEDIRutaorigen.DatoContacto = CType(DatosDomicilio(Nothing, Nothing, oDomicilio.Calle, oDomicilio.CodigoPostal, oDomicilio.Colonia, oDomicilio.Estado, oDomicilio.Localidad, oDomicilio.Municipio, oDomicilio.NumeroExterior, oDomicilio.NumeroInterior, oDomicilio.Pais, oDomicilio.Referencia, "", True), Domicilio)
                         ListOriginDestination.Add(oEDIRutaorigen)
                         secuencia += 1
@@ -751,9 +749,10 @@ Namespace BusinessLayer
                                 ' relies on this.
                                 For Each itemDestinoSec As KeyValuePair(Of String, String) In listEDIdestinoSec
                                     ' Returns 0 when no CantidadesTransportadas row matches this
-                                    ' origin/destination pair, which sends the branch below to the
-                                    ' remaining total.
+                                    ' origin/destination pair; that destination takes what is still
+                                    ' left, so the destinations after it get nothing more.
                                     iCantidad = (From s In oCCartaPorteMercancia.CantidadesTransportadas Where s.IDDestino = itemDestinoSec.Key And item.Key = s.IDOrigen Select s.CantidadTransporta).ElementAtOrDefault(0)
+                                    If iCantidad = 0 Then iCantidad = iCantidadTotal
                                     iCantidadTotal -= iCantidad
                                     ocpEDImercanciaUbic = New EDICartaPorte30.EDICartaPorteRutaMercanciaMercanciaUbicacion
                                     With ocpEDImercanciaUbic
@@ -1734,7 +1733,7 @@ Namespace BusinessLayer
                                 End With
                                 FiguraTransporte.Operadores.Add(iniciOpera)
                             ElseIf Not CDbl(TipoFigura.S_TipoFigura) = 1 Then
-                                Select Case (TipoFigura.S_TipoFigura)
+                                Select Case CDbl(TipoFigura.S_TipoFigura)
                                     Case 2
                                         Dim iniciPropietar = New CartaPorteCore.EntityObjects.CLS_CartaPortePropietario_Info()
                                         With iniciPropietar
