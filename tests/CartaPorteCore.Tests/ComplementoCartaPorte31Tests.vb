@@ -24,12 +24,18 @@ Public Class ComplementoCartaPorte31Tests
                 New CLS_CartaPorteMercancia_Info With {.BienesTransportados = "10101500", .Descripcion = "Cajas", .Cantidad = 2, .ClaveUnidad = "H87", .PesoEnKg = 20.5D,
                     .CantidadesTransportadas = New List(Of CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info) From {
                         New CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info With {.CantidadTransporta = 1, .IDOrigen = "000001", .IDDestino = "000002"},
-                        New CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info With {.CantidadTransporta = 1, .IDOrigen = "000001", .IDDestino = "000003"}}}},
+                        New CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info With {.CantidadTransporta = 1, .IDOrigen = "000001", .IDDestino = "000003"}}},
+                New CLS_CartaPorteMercancia_Info With {.BienesTransportados = "10121800", .Descripcion = "Alimento", .Cantidad = 50, .ClaveUnidad = "H87", .PesoEnKg = 30D,
+                    .CantidadesTransportadas = New List(Of CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info) From {
+                        New CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info With {.CantidadTransporta = 30, .IDOrigen = "000001", .IDDestino = "000002"},
+                        New CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info With {.CantidadTransporta = 20, .IDOrigen = "000001", .IDDestino = "000003"}}}},
             .Transporte = New CLS_ComplementoCartaPorte_Info.CLS_TipoTransporte_Info With {
                 .AutotransporteFederal = New CLS_CartaPorteAutoTransporteFederal_Info With {.PermisoSCT = "TPAF01", .NumPermisoSCT = "0", .ConfigVehicular = "C2", .PlacaVM = "ABC123",
                     .AnioModeloVM = 2020, .PesoBrutoVehicular = 15.5D, .AseguraRespCivil = "Seguros SA", .PolizaRespCivil = "P-1"}},
             .FiguraTransporte = New CLS_ComplementoCartaPorte_Info.CLS_FiguraTransporte_Info With {
-                .Operadores = New List(Of CLS_CartaPorteOperador_Info) From {New CLS_CartaPorteOperador_Info With {.RFC = "CCC010101CCC", .NumLicencia = "LIC-1", .Nombre = "Juan"}}}}
+                .Operadores = New List(Of CLS_CartaPorteOperador_Info) From {New CLS_CartaPorteOperador_Info With {.RFC = "CCC010101CCC", .NumLicencia = "LIC-1", .Nombre = "Juan"}},
+                .Propietarios = New List(Of CLS_CartaPortePropietario_Info) From {New CLS_CartaPortePropietario_Info With {.RFC = "DDD010101DDD", .Nombre = "Dueño SA",
+                    .PartesTransporte = New List(Of CLS_TipoFigura_Info.CLS_ParteTransporte_Info) From {New CLS_TipoFigura_Info.CLS_ParteTransporte_Info With {.ParteTransporte = "PT01"}}}}}}
     End Function
 
     <Fact>
@@ -54,18 +60,21 @@ Public Class ComplementoCartaPorte31Tests
         Assert.Equal("150.50", CStr(root.Attribute("TotalDistRec")))
         Dim ubicaciones = root.Element(cp + "Ubicaciones").Elements(cp + "Ubicacion").ToList()
         Assert.Equal({"OR000001", "DE000002", "DE000003"}, ubicaciones.Select(Function(u) CStr(u.Attribute("IDUbicacion"))))
+        Assert.Equal({"06600", "44100", "45000"}, ubicaciones.Select(Function(u) CStr(u.Element(cp + "Domicilio").Attribute("CodigoPostal"))))
         Assert.Equal("2024-05-01T08:00:00", CStr(ubicaciones(0).Attribute("FechaHoraSalidaLlegada")))
         Dim mercancias = root.Element(cp + "Mercancias")
-        Assert.Equal("1", CStr(mercancias.Attribute("NumTotalMercancias")))
-        Dim cantidades = mercancias.Element(cp + "Mercancia").Elements(cp + "CantidadTransporta").ToList()
+        Assert.Equal("2", CStr(mercancias.Attribute("NumTotalMercancias")))
+        Dim cantidades = mercancias.Elements(cp + "Mercancia").Last().Elements(cp + "CantidadTransporta").ToList()
         Assert.Equal({"OR000001", "OR000001"}, cantidades.Select(Function(c) CStr(c.Attribute("IDOrigen"))))
         Assert.Equal({"DE000002", "DE000003"}, cantidades.Select(Function(c) CStr(c.Attribute("IDDestino"))))
+        Assert.Equal({30D, 20D}, cantidades.Select(Function(c) CDbl(c.Attribute("Cantidad"))))
         Dim auto = mercancias.Element(cp + "Autotransporte")
         Assert.Equal("Permiso no contemplado en el catálogo", CStr(auto.Attribute("NumPermisoSCT")))
         Assert.Equal("ABC123", CStr(auto.Element(cp + "IdentificacionVehicular").Attribute("PlacaVM")))
-        Dim figura = root.Element(cp + "FiguraTransporte").Element(cp + "TiposFigura")
-        Assert.Equal("01", CStr(figura.Attribute("TipoFigura")))
-        Assert.Equal("CCC010101CCC", CStr(figura.Attribute("RFCFigura")))
+        Dim figuras = root.Element(cp + "FiguraTransporte").Elements(cp + "TiposFigura").ToList()
+        Assert.Equal({"01", "02"}, figuras.Select(Function(f) CStr(f.Attribute("TipoFigura"))))
+        Assert.Equal("CCC010101CCC", CStr(figuras(0).Attribute("RFCFigura")))
+        Assert.Equal("PT01", CStr(figuras(1).Element(cp + "PartesTransporte").Attribute("ParteTransporte")))
     End Sub
 
     <Fact>

@@ -17,12 +17,17 @@ Public Class EDICartaPorteTests
         "<DatoContacto S_Calle=""Reforma"" S_CodigoPostal=""06600"" S_Estado=""CMX"" S_Pais=""MEX"" /></UbicacionParada>" &
         "<UbicacionParada Secuencia=""2"" S_IDUbicacion=""DE000002"" S_RFCDestinatario=""BBB010101BBB"" S_NombreDestinatario=""Destino SA"" KMDelTramo=""120.5"" S_FechaHoraSalida=""2024-05-02T08:00:00"" S_FechaHoraLlegada=""2024-05-02T08:00:00"">" &
         "<DatoContacto S_Calle=""Juarez"" S_CodigoPostal=""44100"" S_Estado=""JAL"" S_Pais=""MEX"" /></UbicacionParada>" &
+        "<UbicacionParada Secuencia=""3"" S_IDUbicacion=""DE000003"" S_RFCDestinatario=""BBB010101BBB"" S_NombreDestinatario=""Destino SA"" KMDelTramo=""30"" S_FechaHoraSalida=""2024-05-02T12:00:00"" S_FechaHoraLlegada=""2024-05-02T12:00:00"">" &
+        "<DatoContacto S_Calle=""Hidalgo"" S_CodigoPostal=""45000"" S_Estado=""JAL"" S_Pais=""MEX"" /></UbicacionParada>" &
         "<Mercancia S_BienesTransp=""10101500"" S_Descripcion=""Cajas"" S_ClaveUnidad=""H87"" S_PesoEnKg=""20.5"">" &
-        "<MercanciaUbicacion Secuencia=""1"" CantidadARecoger=""2"" /><MercanciaUbicacion Secuencia=""2"" CantiadAEntregar=""2"" /></Mercancia>" &
+        "<MercanciaUbicacion Secuencia=""1"" CantidadARecoger=""2"" /><MercanciaUbicacion Secuencia=""2"" CantiadAEntregar=""1"" /><MercanciaUbicacion Secuencia=""3"" CantiadAEntregar=""1"" /></Mercancia>" &
+        "<Mercancia S_BienesTransp=""10121800"" S_Descripcion=""Alimento"" S_ClaveUnidad=""H87"" S_PesoEnKg=""30"">" &
+        "<MercanciaUbicacion Secuencia=""1"" CantidadARecoger=""50"" /><MercanciaUbicacion Secuencia=""3"" CantiadAEntregar=""50"" /></Mercancia>" &
         "<TramoUnidadVehiculo><UnidadesVehiculos><UnidadVehiculo Tipo=""00"">" &
-        "<AutotransporteFederal S_PermSCT=""TPAF01"" S_NumPermisoSCT=""123"" S_ConfigVehicular=""C2"" S_PlacaVM=""ABC123"" S_AnioModeloVM=""2020"" S_PesoBrutoVehicular=""15.5"" />" &
+        "<AutotransporteFederal S_PermSCT=""TPAF01"" S_NumPermisoSCT=""123"" S_ConfigVehicular=""C2"" S_PlacaVM=""ABC123"" S_AnioModeloVM=""2020"" S_PesoBrutoVehicular=""15.5"" S_ParteTransporte=""PT01"" />" &
         "<Seguros S_AseguraRespCivil=""Seguros SA"" S_PolizaRespCivil=""P-1"" />" &
         "<TipoFigura S_TipoFigura=""01"" S_RFCFigura=""CCC010101CCC"" S_NombreFigura=""Juan"" S_NumLicencia=""LIC-1"" />" &
+        "<TipoFigura S_TipoFigura=""02"" S_RFCFigura=""DDD010101DDD"" S_NombreFigura=""Dueño SA"" />" &
         "</UnidadVehiculo></UnidadesVehiculos></TramoUnidadVehiculo>" &
         "</Ruta></EDICartaPorte>"
 
@@ -53,16 +58,23 @@ Public Class EDICartaPorteTests
         Dim registro As CLS_EDICartaPorte_Info = bal.InsertCCartaPorteByEDI(XDocument.Parse(Xml), New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo())
         Assert.Equal("AAA010101AAA", registro.S_RFCRemitente)
         Dim complemento = bal.GetCartaPorteById(CInt(registro.CartaPorteId))
-        Assert.Equal({"000001", "000002"}, complemento.Ubicaciones.Select(Function(u) u.IDUbicacion))
-        Assert.Equal("10101500", complemento.Mercancias.Single().BienesTransportados)
+        Assert.Equal({"000001", "000002", "000003"}, complemento.Ubicaciones.Select(Function(u) u.IDUbicacion))
+        Assert.Equal({"10101500", "10121800"}, complemento.Mercancias.Select(Function(m) m.BienesTransportados))
         Assert.Equal("ABC123", complemento.Transporte.AutotransporteFederal.PlacaVM)
+        Assert.Equal("DDD010101DDD", complemento.FiguraTransporte.Propietarios.Single().RFC)
+        Assert.Equal("PT01", complemento.FiguraTransporte.Propietarios.Single().PartesTransporte.Single().ParteTransporte)
 
         Dim exportado As EDICartaPorte = FuncionesEDICP.Deserialize(XDocument.Parse(FuncionesEDICP.Serialize(bal.CreateEDICCPByCCartaPorte(CInt(registro.CartaPorteId)))))
         Assert.Equal("AAA010101AAA", exportado.S_RFCRemitente)
-        Assert.Equal({"OR000001", "DE000002"}, exportado.Ruta.UbicacionParada.Select(Function(u) u.S_IDUbicacion))
-        Assert.Equal("Cajas", exportado.Ruta.Mercancias.Single().S_Descripcion)
+        Assert.Equal({"OR000001", "DE000002", "DE000003"}, exportado.Ruta.UbicacionParada.Select(Function(u) u.S_IDUbicacion))
+        Assert.Equal({"06600", "44100", "45000"}, exportado.Ruta.UbicacionParada.Select(Function(u) u.DatoContacto.S_CodigoPostal))
+        Assert.Equal({"Cajas", "Alimento"}, exportado.Ruta.Mercancias.Select(Function(m) m.S_Descripcion))
+        ' Alimento: 50 picked up at the origin, all of it delivered at the third stop, none at the second.
+        Dim entregas = exportado.Ruta.Mercancias(1).MercanciaUbicacion.Where(Function(m) m.CantiadAEntregarSpecified)
+        Assert.Equal({"3"}, entregas.Select(Function(m) m.Secuencia.ToString()))
+        Assert.Equal(50D, entregas.Sum(Function(m) m.CantiadAEntregar))
         Dim unidad = exportado.Ruta.TramoUnidadVehiculo(0).UnidadesVehiculos(0)
         Assert.Equal("ABC123", unidad.AutotransporteFederal.S_PlacaVM)
-        Assert.Equal("CCC010101CCC", unidad.TipoFigura.Single().S_RFCFigura)
+        Assert.Equal({"CCC010101CCC", "DDD010101DDD"}, unidad.TipoFigura.Select(Function(f) f.S_RFCFigura))
     End Sub
 End Class

@@ -724,7 +724,7 @@ Namespace BusinessLayer
 
                             Dim ocpEDImercanciaUbic As New EDICartaPorte30.EDICartaPorteRutaMercanciaMercanciaUbicacion
 
-                            Dim iCantidadTotal As Decimal = oCCartaPorteMercancia.Cantidad
+                            Dim iCantidadTotal As Decimal = oCCartaPorteMercancia.Cantidad - oCCartaPorteMercancia.CantidadesTransportadas.Sum(Function(c) c.CantidadTransporta)
 
                             Dim iCantidad As Decimal
 
@@ -749,11 +749,10 @@ Namespace BusinessLayer
                                 ' relies on this.
                                 For Each itemDestinoSec As KeyValuePair(Of String, String) In listEDIdestinoSec
                                     ' Returns 0 when no CantidadesTransportadas row matches this
-                                    ' origin/destination pair; that destination takes what is still
-                                    ' left, so the destinations after it get nothing more.
+                                    ' origin/destination pair; that destination takes what no row
+                                    ' names (iCantidadTotal), and the destinations after it nothing.
                                     iCantidad = (From s In oCCartaPorteMercancia.CantidadesTransportadas Where s.IDDestino = itemDestinoSec.Key And item.Key = s.IDOrigen Select s.CantidadTransporta).ElementAtOrDefault(0)
-                                    If iCantidad = 0 Then iCantidad = iCantidadTotal
-                                    iCantidadTotal -= iCantidad
+                                    If iCantidad = 0 Then iCantidad = iCantidadTotal : iCantidadTotal = 0
                                     ocpEDImercanciaUbic = New EDICartaPorte30.EDICartaPorteRutaMercanciaMercanciaUbicacion
                                     With ocpEDImercanciaUbic
                                         If iCantidad = 0 Then

@@ -60,7 +60,7 @@ Public Class CLS_EDICartaPorte_DAL
                 End Using
             End Using
 
-            ' Names are assigned by position, so usp_GetCartaPorte must return at least these 19
+            ' Names are assigned by position, so usp_GetCartaPorte must return at least these 21
             ' result sets in exactly this order. With fewer, Tables(n) throws and the whole call
             ' fails. If the order changes, data lands under the wrong name without any error.
             ds.Tables(0).TableName = "CartaPorte"
@@ -82,6 +82,8 @@ Public Class CLS_EDICartaPorte_DAL
             ds.Tables(16).TableName = "Notificados"
             ds.Tables(17).TableName = "GuiasIdentificacion"
             ds.Tables(18).TableName = "Pedimentos"
+            ds.Tables(19).TableName = "PropietariosParteTransporte"
+            ds.Tables(20).TableName = "ArrendatariosParteTransporte"
 
             Return ds
         Catch ex As Exception

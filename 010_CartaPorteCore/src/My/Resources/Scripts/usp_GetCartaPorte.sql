@@ -25,11 +25,13 @@ BEGIN
 	INSERT INTO #Partes VALUES (17, 'CartaPorteNotificado', 0, 'h.CartaPorteId = @Id')
 	INSERT INTO #Partes VALUES (18, 'CartaPorteGuiaIdentificacion', 1, 'h.NUM_DOC in (select GuiasIdentificacionId from <Mercancias> where CartaPorteId = @Id)')
 	INSERT INTO #Partes VALUES (19, 'CartaPortePedimento', 1, 'h.NUM_DOC in (select PedimentosId from <Mercancias> where CartaPorteId = @Id)')
+	INSERT INTO #Partes VALUES (20, 'CartaPortePropietario', 1, 'h.CartaPorteId = @Id')
+	INSERT INTO #Partes VALUES (21, 'CartaPorteArrendatario', 1, 'h.CartaPorteId = @Id')
 
 	DECLARE @Orden int, @Libro nvarchar(100), @Detalle int, @Filtro nvarchar(400), @Enc nvarchar(100), @Det nvarchar(100), @Mercancias nvarchar(100), @Sql nvarchar(max)
 	SELECT @Mercancias = m.TAB_ENC FROM dbCONF_BLOQ b INNER JOIN dbMAESTRA m ON b.CVE_BLOQ = m.CVE_BLOQ WHERE b.DES_BLOQ = 'CartaPorteMercancia'
 	SET @Orden = 1
-	WHILE @Orden <= 19
+	WHILE @Orden <= 21
 	BEGIN
 		SELECT @Libro = Libro, @Detalle = Detalle, @Filtro = Filtro FROM #Partes WHERE Orden = @Orden
 		SELECT @Enc = NULL, @Det = NULL
