@@ -39,7 +39,7 @@ Public Class xFEC900010
         tmrTime.Start()
         m_LorvavexInterfaseBAL = New CLS_InterfaseBAL()
         m_SoldeniaInterfaseBAL = New CLS_SoldeniaInterfaseBAL()
-        m_GenericSQLInterfaseBAL = New CLS_InterfaseGenericSQLBAL()
+        m_GenericSQLInterfaseBAL = New CLS_InterfaseGenericSQLBAL() With {.InterfaseCartaPorteBal = New WelvoNiaCore.BusinessLayer.CLS_InterfaseCartaPorte_BAL()}
         m_InterfazSendAddendaBAL = New CLS_InterfazSendAddendaBAL()
         ' The configured interface type picks the processor that the worker thread runs.
         Select Case gSystemConfig.InterfaseType

@@ -121,6 +121,11 @@ Partial Public Class Engine
         Return False
     End Function
 
+    ' The date 0 is SQL Server's base date (dateadd(dd, datediff(dd, 0, X), 0) is X's day).
+    Private Shared Function BaseDate(d As String) As String
+        Return If(d.Trim() = "0", "'1900-01-01'", d)
+    End Function
+
     Private Function VarSql(v As String) As String
         Select Case v.ToUpperInvariant()
             Case "@@IDENTITY" : Return "last_insert_rowid()"
@@ -193,13 +198,13 @@ Partial Public Class Engine
             Case "DATEADD"
                 Dim part = DatePart(typeOf_(0))
                 If part = "months" OrElse part = "years" Then
-                    Dim d = arg(2), n = "((" & arg(1) & ")" & If(part = "years", " * 12", "") & ")"
+                    Dim d = BaseDate(arg(2)), n = "((" & arg(1) & ")" & If(part = "years", " * 12", "") & ")"
                     Return "(CASE WHEN strftime('%d', " & d & ", " & n & " || ' months') <> strftime('%d', " & d & ") THEN strftime('%Y-%m-%d', " & d &
                            ", 'start of month', (" & n & " + 1) || ' months', '-1 day') || strftime(' %H:%M:%f', " & d & ") ELSE strftime('%Y-%m-%d %H:%M:%f', " & d & ", " & n & " || ' months') END)"
                 End If
-                Return "strftime('%Y-%m-%d %H:%M:%f', " & arg(2) & ", (" & arg(1) & ") || ' " & DatePart(typeOf_(0)) & "')"
+                Return "strftime('%Y-%m-%d %H:%M:%f', " & BaseDate(arg(2)) & ", (" & arg(1) & ") || ' " & DatePart(typeOf_(0)) & "')"
             Case "DATEDIFF"
-                Dim x = arg(1), y = arg(2)
+                Dim x = BaseDate(arg(1)), y = BaseDate(arg(2))
                 Select Case DatePart(typeOf_(0))
                     Case "years" : Return "(CAST(strftime('%Y'," & y & ") AS INTEGER) - CAST(strftime('%Y'," & x & ") AS INTEGER))"
                     Case "months" : Return "((CAST(strftime('%Y'," & y & ") AS INTEGER) - CAST(strftime('%Y'," & x & ") AS INTEGER)) * 12 + CAST(strftime('%m'," & y & ") AS INTEGER) - CAST(strftime('%m'," & x & ") AS INTEGER))"
