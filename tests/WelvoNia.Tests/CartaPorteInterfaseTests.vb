@@ -19,6 +19,7 @@ Imports LORVAVEX.PROCNASA
 ''' Against the SQL Server stand-in (127.0.0.1,1433), in databases of its own.
 ''' </summary>
 Public Class CartaPorteInterfaseTests
+    Implements IDisposable
     Private Const Server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
 
     Private Const Edi As String =
@@ -31,6 +32,7 @@ Public Class CartaPorteInterfaseTests
         "<MercanciaUbicacion Secuencia=""1"" CantidadARecoger=""2"" /><MercanciaUbicacion Secuencia=""2"" CantiadAEntregar=""2"" /></Mercancia>" &
         "<TramoUnidadVehiculo><UnidadesVehiculos><UnidadVehiculo Tipo=""00"">" &
         "<AutotransporteFederal S_PermSCT=""TPAF01"" S_NumPermisoSCT=""123"" S_ConfigVehicular=""C2"" S_PlacaVM=""ABC123"" S_AnioModeloVM=""2020"" S_PesoBrutoVehicular=""15"" />" &
+        "<Seguros S_AseguraRespCivil=""Seguros SA"" S_PolizaRespCivil=""P-1"" />" &
         "<TipoFigura S_TipoFigura=""01"" S_RFCFigura=""CCC010101CCC"" S_NombreFigura=""Juan"" S_NumLicencia=""LIC-1"" />" &
         "</UnidadVehiculo></UnidadesVehiculos></TramoUnidadVehiculo></Ruta></EDICartaPorte>"
 
@@ -47,6 +49,7 @@ Public Class CartaPorteInterfaseTests
     Private Shared Function PrepareDatabases() As String
         [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = Server & NewDatabase(), .ProjectCode = "WELVONIA"}
         [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "LORVAVEX"}
+        ' The Carta Porte module of the interface (nothing in the program sets it yet; see README).
         MOD_General.InterfaseModule = CLS_ConfiguracionInfo.eInterfaseModule.CARTA_PORTE
         Dim book As New CLS_Book()
         For Each s In {New CLS_TipoComprobanteBAL().GetTipoOperacionBookStructure(), New CLS_TipoOperacionBAL().GetTipoOperacionBookStructure("Facturak"),
@@ -58,10 +61,12 @@ Public Class CartaPorteInterfaseTests
         Next
         For Each s In {New CP.CLS_ComplementoCartaPorte_BAL().GetBookStructure("CartaPorte"), New CP.CLS_CartaPorteUbicacion_BAL().GetBookStructure("CartaPorte"),
                        New CP.CLS_CartaPorteMercancia_BAL().GetBookStructure("CartaPorte"), New CP.CLS_CartaPorteAutoTransporteFederal_BAL().GetBookStructure("CartaPorte"),
+                       New CP.CLS_CartaPorteTransporteMaritimo_BAL().GetBookStructure("CartaPorte"), New CP.CLS_CartaPorteTransporteAereo_BAL().GetBookStructure("CartaPorte"),
+                       New CP.CLS_CartaPorteTransporteFerroviario_BAL().GetBookStructure("CartaPorte"), New CP.CLS_CartaPorteTransporteFerroviarioCarro_BAL().GetBookStructure("CartaPorte"),
                        New CP.CLS_CartaPorteOperador_BAL().GetBookStructure("CartaPorte"), New CP.CLS_CartaPortePropietario_BAL().GetBookStructure("CartaPorte"),
                        New CP.CLS_CartaPorteArrendatario_BAL().GetBookStructure("CartaPorte"), New CP.CLS_CartaPorteNotificado_BAL().GetBookStructure("CartaPorte"),
                        New CP.CLS_CartaPorteGuiaIdentificacion_BAL().GetBookStructure("CartaPorte"), New CP.CLS_CartaPortePedimento_BAL().GetBookStructure("CartaPorte"),
-                       New CP.CLS_EDICartaPorte_BAL().GetBookStructure("CartaPorte")}
+                       New CP.CLS_EDICartaPorte_BAL().GetBookStructure("CartaPorte"), New CP.Catalogos.CLS_ClaveProdServCP_BAL().GetBookStructure("CartaPorte")}
             book.VerifyBookStruct(s)
         Next
         Call New CP.CLS_EDICartaPorte_BAL().CreateProcedure_SetCartaPorteOperacionId()
@@ -69,7 +74,6 @@ Public Class CartaPorteInterfaseTests
         Call New DataLayer.CLS_GeneralConfigDAO().Insert(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo With {.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40})
         gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
         MOD_Funciones.VerifyDataBase()
-        Call New Business.CLS_CFDIMaster40().UpdateBookStructures(New Form())
         Call New CLS_TipoComprobanteBAL().VerifyDefaultCFDTypes()
         Dim sucursales As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName("eFact_Sucursales")
         DataAccess.SqlHelper.ExecuteNonQuery("insert into " & sucursales & " (num_doc, Nombre, Calle, CodigoPostal, Estado, Pais) values (1, 'Matriz', 'Juarez 1', '64000', 'Nuevo Leon', 'Mexico')", [GLOBAL].CONFIG.SystemConnectionString)
@@ -124,7 +128,7 @@ Public Class CartaPorteInterfaseTests
         End Using
 
         Assert.NotNull(row)
-        Assert.True(False, CStr(row("Proceso")))
+        Assert.True(CBool(row("Guardado")))
         Dim maestra As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA()
         Dim serie = New CLS_SerieBAL().GetSeriesBySerie("A")
         Dim operacion = DataAccess.SqlHelper.ExecuteDatatable("select * from " & maestra.GetHeaderTableName(serie.BookId), [GLOBAL].CONFIG.SystemConnectionString).Rows.Cast(Of DataRow).Single()
@@ -134,5 +138,9 @@ Public Class CartaPorteInterfaseTests
         Dim waybill = New CP.CLS_EDICartaPorte_BAL().GetCartaPorteById(CInt(cartaPorte("NUM_DOC")))
         Assert.Equal({"000001", "000002"}, waybill.Ubicaciones.Select(Function(u) u.IDUbicacion))
         Assert.Equal("ABC123", waybill.Transporte.AutotransporteFederal.PlacaVM)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        MOD_General.InterfaseModule = CLS_ConfiguracionInfo.eInterfaseModule.DEFAULT
     End Sub
 End Class
