@@ -25,7 +25,8 @@ namespace ImportCore.Tests
                 " TipoDeComprobante=\"" + tipo + "\" MetodoPago=\"PUE\" LugarExpedicion=\"64000\">" +
                 "<cfdi:Emisor Rfc=\"" + emisor + "\" Nombre=\"EMISORA\" RegimenFiscal=\"601\"/>" +
                 "<cfdi:Receptor Rfc=\"" + receptor + "\" Nombre=\"RECEPTORA\" DomicilioFiscalReceptor=\"01000\" RegimenFiscalReceptor=\"601\" UsoCFDI=\"G03\"/>" +
-                "<cfdi:Conceptos>" + conceptos + "</cfdi:Conceptos><cfdi:Impuestos TotalImpuestosTrasladados=\"16.00\"/>" +
+                "<cfdi:Conceptos>" + conceptos + "</cfdi:Conceptos><cfdi:Impuestos TotalImpuestosTrasladados=\"16.00\"><cfdi:Traslados>" +
+                "<cfdi:Traslado Base=\"100\" Impuesto=\"002\" TipoFactor=\"Tasa\" TasaOCuota=\"0.160000\" Importe=\"16.00\"/></cfdi:Traslados></cfdi:Impuestos>" +
                 "<cfdi:Complemento>" + complemento + "<tfd:TimbreFiscalDigital Version=\"1.1\" UUID=\"" + uuid + "\" FechaTimbrado=\"2024-04-01T09:00:00\" RfcProvCertif=\"SAT970701NN3\"/></cfdi:Complemento>" +
                 "</cfdi:Comprobante>";
             string path = Path.Combine(dir, name);
@@ -50,7 +51,7 @@ namespace ImportCore.Tests
         private const string Concepto = "<cfdi:Concepto ClaveProdServ=\"01010101\" NoIdentificacion=\"P1\" Cantidad=\"2\" ClaveUnidad=\"H87\" Descripcion=\"Tornillo\" ValorUnitario=\"50\" Importe=\"100\" ObjetoImp=\"02\"/>";
 
         [Fact]
-        public void Load_IssuedInvoice_FillsMasterHeaderLinesAndClient()
+        public void Load_IssuedInvoice_FillsMasterHeaderLinesTaxesAndClient()
         {
             var loader = Loader(clients: true);
             DataSet ds = loader.Load(new List<string> { Write("a.xml", "I", Company, "BBB020202BBB", "uuid-a", Concepto) });
@@ -63,6 +64,8 @@ namespace ImportCore.Tests
             Assert.Equal("BBB020202BBB", enc["ReceptorRFC"]);
             DataRow det = ds.Tables["gComprobanteDET"].Rows[0];
             Assert.Equal(new object[] { "Tornillo", 2d, 100d, 1m }, new[] { det["Descripcion"], det["Cantidad"], det["Importe"], det["NUM_DOC"] });
+            DataRow iva = ds.Tables["ImpuestosTraslados"].Rows[0];
+            Assert.Equal(new object[] { 1d, "002", "Tasa", 0.16, 16d, 100d }, new[] { iva["IdComprobante"], iva["Clave_Impuesto"], iva["Tipo Factor"], iva["tasa"], iva["importe"], iva["Base"] });
             Assert.Equal("BBB020202BBB", loader.GetDsAditionals().Tables["eClient"].Rows[0]["RFC"]);
             Assert.Equal(0, ds.Tables["FailImportXml"].Rows.Count);
         }

@@ -156,6 +156,23 @@ namespace ImportCore.Loader
             e["Subtotal"] = (double)cfdi.SubTotal; e["Iva"] = iva; e["Total"] = (double)cfdi.Total; e["Anio"] = fecha.Year;
             enc.Rows.Add(e);
 
+            // The voucher's transferred and withheld taxes, linked to its gMaestra document.
+            DataTable traslados = data.Tables["ImpuestosTraslados"];
+            foreach (ComprobanteImpuestosTraslado t in cfdi.Impuestos?.Traslados ?? new ComprobanteImpuestosTraslado[0])
+            {
+                DataRow r = NewRow(traslados, traslados.Rows.Count + 1);
+                r["IdComprobante"] = idgMaestra; r["impuesto"] = t.Impuesto; r["Clave_Impuesto"] = t.Impuesto; r["tipoFactor"] = t.TipoFactor;
+                r["Tipo Factor"] = t.TipoFactor; r["tasa"] = (double)t.TasaOCuota; r["importe"] = (double)t.Importe; r["Base"] = (double)t.Base;
+                traslados.Rows.Add(r);
+            }
+            DataTable retenciones = data.Tables["ImpuestosRetenciones"];
+            foreach (ComprobanteImpuestosRetencion t in cfdi.Impuestos?.Retenciones ?? new ComprobanteImpuestosRetencion[0])
+            {
+                DataRow r = NewRow(retenciones, retenciones.Rows.Count + 1);
+                r["IdComprobante"] = idgMaestra; r["impuesto"] = t.Impuesto; r["Clave_Impuesto"] = t.Impuesto; r["importe"] = (double)t.Importe;
+                retenciones.Rows.Add(r);
+            }
+
             DataTable det = data.Tables["gComprobanteDET"];
             foreach (ComprobanteConcepto c in cfdi.Conceptos ?? new ComprobanteConcepto[0])
             {

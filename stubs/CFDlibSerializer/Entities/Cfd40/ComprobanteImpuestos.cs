@@ -7,5 +7,7 @@ namespace CFDlibSerializer.Entities.Cfd40
     {
         [XmlAttribute] public decimal TotalImpuestosRetenidos { get; set; }
         [XmlAttribute] public decimal TotalImpuestosTrasladados { get; set; }
+        [XmlArrayItem("Retencion")] public ComprobanteImpuestosRetencion[] Retenciones { get; set; }
+        [XmlArrayItem("Traslado")] public ComprobanteImpuestosTraslado[] Traslados { get; set; }
     }
 }
