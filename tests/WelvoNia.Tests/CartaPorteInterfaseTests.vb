@@ -95,8 +95,8 @@ Public Class CartaPorteInterfaseTests
 
     ''' <summary>
     ''' The other system writes an invoice with its waybill; the monitor's worker saves the operation in serie A's book and
-    ''' 018's SaveCartaPorte stores the waybill in the Carta Porte books, linked to the operation (sealing then stops: no
-    ''' certificate here, which the row shows as its error).
+    ''' 018's SaveCartaPorte stores the waybill in the Carta Porte books, linked to the operation (issuing then stops at the
+    ''' addenda book, which only the full setup makes; the row shows it as its error).
     ''' </summary>
     <Fact>
     Public Sub CartaPorteRowBecomesAnOperationWithItsWaybill()
