@@ -106,9 +106,12 @@ Public Class CartaPorteInterfaseTests
             "ReceptorClave, ReceptorRFC, ReceptorRazonSocial, ReceptorCodigoPostal, SubTotal, IvaPorcentaje, IvaImporte, TotalFactura, Version, UsoCFDI, " &
             "RegimenFiscalReceptor, Exportacion, esEditable) values ('AAA010101AAA', 'F', 'A', 1, '2024-05-01', '01', 'PUE', 'MXN', 1, 'CP001', " &
             "'C1', 'XAXX010101000', 'Cliente SA', '64000', 100, 16, 16, 116, '4.0', 'S01', '616', '01', 0); select @@IDENTITY", interfase)
-        DataAccess.SqlHelper.ExecuteNonQuery("insert into FacturaDetalle (IdEncabezado, NoPartida, Cantidad, Unidad, Codigo, Descripcion, ValorUnitario, IvaPorcentaje, " &
-            "IvaImporte, Importe, ClaveProdServ, ClaveUnidad, ObjectoImpuesto) values (" & CInt(id) & ", 1, 1, 'SER', 'FLETE', 'Flete', 100, 16, 16, 100, '78101800', 'E48', '02')", interfase)
-        DataAccess.SqlHelper.ExecuteNonQuery("insert into EDICARTAPORTE (EncabezadoID, NoDeControl, EDICPXML) values (" & CInt(id) & ", 'CP001', '" & Edi.Replace("'", "''") & "')", interfase)
+        Using cn As New SqlConnection(interfase), cmd As New SqlCommand("insert into FacturaDetalle (IdEncabezado, NoPartida, Cantidad, Unidad, Codigo, Descripcion, ValorUnitario, IvaPorcentaje, " &
+            "IvaImporte, Importe, ClaveProdServ, ClaveUnidad, ObjectoImpuesto) values (@id, 1, 1, 'SER', 'FLETE', 'Flete', 100, 16, 16, 100, '78101800', 'E48', '02'); " &
+            "insert into EDICARTAPORTE (EncabezadoID, NoDeControl, EDICPXML) values (@id, 'CP001', @edi)", cn)
+            cmd.Parameters.AddWithValue("@id", CInt(id)) : cmd.Parameters.AddWithValue("@edi", Edi)
+            cn.Open() : cmd.ExecuteNonQuery()
+        End Using
 
         Dim row As DataRow = Nothing
         Using monitor As New xFEC900010()
