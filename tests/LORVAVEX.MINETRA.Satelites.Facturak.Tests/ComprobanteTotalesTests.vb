@@ -19,8 +19,7 @@ Public Class ComprobanteTotalesTests
     ''' </summary>
     <Fact>
     Public Sub SumsLinesGroupsTaxesByRateAndTotals()
-        Dim cs As String = OperacionTests.NewDatabase()
-        OperacionTests.SetUpFacturak(cs)
+        Dim cs As String = Server & FacturakDatabase()
         MOD_General.gGeneralConfig.RegimenFiscal = "601 General de Ley"
         Dim serie As CLS_SerieInfo = OperacionTests.NewSerie(cs, "T")
         Dim op As New CLS_OperacionInfo With {.FormaPago = "03 Transferencia", .MetodoPago = "PUE", .Moneda = "MXN", .UsoCFDI = "S01 Sin efectos",
