@@ -303,6 +303,9 @@ Namespace BusinessLayer.AssemblyStructures
 
                 CLS_InvoiceControlBAL.CreateInvoiceControlTable()
 
+                'Cola de archivos de la interfase (WelvoNia)
+                CLS_InterfaseDAO.CreateFilesProcessedTable()
+
                 Dim bal29 As New CLS_SpecificScriptsDAO
                 bal29.ExecuteFinalScriptUpdate()
                 bal29.ExecuteFinalScriptUpdateMenu()
