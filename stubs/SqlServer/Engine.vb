@@ -53,9 +53,10 @@ Partial Public Class Engine
         Db = name
         Exec("PRAGMA busy_timeout = 15000;
               CREATE TABLE IF NOT EXISTS __procs (name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT);
+              CREATE TABLE IF NOT EXISTS __types (name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT);
               CREATE TEMP VIEW sysobjects AS
                 SELECT name, rowid AS id, CASE type WHEN 'view' THEN 'V' ELSE 'U' END AS xtype, CASE type WHEN 'view' THEN 'V' ELSE 'U' END AS type, 1 AS uid
-                  FROM main.sqlite_master WHERE type IN ('table','view') AND name NOT LIKE 'sqlite%' AND name <> '__procs'
+                  FROM main.sqlite_master WHERE type IN ('table','view') AND name NOT LIKE 'sqlite%' AND name NOT IN ('__procs', '__types')
                 UNION ALL SELECT name, 100000 + rowid, 'P', 'P', 1 FROM main.__procs
                 UNION ALL SELECT name, 200000 + rowid, 'U', 'U', 1 FROM temp.sqlite_master WHERE type = 'table';
               CREATE TEMP VIEW ""sys.objects"" AS SELECT name, id AS object_id, xtype AS type, 1 AS schema_id,
@@ -67,6 +68,7 @@ Partial Public Class Engine
               CREATE TEMP VIEW ""sys.columns_"" AS SELECT p.name AS name, o.id AS object_id, p.cid + 1 AS column_id, m.name AS table_name, p.type AS type,
                 p.""notnull"" AS nn, p.dflt_value AS dflt FROM main.sqlite_master m JOIN pragma_table_info(m.name) p JOIN sysobjects o ON o.name = m.name WHERE m.type = 'table';
               CREATE TEMP VIEW ""sys.columns"" AS SELECT name, object_id, column_id FROM ""sys.columns_"";
+              CREATE TEMP VIEW ""sys.types"" AS SELECT name, 1 AS is_table_type, 1 AS is_user_defined FROM main.__types;
               CREATE TEMP VIEW ""sys.default_constraints"" AS SELECT 'DF_' || table_name || '_' || name AS name, object_id AS parent_object_id,
                 column_id AS parent_column_id, dflt AS definition FROM ""sys.columns_"" WHERE dflt IS NOT NULL;
               CREATE TEMP VIEW syscolumns AS SELECT name, object_id AS id, column_id AS colid FROM ""sys.columns_"";
@@ -541,6 +543,12 @@ Partial Public Class Engine
                 Dim exists = Scalar("SELECT count(*) FROM __procs WHERE name = " & Q(name), Nothing)
                 If t(0).Is_("CREATE") AndAlso CLng(exists) > 0 Then Throw New SqlFault("There is already an object named '" & name & "' in the database.", 2714)
                 Using c = Command("INSERT OR REPLACE INTO __procs (name, src) VALUES (@n, @s)", New Dictionary(Of String, Object) From {{"@n", name}, {"@s", src}})
+                    c.ExecuteNonQuery()
+                End Using
+            Case "TYPE"
+                ' A user-defined table type is kept by name with its definition.
+                If t(0).Is_("DROP") Then Exec("DELETE FROM __types WHERE name = " & Q(t(2).Text)) : Return
+                Using c = Command("INSERT INTO __types (name, src) VALUES (@n, @s)", New Dictionary(Of String, Object) From {{"@n", t(2).Text}, {"@s", Tr(t)}})
                     c.ExecuteNonQuery()
                 End Using
             Case "TABLE"
