@@ -31,14 +31,19 @@ Namespace BusinessLayer
             Return New CLS_BookStructure(AssemblyName, book, "Book de QRCodes de Carta Porte de los comprobantes.", New CLS_Template With {.Description = BookName, .Fields = Fields, .Version = TemplateVersion})
         End Function
 
-        ''' <summary>Adds the image column that holds the code (the book's template has no image field type).</summary>
+        ''' <summary>Adds the image column that holds the code (the book's template has no image field type); within the setup's
+        ''' open transaction (SqlHelper.CHKConnections), where the book was just made, when there is one.</summary>
         Public Shared Sub AlterTableFieldQRCode()
             Dim table As String = New CLS_MAESTRA().GetHeaderTableName(BookName)
-            Using cn As New SqlConnection(LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString), cmd As New SqlCommand(String.Format("if not exists(select 1 from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = @Table and COLUMN_NAME = 'QRCode') alter table {0} add QRCode image", table), cn)
+            Dim cs = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+            Dim chk = LORVAVEX.PROCNASA.DataAccess.SqlHelper.GetCHKConnections(cs)
+            Dim cn = If(chk IsNot Nothing, chk.Item1, New SqlConnection(cs))
+            Using cmd As New SqlCommand(String.Format("if not exists(select 1 from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = @Table and COLUMN_NAME = 'QRCode') alter table {0} add QRCode image", table), cn, If(chk Is Nothing, Nothing, chk.Item2))
                 cmd.Parameters.AddWithValue("@Table", table)
-                cn.Open()
+                If cn.State <> ConnectionState.Open Then cn.Open()
                 cmd.ExecuteNonQuery()
             End Using
+            If chk Is Nothing Then cn.Dispose()
         End Sub
 
         ''' <summary>The text of the code, from the stored CFDI of a voucher with the Carta Porte complement.</summary>
