@@ -253,7 +253,7 @@ Namespace BusinessLayer
         ''' </summary>
         Public Shared Function GetCfdiStatus(RfcEmisor As String, RfcReceptor As String, Total As Double, UUID As String) As CLS_CFDiStatusInfo
             Try
-                Const WsUrl As String = "https://consultaqr.facturaelectronica.sat.gob.mx/ConsultaCFDIService.svc?wsdl"
+                Dim WsUrl As String = My.Settings.ConsultaCFDI_ConsultaCFDIService
 
                 Dim WsService As New SATCFDi.CLS_WebService.SOAP(WsUrl)
                 Dim Request As New SATCFDi.CLS_WebService.SOAP.WsRequestInfo With {

@@ -121,7 +121,7 @@ Namespace My
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.WebServiceUrl),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1:8080/ConsultaCFDI_ConsultaCFDIService/")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://consultaqr.facturaelectronica.sat.gob.mx/ConsultaCFDIService.svc")>  _
         Public ReadOnly Property ConsultaCFDI_ConsultaCFDIService() As String
             Get
                 Return CType(Me("ConsultaCFDI_ConsultaCFDIService"),String)
