@@ -580,8 +580,8 @@ Namespace Business
                                                            PacCredentials.UserName,
                                                            PacCredentials.Password,
                                                            gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, CONFIG.LicenseCode, CONFIG.ProjectCode)
-                            Case CLS_GeneralConfigInfo.ePSECFDI.COMERCIO_DIGITAL
-                                Dim PacCredentials = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.COMERCIO_DIGITAL)
+                            Case CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
+                                Dim PacCredentials = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital)
                                 Cfd = _ObjCFD.CertifyInvoiceWithComercioDigitalHTML(comprobante, Cfd, ConfiguracionCFD,
                                                            PacCredentials.UserName, PacCredentials.Password,
                                                            gGeneralConfig.CFDIEnProduccion And gGeneralConfig.SendCFDIToMinetra, CONFIG.LicenseCode, CONFIG.ProjectCode)
@@ -648,8 +648,8 @@ Namespace Business
                                         .PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.KONESH
                                     Case CLS_GeneralConfigInfo.ePSECFDI.SOLUCIONFACTIBLE
                                         .PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.SOLUCIONFACTIBLE
-                                    Case CLS_GeneralConfigInfo.ePSECFDI.COMERCIO_DIGITAL
-                                        .PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.COMERCIO_DIGITAL
+                                    Case CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
+                                        .PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
                                     Case CLS_GeneralConfigInfo.ePSECFDI.FINKOK
                                         .PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.FINKOK
                                     Case CLS_GeneralConfigInfo.ePSECFDI.PRODIGIA

@@ -719,8 +719,8 @@ Public Class CLS_CancelacionCFDI
                 Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                     PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne)
                     Result = moHandler.InvoiceOneCancelacionesPendientesPorResponder(MOD_General.gGeneralConfig.CFDIEnProduccion, PacCredentialsInfo.Username, PacCredentialsInfo.Password, CompaniaInfo.Rfc)
-                Case CLS_GeneralConfigInfo.ePSECFDI.ServicioWebSmarter
-                    PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.ServicioWebSmarter)
+                Case CLS_GeneralConfigInfo.ePSECFDI.Sw_Smarter
+                    PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.Sw_Smarter)
                     Result = moHandler.WsSmarterSolicitudesPendientes(MOD_General.gGeneralConfig.CFDIEnProduccion, PacCredentialsInfo.Username, PacCredentialsInfo.Password, CompaniaInfo.Rfc)
                 Case Else
                     PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne)
@@ -883,7 +883,7 @@ Public Class CLS_CancelacionCFDI
                     ' AceptarCancelacion and RechazarCancelacion. One of them must run on this
                     ' instance before this branch is reached.
                     CfdiStatusInfo = moFacturaHandler.ComercioDigitalCancelaCFDI33(MOD_General.gGeneralConfig.CFDIEnProduccion, PacCredentials.Username, PacCredentials.Password, TokenManager, CancelacionInfo.RFCEmisor, CancelacionInfo.UUID, m_CertificadoInfo.Password, Convert.ToBase64String(m_CertificadoInfo.KeyFileBytes), Convert.ToBase64String(m_CertificadoInfo.CetificateFileBytes), CancelacionInfo.EmailEmisor, CancelacionInfo.EmailReceptor, CancelacionInfo.RFCReceptor, CancelacionInfo.Total, CancelacionInfo.TipoComprobante)
-                Case CLS_GeneralConfigInfo.ePSECFDI.Arvato, CLS_GeneralConfigInfo.ePSECFDI.IPAX, CLS_GeneralConfigInfo.ePSECFDI.feater, CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne, CLS_GeneralConfigInfo.ePSECFDI.ServicioWebSmarter
+                Case CLS_GeneralConfigInfo.ePSECFDI.Arvato, CLS_GeneralConfigInfo.ePSECFDI.IPAX, CLS_GeneralConfigInfo.ePSECFDI.feater, CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne, CLS_GeneralConfigInfo.ePSECFDI.Sw_Smarter
                     PacCredentials = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne)
                     CfdiStatusInfo = moFacturaHandler.InvoiceOneConsultaCFDI(MOD_General.gGeneralConfig.CFDIEnProduccion, PacCredentials.Username, PacCredentials.Password, CancelacionInfo.UUID, CancelacionInfo.RFCEmisor, CancelacionInfo.RFCReceptor, CancelacionInfo.Total)
             End Select
@@ -1366,8 +1366,8 @@ Public Class CLS_CancelacionCFDI
                     PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne)
                     Result = moHandler.InvoiceOneAceptaCancelacion(MOD_General.gGeneralConfig.CFDIEnProduccion, PacCredentialsInfo.Username, PacCredentialsInfo.Password, CompaniaInfo.Rfc, New String() {UUID}, m_CertificadoInfo.PfxFile, m_CertificadoInfo.PfxPassword)
 
-                Case CLS_GeneralConfigInfo.ePSECFDI.ServicioWebSmarter
-                    PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.ServicioWebSmarter)
+                Case CLS_GeneralConfigInfo.ePSECFDI.Sw_Smarter
+                    PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.Sw_Smarter)
                     Result = moHandler.WsSmarterAceptarRechazarCancelacionReceptor(MOD_General.gGeneralConfig.CFDIEnProduccion, PacCredentialsInfo.Username, PacCredentialsInfo.Password, CompaniaInfo.Rfc, ConvertTypeWsSmarter(New String() {UUID}, WsSmarter.Dto.eAcceptReject.Accept), Convert.ToBase64String(m_CertificadoInfo.KeyFileBytes), Convert.ToBase64String(m_CertificadoInfo.CetificateFileBytes), m_CertificadoInfo.Password)
 
                 Case Else
@@ -1517,8 +1517,8 @@ Public Class CLS_CancelacionCFDI
                     PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne)
                     Result = moHandler.InvoiceOneRechazaCancelacion(MOD_General.gGeneralConfig.CFDIEnProduccion, PacCredentialsInfo.Username, PacCredentialsInfo.Password, CompaniaInfo.Rfc, New String() {UUID}, m_CertificadoInfo.PfxFile, m_CertificadoInfo.PfxPassword)
 
-                Case CLS_GeneralConfigInfo.ePSECFDI.ServicioWebSmarter
-                    PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.ServicioWebSmarter)
+                Case CLS_GeneralConfigInfo.ePSECFDI.Sw_Smarter
+                    PacCredentialsInfo = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.Sw_Smarter)
                     Result = moHandler.WsSmarterAceptarRechazarCancelacionReceptor(MOD_General.gGeneralConfig.CFDIEnProduccion, PacCredentialsInfo.Username, PacCredentialsInfo.Password, CompaniaInfo.Rfc, ConvertTypeWsSmarter(New String() {UUID}, WsSmarter.Dto.eAcceptReject.Reject), Convert.ToBase64String(m_CertificadoInfo.KeyFileBytes), Convert.ToBase64String(m_CertificadoInfo.CetificateFileBytes), m_CertificadoInfo.Password)
 
                 Case Else

@@ -1026,8 +1026,8 @@ Public Class CLS_GeneralConfigBAL
                 ' automatic sending to Zalrevik switched on. Save then pushes these providers to
                 ' the related modules.
                 configInfo.CFDIEnProduccion = False
-                configInfo.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.INVOICE_ONE
-                configInfo.PSECFDIconsultas = CLS_GeneralConfigInfo.ePSECFDI.INVOICE_ONE
+                configInfo.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
+                configInfo.PSECFDIconsultas = CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                 configInfo.IsAutomaticSending2Zalrevik = True
                 Call Me.Save(configInfo)
             End If
@@ -1048,7 +1048,7 @@ Public Class CLS_GeneralConfigBAL
     Public Shared Function GetPacCode(ByVal psecfdi As CLS_GeneralConfigInfo.ePSECFDI) As String
         Try
             Select Case psecfdi
-                Case CLS_GeneralConfigInfo.ePSECFDI.COMERCIO_DIGITAL
+                Case CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
                     Return "COMERCIO_DIGITAL"
                 Case CLS_GeneralConfigInfo.ePSECFDI.ECODEX
                     Return "ECODEX"
@@ -1056,15 +1056,15 @@ Public Class CLS_GeneralConfigBAL
                     Return "EDICOM"
                 Case CLS_GeneralConfigInfo.ePSECFDI.FACTURA_INTELIGENTE
                     Return "FACTURA_INTELIGENTE"
-                Case CLS_GeneralConfigInfo.ePSECFDI.FACTURE_HOY
+                Case CLS_GeneralConfigInfo.ePSECFDI.FactureHoy
                     Return "FACTURE_HOY"
-                Case CLS_GeneralConfigInfo.ePSECFDI.INVOICE_ONE
+                Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                     Return "INVOICE_ONE"
                 Case CLS_GeneralConfigInfo.ePSECFDI.KONESH
                     Return "KONESH"
-                Case CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE
+                Case CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
                     Return "SOLUCION_FACTIBLE"
-                Case CLS_GeneralConfigInfo.ePSECFDI.WSSMARTER
+                Case CLS_GeneralConfigInfo.ePSECFDI.Sw_Smarter
                     Return "WSSMARTER"
                 Case Else
                     Return String.Empty

@@ -381,8 +381,8 @@ Public Class CLS_ComplementosPagosBAL
 
 
             'Obtener crendenciales del PAC 
-            If MOD_General.gGeneralConfig.CFDIEnProduccion AndAlso MOD_General.gGeneralConfig.PSECFDI = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.eSolucionFactible Then
-                Dim credentialsPac = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.eSolucionFactible)
+            If MOD_General.gGeneralConfig.CFDIEnProduccion AndAlso MOD_General.gGeneralConfig.PSECFDI = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible Then
+                Dim credentialsPac = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible)
                 If credentialsPac IsNot Nothing Then
                     ConfigCFDEntity.UsuarioPAC = credentialsPac.Username
                     ConfigCFDEntity.PasswordPAC = credentialsPac.Password
@@ -458,28 +458,28 @@ Public Class CLS_ComplementosPagosBAL
                     End Select
 
                     Select Case MOD_General.gGeneralConfig.PSECFDI
-                        Case CLS_GeneralConfigInfo.ePSECFDI.eMinetra
-                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.eMinetra)
+                        Case CLS_GeneralConfigInfo.ePSECFDI.Minetra
+                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.Minetra)
                             _cfd = _mycfd.CertifyInvoiceWithEdicom(sourceCfd, _cfd, ConfigCFDEntity, _proveedor.UserName, _proveedor.Password,
                                                                    (MOD_General.gGeneralConfig.CFDIEnProduccion And MOD_General.gGeneralConfig.SendCFDIToMinetra), [GLOBAL].CONFIG.LicenseCode, [GLOBAL].CONFIG.ProjectCode)
-                        Case CLS_GeneralConfigInfo.ePSECFDI.eEcodex
-                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.eEcodex)
+                        Case CLS_GeneralConfigInfo.ePSECFDI.ecodex
+                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.ecodex)
                             _cfd = _mycfd.CertifyInvoiceWithEcodexEx(sourceCfd, _cfd, ConfigCFDEntity, _proveedor.UserName, _proveedor.Password,
                                                                      (MOD_General.gGeneralConfig.CFDIEnProduccion And MOD_General.gGeneralConfig.SendCFDIToMinetra), [GLOBAL].CONFIG.LicenseCode, [GLOBAL].CONFIG.ProjectCode)
-                        Case CLS_GeneralConfigInfo.ePSECFDI.eKonesh
-                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.eKonesh)
+                        Case CLS_GeneralConfigInfo.ePSECFDI.Konesh
+                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.Konesh)
                             _cfd = _mycfd.CertifyInvoiceWithKonesh(sourceCfd, _cfd, ConfigCFDEntity, _proveedor.UserName, _proveedor.Password,
                                                                     (MOD_General.gGeneralConfig.CFDIEnProduccion And MOD_General.gGeneralConfig.SendCFDIToMinetra), [GLOBAL].CONFIG.LicenseCode, [GLOBAL].CONFIG.ProjectCode)
-                        Case CLS_GeneralConfigInfo.ePSECFDI.eSolucionFactible
-                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.eSolucionFactible)
+                        Case CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
+                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible)
                             _cfd = _mycfd.CertifyInvoiceWithSolucionFactible(sourceCfd, _cfd, ConfigCFDEntity, _proveedor.UserName, _proveedor.Password,
                                                                              (MOD_General.gGeneralConfig.CFDIEnProduccion And MOD_General.gGeneralConfig.SendCFDIToMinetra), [GLOBAL].CONFIG.LicenseCode, [GLOBAL].CONFIG.ProjectCode)
-                        Case CLS_GeneralConfigInfo.ePSECFDI.eComercioDigital
-                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.eComercioDigital)
+                        Case CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
+                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital)
                             _cfd = _mycfd.CertifyInvoiceWithComercioDigitalHTML(sourceCfd, _cfd, ConfigCFDEntity, _proveedor.UserName, _proveedor.Password,
                                                                                 (MOD_General.gGeneralConfig.CFDIEnProduccion And MOD_General.gGeneralConfig.SendCFDIToMinetra), [GLOBAL].CONFIG.LicenseCode, [GLOBAL].CONFIG.ProjectCode)
-                        Case CLS_GeneralConfigInfo.ePSECFDI.eInvoiceOne
-                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.eInvoiceOne)
+                        Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
+                            Dim _proveedor As Object = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne)
                             _cfd = _mycfd.CertifyInvoiceWithInvoiceOne(sourceCfd, _cfd, ConfigCFDEntity, _proveedor.UserName, _proveedor.Password,
                                                                        (MOD_General.gGeneralConfig.CFDIEnProduccion And MOD_General.gGeneralConfig.SendCFDIToMinetra), [GLOBAL].CONFIG.LicenseCode, [GLOBAL].CONFIG.ProjectCode)
                         Case Else
@@ -531,22 +531,22 @@ Public Class CLS_ComplementosPagosBAL
                         MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or
                         MOD_General.gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Select Case MOD_General.gGeneralConfig.PSECFDI
-                            Case CLS_GeneralConfigInfo.ePSECFDI.eMinetra
-                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eMinetra
-                            Case CLS_GeneralConfigInfo.ePSECFDI.eEcodex
-                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eEcodex
-                            Case CLS_GeneralConfigInfo.ePSECFDI.eKonesh
-                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eKonesh
-                            Case CLS_GeneralConfigInfo.ePSECFDI.eSolucionFactible
-                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eSolucionFactible
-                            Case CLS_GeneralConfigInfo.ePSECFDI.eComercioDigital
-                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eComercioDigital
-                            Case CLS_GeneralConfigInfo.ePSECFDI.eDigiCFDi
-                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eDigiCFDi
-                            Case CLS_GeneralConfigInfo.ePSECFDI.eFinkok
-                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eFinkok
-                            Case CLS_GeneralConfigInfo.ePSECFDI.eInvoiceOne
-                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.eInvoiceOne
+                            Case CLS_GeneralConfigInfo.ePSECFDI.Minetra
+                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Minetra
+                            Case CLS_GeneralConfigInfo.ePSECFDI.ecodex
+                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.ecodex
+                            Case CLS_GeneralConfigInfo.ePSECFDI.Konesh
+                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Konesh
+                            Case CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
+                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
+                            Case CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
+                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
+                            Case CLS_GeneralConfigInfo.ePSECFDI.DigiCFD
+                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.DigiCFD
+                            Case CLS_GeneralConfigInfo.ePSECFDI.Finkok
+                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Finkok
+                            Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
+                                deactivated_cfd.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                         End Select
                     End If
 

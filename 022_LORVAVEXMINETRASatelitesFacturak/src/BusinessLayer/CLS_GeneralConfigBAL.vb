@@ -1206,8 +1206,8 @@ Namespace BusinessLayer
                 ' queries, and automatic sending to Zalrevik on.
                 With GeneralConfig
                     .CFDIEnProduccion = False
-                    .PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE
-                    .PSECFDIconsultas = CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE
+                    .PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
+                    .PSECFDIconsultas = CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
                     .IsAutomaticSending2Zalrevik = True
                 End With
 
@@ -1248,11 +1248,11 @@ Namespace BusinessLayer
                         pacCode = "FACTURA_INTELIGENTE"
                     Case CLS_GeneralConfigInfo.ePSECFDI.FACTUREHOY
                         pacCode = "FACTURE_HOY"
-                    Case CLS_GeneralConfigInfo.ePSECFDI.INVOICE_ONE
+                    Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                         pacCode = "INVOICE_ONE"
                     Case CLS_GeneralConfigInfo.ePSECFDI.KONESH
                         pacCode = "KONESH"
-                    Case CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE
+                    Case CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
                         pacCode = "SOLUCION_FACTIBLE"
                     Case Else
                         pacCode = String.Empty

@@ -138,15 +138,15 @@ Namespace BusinessLayer
 
             ' Each branch loads the credentials registered for its own provider.
             Select Case s_config_gen.PSECFDI
-                Case CLS_GeneralConfigInfo.ePSECFDI.DIGITAL_ComerCIO
+                Case CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
                     Dim ComercioCredencials As PacService.CLS_Credentials_Info
-                    ComercioCredencials = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.DIGITAL_ComerCIO)
+                    ComercioCredencials = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital)
                     strResp = g_Comprobante.ComercioDigitalCancelaCFDIRetencion(RetencionInfo.Emisor.RFCEmisor, ComercioCredencials.Username, ComercioCredencials.Password, RetencionInfo.Retenciones.UUID,
                                                                                 m_Cert_Info.Password, m_Cert_Info.KeyFileBytes, m_Cert_Info.CetificateFileBytes, s_config_gen.CFDIEnProduccion)
 
-                Case CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE
+                Case CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
                     Dim FacturacccredencialsSolution As PacService.CLS_Credentials_Info
-                    FacturacccredencialsSolution = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE)
+                    FacturacccredencialsSolution = CLS_PAC_BAL.GetPacCredentials(CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible)
                     strResp = g_Comprobante.SolucionFactibleCancelarCFDIRetencion(FacturacccredencialsSolution.Username, FacturacccredencialsSolution.Password, m_Cert_Info.Password,
                                                                 RetencionInfo.Emisor.RFCEmisor, RetencionInfo.Retenciones.UUID, m_Cert_Info.KeyFileBytes, m_Cert_Info.CetificateFileBytes, s_config_gen.CFDIEnProduccion)
 

@@ -227,8 +227,8 @@ Partial Public Class CLS_RecepcionPagosBAL
                                 ComprobanteInfo.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Digifact
                             Case CLS_GeneralConfigInfo.ePSECFDI.EdiCFDi
                                 ComprobanteInfo.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.EdiCFDi
-                            Case CLS_GeneralConfigInfo.ePSECFDI.Solución_Factible
-                                ComprobanteInfo.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Solución_Factible
+                            Case CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
+                                ComprobanteInfo.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
                             Case CLS_GeneralConfigInfo.ePSECFDI.Minetra
                                 ComprobanteInfo.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Minetra
                             Case CLS_GeneralConfigInfo.ePSECFDI.Konesh

@@ -231,7 +231,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ' Only this provider needs its credentials copied into Configuration. The other
                 ' providers receive the username and password as arguments of their certify call
                 ' below.
-                If gGeneralConfig.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE Then
+                If gGeneralConfig.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible Then
                     Dim PACInfo As CFDLib.PacService.CLS_Credentials_Info = CLS_PAC_BAL.GetPacCredentials(gGeneralConfig.PSECFDI)
 
                     If PACInfo IsNot Nothing Then
@@ -417,7 +417,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                                                             [Global].CONFIG.ProjectCode
                                                         )
 
-                        Case CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE
+                        Case CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
                             PACInfo = CLS_PAC_BAL.GetPacCredentials(gGeneralConfig.PSECFDI)
 
                             CFD = ComprobanteXMLObject.CertifyInvoiceWithSolucionFactible(
@@ -430,7 +430,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                                                             [Global].CONFIG.LicenseCode,
                                                             [Global].CONFIG.ProjectCode
                                                         )
-                        Case CLS_GeneralConfigInfo.ePSECFDI.COMERCIO_DIGITAL
+                        Case CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
                             PACInfo = CLS_PAC_BAL.GetPacCredentials(gGeneralConfig.PSECFDI)
 
                             CFD = ComprobanteXMLObject.CertifyInvoiceWithComercioDigitalHTML(
@@ -443,7 +443,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                                                             [Global].CONFIG.LicenseCode,
                                                             [Global].CONFIG.ProjectCode
                                                         )
-                        Case CLS_GeneralConfigInfo.ePSECFDI.INVOICE_ONE
+                        Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
                             PACInfo = CLS_PAC_BAL.GetPacCredentials(gGeneralConfig.PSECFDI)
 
                             CFD = ComprobanteXMLObject.CertifyInvoiceWithInvoiceOne(
@@ -540,16 +540,16 @@ Partial Public Class CLS_RecepcionPagosBAL
                                 Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.ECODEX)
                             Case CLS_GeneralConfigInfo.ePSECFDI.KONESH
                                 Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.KONESH)
-                            Case CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE
-                                Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.SOLUCION_FACTIBLE)
-                            Case CLS_GeneralConfigInfo.ePSECFDI.COMERCIO_DIGITAL
-                                Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.COMERCIO_DIGITAL)
+                            Case CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible
+                                Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.SolucionFactible)
+                            Case CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital
+                                Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.ComercioDigital)
                             Case CLS_GeneralConfigInfo.ePSECFDI.SOFTCODEX
                                 Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.SOFTCODEX)
                             Case CLS_GeneralConfigInfo.ePSECFDI.FORMAS_DIGITALES
                                 Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.FORMAS_DIGITALES)
-                            Case CLS_GeneralConfigInfo.ePSECFDI.INVOICE_ONE
-                                Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.INVOICE_ONE)
+                            Case CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
+                                Comprobante.PSECFDI = CStr(CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne)
                         End Select
 
                     End If

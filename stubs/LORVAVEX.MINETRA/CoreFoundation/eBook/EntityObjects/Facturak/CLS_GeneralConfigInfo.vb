@@ -11,6 +11,17 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
             CFDI40 = 5   ' CFDI 4.0
         End Enum
         Public Enum ePSECFDI
+            ' The stored codes (the settings screen saves the list position of Enum.GetNames): the nine
+            ' providers of CLS_RecepcionPagosBAL's table first, then the others. Other spellings are these members.
+            Edicom = 0
+            Konesh = 1
+            ComercioDigital = 2
+            SolucionFactible = 3
+            Comercio_Digital_HTML = 4
+            PDC_WEB_SERVICE = 5
+            Tralix = 6
+            InvoiceOne = 7
+            Sw_Smarter = 8
             AdaptarOpenPax
             AdminPaq
             Alfasig
@@ -19,10 +30,6 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
             CARVAJAL
             CFDIBuilder
             CFDiD
-            ComercioDigital
-            COMERCIO_DIGITAL
-            Comercio_Digital_HTML
-            DIGITAL_ComerCIO
             Diverza
             DataView
             DigiCFD
@@ -30,14 +37,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
             Diverse4Test
             DiverseMexico
             ecodex
-            Edicom
             EdiCFDi
             EdiCartaPorte
-            EdicomMexico
             FACTURASPERUANAS
             FACTURA_INTELIGENTE
             FactureHoy
-            FACTURE_HOY
             Finkok
             FIRMAM2
             FORMAS_DIGITALES
@@ -49,11 +53,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
             Gigam
             IDColl1
             IDColl2
-            InvoiceOne
-            INVOICE_ONE
             IPAX
             InfoSysDigitus
-            Konesh
             MELVONOR
             MiFacturaEC
             MicroSip
@@ -62,7 +63,6 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
             NONE
             No
             OpenStd
-            PDC_WEB_SERVICE
             Prodigia
             PSECFDI
             PaxFactura
@@ -74,31 +74,16 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
             SEGIMV2
             SISA
             SOFTCODEX
-            SolucionFactible
-            SOLUCION_FACTIBLE
             SWSapien
             ServiSigno0330
-            ServicioWebSmarter
             Servisimple
             SicofiScp
             SmartKunna
-            Solución_Factible
-            Sw_Smarter
             TFactura
-            Tralix
             UNIVERSAL
             UnifiedViTal
             ViT
-            WSSMARTER
             Xcertia
-            eComercioDigital
-            eDigiCFDi
-            eEcodex
-            eFinkok
-            eInvoiceOne
-            eKonesh
-            eMinetra
-            eSolucionFactible
             feater
             iSed
         End Enum
