@@ -11,13 +11,15 @@ Module Program
         {"getCfdi", AddressOf Edicom.GetCfdi},
         {"ObtenerCFDIPrueba", AddressOf InvoiceOne.ObtenerCFDI},
         {"ObtenerCFDI", AddressOf InvoiceOne.ObtenerCFDI},
-        {"GetCredentials", AddressOf PacService.GetCredentials}}
+        {"GetCredentials", AddressOf PacService.GetCredentials},
+        {"Consulta", AddressOf Sat.Consulta}, {"CancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela}, {"TestCancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela}}
 
     Sub Main(args As String())
         Dim port = If(args.Length > 0, CInt(args(0)), 8080)
         Dim dataDir = Path.GetFullPath(If(args.Length > 1, args(1), "pac"))
         Directory.CreateDirectory(dataDir)
         Stamper.Open(dataDir)
+        Sat.Open(dataDir)
         Dim listener As New HttpListener()
         listener.Prefixes.Add(String.Format("http://127.0.0.1:{0}/", port))
         listener.Start()
