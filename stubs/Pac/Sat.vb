@@ -34,7 +34,7 @@ Public Module Sat
     End Sub
 
     Public Function Consulta(call_ As XElement) As XElement
-        Dim expresion = CStr(call_.Element(Ns + "expresionImpresa")).Trim()
+        Dim expresion = CStr(call_.Elements().First(Function(e) e.Name.LocalName = "expresionImpresa")).Trim()
         If expresion.StartsWith("<![CDATA[") Then expresion = expresion.Substring(9, expresion.Length - 12)
         Dim params = expresion.TrimStart("?"c).Split("&"c).Select(Function(p) p.Split({"="c}, 2)).Where(Function(p) p.Length = 2).
             ToDictionary(Function(p) p(0), Function(p) Uri.UnescapeDataString(p(1)).Trim())
