@@ -1,4 +1,8 @@
+using System;
 using System.Configuration;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
 
 namespace CFDLib
 {
@@ -9,15 +13,26 @@ namespace CFDLib
     {
         internal static string Url(string service)
         {
-            string url = ConfigurationManager.AppSettings[service + ".Url"];
+            string url = Setting(service + ".Url");
             return string.IsNullOrEmpty(url) ? "http://127.0.0.1/" + service.Replace('.', '/') : url;
         }
 
         /// <summary>The address in appSettings[key] when set, else the one the code names.</summary>
         internal static string Host(string key, string named)
         {
-            string url = ConfigurationManager.AppSettings[key];
+            string url = Setting(key);
             return string.IsNullOrEmpty(url) ? named : url;
+        }
+    
+        // appSettings[key] of the program's .config. Under Mono, once a web service client has loaded System.Web,
+        // ConfigurationManager.AppSettings answers from the web configuration, so the file is read itself then.
+        private static string Setting(string key)
+        {
+            string value = ConfigurationManager.AppSettings[key];
+            string file = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile;
+            if (value != null || !File.Exists(file)) return value;
+            XElement add = XDocument.Load(file).Root.Elements("appSettings").Elements("add").FirstOrDefault(a => (string)a.Attribute("key") == key);
+            return add == null ? null : (string)add.Attribute("value");
         }
     }
 }

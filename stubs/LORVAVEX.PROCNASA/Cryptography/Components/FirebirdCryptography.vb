@@ -88,8 +88,9 @@ Namespace Cryptography.Components
             Return If(s.Length > 0 AndAlso s.All(AddressOf Char.IsDigit), s, hex)
         End Function
 
+        ' The file as the certificates' book gives it back may end in the NUL byte the lib's Insert stores after it.
         Private Shared Function LoadKeyFile(PrivateKeyPath As String) As XElement
-            Return XElement.Load(PrivateKeyPath)
+            Return XElement.Parse(System.IO.File.ReadAllText(PrivateKeyPath).TrimEnd(ChrW(0)))
         End Function
 
         ''' <summary>The instant the certificate of the signing-key file expires.</summary>

@@ -1,5 +1,6 @@
 ' Stand-in for the maker's LORVAVEX.PROCNASA.BusinessLayer.CLS_SupportServiceModel: the WCF binding and address
-' of a contract, taken from the client endpoint of that contract in the application's configuration file.
+' of a contract, taken from the client endpoint of that contract in the application's configuration file (and the
+' security mode of its named wsHttpBinding).
 Imports System.Configuration
 Imports System.ServiceModel
 Imports System.ServiceModel.Configuration
@@ -14,7 +15,10 @@ Namespace LORVAVEX.PROCNASA.BusinessLayer
             For Each ep As ChannelEndpointElement In client.Endpoints
                 If ep.Contract = ContractName Then
                     _EndpointAddress_ = New EndpointAddress(ep.Address)
-                    _WSHttpBinding_ = If(String.IsNullOrEmpty(ep.BindingConfiguration), New WSHttpBinding(), New WSHttpBinding(ep.BindingConfiguration))
+                    ' Mono has no WSHttpBinding(configurationName): the named configuration's security mode is taken from the section.
+                    Dim bindings = CType(ConfigurationManager.GetSection("system.serviceModel/bindings"), BindingsSection)
+                    Dim named = bindings.WSHttpBinding.Bindings.Cast(Of WSHttpBindingElement)().FirstOrDefault(Function(b) b.Name = ep.BindingConfiguration)
+                    _WSHttpBinding_ = If(named Is Nothing, New WSHttpBinding(), New WSHttpBinding(named.Security.Mode))
                     Return
                 End If
             Next
