@@ -291,6 +291,8 @@ Namespace BusinessLayer
                     .InvoiceDate = ComprobanteXML.Fecha
                     .ReceptorRfc = ComprobanteXML.Receptor.Rfc
                     .ReceptorName = ComprobanteXML.Receptor.Nombre
+                    .EmisorRFC = ComprobanteXML.Emisor.Rfc
+                    .EmisorName = ComprobanteXML.Emisor.Nombre
                     .Email = OperacionInfo.Receptor.Email
                     .SubTotal = ComprobanteXML.SubTotal * OperacionInfo.Paridad
                     .Descuento = ComprobanteXML.Descuento * OperacionInfo.Paridad

@@ -11,18 +11,39 @@ Namespace LORVAVEX.PROCNASA.BusinessLayer
         Public ReadOnly Property EndpointAddress_ As EndpointAddress
 
         Public Sub New(ContractName As String)
-            Dim client = CType(ConfigurationManager.GetSection("system.serviceModel/client"), ClientSection)
+            ' Under Mono, once a web service client has loaded System.Web, ConfigurationManager answers from the web
+            ' configuration: the program's own .config is opened.
+            Dim config = ConfigurationManager.OpenMappedExeConfiguration(New ExeConfigurationFileMap With {.ExeConfigFilename = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile}, ConfigurationUserLevel.None)
+            Dim client = CType(config.GetSection("system.serviceModel/client"), ClientSection)
             For Each ep As ChannelEndpointElement In client.Endpoints
                 If ep.Contract = ContractName Then
                     _EndpointAddress_ = New EndpointAddress(ep.Address)
                     ' Mono has no WSHttpBinding(configurationName): the named configuration's security mode is taken from the section.
-                    Dim bindings = CType(ConfigurationManager.GetSection("system.serviceModel/bindings"), BindingsSection)
+                    Dim bindings = CType(config.GetSection("system.serviceModel/bindings"), BindingsSection)
                     Dim named = bindings.WSHttpBinding.Bindings.Cast(Of WSHttpBindingElement)().FirstOrDefault(Function(b) b.Name = ep.BindingConfiguration)
-                    _WSHttpBinding_ = If(named Is Nothing, New WSHttpBinding(), New WSHttpBinding(named.Security.Mode))
+                    _WSHttpBinding_ = New NoTransactionFlowBinding(If(named Is Nothing, New WSHttpBinding().Security.Mode, named.Security.Mode))
                     Return
                 End If
             Next
             Throw New InvalidOperationException(String.Format("No client endpoint for contract '{0}' in the configuration file.", ContractName))
         End Sub
+
+        ''' <summary>
+        ''' Mono's WSHttpBinding always puts a transaction-flow element in its channel stack, whose channel leaves an
+        ''' ambient transaction open after the call (every later SQL connection then asks for DTC): it is left out.
+        ''' </summary>
+        Private Class NoTransactionFlowBinding
+            Inherits WSHttpBinding
+
+            Public Sub New(mode As SecurityMode)
+                MyBase.New(mode)
+            End Sub
+
+            Public Overrides Function CreateBindingElements() As Channels.BindingElementCollection
+                Dim elements = MyBase.CreateBindingElements()
+                elements.Remove(elements.Find(Of Channels.TransactionFlowBindingElement)())
+                Return elements
+            End Function
+        End Class
     End Class
 End Namespace

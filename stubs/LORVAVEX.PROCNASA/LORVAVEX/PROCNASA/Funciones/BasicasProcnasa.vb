@@ -17,11 +17,11 @@ Namespace LORVAVEX.PROCNASA.Funciones
             Return Path & If(Path.Contains("\"), "\", IO.Path.DirectorySeparatorChar.ToString())
         End Function
 
-        ''' <summary>Removes accents and keeps letters, digits and spaces only.</summary>
+        ''' <summary>Removes accents and keeps letters, digits, spaces and underscores only (callers compare against names like CANCELADO_SIN_ACEPTACION).</summary>
         Public Function RemoveSpecialCharacters(Value As String) As String
             Dim sb As New StringBuilder()
             For Each c In If(Value, "").Normalize(NormalizationForm.FormD)
-                If Char.IsLetterOrDigit(c) OrElse c = " "c Then sb.Append(c)
+                If Char.IsLetterOrDigit(c) OrElse c = " "c OrElse c = "_"c Then sb.Append(c)
             Next
             Return sb.ToString().Normalize(NormalizationForm.FormC)
         End Function
