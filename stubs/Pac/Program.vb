@@ -12,7 +12,8 @@ Module Program
         {"ObtenerCFDIPrueba", AddressOf InvoiceOne.ObtenerCFDI},
         {"ObtenerCFDI", AddressOf InvoiceOne.ObtenerCFDI},
         {"GetCredentials", AddressOf PacService.GetCredentials},
-        {"Consulta", AddressOf Sat.Consulta}, {"CancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela}, {"TestCancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela}}
+        {"Consulta", AddressOf Sat.Consulta}, {"CancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela}, {"TestCancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela},
+        {"CancelaCFDI", AddressOf FacturakCFDIService.CancelaCFDI}}
 
     Sub Main(args As String())
         Dim port = If(args.Length > 0, CInt(args(0)), 8080)
