@@ -45,7 +45,7 @@ Public Class TimbradoTests
     End Function
 
     ''' <summary>Facturak's books, the company, its certificate (through the certificates screen's processing), serie A and a saved pre-invoice of two lines.</summary>
-    Private Shared Function NewPreInvoice(ByRef cs As String, ByRef serie As CLS_SerieInfo) As CLS_OperacionInfo
+    Friend Shared Function NewPreInvoice(ByRef cs As String, ByRef serie As CLS_SerieInfo) As CLS_OperacionInfo
         cs = OperacionTests.NewDatabase()
         OperacionTests.SetUpFacturak(cs)
         ' The client's configuration (the project administrator's first-time wizard keeps it in the Estuder database).

@@ -1,0 +1,123 @@
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
+
+''' <summary>
+''' An issued invoice (stamped as TimbradoTests stamps it) after its issue: its SAT status, its cancellation as
+''' CLS_Invoices.Cancel runs it (CLS_ComprobanteBAL.CancelaComprobante), and its sending by e-mail. Against the SQL Server
+''' stand-in, the stamping stand-in (stubs/Pac on 127.0.0.1:8080, which also answers the SAT's status service and
+''' InvoiceOne's cancel) and the SMTP receiver (stubs/Smtp on 127.0.0.1:2525, its folder in SMTP_MAILDIR).
+''' </summary>
+Public Class ComprobanteEmitidoTests
+    Shared Sub New()
+        ' The lib's settings are read from the running program's .config, which the test host is not: the SAT status
+        ' service and the maker's invoice-control service are pointed at the stand-in here, as Facturak.exe.config does.
+        Dim settings = CType(GetType(CLS_ComprobanteBAL).Assembly.GetType("LORVAVEX.MINETRA.Satelites.Facturak.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings("ConsultaCFDI_ConsultaCFDIService") = "http://127.0.0.1:8080/ConsultaCFDIService.svc"
+        settings("eFacturasCore_FacturakCFDIService_Service") = "http://127.0.0.1:8080/eFacturasCore_FacturakCFDIService_Service/"
+    End Sub
+
+    ''' <summary>A pre-invoice of serie A stamped after the test's own folio purchase; the issued voucher as saved.</summary>
+    Private Shared Function NewInvoice(ByRef cs As String, Optional email As String = "", Optional enProduccion As Boolean = False) As CLS_ComprobanteInfo
+        Dim serie As CLS_SerieInfo = Nothing
+        Dim op = TimbradoTests.NewPreInvoice(cs, serie)
+        ' What the setup (CLS_eFacturacion) adds for this job: the cancellations' book and series, the QR codes' book, the
+        ' mail templates' book.
+        Dim book As New CoreFoundation.eBook.BusinessLayer.CLS_Book(cs)
+        book.VerifyBookStruct(New CLS_FacturasCancelacion_BAL().GetBookStructure("Facturak"))
+        book.VerifyBookStruct(New CLS_QRCodeBAL().GetBookStructure("Facturak"))
+        CLS_QRCodeBAL.AlterTableFieldQRCode()
+        Call New CLS_QRCodeBAL().VerifyQRCodeProcedure()
+        Call New CLS_FacturasCancelacion_BAL().UpdateFields()
+        CLS_CancelacionCFDI.VerifySeriesCancelacionEmitidas()
+        Call New CLS_MailTemplateBAL().CreateBook()
+        Call New CLS_FoliosControlBAL().AddFolios(10)
+        ' The settings screen's (xFEC670011) decimals of the CFD (its default 2) and mode.
+        Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        config.NoDecimalesCFD = "2"
+        config.CFDIEnProduccion = enProduccion
+        Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
+        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim pre = bal.GetOperacion(serie, op.Id)
+        pre.Receptor.Email = email
+        bal.CreateCfdWithLorvavexLibrary2(pre)
+        Return New CLS_ComprobanteBAL With {.ConnectionString = cs}.GetComprobante("A", op.Id, 12)
+    End Function
+
+    Private Shared Function Reload(voucher As CLS_ComprobanteInfo) As CLS_ComprobanteInfo
+        Return New CLS_ComprobanteBAL().GetComprobante(New CLS_ComprobanteInfo With {.Id = voucher.Id, .ComprobanteBookId = voucher.ComprobanteBookId})
+    End Function
+
+    ' The SAT knows the stamped invoice as current and cancellable without acceptance, and a UUID nobody stamped as not found.
+    <Fact>
+    Public Sub SatStatus_StampedIsCurrentAndCancellable_OtherUuidIsNotFound()
+        Dim cs As String = Nothing
+        Dim invoice = NewInvoice(cs)
+        Dim status = CLS_ComprobanteBAL.GetCfdiStatus(invoice.EmisorRFC, invoice.ReceptorRfc, invoice.Total, invoice.UUID)
+        Assert.Equal("Vigente", status.Estado)
+        Assert.Equal(CLS_ComprobanteInfo.eEsCancelable.CANCELABLE_SIN_ACEPTACION, CLS_CancelacionCFDI.GetEnumEsCancelable(status.EsCancelable))
+        Dim other = CLS_ComprobanteBAL.GetCfdiStatus(invoice.EmisorRFC, invoice.ReceptorRfc, invoice.Total, Guid.NewGuid().ToString().ToUpperInvariant())
+        Assert.Equal("No Encontrado", other.Estado)
+    End Sub
+
+    ' In production the cancellation goes to the PAC (InvoiceOne's cancel): the voucher is cancelled in the system and at
+    ' the SAT, whose status (through the WCF client ConsultaCFDI) then reads cancelled.
+    <Fact>
+    Public Sub Cancel_InProduction_IsSentToThePacAndTheSatStatusReadsCancelled()
+        Dim cs As String = Nothing
+        Dim invoice = NewInvoice(cs, enProduccion:=True)
+        Dim bal As New CLS_ComprobanteBAL With {.ConnectionString = cs}
+        Assert.Equal(1, bal.CancelaComprobante(Reload(invoice), "02", Nothing, False))
+        Dim saved = Reload(invoice)
+        Assert.True(saved.IsCancelled)
+        Assert.True(saved.isCancelledSAT)
+        Assert.Equal("CANCELADO", bal.EstatusAnteSAT(invoice.EmisorRFC, invoice.ReceptorRfc, invoice.Total, invoice.UUID))
+    End Sub
+
+    ' In test mode the voucher is cancelled in the system only, the caller is told so, and the SAT still has it current.
+    <Fact>
+    Public Sub Cancel_InTestMode_CancelsInTheSystemOnlyAndSaysSo()
+        Dim cs As String = Nothing
+        Dim invoice = NewInvoice(cs)
+        Dim bal As New CLS_ComprobanteBAL With {.ConnectionString = cs}
+        Dim told = Assert.ThrowsAny(Of Exception)(Function() bal.CancelaComprobante(Reload(invoice), "02", Nothing, False))
+        Assert.Contains("modo Prueba la cancelación solo se realiza en el Sistema", told.Message)
+        Dim saved = Reload(invoice)
+        Assert.True(saved.IsCancelled)
+        Assert.False(saved.isCancelledSAT)
+        Assert.Equal("Vigente", CLS_ComprobanteBAL.GetCfdiStatus(invoice.EmisorRFC, invoice.ReceptorRfc, invoice.Total, invoice.UUID).Estado)
+    End Sub
+
+    ' With a mail template for invoices and the client configuration's SMTP server, the invoice is mailed to its
+    ' customer's address with its XML attached.
+    <Fact>
+    Public Sub PrintAndSendByMail_LeavesOneMessageForTheCustomerWithTheXml()
+        Dim mailDir = Environment.GetEnvironmentVariable("SMTP_MAILDIR")
+        Assert.False(String.IsNullOrEmpty(mailDir), "SMTP_MAILDIR: the SMTP receiver's folder (stubs/Smtp)")
+        Dim cs As String = Nothing
+        Dim customer = "cliente" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@correo.example"
+        Dim invoice = NewInvoice(cs, customer)
+        Dim client = New CLS_ClientConfiguration().GetConfig()
+        client.SmtpServer = "127.0.0.1"
+        client.SmtpPort = 2525
+        Call New CLS_ClientConfiguration().Save(client)
+        Dim tipo = New CLS_TipoComprobanteBAL().GetTipoComprobante(invoice.OperationType)
+        Call New CLS_MailTemplateBAL().Save(New CLS_MailTemplateInfo With {.OperationType = tipo.Id, .DisplayName = "Facturas", .Email = "facturas@emisor.example",
+            .Subject = "Factura", .Body = "Le enviamos su factura.", .SendPdfFile = True, .SendXmlFile = True})
+        MOD_General.gSystemConfig.TempDirectory = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+
+        Call New CLS_ComprobanteBAL With {.ConnectionString = cs}.PrintAndSendByMail(invoice, False, True)
+
+        Dim mail = Assert.Single(Directory.GetFiles(mailDir, "*.eml").Select(Function(f) File.ReadAllText(f)).Where(Function(m) m.Contains(customer)))
+        Assert.Matches("(?m)^To: .*" & Regex.Escape(customer), mail)
+        ' The XML part: its name ends in .xml and its (base-64) content is the stamped CFDI.
+        Dim part = Regex.Match(mail, "name=""?[^""\r\n]+\.xml""?\r?\n(?:[^\r\n]+\r?\n)*\r?\n([A-Za-z0-9+/=\r\n]+)")
+        Assert.True(part.Success, "no .xml attachment")
+        Dim xml = Text.Encoding.UTF8.GetString(Convert.FromBase64String(part.Groups(1).Value.Replace(vbCr, "").Replace(vbLf, "")))
+        Assert.Contains(invoice.UUID, xml)
+    End Sub
+End Class
