@@ -24,16 +24,6 @@ Public Class ComprobanteEmitidoTests
     Private Shared Function NewInvoice(ByRef cs As String, Optional email As String = "", Optional enProduccion As Boolean = False) As CLS_ComprobanteInfo
         Dim serie As CLS_SerieInfo = Nothing
         Dim op = TimbradoTests.NewPreInvoice(cs, serie)
-        ' What the setup (CLS_eFacturacion) adds for this job: the cancellations' book and series, the QR codes' book, the
-        ' mail templates' book.
-        Dim book As New CoreFoundation.eBook.BusinessLayer.CLS_Book(cs)
-        book.VerifyBookStruct(New CLS_FacturasCancelacion_BAL().GetBookStructure("Facturak"))
-        book.VerifyBookStruct(New CLS_QRCodeBAL().GetBookStructure("Facturak"))
-        CLS_QRCodeBAL.AlterTableFieldQRCode()
-        Call New CLS_QRCodeBAL().VerifyQRCodeProcedure()
-        Call New CLS_FacturasCancelacion_BAL().UpdateFields()
-        CLS_CancelacionCFDI.VerifySeriesCancelacionEmitidas()
-        Call New CLS_MailTemplateBAL().CreateBook()
         Call New CLS_FoliosControlBAL().AddFolios(10)
         ' The settings screen's (xFEC670011) decimals of the CFD (its default 2) and mode.
         Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
@@ -106,8 +96,12 @@ Public Class ComprobanteEmitidoTests
         client.SmtpPort = 2525
         Call New CLS_ClientConfiguration().Save(client)
         Dim tipo = New CLS_TipoComprobanteBAL().GetTipoComprobante(invoice.OperationType)
-        Call New CLS_MailTemplateBAL().Save(New CLS_MailTemplateInfo With {.OperationType = tipo.Id, .DisplayName = "Facturas", .Email = "facturas@emisor.example",
-            .Subject = "Factura", .Body = "Le enviamos su factura.", .SendPdfFile = True, .SendXmlFile = True})
+        ' The type's template (the setup made one for each type), as the mail templates screen edits it.
+        Dim template = If(New CLS_MailTemplateBAL().GetMailTemplateByTipoComprobante(tipo), New CLS_MailTemplateInfo With {.OperationType = tipo.Id})
+        With template
+            .DisplayName = "Facturas" : .Email = "facturas@emisor.example" : .Subject = "Factura" : .Body = "Le enviamos su factura." : .SendPdfFile = True : .SendXmlFile = True
+        End With
+        Call New CLS_MailTemplateBAL().Save(template)
         MOD_General.gSystemConfig.TempDirectory = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
 
         Call New CLS_ComprobanteBAL With {.ConnectionString = cs}.PrintAndSendByMail(invoice, False, True)
