@@ -31,10 +31,19 @@ Namespace BusinessLayer
             Return New CLS_BookStructure(AssemblyName, book, "Book de QRCodes de Carta Porte de los comprobantes.", New CLS_Template With {.Description = BookName, .Fields = Fields, .Version = TemplateVersion})
         End Function
 
-        ''' <summary>Adds the image column that holds the code (the book's template has no image field type).</summary>
+        ''' <summary>Adds the image column that holds the code (the book's template has no image field type); within the setup's
+        ''' open transaction (SqlHelper.CHKConnections), where the book was just made, when there is one.</summary>
         Public Shared Sub AlterTableFieldQRCode()
             Dim table As String = New CLS_MAESTRA().GetHeaderTableName(BookName)
-            SqlHelper.ExecuteNonQuery(String.Format("if not exists(select 1 from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = '{0}' and COLUMN_NAME = 'QRCode') alter table {0} add QRCode image", table), LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            Dim cs = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+            Dim chk = LORVAVEX.PROCNASA.DataAccess.SqlHelper.GetCHKConnections(cs)
+            Dim cn = If(chk IsNot Nothing, chk.Item1, New SqlConnection(cs))
+            Using cmd As New SqlCommand(String.Format("if not exists(select 1 from INFORMATION_SCHEMA.COLUMNS where TABLE_NAME = @Table and COLUMN_NAME = 'QRCode') alter table {0} add QRCode image", table), cn, If(chk Is Nothing, Nothing, chk.Item2))
+                cmd.Parameters.AddWithValue("@Table", table)
+                If cn.State <> ConnectionState.Open Then cn.Open()
+                cmd.ExecuteNonQuery()
+            End Using
+            If chk Is Nothing Then cn.Dispose()
         End Sub
 
         ''' <summary>The text of the code, from the stored CFDI of a voucher with the Carta Porte complement.</summary>
@@ -59,7 +68,11 @@ Namespace BusinessLayer
             Try
                 If ComprobanteBookId <= 0 OrElse ComprobanteId <= 0 Then Throw New Exception("No recibí los parámetros necesarios para ejecutar esta función.")
                 Dim maestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
-                Dim voucher As DataTable = SqlHelper.ExecuteDatatable(String.Format("select CFDXML from {0} where NUM_DOC = {1}", maestra.GetHeaderTableName(ComprobanteBookId), ComprobanteId), ConnectionString)
+                Dim voucher As New DataTable
+                Using da As New SqlDataAdapter(String.Format("select CFDXML from {0} where NUM_DOC = @Id", maestra.GetHeaderTableName(ComprobanteBookId)), ConnectionString)
+                    da.SelectCommand.Parameters.AddWithValue("@Id", ComprobanteId)
+                    da.Fill(voucher)
+                End Using
                 If voucher.Rows.Count = 0 Then Throw New Exception(String.Format("No se encontró el comprobante {0} del book {1}.", ComprobanteId, ComprobanteBookId))
                 Dim code As Byte() = BuildQRCode(voucher.Rows(0)(0).ToString().Trim().TrimStart("?"c))
                 DeleteQRCode(ComprobanteBookId, ComprobanteId)
@@ -79,7 +92,12 @@ Namespace BusinessLayer
 
         Public Function DeleteQRCode(ComprobanteBookId As Integer, ComprobanteId As Integer) As Integer
             Dim table As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
-            Return SqlHelper.ExecuteNonQuery(String.Format("delete from {0} where ComprobanteBookId = {1} and ComprobanteId = {2}", table, ComprobanteBookId, ComprobanteId), ConnectionString)
+            Using cn As New SqlConnection(ConnectionString), cmd As New SqlCommand(String.Format("delete from {0} where ComprobanteBookId = @BookId and ComprobanteId = @Id", table), cn)
+                cmd.Parameters.AddWithValue("@BookId", ComprobanteBookId)
+                cmd.Parameters.AddWithValue("@Id", ComprobanteId)
+                cn.Open()
+                Return cmd.ExecuteNonQuery()
+            End Using
         End Function
     End Class
 End Namespace
