@@ -120,7 +120,9 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
         ''' <summary>The current document (header row): the header editors show it and the detail grid its lines.</summary>
         Private Sub ShowDocument(row As DataRow)
             If objDocumentUI IsNot Nothing AndAlso objDocumentUI.Row IsNot row Then objDocumentUI.Row = row
-            If row Is Nothing OrElse Book Is Nothing OrElse Not TableExists(Book.DetailTableName, ConnectionString) Then DetailGrid.DataSource = Nothing : Return
+            If DetailFields Is Nothing AndAlso Book IsNot Nothing Then DetailFields = New CLS_Template(Book.TemplateId).Fields.Where(Function(f) f.SectionType = "D"c).ToList()
+            DetailGrid.Visible = DetailFields IsNot Nothing AndAlso DetailFields.Count > 0
+            If row Is Nothing OrElse Not DetailGrid.Visible OrElse Not TableExists(Book.DetailTableName, ConnectionString) Then DetailGrid.DataSource = Nothing : Return
             Dim doc As CLS_Book_Document = Nothing
             If Not Documents.TryGetValue(row, doc) Then
                 doc = New CLS_Book_Document(Book, ConnectionString)
@@ -130,14 +132,13 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             If DetailGrid.DataSource IsNot doc.dtDet Then BindDetail(doc.dtDet)
         End Sub
 
-        ' The detail grid over a document's lines, its columns named and shown as the template's detail fields.
+        ' The detail grid over a document's lines, showing the template's detail fields under their names.
         Private Sub BindDetail(lines As DataTable)
             DetailGrid.DataSource = Nothing
             DetailGrid.DataSource = lines
-            If DetailFields Is Nothing Then DetailFields = New CLS_Template(Book.TemplateId).Fields.Where(Function(f) f.SectionType = "D"c).ToList()
             For Each c As DataGridViewColumn In DetailGrid.Columns
                 Dim f = DetailFields.FirstOrDefault(Function(x) x.FieldName.Equals(c.DataPropertyName, StringComparison.OrdinalIgnoreCase))
-                c.Visible = Not CLS_Book.Reserved(c.DataPropertyName) AndAlso (f Is Nothing OrElse Not f.Hide)
+                c.Visible = f IsNot Nothing AndAlso Not f.Hide
                 If f IsNot Nothing Then c.HeaderText = If(f.Description <> "", f.Description, f.FieldName) : c.ReadOnly = f.Read_Only
             Next
         End Sub
