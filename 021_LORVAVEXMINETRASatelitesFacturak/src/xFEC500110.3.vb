@@ -359,9 +359,10 @@ Partial Public Class xFEC500110
                                             SeGenero = False
                                         Else
                                             ' On any other error oCfdInfo stays Nothing: the row
-                                            ' is not marked, posted or printed, and the loop
-                                            ' goes on with the next selected row.
+                                            ' is not marked, posted or printed, and, as in the
+                                            ' branches above, no success message follows.
                                             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                            SeGenero = False
                                         End If
 
                                     End Try

@@ -626,7 +626,7 @@ Partial Public Class xFEM100011
 
     Private Sub ImportacionPrefacturasExcelBButtonItm_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles ImportacionPrefacturasExcelBButtonItm.ItemClick
         ' Each click creates a new dialog instance; ShowDialog blocks until it closes.
-        Dim Form As New xFEC640010
+        Dim Form As New Satelites.Dalvatix.xFEC640010
         Form.ShowDialog()
     End Sub
 

@@ -184,7 +184,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property IsAutomaticSending2Zalrevik As Boolean
         Public Property IsAutoSendAcuse As Boolean
         Public Property SavePDFInDB As Boolean
-        Public Property NoDecimalesCFD As String = ""
+        Public Property NoDecimalesCFD As Integer
         Public Property PSECFDI As ePSECFDI
         Public Property ImportProcessPrefacturas As String = "0"
         Public Property idCxCProcesoDeContabilizacion As eCxCProcesoDeContabilizacion
@@ -196,7 +196,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property TipoPagoClientes As eTipoClientePago
         Public Property MostrarFhaGenerarCFD As Boolean
         Public Property IdSINFProject As Integer
-        Public Property SeEnviaAlGenerar As String = ""
+        Public Property SeEnviaAlGenerar As Boolean
         Public Property ImportProcessSortBy As eImportProcessSortBy
         Public Property CxCContabilizaAutomatica As Boolean
         Public Property ValInterna As String = ""
@@ -212,7 +212,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property CorreosPago As String = ""
         Public Property CveCtaAjuste As String = ""
         Public Property ImportErrorPath As Decimal
-        Public Property ImportedDirectory As Decimal
+        Public Property ImportedDirectory As String = ""
         Public Property IdIntegrador As String = ""
         Public Property CveCtaImpDerecho As String = ""
         Public Property CveCtaIva16 As String = ""
@@ -220,12 +220,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property CveCtaISR As String = ""
         Public Property CveCtaIvaRetenido As String = ""
         Public Property CveCtaPropinaFront As String = ""
-        Public Property SeImprimeAlGenerar As String = ""
-        Public Property CierreDiarioActivo As String = ""
-        Public Property IdProjectHistorial As String = ""
-        Public Property ConservaNombreOriginal As String = ""
-        Public Property SeEnviaCC As String = ""
-        Public Property AppendTaxAlways As String = ""
+        Public Property SeImprimeAlGenerar As Boolean
+        Public Property CierreDiarioActivo As Boolean
+        Public Property IdProjectHistorial As Integer
+        Public Property ConservaNombreOriginal As Boolean
+        Public Property SeEnviaCC As Boolean
+        Public Property AppendTaxAlways As Boolean
         Public Property FeedBackProcess As eFeedBackProcessValNet
         Public Property EnProduccion As String = ""
         Public Property UserName As String = ""
