@@ -128,4 +128,47 @@ Public Class HostJobTests
         Assert.True(clicked)
         Assert.Equal({"xFEC540011", "xFEC620010"}, shown)
     End Sub
+
+    ' xFEC500110 (pre-invoices to issue, as CCAB opens it): its issue action on a pre-invoice whose CFDI can't be made
+    ' (no seal certificate is configured) shows that error and no success box after it.
+    <Fact>
+    Public Sub IssueAction_ErrorShowsNoSuccess()
+        Dim folder = NewFolder(True)
+        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        LORVAVEX.EVRERA.[GLOBAL].gUsuario = New LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ana"}
+        Dim clients As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client
+        Call New CLS_Book(cs).VerifyBookStruct(clients.GetClientsBookStructure("Facturak"))
+        clients.Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo With {.Rfc = "XAXX010101000", .RazonSocial = "Cliente", .RegimenFiscalReceptor = "616"})
+        Call New CLS_Book(cs).VerifyBookStruct(New CLS_AddendaBAL().GetBookStructure("Facturak"))
+        Call New CLS_Book(cs).VerifyBookStruct(New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL().GetCompanyInfoBookStructure("Facturak"))
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("eFact_CompanyInfo", New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("rfc", "AAA010101AAA"), New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("razonSocial", "Empresa")}, Nothing, cs)
+        Dim op As New CLS_OperacionInfo With {.Moneda = "MXN", .MetodoPago = "PPD", .SubTotal = 100D, .TotalImporte = 100D}
+        op.Receptor.Rfc = "XAXX010101000"
+        op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Producto", .Cantidad = 1D, .Unidades = "Pieza", .ValorUnitario = 100D, .Importe = 100D})
+        Call New CLS_OperacionBAL With {.ConnectionString = cs}.Save(New CLS_SerieBAL().GetSerie(1), op)
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired AndAlso Not TypeOf f Is xFEC500110 Then
+                                                 boxes.Add(f.Text)
+                                                 f.Close()
+                                             End If
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC500110
+                screen.Show()
+                Application.DoEvents()
+                CType(GetType(xFEC500110).GetField("TempGridCheckMarksSelection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(screen), LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection).SelectRow(0, True)
+                CType(GetType(xFEC500110).GetProperty("bbtnCFD", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(screen), DevExpress.XtraBars.BarButtonItem).PerformClick()
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+            LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
+        End Try
+        Assert.Equal({"Error"}, boxes)
+    End Sub
 End Class

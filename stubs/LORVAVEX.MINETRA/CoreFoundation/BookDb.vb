@@ -69,7 +69,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
         End Function
 
         ' The framework's catalogue: books (dbCONF_BLOQ), their tables (dbMAESTRA), templates (dbCONF_DOC) and
-        ' template fields (dbDOC_CVE02), menus, ribbons, reports and helps; the documents' notes (dbNotas).
+        ' template fields (dbDOC_CVE02), menus, ribbons, reports and helps; the documents' notes (dbNotas); the general
+        ' configuration book eConfigGral.
         Friend Sub EnsureCatalog(connectionString As String)
             Dim c = Cs(connectionString)
             SyncLock Checked
@@ -92,6 +93,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
             SyncLock Checked
                 Checked.Add(c)
             End SyncLock
+            eBook.BusinessLayer.Sinf.CLS_GeneralConfigBAL.MakeBook(c)
         End Sub
 
         ' Next key of a catalogue table (the framework numbers its own rows).
