@@ -137,6 +137,7 @@ Public Class HostJobTests
         Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         LORVAVEX.EVRERA.[GLOBAL].gUsuario = New LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ana"}
+        Dim setup As New AssemblyStructures.CLS_eFacturacion() ' the setup's first step: what project creation puts in the database (eConfigGral)
         Dim clients As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client
         Call New CLS_Book(cs).VerifyBookStruct(clients.GetClientsBookStructure("Facturak"))
         clients.Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo With {.Rfc = "XAXX010101000", .RazonSocial = "Cliente", .RegimenFiscalReceptor = "616"})

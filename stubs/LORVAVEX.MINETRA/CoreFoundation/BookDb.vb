@@ -69,8 +69,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
         End Function
 
         ' The framework's catalogue: books (dbCONF_BLOQ), their tables (dbMAESTRA), templates (dbCONF_DOC) and
-        ' template fields (dbDOC_CVE02), menus, ribbons, reports and helps; the documents' notes (dbNotas); the general
-        ' configuration book eConfigGral.
+        ' template fields (dbDOC_CVE02), menus, ribbons, reports and helps; the documents' notes (dbNotas).
         Friend Sub EnsureCatalog(connectionString As String)
             Dim c = Cs(connectionString)
             SyncLock Checked
@@ -94,15 +93,16 @@ Namespace LORVAVEX.MINETRA.CoreFoundation
             SyncLock Checked
                 Checked.Add(c)
             End SyncLock
-            eBook.BusinessLayer.Sinf.CLS_GeneralConfigBAL.MakeBook(c)
         End Sub
 
         ' What the framework's project creation puts in a project's databases (refused here with the licence), made when the
-        ' system database of CONFIG is first used: the catalogue, the client configuration row and the Estuder version row.
+        ' system database of CONFIG is first used: the catalogue, the general configuration book (eConfigGral), the client
+        ' configuration row and the Estuder version row.
         Friend Sub EnsureProject()
             Dim c = LORVAVEX.PROCNASA.GLOBAL.CONFIG
             If c Is Nothing OrElse String.IsNullOrEmpty(c.SystemConnectionString) Then Return
             EnsureCatalog(c.SystemConnectionString)
+            eBook.BusinessLayer.Sinf.CLS_GeneralConfigBAL.MakeBook(c.SystemConnectionString)
             If String.IsNullOrEmpty(c.EstuderConnectionString) Then Return
             Dim client As New Estuder.BusinessLayer.CLS_ClientConfiguration With {.ConnectionString = c.EstuderConnectionString}
             If client.GetConfig() Is Nothing Then client.Save(New Estuder.EntityObjects.CLS_EstuderConfigurationInfo)
