@@ -172,4 +172,49 @@ Public Class HostJobTests
         End Try
         Assert.Equal({"Error"}, boxes)
     End Sub
+
+    ' AAK (general configuration, xFEC670011, loaded when it is first activated): Guardar stores what is ticked and typed, the
+    ' flags and the CFDI's decimals.
+    <Fact>
+    Public Sub OptionAAK_SaveStoresFlagsAndNumbers()
+        Dim folder = NewFolder(True)
+        ' The default payment account the screen requires, in the accounting module's chart of accounts.
+        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        Dim chart As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template With {.Description = "eCuentaContable"}
+        For Each name In {"CveCtaContable", "Descripcion", "Nivel"}
+            chart.Fields.Add(New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields With {.FieldName = name})
+        Next
+        Call New CLS_Book(cs).VerifyBookStruct(New CLS_BookStructure("Sinf", New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo With {.Name = "eCuentaContable"}, "Cuentas", chart))
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("eCuentaContable", New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("CveCtaContable", "1020001"), New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Nivel", "8")}, Nothing, cs)
+        Dim saved As Boolean = False
+        Dim saver As EventHandler = Sub(s, e)
+                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                            If Not f.Visible OrElse f.InvokeRequired Then Continue For
+                                            If TypeOf f Is xFEC670011 AndAlso Not saved Then
+                                                saved = True
+                                                Dim member = Function(name As String) f.GetType().GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                                                GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                                CType(member("CFDVersionComboBoxEdit"), DevExpress.XtraEditors.ComboBoxEdit).SelectedIndex = 0
+                                                CType(member("chkEnviarAlGenerar"), DevExpress.XtraEditors.CheckEdit).Checked = True
+                                                CType(member("SpinEditNoDecimalesCFD"), DevExpress.XtraEditors.SpinEdit).Value = 4D
+                                                CType(member("CuentaPagoButtonEdit"), DevExpress.XtraEditors.ButtonEdit).EditValue = "1020001"
+                                                CType(member("SaveBarLargeButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                                Continue For
+                                            End If
+                                            f.Close()
+                                        Next
+                                    End Sub
+        AddHandler Application.Idle, saver
+        Try
+            Dim r = CType(New CLS_Execute().ExecuteOption("", "ana secreta AAK", folder), CLS_ServerZeroClient.Response)
+            Assert.True(r.OK, r.Description)
+        Finally
+            RemoveHandler Application.Idle, saver
+        End Try
+        ' Stored before the PAC service (not here) is told of it.
+        Dim stored = New CLS_GeneralConfigBAL With {.ConnectionString = cs}.LoadGeneralConfiguracion()
+        Assert.True(stored.SeEnviaAlGenerar)
+        Assert.Equal(4, stored.NoDecimalesCFD)
+    End Sub
 End Class
