@@ -46,6 +46,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                     .TabIndex = Int(r("TAB_INDEX")), .HelpId = Int(r("TAB_ID")), .Hide = Int(r("VISIBLE")) = 0,
                     .BindingField = If(r.Table.Columns.Contains("CMP_BINDING"), Convert.ToString(r("CMP_BINDING")), ""), .BindingTable = If(r.Table.Columns.Contains("TAB_BNG"), Int(r("TAB_BNG")), 0)})
             Next
+            ' Text fields the parts' own SQL keeps in dbDOC_GRL01 (FixCFDIv40) are the template's too.
+            For Each r As DataRow In Table("select * from dbDOC_GRL01 where CVE_DOC = @p0", connectionString, templateId).Rows
+                Fields.Add(New CLS_Template_Fields With {.TemplateId = templateId, .SectionType = CChar(Convert.ToString(r("TIPO_SEC")) & "E"),
+                    .FieldName = Convert.ToString(r("NOMBRE")), .Description = Convert.ToString(r("DATO_GEN")), .FieldType = "TEXTO", .Length = Int(r("LONGITUD")),
+                    .Coord_X = Int(r("COORD_X")), .Coord_Y = Int(r("COORD_Y")), .Width = Int(r("ANCHO")), .HelpId = Int(r("C_DATO"))})
+            Next
         End Sub
 
         Private Shared Function Int(o As Object) As Integer
