@@ -368,7 +368,7 @@ Partial Public Class Engine
             If k.Is_("(") Then d += 1
             If k.Is_(")") Then d -= 1
             If d = 0 AndAlso k.Is_("FROM", "WHERE", "UNION", "ORDER", "GROUP") Then atItem = False
-            If d = 0 AndAlso atItem AndAlso k.Kind = "v"c AndAlso i + 1 < t.Count AndAlso t(i + 1).Is_("=") AndAlso (i = 1 OrElse t(i - 1).Is_(",") OrElse t(i - 1).Is_("DISTINCT")) Then
+            If d = 0 AndAlso atItem AndAlso k.Kind = "v"c AndAlso i + 1 < t.Count AndAlso t(i + 1).Is_("=") AndAlso (i = 1 OrElse t(i - 1).Is_(",") OrElse t(i - 1).Is_("DISTINCT") OrElse (i > 2 AndAlso t(i - 2).Is_("TOP"))) Then
                 targets.Add(k.Text) : i += 1 : Continue For
             End If
             If d = 0 AndAlso k.Is_("INTO") AndAlso into < 0 Then into = body.Count
@@ -675,7 +675,9 @@ Partial Public Class Engine
                                 End If
                                 For i = 0 To r.FieldCount - 1
                                     Dim n = r.GetName(i)
-                                    rs.Names.Add(If(n.Contains("(") OrElse n.Contains("'") OrElse n.Contains(" ") OrElse Regex.IsMatch(n, "^[\d.-]+$"), "", n))
+                                    ' A name with a space is an expression's text, unless it is a table's column (e.g. [Tipo Factor]).
+                                    Dim spaced = n.Contains(" ") AndAlso Not n.Equals(r.GetSchemaTable().Rows(i)("BaseColumnName").ToString(), StringComparison.OrdinalIgnoreCase)
+                                    rs.Names.Add(If(n.Contains("(") OrElse n.Contains("'") OrElse spaced OrElse Regex.IsMatch(n, "^[\d.-]+$"), "", n))
                                     rs.DeclTypes.Add(If(r.GetDataTypeName(i), ""))
                                 Next
                                 While r.Read()

@@ -75,6 +75,7 @@ Namespace My
 
         Private Sub StartSubProcesses()
             Try
+                ImportarArchivoCSV()
                 Dim cls As New CLS_FoliosConsumidos_BAL
                 cls.SendFoliosToCentral()
             Catch ex As Exception

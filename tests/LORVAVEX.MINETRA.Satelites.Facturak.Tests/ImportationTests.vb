@@ -1,0 +1,89 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.Satelites.Facturak.Business
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
+
+''' <summary>
+''' The Zalrevik import as the screens run it (CLS_ImportationBAL.Start on a stamped CFDI's file), against the SQL Server
+''' stand-in: the Zalrevik books of CLS_Zalrevik's structure and its default rows, the field map book of Facturak's setup
+''' filled as Facturak's start fills it, the company and the Zalrevik configuration.
+''' </summary>
+Public Class ImportationTests
+    Implements IDisposable
+
+    Private Const Company As String = "AAA010101AAA"
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "zalrevik-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly cs As String
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+        cs = OperacionTests.NewDatabase()
+        Dim book As New CLS_Book(cs)
+        For Each s In New CLS_Zalrevik().GetDefaultBookStruct()
+            book.VerifyBookStruct(s)
+        Next
+        book.VerifyBookStruct(New CLS_FieldsImport_BAL().GetBookStructure("Facturak"))
+        Call New CLS_gOrigen().FillDefaulDataBase()
+        Call New CLS_gTipoComprobante().FillDefaulDataBase()
+        Call New CLS_AgrupacionesBAL().FillDefaulDataBase()
+        Call New Data.CLS_GeneralConfigDAL().Insert(New Entity.CLS_GeneralConfigInfo With {.AutoImportClient = True, .TipoFecha = "Fecha de Timbrado"})
+        CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName,
+            New List(Of CLS_FieldValues) From {New CLS_FieldValues("rfc", Company, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto)}, Nothing, cs)
+        Call New CLS_FieldsImport_BAL("").ImportarCSV()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(dir, True)
+    End Sub
+
+    Private Function Write(name As String, tipo As String, emisor As String, receptor As String, uuid As String, conceptos As String, Optional complemento As String = "") As String
+        Dim xml As String = "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/4"" xmlns:pago20=""http://www.sat.gob.mx/Pagos20"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital""" &
+            " Version=""4.0"" Serie=""A"" Folio=""7"" Fecha=""2024-03-05T10:00:00"" FormaPago=""03"" SubTotal=""100.00"" Moneda=""MXN"" Total=""116.00""" &
+            " TipoDeComprobante=""" & tipo & """ MetodoPago=""PUE"" LugarExpedicion=""64000"">" &
+            "<cfdi:Emisor Rfc=""" & emisor & """ Nombre=""EMISORA"" RegimenFiscal=""601""/>" &
+            "<cfdi:Receptor Rfc=""" & receptor & """ Nombre=""RECEPTORA"" DomicilioFiscalReceptor=""01000"" RegimenFiscalReceptor=""601"" UsoCFDI=""G03""/>" &
+            "<cfdi:Conceptos>" & conceptos & "</cfdi:Conceptos><cfdi:Impuestos TotalImpuestosTrasladados=""16.00""><cfdi:Traslados>" &
+            "<cfdi:Traslado Base=""100"" Impuesto=""002"" TipoFactor=""Tasa"" TasaOCuota=""0.160000"" Importe=""16.00""/></cfdi:Traslados></cfdi:Impuestos>" &
+            "<cfdi:Complemento>" & complemento & "<tfd:TimbreFiscalDigital Version=""1.1"" UUID=""" & uuid & """ FechaTimbrado=""2024-04-01T09:00:00"" RfcProvCertif=""SAT970701NN3""/></cfdi:Complemento>" &
+            "</cfdi:Comprobante>"
+        Dim file As String = Path.Combine(dir, name)
+        IO.File.WriteAllText(file, xml)
+        Return file
+    End Function
+
+    Private Const Concepto As String = "<cfdi:Concepto ClaveProdServ=""01010101"" NoIdentificacion=""P1"" Cantidad=""2"" ClaveUnidad=""H87"" Descripcion=""Tornillo"" ValorUnitario=""50"" Importe=""100"" ObjetoImp=""02""/>"
+
+    Private Function Rows(bookName As String, Optional detail As Boolean = False) As DataTable
+        Dim m As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}
+        Dim table As String = If(detail, m.GetDetailTableName(bookName), m.GetHeaderTableName(bookName))
+        Dim t As New DataTable
+        Using a As New SqlDataAdapter("SELECT * FROM " & table & " WHERE NUM_DOC > 0 ORDER BY NUM_DOC", cs)
+            a.Fill(t)
+        End Using
+        Return t
+    End Function
+
+    ''' <summary>An issued invoice: its master row, header, line and tax stored in the Zalrevik books, linked by number.</summary>
+    <Fact>
+    Public Sub Start_IssuedInvoice_StoresMasterHeaderLinesAndTaxes()
+        Dim result As String = New Business.Zalrevik.CLS_ImportationBAL(cs).Start(Write("a.xml", "I", Company, "BBB020202BBB", "uuid-a", Concepto))
+
+        Assert.DoesNotContain("BulkInsertTables", result)
+        Dim m As DataRow = Rows("gMaestra").Rows(0)
+        Dim ingreso = New CLS_AgrupacionesBAL With {.ConnectionString = cs}.GetAgrupacionSinClasificar("Clientes", "ingreso")
+        Assert.Equal(New Object() {"UUID-A", "Clientes", "ingreso", ingreso.Id.ToString(), "Abril", "2024", "116", "test"},
+            New Object() {m("UUID"), m("Origen"), m("TipoComprobante"), m("AgrupacionId").ToString(), m("Mes"), m("Anio").ToString(), m("Total").ToString(), m("USUARIO")})
+        Dim enc As DataRow = Rows("gComprobanteENC").Rows(0)
+        Assert.Equal(m("NUM_DOC").ToString(), enc("IdgMaestra").ToString())
+        Assert.Equal("BBB020202BBB", enc("ReceptorRFC"))
+        Dim det As DataRow = Rows("gComprobanteENC", True).Rows(0)
+        Assert.Equal(New Object() {"Tornillo", "2", "100", enc("NUM_DOC").ToString()}, New Object() {det("Descripcion"), det("Cantidad").ToString(), det("Importe").ToString(), det("NUM_DOC").ToString()})
+        Dim iva As DataRow = Rows("vTraslados").Rows(0)
+        Assert.Equal(New Object() {m("NUM_DOC").ToString(), "002", "Tasa", "0.16", "16", "100"},
+            New Object() {iva("IdComprobante").ToString(), iva("Clave_Impuesto"), iva("Tipo Factor"), iva("tasa").ToString(), iva("importe").ToString(), "100"})
+        Assert.Equal(0, Rows("gImportFail").Rows.Count)
+    End Sub
+End Class
