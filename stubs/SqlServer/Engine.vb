@@ -485,7 +485,8 @@ Partial Public Class Engine
         End If
         While t(i).Is_(".") : i += 1 : End While
         Dim nameEnd = i
-        While nameEnd + 1 < t.Count AndAlso t(nameEnd + 1).Is_(".") : nameEnd += 2 : End While
+        ' db..proc (the default schema left out) is db.proc.
+        While nameEnd + 1 < t.Count AndAlso t(nameEnd + 1).Is_(".") : nameEnd += If(nameEnd + 2 < t.Count AndAlso t(nameEnd + 2).Is_("."), 3, 2) : End While
         Dim procName = String.Join(".", t.Skip(i).Take(nameEnd - i + 1).Where(Function(x) Not x.Is_(".")).Select(Function(x) x.Text))
         Dim argToks = New List(Of Tok) From {New Tok("o"c, "(")}.Concat(t.Skip(nameEnd + 1)).Concat({New Tok("o"c, ")")}).ToList()
         Dim pars As New List(Of Param), targets As New Dictionary(Of Param, String)

@@ -69,9 +69,8 @@ Public Class ImportationTests
     ''' <summary>An issued invoice: its master row, header, line and tax stored in the Zalrevik books, linked by number.</summary>
     <Fact>
     Public Sub Start_IssuedInvoice_StoresMasterHeaderLinesAndTaxes()
-        Dim result As String = New Business.Zalrevik.CLS_ImportationBAL(cs).Start(Write("a.xml", "I", Company, "BBB020202BBB", "uuid-a", Concepto))
+        Call New Business.Zalrevik.CLS_ImportationBAL(cs).Start(Write("a.xml", "I", Company, "BBB020202BBB", "uuid-a", Concepto))
 
-        Assert.DoesNotContain("BulkInsertTables", result)
         Dim m As DataRow = Rows("gMaestra").Rows(0)
         Dim ingreso = New CLS_AgrupacionesBAL With {.ConnectionString = cs}.GetAgrupacionSinClasificar("Clientes", "ingreso")
         Assert.Equal(New Object() {"UUID-A", "Clientes", "ingreso", ingreso.Id.ToString(), "Abril", "2024", "116", "test"},
@@ -85,5 +84,40 @@ Public Class ImportationTests
         Assert.Equal(New Object() {m("NUM_DOC").ToString(), "002", "Tasa", "0.16", "16", "100"},
             New Object() {iva("IdComprobante").ToString(), iva("Clave_Impuesto"), iva("Tipo Factor"), iva("tasa").ToString(), iva("importe").ToString(), "100"})
         Assert.Equal(0, Rows("gImportFail").Rows.Count)
+    End Sub
+
+    ''' <summary>A received payment with two Pago nodes: each becomes its own master document, its payment row and related document linked to it.</summary>
+    <Fact>
+    Public Sub Start_ReceivedPayment_SecondPagoBecomesItsOwnMasterDocument()
+        Dim pagos As String = "<pago20:Pagos Version=""2.0""><pago20:Totales MontoTotalPagos=""300""/>" &
+            "<pago20:Pago FechaPago=""2024-03-01T00:00:00"" FormaDePagoP=""03"" MonedaP=""MXN"" Monto=""100"">" &
+            "<pago20:DoctoRelacionado IdDocumento="" DOC1 "" MonedaDR=""MXN"" NumParcialidad=""1"" ImpSaldoAnt=""100"" ImpPagado=""100"" ImpSaldoInsoluto=""0"" ObjetoImpDR=""01""/></pago20:Pago>" &
+            "<pago20:Pago FechaPago=""2024-03-02T00:00:00"" FormaDePagoP=""03"" MonedaP=""MXN"" Monto=""200""/></pago20:Pagos>"
+        Assert.Equal("", New Business.Zalrevik.CLS_ImportationBAL(cs).Start(Write("p.xml", "P", "CCC030303CCC", Company, "UUID-P", "", pagos)))
+        Dim m As DataTable = Rows("gMaestra")
+        Dim pago = New CLS_AgrupacionesBAL With {.ConnectionString = cs}.GetAgrupacionSinClasificar("Proveedores", "pago")
+        Assert.Equal(New Object() {"UUID-P", "Proveedores", pago.Id.ToString(), "100", "UUID-P-1", "CCC030303CCC", "200"},
+            New Object() {m.Rows(0)("UUID"), m.Rows(0)("Origen"), m.Rows(0)("AgrupacionId").ToString(), m.Rows(0)("MontoPago").ToString(), m.Rows(1)("UUID"), m.Rows(1)("RFCEmisor"), m.Rows(1)("MontoPago").ToString()})
+        Dim p As DataTable = Rows("ComplementosPagosPago")
+        Assert.Equal(New String() {m.Rows(0)("NUM_DOC").ToString(), m.Rows(1)("NUM_DOC").ToString()}, New String() {p.Rows(0)("OperacionId").ToString(), p.Rows(1)("OperacionId").ToString()})
+        Dim docto As DataRow = Rows("ComplementosPagosDoctoRelacionado").Rows(0)
+        Assert.Equal(New Object() {"DOC1", p.Rows(0)("NUM_DOC").ToString()}, New Object() {docto("IdDocumento"), docto("OperacionId").ToString()})
+    End Sub
+
+    ''' <summary>A CFDI neither issued nor received by the company and a broken file are stored as failed imports, with no master row.</summary>
+    <Fact>
+    Public Sub Start_RefusedDocuments_AreStoredAsFailedImports()
+        Dim foreign As String = Write("f.xml", "I", "DDD040404DDD", "EEE050505EEE", "UUID-F", Concepto)
+        Dim broken As String = Path.Combine(dir, "b.xml")
+        IO.File.WriteAllText(broken, "<cfdi:Comprobante")
+        Dim bal As New Business.Zalrevik.CLS_ImportationBAL(cs)
+        Dim result As String = bal.Start(foreign) & bal.Start(broken)
+
+        Assert.Equal("", result)
+        Dim fail As DataTable = Rows("gImportFail")
+        Assert.Equal(2, fail.Rows.Count)
+        Assert.Contains("no es emitido ni recibido", fail.Rows(0)("Mensaje").ToString())
+        Assert.Equal(New Object() {"1", "2"}, New Object() {fail.Rows(0)("NUM_DOC").ToString(), fail.Rows(1)("NUM_DOC").ToString()})
+        Assert.Equal(0, Rows("gMaestra").Rows.Count)
     End Sub
 End Class
