@@ -249,4 +249,73 @@ Public Class HostJobTests
         Assert.Equal(New CLS_Book(cs).GetId("eFact_SA09"), serie.BookId)
         Assert.Equal("AAA010101AAA", serie.Rfc)
     End Sub
+
+    ' xFEC500110 (pre-invoices to issue, as CCAB opens it): its issue action on a pre-invoice whose CFDI can't be made
+    ' (no seal certificate is configured) shows that error and no success box after it.
+    <Fact>
+    Public Sub IssueAction_ErrorShowsNoSuccess()
+        Dim folder = NewFolder(1)
+        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        Dim setup As New AssemblyStructures.CLS_eFacturacion() ' the setup's first step: what project creation puts in the database (eConfigGral)
+        Call New CLS_Book(cs).VerifyBookStruct(New CLS_AddendaBAL().GetBookStructure("Facturak"))
+        Call New DefaultBooks.Client().Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo With {.Rfc = "XAXX010101000", .RazonSocial = "Cliente", .RegimenFiscalReceptor = "616"})
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("eFact_CompanyInfo", New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("rfc", "AAA010101AAA"), New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("razonSocial", "Empresa")}, Nothing, cs)
+        Dim op As New CLS_OperacionInfo With {.Moneda = "MXN", .MetodoPago = "PPD", .SubTotal = 100D, .TotalImporte = 100D}
+        op.Receptor.Rfc = "XAXX010101000"
+        op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Producto", .Cantidad = 1D, .Unidades = "Pieza", .ValorUnitario = 100D, .Importe = 100D})
+        Call New CLS_OperacionBAL With {.ConnectionString = cs}.Save(New CLS_SerieBAL().GetSerie(1), op)
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired AndAlso Not TypeOf f Is xFEC500110 Then
+                                                 boxes.Add(f.Text)
+                                                 f.Close()
+                                             End If
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC500110
+                screen.Show()
+                Application.DoEvents()
+                CType(Member(screen, "TempGridCheckMarksSelection"), LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection).SelectRow(0, True)
+                CType(Member(screen, "bbtnCFD"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+            LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
+        End Try
+        Assert.Equal({"Error"}, boxes)
+    End Sub
+
+    ' AAK (general configuration, xFEC670011, loaded when it is first activated): Guardar stores what is ticked and typed, the
+    ' flags and the CFDI's decimals.
+    <Fact>
+    Public Sub OptionAAK_SaveStoresFlagsAndNumbers()
+        Dim folder = NewFolder(1)
+        ' The default payment account the screen requires, in the accounting module's chart of accounts.
+        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        Dim chart As New CLS_Template With {.Description = "eCuentaContable"}
+        For Each name In {"CveCtaContable", "Descripcion", "Nivel"}
+            chart.Fields.Add(New CLS_Template_Fields With {.FieldName = name})
+        Next
+        Call New CLS_Book(cs).VerifyBookStruct(New CLS_BookStructure("Sinf", New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_BookInfo With {.Name = "eCuentaContable"}, "Cuentas", chart))
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("eCuentaContable", New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("CveCtaContable", "1020001"), New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Nivel", "8")}, Nothing, cs)
+        RunOption(folder, "AAK", Sub(f)
+                                     If Not TypeOf f Is xFEC670011 Then Return
+                                     GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                     CType(Member(f, "CFDVersionComboBoxEdit"), DevExpress.XtraEditors.ComboBoxEdit).SelectedIndex = 0
+                                     CType(Member(f, "chkEnviarAlGenerar"), DevExpress.XtraEditors.CheckEdit).Checked = True
+                                     CType(Member(f, "SpinEditNoDecimalesCFD"), DevExpress.XtraEditors.SpinEdit).Value = 4D
+                                     CType(Member(f, "CuentaPagoButtonEdit"), DevExpress.XtraEditors.ButtonEdit).EditValue = "1020001"
+                                     CType(Member(f, "SaveBarLargeButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                 End Sub)
+        ' Stored before the PAC service (not here) is told of it.
+        Dim stored = New CLS_GeneralConfigBAL With {.ConnectionString = cs}.LoadGeneralConfiguracion()
+        Assert.True(stored.SeEnviaAlGenerar)
+        Assert.Equal(4, stored.NoDecimalesCFD)
+    End Sub
 End Class
