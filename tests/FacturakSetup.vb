@@ -39,7 +39,7 @@ Friend Module FacturakSetup
         Return name
     End Function
 
-    Private Sub Use(name As String)
+    Friend Sub Use(name As String)
         [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = Server & name, .PassConnectionString = Server & name, .EstuderConnectionString = Server & name}
         [GLOBAL].gUsuario = New LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ana"}
     End Sub

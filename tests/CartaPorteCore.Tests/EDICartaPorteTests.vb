@@ -33,27 +33,8 @@ Public Class EDICartaPorteTests
 
     <Fact>
     Public Sub InsertCCartaPorteByEDI_ThenCreateEDICCPByCCartaPorte_GivesTheExchangeDataBack()
-        Dim name As String = "CartaPorte_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-        LORVAVEX.PROCNASA.GLOBAL.CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name}
-        Dim book As New CLS_Book(server & name)
-        For Each structure_ In {New CLS_ComplementoCartaPorte_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteUbicacion_BAL().GetBookStructure("CartaPorte"),
-                New CLS_CartaPorteMercancia_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteAutoTransporteFederal_BAL().GetBookStructure("CartaPorte"),
-                New CLS_CartaPorteTransporteMaritimo_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteTransporteAereo_BAL().GetBookStructure("CartaPorte"),
-                New CLS_CartaPorteTransporteFerroviario_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteTransporteFerroviarioCarro_BAL().GetBookStructure("CartaPorte"),
-                New CLS_CartaPorteOperador_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPortePropietario_BAL().GetBookStructure("CartaPorte"),
-                New CLS_CartaPorteArrendatario_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPorteNotificado_BAL().GetBookStructure("CartaPorte"),
-                New CLS_CartaPorteGuiaIdentificacion_BAL().GetBookStructure("CartaPorte"), New CLS_CartaPortePedimento_BAL().GetBookStructure("CartaPorte"),
-                New CLS_EDICartaPorte_BAL().GetBookStructure("CartaPorte"), New Catalogos.CLS_ClaveProdServCP_BAL().GetBookStructure("CartaPorte")}
-            book.CreateBook(structure_)
-        Next
+        NewCartaPorteDatabase()
         Dim bal As New CLS_EDICartaPorte_BAL
-        bal.CreateProcedure_GetCartaPorteById()
-        bal.CreateProcedure_DeleteCartaPorte()
 
         Dim registro As CLS_EDICartaPorte_Info = bal.InsertCCartaPorteByEDI(XDocument.Parse(Xml), New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo())
         Assert.Equal("AAA010101AAA", registro.S_RFCRemitente)

@@ -7,31 +7,37 @@ Imports LORVAVEX.PROCNASA
 
 ''' <summary>
 ''' The Carta Porte books against the SQL Server stand-in (127.0.0.1,1433; started by .ci/run), each test in a
-''' database of its own: the module's book structure registered, then saved and read back through the part's classes.
+''' database of its own with the books the setups make (CartaPorteSetup), saved and read back through the part's classes.
 ''' </summary>
 Public Class LibrosCartaPorteTests
-    Private Shared Function NewDatabase() As String
-        Dim name As String = "CartaPorte_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
-            cn.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name}
-        Return server & name
-    End Function
-
     Private Shared Function Rows(cs As String, book As String) As DataTable
         Dim table As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.GetHeaderTableName(book)
         Return DataAccess.SqlHelper.ExecuteDatatable("select * from " & table & " where NUM_DOC > 0 order by NUM_DOC", cs)
     End Function
 
+    ''' <summary>A book the Carta Porte setup declares (the operators') in the framework's book editor xEBC110014: a document
+    ''' added to its list and saved is the book's, read back through the part's class.</summary>
+    <Fact>
+    Public Sub SetupBook_IsEditedInTheBookEditor()
+        Dim cs = NewCartaPorteDatabase()
+        Dim bal As New CLS_CartaPorteOperador_BAL
+        Using editor As New LORVAVEX.MINETRA.WinForms.eBook.xEBC110014 With {.BookId = New CLS_Book(cs).GetId(bal.BookName), .ConnectionString = cs}
+            editor.Show()
+            Dim documento = editor.BookDataset.HeaderTable.NewRow()
+            documento("RFC") = "AAA010101AAA"
+            documento("Nombre") = "Juan Pérez"
+            editor.BookDataset.HeaderTable.Rows.Add(documento)
+            editor.Save()
+        End Using
+        Dim leido = bal.GetEntityHeader(Rows(cs, bal.BookName).Rows.Cast(Of DataRow).Single(Function(r) Convert.ToString(r("RFC")) = "AAA010101AAA"))
+        Assert.Equal("Juan Pérez", leido.Nombre)
+    End Sub
+
     ''' <summary>A transport figure of a waybill: saved with its links, read back, then updated in place.</summary>
     <Fact>
     Public Sub Operador_IsSavedAndReadBackThroughItsBook()
-        Dim cs = NewDatabase()
+        Dim cs = NewCartaPorteDatabase()
         Dim bal As New CLS_CartaPorteOperador_BAL
-        Call New CLS_Book(cs).CreateBook(bal.GetBookStructure("CartaPorte"))
         Dim operador As New CLS_CartaPorteOperador_Info With {.RFC = "AAA010101AAA", .Nombre = "Juan Pérez", .NumLicencia = "LIC-1", .DomicilioEspecificado = True,
             .Domicilio = New CLS_Domicilio_Info With {.Calle = "Reforma", .CodigoPostal = "06600", .Pais = "MEX"}, .CartaPorteId = 7, .OperacionId = 3}
 
@@ -52,9 +58,8 @@ Public Class LibrosCartaPorteTests
     ''' <summary>An entity book with detail rows: the identification guides of a good.</summary>
     <Fact>
     Public Sub GuiasIdentificacion_KeepTheirDetailRows()
-        Dim cs = NewDatabase()
+        Dim cs = NewCartaPorteDatabase()
         Dim bal As New CLS_CartaPorteGuiaIdentificacion_BAL
-        Call New CLS_Book(cs).CreateBook(bal.GetBookStructure("CartaPorte"))
         Dim guias As New CLS_CartaPorteGuiaIdentificacion_Info With {.GuiasIdentificacion = New List(Of CLS_CartaPorteGuiaIdentificacion_Info.CLS_GuiaIdentificacion_Info) From {
             New CLS_CartaPorteGuiaIdentificacion_Info.CLS_GuiaIdentificacion_Info With {.NumeroGuiaIdentificacion = "GUIA0000001", .Descripcion = "Cajas", .Peso = 12.5D}}}
 
@@ -69,9 +74,8 @@ Public Class LibrosCartaPorteTests
     ''' <summary>The capture help of a SAT catalogue: its key and description, of the rows the download loaded.</summary>
     <Fact>
     Public Sub Catalogo_HelpShowsKeyAndDescription()
-        Dim cs = NewDatabase()
+        Dim cs = NewCartaPorteDatabase()
         Dim catalogo As New CLS_ClaveTipoCarga_BAL
-        Call New CLS_Book(cs).CreateBook(catalogo.GetBookStructure("CartaPorte"))
         LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(catalogo.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
             New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("CLAVE", "CGS"),
             New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("DESCRIPCION", "Carga General Suelta")}, Nothing, cs)
@@ -84,9 +88,8 @@ Public Class LibrosCartaPorteTests
     ''' <summary>The general capture helps are added once: running the setup again adds no repeated values.</summary>
     <Fact>
     Public Sub AyudasGenerales_VerifyDefaultAddsEachValueOnce()
-        Dim cs = NewDatabase()
+        Dim cs = NewCartaPorteDatabase()
         Dim bal As New CLS_AyudasGenerales_BAL
-        Call New CLS_Book(cs).CreateBook(bal.GetBookStructure("CartaPorte"))
         bal.VerifyDefault()
         bal.VerifyDefault()
         Dim ayudas = Rows(cs, CLS_AyudasGenerales_BAL.BookName)
