@@ -203,8 +203,10 @@ Public Class HostJobTests
                                                     Next
                                                     CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
                                                 ElseIf f.GetType() Is GetType(Form) Then
+                                                    ' The help lists the setup's default client and products too: the one typed is picked.
                                                     Dim grid = f.Controls.OfType(Of DataGridView).Single()
-                                                    grid.CurrentCell = grid.Rows(pick).Cells(0)
+                                                    Dim wanted = If(f.Text = "AYUDA-Clientes", "Cliente Uno", {"P1", "P2"}(pick))
+                                                    grid.CurrentCell = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) Convert.ToString(c.Value) = wanted)).Cells(0)
                                                     f.DialogResult = DialogResult.OK
                                                 End If
                                             End Sub)
@@ -255,7 +257,7 @@ Public Class HostJobTests
         Dim op As New CLS_OperacionInfo With {.Moneda = "MXN", .MetodoPago = "PPD", .SubTotal = 100D, .TotalImporte = 100D}
         op.Receptor.Rfc = "XAXX010101000"
         op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Producto", .Cantidad = 1D, .Unidades = "Pieza", .ValorUnitario = 100D, .Importe = 100D})
-        Call New CLS_OperacionBAL With {.ConnectionString = cs}.Save(New CLS_SerieBAL().GetSerie(1), op)
+        Call New CLS_OperacionBAL With {.ConnectionString = cs}.Save(New CLS_SerieBAL().GetSeriesBySerie("A"), op)
         Dim boxes As New List(Of String)
         Dim closer As EventHandler = Sub(s, e)
                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
