@@ -10,19 +10,19 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
 ' The outside host's job through CLS_Execute (003): "login password option" and the configuration folder, against the
 ' SQL Server stand-in (127.0.0.1,1433).
 Public Class HostJobTests
-    ' Facturak's books as its setup makes them (option DC, FacturakSetup), a stored CFDI 4.0 configuration and one series,
-    ' made once for the tests that open screens on them.
-    Private Shared ReadOnly FacturakBooks As New Lazy(Of String)(Function()
-                                                              Dim name = FacturakDatabase()
-                                                              Call New CLS_SerieBAL With {.ConnectionString = Server & name}.Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso,
-                                                                  .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
-                                                                  .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, True)
-                                                              Return name
-                                                          End Function)
+    ' Facturak's books as its setup makes them (option DC, run once: FacturakSetup), each test on a copy of its own holding
+    ' a stored CFDI 4.0 configuration; with books = 1 also one series.
+    Private Shared Function NewFolder(Optional books As Integer = 0) As String
+        Dim name = If(books > 0, NewFacturakDatabase(), NewProjectDatabase("efw_host"))
+        If books = 1 Then
+            Call New CLS_SerieBAL With {.ConnectionString = Server & name}.Save(New CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso,
+                .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+                .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, True)
+        End If
+        Return WriteFolder(name)
+    End Function
 
-    ' books: the shared set-up database with series A; own: a set-up database of the test's own (FacturakSetup).
-    Private Shared Function NewFolder(Optional books As Boolean = False, Optional own As Boolean = False) As String
-        Dim name = If(own, NewFacturakDatabase(), If(books, FacturakBooks.Value, NewProjectDatabase("efw_host")))
+    Private Shared Function WriteFolder(name As String) As String
         Dim folder = Path.Combine(Path.GetTempPath(), name)
         Directory.CreateDirectory(folder)
         File.WriteAllText(Path.Combine(folder, "Lorvavex.sys"), String.Format("<Lorvavex><Config><Server>127.0.0.1,1433</Server><Username>sa</Username><Password>sa</Password><DbSystem>{0}</DbSystem><DbPass>{0}</DbPass><DbEstuder>{0}</DbEstuder><ProjectCode>1</ProjectCode></Config></Lorvavex>", name))
@@ -45,7 +45,7 @@ Public Class HostJobTests
     <InlineData("AD", "xFEC230011")>
     <InlineData("CCB", "xFEC540011")>
     Public Sub Option_OpensItsScreen(code As String, screen As String)
-        Dim folder = NewFolder(True)
+        Dim folder = NewFolder(1)
         Dim shown As New List(Of String)
         ' The screen opens modally: every form this thread shows is closed at the next idle and recorded.
         Dim closer As EventHandler = Sub(s, e)
@@ -72,7 +72,7 @@ Public Class HostJobTests
     ' addendas to use (the picker xFEC620010); the screen closes with an OK response.
     <Fact>
     Public Sub OptionCCB_HebButtonRunsItsHandler()
-        Dim folder = NewFolder(True)
+        Dim folder = NewFolder(1)
         Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim serie = New CLS_SerieBAL().GetSerie(1)
@@ -81,7 +81,6 @@ Public Class HostJobTests
         Dim opId = New CLS_OperacionBAL With {.ConnectionString = cs}.Save(serie, op)
         Call New CLS_ComprobanteBAL().Save(New CLS_ComprobanteInfo With {.FolioSeries = "A", .FolioNumber = "1", .InvoiceDate = Date.Today,
             .SerieId = serie.Id, .OperationBookId = serie.BookId, .OperationId = opId, .ReceptorRfc = "XAXX010101000"})
-        Call New CLS_Book(cs).VerifyBookStruct(New CLS_AddendaBAL().GetBookStructure("Facturak"))
         For Each name In {"HEB", "Soriana"}
             Call New CLS_AddendaBAL().Save(New CLS_AddendaInfo With {.Rfc = "XAXX010101000", .TipoComprobante = CStr(CInt(TypeCFD.Ingreso)), .Addenda = name})
         Next
@@ -159,19 +158,6 @@ Public Class HostJobTests
         edit.Text = value
     End Sub
 
-    ' AE, Alta de Serie (xFEC240112): series A typed and saved (Guardar).
-    Private Shared Sub AddSerieA(folder As String)
-        Dim shown = RunOption(folder, "AE", Sub(f)
-                                                If TypeOf f Is xFEC240012 Then
-                                                    CType(Member(f, "AgregarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
-                                                ElseIf TypeOf f Is xFEC240112 Then
-                                                    CType(Member(f, "SerieTextEdit"), DevExpress.XtraEditors.TextEdit).Text = "A"
-                                                    CType(Member(f, "GuardarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
-                                                End If
-                                            End Sub)
-        Assert.Contains("MessageBoxForm:La serie ha sido generada.", shown)
-    End Sub
-
     ' AA: the company typed in the book editor (xEBC110014) is saved (Guardar).
     Private Shared Sub TypeCompany(folder As String)
         Dim shown = RunOption(folder, "AA", Sub(f)
@@ -187,14 +173,13 @@ Public Class HostJobTests
     ' picked from the products (double click on the product key) become the pre-invoice's header and detail rows.
     <Fact>
     Public Sub BookEditor_SavesWhatIsTypedAndPicked()
-        Dim folder = NewFolder(own:=True)
+        Dim folder = NewFolder(1)
         TypeCompany(folder)
         Dim reread As String = Nothing
         RunOption(folder, "AA", Sub(f) reread = CType(f, LORVAVEX.MINETRA.WinForms.eBook.xEBC110014).objDocumentUI.GetHeaderControl("razonSocial").Text)
         Assert.Equal("Mi Empresa", reread)
         Assert.Equal("AAA010101AAA", New DefaultBooks.CLS_CompaniaBAL().GetCompaniaInfo().Rfc)
 
-        AddSerieA(folder)
         Call New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL().Insert(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo With {.RFC = "CUN010101AB1", .RazonSocial = "Cliente Uno", .CodigoPostal = "01000"})
         RunOption(folder, "BB", Sub(f)
                                     For Each p In {"P1|Tornillo|10", "P2|Tuerca|2.5"}
@@ -219,6 +204,7 @@ Public Class HostJobTests
                                                     Next
                                                     CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
                                                 ElseIf f.GetType() Is GetType(Form) Then
+                                                    ' The help lists the setup's default client and products too: the one typed is picked.
                                                     Dim grid = f.Controls.OfType(Of DataGridView).Single()
                                                     grid.CurrentCell = grid.Rows.Cast(Of DataGridViewRow).First(Function(r) Equals(r.Cells(0).Value, want)).Cells(0)
                                                     f.DialogResult = DialogResult.OK
@@ -235,13 +221,21 @@ Public Class HostJobTests
         Assert.All(doc.dtDet.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(header.Rows(0)("NUM_DOC"), r("NUM_DOC")))
     End Sub
 
-    ' AE on a CFDI 4.0 configuration, once the company is saved through AA: Alta de Serie (xFEC240112) saves series A with its
-    ' book eFact_SA09.
+    ' AE on a CFDI 4.0 configuration, once the company is saved through AA: Alta de Serie (xFEC240112), series A typed and
+    ' saved (Guardar), is stored with its book eFact_SA09.
     <Fact>
     Public Sub OptionAE_SavesSeriesAWithItsBook()
-        Dim folder = NewFolder(own:=True)
+        Dim folder = NewFolder(2)
         TypeCompany(folder)
-        AddSerieA(folder)
+        Dim shown = RunOption(folder, "AE", Sub(f)
+                                                If TypeOf f Is xFEC240012 Then
+                                                    CType(Member(f, "AgregarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                                ElseIf TypeOf f Is xFEC240112 Then
+                                                    CType(Member(f, "SerieTextEdit"), DevExpress.XtraEditors.TextEdit).Text = "A"
+                                                    CType(Member(f, "GuardarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                                End If
+                                            End Sub)
+        Assert.Contains("MessageBoxForm:La serie ha sido generada.", shown)
         Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim serie = New CLS_SerieBAL().GetSeriesBySerie("A")
@@ -258,14 +252,13 @@ Public Class HostJobTests
         Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim setup As New AssemblyStructures.CLS_eFacturacion() ' the setup's first step: what project creation puts in the database (eConfigGral)
-        Call New CLS_Book(cs).VerifyBookStruct(New CLS_AddendaBAL().GetBookStructure("Facturak"))
         Call New DefaultBooks.Client().Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo With {.Rfc = "XAXX010101000", .RazonSocial = "Cliente", .RegimenFiscalReceptor = "616"})
         LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("eFact_CompanyInfo", New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
             New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("rfc", "AAA010101AAA"), New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("razonSocial", "Empresa")}, Nothing, cs)
         Dim op As New CLS_OperacionInfo With {.Moneda = "MXN", .MetodoPago = "PPD", .SubTotal = 100D, .TotalImporte = 100D}
         op.Receptor.Rfc = "XAXX010101000"
         op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Producto", .Cantidad = 1D, .Unidades = "Pieza", .ValorUnitario = 100D, .Importe = 100D})
-        Call New CLS_OperacionBAL With {.ConnectionString = cs}.Save(New CLS_SerieBAL().GetSerie(1), op)
+        Call New CLS_OperacionBAL With {.ConnectionString = cs}.Save(New CLS_SerieBAL().GetSeriesBySerie("A"), op)
         Dim boxes As New List(Of String)
         Dim closer As EventHandler = Sub(s, e)
                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
