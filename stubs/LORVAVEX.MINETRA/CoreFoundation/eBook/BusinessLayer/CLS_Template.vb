@@ -50,7 +50,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             For Each r As DataRow In Table("select * from dbDOC_GRL01 where CVE_DOC = @p0", connectionString, templateId).Rows
                 Fields.Add(New CLS_Template_Fields With {.TemplateId = templateId, .SectionType = CChar(Convert.ToString(r("TIPO_SEC")) & "E"),
                     .FieldName = Convert.ToString(r("NOMBRE")), .Description = Convert.ToString(r("DATO_GEN")), .FieldType = "TEXTO", .Length = Int(r("LONGITUD")),
-                    .Coord_X = Int(r("COORD_X")), .Coord_Y = Int(r("COORD_Y")), .Width = Int(r("ANCHO")), .HelpId = Int(r("C_DATO"))})
+                    .Coord_X = Int(r("COORD_X")), .Coord_Y = Int(r("COORD_Y")), .Width = Int(r("ANCHO")), .HelpId = Int(r("C_DATO")), .InGrl01 = True})
             Next
         End Sub
 

@@ -67,8 +67,16 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             Return r
         End Function
 
-        ''' <summary>Stores the field: rewrites its row (dbDOC_CVE02) or, when new, adds it to its template.</summary>
+        ''' <summary>True for a text field the parts' own SQL keeps in dbDOC_GRL01; it is saved back there.</summary>
+        Friend Property InGrl01 As Boolean
+
+        ''' <summary>Stores the field: rewrites its row (dbDOC_CVE02, or dbDOC_GRL01 for one kept there) or, when new, adds it to its template.</summary>
         Public Sub Save()
+            If InGrl01 Then
+                Exec("update dbDOC_GRL01 set DATO_GEN = @p0, LONGITUD = @p1, COORD_X = @p2, COORD_Y = @p3, ANCHO = @p4, C_DATO = @p5 where CVE_DOC = @p6 and NOMBRE = @p7", "",
+                     Description, Length, Coord_X, Coord_Y, Width, HelpId, TemplateId, FieldName)
+                Return
+            End If
             If Id <= 0 Then
                 Dim tpl As New CLS_Template With {.Id = TemplateId}
                 tpl.InsertField(Me, "")
