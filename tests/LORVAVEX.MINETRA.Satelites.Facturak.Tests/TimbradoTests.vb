@@ -24,8 +24,8 @@ Public Class TimbradoTests
 
     ' The company's CSD made like the SAT's (.cer with its 20-digit number in its serial, PKCS#8 .key), as the certificates
     ' screen gets them; a new number each time (the program keeps a certificate's signing key by its number).
-    Private Shared Function NewCsd(dir As String, tag As String) As String()
-        Dim Serial As String = "300010000005" & New Random().Next(10000000, 99999999).ToString()
+    Private Shared Function NewCsd(dir As String, tag As String, Optional Serial As String = Nothing) As String()
+        If Serial Is Nothing Then Serial = "300010000005" & New Random().Next(10000000, 99999999).ToString()
         Dim gen As New RsaKeyPairGenerator()
         gen.Init(New KeyGenerationParameters(New SecureRandom(), 2048))
         Dim pair As AsymmetricCipherKeyPair = gen.GenerateKeyPair()
@@ -45,6 +45,8 @@ Public Class TimbradoTests
     End Function
 
     ''' <summary>Facturak's books, the company, its certificate (through the certificates screen's processing), serie A and a saved pre-invoice of two lines.</summary>
+    Private Shared Dir_ As String
+
     Private Shared Function NewPreInvoice(ByRef cs As String, ByRef serie As CLS_SerieInfo) As CLS_OperacionInfo
         cs = OperacionTests.NewDatabase()
         OperacionTests.SetUpFacturak(cs)
@@ -60,6 +62,9 @@ Public Class TimbradoTests
         Call New CLS_CertificadoBAL().AlterTableCertificateTable()
         book.VerifyBookStruct(New CLS_FoliosControlBAL().GetBookStructure("Facturak"))
         book.VerifyBookStruct(New CLS_FoliosConsumidos_BAL().GetBookStructure("Facturak"))
+        book.VerifyBookStruct(New CLS_CFDIMonedaBAL().GetBookStructure("Facturak"))
+        book.VerifyBookStruct(New CLS_SucursalBAL().GetSucursalesBookStructure("Facturak"))
+        book.VerifyBookStruct(New Business.CLS_gMaestraBAL().GetBookStructure("Facturak"))
         Interfaces.CLS_InvoiceControlBAL.CreateInvoiceControlTable()
         CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName, New List(Of CLS_FieldValues) From {
             New CLS_FieldValues("rfc", Rfc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.eType_String),
@@ -71,6 +76,7 @@ Public Class TimbradoTests
         MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
 
         Dim dir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dir_ = dir
         Directory.CreateDirectory(dir)
         Dim csd = NewCsd(dir, "csd")
         Dim certBal As New CLS_CertificadoBAL With {.ConnectionString = cs, .TempPath = dir}
@@ -81,7 +87,7 @@ Public Class TimbradoTests
         serie = New CLS_SerieInfo With {.Serie = "A", .Rfc = Rfc, .OperationType = TypeCFD.Ingreso, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
             .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}
         Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(serie)
-        Dim op As New CLS_OperacionInfo With {.FolioSerie = "A", .FormaPago = "01", .MetodoPago = "PUE", .Moneda = "MXN", .UsoCFDI = "S01",
+        Dim op As New CLS_OperacionInfo With {.FolioSerie = "A", .FormaPago = "99", .MetodoPago = "PPD", .Moneda = "MXN", .UsoCFDI = "S01",
             .Subtotal = 1300D, .TotalIva = 208D, .TotalImporte = 1508D, .Version = "4.0", .FechaFactura = Date.Today}
         op.ExpedidoEn.CodigoPostal = "42501"
         op.Receptor.Rfc = "XAXX010101000"
@@ -113,5 +119,69 @@ Public Class TimbradoTests
         Assert.Equal(saved.UUID, CStr(tfd.Attribute("UUID")))
         Assert.Equal(saved.DigitalSeal, CStr(tfd.Attribute("SelloCFD")))
         Assert.Equal(1D, CDec(New CLS_FoliosControlBAL().GetEntityObject().FolioConsumidos))
+    End Sub
+    ' The active certificate replaced (through the certificates' Save) by another one of the same number and another key:
+    ' the voucher sealed with the company's key no longer matches the certificate it carries.
+    Private Shared Sub TamperCertificate(cs As String)
+        Dim certBal As New CLS_CertificadoBAL With {.ConnectionString = cs, .TempPath = Dir_}
+        Dim cert = certBal.GetCertificadoActivo(Date.Today)
+        Dim other = NewCsd(Dir_, "otro", cert.SerialNumber)
+        cert.Data = certBal.ProcessCertificatePrivateFile(New CLS_CertificadoInfo With {.CetificateFile = other(0), .KeyFile = other(1), .Password = "12345678a"}).Data
+        certBal.Save(cert)
+    End Sub
+
+    ' A pre-invoice sealed with a certificate that is not the seal's is refused by the provider, whose message reaches the
+    ' caller; no voucher is issued.
+    <Fact>
+    Public Sub PreInvoice_WithTamperedCertificate_IsRefusedByTheProvider()
+        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+        Dim op = NewPreInvoice(cs, serie)
+        Call New CLS_FoliosControlBAL().AddFolios(10)
+        TamperCertificate(cs)
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim refused = Assert.ThrowsAny(Of Exception)(Function() bal.CreateCfdWithLorvavexLibrary2(bal.GetOperacion(serie, op.Id)))
+        Assert.Contains("El sello del comprobante no es válido", refused.Message)
+        Assert.Null(New CLS_ComprobanteBAL With {.ConnectionString = cs}.GetComprobante("A", op.Id, 12))
+    End Sub
+
+    ' The payment complement of the stamped invoice (serie P): refused while the folios are used up, stamped after another
+    ' purchase (its voucher holds the UUID, its TFD the voucher's seal), refused by the provider with a tampered certificate.
+    <Fact>
+    Public Sub PaymentComplement_IsStampedAndItsTamperedSealRefused()
+        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+        Dim op = NewPreInvoice(cs, serie)
+        ' Serie P of payments, in a book of its own (the series screen's answer to its template question).
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        Call New CLS_FoliosControlBAL().AddFolios(1)
+        Dim invoice = New CLS_OperacionBAL With {.ConnectionString = cs}.CreateCfdWithLorvavexLibrary2(New CLS_OperacionBAL With {.ConnectionString = cs}.GetOperacion(serie, op.Id))
+        Dim pagos As New BusinessLayer.Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = cs}
+        Dim payment = Function()
+                          Dim p As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "CP01", .ExportacionSAT = "01", .FechaFactura = Date.Today}
+                          p.ExpedidoEn.CodigoPostal = "42501"
+                          p.Receptor.Rfc = "XAXX010101000"
+                          p.Receptor.RazonSocial = "PUBLICO EN GENERAL"
+                          p.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago", .ObjetoImp = "01"})
+                          Return p
+                      End Function
+        Dim pago = Function() New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
+            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .TipoCambioP = "1", .Monto = "1508.00",
+            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
+                .IdDocumento = invoice.UUID, .Serie = "A", .Folio = invoice.FolioNumber, .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00", .ImpPagado = "1508.00",
+                .ImpSaldoInsoluto = "0.00", .ObjetoImpDR = "01"}}}}
+
+        Dim refused = Assert.ThrowsAny(Of Exception)(Function() pagos.CreateCfdWithLorvavexLibrary2(payment(), pago()))
+        Assert.Contains("No hay folios disponibles. Favor de verificar", refused.Message)
+
+        Call New CLS_FoliosControlBAL().AddFolios(10)
+        Dim issued = pagos.CreateCfdWithLorvavexLibrary2(payment(), pago())
+        Assert.Matches("^[0-9A-F]{8}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{12}$", issued.UUID)
+        Dim tfd = XDocument.Parse(issued.CFDXML).Descendants(XNamespace.Get("http://www.sat.gob.mx/TimbreFiscalDigital") + "TimbreFiscalDigital").Single()
+        Assert.Equal(issued.UUID, CStr(tfd.Attribute("UUID")))
+        Assert.Equal(issued.DigitalSeal, CStr(tfd.Attribute("SelloCFD")))
+
+        TamperCertificate(cs)
+        refused = Assert.ThrowsAny(Of Exception)(Function() pagos.CreateCfdWithLorvavexLibrary2(payment(), pago()))
+        Assert.Contains("El sello del comprobante no es válido", refused.Message)
     End Sub
 End Class

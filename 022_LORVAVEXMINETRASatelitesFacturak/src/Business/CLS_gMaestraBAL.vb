@@ -3174,6 +3174,38 @@ Namespace Business
                     .Width = 112
                 End With
                 TemplateFieldCollection.Add(TemplateField)
+                TemplateField = New CLS_Template_Fields
+                With TemplateField
+                    .Coord_X = 0
+                    .Coord_Y = 620
+                    .Description = "Addenda"
+                    .FieldName = "Addenda"
+                    .FieldType = "NUMERO"
+                    .Hide = True
+                    .Length = 50
+                    .Letter = ""
+                    .Read_Only = False
+                    .SectionType = "E"c
+                    .TabIndex = 48
+                    .Width = 112
+                End With
+                TemplateFieldCollection.Add(TemplateField)
+                TemplateField = New CLS_Template_Fields
+                With TemplateField
+                    .Coord_X = 0
+                    .Coord_Y = 640
+                    .Description = "DeduccionImporteSAT"
+                    .FieldName = "DeduccionImporteSAT"
+                    .FieldType = "NUMERO"
+                    .Hide = True
+                    .Length = 50
+                    .Letter = ""
+                    .Read_Only = False
+                    .SectionType = "E"c
+                    .TabIndex = 49
+                    .Width = 112
+                End With
+                TemplateFieldCollection.Add(TemplateField)
                 Return TemplateFieldCollection
             Catch Ex As Exception
                 Throw New Exception(Ex.Message)

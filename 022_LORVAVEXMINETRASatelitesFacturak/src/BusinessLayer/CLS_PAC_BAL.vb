@@ -10,10 +10,13 @@ Namespace BusinessLayer
         Private Shared Function Call_(Of T)(work As Func(Of ServiceClient, T)) As T
             Dim ssm As New LORVAVEX.PROCNASA.BusinessLayer.CLS_SupportServiceModel(ContractName)
             Dim service As New ServiceClient(ssm.WSHttpBinding_, ssm.EndpointAddress_)
+            Dim ambient As System.Transactions.Transaction = System.Transactions.Transaction.Current
             Try
                 Return work(service)
             Finally
                 If service.State = CommunicationState.Opened Then service.Close()
+                ' Mono's WCF client leaves an ambient transaction behind, which every later connection would try to enlist in.
+                System.Transactions.Transaction.Current = ambient
             End Try
         End Function
 

@@ -1,9 +1,8 @@
 ' Stand-in for the maker's LORVAVEX.PROCNASA.BusinessLayer.CLS_SupportServiceModel: the WCF binding and address
 ' of a contract, taken from the client endpoint of that contract in the application's configuration file (and the
-' security mode of its named wsHttpBinding).
-Imports System.Configuration
+' security mode of its named wsHttpBinding). The file is read itself: under Mono, once a web service client has loaded
+' System.Web, ConfigurationManager answers from the web configuration; and Mono has no WSHttpBinding(configurationName).
 Imports System.ServiceModel
-Imports System.ServiceModel.Configuration
 
 Namespace LORVAVEX.PROCNASA.BusinessLayer
     Public Class CLS_SupportServiceModel
@@ -11,18 +10,14 @@ Namespace LORVAVEX.PROCNASA.BusinessLayer
         Public ReadOnly Property EndpointAddress_ As EndpointAddress
 
         Public Sub New(ContractName As String)
-            Dim client = CType(ConfigurationManager.GetSection("system.serviceModel/client"), ClientSection)
-            For Each ep As ChannelEndpointElement In client.Endpoints
-                If ep.Contract = ContractName Then
-                    _EndpointAddress_ = New EndpointAddress(ep.Address)
-                    ' Mono has no WSHttpBinding(configurationName): the named configuration's security mode is taken from the section.
-                    Dim bindings = CType(ConfigurationManager.GetSection("system.serviceModel/bindings"), BindingsSection)
-                    Dim named = bindings.WSHttpBinding.Bindings.Cast(Of WSHttpBindingElement)().FirstOrDefault(Function(b) b.Name = ep.BindingConfiguration)
-                    _WSHttpBinding_ = If(named Is Nothing, New WSHttpBinding(), New WSHttpBinding(named.Security.Mode))
-                    Return
-                End If
-            Next
-            Throw New InvalidOperationException(String.Format("No client endpoint for contract '{0}' in the configuration file.", ContractName))
+            Dim file = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
+            Dim model = If(IO.File.Exists(file), XDocument.Load(file).Root.Element("system.serviceModel"), Nothing)
+            Dim ep = If(model Is Nothing, Nothing, model.Elements("client").Elements("endpoint").FirstOrDefault(Function(e) CStr(e.Attribute("contract")) = ContractName))
+            If ep Is Nothing Then Throw New InvalidOperationException(String.Format("No client endpoint for contract '{0}' in the configuration file.", ContractName))
+            _EndpointAddress_ = New EndpointAddress(CStr(ep.Attribute("address")))
+            Dim mode = model.Elements("bindings").Elements("wsHttpBinding").Elements("binding").Where(Function(b) CStr(b.Attribute("name")) = CStr(ep.Attribute("bindingConfiguration"))).
+                Elements("security").Attributes("mode").FirstOrDefault()
+            _WSHttpBinding_ = If(mode Is Nothing, New WSHttpBinding(), New WSHttpBinding(CType([Enum].Parse(GetType(SecurityMode), mode.Value), SecurityMode)))
         End Sub
     End Class
 End Namespace
