@@ -32,7 +32,7 @@ Friend Module FacturakSetup
         [GLOBAL].gUsuario = New LORVAVEX.PROCNASA.Classes.CLS_USUARIO With {.Login = "ana"}
     End Sub
 
-    Private Function RunSetup() As String
+    Friend Function RunSetup() As String
         Dim name = NewProjectDatabase("Facturak")
         Use(name)
         Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.AssemblyStructures.CLS_eFacturacion().ExecuteAssemblyBookStructure()

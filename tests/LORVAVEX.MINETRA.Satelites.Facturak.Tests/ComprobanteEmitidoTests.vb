@@ -106,8 +106,12 @@ Public Class ComprobanteEmitidoTests
         client.SmtpPort = 2525
         Call New CLS_ClientConfiguration().Save(client)
         Dim tipo = New CLS_TipoComprobanteBAL().GetTipoComprobante(invoice.OperationType)
-        Call New CLS_MailTemplateBAL().Save(New CLS_MailTemplateInfo With {.OperationType = tipo.Id, .DisplayName = "Facturas", .Email = "facturas@emisor.example",
-            .Subject = "Factura", .Body = "Le enviamos su factura.", .SendPdfFile = True, .SendXmlFile = True})
+        ' The voucher type's mail template (the setup makes a default one) filled in as its screen does.
+        Dim template = If(New CLS_MailTemplateBAL().GetMailTemplateByTipoComprobante(tipo), New CLS_MailTemplateInfo With {.OperationType = tipo.Id})
+        With template
+            .DisplayName = "Facturas" : .Email = "facturas@emisor.example" : .Subject = "Factura" : .Body = "Le enviamos su factura." : .SendPdfFile = True : .SendXmlFile = True
+        End With
+        Call New CLS_MailTemplateBAL().Save(template)
         MOD_General.gSystemConfig.TempDirectory = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
 
         Call New CLS_ComprobanteBAL With {.ConnectionString = cs}.PrintAndSendByMail(invoice, False, True)

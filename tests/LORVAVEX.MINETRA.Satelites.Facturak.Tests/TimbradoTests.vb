@@ -44,28 +44,18 @@ Public Class TimbradoTests
         Return {cer, key}
     End Function
 
-    ''' <summary>Facturak's books, the company, its certificate (through the certificates screen's processing), serie A and a saved pre-invoice of two lines.</summary>
+    ''' <summary>Facturak's books from its setup, the company, its certificate (through the certificates screen's processing), serie A and a saved pre-invoice of two lines.</summary>
     Private Shared Dir_ As String
 
     Friend Shared Function NewPreInvoice(ByRef cs As String, ByRef serie As CLS_SerieInfo) As CLS_OperacionInfo
-        cs = OperacionTests.NewDatabase()
-        OperacionTests.SetUpFacturak(cs)
+        ' Facturak's books as its setup (option DC) makes them, in a database of this test's own (folios bought and consumed).
+        cs = Server & RunSetup()
         ' The client's configuration (the project administrator's first-time wizard keeps it in the Estuder database).
-        [GLOBAL].CONFIG.EstuderConnectionString = cs
         [GLOBAL].CONFIG.LicenseCode = "1"
         [GLOBAL].CONFIG.ProjectCode = "1"
         Call New CoreFoundation.Estuder.BusinessLayer.CLS_ClientConfiguration().Save(New CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo With {.ClientName = "ESCUELA KEMPER URGATE"})
-        Dim book As New CLS_Book(cs)
-        ' Books of the setup's list (CLS_eFacturacion.GetDefaultBookStruct) that this job reads.
-        book.VerifyBookStruct(New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL().GetCompanyInfoBookStructure("Facturak"))
-        book.VerifyBookStruct(New CLS_CertificadoBAL().GetCertificateBookStructure("Facturak"))
-        Call New CLS_CertificadoBAL().AlterTableCertificateTable()
-        book.VerifyBookStruct(New CLS_FoliosControlBAL().GetBookStructure("Facturak"))
-        book.VerifyBookStruct(New CLS_FoliosConsumidos_BAL().GetBookStructure("Facturak"))
-        book.VerifyBookStruct(New CLS_CFDIMonedaBAL().GetBookStructure("Facturak"))
-        book.VerifyBookStruct(New CLS_SucursalBAL().GetSucursalesBookStructure("Facturak"))
-        book.VerifyBookStruct(New Business.CLS_gMaestraBAL().GetBookStructure("Facturak"))
-        Interfaces.CLS_InvoiceControlBAL.CreateInvoiceControlTable()
+        ' The master book of Zalrevik's structure (CLS_Zalrevik), where an issued payment is registered.
+        Call New CLS_Book(cs).VerifyBookStruct(New Business.CLS_gMaestraBAL().GetBookStructure("Facturak"))
         CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName, New List(Of CLS_FieldValues) From {
             New CLS_FieldValues("rfc", Rfc, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.eType_String),
             New CLS_FieldValues("razonSocial", "ESCUELA KEMPER URGATE", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.eType_String),
@@ -86,7 +76,7 @@ Public Class TimbradoTests
 
         serie = New CLS_SerieInfo With {.Serie = "A", .Rfc = Rfc, .OperationType = TypeCFD.Ingreso, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
             .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}
-        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(serie)
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(serie, CreateNewBook:=True)
         Dim op As New CLS_OperacionInfo With {.FolioSerie = "A", .FormaPago = "99", .MetodoPago = "PPD", .Moneda = "MXN", .UsoCFDI = "S01",
             .Subtotal = 1300D, .TotalIva = 208D, .TotalImporte = 1508D, .Version = "4.0", .FechaFactura = Date.Today}
         op.ExpedidoEn.CodigoPostal = "42501"
