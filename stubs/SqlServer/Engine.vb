@@ -53,9 +53,10 @@ Partial Public Class Engine
         Db = name
         Exec("PRAGMA busy_timeout = 15000;
               CREATE TABLE IF NOT EXISTS __procs (name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT);
+              CREATE TABLE IF NOT EXISTS __types (name TEXT PRIMARY KEY COLLATE NOCASE, src TEXT);
               CREATE TEMP VIEW sysobjects AS
                 SELECT name, rowid AS id, CASE type WHEN 'view' THEN 'V' ELSE 'U' END AS xtype, CASE type WHEN 'view' THEN 'V' ELSE 'U' END AS type, 1 AS uid
-                  FROM main.sqlite_master WHERE type IN ('table','view') AND name NOT LIKE 'sqlite%' AND name <> '__procs'
+                  FROM main.sqlite_master WHERE type IN ('table','view') AND name NOT LIKE 'sqlite%' AND name NOT IN ('__procs', '__types')
                 UNION ALL SELECT name, 100000 + rowid, 'P', 'P', 1 FROM main.__procs
                 UNION ALL SELECT name, 200000 + rowid, 'U', 'U', 1 FROM temp.sqlite_master WHERE type = 'table';
               CREATE TEMP VIEW ""sys.objects"" AS SELECT name, id AS object_id, xtype AS type, 1 AS schema_id,
@@ -67,6 +68,7 @@ Partial Public Class Engine
               CREATE TEMP VIEW ""sys.columns_"" AS SELECT p.name AS name, o.id AS object_id, p.cid + 1 AS column_id, m.name AS table_name, p.type AS type,
                 p.""notnull"" AS nn, p.dflt_value AS dflt FROM main.sqlite_master m JOIN pragma_table_info(m.name) p JOIN sysobjects o ON o.name = m.name WHERE m.type = 'table';
               CREATE TEMP VIEW ""sys.columns"" AS SELECT name, object_id, column_id FROM ""sys.columns_"";
+              CREATE TEMP VIEW ""sys.types"" AS SELECT name, 1 AS is_table_type, 1 AS is_user_defined FROM main.__types;
               CREATE TEMP VIEW ""sys.default_constraints"" AS SELECT 'DF_' || table_name || '_' || name AS name, object_id AS parent_object_id,
                 column_id AS parent_column_id, dflt AS definition FROM ""sys.columns_"" WHERE dflt IS NOT NULL;
               CREATE TEMP VIEW syscolumns AS SELECT name, object_id AS id, column_id AS colid FROM ""sys.columns_"";
@@ -371,7 +373,7 @@ Partial Public Class Engine
             If k.Is_("(") Then d += 1
             If k.Is_(")") Then d -= 1
             If d = 0 AndAlso k.Is_("FROM", "WHERE", "UNION", "ORDER", "GROUP") Then atItem = False
-            If d = 0 AndAlso atItem AndAlso k.Kind = "v"c AndAlso i + 1 < t.Count AndAlso t(i + 1).Is_("=") AndAlso (i = 1 OrElse t(i - 1).Is_(",") OrElse t(i - 1).Is_("DISTINCT")) Then
+            If d = 0 AndAlso atItem AndAlso k.Kind = "v"c AndAlso i + 1 < t.Count AndAlso t(i + 1).Is_("=") AndAlso (i = 1 OrElse t(i - 1).Is_(",") OrElse t(i - 1).Is_("DISTINCT") OrElse (i > 2 AndAlso t(i - 2).Is_("TOP"))) Then
                 targets.Add(k.Text) : i += 1 : Continue For
             End If
             If d = 0 AndAlso k.Is_("INTO") AndAlso into < 0 Then into = body.Count
@@ -488,7 +490,8 @@ Partial Public Class Engine
         End If
         While t(i).Is_(".") : i += 1 : End While
         Dim nameEnd = i
-        While nameEnd + 1 < t.Count AndAlso t(nameEnd + 1).Is_(".") : nameEnd += 2 : End While
+        ' db..proc (the default schema left out) is db.proc.
+        While nameEnd + 1 < t.Count AndAlso t(nameEnd + 1).Is_(".") : nameEnd += If(nameEnd + 2 < t.Count AndAlso t(nameEnd + 2).Is_("."), 3, 2) : End While
         Dim procName = String.Join(".", t.Skip(i).Take(nameEnd - i + 1).Where(Function(x) Not x.Is_(".")).Select(Function(x) x.Text))
         Dim argToks = New List(Of Tok) From {New Tok("o"c, "(")}.Concat(t.Skip(nameEnd + 1)).Concat({New Tok("o"c, ")")}).ToList()
         Dim pars As New List(Of Param), targets As New Dictionary(Of Param, String)
@@ -541,6 +544,12 @@ Partial Public Class Engine
                 Dim exists = Scalar("SELECT count(*) FROM __procs WHERE name = " & Q(name), Nothing)
                 If t(0).Is_("CREATE") AndAlso CLng(exists) > 0 Then Throw New SqlFault("There is already an object named '" & name & "' in the database.", 2714)
                 Using c = Command("INSERT OR REPLACE INTO __procs (name, src) VALUES (@n, @s)", New Dictionary(Of String, Object) From {{"@n", name}, {"@s", src}})
+                    c.ExecuteNonQuery()
+                End Using
+            Case "TYPE"
+                ' A user-defined table type is kept by name with its definition.
+                If t(0).Is_("DROP") Then Exec("DELETE FROM __types WHERE name = " & Q(t(2).Text)) : Return
+                Using c = Command("INSERT INTO __types (name, src) VALUES (@n, @s)", New Dictionary(Of String, Object) From {{"@n", t(2).Text}, {"@s", Tr(t)}})
                     c.ExecuteNonQuery()
                 End Using
             Case "TABLE"
@@ -725,7 +734,9 @@ Partial Public Class Engine
                                 End If
                                 For i = 0 To r.FieldCount - 1
                                     Dim n = r.GetName(i)
-                                    rs.Names.Add(If(n.Contains("(") OrElse n.Contains("'") OrElse n.Contains(" ") OrElse Regex.IsMatch(n, "^[\d.-]+$"), "", n))
+                                    ' A name with a space is an expression's text, unless it is a table's column (e.g. [Tipo Factor]).
+                                    Dim spaced = n.Contains(" ") AndAlso Not n.Equals(r.GetSchemaTable().Rows(i)("BaseColumnName").ToString(), StringComparison.OrdinalIgnoreCase)
+                                    rs.Names.Add(If(n.Contains("(") OrElse n.Contains("'") OrElse spaced OrElse Regex.IsMatch(n, "^[\d.-]+$"), "", n))
                                     rs.DeclTypes.Add(If(r.GetDataTypeName(i), ""))
                                 Next
                                 While r.Read()

@@ -49,7 +49,7 @@ Public Class TimbradoTests
 
     Friend Shared Function NewPreInvoice(ByRef cs As String, ByRef serie As CLS_SerieInfo) As CLS_OperacionInfo
         ' Facturak's books as its setup (option DC) makes them, in a database of this test's own (folios bought and consumed).
-        cs = Server & RunSetup()
+        cs = Server & NewFacturakDatabase()
         ' The client's configuration (the project administrator's first-time wizard keeps it in the Estuder database).
         [GLOBAL].CONFIG.LicenseCode = "1"
         [GLOBAL].CONFIG.ProjectCode = "1"
