@@ -11,7 +11,7 @@ Module Program
         {"getCfdi", AddressOf Edicom.GetCfdi},
         {"ObtenerCFDIPrueba", AddressOf InvoiceOne.ObtenerCFDI},
         {"ObtenerCFDI", AddressOf InvoiceOne.ObtenerCFDI},
-        {"GetCredentials", AddressOf PacService.GetCredentials},
+        {"GetCredentials", AddressOf PacService.GetCredentials}, {"SaveClientPacConfig", AddressOf PacService.SaveClientPacConfig},
         {"Consulta", AddressOf Sat.Consulta}, {"CancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela}, {"TestCancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela},
         {"CancelaCFDI", AddressOf FacturakCFDIService.CancelaCFDI}}
 
