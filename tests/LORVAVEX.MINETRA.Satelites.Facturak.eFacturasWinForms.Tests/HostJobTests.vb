@@ -170,7 +170,8 @@ Public Class HostJobTests
 
     ' The book editor (xEBC110014) keeps what is typed and picked. AA: the company typed is read back by AA and CLS_CompaniaBAL.
     ' BB: two products typed as new documents. CA (serie A, Continuar): the customer picked through RFC's help and two lines
-    ' picked from the products (double click on the product key) become the pre-invoice's header and detail rows.
+    ' picked from the products (double click on the product key) become the pre-invoice's header and detail rows, with the
+    ' amounts and total its template computes.
     <Fact>
     Public Sub BookEditor_SavesWhatIsTypedAndPicked()
         Dim folder = NewFolder(1)
@@ -217,7 +218,9 @@ Public Class HostJobTests
         Assert.Equal({"CUN010101AB1", "Cliente Uno"}, {header.Rows(0)("RFC"), header.Rows(0)("RazonSocial")})
         Dim doc As New CLS_Book_Document(New CLS_Book(cs).GetBook("eFact_SA09"), cs)
         doc.SetNumDocto(CInt(header.Rows(0)("NUM_DOC")))
-        Assert.Equal({"P1|Tornillo|10|2", "P2|Tuerca|2.5|2"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("Cantidad"))))
+        ' The template's formula Importe = B*C on each line, and the header's total of that totalizable field.
+        Assert.Equal({"P1|Tornillo|10|2|20", "P2|Tuerca|2.5|2|5"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("Cantidad"), r("Importe"))))
+        Assert.Equal(25.0, header.Rows(0)("TOT_Importe"))
         Assert.All(doc.dtDet.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(header.Rows(0)("NUM_DOC"), r("NUM_DOC")))
     End Sub
 

@@ -27,6 +27,7 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
         ' The detail rows of each document opened in this session, kept until they are saved.
         Private ReadOnly Documents As New Dictionary(Of DataRow, CLS_Book_Document)
         Private DetailFields As List(Of CLS_Template_Fields)
+        Private Calculating As Boolean
         Private Data As CLS_BookDataset
         Private Book As CoreFoundation.eBook.EntityObjects.CLS_BookInfo
 
@@ -128,9 +129,47 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
                 doc = New CLS_Book_Document(Book, ConnectionString)
                 doc.SetNumDocto(If(row.RowState = DataRowState.Added OrElse IsDBNull(row("NUM_DOC")), -1, CInt(row("NUM_DOC"))))
                 Documents(row) = doc
+                Dim lines = doc.dtDet
+                AddHandler lines.ColumnChanged, Sub() Calculate(row, lines)
+                AddHandler lines.RowChanged, Sub() Calculate(row, lines)
+                AddHandler lines.RowDeleted, Sub() Calculate(row, lines)
             End If
             If DetailGrid.DataSource IsNot doc.dtDet Then BindDetail(doc.dtDet)
         End Sub
+
+        ' The template's formulas: a detail field with one takes its value from the line's fields its letters name (Importe = B*C),
+        ' and the header's TOT_<field> the sum of a totalizable detail field over the lines.
+        Private Sub Calculate(header As DataRow, lines As DataTable)
+            If Calculating Then Return
+            Calculating = True
+            Try
+                Dim live = lines.Rows.Cast(Of DataRow).Where(Function(r) r.RowState <> DataRowState.Deleted).ToList()
+                Dim formulas = DetailFields.Where(Function(f) f.Formula <> "" AndAlso lines.Columns.Contains(f.FieldName)).ToList()
+                ' A line with nothing typed stays empty (it is none).
+                For Each line In live.Where(Function(r) lines.Columns.Cast(Of DataColumn).Any(Function(c) Not CLS_Book.Reserved(c.ColumnName) AndAlso Not formulas.Any(Function(f) f.FieldName = c.ColumnName) AndAlso Convert.ToString(r(c)) <> ""))
+                    For i = 1 To formulas.Count ' a formula may read another one's result
+                        For Each f In formulas
+                            Dim expr = System.Text.RegularExpressions.Regex.Replace(f.Formula, "[A-Z]+", Function(m) "(" & Number(line, DetailFields.FirstOrDefault(Function(x) x.Letter = m.Value)).ToString("0.##########", Globalization.CultureInfo.InvariantCulture) & ")")
+                            Dim v = Convert.ToDouble(New DataTable().Compute(expr, ""))
+                            If Not Equals(line(f.FieldName), v) Then line(f.FieldName) = v
+                        Next
+                    Next
+                Next
+                If header.RowState = DataRowState.Deleted OrElse header.RowState = DataRowState.Detached Then Return
+                For Each f In DetailFields.Where(Function(x) x.isTotalizable AndAlso lines.Columns.Contains(x.FieldName) AndAlso header.Table.Columns.Contains("TOT_" & x.FieldName))
+                    header("TOT_" & f.FieldName) = live.Sum(Function(r) Number(r, f))
+                Next
+                If objDocumentUI IsNot Nothing AndAlso objDocumentUI.Row Is header Then objDocumentUI.Row = header
+            Finally
+                Calculating = False
+            End Try
+        End Sub
+
+        Private Shared Function Number(line As DataRow, f As CLS_Template_Fields) As Double
+            If f Is Nothing OrElse Not line.Table.Columns.Contains(f.FieldName) OrElse IsDBNull(line(f.FieldName)) Then Return 0
+            Dim v As Double
+            Return If(Double.TryParse(Convert.ToString(line(f.FieldName)), v), v, 0)
+        End Function
 
         ' The detail grid over a document's lines, showing the template's detail fields under their names.
         Private Sub BindDetail(lines As DataTable)

@@ -44,7 +44,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                     .Length = Int(r("LONGITUD")), .Letter = Convert.ToString(r("LETRA")), .isMandatory = Int(r("OBLIGATORIO")) <> 0,
                     .Read_Only = Int(r("SOLO_LECTURA")) <> 0, .Coord_X = Int(r("COORD_X")), .Coord_Y = Int(r("COORD_Y")), .Width = Int(r("ANCHO")),
                     .TabIndex = Int(r("TAB_INDEX")), .HelpId = Int(r("TAB_ID")), .Hide = Int(r("VISIBLE")) = 0,
-                    .BindingField = If(r.Table.Columns.Contains("CMP_BINDING"), Convert.ToString(r("CMP_BINDING")), ""), .BindingTable = If(r.Table.Columns.Contains("TAB_BNG"), Int(r("TAB_BNG")), 0)})
+                    .BindingField = If(r.Table.Columns.Contains("CMP_BINDING"), Convert.ToString(r("CMP_BINDING")), ""), .BindingTable = If(r.Table.Columns.Contains("TAB_BNG"), Int(r("TAB_BNG")), 0),
+                    .Formula = If(r.Table.Columns.Contains("FORMULA"), Convert.ToString(r("FORMULA")), ""), .isTotalizable = r.Table.Columns.Contains("TOTALIZABLE") AndAlso Int(r("TOTALIZABLE")) <> 0})
             Next
             ' Text fields the parts' own SQL keeps in dbDOC_GRL01 (FixCFDIv40) are the template's too.
             For Each r As DataRow In Table("select * from dbDOC_GRL01 where CVE_DOC = @p0", connectionString, templateId).Rows
@@ -72,10 +73,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
         Friend Sub InsertField(f As CLS_Template_Fields, connectionString As String)
             f.TemplateId = Id
             f.Id = NextId("dbDOC_CVE02", "ID_CVE02", connectionString)
-            Exec("insert into dbDOC_CVE02 (ID_CVE02, CVE_DOC, TIPO_SEC, CLAVE, NOM_COL, NOMBRE, TIPO, LONGITUD, LETRA, OBLIGATORIO, SOLO_LECTURA, COORD_X, COORD_Y, ANCHO, TAB_INDEX, TAB_ID, VISIBLE, CMP_BINDING, TAB_BNG) " &
-                 "values (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16, @p17, @p18)", connectionString,
+            Exec("insert into dbDOC_CVE02 (ID_CVE02, CVE_DOC, TIPO_SEC, CLAVE, NOM_COL, NOMBRE, TIPO, LONGITUD, LETRA, OBLIGATORIO, SOLO_LECTURA, COORD_X, COORD_Y, ANCHO, TAB_INDEX, TAB_ID, VISIBLE, CMP_BINDING, TAB_BNG, FORMULA, TOTALIZABLE) " &
+                 "values (@p0, @p1, @p2, @p3, @p4, @p5, @p6, @p7, @p8, @p9, @p10, @p11, @p12, @p13, @p14, @p15, @p16, @p17, @p18, @p19, @p20)", connectionString,
                  f.Id, Id, CStr(f.SectionType), f.FieldName, f.FieldName, f.Description, UCase(f.FieldType), f.Length, f.Letter, If(f.isMandatory, 1, 0),
-                 If(f.Read_Only, 1, 0), f.Coord_X, f.Coord_Y, f.Width, f.TabIndex, f.HelpId, If(f.Hide, 0, 1), f.BindingField, f.BindingTable)
+                 If(f.Read_Only, 1, 0), f.Coord_X, f.Coord_Y, f.Width, f.TabIndex, f.HelpId, If(f.Hide, 0, 1), f.BindingField, f.BindingTable, f.Formula, If(f.isTotalizable, 1, 0))
         End Sub
 
         ''' <summary>The highest letter given to a field of this template.</summary>

@@ -83,9 +83,9 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 Return
             End If
             Exec("update dbDOC_CVE02 set TIPO_SEC = @p0, NOM_COL = @p1, NOMBRE = @p2, TIPO = @p3, LONGITUD = @p4, LETRA = @p5, OBLIGATORIO = @p6, SOLO_LECTURA = @p7, " &
-                 "COORD_X = @p8, COORD_Y = @p9, ANCHO = @p10, TAB_INDEX = @p11, TAB_ID = @p12, VISIBLE = @p13, CMP_BINDING = @p15, TAB_BNG = @p16 where ID_CVE02 = @p14", "",
+                 "COORD_X = @p8, COORD_Y = @p9, ANCHO = @p10, TAB_INDEX = @p11, TAB_ID = @p12, VISIBLE = @p13, CMP_BINDING = @p15, TAB_BNG = @p16, FORMULA = @p17, TOTALIZABLE = @p18 where ID_CVE02 = @p14", "",
                  CStr(SectionType), FieldName, Description, UCase(FieldType), Length, Letter, If(isMandatory, 1, 0), If(Read_Only, 1, 0),
-                 Coord_X, Coord_Y, Width, TabIndex, HelpId, If(Hide, 0, 1), Id, BindingField, BindingTable)
+                 Coord_X, Coord_Y, Width, TabIndex, HelpId, If(Hide, 0, 1), Id, BindingField, BindingTable, Formula, If(isTotalizable, 1, 0))
         End Sub
         ''' <summary>The help (TAB_EST) this field uses, Nothing when it has none.</summary>
         Public Function Help() As EntityObjects.CLS_TabEstInfo

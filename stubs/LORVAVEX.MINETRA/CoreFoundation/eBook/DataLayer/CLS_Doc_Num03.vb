@@ -39,7 +39,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
                 .Id = f.Id, .Nombre = f.FieldName, .Cve_Doc = f.TemplateId, .Plantilla = f.TemplateId, .Dato_Num = f.Description,
                 .Idx_Tab = CShort(f.TabIndex), .Coord_X = CShort(f.Coord_X), .Coord_Y = CShort(f.Coord_Y), .Width = CShort(f.Width),
                 .Tipo_Sec = f.SectionType, .O_Num = If(f.isMandatory, "1", "0"), .C_Num = f.HelpId, .Letra = f.Letter,
-                .Oculto = If(f.Hide, "Si", "No"), .SoloLectura = If(f.Read_Only, "Si", "No")}).ToArray()
+                .Oculto = If(f.Hide, "Si", "No"), .SoloLectura = If(f.Read_Only, "Si", "No"), .Formula = f.Formula, .Totalizable = f.isTotalizable}).ToArray()
         End Function
 
         ''' <summary>Adds the field to template Cve_Doc (or Plantilla); returns its id.</summary>
@@ -49,7 +49,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer
                 .isMandatory = Flag(O_Num), .Read_Only = Flag(SoloLectura), .Hide = Flag(Oculto), .Coord_X = Coord_X, .Coord_Y = Coord_Y,
                 .Width = Width, .TabIndex = Idx_Tab, .HelpId = C_Num, .SectionType = If(String.IsNullOrEmpty(Tipo_Sec), "E"c, Tipo_Sec(0)),
                 .Letter = Letra, .Documentation = Documentacion, .DefaultValue = DefValue, .BaseField = CmpBase, .Validation = Valida,
-                .ActualizaChecka = ActualizaChecka, .BindingField = Cmp_Binding, .BindingTable = Tab_Bng})
+                .ActualizaChecka = ActualizaChecka, .BindingField = Cmp_Binding, .BindingTable = Tab_Bng, .Formula = Formula, .isTotalizable = Totalizable})
             Return Id
         End Function
     End Class
