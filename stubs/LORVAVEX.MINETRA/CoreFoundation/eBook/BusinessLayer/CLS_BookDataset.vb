@@ -76,6 +76,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
                 Select Case row.RowState
                     Case DataRowState.Added
                         If HeaderTable.Columns.Contains("CVE_BLOQ") AndAlso IsDBNull(row("CVE_BLOQ")) Then row("CVE_BLOQ") = Book.Id
+                        ' Who made it and when, as a document inserted into the book (InsertinBook) has them.
+                        For Each s In {"USUARIO", "FECHA", "FHA_ALTA"}.Where(Function(c) HeaderTable.Columns.Contains(c) AndAlso IsDBNull(row(c)))
+                            row(s) = If(s = "USUARIO", CObj(If(CoreFoundation.Common.CurrentUser.Login(), "")), Now)
+                        Next
                         Dim given = cols.Where(Function(c) Not IsDBNull(row(c))).ToList()
                         Dim key = CInt(Scalar(String.Format("insert into {0} ({1}) values ({2}); select cast(scope_identity() as int)", Book.HeaderTableName,
                                           String.Join(", ", given.Select(Function(c) "[" & c.ColumnName & "]")), String.Join(", ", given.Select(Function(c, i) "@p" & i))),
