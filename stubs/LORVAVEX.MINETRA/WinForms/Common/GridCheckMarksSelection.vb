@@ -1,5 +1,5 @@
 ' Stands in for the maker's framework class LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection: multiple selection of a
-' grid view's rows through a check-mark column (clicking the column's cell toggles the row).
+' grid view's rows through a check-mark column (clicking the column's cell toggles the row, the cell shows it).
 Imports DevExpress.XtraGrid.Views.Grid
 Imports DevExpress.XtraGrid.Columns
 
@@ -16,6 +16,8 @@ Namespace LORVAVEX.MINETRA.WinForms.Common
         Public Sub New(view As GridView)
             Me.View = view
             CheckMarkColumn = view.Columns.AddField("CheckMarkSelection")
+            ' Each row's cell tells whether it is selected.
+            CheckMarkColumn.UnboundType = DevExpress.Data.UnboundColumnType.Boolean
             CheckMarkColumn.Caption = "Seleccionar"
             CheckMarkColumn.VisibleIndex = 0
         End Sub
@@ -57,7 +59,11 @@ Namespace LORVAVEX.MINETRA.WinForms.Common
         End Function
 
         Private Sub View_RowCellClick(sender As Object, e As RowCellClickEventArgs) Handles View.RowCellClick
-            If e.Column Is CheckMarkColumn Then SelectRow(e.RowHandle, Not IsRowSelected(e.RowHandle))
+            If e.Column Is CheckMarkColumn Then SelectRow(e.RowHandle, Not IsRowSelected(e.RowHandle)) : View.GridControl?.Invalidate(True)
+        End Sub
+
+        Private Sub View_CustomUnboundColumnData(sender As Object, e As DevExpress.XtraGrid.Views.Base.CustomColumnDataEventArgs) Handles View.CustomUnboundColumnData
+            If e.Column Is CheckMarkColumn AndAlso e.IsGetData Then e.Value = IsRowSelected(View.GetRowHandle(e.ListSourceRowIndex))
         End Sub
     End Class
 End Namespace
