@@ -222,6 +222,11 @@ Public Class HostJobTests
         Assert.Equal({"P1|Tornillo|10|2|20", "P2|Tuerca|2.5|2|5"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("Cantidad"), r("Importe"))))
         Assert.Equal(25.0, header.Rows(0)("TOT_Importe"))
         Assert.All(doc.dtDet.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(header.Rows(0)("NUM_DOC"), r("NUM_DOC")))
+        ' The issue action (CCAB) reads it as the operation to issue, dated when it was made.
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        Dim op = New CLS_OperacionBAL With {.ConnectionString = cs}.GetOperacion(New CLS_SerieBAL().GetSeriesBySerie("A"), CInt(header.Rows(0)("NUM_DOC")))
+        Assert.Equal(Date.Today, op.FechaFactura.Date)
+        Assert.Equal(2, op.Detalle.Count)
     End Sub
 
     ' AE on a CFDI 4.0 configuration, once the company is saved through AA: Alta de Serie (xFEC240112), series A typed and
