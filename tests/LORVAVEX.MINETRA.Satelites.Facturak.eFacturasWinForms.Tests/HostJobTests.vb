@@ -185,7 +185,7 @@ Public Class HostJobTests
         RunOption(folder, "BB", Sub(f)
                                     For Each p In {"P1|Tornillo|10", "P2|Tuerca|2.5"}
                                         CType(Member(f, "NewButton"), ToolStripButton).PerformClick()
-                                        TypeInto(f, "Clave", p.Split("|"c)(0)) : TypeInto(f, "Descripcion", p.Split("|"c)(1)) : TypeInto(f, "ValorUnitario", p.Split("|"c)(2))
+                                        TypeInto(f, "Clave", p.Split("|"c)(0)) : TypeInto(f, "Descripcion", p.Split("|"c)(1)) : TypeInto(f, "ValorUnitario", p.Split("|"c)(2)) : TypeInto(f, "ObjetoImp", "02")
                                     Next
                                     CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
                                 End Sub)
@@ -219,7 +219,7 @@ Public Class HostJobTests
         Dim doc As New CLS_Book_Document(New CLS_Book(cs).GetBook("eFact_SA09"), cs)
         doc.SetNumDocto(CInt(header.Rows(0)("NUM_DOC")))
         ' The template's formula Importe = B*C on each line, and the header's total of that totalizable field.
-        Assert.Equal({"P1|Tornillo|10|2|20", "P2|Tuerca|2.5|2|5"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("Cantidad"), r("Importe"))))
+        Assert.Equal({"P1|Tornillo|10|02|2|20", "P2|Tuerca|2.5|02|2|5"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("ObjetoImpuesto"), r("Cantidad"), r("Importe"))))
         Assert.Equal(25.0, header.Rows(0)("TOT_Importe"))
         Assert.All(doc.dtDet.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(header.Rows(0)("NUM_DOC"), r("NUM_DOC")))
         ' The issue action (CCAB) reads it as the operation to issue, dated when it was made.

@@ -1,5 +1,5 @@
 ' Helper of the LORVAVEX.MINETRA stand-in (no framework type): reads and writes a default book's documents as entity
-' objects, a property to the book column of the same name and Id to NUM_DOC.
+' objects, a property to the book column of the same name (ColumnOf) and Id to NUM_DOC.
 Imports System.Reflection
 Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 
@@ -7,6 +7,13 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Friend Module EntityBook
         Private Function Props(t As Type) As IEnumerable(Of PropertyInfo)
             Return t.GetProperties().Where(Function(p) p.CanWrite AndAlso (p.PropertyType.IsPrimitive OrElse p.PropertyType Is GetType(String) OrElse p.PropertyType Is GetType(Decimal) OrElse p.PropertyType Is GetType(Date)))
+        End Function
+
+        ' The book column of a property: Id is NUM_DOC; a product's ObjetoImpuesto is eProduct's ObjetoImp, the name the parts'
+        ' product fields and bindings use.
+        Private Function ColumnOf(p As PropertyInfo) As String
+            If p.Name.Equals("Id", StringComparison.OrdinalIgnoreCase) Then Return "NUM_DOC"
+            Return If(p.Name = "ObjetoImpuesto", "ObjetoImp", p.Name)
         End Function
 
         ''' <summary>The documents whose columns equal the filter's non-empty text properties (and Id when given).</summary>
@@ -17,7 +24,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Dim where As New List(Of String), values As New List(Of Object)
             For Each p In Props(GetType(T))
                 Dim v = p.GetValue(filter)
-                Dim col = If(p.Name.Equals("Id", StringComparison.OrdinalIgnoreCase), "NUM_DOC", p.Name)
+                Dim col = ColumnOf(p)
                 If Not cols.Contains(col) Then Continue For
                 If (TypeOf v Is String AndAlso CStr(v) <> "") OrElse (col = "NUM_DOC" AndAlso CInt(v) > 0) Then
                     where.Add(String.Format("[{0}] = @p{1}", col, values.Count))
@@ -31,7 +38,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Friend Function ToEntity(Of T As New)(r As DataRow) As T
             Dim e As New T
             For Each p In Props(GetType(T))
-                Dim col = If(p.Name.Equals("Id", StringComparison.OrdinalIgnoreCase), "NUM_DOC", p.Name)
+                Dim col = ColumnOf(p)
                 If Not r.Table.Columns.Contains(col) OrElse IsDBNull(r(col)) Then Continue For
                 Try
                     p.SetValue(e, Convert.ChangeType(r(col), p.PropertyType))
@@ -45,7 +52,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Friend Function Save(Of T)(bookName As String, info As T, connectionString As String) As Integer
             Dim tbl = New CLS_Book(connectionString).GetBook(bookName).HeaderTableName
             Dim cols = Columns(tbl, connectionString)
-            Dim fields = Props(GetType(T)).Where(Function(p) cols.Contains(p.Name) AndAlso Not CLS_Book.Reserved(p.Name)).Select(Function(p) New CLS_FieldValues(p.Name, p.GetValue(info), TypeOf2(p.PropertyType))).ToList()
+            Dim fields = Props(GetType(T)).Where(Function(p) cols.Contains(ColumnOf(p)) AndAlso Not CLS_Book.Reserved(ColumnOf(p))).Select(Function(p) New CLS_FieldValues(ColumnOf(p), p.GetValue(info), TypeOf2(p.PropertyType))).ToList()
             Dim idProp = GetType(T).GetProperty("Id")
             Dim id = If(idProp Is Nothing, 0, CInt(idProp.GetValue(info)))
             If id > 0 Then
@@ -85,7 +92,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
 
         ''' <summary>The entity's simple properties (Id aside), as field names.</summary>
         Friend Function FieldsOf(entity As Type) As IEnumerable(Of String)
-            Return Props(entity).Where(Function(p) Not p.Name.Equals("Id", StringComparison.OrdinalIgnoreCase)).Select(Function(p) p.Name)
+            Return Props(entity).Where(Function(p) Not p.Name.Equals("Id", StringComparison.OrdinalIgnoreCase)).Select(Function(p) ColumnOf(p))
         End Function
     End Module
 End Namespace
