@@ -43,7 +43,10 @@ Namespace DevExpress.XtraWizard
             Controls.Add(Buttons)
             AddHandler NextButton.Click, Sub() MoveNext()
             AddHandler BackButton.Click, Sub() MovePrev()
-            AddHandler CancelButton.Click, Sub() RaiseEvent CancelClick(Me, New System.ComponentModel.CancelEventArgs())
+            AddHandler CancelButton.Click, Sub()
+                                               RaiseEvent CancelClick(Me, New System.ComponentModel.CancelEventArgs())
+                                               If CancelClickEvent Is Nothing Then CloseModal()
+                                           End Sub
         End Sub
 
         Protected Overrides Sub OnControlAdded(e As ControlEventArgs)
@@ -122,6 +125,12 @@ Namespace DevExpress.XtraWizard
         End Function
 
         ''' <summary>Moves on as the Next button does.</summary>
+        ' A wizard on a modal form with no handler of its own for Cancel or Finish closes that form.
+        Private Sub CloseModal()
+            Dim f = FindForm()
+            If f IsNot Nothing AndAlso f.Modal Then f.Close()
+        End Sub
+
         Public Sub SetNextPage()
             MoveNext()
         End Sub
@@ -132,6 +141,7 @@ Namespace DevExpress.XtraWizard
             If Not Leave(Direction.Forward) Then Return
             If i >= s.Count - 1 Then
                 RaiseEvent FinishClick(Me, New System.ComponentModel.CancelEventArgs())
+                If FinishClickEvent Is Nothing Then CloseModal()
             Else
                 GoTo_(s(i + 1), Direction.Forward)
             End If
