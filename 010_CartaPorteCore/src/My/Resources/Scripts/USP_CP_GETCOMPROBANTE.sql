@@ -4,19 +4,6 @@
 AS
 BEGIN
 	SET NOCOUNT ON
-	-- The issued CFD of the operation (its row of the monthly book eFact_CfdsYYYYMM).
-	DECLARE @Orden int, @Total int, @Tabla nvarchar(100), @Sql nvarchar(max), @Id int
-	create table #Libros (Orden int IDENTITY(1,1), Tabla nvarchar(100))
-	INSERT INTO #Libros (Tabla) SELECT m.TAB_ENC FROM dbCONF_BLOQ b INNER JOIN dbMAESTRA m ON b.CVE_BLOQ = m.CVE_BLOQ WHERE b.ESTATUS = 'A' AND b.DES_BLOQ LIKE 'eFact_Cfds%'
-	SELECT @Orden = 1, @Total = COUNT(*) FROM #Libros
-	WHILE @Orden <= @Total AND @Id IS NULL
-	BEGIN
-		SELECT @Tabla = Tabla FROM #Libros WHERE Orden = @Orden
-		SET @Sql = 'select @i = max(NUM_DOC) from ' + @Tabla + ' where NUM_DOC > 0 and OperationBookId = @b and OperationId = @o'
-		EXEC sp_executesql @Sql, N'@b int, @o int, @i int OUTPUT', @b = @OPERACIONBOOKID, @o = @OPERACIONID, @i = @Id OUTPUT
-		IF @Id IS NULL SET @Orden = @Orden + 1
-	END
-	IF @Id IS NULL SET @Tabla = (SELECT TOP 1 Tabla FROM #Libros)
-	SET @Sql = 'select * from ' + @Tabla + ' where NUM_DOC = @i'
-	EXEC sp_executesql @Sql, N'@i int', @i = @Id
+	-- The issued CFD of the operation: the row the printed voucher shows (USP_CP_FK_Comprobante, made before this one).
+	EXEC USP_CP_FK_Comprobante @OPERACIONBOOKID, @OPERACIONID
 END
