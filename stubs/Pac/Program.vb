@@ -1,6 +1,6 @@
 ' Stands in for the stamping providers' (PAC) web services and the maker's PacService: listens on http://127.0.0.1:PORT/
 ' (any path) and answers each SOAP call by the name of its body element.  Usage: mono Pac.exe [PORT=8080] [DATADIR=./pac]
-' DATADIR keeps the stand-in's own signing key and the UUIDs it stamped.  PAC_TRACE=1 prints every call.
+' DATADIR keeps the stand-in's own signing key and the UUIDs it stamped.
 Imports System.Net
 Imports System.Threading
 
@@ -36,7 +36,6 @@ Module Program
         Dim soap As Soap = Nothing
         Try
             soap = Soap.Read(ctx.Request)
-            If Environment.GetEnvironmentVariable("PAC_TRACE") = "1" Then Console.WriteLine(soap.Operation.Name.LocalName)
             Dim handler As Func(Of XElement, XElement) = Nothing
             If Not Handlers.TryGetValue(soap.Operation.Name.LocalName, handler) Then
                 Throw New InvalidOperationException("Operación no soportada: " & soap.Operation.Name.LocalName)
