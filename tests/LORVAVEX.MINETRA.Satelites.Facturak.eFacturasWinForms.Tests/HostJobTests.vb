@@ -271,7 +271,7 @@ Public Class HostJobTests
         Dim closer As EventHandler = Sub(s, e)
                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                              If f.Visible AndAlso Not f.InvokeRequired AndAlso Not TypeOf f Is xFEC500110 Then
-                                                 boxes.Add(f.Text)
+                                                 boxes.Add(f.Text & ":" & Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
                                                  f.Close()
                                              End If
                                          Next
@@ -288,7 +288,7 @@ Public Class HostJobTests
             RemoveHandler Application.Idle, closer
             LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
         End Try
-        Assert.Equal({"Error"}, boxes)
+        Assert.Equal({"Error:CreateCfdWithLORVAVEXLibrary2: No existen CERTIFICADOS disponibles para generar CFD. Favor de revisar sus certificados."}, boxes)
     End Sub
 
     ' AAK (general configuration, xFEC670011, loaded when it is first activated): Guardar stores what is ticked and typed, the
@@ -314,7 +314,7 @@ Public Class HostJobTests
                                      CType(Member(f, "CuentaPagoButtonEdit"), DevExpress.XtraEditors.ButtonEdit).EditValue = "1020001"
                                      CType(Member(f, "SaveBarLargeButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
                                  End Sub)
-        ' Stored before the PAC service (not here) is told of it.
+        ' Stored, then the PAC service (the stand-in) told of it.
         Dim stored = New CLS_GeneralConfigBAL With {.ConnectionString = cs}.LoadGeneralConfiguracion()
         Assert.True(stored.SeEnviaAlGenerar)
         Assert.Equal(4, stored.NoDecimalesCFD)

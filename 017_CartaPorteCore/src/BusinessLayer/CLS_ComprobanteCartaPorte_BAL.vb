@@ -1151,7 +1151,7 @@ Public Class CLS_ComprobanteCartaPorte_BAL
             ' still runs. ComercioDigital goes through the InvoiceOne call unless the version is
             ' CFDI33.
             Select Case GeneralConfigCPInfo.PSECFDI
-                Case CLS_GeneralConfigInfo.ePSECFDI.Edicom, CLS_GeneralConfigInfo.ePSECFDI.Edicom
+                Case CLS_GeneralConfigInfo.ePSECFDI.Edicom
                     Dim GeneralConfigFkBal As New CLS_GeneralConfigBAL With {.ConnectionString = Me.ConnectionString}
                     Dim GeneralConfigFkInfo = GeneralConfigFkBal.LoadGeneralConfiguracion
                     Informacion = Result.EdicomCancelaCFDI(GeneralConfigCPInfo.EnProduccion, GeneralConfigFkInfo.UserName, GeneralConfigFkInfo.Password, ComprobanteInfo.EmisorRFC, _

@@ -37,7 +37,7 @@ Namespace LORVAVEX.PROCNASA.Funciones
             Return PROCNASA.BusinessLayer.CLS_Encryption.AES256_Encrypt(Value)
         End Function
 
-        ''' <summary>Decodes what Codifica_ encoded; anything else raises an error.</summary>
+        ''' <summary>Decodes what Codifica_ encoded; anything else gives "".</summary>
         Public Function Decodifica_(Value As String) As String
             Return PROCNASA.BusinessLayer.CLS_Encryption.AES256_Decrypt(Value)
         End Function
