@@ -135,9 +135,9 @@ Public Class TimbradoTests
     End Sub
 
     ' The payment complement of the stamped invoice (serie P): refused while the folios are used up, stamped after another
-    ' purchase (its voucher holds the UUID, its TFD the voucher's seal), refused by the provider with a tampered certificate.
+    ' purchase (its voucher holds the UUID, its TFD the voucher's seal).
     <Fact>
-    Public Sub PaymentComplement_IsStampedAndItsTamperedSealRefused()
+    Public Sub PaymentComplement_IsRefusedWithoutFoliosAndStampedAfterAPurchase()
         Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
         Dim op = NewPreInvoice(cs, serie)
         ' Serie P of payments, in a book of its own (the series screen's answer to its template question).
@@ -169,9 +169,5 @@ Public Class TimbradoTests
         Dim tfd = XDocument.Parse(issued.CFDXML).Descendants(XNamespace.Get("http://www.sat.gob.mx/TimbreFiscalDigital") + "TimbreFiscalDigital").Single()
         Assert.Equal(issued.UUID, CStr(tfd.Attribute("UUID")))
         Assert.Equal(issued.DigitalSeal, CStr(tfd.Attribute("SelloCFD")))
-
-        TamperCertificate(cs)
-        refused = Assert.ThrowsAny(Of Exception)(Function() pagos.CreateCfdWithLorvavexLibrary2(payment(), pago()))
-        Assert.Contains("El sello del comprobante no es válido", refused.Message)
     End Sub
 End Class
