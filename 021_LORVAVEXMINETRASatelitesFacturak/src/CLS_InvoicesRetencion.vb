@@ -188,9 +188,9 @@ Public Class CLS_InvoicesRetencion
             End If
 
             item = Nothing
-            ' The configured CFD version picks the loader. For any version other than these
-            ' two, item stays Nothing.
-            If MOD_General.gGeneralConfig.CFDVersion = eCFDVersion.CFDI33 Then item = bal.GetRetencion20(id)
+            ' The configured CFD version picks the loader (CFDI 4.0's retention is built as 2.0). For any
+            ' version other than these three, item stays Nothing.
+            If MOD_General.gGeneralConfig.CFDVersion = eCFDVersion.CFDI33 OrElse MOD_General.gGeneralConfig.CFDVersion = eCFDVersion.CFDI40 Then item = bal.GetRetencion20(id)
             If MOD_General.gGeneralConfig.CFDVersion = eCFDVersion.CFDI22 Then item = bal.GetRetencion(id)
 
             ' Success is announced only when the library returns a result; otherwise no

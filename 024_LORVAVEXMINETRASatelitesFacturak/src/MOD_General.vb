@@ -361,6 +361,7 @@ Module MOD_General
             Case "PAGARFACTURA" : PerformPagarFactura(Opt(0), Opt(1))
             Case "EMITIDOFOLIO" : PerformMenu_ComprobantesEmitidosByFolioNumberClick(CInt(Opt(0)), Opt(1))
             Case "NOTACOMP" : InsertaNotaComoComprobante(CInt(Opt(0)))
+            Case "RETENCION" : timbrarRetencion(Opt(0))
         End Select
     End Sub
 

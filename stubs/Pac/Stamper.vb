@@ -1,5 +1,5 @@
-' Stand-in's stamp: checks a sealed CFDI 4.0 (its NoCertificado is the number of the certificate it carries, its seal
-' is that certificate's SHA-256 signature of its original string) and adds tfd:TimbreFiscalDigital 1.1, signed with
+' Stand-in's stamp: checks a sealed CFDI 4.0 or retention 2.0 (its NoCertificado is the number of the certificate it
+' carries, its seal is that certificate's SHA-256 signature of its original string) and adds tfd:TimbreFiscalDigital 1.1, signed with
 ' the stand-in's own key (DATADIR/pac.key, made on first start), recording the UUID in the store.
 Imports System.Configuration
 Imports Org.BouncyCastle.Crypto
@@ -34,7 +34,8 @@ Public Module Stamper
     Public Function Stamp(xml As String) As String
         Dim doc = XDocument.Parse(xml)
         Dim cfdi = doc.Root
-        If cfdi.Name.LocalName <> "Comprobante" OrElse CStr(cfdi.Attribute("Version")) <> "4.0" Then Throw New InvalidOperationException("El documento no es un CFDI 4.0.")
+        Dim retencion = Retenciones.Is20(cfdi)
+        If Not retencion AndAlso (cfdi.Name.LocalName <> "Comprobante" OrElse CStr(cfdi.Attribute("Version")) <> "4.0") Then Throw New InvalidOperationException("El documento no es un CFDI 4.0 ni de retenciones 2.0.")
         Dim cert As Org.BouncyCastle.X509.X509Certificate
         Try
             cert = New Org.BouncyCastle.X509.X509CertificateParser().ReadCertificate(Convert.FromBase64String(CStr(cfdi.Attribute("Certificado"))))
@@ -49,7 +50,7 @@ Public Module Stamper
         Dim sello = CStr(cfdi.Attribute("Sello"))
         Dim verifier = SignerUtilities.GetSigner("SHA256WITHRSA")
         verifier.Init(False, cert.GetPublicKey())
-        Dim chain = Encoding.UTF8.GetBytes(OriginalString.Build(cfdi))
+        Dim chain = Encoding.UTF8.GetBytes(If(retencion, Retenciones.Build(cfdi), OriginalString.Build(cfdi)))
         verifier.BlockUpdate(chain, 0, chain.Length)
         Dim valid As Boolean
         Try
@@ -81,7 +82,8 @@ Public Module Stamper
             If addenda Is Nothing Then cfdi.Add(complemento) Else addenda.AddBeforeSelf(complemento)
         End If
         complemento.Add(timbre)
-        Store.Add(uuid, CStr(cfdi.Element(ns + "Emisor").Attribute("Rfc")), CStr(cfdi.Element(ns + "Receptor").Attribute("Rfc")), CStr(cfdi.Attribute("Total")), fecha)
+        Dim parties = If(retencion, Retenciones.Parties(cfdi), {CStr(cfdi.Element(ns + "Emisor").Attribute("Rfc")), CStr(cfdi.Element(ns + "Receptor").Attribute("Rfc")), CStr(cfdi.Attribute("Total"))})
+        Store.Add(uuid, parties(0), parties(1), parties(2), fecha)
         Return "<?xml version=""1.0"" encoding=""UTF-8""?>" & cfdi.ToString(SaveOptions.DisableFormatting)
     End Function
 End Module

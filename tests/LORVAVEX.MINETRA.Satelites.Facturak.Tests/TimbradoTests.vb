@@ -174,4 +174,50 @@ Public Class TimbradoTests
         refused = Assert.ThrowsAny(Of Exception)(Function() pagos.CreateCfdWithLorvavexLibrary2(payment(), pago()))
         Assert.Contains("El sello del comprobante no es válido", refused.Message)
     End Sub
+
+    ' A retention of serie R with two withheld taxes (ISR, IVA), kept in its books as the retentions' integrator keeps it,
+    ' stamped by Facturak's "Emitir Retención" (CLS_InvoicesRetencion.Commit) through the provider that stamps retentions
+    ' (InvoiceOne): its row holds the retention 2.0 stamped with both taxes and the TFD's UUID, and a folio is consumed.
+    <Fact>
+    Public Sub Retention_WithTwoTaxes_IsStamped()
+        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+        NewPreInvoice(cs, serie)
+        Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        config.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
+        config.NoDecimalesCFD = 2
+        Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
+        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "R", .Rfc = Rfc, .IsRetencion = True, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        Dim fields = Function(values As Object()) Enumerable.Range(0, values.Length \ 2).Select(Function(i) New CLS_FieldValues(CStr(values(2 * i)), values(2 * i + 1),
+            If(TypeOf values(2 * i + 1) Is Decimal, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numero, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto))).ToList()
+        Dim id = CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("Retencion_Captura", fields({"serie", "R", "CveRet", "14", "NacionalidadRec", "Nacional",
+            "RFCReceptor", "XAXX010101000", "RaznSocialRecep", "PUBLICO EN GENERAL", "DomicilioFiscalR", "42501", "Ejercicio", 2026D, "MesinicialSAT", "01", "MesFinalSAT", "01",
+            "Montototal", 10000D, "Montogravado", 10000D, "Montoexento", 0D, "Montototalreten", 2066.67D}), Nothing, cs)
+        For Each tax In {({"001", 1000D}), ({"002", 1066.67D})}
+            CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_Retencion_ImpRetenidosBAL.BookName, fields({"idRet", CDec(id), "BaseImp", 10000D, "Impuesto", tax(0), "montoRet", tax(1), "TipoPagoRetSAT", "01"}), Nothing, cs)
+        Next
+        Call New CLS_FoliosControlBAL().AddFolios(1)
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired Then boxes.Add(Convert.ToString(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Call New eFacturasWinForms.CLS_InvoicesRetencion().Commit(id)
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Assert.Equal({"Proceso realizado correctamente"}, boxes)
+        Dim row = New CLS_BookDataset("Retencion_Captura", "Num_doc = " & id, Nothing, cs).HeaderTable.Rows(0)
+        Dim ret = XDocument.Parse(CStr(row("xml"))).Root
+        Dim ns = ret.Name.Namespace
+        Assert.Equal({"2.0", "001|1000.00", "002|1066.67"}, {CStr(ret.Attribute("Version"))}.Concat(ret.Descendants(ns + "ImpRetenidos").Select(Function(t) CStr(t.Attribute("ImpuestoRet")) & "|" & CStr(t.Attribute("MontoRet")))))
+        Dim tfd = ret.Element(ns + "Complemento").Element(XNamespace.Get("http://www.sat.gob.mx/TimbreFiscalDigital") + "TimbreFiscalDigital")
+        Assert.Equal(CStr(row("uuid")), CStr(tfd.Attribute("UUID")))
+        Assert.Equal(CStr(ret.Attribute("Sello")), CStr(tfd.Attribute("SelloCFD")))
+        Assert.Equal(1D, CDec(New CLS_FoliosControlBAL().GetEntityObject().FolioConsumidos))
+    End Sub
 End Class
