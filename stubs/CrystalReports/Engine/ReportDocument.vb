@@ -57,9 +57,14 @@ Namespace CrystalDecisions.CrystalReports.Engine
             End Select
         End Sub
 
-        ''' <summary>Prints the report's lines to PrintOptions.PrinterName (the default printer when empty).</summary>
+        ''' <summary>Prints the report's lines to PrintOptions.PrinterName (the default printer when empty); with no printer
+        ''' installed, the job goes to the printer stand-in's folder (Printer).</summary>
         Public Sub PrintToPrinter(nCopies As Integer, collated As Boolean, startPageN As Integer, endPageN As Integer)
             Dim text As List(Of String) = Lines()
+            If Printer.NoneInstalled Then
+                Printer.Print(PrintOptions.PrinterName, IO.Path.GetFileNameWithoutExtension(If(FileName, GetType(ReportDocument).Name)), text)
+                Return
+            End If
             Using doc As New Drawing.Printing.PrintDocument()
                 If PrintOptions.PrinterName <> "" Then doc.PrinterSettings.PrinterName = PrintOptions.PrinterName
                 doc.PrinterSettings.Copies = CShort(Math.Max(1, nCopies))
