@@ -10,8 +10,14 @@ Namespace DevExpress.XtraReports.UI
             Me.PropertyName = propertyName : Me.DataSource = dataSource : Me.DataMember = dataMember : Me.FormatString = formatString
         End Sub
 
-        ''' <summary>The field value in the given row (a DataRowView, DataRow or object).</summary>
+        ''' <summary>The field value in the given row (a DataRowView, DataRow or object; in a header or footer, the row of the
+        ''' bound table).</summary>
         Friend Function Value(row As Object) As Object
+            Dim band = TryCast(row, XtraReport.BandData)
+            If band IsNot Nothing Then
+                row = band.Row(DataMember)
+                If row Is Nothing Then Return Nothing
+            End If
             Dim field = DataMember
             If field.Contains(".") Then field = field.Substring(field.LastIndexOf("."c) + 1)
             Dim dr = TryCast(row, DataRow)

@@ -1,5 +1,7 @@
 ' Stand-in for DevExpress.XtraReports.UI.XtraReport: a banded report over a data source (DataSource, or the XML file
 ' at XmlDataPath); prints page header, one detail band per row and page footer; exports to PDF and previews on screen.
+' A header or footer control bound to "Table.Field" of the data set (or a field of the report's table) prints that
+' table's first row (header) or last row (footer).
 Imports System.IO
 Imports DevExpress.XtraPrinting
 
@@ -72,6 +74,27 @@ Namespace DevExpress.XtraReports.UI
             End Using
         End Sub
 
+        ''' <summary>The data set the report reads (Nothing when its source is no data set); set by Rows.</summary>
+        Private _data As DataSet
+        Private _table As String
+
+        ''' <summary>What a header (or footer, last) control bound to "Table.Field" reads: that table's first (last) row; a
+        ''' field alone is of the report's table.</summary>
+        Friend Class BandData
+            Public Data As DataSet
+            Public Table As String
+            Public Last As Boolean
+
+            Public Function Row(member As String) As DataRow
+                Dim i = If(member, "").LastIndexOf("."c)
+                Dim name = If(i > 0, member.Substring(0, i), Table)
+                If Not Data.Tables.Contains(name) Then Return Nothing
+                Dim t = Data.Tables(name)
+                If t.Rows.Count = 0 Then Return Nothing
+                Return t.Rows(If(Last, t.Rows.Count - 1, 0))
+            End Function
+        End Class
+
         Private Function Rows() As IEnumerable
             Dim src = DataSource
             If Not String.IsNullOrEmpty(XmlDataPath) AndAlso File.Exists(XmlDataPath) Then
@@ -80,9 +103,11 @@ Namespace DevExpress.XtraReports.UI
                 src = ds
             End If
             Dim ds2 = TryCast(src, DataSet)
+            _data = ds2
             If ds2 IsNot Nothing Then
                 If ds2.Tables.Count = 0 Then Return New Object() {}
                 src = If(Not String.IsNullOrEmpty(DataMember) AndAlso ds2.Tables.Contains(DataMember), ds2.Tables(DataMember), ds2.Tables(0))
+                _table = CType(src, DataTable).TableName
             End If
             Dim dt = TryCast(src, DataTable)
             If dt IsNot Nothing Then Return dt.DefaultView
@@ -101,17 +126,20 @@ Namespace DevExpress.XtraReports.UI
             Dim page As PrintedPage = Nothing
             Dim y As Single
             Dim bottom = size.Height - Margins.Bottom - If(footer Is Nothing, 0, footer.Height)
+            Dim rowsRead = Rows()
+            Dim first = If(_data Is Nothing, Nothing, New BandData With {.Data = _data, .Table = _table})
+            Dim last = If(_data Is Nothing, Nothing, New BandData With {.Data = _data, .Table = _table, .Last = True})
             Dim newPage = Sub()
-                              If page IsNot Nothing AndAlso footer IsNot Nothing Then Place(page, footer, Nothing, bottom)
+                              If page IsNot Nothing AndAlso footer IsNot Nothing Then Place(page, footer, last, bottom)
                               page = New PrintedPage With {.Size = size, .Watermark = Watermark.Text}
                               pages.Add(page)
                               y = Margins.Top
-                              If header IsNot Nothing Then Place(page, header, Nothing, y) : y += header.Height
+                              If header IsNot Nothing Then Place(page, header, first, y) : y += header.Height
                           End Sub
             newPage()
             If detail IsNot Nothing Then
                 Dim any = False
-                For Each row In Rows()
+                For Each row In rowsRead
                     any = True
                     If y + detail.Height > bottom AndAlso y > Margins.Top + If(header Is Nothing, 0, header.Height) Then newPage()
                     Place(page, detail, row, y)
@@ -119,7 +147,7 @@ Namespace DevExpress.XtraReports.UI
                 Next
                 If Not any AndAlso DataSource Is Nothing AndAlso String.IsNullOrEmpty(XmlDataPath) Then Place(page, detail, Nothing, y)
             End If
-            If footer IsNot Nothing Then Place(page, footer, Nothing, bottom)
+            If footer IsNot Nothing Then Place(page, footer, last, bottom)
             Return pages
         End Function
 
