@@ -40,6 +40,10 @@ Public Class CLS_Execute
                 EVRERA.[GLOBAL].CONFIG.CLAVE_SISTEMA = "Emulador LORVAVEX"
             End If
 
+            ' The program's folders, as the screens set them: the report data and the grid layouts go to eFactTMP.
+            gSystemConfig.ApplicationDirectory = String.Format("{0}\", Application.StartupPath)
+            gSystemConfig.TempDirectory = Environment.CurrentDirectory & "\eFactTMP\"
+
             ' The connection check runs on every call, even when the configuration was reused.
             If Not EVRERA.DataAccess.SqlHelper.VerifyDatabaseConnection(EVRERA.[GLOBAL].CONFIG.SystemConnectionString) Then
                 Return String.Format("No fue posible conectarse con los datos de conexion: {0}", EVRERA.[GLOBAL].CONFIG.ProjectName)

@@ -292,6 +292,9 @@ Module MOD_General
 
     Public Sub SetInitialParamters()
         gGeneralConfig = New BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        ' The program's folders, as the screens set them: the report data and the grid layouts go to eFactTMP.
+        gSystemConfig.ApplicationDirectory = String.Format("{0}\", Application.StartupPath)
+        gSystemConfig.TempDirectory = Environment.CurrentDirectory & "\eFactTMP\"
     End Sub
 
     ' Carries out the option given on the command line (user pass option [parameters...]) with no
