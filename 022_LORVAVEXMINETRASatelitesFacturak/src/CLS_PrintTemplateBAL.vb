@@ -67,8 +67,16 @@ Public Class CLS_PrintTemplateBAL
 
     Public Function GetPrintTemplatesBookStructure(AssemblyName As String) As CLS_BookStructure
         Dim name As String = CStr(CLS_PrintTemplateDAO.BookName)
+        ' The fields CLS_PrintTemplateDAO writes; AlterTableFieldTemplate makes Report text.
+        Dim fields As New CLS_Template_Field_Collection
+        Dim names As String() = {"TemplateName", "ReportType", "ReportName", "Report"}
+        For i As Integer = 0 To names.Length - 1
+            fields.Add(New CLS_Template_Fields With {.Coord_X = 5, .Coord_Y = 5 + 20 * i, .Description = names(i), .FieldName = names(i),
+                .FieldType = "TEXTO", .Hide = False, .Length = If(names(i) = "Report", 4000, 100), .Letter = "", .Read_Only = False, .SectionType = "E"c,
+                .TabIndex = 5 + 5 * i, .Width = 112, .ActualizaChecka = True})
+        Next
         Dim book As New CLS_BookInfo With {.Description = "Plantillas de impresion", .IsForModule = True, .Name = name, .HeaderTableName = name}
-        Dim template As New CLS_Template With {.Description = name, .Fields = New CLS_Template_Field_Collection, .Version = "1.0.0.0"}
+        Dim template As New CLS_Template With {.Description = name, .Fields = fields, .Version = "1.0.0.0"}
         Return New CLS_BookStructure(AssemblyName, book, book.Description, template)
     End Function
 End Class

@@ -10,6 +10,8 @@ Namespace DevExpress.XtraGrid.Views.Base
 
         Private _grid As DataGridView
         Private _lastFocused As Integer = GridControl.InvalidRowHandle
+        ' The row AddNewRow added: while it has the focus its handle is GridControl.NewItemRowHandle.
+        Private _newItem As Object
         Public ReadOnly Property Columns As GridColumnCollection
         Public ReadOnly Property OptionsBehavior As Object = New OptionBag()
         Public ReadOnly Property OptionsView As Object = New OptionBag()
@@ -115,6 +117,9 @@ Namespace DevExpress.XtraGrid.Views.Base
             RaiseEvent Click(Me, EventArgs.Empty)
             Dim col = If(e.ColumnIndex >= 0, ColumnOf(Grid.Columns(e.ColumnIndex)), Nothing)
             If e.RowIndex >= 0 Then col?.ColumnEdit?.RaiseClick(Grid)
+            ' A cell whose editor shows only its button (HideTextEditor) is that button.
+            Dim be = TryCast(col?.ColumnEdit, DevExpress.XtraEditors.Repository.RepositoryItemButtonEdit)
+            If e.RowIndex >= 0 AndAlso be IsNot Nothing AndAlso be.TextEditStyle = DevExpress.XtraEditors.Controls.TextEditStyles.HideTextEditor AndAlso be.Buttons.Count > 0 Then be.RaiseButtonClick(Grid, New DevExpress.XtraEditors.Controls.ButtonPressedEventArgs(be.Buttons(0)))
             OnRowCellClick(e.RowIndex, col)
         End Sub
 
@@ -122,6 +127,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
 
         Private Sub OnCurrentCellChanged(sender As Object, e As EventArgs)
+            If _newItem IsNot Nothing AndAlso Grid.CurrentRow?.DataBoundItem IsNot _newItem Then _newItem = Nothing
             Dim now = FocusedRowHandle
             FocusedColumn = If(Grid.CurrentCell Is Nothing, Nothing, ColumnOf(Grid.Columns(Grid.CurrentCell.ColumnIndex)))
             If now = _lastFocused Then Return
@@ -200,6 +206,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Property FocusedRowHandle As Integer
             Get
                 If Grid Is Nothing OrElse Grid.CurrentCell Is Nothing Then Return GridControl.InvalidRowHandle
+                If _newItem IsNot Nothing AndAlso Grid.CurrentRow.DataBoundItem Is _newItem Then Return GridControl.NewItemRowHandle
                 Return Grid.CurrentCell.RowIndex
             End Get
             Set(value As Integer)
@@ -210,6 +217,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Property
 
         Public Function GetRow(rowHandle As Integer) As Object
+            If rowHandle = GridControl.NewItemRowHandle Then Return _newItem
             If Not IsValidRowHandle(rowHandle) Then Return Nothing
             Return Grid.Rows(rowHandle).DataBoundItem
         End Function
@@ -367,8 +375,9 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Sub
 
         Public Sub AddNewRow()
-            GridControl.Binding.AddNew()
+            Dim item = GridControl.Binding.AddNew()
             FocusedRowHandle = RowCount - 1
+            _newItem = item
         End Sub
 
         Public Sub MoveFirst()
