@@ -21,6 +21,17 @@ Namespace DevExpress.XtraEditors
             CheckOnClick = True
         End Sub
 
+        ''' <summary>The items, each a CheckedListBoxItem (CheckedItems hands them back so).</summary>
+        Public Shadows ReadOnly Property Items As CheckedListBoxItemCollection
+            Get
+                Return CType(MyBase.Items, CheckedListBoxItemCollection)
+            End Get
+        End Property
+
+        Protected Overrides Function CreateItemCollection() As ListBox.ObjectCollection
+            Return New CheckedListBoxItemCollection(Me)
+        End Function
+
         ''' <summary>An item's check state has changed (DevExpress's arguments: the item's index and its new state).</summary>
         Public Shadows Event ItemCheck As DevExpress.XtraEditors.Controls.ItemCheckEventHandler
 
