@@ -238,8 +238,10 @@ Namespace DevExpress.XtraGrid.Views.Base
             Return GetDataSourceRowIndex(FocusedRowHandle)
         End Function
 
+        ''' <summary>The rows' list: a table bound to the grid is seen through its view (a DataView), as DevExpress hands it.</summary>
         Public ReadOnly Property DataSource As Object
             Get
+                If TypeOf GridControl?.DataSource Is IListSource Then Return GridControl.Binding.List
                 Return GridControl?.DataSource
             End Get
         End Property
