@@ -13,7 +13,9 @@ Module Program
         {"ObtenerCFDI", AddressOf InvoiceOne.ObtenerCFDI},
         {"GetCredentials", AddressOf PacService.GetCredentials}, {"SaveClientPacConfig", AddressOf PacService.SaveClientPacConfig},
         {"Consulta", AddressOf Sat.Consulta}, {"CancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela}, {"TestCancelaCFDIConsultaSAT", AddressOf InvoiceOneCancelacion.Cancela},
-        {"CancelaCFDI", AddressOf FacturakCFDIService.CancelaCFDI}}
+        {"CancelaCFDI", AddressOf FacturakCFDIService.CancelaCFDI},
+        {"LoadBlacklist", AddressOf ListasSat.LoadBlacklist}, {"LoadBlacklistIndividual", AddressOf ListasSat.LoadBlacklistIndividual},
+        {"ValidateArticulo69Ex", AddressOf ListasSat.ValidateArticulo69Ex}, {"ValidateArticulo69BEx", AddressOf ListasSat.ValidateArticulo69BEx}}
 
     Sub Main(args As String())
         Dim port = If(args.Length > 0, CInt(args(0)), 8080)
@@ -21,6 +23,7 @@ Module Program
         Directory.CreateDirectory(dataDir)
         Stamper.Open(dataDir)
         Sat.Open(dataDir)
+        ListasSat.Open(dataDir)
         Dim listener As New HttpListener()
         listener.Prefixes.Add(String.Format("http://127.0.0.1:{0}/", port))
         listener.Start()
