@@ -1,0 +1,59 @@
+Imports System.IO
+Imports ClosedXML.Excel
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces
+
+''' <summary>
+''' The content check of received invoices (CLS_ImportCFDBAL.ValidateSATRequirements, what xFEC610014's Validar runs) asks
+''' whether the issuer is on the SAT's article 69/69-B lists, which option LISTANEGRA (Facturak's mx.com.minetra.www.Service)
+''' has the stamping stand-in (stubs/Pac, 127.0.0.1:8080) load from the SAT's workbooks in its data folder.
+''' </summary>
+Public Class ListaNegraTests
+    Private Const Listed As String = "LIS010101AB1", Clean As String = "LIM010101CD2"
+
+    Private Shared Function Cfdi(emisor As String) As String
+        Return "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/4"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""4.0"" Serie=""A"" Folio=""7""" &
+            " Fecha=""2026-03-05T10:00:00"" FormaPago=""03"" SubTotal=""100.00"" Moneda=""MXN"" Total=""116.00"" TipoDeComprobante=""I"" MetodoPago=""PUE"" LugarExpedicion=""64000"">" &
+            "<cfdi:Emisor Rfc=""" & emisor & """ Nombre=""PROVEEDORA"" RegimenFiscal=""601""/>" &
+            "<cfdi:Receptor Rfc=""EKU9003173C9"" Nombre=""ESCUELA KEMPER URGATE"" DomicilioFiscalReceptor=""42501"" RegimenFiscalReceptor=""601"" UsoCFDI=""G03""/>" &
+            "<cfdi:Conceptos><cfdi:Concepto ClaveProdServ=""01010101"" Cantidad=""2"" ClaveUnidad=""H87"" Descripcion=""Tornillo"" ValorUnitario=""50"" Importe=""100"" ObjetoImp=""02""/></cfdi:Conceptos>" &
+            "<cfdi:Impuestos TotalImpuestosTrasladados=""16.00""><cfdi:Traslados><cfdi:Traslado Base=""100"" Impuesto=""002"" TipoFactor=""Tasa"" TasaOCuota=""0.160000"" Importe=""16.00""/></cfdi:Traslados></cfdi:Impuestos>" &
+            "<cfdi:Complemento><tfd:TimbreFiscalDigital Version=""1.1"" UUID=""" & Guid.NewGuid().ToString().ToUpper() & """ FechaTimbrado=""2026-03-05T10:01:00"" RfcProvCertif=""SPR190613I52""/></cfdi:Complemento>" &
+            "</cfdi:Comprobante>"
+    End Function
+
+    <Fact>
+    Public Sub ValidateSATRequirements_IssuerOnDefinitive69B_IsFlaggedWithItsList()
+        ' Facturak's books first: the lib's settings (its service addresses) are read as the program reads them, before
+        ' a web service client (under Mono, the web configuration answers after one).
+        NewFacturakDatabase()
+        ' The SAT's five workbooks (RFC, name) in the stand-in's data folder, which runtests.sh and .ci/run start beside
+        ' the SMTP receiver's; the definitive 69-B list holds one supplier.
+        Dim pacDir = Path.Combine(Path.GetDirectoryName(Environment.GetEnvironmentVariable("SMTP_MAILDIR")), "pac")
+        For Each name In {"globalIncumplidos", "globalNoLocalizados", "globalPresuntos", "globalDefinitivos", "globalDesvirtuaron"}
+            Using book As New XLWorkbook()
+                Dim sheet = book.Worksheets.Add("Listado")
+                sheet.Cell(1, 1).Value = "RFC" : sheet.Cell(1, 2).Value = "Nombre del Contribuyente"
+                If name = "globalDefinitivos" Then sheet.Cell(2, 1).Value = Listed : sheet.Cell(2, 2).Value = "LISTADA SA DE CV"
+                book.SaveAs(Path.Combine(pacDir, name & ".xlsx"))
+            End Using
+        Next
+        Call New mx.com.minetra.www.Service().LoadBlacklist()
+
+        Dim import As New CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, Path.GetTempPath(), eImportStatusCFD.Pendientes) With {.TempPath = Path.GetTempPath()}
+        For Each rfc In {Listed, Clean}
+            Dim row = import.ImportCFDXMLTable.NewRow()
+            row("CFDFileName") = rfc & ".xml" : row("FileName") = rfc & ".xml" : row("CFDXMLString") = Cfdi(rfc)
+            import.ImportCFDXMLTable.Rows.Add(row)
+        Next
+        import.ValidateSATRequirements()
+
+        Dim listedRow = import.ImportCFDXMLTable.Rows(0), cleanRow = import.ImportCFDXMLTable.Rows(1)
+        Assert.Equal(1, listedRow("BlackListSAT"))
+        Assert.Equal("4", listedRow("TypeBackList"))
+        Assert.Contains("Contenido: El RFC: " & Listed & " se encuentra en la(s) lista(s) del SAT: ; Lista 69B: 4", CStr(listedRow("ResultMessage")))
+        Assert.Equal(0, cleanRow("BlackListSAT"))
+        Assert.DoesNotContain("lista(s) del SAT", CStr(cleanRow("ResultMessage")))
+    End Sub
+End Class
