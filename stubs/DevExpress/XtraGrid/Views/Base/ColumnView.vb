@@ -230,9 +230,11 @@ Namespace DevExpress.XtraGrid.Views.Base
             Return GetDataSourceRowIndex(FocusedRowHandle)
         End Function
 
+        ''' <summary>The list the view shows, as DevExpress gives it: a DataTable's (or a DataSet member's) DataView.</summary>
         Public ReadOnly Property DataSource As Object
             Get
-                Return GridControl?.DataSource
+                If GridControl Is Nothing Then Return Nothing
+                Return If(TypeOf GridControl.DataSource Is System.ComponentModel.IListSource, GridControl.Binding.List, GridControl.DataSource)
             End Get
         End Property
 
