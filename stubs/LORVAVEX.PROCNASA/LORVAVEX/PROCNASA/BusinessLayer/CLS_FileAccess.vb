@@ -26,8 +26,10 @@ Namespace LORVAVEX.PROCNASA.BusinessLayer
             End Using
         End Function
 
-        ''' <summary>Moves the file into TargetPath (created when missing), as TargetFileName or its own name, replacing a file of that name.</summary>
+        ''' <summary>Moves the file into TargetPath (created when missing), as TargetFileName or its own name, replacing a file of that name;
+        ''' a file that isn't there is nothing to move (callers hand on an XML's PDF and acknowledgement whether or not they came).</summary>
         Public Shared Sub MoveToDirectory(SourceFileName As String, TargetPath As String, Optional TargetFileName As String = Nothing)
+            If Not File.Exists(SourceFileName) Then Return
             Directory.CreateDirectory(TargetPath)
             Dim target = Path.Combine(TargetPath, If(String.IsNullOrEmpty(TargetFileName), Path.GetFileName(SourceFileName), TargetFileName))
             If File.Exists(target) Then File.Delete(target)
