@@ -14,6 +14,8 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             If book Is Nothing Then Throw New ArgumentNullException(NameOf(book), "El libro no existe.")
             Me.Book = book
             Me.ConnectionString = connectionString
+            ' No document yet: the header and detail tables with their columns and no rows, until SetNumDocto loads one.
+            SetNumDocto(0, "1 = 0")
         End Sub
 
         Public ReadOnly Property HeaderTable As DataTable
@@ -39,10 +41,21 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
             dtDet.TableName = Book.DetailTableName
         End Sub
 
-        ''' <summary>Writes the loaded header row's values back to the book.</summary>
+        ''' <summary>Writes the loaded header row's values back to the book; a row added to an empty document is inserted as a new
+        ''' document, whose NUM_DOC it then holds.</summary>
         Public Function Save() As Boolean
             If dtEnc Is Nothing OrElse dtEnc.Rows.Count = 0 Then Return False
             Dim r = dtEnc.Rows(0)
+            If r.RowState = DataRowState.Added Then
+                Dim given = dtEnc.Columns.Cast(Of DataColumn)().Where(Function(c) Not CLS_Book.Reserved(c.ColumnName) AndAlso Not IsDBNull(r(c)))
+                NumDocto = DataLayer.Functions.InsertinBook(Book.Id, given.Select(Function(c) New Common.DataLayer.CLS_FieldValues(c.ColumnName, r(c))).ToList(), Nothing, ConnectionString)
+                For Each c In {"CVE_ENC", "NUM_DOC"}.Where(Function(x) dtEnc.Columns.Contains(x))
+                    dtEnc.Columns(c).ReadOnly = False
+                    r(c) = Scalar(String.Format("select {0} from {1} where NUM_DOC = @p0", c, Book.HeaderTableName), ConnectionString, NumDocto)
+                Next
+                dtEnc.AcceptChanges()
+                Return True
+            End If
             Dim cols = dtEnc.Columns.Cast(Of DataColumn)().Where(Function(c) Not c.ColumnName.Equals("CVE_ENC", StringComparison.OrdinalIgnoreCase)).ToList()
             Exec(String.Format("update {0} set {1} where CVE_ENC = @p{2}", Book.HeaderTableName,
                  String.Join(", ", cols.Select(Function(c, i) String.Format("[{0}] = @p{1}", c.ColumnName, i))), cols.Count), ConnectionString,
