@@ -38,7 +38,7 @@ Namespace DevExpress.XtraBars
             End Get
             Set(value As String)
                 _caption = If(value, "")
-                For Each v In Views : v.Text = _caption : Next
+                For Each v In Views.Where(Function(x) TypeOf x IsNot ToolStripControlHost) : v.Text = _caption : Next
             End Set
         End Property
 
@@ -100,7 +100,8 @@ Namespace DevExpress.XtraBars
         ''' <summary>Makes the tool strip item that shows this item for a link.</summary>
         Friend Function CreateView(link As BarItemLink, large As Boolean) As ToolStripItem
             Dim v = CreateStripItem(link, large)
-            v.Text = link.Caption
+            ' A hosted editor (BarEditItem) keeps its own text: the caption is not its value.
+            If TypeOf v IsNot ToolStripControlHost Then v.Text = link.Caption
             v.Enabled = _enabled
             v.Visible = IsShown AndAlso link.Visible
             v.ToolTipText = If(_hint, SuperTip?.ToString())
