@@ -1,6 +1,6 @@
 ' Stand-in for the maker's LORVAVEX.PROCNASA.BusinessLayer.CLS_Excel: spreadsheet and CSV data in and out,
 ' reading .xls/.xlsx through ExcelDataReader and writing workbooks (Office Open XML content) through ClosedXML.
-' The first row of a sheet holds the column names.
+' The first row of a sheet holds the column names; an empty cell is DBNull, as the workbook drivers give it.
 Imports System.IO
 Imports ClosedXML.Excel
 Imports ExcelDataReader
@@ -22,9 +22,10 @@ Namespace LORVAVEX.PROCNASA.BusinessLayer
                         While r.Read()
                             Dim values(dt.Columns.Count - 1) As Object
                             For c = 0 To values.Length - 1
-                                values(c) = If(c < r.FieldCount, Convert.ToString(r.GetValue(c)), "")
+                                Dim text = If(c < r.FieldCount, Convert.ToString(r.GetValue(c)), "")
+                                values(c) = If(text = "", CObj(DBNull.Value), text)
                             Next
-                            If values.Any(Function(v) CStr(v) <> "") Then dt.Rows.Add(values)
+                            If values.Any(Function(v) Not IsDBNull(v)) Then dt.Rows.Add(values)
                         End While
                     End If
                 Loop While r.NextResult()
