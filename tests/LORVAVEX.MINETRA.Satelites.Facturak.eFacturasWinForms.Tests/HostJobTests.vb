@@ -169,12 +169,13 @@ Public Class HostJobTests
     End Sub
 
     ' The book editor (xEBC110014) keeps what is typed and picked. AA: the company typed is read back by AA and CLS_CompaniaBAL.
-    ' BB: two products typed as new documents. CA (serie A, Continuar): the customer picked through RFC's help and two lines
+    ' BB: two products typed as new documents. AE: series A saved, which binds its lines' ObjetoImpuesto and IvaPorcientoDET
+    ' to the product's ObjetoImp and Impuesto. CA (serie A, Continuar): the customer picked through RFC's help and two lines
     ' picked from the products (double click on the product key) become the pre-invoice's header and detail rows, with the
-    ' amounts and total its template computes.
+    ' product's fields and the amounts and total its template computes.
     <Fact>
     Public Sub BookEditor_SavesWhatIsTypedAndPicked()
-        Dim folder = NewFolder(1)
+        Dim folder = NewFolder(2)
         TypeCompany(folder)
         Dim reread As String = Nothing
         RunOption(folder, "AA", Sub(f) reread = CType(f, LORVAVEX.MINETRA.WinForms.eBook.xEBC110014).objDocumentUI.GetHeaderControl("razonSocial").Text)
@@ -185,9 +186,17 @@ Public Class HostJobTests
         RunOption(folder, "BB", Sub(f)
                                     For Each p In {"P1|Tornillo|10", "P2|Tuerca|2.5"}
                                         CType(Member(f, "NewButton"), ToolStripButton).PerformClick()
-                                        TypeInto(f, "Clave", p.Split("|"c)(0)) : TypeInto(f, "Descripcion", p.Split("|"c)(1)) : TypeInto(f, "ValorUnitario", p.Split("|"c)(2)) : TypeInto(f, "ObjetoImp", "02")
+                                        TypeInto(f, "Clave", p.Split("|"c)(0)) : TypeInto(f, "Descripcion", p.Split("|"c)(1)) : TypeInto(f, "ValorUnitario", p.Split("|"c)(2)) : TypeInto(f, "ObjetoImp", "02") : TypeInto(f, "Impuesto", "16")
                                     Next
                                     CType(Member(f, "SaveButton"), ToolStripButton).PerformClick()
+                                End Sub)
+        RunOption(folder, "AE", Sub(f)
+                                    If TypeOf f Is xFEC240012 Then
+                                        CType(Member(f, "AgregarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                    ElseIf TypeOf f Is xFEC240112 Then
+                                        CType(Member(f, "SerieTextEdit"), DevExpress.XtraEditors.TextEdit).Text = "A"
+                                        CType(Member(f, "GuardarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+                                    End If
                                 End Sub)
         Dim want = "CUN010101AB1"
         Dim shown = RunOption(folder, "CA", Sub(f)
@@ -219,7 +228,7 @@ Public Class HostJobTests
         Dim doc As New CLS_Book_Document(New CLS_Book(cs).GetBook("eFact_SA09"), cs)
         doc.SetNumDocto(CInt(header.Rows(0)("NUM_DOC")))
         ' The template's formula Importe = B*C on each line, and the header's total of that totalizable field.
-        Assert.Equal({"P1|Tornillo|10|02|2|20", "P2|Tuerca|2.5|02|2|5"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("ObjetoImpuesto"), r("Cantidad"), r("Importe"))))
+        Assert.Equal({"P1|Tornillo|10|02|16|2|20", "P2|Tuerca|2.5|02|16|2|5"}, doc.dtDet.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("ClaveProducto"), r("Descripcion"), r("ValorUnitario"), r("ObjetoImpuesto"), r("IvaPorcientoDET"), r("Cantidad"), r("Importe"))))
         Assert.Equal(25.0, header.Rows(0)("TOT_Importe"))
         Assert.All(doc.dtDet.Rows.Cast(Of DataRow), Sub(r) Assert.Equal(header.Rows(0)("NUM_DOC"), r("NUM_DOC")))
         ' The issue action (CCAB) reads it as the operation to issue, dated when it was made.

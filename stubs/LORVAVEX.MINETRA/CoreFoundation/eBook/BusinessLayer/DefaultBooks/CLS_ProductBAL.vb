@@ -29,9 +29,14 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
                                             EntityBook.FieldsOf(GetType(CLS_ProductInfo)).Concat({"Clave", "Descripcion", "DescripcionLarga", "Medida", "ValorUnitario"}))
         End Function
 
-        ''' <summary>The book a template field bound to this product column reads from (eProduct's id).</summary>
+        ''' <summary>The binding a template field bound to this product column takes: the help over eProduct's table keyed by that
+        ''' column (the one already made, else a new one; 0 when there is no product book).</summary>
         Public Function GetBindingTable(fieldName As String) As Integer
-            Return New CLS_Book(ConnectionString).GetId(BookName)
+            Dim tabEst As New Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_TAB_EST With {.ConnectionString = ConnectionString}
+            Dim tbl = New CLS_Book(ConnectionString).GetBook(BookName)?.HeaderTableName
+            If String.IsNullOrEmpty(tbl) Then Return 0
+            Dim found = tabEst.FindBy(New Global.LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.CLS_TabEstInfo With {.TableName = tbl}).FirstOrDefault(Function(h) String.Equals(h.Field1, fieldName, StringComparison.OrdinalIgnoreCase))
+            Return If(found?.Id, tabEst.GetBindingId(BookName, fieldName, fieldName))
         End Function
         ''' <summary>Binds the product fields that take a framework catalogue to its help: Moneda to the currencies, Categoria to the
         ''' product categories (fields the template lacks are skipped).</summary>

@@ -9,10 +9,11 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Return t.GetProperties().Where(Function(p) p.CanWrite AndAlso (p.PropertyType.IsPrimitive OrElse p.PropertyType Is GetType(String) OrElse p.PropertyType Is GetType(Decimal) OrElse p.PropertyType Is GetType(Date)))
         End Function
 
-        ' The book column of a property: Id is NUM_DOC; a product's ObjetoImpuesto is eProduct's ObjetoImp, the name the parts'
-        ' product fields and bindings use.
+        ' The book column of a property: Id is NUM_DOC; a product's ObjetoImpuesto and Tax are eProduct's ObjetoImp and Impuesto,
+        ' the names the parts' product fields and bindings use.
         Private Function ColumnOf(p As PropertyInfo) As String
             If p.Name.Equals("Id", StringComparison.OrdinalIgnoreCase) Then Return "NUM_DOC"
+            If p.Name = "Tax" AndAlso p.DeclaringType Is GetType(Global.LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ProductInfo) Then Return "Impuesto"
             Return If(p.Name = "ObjetoImpuesto", "ObjetoImp", p.Name)
         End Function
 
