@@ -112,6 +112,8 @@ Namespace DevExpress.XtraGrid.Columns
             c.ToolTipText = ToolTip
             If IsUnbound OrElse Object.Equals(ColumnView.Opt(OptionsColumn, "AllowEdit"), False) OrElse Object.Equals(ColumnView.Opt(OptionsColumn, "ReadOnly"), True) Then c.ReadOnly = True
             If ColumnEdit IsNot Nothing AndAlso ColumnEdit.ReadOnly Then c.ReadOnly = True
+            ' The grid sorts its data source's rows: an unbound column (a check-mark selection) has no data to sort by.
+            If IsUnbound Then c.SortMode = DataGridViewColumnSortMode.NotSortable
             Return c
         End Function
     End Class

@@ -52,11 +52,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         Public Shared Sub cxcCampo_CveCtaContable()
             CatalogBook.SetFieldHelp(BookName, "CveCtaContable", "AYUDA-eCuentas(Nivel8)")
         End Sub
-        ''' <summary>Every client of the book (all its columns); an empty table while the book is missing.</summary>
+        ''' <summary>Every client of the book (all its columns, and its id and Name, as the screens read them: NUM_DOC and RazonSocial);
+        ''' an empty table while the book is missing.</summary>
         Public Function GetSimpleHelpTable() As DataTable
             Dim tbl = New CLS_Book(ConnectionString).GetBook(BookName)?.HeaderTableName
             If String.IsNullOrEmpty(tbl) Then Return New DataTable(BookName)
-            Return Table(String.Format("select * from {0} where NUM_DOC > 0", tbl), ConnectionString)
+            Return Table(String.Format("select *, NUM_DOC as id, RazonSocial as Name from {0} where NUM_DOC > 0", tbl), ConnectionString)
         End Function
 
         Public Const DefaultSubsetCode As String = "Subset_Clientes"
