@@ -185,7 +185,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
         Public Property ImportProcessSortBy As eImportProcessSortBy
         Public Property CxCContabilizaAutomatica As Boolean
         Public Property ValInterna As String = ""
-        Public Property IdVistaFacturasFijas As String = ""
+        Public Property IdVistaFacturasFijas As Integer
         Public Property PSECFDIconsultas As ePSECFDI
         Public Property AutoImportClient As String = ""
         Public Property AutoImportSupplier As String = ""
