@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text.RegularExpressions
+Imports System.Windows.Forms
 Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
@@ -37,6 +38,22 @@ Public Class ComprobanteEmitidoTests
         bal.CreateCfdWithLorvavexLibrary2(pre)
         Return New CLS_ComprobanteBAL With {.ConnectionString = cs}.GetComprobante("A", op.Id, 12)
     End Function
+
+    ''' <summary>The client configuration's SMTP server (the receiver) and the invoices' mail template, sending XML and PDF.</summary>
+    Private Shared Sub SetUpMail(operationType As Integer)
+        Dim client = New CLS_ClientConfiguration().GetConfig()
+        client.SmtpServer = "127.0.0.1"
+        client.SmtpPort = 2525
+        Call New CLS_ClientConfiguration().Save(client)
+        Dim tipo = New CLS_TipoComprobanteBAL().GetTipoComprobante(operationType)
+        ' The type's template (the setup made one for each type), as the mail templates screen edits it.
+        Dim template = If(New CLS_MailTemplateBAL().GetMailTemplateByTipoComprobante(tipo), New CLS_MailTemplateInfo With {.OperationType = tipo.Id})
+        With template
+            .DisplayName = "Facturas" : .Email = "facturas@emisor.example" : .Subject = "Factura" : .Body = "Le enviamos su factura." : .SendPdfFile = True : .SendXmlFile = True
+        End With
+        Call New CLS_MailTemplateBAL().Save(template)
+        MOD_General.gSystemConfig.TempDirectory = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+    End Sub
 
     Private Shared Function Reload(voucher As CLS_ComprobanteInfo) As CLS_ComprobanteInfo
         Return New CLS_ComprobanteBAL().GetComprobante(New CLS_ComprobanteInfo With {.Id = voucher.Id, .ComprobanteBookId = voucher.ComprobanteBookId})
@@ -91,18 +108,7 @@ Public Class ComprobanteEmitidoTests
         Dim cs As String = Nothing
         Dim customer = "cliente" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@correo.example"
         Dim invoice = NewInvoice(cs, customer)
-        Dim client = New CLS_ClientConfiguration().GetConfig()
-        client.SmtpServer = "127.0.0.1"
-        client.SmtpPort = 2525
-        Call New CLS_ClientConfiguration().Save(client)
-        Dim tipo = New CLS_TipoComprobanteBAL().GetTipoComprobante(invoice.OperationType)
-        ' The type's template (the setup made one for each type), as the mail templates screen edits it.
-        Dim template = If(New CLS_MailTemplateBAL().GetMailTemplateByTipoComprobante(tipo), New CLS_MailTemplateInfo With {.OperationType = tipo.Id})
-        With template
-            .DisplayName = "Facturas" : .Email = "facturas@emisor.example" : .Subject = "Factura" : .Body = "Le enviamos su factura." : .SendPdfFile = True : .SendXmlFile = True
-        End With
-        Call New CLS_MailTemplateBAL().Save(template)
-        MOD_General.gSystemConfig.TempDirectory = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & Path.DirectorySeparatorChar
+        SetUpMail(invoice.OperationType)
 
         Call New CLS_ComprobanteBAL With {.ConnectionString = cs}.PrintAndSendByMail(invoice, False, True)
 
@@ -113,5 +119,120 @@ Public Class ComprobanteEmitidoTests
         Assert.True(part.Success, "no .xml attachment")
         Dim xml = Text.Encoding.UTF8.GetString(Convert.FromBase64String(part.Groups(1).Value.Replace(vbCr, "").Replace(vbLf, "")))
         Assert.Contains(invoice.UUID, xml)
+    End Sub
+
+    ''' <summary>TimbradoTests' pre-invoice, and copies of it up to count, for a customer of the clients' book named by its id
+    ''' (IDCliente, as CA's RFC help picks one) and mailed at email; folios bought, the CFD's decimals the settings' 2.</summary>
+    Private Shared Function NewPreInvoices(ByRef cs As String, ByRef serie As CLS_SerieInfo, email As String, count As Integer) As List(Of Integer)
+        Dim op = TimbradoTests.NewPreInvoice(cs, serie)
+        Call New CLS_FoliosControlBAL().AddFolios(10)
+        Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        config.NoDecimalesCFD = "2"
+        Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
+        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim pre = bal.GetOperacion(serie, op.Id)
+        pre.IDCliente = New CoreFoundation.eBook.BusinessLayer.DefaultBooks.Client().Save(New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo With {
+            .RFC = pre.Receptor.Rfc, .RazonSocial = pre.Receptor.RazonSocial, .RegimenFiscalReceptor = "616", .CodigoPostal = "42501", .Email = email})
+        pre.Receptor.Email = email
+        bal.Save(serie, pre)
+        Dim ids As New List(Of Integer) From {op.Id}
+        While ids.Count < count
+            pre.Id = 0
+            ids.Add(bal.Save(serie, pre))
+        End While
+        Return ids
+    End Function
+
+    ''' <summary>Shows the screen, does act on it and answers its questions Yes; returns each box shown (caption|text).</summary>
+    Private Shared Function OnScreen(screen As Form, act As Action(Of Form)) As List(Of String)
+        Dim boxes As New List(Of String)
+        Dim answer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f Is screen OrElse Not f.Visible OrElse f.InvokeRequired Then Continue For
+                                             Dim box = Function(field As String) f.GetType().GetField(field, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)
+                                             boxes.Add(f.Text & "|" & Convert.ToString(box("msgbox_text")))
+                                             If {MessageBoxButtons.YesNo, MessageBoxButtons.YesNoCancel}.Contains(If(box("msgbox_buttons"), MessageBoxButtons.OK)) Then f.DialogResult = DialogResult.Yes Else f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, answer
+        Try
+            Using screen
+                screen.Show()
+                Application.DoEvents()
+                act(screen)
+            End Using
+        Finally
+            RemoveHandler Application.Idle, answer
+        End Try
+        Return boxes
+    End Function
+
+    ''' <summary>A control or field of the screen, by name.</summary>
+    Private Shared Function Member(Of T)(o As Object, name As String) As T
+        Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
+        Dim p = o.GetType().GetProperty(name, Flags)
+        Return CType(If(p IsNot Nothing, p.GetValue(o), o.GetType().GetField(name, Flags).GetValue(o)), T)
+    End Function
+
+    ' The customer's messages, each with the voucher's XML and PDF attached.
+    Private Shared Function MailsTo(customer As String) As List(Of String)
+        Dim mails = Directory.GetFiles(Environment.GetEnvironmentVariable("SMTP_MAILDIR"), "*.eml").Select(Function(f) File.ReadAllText(f)).Where(Function(m) m.Contains(customer)).ToList()
+        For Each m In mails
+            Assert.Matches("name=""?[^""\r\n]+\.xml", m)
+            Assert.Matches("name=""?[^""\r\n]+\.pdf", m)
+        Next
+        Return mails
+    End Function
+
+    ' CCAB's issue action (xFEC500110) on two ticked pre-invoices, with print and send on generate: both are stamped, each
+    ' printed (a job in the printer stand-in's folder) and mailed to its customer, and only the success box is shown.
+    <Fact>
+    Public Sub IssueAction_StampsEveryTickedPreInvoiceThenPrintsAndMailsEach()
+        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+        Dim customer = "cliente" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@correo.example"
+        Dim ids = NewPreInvoices(cs, serie, customer, 2)
+        Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        config.SeImprimeAlGenerar = True
+        config.SeEnviaAlGenerar = True
+        Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
+        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        SetUpMail(serie.OperationType)
+        Dim printer = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Minetra", "Printer")
+        Dim printed = If(Directory.Exists(printer), Directory.GetFiles(printer).Length, 0)
+
+        Dim boxes = OnScreen(New eFacturasWinForms.xFEC500110, Sub(f)
+                                                                   Dim ticks = Member(Of LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection)(f, "TempGridCheckMarksSelection")
+                                                                   ticks.SelectRow(0, True) : ticks.SelectRow(1, True)
+                                                                   Member(Of DevExpress.XtraBars.BarButtonItem)(f, "bbtnCFD").PerformClick()
+                                                               End Sub)
+
+        Assert.Equal({"Presione el boton para continuar| generado(s) correctamente. "}, boxes)
+        For Each id In ids
+            Assert.NotNull(New CLS_ComprobanteBAL With {.ConnectionString = cs}.GetComprobante("A", id, 12)?.UUID)
+        Next
+        Assert.Equal(2, MailsTo(customer).Count)
+        Assert.Equal(printed + 2, Directory.GetFiles(printer).Length)
+    End Sub
+
+    ' CCB's Reenviar (xFEC540011) of an invoice whose customer is named by its id sends it to the customer again.
+    <Fact>
+    Public Sub Resend_OfCustomerNamedById_MailsTheInvoiceAgain()
+        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+        Dim customer = "cliente" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@correo.example"
+        Dim id = NewPreInvoices(cs, serie, customer, 1).Single()
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        bal.CreateCfdWithLorvavexLibrary2(bal.GetOperacion(serie, id))
+        SetUpMail(serie.OperationType)
+
+        Dim boxes = OnScreen(New eFacturasWinForms.xFEC540011, Sub(f)
+                                                                   Member(Of DevExpress.XtraEditors.ComboBoxEdit)(f, "MonthComboBoxEdit").SelectedIndex = Date.Today.Month - 1
+                                                                   Member(Of DevExpress.XtraEditors.SimpleButton)(f, "SearchSimpleButton").PerformClick()
+                                                                   Member(Of LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection)(f, "TempGridCheckMarksSelection").SelectRow(0, True)
+                                                                   Member(Of DevExpress.XtraBars.BarButtonItem)(f, "ReSendBarButtonItem").PerformClick()
+                                                               End Sub)
+
+        Assert.Contains("Presione el boton para continuar|Proceso de envío terminado correctamente.", boxes)
+        Assert.Single(MailsTo(customer))
     End Sub
 End Class

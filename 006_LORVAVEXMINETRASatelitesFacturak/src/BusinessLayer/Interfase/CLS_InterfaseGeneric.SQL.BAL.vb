@@ -520,7 +520,7 @@ Namespace BusinessLayer.Interfase
                     Dim myDaoInterfase As New CLS_GenericSQLInterfaseDAO(Me.GenericSQLConnectionString)
                     Dim invoicesToProcessP = myDaoInterfase.GetInvoicesToProcessPago()
                     If (invoicesToProcessP IsNot Nothing AndAlso invoicesToProcessP.Rows.Count > 0) _
-                        And gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
+                        And (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                         If Not gGeneralConfig Is Nothing Then
                             ' This check and the one below sit outside the per-row Try, so the
                             ' exception escapes the Do loop and reaches the final Catch. The

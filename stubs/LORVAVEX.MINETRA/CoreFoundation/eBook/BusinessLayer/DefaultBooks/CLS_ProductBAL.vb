@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class CLS_ProductBAL
         Public Const BookName As String = "eProduct"
-        Public Property ConnectionString As String = ""
+        Public Property ConnectionString As String = BookDb.SystemConnectionString()
         ''' <summary>The data layer the product inserts go through.</summary>
         Protected m_ProductDAL As New Global.LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ProductDAO
 
@@ -23,10 +23,10 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
             Return FindBy(New CLS_ProductInfo).Where(Function(p) wanted.Contains(p.Code)).ToList()
         End Function
         ''' <summary>The book (one field per entity property, and the columns the parts read a product by: its key, descriptions,
-        ''' unit and price) for the assembly to create.</summary>
+        ''' unit, price, accounting account and recurring flag) for the assembly to create.</summary>
         Public Function GetBookStructure(assemblyName As String) As CLS_BookStructure
             Return EntityBook.BookStructure(BookName, "Productos", assemblyName, GetType(CLS_ProductInfo),
-                                            EntityBook.FieldsOf(GetType(CLS_ProductInfo)).Concat({"Clave", "Descripcion", "DescripcionLarga", "Medida", "ValorUnitario"}))
+                                            EntityBook.FieldsOf(GetType(CLS_ProductInfo)).Concat({"Clave", "Descripcion", "DescripcionLarga", "Medida", "ValorUnitario", "CveCtaContable", "Esrecurrente"}))
         End Function
 
         ''' <summary>The book a template field bound to this product column reads from (eProduct's id).</summary>

@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class CLS_ProductSupplier
         Public Const BookName As String = "eProductSupplier"
-        Public Property ConnectionString As String = ""
+        Public Property ConnectionString As String = BookDb.SystemConnectionString()
 
         ''' <summary>The documents of eProductSupplier matching the filter's given values.</summary>
         Public Function FindBy(filter As CLS_ProductInfo, Optional transaction As Object = Nothing) As List(Of CLS_ProductInfo)

@@ -6,7 +6,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class CLS_SupplierBAL
         Public Const BookName As String = "eSupplier"
-        Public Property ConnectionString As String = ""
+        Public Property ConnectionString As String = BookDb.SystemConnectionString()
 
         ''' <summary>The documents of eSupplier matching the filter's given values.</summary>
         Public Function FindBy(filter As CLS_SupplierInfo, Optional transaction As Object = Nothing) As List(Of CLS_SupplierInfo)

@@ -6,7 +6,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
     Public Class Client
         Public Const BookName As String = "eClient"
-        Public Property ConnectionString As String = ""
+        Public Property ConnectionString As String = BookDb.SystemConnectionString()
 
         ''' <summary>The documents of eClient matching the filter's given values.</summary>
         Public Function FindBy(filter As CLS_ClientInfo, Optional transaction As Object = Nothing) As List(Of CLS_ClientInfo)
@@ -16,6 +16,12 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks
         ''' <summary>The client with this RFC (and id, when given); Nothing when there is none.</summary>
         Public Function GetClient(rfc As String, Optional id As Integer = 0) As CLS_ClientInfo
             Return FindBy(New CLS_ClientInfo With {.Rfc = rfc, .Id = id}).FirstOrDefault()
+        End Function
+
+        ''' <summary>The client of this document id (the IdCliente an operation keeps); Nothing when there is none.</summary>
+        Public Function GetClient(id As Long) As CLS_ClientInfo
+            If id <= 0 Then Return Nothing
+            Return FindBy(New CLS_ClientInfo With {.Id = CInt(id)}).FirstOrDefault()
         End Function
 
         Public Function Save(info As CLS_ClientInfo) As Integer

@@ -4,7 +4,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks
     Public Class CLS_ClientDAL
-        Public Property ConnectionString As String = ""
+        Public Property ConnectionString As String = BookDb.SystemConnectionString()
 
         ''' <summary>The clients matching the filter's given values.</summary>
         Public Function FindBy(filter As CLS_ClientInfo) As List(Of CLS_ClientInfo)

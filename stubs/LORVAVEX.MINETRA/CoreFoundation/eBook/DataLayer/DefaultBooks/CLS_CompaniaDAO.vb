@@ -4,7 +4,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks
     Public Class CLS_CompaniaDAO
-        Public Property ConnectionString As String = ""
+        Public Property ConnectionString As String = BookDb.SystemConnectionString()
 
         ''' <summary>The company (first document), Nothing when there is none.</summary>
         Public Function GetCompaniaInfo() As CLS_CompaniaInfo

@@ -5,7 +5,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
 
 Namespace LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks
     Public Class CLS_ProductDAO
-        Public Property ConnectionString As String = ""
+        Public Property ConnectionString As String = BookDb.SystemConnectionString()
 
         ''' <summary>Adds the product as a new document; returns its NUM_DOC.</summary>
         Public Function Insert(info As CLS_ProductInfo) As Integer
