@@ -257,6 +257,7 @@ Namespace BusinessLayer
                         SerieInfo = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
                         If SerieInfo.BookId > 0 Then
 
+                            If gSystemConfig.TempDirectory = String.Empty Then gSystemConfig.TempDirectory = Path.Combine(gSystemConfig.ApplicationDirectory, "eFactTMP") & Path.DirectorySeparatorChar
                             tempDirectory = mod_path_(gSystemConfig.TempDirectory)
                             If gGeneralConfig IsNot Nothing AndAlso gGeneralConfig.FormatOutputName.Trim() <> String.Empty Then
                                 data = GetComprobanteDataSource(ComprobanteInfo)
