@@ -112,6 +112,8 @@ Public Class InterfaseMonitorTests
         Assert.Equal("XAXX010101000", operation.Rows(0)("RFC").ToString())
         Assert.Equal(116.0, CDbl(operation.Rows(0)("TotalaPagar")))
         Assert.Equal("A", QueueRow("F0001")("FolioSerie").ToString())
+        ' Printed, the pair is moved to the processed folder <DirEntrada>_<yyyyMM>\<serie>\.
+        Assert.EndsWith(Path.Combine("A", "F0001.dig"), Assert.Single(Directory.GetFiles(InputDirectory, "F0001.dig", SearchOption.AllDirectories)))
     End Sub
 
     ''' <summary>A header with too few fields: logged as an error, queued as failed and moved to the input folder's error\.</summary>

@@ -72,6 +72,7 @@ Public Class CLS_InterfaseBAL
                             m_InterfaseDAO.Update(filex)
                             SetNewMensaje(filex, 1, True, "Imprimiendo una prefactura...(4)")
                             oOperacionBAL.PrintPrefactura(infoOperacion)
+                            RelocateSourceFilesTo(filex)
                             SetNewMensaje(filex, 888, False, "Procesado ...OK.")
                             Continue For
                         End If
