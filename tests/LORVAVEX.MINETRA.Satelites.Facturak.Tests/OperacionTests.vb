@@ -50,6 +50,10 @@ Public Class OperacionTests
         Assert.Equal("Servicio", back.Detalle(0).Descripcion)
         Assert.Equal(2D, back.Detalle(0).Cantidad)
         Assert.Equal(1000D, back.Detalle(0).Importe)
+
+        ' The setup (DC) run again on the project now used: it ends without error and the series' book keeps its document.
+        Call New AssemblyStructures.CLS_eFacturacion().ExecuteAssemblyBookStructure()
+        Assert.Equal(1, bal.GetOperacion(serie, id).Detalle.Count)
     End Sub
 
     ''' <summary>A saved pre-invoice edited and saved again: the same document, its header changed and its lines replaced.</summary>
