@@ -47,13 +47,20 @@ Public Class InterfaseMonitorTests
             While Date.Now < limit
                 Application.DoEvents()
                 row = dtMENSAJES.Select("Archivo='" & fileName & "'").FirstOrDefault()
-                If row IsNot Nothing AndAlso (CStr(row("Proceso")).StartsWith("Procesado") OrElse CStr(row("Proceso")).StartsWith("Error")) Then Exit While
+                ' Done when the row tells the end and the worker has recorded it in the queue, its last step for the file
+                ' (the grid's Proceso is written before its Error flag, and the queue after both).
+                If row IsNot Nothing AndAlso (CStr(row("Proceso")).StartsWith("Procesado") OrElse CStr(row("Proceso")).StartsWith("Error")) AndAlso Recorded(QueueRow(fileName)) Then Exit While
                 Thread.Sleep(100)
             End While
             worker.Abort()
             worker.Join(5000)
         End Using
         Return row
+    End Function
+
+    Private Shared Function Recorded(queued As DataRow) As Boolean
+        Dim flag = Function(v As Object) Not IsDBNull(v) AndAlso CBool(v)
+        Return queued IsNot Nothing AndAlso (flag(queued("isProcessed")) OrElse flag(queued("error")))
     End Function
 
     Private Shared Function QueueRow(fileName As String) As DataRow
