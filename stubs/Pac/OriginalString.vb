@@ -20,13 +20,14 @@ Public Module OriginalString
         {"RetencionP", {"ImpuestoP", "ImporteP"}},
         {"TrasladoP", {"BaseP", "ImpuestoP", "TipoFactorP", "TasaOCuotaP", "ImporteP"}}}
 
-    Public Function Build(comprobante As XElement) As String
+    ''' <summary>The original string; order is the attribute order of another document's nodes (a retention's), else the CFDI's.</summary>
+    Public Function Build(comprobante As XElement, Optional order As Dictionary(Of String, String()) = Nothing) As String
         Dim fields As New List(Of String)
-        Add(comprobante, fields)
+        Add(comprobante, fields, If(order, AttributeOrder))
         Return "||" & String.Join("|", fields) & "||"
     End Function
 
-    Private Sub Add(node As XElement, fields As List(Of String))
+    Private Sub Add(node As XElement, fields As List(Of String), orders As Dictionary(Of String, String()))
         Select Case node.Name.LocalName
             Case "Addenda", "TimbreFiscalDigital" : Return
         End Select
@@ -34,12 +35,12 @@ Public Module OriginalString
         Dim attrs = node.Attributes().Where(Function(a) Not a.IsNamespaceDeclaration AndAlso a.Name.Namespace = XNamespace.None AndAlso
                                                  Not (isComprobante AndAlso (a.Name.LocalName = "Sello" OrElse a.Name.LocalName = "Certificado"))).ToList()
         Dim order As String() = Nothing
-        If Order_(node, order) Then attrs = attrs.OrderBy(Function(a) If(Array.IndexOf(order, a.Name.LocalName) < 0, order.Length, Array.IndexOf(order, a.Name.LocalName))).ToList()
+        If orders.TryGetValue(node.Name.LocalName, order) Then attrs = attrs.OrderBy(Function(a) If(Array.IndexOf(order, a.Name.LocalName) < 0, order.Length, Array.IndexOf(order, a.Name.LocalName))).ToList()
         ' The comprobante's taxes: the withholdings, their total, the transfers, their total.
         If node.Name.LocalName = "Impuestos" AndAlso node.Parent IsNot Nothing AndAlso node.Parent.Parent Is Nothing Then
             For Each group In {"Retenciones", "Traslados"}
                 For Each child In node.Elements().Where(Function(e) e.Name.LocalName = group)
-                    Add(child, fields)
+                    Add(child, fields, orders)
                 Next
                 Dim total = node.Attribute(If(group = "Retenciones", "TotalImpuestosRetenidos", "TotalImpuestosTrasladados"))
                 If total IsNot Nothing Then fields.Add(Normal(total.Value))
@@ -50,13 +51,9 @@ Public Module OriginalString
             fields.Add(Normal(a.Value))
         Next
         For Each child In node.Elements()
-            Add(child, fields)
+            Add(child, fields, orders)
         Next
     End Sub
-
-    Private Function Order_(node As XElement, ByRef order As String()) As Boolean
-        Return AttributeOrder.TryGetValue(node.Name.LocalName, order)
-    End Function
 
     Private Function Normal(value As String) As String
         Return Text.RegularExpressions.Regex.Replace(value.Trim(), "\s+", " ")

@@ -1,7 +1,7 @@
 ' Stand-in's reading of a CFDI of retentions and payments 2.0 (retenciones:Retenciones), which a provider's stamping call
 ' (InvoiceOne's ObtenerCFDIPrueba/ObtenerCFDI) takes as it takes a CFDI: its original string, built from the XML as the
-' SAT's transformation for retentions 2.0 builds it (each node's attributes in the SAT's order, nodes in document order;
-' no seal, certificate, addenda or stamp), and the issuer, receiver and total that the record of stamps keeps.
+' SAT's transformation for retentions 2.0 builds it (OriginalString's walk, with each node's attributes in the SAT's
+' retentions order), and the issuer, receiver and total that the record of stamps keeps.
 Public Module Retenciones
     Private ReadOnly Ns As XNamespace = "http://www.sat.gob.mx/esquemas/retencionpago/2"
     Private ReadOnly AttributeOrder As New Dictionary(Of String, String()) From {
@@ -20,9 +20,7 @@ Public Module Retenciones
     End Function
 
     Public Function Build(retenciones As XElement) As String
-        Dim fields As New List(Of String)
-        Add(retenciones, fields)
-        Return "||" & String.Join("|", fields) & "||"
+        Return OriginalString.Build(retenciones, AttributeOrder)
     End Function
 
     ' RfcE, the receiver's RFC (a foreign one's tax id) and MontoTotOperacion.
@@ -32,25 +30,5 @@ Public Module Retenciones
         Return {CStr(retenciones.Element(Ns + "Emisor").Attribute("RfcE")),
                 If(nacional IsNot Nothing, CStr(nacional.Attribute("RfcR")), CStr(receptor.Element(Ns + "Extranjero")?.Attribute("NumRegIdTribR"))),
                 CStr(retenciones.Element(Ns + "Totales").Attribute("MontoTotOperacion"))}
-    End Function
-
-    Private Sub Add(node As XElement, fields As List(Of String))
-        Select Case node.Name.LocalName
-            Case "Addenda", "TimbreFiscalDigital" : Return
-        End Select
-        Dim order As String() = Nothing
-        If node.Name.Namespace = Ns AndAlso AttributeOrder.TryGetValue(node.Name.LocalName, order) Then
-            fields.AddRange(order.Select(Function(n) node.Attribute(n)).Where(Function(a) a IsNot Nothing).Select(Function(a) Normal(a.Value)))
-        Else
-            ' A complement's nodes: their attributes as written.
-            fields.AddRange(node.Attributes().Where(Function(a) Not a.IsNamespaceDeclaration AndAlso a.Name.Namespace = XNamespace.None).Select(Function(a) Normal(a.Value)))
-        End If
-        For Each child In node.Elements()
-            Add(child, fields)
-        Next
-    End Sub
-
-    Private Function Normal(value As String) As String
-        Return Text.RegularExpressions.Regex.Replace(value.Trim(), "\s+", " ")
     End Function
 End Module
