@@ -20,7 +20,7 @@ Namespace DevExpress.XtraGrid
             Dim nums = values.Where(Function(v) v IsNot Nothing AndAlso Not TypeOf v Is DBNull)
             Select Case SummaryType
                 Case SummaryItemType.Count : Return nums.Count()
-                Case SummaryItemType.Sum : Return nums.Sum(Function(v) CDec(v))
+                Case SummaryItemType.Sum : Return nums.Sum(Function(v) Convert.ToDecimal(v))
                 Case SummaryItemType.Average : Return If(nums.Any(), nums.Average(Function(v) CDec(v)), 0D)
                 Case SummaryItemType.Min : Return nums.Min()
                 Case SummaryItemType.Max : Return nums.Max()

@@ -75,9 +75,10 @@ Namespace DevExpress.XtraGrid.Columns
             End Get
         End Property
 
+        ''' <summary>Unbound: an UnboundType other than Bound and a FieldName that names no field of the data source.</summary>
         Public ReadOnly Property IsUnbound As Boolean
             Get
-                Return UnboundType <> DevExpress.Data.UnboundColumnType.Bound
+                Return UnboundType <> DevExpress.Data.UnboundColumnType.Bound AndAlso View?.GridControl?.Binding.GetItemProperties(Nothing)?.Find(FieldName, True) Is Nothing
             End Get
         End Property
 
