@@ -50,6 +50,8 @@ Namespace DevExpress.XtraGrid
                 Return Binding.DataSource
             End Get
             Set(value As Object)
+                ' An open cell editor is closed on the row it was opened on, before the new rows come (else its value lands in the new row at its place).
+                Grid.EndEdit()
                 If TypeOf value Is DataSet AndAlso String.IsNullOrEmpty(Binding.DataMember) AndAlso CType(value, DataSet).Tables.Count > 0 Then
                     Binding.DataSource = value : Binding.DataMember = CType(value, DataSet).Tables(0).TableName
                 Else
