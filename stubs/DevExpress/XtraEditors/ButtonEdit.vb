@@ -31,7 +31,7 @@ Namespace DevExpress.XtraEditors
             For Each eb In Properties.Buttons
                 If Not eb.Visible Then Continue For
                 If TypeOf Inner Is ComboBox AndAlso (eb.Kind = ButtonPredefines.Combo OrElse eb.Kind = ButtonPredefines.DropDown) Then Continue For
-                Dim b As New Button With {.Text = eb.DisplayText, .Image = eb.Image, .Enabled = eb.Enabled, .Width = If(eb.Width > 0, eb.Width, 22), .Height = Height, .Margin = Padding.Empty, .Tag = eb}
+                Dim b As New Button With {.Text = eb.DisplayText, .TabStop = False, .Image = eb.Image, .Enabled = eb.Enabled, .Width = If(eb.Width > 0, eb.Width, 22), .Height = Height, .Margin = Padding.Empty, .Tag = eb}
                 AddHandler b.Click, Sub(s, e) PerformClick(CType(CType(s, Button).Tag, EditorButton))
                 ButtonPanel.Controls.Add(b)
             Next
