@@ -11,7 +11,9 @@ Namespace BusinessLayer
             Dim ssm As New LORVAVEX.PROCNASA.BusinessLayer.CLS_SupportServiceModel(ContractName)
             Dim service As New ServiceClient(ssm.WSHttpBinding_, ssm.EndpointAddress_)
             Try
-                Return work(service)
+                ' On a pool thread: under Mono a WCF call made on a screen's thread may hand its own answer to that
+                ' (waiting) thread's message loop, and then waits out its timeout.
+                Return Task.Run(Function() work(service)).GetAwaiter().GetResult()
             Finally
                 If service.State = CommunicationState.Opened Then service.Close()
             End Try
