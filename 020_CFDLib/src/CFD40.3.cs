@@ -71,6 +71,10 @@ namespace CFDLib
                 {
                     cfd.CFDXML = resp.data.cfdi.ToString();
                 }
+                else
+                {
+                    throw new Exception("WsSmarter.Resultado: sin respuesta del servicio de timbrado");
+                }
 
 
                 cfd.TimbreFiscalDigital = handler.GetTimbreFiscalDigital(cfd.CFDXML);
