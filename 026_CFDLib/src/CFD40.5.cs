@@ -244,6 +244,10 @@ namespace CFDLib
                         cfd.CFDXML = _Retorno.Xml;
                 }
                 cfd.TimbreFiscalDigital = _FacturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
 
                 if (EnProduccion && Configuration.SendToMinetra)
                     this.RegistraCFDIRetencion(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");
