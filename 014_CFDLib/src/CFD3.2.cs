@@ -451,6 +451,10 @@ namespace CFDLib
 				}
 
 				cfd.TimbreFiscalDigital = facturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
+				if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+				{
+					throw new Exception(cfd.CFDXML);
+				}
 
 				if (EnProduccion && Configuration.SendToMinetra)
 				{

@@ -574,6 +574,7 @@ namespace CFDLib
                     }
                 }
                 cfd.TimbreFiscalDigital = oProcessHandler.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID)) { throw new Exception(cfd.CFDXML); }
 
                 if ((EnProduccion) && (Configuration.SendToMinetra)) { RegistraCFDI(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne"); }
             }

@@ -801,6 +801,10 @@ namespace CFDLib
                 }
 
                 cfd.TimbreFiscalDigital = fc.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
 
                 // Guarda la información en el TimbraMinetra
                 if (EnProduccion && Configuration.SendToMinetra)

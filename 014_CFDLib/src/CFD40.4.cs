@@ -915,6 +915,11 @@ namespace CFDLib
 
                 cfd.TimbreFiscalDigital = fH.GetTimbreFiscalDigital(cfd.CFDXML);
 
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
+
                 if (EnProduccion && Configuration.SendToMinetra == true)
                 {
                     RegistraCFDI(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");

@@ -39,6 +39,10 @@ namespace CFDLib
                 {
                     cfd.CFDXML = sResult.data.cfdi.ToString();
                 }
+                else
+                {
+                    throw new Exception("WsSmarter.Resultado: sin respuesta del servicio de timbrado");
+                }
 
                 //SE OBTIENE EL TIMBRE
                 cfd.TimbreFiscalDigital = oFactura.GetTimbreFiscalDigital(cfd.CFDXML);
@@ -295,6 +299,10 @@ namespace CFDLib
 
                 //SE OBTIENE EL TIMBRE
                 cfd.TimbreFiscalDigital = oFactura.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (String.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
 
                 if (EnProduccion)
                 {

@@ -51,6 +51,9 @@ namespace CFDLib
                 if (response != null){
                         cfd.CFDXML = response.data.cfdi.ToString();
                 }
+                else {
+                    throw new Exception("WsSmarter.Resultado: sin respuesta del servicio de timbrado");
+                }
 
                 cfd.TimbreFiscalDigital = handler.GetTimbreFiscalDigital(cfd.CFDXML);
                 if ((EnProduccion) && (Configuration.SendToMinetra))
@@ -321,6 +324,10 @@ namespace CFDLib
                 }
 
                 cfd.TimbreFiscalDigital = handler.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (String.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
                 if ((EnProduccion) && (Configuration.SendToMinetra))
                 {
                     RegistraCFDIRetencion(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");
