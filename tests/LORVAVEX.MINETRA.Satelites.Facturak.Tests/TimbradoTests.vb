@@ -172,11 +172,9 @@ Public Class TimbradoTests
     End Sub
 
     ' A retention of serie R with two withheld taxes (ISR, IVA), kept in its books as the retentions' integrator keeps it,
-    ' stamped by Facturak's "Emitir Retención" (CLS_InvoicesRetencion.Commit) through the provider that stamps retentions
-    ' (InvoiceOne): its row holds the retention 2.0 stamped with both taxes and the TFD's UUID, and a folio is consumed.
-    <Fact>
-    Public Sub Retention_WithTwoTaxes_IsStamped()
-        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+    ' with the provider that stamps retentions (InvoiceOne) configured and a folio purchased.
+    Private Shared Function NewRetention(ByRef cs As String) As Integer
+        Dim serie As CLS_SerieInfo = Nothing
         NewPreInvoice(cs, serie)
         Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
         config.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.InvoiceOne
@@ -194,6 +192,11 @@ Public Class TimbradoTests
             CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_Retencion_ImpRetenidosBAL.BookName, fields({"idRet", CDec(id), "BaseImp", 10000D, "Impuesto", tax(0), "montoRet", tax(1), "TipoPagoRetSAT", "01"}), Nothing, cs)
         Next
         Call New CLS_FoliosControlBAL().AddFolios(1)
+        Return id
+    End Function
+
+    ' Facturak's "Emitir Retención" (CLS_InvoicesRetencion.Commit): the texts of the message boxes it shows.
+    Private Shared Function CommitRetention(id As Integer) As List(Of String)
         Dim boxes As New List(Of String)
         Dim closer As EventHandler = Sub(s, e)
                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -206,7 +209,15 @@ Public Class TimbradoTests
         Finally
             RemoveHandler Application.Idle, closer
         End Try
-        Assert.Equal({"Proceso realizado correctamente"}, boxes)
+        Return boxes
+    End Function
+
+    ' Stamped: its row holds the retention 2.0 stamped with both taxes and the TFD's UUID, and a folio is consumed.
+    <Fact>
+    Public Sub Retention_WithTwoTaxes_IsStamped()
+        Dim cs As String = Nothing
+        Dim id = NewRetention(cs)
+        Assert.Equal({"Proceso realizado correctamente"}, CommitRetention(id))
         Dim row = New CLS_BookDataset("Retencion_Captura", "Num_doc = " & id, Nothing, cs).HeaderTable.Rows(0)
         Dim ret = XDocument.Parse(CStr(row("xml"))).Root
         Dim ns = ret.Name.Namespace
@@ -215,5 +226,46 @@ Public Class TimbradoTests
         Assert.Equal(CStr(row("uuid")), CStr(tfd.Attribute("UUID")))
         Assert.Equal(CStr(ret.Attribute("Sello")), CStr(tfd.Attribute("SelloCFD")))
         Assert.Equal(1D, CDec(New CLS_FoliosControlBAL().GetEntityObject().FolioConsumidos))
+    End Sub
+
+    ' The provider answers without a stamped XML: the retention is not issued, the user sees the error and its row holds no
+    ' UUID. The provider here is the test's own listener, which answers the stamping call with an empty result.
+    <Fact>
+    Public Sub Retention_WithNoStampedXmlFromTheProvider_IsNotIssued()
+        Dim cs As String = Nothing
+        Dim id = NewRetention(cs)
+        Dim free As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        free.Start()
+        Dim url = "http://127.0.0.1:" & CType(free.LocalEndpoint, Net.IPEndPoint).Port & "/"
+        free.Stop()
+        Dim provider As New Net.HttpListener()
+        provider.Prefixes.Add(url)
+        provider.Start()
+        Dim answer = Task.Run(Sub()
+                                  Dim ctx = provider.GetContext()
+                                  Dim op = ctx.Request.Headers("SOAPAction").Trim(""""c).Split("/"c).Last()
+                                  Dim body = Text.Encoding.UTF8.GetBytes("<soap:Envelope xmlns:soap=""http://schemas.xmlsoap.org/soap/envelope/""><soap:Body><" & op &
+                                      "Response xmlns=""http://tempuri.org/""><" & op & "Result /></" & op & "Response></soap:Body></soap:Envelope>")
+                                  ctx.Response.ContentType = "text/xml; charset=utf-8"
+                                  ctx.Response.OutputStream.Write(body, 0, body.Length)
+                                  ctx.Response.Close()
+                              End Sub)
+        ' The test's .config points the provider's address at the listener while the retention is issued.
+        Dim config = AppDomain.CurrentDomain.SetupInformation.ConfigurationFile
+        Dim original = File.ReadAllText(config)
+        File.WriteAllText(config, original.Replace("http://127.0.0.1:8080/CFDIInvoiceOne/TimbreCFDI", url))
+        Global.System.Configuration.ConfigurationManager.RefreshSection("appSettings")
+        Dim boxes As List(Of String)
+        Try
+            boxes = CommitRetention(id)
+        Finally
+            File.WriteAllText(config, original)
+            Global.System.Configuration.ConfigurationManager.RefreshSection("appSettings")
+            provider.Close()
+        End Try
+        Assert.True(answer.Wait(0))
+        Assert.StartsWith("CreateCfdWithLORVAVEXLibrary2: ", Assert.Single(boxes))
+        Dim row = New CLS_BookDataset("Retencion_Captura", "Num_doc = " & id, Nothing, cs).HeaderTable.Rows(0)
+        Assert.Equal("", Convert.ToString(row("uuid")))
     End Sub
 End Class
