@@ -61,6 +61,10 @@ namespace CFDLib
                 }
 
                 cfd.TimbreFiscalDigital = ly.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
 
                 if (EnProduccion)
                 {
@@ -375,6 +379,10 @@ namespace CFDLib
                 }
 
                 cfd.TimbreFiscalDigital = ly.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
 
                 if (EnProduccion)
                 {

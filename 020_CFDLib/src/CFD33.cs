@@ -952,6 +952,10 @@ namespace CFDLib
                 }
 
                 cfd.TimbreFiscalDigital = fac.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
                 // optional into database registration
                 if ((EnProduccion) && (Configuration.SendToMinetra))
                 {

@@ -838,6 +838,10 @@ namespace CFDLib
                     }
                 }
                 cfd.TimbreFiscalDigital = FacturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
                 if (EnProduccion && Configuration.SendToMinetra)
                 {
                     RegistraCFDI(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");

@@ -465,6 +465,10 @@ namespace CFDLib
                 }
 
                 cfd.TimbreFiscalDigital = handler.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
                 if (EnProduccion && Configuration.SendToMinetra)
                     RegistraCFDI(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");
             }

@@ -682,6 +682,10 @@ namespace CFDLib
                             cfd.CFDXML = resultado.Xml;
                 }
                 cfd.TimbreFiscalDigital = factura.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
                 if (EnProduccion && Configuration.SendToMinetra)
                     RegistraCFDI(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");
             }

@@ -678,6 +678,10 @@ namespace CFDLib
                 }
 
                 cfd.TimbreFiscalDigital = objFactura.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
 
                 if (EnProduccion && Configuration.SendToMinetra)
                     RegistraCFDI(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");

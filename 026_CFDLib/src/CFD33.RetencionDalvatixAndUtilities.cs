@@ -278,6 +278,10 @@ namespace CFDLib
                 }
 
                 cfd.TimbreFiscalDigital = fHandler.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
 
                 if (EnProduccion && Configuration.SendToMinetra)
                     RegistraCFDIRetencion(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");

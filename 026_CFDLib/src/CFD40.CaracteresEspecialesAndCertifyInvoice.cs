@@ -715,6 +715,10 @@ namespace CFDLib
 
 
                 cfd.TimbreFiscalDigital = bll.GetTimbreFiscalDigital(cfd.CFDXML);
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
+                {
+                    throw new Exception(cfd.CFDXML);
+                }
 
                 if (EnProduccion && Configuration.SendToMinetra)
                     RegistraCFDI(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne");
