@@ -326,7 +326,7 @@ Namespace Data
             Dim list As New List(Of CLS_gTrasladosInfo)
             If Comprobante?.Impuestos?.Traslados Is Nothing Then Return list
             For Each t In Comprobante.Impuestos.Traslados
-                list.Add(New CLS_gTrasladosInfo With {.Clave_Impuesto = TaxCode(CStr(t.impuesto.ToString())), .impuesto = TaxName(CStr(t.impuesto.ToString())), .TipoFactor = "Tasa", .tasa = CDec(t.tasa), .importe = CDec(t.importe)})
+                list.Add(New CLS_gTrasladosInfo With {.Clave_Impuesto = TaxCode(t.impuesto.ToString()), .impuesto = TaxName(t.impuesto.ToString()), .TipoFactor = "Tasa", .tasa = CDec(t.tasa), .importe = CDec(t.importe)})
             Next
             Return list
         End Function
@@ -346,7 +346,7 @@ Namespace Data
             Dim list As New List(Of CLS_gRetencionesInfo)
             If Comprobante?.Impuestos?.Retenciones Is Nothing Then Return list
             For Each r In Comprobante.Impuestos.Retenciones
-                list.Add(New CLS_gRetencionesInfo With {.Clave_Impuesto = TaxCode(CStr(r.impuesto.ToString())), .impuesto = TaxName(CStr(r.impuesto.ToString())), .importe = CDec(r.importe)})
+                list.Add(New CLS_gRetencionesInfo With {.Clave_Impuesto = TaxCode(r.impuesto.ToString()), .impuesto = TaxName(r.impuesto.ToString()), .importe = CDec(r.importe)})
             Next
             Return list
         End Function

@@ -97,7 +97,7 @@ Namespace BusinessLayer
             help.Field2 = DescField : help.Header2 = DescField
             help.Code = String.Format("AF4-{0}", bookId)
             help.TableName = Functions.GetHeaderTableName(BookName)
-            Return DirectCast(helps, CLS_TAB_EST).Insert(help)
+            Return helps.Insert(help)
         End Function
 
         ''' <summary>Key and description of the book's valid rows.</summary>

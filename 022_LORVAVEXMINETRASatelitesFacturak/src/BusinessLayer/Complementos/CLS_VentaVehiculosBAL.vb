@@ -29,7 +29,7 @@ Namespace BusinessLayer.Complementos
         ''' The vehicle sale complement of the operation (its book and id), Nothing when it has none.
         ''' </summary>
         Public Function GetComplementoByOperationId(ByVal OperationBookId As Integer, ByVal OperationId As Integer) As CLS_VentaVehiculosInfo
-            Dim Book As New CLS_BookDataset(BookName, String.Format("{0} = {1} and {2} = {3}", CLS_VentaVehiculosInfo.Fields.OperacionBookId, CInt(OperationBookId), CLS_VentaVehiculosInfo.Fields.OperacionId, CInt(OperationId)))
+            Dim Book As New CLS_BookDataset(BookName, String.Format("{0} = {1} and {2} = {3}", CLS_VentaVehiculosInfo.Fields.OperacionBookId, OperationBookId, CLS_VentaVehiculosInfo.Fields.OperacionId, OperationId))
             If Book.HeaderTable Is Nothing OrElse Book.HeaderTable.Rows.Count = 0 Then Return Nothing
             Dim Row As DataRow = Book.HeaderTable.Rows(0)
             Dim Text = Function(Field As String) If(IsDBNull(Row(Field)), String.Empty, Row(Field).ToString())
