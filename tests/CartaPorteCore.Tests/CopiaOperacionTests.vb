@@ -13,12 +13,11 @@ Public Class CopiaOperacionTests
     <Fact>
     Public Sub CopyOperation_CopiesHeaderAndDetailsWithoutTheIssuedVoucher()
         Dim name As String = "CartaPorte_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+        Using cn As New SqlConnection(Server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
             cn.Open()
             cmd.ExecuteNonQuery()
         End Using
-        Dim cs = server & name
+        Dim cs = Server & name
         LORVAVEX.PROCNASA.GLOBAL.CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim fields As New CLS_Template_Field_Collection From {
             New CLS_Template_Fields With {.FieldName = "RFC", .FieldType = "TEXTO", .SectionType = "E"c},

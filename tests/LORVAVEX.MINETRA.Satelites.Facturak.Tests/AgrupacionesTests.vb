@@ -12,12 +12,11 @@ Public Class AgrupacionesTests
     <Fact>
     Public Sub DefaultGroupsAreMadeOnceAndFoundByOriginAndType()
         Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+        Using cn As New SqlConnection(Server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
             cn.Open()
             cmd.ExecuteNonQuery()
         End Using
-        Dim cs As String = server & name
+        Dim cs As String = Server & name
         [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "test"}
         Dim bal As New CLS_AgrupacionesBAL With {.ConnectionString = cs}

@@ -10,14 +10,13 @@ Imports LORVAVEX.PROCNASA
 Public Class ComplementosTests
     Private Shared Function NewDatabase() As String
         Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+        Using cn As New SqlConnection(Server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
             cn.Open()
             cmd.ExecuteNonQuery()
         End Using
-        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = server & name}
+        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = Server & name}
         [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "test"}
-        Return server & name
+        Return Server & name
     End Function
 
     ''' <summary>

@@ -20,12 +20,11 @@ Public Class ImportationTests
     Public Sub New()
         Directory.CreateDirectory(dir)
         Dim name As String = "Zalrevik_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+        Using cn As New SqlConnection(Server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
             cn.Open()
             cmd.ExecuteNonQuery()
         End Using
-        cs = server & name
+        cs = Server & name
         PROCNASA.GLOBAL.CONFIG = New PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         PROCNASA.GLOBAL.gUsuario = New PROCNASA.Classes.CLS_USUARIO With {.Login = "test"}
         Dim book As New CLS_Book(cs)

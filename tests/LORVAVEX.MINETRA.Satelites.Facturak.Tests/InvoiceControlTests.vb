@@ -9,14 +9,13 @@ Imports LORVAVEX.PROCNASA
 Public Class InvoiceControlTests
     Private Shared Function NewDatabase() As String
         Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
-        Dim server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
-        Using cn As New SqlConnection(server & "master")
+        Using cn As New SqlConnection(Server & "master")
             cn.Open()
             Using cmd As New SqlCommand("CREATE DATABASE " & name, cn)
                 cmd.ExecuteNonQuery()
             End Using
         End Using
-        Return server & name
+        Return Server & name
     End Function
 
     ''' <summary>

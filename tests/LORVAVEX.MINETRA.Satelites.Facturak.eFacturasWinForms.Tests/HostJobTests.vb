@@ -73,7 +73,7 @@ Public Class HostJobTests
     <Fact>
     Public Sub OptionCCB_HebButtonRunsItsHandler()
         Dim folder = NewFolder(1)
-        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        Dim cs = Server & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim serie = New CLS_SerieBAL().GetSerie(1)
         Dim op As New CLS_OperacionInfo With {.Moneda = "MXN", .TotalImporte = 116D}
@@ -221,7 +221,7 @@ Public Class HostJobTests
                                                 End If
                                             End Sub)
         Assert.Equal({"FC210010", "xEBC110014", "AYUDA-Clientes", "AYUDA-eFact_Productos", "AYUDA-eFact_Productos"}, shown)
-        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        Dim cs = Server & Path.GetFileName(folder)
         Dim header = New CLS_BookDataset("eFact_SA09", "NUM_DOC > 0", Nothing, cs).HeaderTable
         Assert.Equal(1, header.Rows.Count)
         Assert.Equal({"CUN010101AB1", "Cliente Uno"}, {header.Rows(0)("RFC"), header.Rows(0)("RazonSocial")})
@@ -253,7 +253,7 @@ Public Class HostJobTests
                                                 End If
                                             End Sub)
         Assert.Contains("MessageBoxForm:La serie ha sido generada.", shown)
-        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        Dim cs = Server & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim serie = New CLS_SerieBAL().GetSeriesBySerie("A")
         Assert.NotNull(serie)
@@ -266,7 +266,7 @@ Public Class HostJobTests
     <Fact>
     Public Sub IssueAction_ErrorShowsNoSuccess()
         Dim folder = NewFolder(1)
-        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        Dim cs = Server & Path.GetFileName(folder)
         LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
         Dim setup As New AssemblyStructures.CLS_eFacturacion() ' the setup's first step: what project creation puts in the database (eConfigGral)
         Call New DefaultBooks.Client().Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo With {.Rfc = "XAXX010101000", .RazonSocial = "Cliente", .RegimenFiscalReceptor = "616"})
@@ -306,7 +306,7 @@ Public Class HostJobTests
     Public Sub OptionAAK_SaveStoresFlagsAndNumbers()
         Dim folder = NewFolder(1)
         ' The default payment account the screen requires, in the accounting module's chart of accounts.
-        Dim cs = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog=" & Path.GetFileName(folder)
+        Dim cs = Server & Path.GetFileName(folder)
         Dim chart As New CLS_Template With {.Description = "eCuentaContable"}
         For Each name In {"CveCtaContable", "Descripcion", "Nivel"}
             chart.Fields.Add(New CLS_Template_Fields With {.FieldName = name})

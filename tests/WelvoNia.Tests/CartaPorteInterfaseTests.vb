@@ -20,7 +20,6 @@ Imports LORVAVEX.PROCNASA
 ''' </summary>
 Public Class CartaPorteInterfaseTests
     Implements IDisposable
-    Private Const Server As String = "Data Source=127.0.0.1,1433;User ID=sa;Password=sa;Initial Catalog="
 
     Private Const Edi As String =
         "<EDICartaPorte Version=""3.0"" S_RFCRemitente=""AAA010101AAA"" S_NombreRemitente=""Remitente SA"" S_TranspInternac=""No""><Ruta>" &
