@@ -574,7 +574,7 @@ namespace CFDLib
                     }
                 }
                 cfd.TimbreFiscalDigital = oProcessHandler.GetTimbreFiscalDigital(cfd.CFDXML);
-                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID)) { throw new Exception(cfd.CFDXML); }
+                if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID)) { throw new Exception("InvoiceOne.Resultado: el servicio de timbrado no devolvió el comprobante timbrado"); }
 
                 if ((EnProduccion) && (Configuration.SendToMinetra)) { RegistraCFDI(Comprobante, cfd, IdLicencia, IdProyecto, "InvoiceOne"); }
             }

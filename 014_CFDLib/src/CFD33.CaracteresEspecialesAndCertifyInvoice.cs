@@ -803,7 +803,7 @@ namespace CFDLib
                 cfd.TimbreFiscalDigital = fc.GetTimbreFiscalDigital(cfd.CFDXML);
                 if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
                 {
-                    throw new Exception(cfd.CFDXML);
+                    throw new Exception("InvoiceOne.Resultado: el servicio de timbrado no devolvió el comprobante timbrado");
                 }
 
                 // Guarda la información en el TimbraMinetra

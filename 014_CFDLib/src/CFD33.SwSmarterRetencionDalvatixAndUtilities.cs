@@ -326,7 +326,7 @@ namespace CFDLib
                 cfd.TimbreFiscalDigital = handler.GetTimbreFiscalDigital(cfd.CFDXML);
                 if (String.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
                 {
-                    throw new Exception(cfd.CFDXML);
+                    throw new Exception("InvoiceOne.Resultado: el servicio de timbrado no devolvió el comprobante timbrado");
                 }
                 if ((EnProduccion) && (Configuration.SendToMinetra))
                 {

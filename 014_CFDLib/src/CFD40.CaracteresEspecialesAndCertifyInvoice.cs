@@ -917,7 +917,7 @@ namespace CFDLib
 
                 if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
                 {
-                    throw new Exception(cfd.CFDXML);
+                    throw new Exception("InvoiceOne.Resultado: el servicio de timbrado no devolvió el comprobante timbrado");
                 }
 
                 if (EnProduccion && Configuration.SendToMinetra == true)

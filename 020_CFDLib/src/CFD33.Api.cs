@@ -63,7 +63,7 @@ namespace CFDLib
                 cfd.TimbreFiscalDigital = ly.GetTimbreFiscalDigital(cfd.CFDXML);
                 if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
                 {
-                    throw new Exception(cfd.CFDXML);
+                    throw new Exception("WsSmarter.Resultado: el servicio de timbrado no devolvió el comprobante timbrado");
                 }
 
                 if (EnProduccion)
@@ -381,7 +381,7 @@ namespace CFDLib
                 cfd.TimbreFiscalDigital = ly.GetTimbreFiscalDigital(cfd.CFDXML);
                 if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
                 {
-                    throw new Exception(cfd.CFDXML);
+                    throw new Exception("InvoiceOne.Resultado: el servicio de timbrado no devolvió el comprobante timbrado");
                 }
 
                 if (EnProduccion)

@@ -954,7 +954,7 @@ namespace CFDLib
                 cfd.TimbreFiscalDigital = fac.GetTimbreFiscalDigital(cfd.CFDXML);
                 if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
                 {
-                    throw new Exception(cfd.CFDXML);
+                    throw new Exception("InvoiceOne.Resultado: el servicio de timbrado no devolvió el comprobante timbrado");
                 }
                 // optional into database registration
                 if ((EnProduccion) && (Configuration.SendToMinetra))

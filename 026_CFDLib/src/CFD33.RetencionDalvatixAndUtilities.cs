@@ -280,7 +280,7 @@ namespace CFDLib
                 cfd.TimbreFiscalDigital = fHandler.GetTimbreFiscalDigital(cfd.CFDXML);
                 if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
                 {
-                    throw new Exception(cfd.CFDXML);
+                    throw new Exception("InvoiceOne.Resultado: el servicio de timbrado no devolvió el comprobante timbrado");
                 }
 
                 if (EnProduccion && Configuration.SendToMinetra)

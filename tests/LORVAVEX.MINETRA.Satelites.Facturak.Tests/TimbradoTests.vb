@@ -264,7 +264,7 @@ Public Class TimbradoTests
             provider.Close()
         End Try
         Assert.True(answer.Wait(0))
-        Assert.StartsWith("CreateCfdWithLORVAVEXLibrary2: ", Assert.Single(boxes))
+        Assert.StartsWith("CreateCfdWithLORVAVEXLibrary2: InvoiceOne.Resultado: el servicio de timbrado no devolvió el comprobante timbrado", Assert.Single(boxes))
         Dim row = New CLS_BookDataset("Retencion_Captura", "Num_doc = " & id, Nothing, cs).HeaderTable.Rows(0)
         Assert.Equal("", Convert.ToString(row("uuid")))
     End Sub
