@@ -675,7 +675,7 @@ namespace CFDLib.Bussines.Complementos
                             csPropietario.NumRegIdTribPropietario = GetAttributeValueStr(item, "NumRegIdTribPropietario");
                             csPropietario.ResidenciaFiscalPropietario = GetAttributeValueStr(item, "ResidenciaFiscalPropietario");
 
-                            XElement ele_Domicilio = doc_FiguraTransporte.Element(cartaporte + "Domicilio");
+                            XElement ele_Domicilio = item.Element(cartaporte + "Domicilio");
 
                             if (ele_Domicilio != null)
                             {
