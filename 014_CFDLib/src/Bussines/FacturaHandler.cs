@@ -1825,7 +1825,7 @@ namespace CFDLib.Bussines
                     writer1.WriteStartElement("Complemento");
                     if (comprobante.Complemento.ImpuestosLocales != null)
                     {
-                        if ((comprobante.Complemento.ImpuestosLocales.TotaldeTraslados == 0.0 || comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones == 0.0))
+                        if ((comprobante.Complemento.ImpuestosLocales.TotaldeTraslados.HasValue || comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones.HasValue))
                         {
                             writer1.WriteStartElement("implocal:ImpuestosLocales");
                             writer1.WriteStartAttribute("version");
@@ -2495,7 +2495,7 @@ namespace CFDLib.Bussines
                     nodeName = "pagos10:Pago";
                 else
                     nodeName = "pago10:Pago";
-                this.GetAttributeFromNode(xml, nodeName, "FechaPago");
+                pago.FechaPago = this.GetAttributeFromNode(xml, nodeName, "FechaPago");
                 pago.Monto = this.GetAttributeFromNode(xml, nodeName, "Monto");
                 pago.MonedaP = this.GetAttributeFromNode(xml, nodeName, "MonedaP");
                 pago.FormaDePagoP = this.GetAttributeFromNode(xml, nodeName, "FormaDePagoP");
@@ -2517,7 +2517,7 @@ namespace CFDLib.Bussines
                     nodeName = "pago20:Pago";
                 else
                     nodeName = "pago20:Pago";
-                this.GetAttributeFromNode(xml, nodeName, "FechaPago");
+                pago.FechaPago = this.GetAttributeFromNode(xml, nodeName, "FechaPago");
                 pago.Monto = this.GetAttributeFromNode(xml, nodeName, "Monto");
                 pago.MonedaP = this.GetAttributeFromNode(xml, nodeName, "MonedaP");
                 pago.FormaDePagoP = this.GetAttributeFromNode(xml, nodeName, "FormaDePagoP");
@@ -2829,12 +2829,12 @@ namespace CFDLib.Bussines
             using (CFDIFacturaInteligente.FI_TFD timbrar = new CFDIFacturaInteligente.FI_TFD())
             {
                 // Método de cancelación
-                string[] resCancel = timbrar.CancelarCFDI(user, pass, rfc, uuid, "", pfxPassword);
+                string[] resCancel = timbrar.CancelarCFDI(user, pass, rfc, uuid, Convert.ToBase64String(pfx), pfxPassword);
                 AcuseXml = resCancel.GetValue(0).ToString();
 
             }
 
-            return null;
+            return AcuseXml;
         }
 
         public string FactureHoyCancelaCFDI(string user, string pass, string rfcEmisor, string UUID, byte[] CertFile, byte[] PrivateKeyFile, string KeyPassword, out string acuseXml)
