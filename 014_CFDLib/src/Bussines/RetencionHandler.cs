@@ -221,9 +221,9 @@ namespace CFDLib.Bussines
                                     complementoSectorFinanciero = true;
                                     myXml.WriteStartAttribute("xmlns:sectorfinanciero");
                                     myXml.WriteString("http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero");
-                                    // This is the last pair that can be appended, and it has no
-                                    // trailing space, unlike the pairs above.
-                                    schemaLocation += "http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero/sectorfinanciero.xsd";
+                                    // This is the last pair that can be appended, and it has a
+                                    // trailing space, like the pairs above.
+                                    schemaLocation += "http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero/sectorfinanciero.xsd ";
                                     myXml.WriteEndAttribute();
                                 }
                                 break;
@@ -1260,7 +1260,7 @@ namespace CFDLib.Bussines
                                     complementoSectorFinanciero = true;
                                     myXml.WriteStartAttribute("xmlns:sectorfinanciero");
                                     myXml.WriteString("http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero");
-                                    schemaLocation += "http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero/sectorfinanciero.xsd";
+                                    schemaLocation += "http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero/sectorfinanciero.xsd ";
                                     myXml.WriteEndAttribute();
                                 }
                                 break;
