@@ -170,7 +170,9 @@ namespace CFDLib
                 comprobante.CadenaOriginal = handler.GeneraCadena(comprobante, 2, configuracion);
                 cfdEntity.CadenaOriginal = comprobante.CadenaOriginal;
 
-                comprobante.Sello = cryptography.EncryptData(comprobante.CadenaOriginal, privateKeyPath);
+                comprobante.Sello = comprobante.Fecha.Year >= 2011
+                    ? cryptography.EncryptDataSHA1(comprobante.CadenaOriginal, privateKeyPath)
+                    : cryptography.EncryptData(comprobante.CadenaOriginal, privateKeyPath);
                 cfdEntity.Sello = comprobante.Sello;
 
                 cfdEntity.Xml = handler.GeneraArchivoXml(comprobante, 2, configuracion);
