@@ -253,6 +253,9 @@ namespace CFDLib
 						{
 							throw new Exception(string.Format(@"FactureHoy.Resultado: {0}", resp.message));
 						}
+						bytes = resp.XML;
+						this.WriteFile(strFileNameXML, bytes);
+						cfd.CFDXML = this.ReadTextFile(strFileNameXML);
 					}
 				}
 
@@ -447,6 +450,10 @@ namespace CFDLib
 					if (acuseTimbrado != null && !string.IsNullOrEmpty(acuseTimbrado.Xml))
 					{
 						cfd.CFDXML = acuseTimbrado.Xml;
+					}
+					else
+					{
+						throw new Exception("InvoiceOne.Resultado: no se recibió el CFDI timbrado.");
 					}
 				}
 
