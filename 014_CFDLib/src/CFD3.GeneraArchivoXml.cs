@@ -795,7 +795,6 @@ public partial class CFD3 {
             }
             // Closes cfdi:Conceptos once all concepts have been written.
             xtw.WriteEndElement();
-            xtw.WriteEndElement();
 
 
             // cfdi:Impuestos is always written. When the model has no Impuestos, it is an empty
