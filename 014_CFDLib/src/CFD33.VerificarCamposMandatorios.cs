@@ -25,9 +25,10 @@ namespace CFDLib
                 if (comprobante != null)
                 {
                     #region Campos mandatorios comprobantes
-                    // Each string test compares against string.Empty only, so a null or whitespace
-                    // value is not reported as missing.
-                    if (comprobante.Version == string.Empty)
+                    // The header string tests below treat a null or empty value as missing; a
+                    // whitespace value is not reported as missing. Sello is the exception: it is
+                    // computed after this check, so a new invoice has none yet.
+                    if (string.IsNullOrEmpty(comprobante.Version))
                     {
                         listaCampos.Add("Version");
                     }
@@ -41,11 +42,11 @@ namespace CFDLib
                     {
                        listaCampos.Add("Sello");
                     }
-                    if (comprobante.NoCertificado == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.NoCertificado))
                     {
                         listaCampos.Add("NoCertificado");
                     }
-                    if (comprobante.Certificado == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.Certificado))
                     {
                       listaCampos.Add("Certificado");
                      }
@@ -54,15 +55,15 @@ namespace CFDLib
                     {
                      listaCampos.Add("SubTotal");
                     }
-                    if (comprobante.Moneda == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.Moneda))
                     {
                       listaCampos.Add("Moneda");
                     }
-                    if (comprobante.TipoDeComprobante == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.TipoDeComprobante))
                     {
                        listaCampos.Add("TipoDeComprobante");
                     }
-                    if (comprobante.LugarExpedicion == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.LugarExpedicion))
                     {
                        listaCampos.Add("LugarExpedicion");
                     }
