@@ -345,9 +345,9 @@ namespace CFDLib
                             AddToList(parteno.ClaveProdServ);
                             if (parteno.NoIdentificacion != null)
                                 AddToList(parteno.NoIdentificacion);
-                            // Part quantities use six decimals without removing the comma. Values
-                            // of 1000 or more would keep a group separator.
-                            AddToList(parteno.Cantidad.ToString("N6"));
+                            // Part quantities use six decimals with the group separator removed,
+                            // like the other quantities.
+                            AddToList(parteno.Cantidad.ToString("N6").Replace(",", ""));
                             if (parteno.Unidad != null)
                                 AddToList(parteno.Unidad);
 
