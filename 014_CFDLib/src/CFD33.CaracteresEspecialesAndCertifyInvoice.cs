@@ -693,6 +693,9 @@ namespace CFDLib
                         {
                             throw new Exception(string.Format("FactureHoy.Resultado: {0}", resultado.message));
                         }
+                        InputData = resultado.XML;
+                        WriteFile(xmlsignedfilename, InputData);
+                        cfd.CFDXML = ReadTextFile(xmlsignedfilename);
                     }
 
                 }
