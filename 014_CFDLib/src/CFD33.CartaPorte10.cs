@@ -24,11 +24,10 @@ namespace CFDLib
     {
         public void CartaPorte(bool generar_cadena, XmlTextWriter writer, Comprobante comprobante, short CantidadDecimales, ConfiguracionEntity configuracion)
         {
-            // Returns without writing when there is no voucher or no complement. When the XML is
-            // being written (generar_cadena false), it also returns when the waybill itself is
-            // absent. Past this point the waybill and its Mercancias are read without further null
-            // checks.
-            if (comprobante == null || comprobante.Complemento == null || (!generar_cadena && comprobante.Complemento.CartaPorte == null))
+            // Returns without writing when there is no voucher, no complement or no waybill,
+            // whether the XML or the chain is being produced. Past this point the waybill and its
+            // Mercancias are read without further null checks.
+            if (comprobante == null || comprobante.Complemento == null || comprobante.Complemento.CartaPorte == null)
                 return;
 
             // This is the standard numeric format string with CantidadDecimales places. Every
@@ -44,9 +43,9 @@ namespace CFDLib
             // values exactly.
             CfdiWriteAttribute(generar_cadena, writer, "TranspInternac", comprobante.Complemento.CartaPorte.TranspInternac.ToString());
 
-            // Entry/exit direction and route are written only when TranspInternac is No. Every
-            // other value leaves both attributes out.
-            if (comprobante.Complemento.CartaPorte.TranspInternac == Entities.Complementos.CartaPorte.CartaPorteTranspInternac.No)
+            // Entry/exit direction and route are written only when TranspInternac is not No. A
+            // domestic waybill leaves both attributes out.
+            if (comprobante.Complemento.CartaPorte.TranspInternac != Entities.Complementos.CartaPorte.CartaPorteTranspInternac.No)
             {
                 CfdiWriteAttribute(generar_cadena, writer, "EntradaSalidaMerc", comprobante.Complemento.CartaPorte.EntradaSalidaMerc.ToString());
                 CfdiWriteAttribute(generar_cadena, writer, "ViaEntradaSalida", comprobante.Complemento.CartaPorte.ViaEntradaSalida);
@@ -425,10 +424,10 @@ namespace CFDLib
                         CfdiWriteAttribute(generar_cadena, writer, "Moneda", mercancia.Moneda);
                     }
 
-                    // The tariff fraction follows the same TranspInternac No rule as the header's
+                    // The tariff fraction follows the same TranspInternac rule as the header's
                     // entry/exit attributes. UUIDComercioExt is added only for goods leaving
                     // (Salida) and only when it has a value.
-                    if (comprobante.Complemento.CartaPorte.TranspInternac == Entities.Complementos.CartaPorte.CartaPorteTranspInternac.No)
+                    if (comprobante.Complemento.CartaPorte.TranspInternac != Entities.Complementos.CartaPorte.CartaPorteTranspInternac.No)
                     {
                         CfdiWriteAttribute(generar_cadena, writer, "FraccionArancelaria", mercancia.FraccionArancelaria);
 
@@ -471,11 +470,11 @@ namespace CFDLib
                         CfdiWriteAttribute(generar_cadena, writer, "PesoNeto", mercancia.DetalleMercancia.PesoNeto.ToString(formato).Replace(",", ""));
                         CfdiWriteAttribute(generar_cadena, writer, "PesoTara", mercancia.DetalleMercancia.PesoTara.ToString(formato).Replace(",", ""));
 
-                        // The piece count is written only when positive. It is passed through the
-                        // decimal format, so for example 12 with 2 decimals becomes "12.00".
+                        // The piece count is written only when positive. It is written as a plain
+                        // integer, with no decimal format.
                         if (mercancia.DetalleMercancia.NumPiezas > 0)
                         {
-                            CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", mercancia.DetalleMercancia.NumPiezas.ToString(formato).Replace(",",""));
+                            CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", mercancia.DetalleMercancia.NumPiezas.ToString());
                         }
 
                         CfdiWriteEndElement(generar_cadena, writer);
