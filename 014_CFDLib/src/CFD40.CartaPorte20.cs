@@ -364,7 +364,7 @@ namespace CFDLib
                         // The piece count is written only when greater than zero.
                         if (item.DetalleMercancia.NumPiezas > 0)
                         {
-                            CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", item.DetalleMercancia.NumPiezas.ToString(decimales).Replace(",",""));
+                            CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", item.DetalleMercancia.NumPiezas.ToString());
                         }
                         CfdiWriteEndElement(generar_cadena, writer);
                     }
