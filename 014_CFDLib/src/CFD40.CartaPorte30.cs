@@ -15,9 +15,9 @@ namespace CFDLib
         /// </summary>
         public void CartaPorte30(bool generar_cadena, XmlTextWriter writer, Comprobante comprobante, ConfiguracionEntity configuracion)
         {
-            // Returns without writing anything when there is no receipt or no Complemento. When
-            // generating XML, it also returns if there is no CartaPorte30.
-            if (comprobante == null || comprobante.Complemento == null || (!generar_cadena && comprobante.Complemento.CartaPorte30 == null))
+            // Returns without writing anything when there is no receipt, no Complemento or no
+            // CartaPorte30.
+            if (comprobante == null || comprobante.Complemento == null || comprobante.Complemento.CartaPorte30 == null)
                 return;
 
             // This builds a standard .NET "N" format string from the configured number of
@@ -655,7 +655,7 @@ namespace CFDLib
                     {
                         this.CfdiWriteStartElement(generar_cadena, writer, "cartaporte30:Contenedor");
 
-                        if (!string.IsNullOrWhiteSpace(item.IdCCPRelacionado))
+                        if (!string.IsNullOrWhiteSpace(item.MatriculaContenedor))
                         {
                             this.CfdiWriteAttribute(generar_cadena, writer, "MatriculaContenedor", item.MatriculaContenedor);
                         }
