@@ -16,10 +16,8 @@ namespace CFDLib
         /// </summary>
         public void CartaPorte31(bool generar_cadena, XmlTextWriter writer, Entities.Cfd40.Comprobante comprobante, Entities.ConfiguracionEntity configuracion)
         {
-            // When only the string is being built, a missing CartaPorte31 is not caught here, and
-            // the attribute reads below would then throw on the null object. The XML path returns
-            // quietly instead.
-            if (comprobante == null || comprobante.Complemento == null || (!generar_cadena && comprobante.Complemento.CartaPorte31 == null)) return;
+            // A missing CartaPorte31 returns quietly here on both the string and the XML paths.
+            if (comprobante == null || comprobante.Complemento == null || comprobante.Complemento.CartaPorte31 == null) return;
 
             // Builds a .NET "N" format with the configured number of decimals, for example "N2".
             // "N" inserts group separators, so each numeric value below also strips commas:
@@ -462,9 +460,8 @@ namespace CFDLib
                         CfdiWriteAttribute(generar_cadena, writer, "PesoTara", mercancia.DetalleMercancia.PesoTara.ToString(formatNumerosBC).Replace(",", ""));
                         if (mercancia.DetalleMercancia.NumPiezas > 0)
                         {
-                            // NumPiezas goes through the same "N" format, so it gets decimal
-                            // places, for example 5 with "N2" becomes "5.00".
-                            CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", mercancia.DetalleMercancia.NumPiezas.ToString(formatNumerosBC).Replace(",", ""));
+                            // NumPiezas is written as a plain integer, with no decimal places.
+                            CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", mercancia.DetalleMercancia.NumPiezas.ToString());
                         }
                         CfdiWriteEndElement(generar_cadena, writer);
                     }
@@ -624,23 +621,11 @@ namespace CFDLib
                 {
                     foreach (Entities.Complementos.CartaPorte31.CartaPorteMercanciasTransporteMaritimoContenedor contenedormaritimo in comprobante.Complemento.CartaPorte31.Mercancias.TransporteMaritimo.Contenedor)
                     {
-                        // RemolquesCCP children are written before the Contenedor's own
-                        // attributes. XmlWriter rejects attributes after child content, so a
-                        // container with trailers would fail on the XML path.
+                        // RemolquesCCP children are written after the Contenedor's own
+                        // attributes, since XmlWriter rejects attributes after child content.
                         CfdiWriteStartElement(generar_cadena, writer, "cartaporte31:Contenedor");
-                        if (contenedormaritimo.RemolquesCCP != null && contenedormaritimo.RemolquesCCP.Length > 0)
-                        {
-                            foreach (Entities.Complementos.CartaPorte31.CartaPorteMercanciasTransporteMaritimoRemolqueCCP remolqueccp in contenedormaritimo.RemolquesCCP)
-                            {
-                                CfdiWriteStartElement(generar_cadena, writer, "cartaporte31:RemolquesCCP");
-                                CfdiWriteAttribute(generar_cadena, writer, "SubTipoRemCCP", remolqueccp.SubTipoRemCCP);
-                                CfdiWriteAttribute(generar_cadena, writer, "PlacaCCP", remolqueccp.PlacaCCP);
-                                CfdiWriteEndElement(generar_cadena, writer);
-                            }
-                        }
-                        // MatriculaContenedor is gated on IdCCPRelacionado, not on its own value,
-                        // so it is written only when a related CCP id is present.
-                        if (!string.IsNullOrWhiteSpace(contenedormaritimo.IdCCPRelacionado))
+                        // MatriculaContenedor is written only when it has a value.
+                        if (!string.IsNullOrWhiteSpace(contenedormaritimo.MatriculaContenedor))
                         {
                             CfdiWriteAttribute(generar_cadena, writer, "MatriculaContenedor", contenedormaritimo.MatriculaContenedor);
                         }
@@ -660,6 +645,16 @@ namespace CFDLib
                         if (!string.IsNullOrWhiteSpace(contenedormaritimo.FechaCertificacionCCP))
                         {
                             CfdiWriteAttribute(generar_cadena, writer, "FechaCertificacionCCP", contenedormaritimo.FechaCertificacionCCP);
+                        }
+                        if (contenedormaritimo.RemolquesCCP != null && contenedormaritimo.RemolquesCCP.Length > 0)
+                        {
+                            foreach (Entities.Complementos.CartaPorte31.CartaPorteMercanciasTransporteMaritimoRemolqueCCP remolqueccp in contenedormaritimo.RemolquesCCP)
+                            {
+                                CfdiWriteStartElement(generar_cadena, writer, "cartaporte31:RemolquesCCP");
+                                CfdiWriteAttribute(generar_cadena, writer, "SubTipoRemCCP", remolqueccp.SubTipoRemCCP);
+                                CfdiWriteAttribute(generar_cadena, writer, "PlacaCCP", remolqueccp.PlacaCCP);
+                                CfdiWriteEndElement(generar_cadena, writer);
+                            }
                         }
                         CfdiWriteEndElement(generar_cadena, writer);
                     }
