@@ -16,10 +16,10 @@ namespace CFDLib
         /// </summary>
         public void CartaPorte(bool generar_cadena, XmlTextWriter writer, Comprobante comprobante, short CantidadDecimales, ConfiguracionEntity configuracion)
         {
-            // Returns without writing anything when there is no voucher or no complement, and also
-            // when XML is requested but the voucher has no CartaPorte. Code below this point reads
+            // Returns without writing anything when there is no voucher, no complement, or no
+            // CartaPorte. Code below this point reads
             // CartaPorte and its Mercancias without further null checks.
-            if (comprobante == null || comprobante.Complemento == null || (!generar_cadena && comprobante.Complemento.CartaPorte == null))
+            if (comprobante == null || comprobante.Complemento == null || comprobante.Complemento.CartaPorte == null)
             {
                 return;
             }
