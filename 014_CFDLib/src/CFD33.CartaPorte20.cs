@@ -113,10 +113,10 @@ namespace CFDLib
                     bool incluir_domicilio = true;
                     // A Ubicacion with TipoEstacion "02" omits its Domicilio only when rail
                     // transport is present. With any other combination the Domicilio element is
-                    // written and item.Domicilio is dereferenced.
+                    // written whenever item.Domicilio is present.
                     if (item.TipoEstacion == "02" && comprobante.Complemento.CartaPorte20.Mercancias.TransporteFerroviario != null)
                         incluir_domicilio = false;
-                    if (incluir_domicilio)
+                    if (incluir_domicilio && item.Domicilio != null)
                     {
                         this.CfdiWriteStartElement(generar_cadena, writer, "cartaporte20:Domicilio");
                         // Optional address parts are skipped when they are null, empty or
@@ -227,22 +227,20 @@ namespace CFDLib
                         }
                         this.CfdiWriteEndElement(generar_cadena, writer);
                     }
-                    // Each guide's three attributes are written straight onto the
-                    // GuiasIdentificacion element inside the loop, without a per-guide child
-                    // element.
+                    // Each guide's three attributes are written onto its own
+                    // GuiasIdentificacion element, one element per guide.
                     if (item.GuiasIdentificacion != null && item.GuiasIdentificacion.Length > 0)
                     {
-                        this.CfdiWriteStartElement(generar_cadena, writer, "cartaporte20:GuiasIdentificacion");
                         foreach (var itemp in item.GuiasIdentificacion)
                         {
+                            this.CfdiWriteStartElement(generar_cadena, writer, "cartaporte20:GuiasIdentificacion");
                             this.CfdiWriteAttribute(generar_cadena, writer, "NumeroGuiaIdentificacion", itemp.NumeroGuiaIdentificacion);
                             this.CfdiWriteAttribute(generar_cadena, writer, "DescripGuiaIdentificacion", itemp.DescripGuiaIdentificacion);
                             // PesoGuiaIdentificacion uses a plain ToString, not the decimales
                             // format, so its digit count follows the value's own formatting.
                             this.CfdiWriteAttribute(generar_cadena, writer, "PesoGuiaIdentificacion", itemp.PesoGuiaIdentificacion.ToString());
-
+                            this.CfdiWriteEndElement(generar_cadena, writer);
                         }
-                        this.CfdiWriteEndElement(generar_cadena, writer);
                     }
                     if (item.CantidadTransporta != null && item.CantidadTransporta.Length>0)
                     {
@@ -278,7 +276,7 @@ namespace CFDLib
                         this.CfdiWriteAttribute(generar_cadena, writer, "PesoNeto", item.DetalleMercancia.PesoNeto.ToString(decimales).Replace(",", ""));
                         this.CfdiWriteAttribute(generar_cadena, writer, "PesoTara", item.DetalleMercancia.PesoTara.ToString(decimales).Replace(",", ""));
                         if (item.DetalleMercancia.NumPiezas > 0)
-                            this.CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", item.DetalleMercancia.NumPiezas.ToString(decimales).Replace(",", ""));
+                            this.CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", item.DetalleMercancia.NumPiezas.ToString());
                         this.CfdiWriteEndElement(generar_cadena, writer);
                     }
                     this.CfdiWriteEndElement(generar_cadena, writer);
