@@ -59,6 +59,10 @@ namespace CFDLib
                 {
                     cfd.CFDXML = stampResponse.data.cfdi.ToString();
                 }
+                else
+                {
+                    throw new Exception("WsSmarter: sin respuesta del servicio de timbrado");
+                }
 
                 cfd.TimbreFiscalDigital = ly.GetTimbreFiscalDigital(cfd.CFDXML);
                 if (string.IsNullOrEmpty(cfd.TimbreFiscalDigital.UUID))
