@@ -491,9 +491,9 @@ namespace CFDLib
                                 {
                                     AddToList(part.NoIdentificacion);
                                 }
-                                // Part quantities use "N6" without stripping commas, so 1000 or
-                                // more would keep a group separator.
-                                AddToList(part.Cantidad.ToString("N6"));
+                                // Part quantities use "N6" with group separators stripped, like
+                                // the line-item quantity.
+                                AddToList(part.Cantidad.ToString("N6").Replace(",", ""));
                                 if (part.Unidad != null)
                                 {
                                     AddToList(part.Unidad);
