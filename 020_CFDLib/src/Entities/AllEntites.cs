@@ -4,8 +4,8 @@ namespace CFDLib.Entities
 {
     #region Security
     /// <summary>
-    /// Holds certificate metadata. Active is recomputed by whichever of ValidFrom or ValidTo is set
-    /// last, so it is not the combination of both checks.
+    /// Holds certificate metadata. Active is recomputed whenever ValidFrom or ValidTo is set, from
+    /// the combination of both checks.
     /// </summary>
     public class CertificadoEntity
     {
@@ -36,9 +36,8 @@ namespace CFDLib.Entities
             set
             {
                 m_ValidFrom = value;
-                // With a ValidFrom in the past, Active becomes true even if the certificate has
-                // already expired, unless ValidTo is set afterwards.
-                if(DateTime.Now >= m_ValidFrom)
+                // Active is true only while the current time lies between ValidFrom and ValidTo.
+                if(DateTime.Now >= m_ValidFrom && DateTime.Now <= m_ValidTo)
                 {
                     m_Active = true;
                 }
@@ -55,7 +54,7 @@ namespace CFDLib.Entities
             set 
             { 
                 m_ValidTo = value;
-                if(DateTime.Now <= m_ValidTo)
+                if(DateTime.Now <= m_ValidTo && DateTime.Now >= m_ValidFrom)
                 {
                     m_Active = true;
                 }
