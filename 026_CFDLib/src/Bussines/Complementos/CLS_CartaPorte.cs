@@ -478,9 +478,9 @@ namespace CFDLib.Bussines.Complementos
                     //Obtener los Elementos hijos del nodo AutotransporteFederal para validar si hay Remolques.
                     var nodeIdentificacionVehiculares = arrNodeAutotransporteFederal[0].Elements().ToArray();
 
-                    // Each Remolques element found directly under AutotransporteFederal becomes
-                    // one Remolque entry. The attributes are read from the Remolques node itself.
-                    var arrNodeRemolques = Array.FindAll(nodeIdentificacionVehiculares, x => x.Name == this.cartaporte + "Remolques");
+                    // Each Remolque child of the Remolques elements found directly under
+                    // AutotransporteFederal becomes one Remolque entry.
+                    var arrNodeRemolques = nodeIdentificacionVehiculares.Where(x => x.Name == this.cartaporte + "Remolques").Elements(this.cartaporte + "Remolque").ToArray();
 
                     // When there are no Remolques children, Remolques stays null, not an empty
                     // array.
@@ -601,9 +601,9 @@ namespace CFDLib.Bussines.Complementos
                     }
 
                     //Obtener los Elementos hijos del nodo TransporteFerroviario para validar si hay DerechoDePaso.
-                    var arrNodeDerechoDePaso = Array.FindAll(nodeTransporteFerroviarios, x => x.Name == this.cartaporte + "DerechoDePaso");
+                    var arrNodeDerechoDePaso = Array.FindAll(nodeTransporteFerroviarios, x => x.Name == this.cartaporte + "DerechosDePaso");
 
-                    // Each DerechoDePaso element becomes one entry of the DerechosDePaso array.
+                    // Each DerechosDePaso element becomes one entry of the DerechosDePaso array.
                     if (arrNodeDerechoDePaso.Length > 0)
                     {
                         List<CP10.CartaPorteMercanciasTransporteFerroviarioDerechosDePaso> derechosDePasos = new List<CP10.CartaPorteMercanciasTransporteFerroviarioDerechosDePaso>();
@@ -1317,9 +1317,9 @@ namespace CFDLib.Bussines.Complementos
 
                     var nDupsAutotransporte = arrNodeAutotransporte[0].Elements().ToArray();
 
-                    // Each Remolques element under Autotransporte becomes one Remolque entry, read
-                    // from the Remolques node's own attributes.
-                    var arrNodeRemolques = Array.FindAll(nDupsAutotransporte, x => x.Name == this.cartaporte20 + "Remolques");
+                    // Each Remolque child of the Remolques elements under Autotransporte becomes
+                    // one Remolque entry.
+                    var arrNodeRemolques = nDupsAutotransporte.Where(x => x.Name == this.cartaporte20 + "Remolques").Elements(this.cartaporte20 + "Remolque").ToArray();
 
                     if (arrNodeRemolques.Length > 0)
                     {
@@ -1419,7 +1419,7 @@ namespace CFDLib.Bussines.Complementos
                         transporteFerroviario.Carro = carros.ToArray();
                     }
 
-                    var arrNodeDerechoDePaso = Array.FindAll(nDupsTransporteFerroviario, x => x.Name == this.cartaporte20 + "DerechoDePaso");
+                    var arrNodeDerechoDePaso = Array.FindAll(nDupsTransporteFerroviario, x => x.Name == this.cartaporte20 + "DerechosDePaso");
 
                     if (arrNodeDerechoDePaso.Length > 0)
                     {
