@@ -1349,14 +1349,15 @@ namespace CFDLib.Bussines
                     if (!configuracion.HideExchangeRate)
                     {
                         // The exchange-rate rule here matches the one in GeneraCadena: "1" for
-                        // payroll, otherwise written only when greater than 0.
+                        // payroll, otherwise always written in 3.2 and written only when greater
+                        // than 0 in other versions.
                         if (comprobante.Complemento != null && comprobante.Complemento.NominaEntity12 != null)
                         {
                             writer.WriteStartAttribute("TipoCambio");
                             writer.WriteString("1");
                             writer.WriteEndAttribute();
                         }
-                        else if (comprobante.TipoCambio > 0)
+                        else if (comprobante.Version == "3.2" || comprobante.TipoCambio > 0)
                         {
                             writer.WriteStartAttribute("TipoCambio");
                             writer.WriteString(comprobante.TipoCambio.ToString(Formato).Replace(",", "").Trim());
@@ -1689,10 +1690,9 @@ namespace CFDLib.Bussines
                     if (comprobante.Complemento.ImpuestosLocales != null)
                     {
                         writer.WriteStartElement("Complemento");
-                        // Because of the == 0 test, the local taxes element is written only when
-                        // at least one local total is exactly 0. When both totals are positive,
-                        // Complemento is written empty.
-                        if ((comprobante.Complemento.ImpuestosLocales != null) && ((comprobante.Complemento.ImpuestosLocales.TotaldeTraslados == 0) || (comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones == 0)))
+                        // The local taxes element is written whenever a local total is set, as
+                        // in GeneraCadena.
+                        if ((comprobante.Complemento.ImpuestosLocales != null) && ((comprobante.Complemento.ImpuestosLocales.TotaldeTraslados != null) || (comprobante.Complemento.ImpuestosLocales.TotaldeRetenciones != null)))
                         {
                             writer.WriteStartElement("implocal:ImpuestosLocales");
                             writer.WriteStartAttribute("version");
@@ -2336,10 +2336,9 @@ namespace CFDLib.Bussines
 
                 string att = GetAttributeFromNode(Dom, path, "FechaPago");
                 rp.Monto = GetAttributeFromNode(Dom, path, "Monto");
-                // MonedaP and FormaDePagoP are filled from the selloCFD and selloSAT attributes as
-                // written here.
-                rp.MonedaP = GetAttributeFromNode(Dom, path, "selloCFD");
-                rp.FormaDePagoP = GetAttributeFromNode(Dom, path, "selloSAT");
+                // MonedaP and FormaDePagoP are filled from the attributes of the same name.
+                rp.MonedaP = GetAttributeFromNode(Dom, path, "MonedaP");
+                rp.FormaDePagoP = GetAttributeFromNode(Dom, path, "FormaDePagoP");
 
                 return rp;
             }
@@ -2467,16 +2466,15 @@ namespace CFDLib.Bussines
                 }
                 catch (Exception)
                 {
-                    // If the key is not RSA, or cannot be converted, the method returns "SHA256"
-                    // without checking the seal.
-                    return "SHA256";
+                    // If the key is not RSA, or cannot be converted, the framework loader below
+                    // is tried.
+                    throw;
                 }
             }
             catch (Exception ex)
             {
                 // If BouncyCastle cannot parse the certificate, the framework X509Certificate
-                // loader is tried. A key error whose message contains "read" also returns
-                // "SHA256".
+                // loader is tried.
                 try
                 {
                     publicKey = new System.Security.Cryptography.X509Certificates.X509Certificate(CertificateFileName);
@@ -2486,10 +2484,6 @@ namespace CFDLib.Bussines
                     }
                     catch (Exception keyException)
                     {
-                        if (keyException.Message.Contains("read"))
-                        {
-                            return "SHA256";
-                        }
                         throw new Exception(string.Format("Error al validar la encriptación del certificado, {0}", keyException.Message), keyException);
                     }
                 }
