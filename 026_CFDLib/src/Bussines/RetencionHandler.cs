@@ -42,8 +42,7 @@ namespace CFDLib.Bussines
             bool tienecomp_premios = false;
             bool tienecomp_sectorfinanciero = false;
             // scriptCompl starts as a single space so that each appended location pair is
-            // separated from the base schema location. Every pair except sector financiero ends in
-            // a trailing space.
+            // separated from the base schema location. Every pair ends in a trailing space.
             string scriptCompl = " ";
             try
             {
@@ -229,7 +228,7 @@ namespace CFDLib.Bussines
                                             tienecomp_sectorfinanciero = true;
                                             myXmlTextWriter.WriteStartAttribute("xmlns:sectorfinanciero");
                                             myXmlTextWriter.WriteString("http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero");
-                                            scriptCompl += "http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero/sectorfinanciero.xsd";
+                                            scriptCompl += "http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero http://www.sat.gob.mx/esquemas/retencionpago/1/sectorfinanciero/sectorfinanciero.xsd ";
                                             myXmlTextWriter.WriteEndAttribute();
                                         }
                                     }
@@ -523,8 +522,7 @@ namespace CFDLib.Bussines
                     {
                         // Second pass, over the same list. Each case writes only when its
                         // first-pass flag is true, so entries without a key field are skipped in
-                        // the XML. GeneraCadena has no such check and still adds their fields to
-                        // the chain.
+                        // the XML. GeneraCadena skips them the same way.
                         switch (complemento.Tipo)
                         {
                             case RetencionesEntity.TipoComplementos.ARRENDAMIENTO_EN_FIDEICOMISO:
@@ -1256,16 +1254,16 @@ namespace CFDLib.Bussines
                 #endregion Emisor
 
                 #region Receptor
-                if (retencion.Receptor != null)
+                if (retencion.Receptor != null && !string.IsNullOrEmpty(retencion.Receptor.Nacionalidad))
                 {
                     AddToList(retencion.Receptor.Nacionalidad);
-                    if (retencion.Receptor.Nacional != null)
+                    if (string.Equals("NACIONAL", retencion.Receptor.Nacionalidad.Trim().ToUpper()) && retencion.Receptor.Nacional != null)
                     {
                         AddToList(retencion.Receptor.Nacional.RFCRecep);
                         AddToList(retencion.Receptor.Nacional.NomDenRazSocR);
                         AddToList(retencion.Receptor.Nacional.CURPR);
                     }
-                    else if (retencion.Receptor.Extranjero != null)
+                    else if (!string.Equals("NACIONAL", retencion.Receptor.Nacionalidad.Trim().ToUpper()) && retencion.Receptor.Extranjero != null)
                     {
                         AddToList(retencion.Receptor.Extranjero.NumRegIdTrib);
                         AddToList(retencion.Receptor.Extranjero.NomDenRazSocR);
@@ -1317,6 +1315,13 @@ namespace CFDLib.Bussines
                 {
                     foreach(Entities.Retenciones.Complemento.IComplementoEntity complemento in retencion.Complementos)
                     {
+                        // Same rule as generateXML: a type is written only when some entry of it has its key field.
+                        bool tieneClave = false;
+                        foreach (Entities.Retenciones.Complemento.IComplementoEntity otro in retencion.Complementos)
+                            if (otro.Tipo == complemento.Tipo && ComplementoTieneClave(otro))
+                                tieneClave = true;
+                        if (!tieneClave)
+                            continue;
                         switch(complemento.Tipo)
                         {
                             case RetencionesEntity.TipoComplementos.ENAJENACION_DE_ACCIONES:
@@ -1330,7 +1335,7 @@ namespace CFDLib.Bussines
                             case RetencionesEntity.TipoComplementos.DIVIDENDOS:
                                 Entities.Retenciones.Complemento.DividendosEntity dividendocomplemento = (Entities.Retenciones.Complemento.DividendosEntity)complemento;
                                 AddToList(dividendocomplemento.Version);
-                                if (dividendocomplemento.DividOUtil!=null)
+                                if (dividendocomplemento.DividOUtil!=null && !string.IsNullOrEmpty(dividendocomplemento.DividOUtil.CveTipDivOUtil))
                                 {
                                     AddToList(dividendocomplemento.DividOUtil.CveTipDivOUtil);
                                     AddToList(dividendocomplemento.DividOUtil.MontISRAcredRetMexico != -1M ? dividendocomplemento.DividOUtil.MontISRAcredRetMexico.ToString(DecimalesCFD).Replace(",", "") : "");
@@ -1438,9 +1443,8 @@ namespace CFDLib.Bussines
                                     // other amounts.
                                     AddToList(Convert.ToDecimal(fideicomisononempresarialcomplemento.RetEfectFideicomiso.MontRetRelPagFideic) != -1M ? fideicomisononempresarialcomplemento.RetEfectFideicomiso.MontRetRelPagFideic.ToString(DecimalesCFD).Replace(",", "") : "");
                                     // Like the IntegracEgresos concept above, this bypasses
-                                    // AddToList: empty values stay in the chain and are not
-                                    // trimmed.
-                                    _fields.Add(fideicomisononempresarialcomplemento.RetEfectFideicomiso.DescRetRelPagFideic);
+                                    // AddToList: empty values stay in the chain.
+                                    _fields.Add(fideicomisononempresarialcomplemento.RetEfectFideicomiso.DescRetRelPagFideic.Trim());
                                 }
 
                                 break;
@@ -1512,6 +1516,42 @@ namespace CFDLib.Bussines
             if (!String.IsNullOrEmpty(field))
             {
                 _fields.Add(field.Trim());
+            }
+        }
+
+        /// <summary>
+        /// Same key-field check that generateXML uses to declare each supplement type.
+        /// </summary>
+        private bool ComplementoTieneClave(Entities.Retenciones.Complemento.IComplementoEntity comp)
+        {
+            switch (comp.Tipo)
+            {
+                case RetencionesEntity.TipoComplementos.ARRENDAMIENTO_EN_FIDEICOMISO:
+                    return ((Entities.Retenciones.Complemento.ArrendamientoenfideicomisoEntity)comp).PagProvEfecPorFiduc != -1M;
+                case RetencionesEntity.TipoComplementos.DIVIDENDOS:
+                    Entities.Retenciones.Complemento.DividendosEntity div = (Entities.Retenciones.Complemento.DividendosEntity)comp;
+                    return (div.DividOUtil != null && !string.IsNullOrEmpty(div.DividOUtil.CveTipDivOUtil))
+                        || (div.Remanente != null && div.Remanente.ProporcionRem != -1M);
+                case RetencionesEntity.TipoComplementos.ENAJENACION_DE_ACCIONES:
+                    return !string.IsNullOrEmpty(((Entities.Retenciones.Complemento.EnajenacionDeAccionesEntity)comp).ContratoIntermediacion);
+                case RetencionesEntity.TipoComplementos.FIDEICOMISO_NO_EMPRESARIAL:
+                    return ((Entities.Retenciones.Complemento.FideicomisonoempresarialEntity)comp).DeduccOSalidas != null;
+                case RetencionesEntity.TipoComplementos.INTERESES:
+                    return !string.IsNullOrEmpty(((Entities.Retenciones.Complemento.InteresesEntity)comp).SistFinanciero);
+                case RetencionesEntity.TipoComplementos.INTERESES_HIPOTECARIOS:
+                    return !string.IsNullOrEmpty(((Entities.Retenciones.Complemento.IntereseshipotecariosEntity)comp).CreditoDeInstFinanc);
+                case RetencionesEntity.TipoComplementos.OPERACIONES_CON_DERIVADOS:
+                    return ((Entities.Retenciones.Complemento.OperacionesconderivadosEntity)comp).MontGanAcum != -1M;
+                case RetencionesEntity.TipoComplementos.PAGOS_A_EXTRANJEROS:
+                    return !string.IsNullOrEmpty(((Entities.Retenciones.Complemento.PagosaextranjerosEntity)comp).EsBenefEfectDelCobro);
+                case RetencionesEntity.TipoComplementos.PLANES_DE_RETIRO:
+                    return !string.IsNullOrEmpty(((Entities.Retenciones.Complemento.PlanesderetiroEntity)comp).SistemaFinanc);
+                case RetencionesEntity.TipoComplementos.PREMIOS:
+                    return !string.IsNullOrEmpty(((Entities.Retenciones.Complemento.PremiosEntity)comp).EntidadFederativa);
+                case RetencionesEntity.TipoComplementos.SECTOR_FINANCIERO:
+                    return !string.IsNullOrEmpty(((Entities.Retenciones.Complemento.SectorFinancieroEntity)comp).IdFideicom);
+                default:
+                    return false;
             }
         }
 
