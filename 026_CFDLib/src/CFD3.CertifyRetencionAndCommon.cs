@@ -255,6 +255,9 @@ namespace CFDLib
 
                         if (!response.isError)
                         {
+                            byte[] bXML = response.XML;
+                            this.WriteFile(SignedXmlFileName, bXML);
+                            cfd.CFDXML = ReadTextFile(SignedXmlFileName);
                         }
                         else
                         {
@@ -462,6 +465,8 @@ namespace CFDLib
 
                     if (response != null && !string.IsNullOrEmpty(response.Xml))
                         cfd.CFDXML = response.Xml;
+                    else
+                        throw new Exception("InvoiceOne.Resultado: no se recibió el comprobante timbrado.");
                 }
 
                 cfd.TimbreFiscalDigital = handler.GetTimbreFiscalDigital(cfd.CFDXML);
