@@ -938,20 +938,20 @@ namespace CFDLib
                                         foreach (Entities.Complementos.PagoTerceros.CLS_InformacionAduanera f in p.InformacionAduanera)
                                         {
                                             writer.WriteStartElement("terceros:InformacionAduanera");
-                                            if (!string.IsNullOrEmpty(a.ComplementoConcepto.PorCuentadeTerceros.InformacionAduanera.Numero))
+                                            if (!string.IsNullOrEmpty(f.Numero))
                                             {
                                                 writer.WriteStartAttribute("numero");
                                                 writer.WriteString(f.Numero.Trim());
                                                 writer.WriteEndAttribute();
                                             }
 
-                                            if (a.ComplementoConcepto.PorCuentadeTerceros.InformacionAduanera.Fecha != DateTime.MinValue)
+                                            if (f.Fecha != DateTime.MinValue)
                                             {
                                                 writer.WriteStartAttribute("fecha");
                                                 writer.WriteString(f.Fecha.ToString("yyyy-MM-dd"));
                                                 writer.WriteEndAttribute();
                                             }
-                                            if (!string.IsNullOrEmpty(a.ComplementoConcepto.PorCuentadeTerceros.InformacionAduanera.Aduana))
+                                            if (!string.IsNullOrEmpty(f.Aduana))
                                             {
                                                 writer.WriteStartAttribute("aduana");
                                                 writer.WriteString(f.Aduana.Trim());
@@ -1707,10 +1707,10 @@ namespace CFDLib
 
                                 if (n.Receptor.SubContrataciones != null && n.Receptor.SubContrataciones.Count > 0)
                                 {
-                                    writer.WriteStartElement("nomina12:SubContratacion");
-
                                     foreach (var sc in n.Receptor.SubContrataciones)
                                     {
+                                        writer.WriteStartElement("nomina12:SubContratacion");
+
                                         writer.WriteStartAttribute("RfcLabora");
                                         writer.WriteString(sc.RfcLabora.Trim());
                                         writer.WriteEndAttribute();
@@ -1718,9 +1718,9 @@ namespace CFDLib
                                         writer.WriteStartAttribute("PorcentajeTiempo");
                                         writer.WriteString(sc.PorcentajeTiempo.ToString(decimalAux).Replace(",", ""));
                                         writer.WriteEndAttribute();
-                                    }
 
-                                    writer.WriteEndElement();
+                                        writer.WriteEndElement();
+                                    }
                                 }
 
                                 writer.WriteEndElement();
@@ -2138,8 +2138,8 @@ namespace CFDLib
 
                                 writer.WriteEndElement();
                             }
-                            writer.WriteEndElement();
                         }
+                        writer.WriteEndElement();
 
 
 
