@@ -175,6 +175,10 @@ namespace CFDLib
                         cfd.CFDXML = ReadTextFile(onlyXMLSignedFileName);
                     }
                 }
+                else
+                {
+                    throw new Exception(String.Format("Edicom: No se pudo comprimir el archivo {0}", onlyXMLFileName));
+                }
                 cfd.TimbreFiscalDigital = factura.GetTimbreFiscalDigital(cfd.CFDXML);
                 try
                 {
