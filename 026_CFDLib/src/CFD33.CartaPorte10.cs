@@ -16,14 +16,13 @@ namespace CFDLib
         /// </summary>
         public void CartaPorte(bool generar_cadena, XmlTextWriter writer, Comprobante comprobante, short CantidadDecimales, Entities.ConfiguracionEntity configuracion)
         {
-            // Nothing is written without a receipt or a complement. On the XML path a missing
-            // CartaPorte also returns early, so an invoice without a waybill adds no element. Past
+            // Nothing is written without a receipt or a complement. A missing CartaPorte also
+            // returns early on both paths, so an invoice without a waybill adds nothing. Past
             // this guard, every access to CartaPorte and CartaPorte.Mercancias assumes both are
             // non-null.
             if (comprobante == null ||
                 comprobante.Complemento == null ||
-                (!generar_cadena &&
-                 comprobante.Complemento.CartaPorte == null)) return;
+                comprobante.Complemento.CartaPorte == null) return;
 
             // Despite the name, the digit count comes from CantidadDecimales, not a fixed two.
             // With 3 the pattern is "N3", so 12.5 is written as "12.500".
