@@ -151,13 +151,13 @@ namespace CFDLib
 
                         bool mostrar_domicilio = true;
                         // For rail transport, a location whose TipoEstacion is "02" gets no
-                        // Domicilio element. Every other case writes the address.
+                        // Domicilio element. Every other case writes the address when one is set.
                         if (ubicacion.TipoEstacion == "02" && comprobante.Complemento.CartaPorte20.Mercancias.TransporteFerroviario != null)
                         {
                             mostrar_domicilio = false;
                         }
 
-                        if (mostrar_domicilio)
+                        if (mostrar_domicilio && ubicacion.Domicilio != null)
                         {
                             // Optional address parts are written only when they are not blank.
                             // Estado, Pais and CodigoPostal are always written.
@@ -322,18 +322,18 @@ namespace CFDLib
                         }
                         if (mercancia.GuiasIdentificacion != null && mercancia.GuiasIdentificacion.Length > 0)
                         {
-                            CfdiWriteStartElement(generar_cadena, writer, "cartaporte20:GuiasIdentificacion");
                             foreach (EntidadesCartaPorte20.CartaPorteMercanciasMercanciaGuiasIdentificacion guiaidentificacion in mercancia.GuiasIdentificacion)
                             {
-                                // These attributes are written straight after the
-                                // GuiasIdentificacion start, once per guide.
+                                CfdiWriteStartElement(generar_cadena, writer, "cartaporte20:GuiasIdentificacion");
+                                // These attributes are written on each guide's own
+                                // GuiasIdentificacion element.
                                 CfdiWriteAttribute(generar_cadena, writer, "NumeroGuiaIdentificacion", guiaidentificacion.NumeroGuiaIdentificacion);
                                 CfdiWriteAttribute(generar_cadena, writer, "DescripGuiaIdentificacion", guiaidentificacion.DescripGuiaIdentificacion);
                                 // The weight uses the default ToString, not the decimals format
                                 // used for the other weights.
                                 CfdiWriteAttribute(generar_cadena, writer, "PesoGuiaIdentificacion", guiaidentificacion.PesoGuiaIdentificacion.ToString());
+                                CfdiWriteEndElement(generar_cadena, writer);
                             }
-                            CfdiWriteEndElement(generar_cadena, writer);
                         }
                         // Quantity-per-leg children are written only when there are at least two
                         // destinations. With one destination the origin and destination of each
@@ -373,11 +373,11 @@ namespace CFDLib
                             CfdiWriteAttribute(generar_cadena, writer, "PesoBruto", mercancia.DetalleMercancia.PesoBruto.ToString(format).Replace(",",""));
                             CfdiWriteAttribute(generar_cadena, writer, "PesoNeto", mercancia.DetalleMercancia.PesoNeto.ToString(format).Replace(",", ""));
                             CfdiWriteAttribute(generar_cadena, writer, "PesoTara", mercancia.DetalleMercancia.PesoTara.ToString(format).Replace(",", ""));
-                            // The piece count is written only when it is positive, using the same
-                            // decimals format as the weights.
+                            // The piece count is written only when it is positive, as a whole
+                            // number.
                             if (mercancia.DetalleMercancia.NumPiezas > 0)
                             {
-                                CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", mercancia.DetalleMercancia.NumPiezas.ToString(format).Replace(",",""));
+                                CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", mercancia.DetalleMercancia.NumPiezas.ToString());
                             }
                             CfdiWriteEndElement(generar_cadena, writer);
                         }
