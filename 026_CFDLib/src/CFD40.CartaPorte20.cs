@@ -16,10 +16,8 @@ namespace CFDLib
         /// <param name="configuracion">Configuración</param>
         public void CartaPorte20(bool generar_cadena, System.Xml.XmlTextWriter writer, CFDLib.Entities.Cfd40.Comprobante comprobante, short CantidadDecimales, CFDLib.Entities.ConfiguracionEntity configuracion)
         {
-            // When generar_cadena is true, a missing CartaPorte20 does not stop the method here,
-            // so the first access to CartaPorte20 below would throw. The early return only
-            // protects the XML path.
-            if (comprobante == null || comprobante.Complemento == null || (!generar_cadena && comprobante.Complemento.CartaPorte20 == null))
+            // A missing CartaPorte20 stops the method here in both output modes.
+            if (comprobante == null || comprobante.Complemento == null || comprobante.Complemento.CartaPorte20 == null)
                 return;
 
             // This is the standard numeric format with CantidadDecimales places, and it uses the
@@ -331,20 +329,19 @@ namespace CFDLib
 
                     if (m.GuiasIdentificacion != null && m.GuiasIdentificacion.Length > 0)
                     {
-                        CfdiWriteStartElement(generar_cadena, writer, "cartaporte20:GuiasIdentificacion");
-
-                        // No child element is opened per guide. With several guides, the attribute
-                        // names would repeat on the same GuiasIdentificacion element.
+                        // Each guide is written in its own GuiasIdentificacion element.
                         foreach (CFDLib.Entities.Complementos.CartaPorte20.CartaPorteMercanciasMercanciaGuiasIdentificacion gi in m.GuiasIdentificacion)
                         {
+                            CfdiWriteStartElement(generar_cadena, writer, "cartaporte20:GuiasIdentificacion");
+
                             CfdiWriteAttribute(generar_cadena, writer, "NumeroGuiaIdentificacion", gi.NumeroGuiaIdentificacion);
                             CfdiWriteAttribute(generar_cadena, writer, "DescripGuiaIdentificacion", gi.DescripGuiaIdentificacion);
                             // ToString() is used here without formato_numero, so it follows the
                             // current culture's default format.
                             CfdiWriteAttribute(generar_cadena, writer, "PesoGuiaIdentificacion", gi.PesoGuiaIdentificacion.ToString());
-                        }
 
-                        CfdiWriteEndElement(generar_cadena, writer);
+                            CfdiWriteEndElement(generar_cadena, writer);
+                        }
                     }
 
 
