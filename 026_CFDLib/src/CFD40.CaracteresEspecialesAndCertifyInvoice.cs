@@ -319,7 +319,7 @@ namespace CFDLib
 
                 cfd.CFDXML = cfd.CFDXML.Replace("utf-8", "UTF-8").Trim();
 
-                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Paso 4.3.1: CFD3 Timbrando enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}", Comprobante.Folio.ToString(), DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Paso 4.3.1: CFD3 Timbrando enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}", Comprobante.Folio, DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
 
                 if (EnProduccion)
                 {
@@ -359,7 +359,7 @@ namespace CFDLib
                     }
                 }
 
-                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Paso 4.3.2: CFD3 Termina enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}", Comprobante.Folio.ToString(), DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Paso 4.3.2: CFD3 Termina enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}", Comprobante.Folio, DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
 
                 cfd.TimbreFiscalDigital = bll.GetTimbreFiscalDigital(cfd.CFDXML);
 
@@ -597,12 +597,16 @@ namespace CFDLib
 
                     using (CFDLib.CFDI33FactureHoyPruebas.WsEmisionTimbrado33 client = new CFDLib.CFDI33FactureHoyPruebas.WsEmisionTimbrado33())
                     {
+                        cfd.Xml = System.Text.Encoding.UTF8.GetBytes(cfd.CFDXML);
                         CFDLib.CFDI33FactureHoyPruebas.wsResponseBO x = client.EmitirTimbrar("AAA010101AAA.Test.User", "<FACTUREHOY_TEST_PASSWORD>", IdAsociado, cfd.Xml);
 
                         if (x.isError)
                         {
                             throw new Exception(String.Format("FactureHoy.Resultado: {0}", x.message));
                         }
+
+                        WriteFile(signedUnZippedFile, x.XML);
+                        cfd.CFDXML = ReadTextFile(signedUnZippedFile);
                     }
                 }
                 else if (EnProduccion)
