@@ -92,7 +92,8 @@ namespace lib_rest2
                 var stream = web_request.GetRequestStream() ;
                 stream.Write(bodybuf, 0, bodybuf.Length);
                 stream.Close();
-                web_response = (HttpWebResponse)web_request.GetResponse();
+                try { web_response = (HttpWebResponse)web_request.GetResponse(); }
+                catch (WebException we) when (we.Response != null) { web_response = (HttpWebResponse)we.Response; }
 
                 // The headers are read before the status is checked, so cadena and saldo are
                 // filled even when stamping fails. An absent or non-numeric saldo becomes 0.
@@ -168,7 +169,8 @@ namespace lib_rest2
                 stream.Write(bodybuf, 0, bodybuf.Length);
                 stream.Close();
 
-                web_response = (HttpWebResponse)web_request.GetResponse();
+                try { web_response = (HttpWebResponse)web_request.GetResponse(); }
+                catch (WebException we) when (we.Response != null) { web_response = (HttpWebResponse)we.Response; }
                 http_status = web_response.StatusCode;
 
                 StreamReader sr = new StreamReader(web_response.GetResponseStream());
@@ -199,9 +201,7 @@ namespace lib_rest2
             }
             catch (Exception e)
             {
-                // This WriteLine overload treats the first argument as a format string, so only
-                // "lib_rest" is printed and the message is dropped.
-                System.Console.WriteLine("lib_rest", "Error CANC TXM " + url.Split('?')[0] + "   err=" + e.ToString() + "\n\n");
+                System.Console.WriteLine("lib_rest " + "Error CANC TXM " + url.Split('?')[0] + "   err=" + e.ToString() + "\n\n");
                 return "Error Transmitir Cancealcion Proveedor Timbrado";
             }
             return "";
@@ -254,8 +254,8 @@ namespace lib_rest2
             }
             catch (Exception e)
             {
-                System.Console.WriteLine("lib_rest", "Error CANC TXM " + url + "   err=" + e.ToString() + "\n\n");
-                return "Error Transmitir Cancelacion Proveedor Timbrado";
+                System.Console.WriteLine("lib_rest " + "Error CANC TXM " + url + "   err=" + e.ToString() + "\n\n");
+                return "@@Error Transmitir Cancelacion Proveedor Timbrado";
             }
         }//()
         
