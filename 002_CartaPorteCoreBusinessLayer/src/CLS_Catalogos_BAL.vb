@@ -207,10 +207,10 @@ Public Class CLS_Catalogos_BAL
                             ' import and writes it as the catalog's new version, in the same
                             ' transaction as the rows.
                             version_excel = dr_dt_versiones_excel("VERSION").ToString
-                            ' Both versions are Strings, so this is a text comparison: "2.1" >
-                            ' "2.0" is True. An empty or missing local table forces a reimport
+                            ' Versions are compared part by part as numbers, so "10.0" >
+                            ' "9.0" is True. An empty or missing local table forces a reimport
                             ' even when the versions are equal.
-                            If dt Is Nothing OrElse dt.Rows.Count <= 0 OrElse version_excel > version Then
+                            If dt Is Nothing OrElse dt.Rows.Count <= 0 OrElse EsVersionMayor(version_excel, version) Then
                                 Select Case Catalogo
                                     ' Each Case label is uppercased to match Catalogo. The
                                     ' argument keeps the original spelling because it becomes
@@ -316,7 +316,7 @@ Public Class CLS_Catalogos_BAL
     End Sub
 
     ''' <summary>
-    ''' Downloads catalog_name.xls unless it is already on disk, then replaces the catalog's
+    ''' Downloads catalog_name.xls when it is missing or a version is being recorded, then replaces the catalog's
     ''' table with its rows. When Actualizar_campo_version is set, it also records version_excel
     ''' for that catalog.
     ''' </summary>
@@ -336,10 +336,9 @@ Public Class CLS_Catalogos_BAL
             'Podemos apuntar hacia otro servidor con el mismo nombre de carpeta, y el mismo archivo de Excel
             Dim webClient As New WebClient()
 
-            ' An existing local file is reused as is, and only a missing file is downloaded. A
-            ' newly published spreadsheet is fetched only after the local copy is deleted;
-            ' this also applies to the versions file that drives the checks above.
-            If Not File.Exists(catalogopath) Then
+            ' A missing file is downloaded, and so is every file imported after a version
+            ' check, replacing the local copy. Otherwise an existing local file is reused as is.
+            If Not File.Exists(catalogopath) OrElse Actualizar_campo_version Then
                 webClient.DownloadFile($"https://www.catalogos.example/Downloads/CartaPorte/Catalogos20/{catalog_name}.xls", catalogopath)
             End If
 
@@ -439,7 +438,7 @@ Public Class CLS_Catalogos_BAL
             Catch ex As Exception
                 ' The rollback undoes this catalog only. Catalogs imported earlier in the run
                 ' stay committed.
-                Transaccion.RollBackTransaction()
+                If Transaccion IsNot Nothing Then Transaccion.RollBackTransaction()
                 Throw ex
             End Try
 
@@ -471,9 +470,7 @@ Public Class CLS_Catalogos_BAL
             'Podemos apuntar hacia otro servidor con el mismo nombre de carpeta, y el mismo archivo de Excel
             Dim webClient As New WebClient()
 
-            If Not File.Exists(catalogopath) Then
-                webClient.DownloadFile($"https://www.catalogos.example/Downloads/CartaPorte/Catalogos20/{catalog_name}.xls", catalogopath)
-            End If
+            webClient.DownloadFile($"https://www.catalogos.example/Downloads/CartaPorte/Catalogos20/{catalog_name}.xls", catalogopath)
 
             If Not File.Exists(catalogopath) Then
                 Throw New Exception($"No existe el archivo: {catalogopath}")
@@ -570,6 +567,19 @@ Public Class CLS_Catalogos_BAL
         End Try
 
 
+    End Function
+    Private Shared Function EsVersionMayor(nueva As String, actual As String) As Boolean
+        Dim a = nueva.Trim.Split("."c)
+        Dim b = actual.Trim.Split("."c)
+        For i = 0 To Math.Max(a.Length, b.Length) - 1
+            Dim x As Integer = 0
+            Dim y As Integer = 0
+            If Not Integer.TryParse(If(i < a.Length, a(i), "0"), x) OrElse Not Integer.TryParse(If(i < b.Length, b(i), "0"), y) Then
+                Return String.CompareOrdinal(nueva, actual) > 0
+            End If
+            If x <> y Then Return x > y
+        Next
+        Return False
     End Function
     Public Shared Function GetSimpleHelpTable(catalogo As String) As DataTable
         Return GetSimpleHelpTable(catalogo, Nothing)
