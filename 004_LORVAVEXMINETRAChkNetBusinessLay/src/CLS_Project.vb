@@ -83,7 +83,7 @@ Public Class CLS_Project
         'Este registro es para el progress bar predeterminado del programa
         ProgressRow = ProgressTable.NewProgressTableRow
         ' The default bar runs from 0 to 11. CreateProject and CopyProject raise the maximum
-        ' to 15 and 16 for their own steps.
+        ' to 17 and 16 for their own steps.
         ProgressRow.Maximum = 11
         ProgressRow.Minimum = 0
         ProgressRow.Value = 0
@@ -388,7 +388,7 @@ Public Class CLS_Project
         ' earlier steps stay as they are. Each Create flag chooses between creating that
         ' database and only checking its schema.
         Try
-            ProgressRow.Maximum = 15
+            ProgressRow.Maximum = 17
             ProgressRow.Message = "Paso 1: Primero verificamos que la configuración del proyecto esté llena..."
             Application.DoEvents()
 
