@@ -243,6 +243,8 @@ Public Class CC130010
             If Me.CreateProjectXtraUserControl1.ValidateActualConfiguration() AndAlso Me.CanCreateProject() Then
                 e.ErrorText = ""
                 e.Valid = True
+            Else
+                e.Valid = False
             End If
         Catch ex As Exception
             e.ErrorText = ex.Message
@@ -266,6 +268,9 @@ Public Class CC130010
                     ' show the new result of each step.
                     Me.ImportProcessGridControl.RefreshDataSource()
                     MessageBox.Show("Biblioteca importada correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Else
+                    Me.ImportProcessGridControl.RefreshDataSource()
+                    MessageBox.Show("No fue posible importar la biblioteca. Revise el resultado de cada paso.", "Advertencia", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End If
             Catch ex As Exception
                 MessageBox.Show(String.Format("ImportLibrarySimpleButton_Click: {0}", ex.Message))
