@@ -52,7 +52,7 @@ Namespace Classes
                 Next
                 SaveXML(ltsSateliteInfo)
             Catch ex As Exception
-
+                Throw New Exception(String.Format("AddFiles:{0}", ex.Message))
             End Try
         End Sub
         Public Shared Function LoadXML() As List(Of SateliteInfo)
@@ -129,7 +129,7 @@ Namespace Classes
                     oSatInfo.NameSatelite = "Minetra"
                     oSatInfo.VersionSatelite = version
                     oSatInfo.NameDll = itFile.Name
-                    oSatInfo.VersionDll = version
+                    oSatInfo.VersionDll = If(FileVersionInfo.GetVersionInfo(itFile.FullName).FileVersion, version)
                     sateliteinfo.Add(oSatInfo)
                 Next
                 SaveXML(sateliteinfo)
