@@ -222,7 +222,9 @@ Namespace Classes
                 If Not String.IsNullOrEmpty(ImageBase64) Then
                     Dim img As Byte() = Convert.FromBase64String(ImageBase64)
                     Using ms As New MemoryStream(img, 0, img.Length)
-                        Return Image.FromStream(ms, True)
+                        Using source As Image = Image.FromStream(ms, True)
+                            Return New Bitmap(source)
+                        End Using
                     End Using
                 End If
             Catch ex As Exception
@@ -438,7 +440,7 @@ Namespace Classes
                 ' turns that into False.
                 Dim MinetraVersion As String = System.Diagnostics.FileVersionInfo.GetVersionInfo(System.IO.Path.Combine(Application.StartupPath, "eBOOK.exe")).FileVersion
 
-                Dim currentProduct As CLS_InstalacionInfo = GetURLBySatelliteVersion("Minetra", MinetraVersion)
+                Dim currentProduct As CLS_InstalacionInfo = FetchInstalacion("Minetra", MinetraVersion)
                 Dim currentFiles() As CLS_ArchivoInfo = If(currentProduct IsNot Nothing AndAlso currentProduct.Archivos IsNot Nothing AndAlso currentProduct.Archivos.Count > 0, currentProduct.Archivos, Nothing)
                 Dim addProductFiles() As CLS_ArchivoInfo = Nothing
 
@@ -468,7 +470,7 @@ Namespace Classes
                     If sat.ProgramCode <> programCode Then
                         Dim programName As String = Path.Combine(Application.StartupPath, sat.ProgramCode & ".exe")
                         Dim satVersion As String = If(File.Exists(programName), System.Diagnostics.FileVersionInfo.GetVersionInfo(programName).FileVersion, Nothing)
-                        Dim satProduct As CLS_InstalacionInfo = If(satVersion IsNot Nothing, GetURLBySatelliteVersion(sat.ProgramCode, satVersion), Nothing)
+                        Dim satProduct As CLS_InstalacionInfo = If(satVersion IsNot Nothing, FetchInstalacion(sat.ProgramCode, satVersion), Nothing)
                         Dim satFiles() As CLS_ArchivoInfo = If(satProduct IsNot Nothing AndAlso satProduct.Archivos IsNot Nothing AndAlso satProduct.Archivos.Count > 0, satProduct.Archivos, Nothing)
                         If satFiles IsNot Nothing Then
                             curentFilesList.AddRange(satFiles)
@@ -508,6 +510,16 @@ Namespace Classes
             End Try
 
             Return False
+        End Function
+
+        Private Shared Function FetchInstalacion(Satellite As String, Version As String) As CLS_InstalacionInfo
+            ' Unlike GetURLBySatelliteVersion, a failed call throws instead of returning Nothing.
+            Using WebService = New Service()
+                WebService.AuthSoapHdValue = New AuthSoapHd()
+                WebService.AuthSoapHdValue.UserName = PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(WebServiceUser)
+                WebService.AuthSoapHdValue.Password = PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(WebServicePass)
+                Return WebService.GetInstalacion(Satellite, Version)
+            End Using
         End Function
 
         Private Shared Function IsInsideFolder(baseFolder As String, filePath As String) As Boolean
