@@ -29,7 +29,7 @@ Namespace Classes
 #Region "Verify Requirement"
         Public Sub VerifyRequirement(Optional ListProjectInfo As List(Of CLS_ProjectInfo) = Nothing)
             Try
-                Dim CLS_Processes As New CLS_Processes With {.CallBack = CallBack}
+                Dim CLS_Processes As New CLS_Processes With {.CallBack = CallBack, .doBackup = Me.doBackup}
 
                 If Not CLS_Processes.CheckConnection() Then Exit Sub
                 If Not CLS_Processes.DiskPermission() Then Exit Sub
@@ -839,6 +839,7 @@ Namespace Classes
                         AddHandler client.DownloadProgressChanged, AddressOf DownloadProgressChanged
                         AddHandler client.DownloadFileCompleted, AddressOf DownloadFileCompleted
                         client.Credentials = New NetworkCredential("download_user", "<PASSWORD>")
+                        completeEvent.Reset()
                         client.DownloadFileAsync(New Uri(InstalacionInfo.URLDescarga), PathFiles.DownloadFullFileName)
 
                         completeEvent.Wait()
@@ -988,7 +989,7 @@ Namespace Classes
                     Dim Porcent As Double = 100 / Math.Max(1, ListFilesVersion.Count)
                     Dim cont As Object = 0
                     For Each f As IO.FileInfo In ListFilesVersion
-                        CopyFileToDirectory(f.FullName, PathFiles.BackupSatelliteFullFolderName)
+                        MoveFileToDirectory(f.FullName, PathFiles.BackupSatelliteFullFolderName, False, True)
                         cont += Porcent
                         status.Status = CLS_Process.StatusStepType._Processing
                         status.ProgressAmount = Integer.Parse(Math.Round(cont))
@@ -1299,6 +1300,7 @@ Namespace Classes
 
                                         If ResultCHK = True Then Exit Do
                                     Loop While MessageBox.Show(String.Format("El proceso de verificación no se completó, ¿Desea volver a intentar desde el paso en el que se interrumpió?{0}{0}El Error: {1}", vbCrLf, error2), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
+                                    If Not ResultCHK Then Throw New Exception(String.Format("El proceso de verificación no se completó. {0}", error2))
 
                                 Else
                                     Dim Full_Path_and_Name_of_Chk As String, UsernameDataBase As String, PasswordDataBase As String
