@@ -443,8 +443,8 @@ Namespace Controls
           .ProjectName = Me.ProjectName
           .StepProcess = StepProcess.Projects
           ' Progress counts whole projects. A downloaded project adds 0.2 here, 0.2 three times
-          ' below and 0.2 after products, 1.0 in total; a shared project adds 0.2 + 0.8 + 0.2 =
-          ' 1.2. With 3 selected projects and two finished, Progress is 2.0 and the bar reads 100
+          ' below and 0.2 after products, 1.0 in total; a shared project adds 0.2 + 0.6 + 0.2 =
+          ' 1.0. With 3 selected projects and two finished, Progress is 2.0 and the bar reads 100
           ' * 2.0 / 3 = 66.
           .Progress += 0.2
           .Index = i
@@ -476,7 +476,7 @@ Namespace Controls
          If rows IsNot Nothing AndAlso rows.Length > 0 Then
 
           With Status
-           .Progress += 0.8
+           .Progress += 0.6
           End With
           Me.SetProgressStatusDownload(Status)
 
@@ -541,7 +541,7 @@ Namespace Controls
          Try
 
           ' TableProducts matches satellites against this catalog. Any failure in this block is
-          ' only written to the console, so the project still reaches the final products step.
+          ' reported on the project's row, and the project still reaches the final products step.
           Me.AllProducts =
            LORVAVEX.MINETRA.WinForms.Chk_Net.Classes.CLS_ProductsProcess.GetProducts(New CoreFoundation.CHK_NET.EntityObjects.CLS_ProjectInfo With {
                                                                                .Id = CInt(Me.ProjectId),
@@ -565,6 +565,8 @@ Namespace Controls
 
          Catch ex As Exception
           Console.WriteLine("Error ---> " & ex.Message)
+          Status.Status = StatusProcess.Fail
+          Status.MessageError = String.Format("GetDataProjects: {0}", ex.Message)
          End Try
 
          'Es visual
@@ -626,6 +628,7 @@ Namespace Controls
       .ProjectId = CInt(Me.ProjectId)
       .MessageError = String.Format("GetDataProjects: {0}", ex.Message)
      End With
+     CallBack.FireEvent(New LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "ERROR", .StrValue = Status.MessageError})
     End If
    Finally
     CallBack.FireEvent(New LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "HIDELOADING"})
@@ -636,7 +639,9 @@ Namespace Controls
    Try
     Select Case e.Response.StepCustom
      Case "ERROR"
+      Me.SplashDownload.Hide()
       MessageBox.Show(String.Format("Error: {0}", e.Response.StrValue), "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+      Me.EnableButtons(True)
      Case "PROGRESS_DOWNLOAD"
       Dim Status As ProcessStatus = TryCast(e.Response.Obj, ProcessStatus)
       Dim rows = Me.dtAllProjects.Select(String.Format("PROJECTID = '{0}'", Status.ProjectId))
@@ -676,7 +681,7 @@ Namespace Controls
       Me.SplashDownload.SetDescription(String.Format("Descargando {0}: {1}/{2}", e.Response.StrValue, e.Response.IntValue + 1, TotalProjects))
       Me.SplashDownload.Show()
 
-     ' HIDELOADING is ignored here; the download splash closes only on FINISHED.
+     ' HIDELOADING is ignored here; the download splash closes only on FINISHED or ERROR.
      Case "HIDELOADING"
 
      Case "FINISHED"
@@ -1179,14 +1184,14 @@ Namespace Controls
 
           ' The group is resolved in this order. A central group with the same GROUP_NAME gives
           ' its CVE_ENC. Otherwise a queued group gives its NewId when that is positive. A name
-          ' found in neither table falls back to group 1. A queued group whose NewId is 0 leaves
+          ' found in neither table falls back to group 1. A queued group whose NewId is 0 or unset leaves
           ' GroupId as GetEntityObject set it.
           If row__.Length > 0 Then
            eUsuario.GroupId = row__(0)("CVE_ENC")
           Else
            Dim rows_ = Me.dtGruposToImport.Select(queryGroupName)
            If rows_.Length > 0 Then
-            If rows_(0)("NewId") > 0 Then
+            If rows_(0)("NewId") IsNot DBNull.Value AndAlso rows_(0)("NewId") > 0 Then
              eUsuario.GroupId = rows_(0)("NewId")
             End If
            Else
@@ -1204,7 +1209,7 @@ Namespace Controls
           Else
            Dim rows_ = Me.dtPuestosToImport.Select(queryPuestoDName)
            If rows_.Length > 0 Then
-            If rows_(0)("NewId") > 0 Then
+            If rows_(0)("NewId") IsNot DBNull.Value AndAlso rows_(0)("NewId") > 0 Then
              eUsuario.Puesto = rows_(0)("NewId")
             End If
            Else
@@ -1446,7 +1451,7 @@ Namespace Controls
     If Me.dtConflictosPuestos IsNot Nothing Then Me.dtConflictosPuestos.Rows.Clear()
     If Me.dtPuestosImported IsNot Nothing Then Me.dtPuestosImported.Clear()
     If Me.dtRelationGroupsUsers IsNot Nothing AndAlso Me.dtRelationGroupsUsers.Rows.Count > 0 Then
-     If Me.dtAllProjects IsNot Nothing Then Me.dtAllProjects.Rows.Clear()
+     Me.dtRelationGroupsUsers.Rows.Clear()
     End If
 
     Me.ConfigProject = True
