@@ -90,6 +90,7 @@ Public Class UpdateProductsXtraUserControl
         Try
             CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "SHOWLOADING"})
             Dim bllProject As New CLS_Project
+            dbMinetra.Relations.Clear()
             dbMinetra.Tables.Clear()
 
             dtProjects = GetProjects()
@@ -225,7 +226,8 @@ Public Class UpdateProductsXtraUserControl
                                 ' Product status is 2 when the installed version equals the latest
                                 ' version found under the same name (case-insensitive), and 4
                                 ' otherwise.
-                                If lstProductsUpdated.Find(Function(x) x.Name.Equals(drProduct(ProductNameGridColumn.FieldName).ToString(), StringComparison.OrdinalIgnoreCase)).Version = drProduct(ProductVersionGridColumn.FieldName) Then
+                                Dim productUpdated = lstProductsUpdated.Find(Function(x) x.Name.Equals(drProduct(ProductNameGridColumn.FieldName).ToString(), StringComparison.OrdinalIgnoreCase))
+                                If productUpdated IsNot Nothing AndAlso productUpdated.Version = drProduct(ProductVersionGridColumn.FieldName) Then
                                     drProduct(ProductStatusGridColumn.FieldName) = 2
                                 Else
                                     drProduct(ProductStatusGridColumn.FieldName) = 4
