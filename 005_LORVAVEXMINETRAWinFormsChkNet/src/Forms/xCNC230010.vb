@@ -177,6 +177,8 @@ Public Class xCNC230010
                             e.ErrorText = "El proyecto no se creó."
                             e.Valid = False
                         End If
+                    Else
+                        e.Valid = False
                     End If
 
                 Catch ex As Exception
@@ -232,6 +234,8 @@ Public Class xCNC230010
                 If BasicCreateAdminUserUserControl1.ControlConfigurationIsValid Then
                     SetProgramMessage("Creando el usuario...")
                     BasicCreateAdminUserUserControl1.CreateUser()
+                ElseIf e.Direction = DevExpress.XtraWizard.Direction.Forward Then
+                    e.Valid = False
                 End If
 
                 SetProgramMessage("Se guarda la configuración general...")
@@ -252,9 +256,11 @@ Public Class xCNC230010
                                 estConfEO.ProxyServer = LicenseServiceProxy.Proxy.Address.Host
                                 estConfEO.ProxyPort = LicenseServiceProxy.Proxy.Address.Port
                                 Dim proxyCredential As NetworkCredential = CType(LicenseServiceProxy.Proxy.Credentials, NetworkCredential)
-                                estConfEO.ProxyDomain = proxyCredential.Domain
-                                estConfEO.ProxyLogin = proxyCredential.UserName
-                                estConfEO.ProxyPass = proxyCredential.Password
+                                If proxyCredential IsNot Nothing Then
+                                    estConfEO.ProxyDomain = proxyCredential.Domain
+                                    estConfEO.ProxyLogin = proxyCredential.UserName
+                                    estConfEO.ProxyPass = proxyCredential.Password
+                                End If
                             End If
                         End If
                     End If
