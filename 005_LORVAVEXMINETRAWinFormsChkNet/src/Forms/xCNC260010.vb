@@ -149,6 +149,8 @@ Public Class xCNC260010
 
                         End If
 
+                    Else
+                        e.Valid = False
                     End If
 
                 Catch ex As Exception
