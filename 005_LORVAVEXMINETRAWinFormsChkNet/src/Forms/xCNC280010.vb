@@ -213,12 +213,14 @@ Public Class xCNC280010
 
     Private Sub BoletinSimpleButton_Click(sender As Object, e As EventArgs) Handles BoletinSimpleButton.Click
 
+        Dim disabledHere As Boolean = False
         Try
 
             ' bEnableEvents blocks repeated clicks while the link opens and is restored in
             ' Finally, even on error.
             If bEnableEvents Then
                 bEnableEvents = False
+                disabledHere = True
                 If Not String.IsNullOrEmpty(InstalacionInfo.URLBoletin) Then
                     Process.Start(InstalacionInfo.URLBoletin)
                 End If
@@ -227,7 +229,9 @@ Public Class xCNC280010
         Catch ex As Exception
             MessageBox.Show(String.Format("BoletinSimpleButton_Click: {0}", ex.Message), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Finally
-            bEnableEvents = True
+            If disabledHere Then
+                bEnableEvents = True
+            End If
         End Try
     End Sub
 
@@ -455,7 +459,7 @@ Public Class xCNC280010
                     ' Errors containing "Subproceso anulado", or arriving after the user
                     ' cancelled, show no message and do not change the page; StatusStep handles
                     ' navigation for a cancelled run.
-                    If Not e.Response.StrValue.Contains("Subproceso anulado") AndAlso Not Me.isCancelled Then
+                    If Not If(e.Response.StrValue, String.Empty).Contains("Subproceso anulado") AndAlso Not Me.isCancelled Then
                         MessageBox.Show(e.Response.MssgGral, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         InstallWizardPage.AllowCancel = False
                         InstallWizardControl.SelectedPage = CompletionWizardPage1
@@ -531,7 +535,7 @@ Public Class xCNC280010
         Catch ex As Exception
             ' Install failures go back to the UI as an ERROR callback instead of raising on the
             ' worker thread.
-            InstalProcess.CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "ERROR", .StrValue = ex.Message})
+            InstalProcess.CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "ERROR", .StrValue = ex.Message, .MssgGral = ex.Message})
 
         End Try
     End Sub
