@@ -34,8 +34,8 @@ Public Class xCNC290010
             ' newline. A Nothing value makes Regex.Replace throw.
             value = System.Text.RegularExpressions.Regex.Replace(value, "<.*?>", String.Empty)
             Dim sValue As String = value.ToString
-            ' Only the entities listed here are decoded. Others, such as "&amp;" or "&lt;", stay
-            ' as literal text.
+            ' The entities listed here are decoded first. Any others, such as "&amp;" or "&lt;",
+            ' are decoded afterwards by HtmlDecode.
             sValue = sValue.Replace("&quot;", """").Replace("&nbsp;", " ").Replace("&apos;", Chr(145))
             sValue = sValue.Replace("&ntilde;", "ñ").Replace("&Ntilde;", "Ñ")
             sValue = sValue.Replace("&aacute;", "á").Replace("&Aacute;", "Á")
@@ -43,6 +43,7 @@ Public Class xCNC290010
             sValue = sValue.Replace("&iacute;", "í").Replace("&Iacute;", "Í")
             sValue = sValue.Replace("&oacute;", "ó").Replace("&Oacute;", "Ó")
             sValue = sValue.Replace("&uacute;", "ú").Replace("&Uacute;", "Ú")
+            sValue = System.Net.WebUtility.HtmlDecode(sValue)
 
 
 
