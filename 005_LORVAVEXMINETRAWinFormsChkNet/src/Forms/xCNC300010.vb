@@ -448,10 +448,11 @@ Public Class xCNC300010
             If UserInfo.ID > 0 Then
                 BasicCreateSuperUserUserControl1.License = Me.LicenseInfo.SerialKey
                 BasicCreateSuperUserUserControl1.CreateUser()
+                ' Fired only when the returned id was positive, so the page advances only then.
+                CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "FINISHED"})
+            Else
+                CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "ERROR", .StrValue = String.Format("ProcessData: {0}", "No fue posible registrar el super usuario")})
             End If
-            ' Fired whether or not the returned id was positive, so the page advances in both
-            ' cases.
-            CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "FINISHED"})
         Catch ex As Exception
             If CallBack.CancellationPending Then
                 CallBack.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "CANCELLED"})
