@@ -90,15 +90,18 @@ Namespace Business
                             ' Each record's XML is fetched to a local path first, because every
                             ' importer below reads from a file path rather than from text.
                             Dim xmlPath As String = maestraBAL.DownloadXml(maestraInfo.XML)
-                            FillAdditionalBooks(maestraInfo.Origen, xmlPath)
-                            ' The downloaded copy is removed once both catalogs for the record
-                            ' have been processed. A failed delete is ignored so the loop moves
-                            ' on. An exception from FillAdditionalBooks skips this delete and
-                            ' leaves the loop, so later records are not processed in that run.
                             Try
-                                File.Delete(xmlPath)
-                            Catch ex As Exception
+                                FillAdditionalBooks(maestraInfo.Origen, xmlPath)
+                            Finally
+                                ' The downloaded copy is removed once both catalogs for the record
+                                ' have been processed, or when processing fails. A failed delete is
+                                ' ignored so the loop moves on. An exception from FillAdditionalBooks
+                                ' still leaves the loop, so later records are not processed in that run.
+                                Try
+                                    File.Delete(xmlPath)
+                                Catch ex As Exception
 
+                                End Try
                             End Try
                         End If
                     Next
@@ -1372,7 +1375,6 @@ Namespace Business
 
                             ''validamos que no exista
                             For Each item As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto In Comprobante.Conceptos
-                                item.noIdentificacion = Funciones.sqlEscape(item.noIdentificacion)
                                 Dim ProductCode As String = item.noIdentificacion
                                 If String.IsNullOrEmpty(item.noIdentificacion) Then ProductCode = "Sin clasificar"
                                 ' Codes are compared ignoring case, so a catalog code ABC matches
@@ -1381,7 +1383,7 @@ Namespace Business
                                 If Not productList.Exists(Function(x) x.Code.ToUpper = ProductCode.ToUpper) Then
                                     ' This in-set check stops an invoice that repeats a concept
                                     ' code from adding the same Clave twice.
-                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + item.noIdentificacion + "'")
+                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + ProductCode + "'")
                                     If Not eProductDataRow Is Nothing AndAlso eProductDataRow.Count > 0 Then
                                     Else
                                         Dim row As DataRow = eProductDataSet.HeaderTable.NewRow
@@ -1419,11 +1421,10 @@ Namespace Business
 
                             ''validamos que no exista
                             For Each item As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto In Comprobante.Conceptos
-                                item.NoIdentificacion = Funciones.sqlEscape(item.NoIdentificacion)
                                 Dim ProductCode As String = item.NoIdentificacion
                                 If String.IsNullOrEmpty(item.NoIdentificacion) Then ProductCode = "Sin clasificar"
                                 If Not productList.Exists(Function(x) x.Code.ToUpper = ProductCode.ToUpper) Then
-                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + item.NoIdentificacion + "'")
+                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + ProductCode + "'")
                                     If Not eProductDataRow Is Nothing AndAlso eProductDataRow.Count > 0 Then
                                     Else
                                         ' Only 3.3 concepts carry ClaveProdServ. Concepts with
@@ -1475,7 +1476,7 @@ Namespace Business
                                 Dim eProductList As List(Of CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = eProductBAL.FindBy(eProductInfo, Transaction)
                                 If Not eProductList Is Nothing AndAlso eProductList.Count > 0 Then
                                 Else
-                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + item.noIdentificacion + "'")
+                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + eProductcode + "'")
                                     If Not eProductDataRow Is Nothing AndAlso eProductDataRow.Count > 0 Then
                                     Else
                                         Dim row As DataRow = eProductDataSet.HeaderTable.NewRow
@@ -1508,7 +1509,7 @@ Namespace Business
                                 Dim eProductList As List(Of CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = eProductBAL.FindBy(eProductInfo, Transaction)
                                 If Not eProductList Is Nothing AndAlso eProductList.Count > 0 Then
                                 Else
-                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + item.NoIdentificacion + "'")
+                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + eProductcode + "'")
                                     If Not eProductDataRow Is Nothing AndAlso eProductDataRow.Count > 0 Then
                                     Else
                                         Dim row As DataRow = eProductDataSet.HeaderTable.NewRow
@@ -1560,15 +1561,17 @@ Namespace Business
 
                 If Not BookDataSet Is Nothing AndAlso Not BookDataSet.HeaderTable Is Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                     If Not _eProductDataSet Is Nothing AndAlso Not _eProductDataSet.HeaderTable Is Nothing AndAlso _eProductDataSet.HeaderTable.Rows.Count > 0 Then
-                        Dim Row As DataRow = BookDataSet.HeaderTable.NewRow
-                        For Each column As DataColumn In _eProductDataSet.HeaderTable.Columns
-                            Row(column.ColumnName) = _eProductDataSet.HeaderTable.Rows(0).Item(column.ColumnName)
-                        Next
+                        For Each SourceRow As DataRow In _eProductDataSet.HeaderTable.Rows
+                            Dim Row As DataRow = BookDataSet.HeaderTable.NewRow
+                            For Each column As DataColumn In _eProductDataSet.HeaderTable.Columns
+                                Row(column.ColumnName) = SourceRow.Item(column.ColumnName)
+                            Next
 
-                        Dim rows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + Row("Clave") + "'")
-                        If rows Is Nothing OrElse rows.Count < 1 Then
-                            BookDataSet.HeaderTable.Rows.Add(Row)
-                        End If
+                            Dim rows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + Row("Clave") + "'")
+                            If rows Is Nothing OrElse rows.Count < 1 Then
+                                BookDataSet.HeaderTable.Rows.Add(Row)
+                            End If
+                        Next
                     End If
                 Else
                     BookDataSet = _eProductDataSet
@@ -1693,12 +1696,12 @@ Namespace Business
                                 Dim eProductList As List(Of CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = eProductBAL.FindBy(eProductInfo)
                                 If Not eProductList Is Nothing AndAlso eProductList.Count > 0 Then
                                 Else
-                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + Funciones.sqlEscape(item.noIdentificacion) + "' ")
+                                    Dim eProductDataRow() As DataRow = eProductDataSet.HeaderTable.Select("Clave = '" + item.noIdentificacion + "' ")
                                     If Not eProductDataRow Is Nothing AndAlso eProductDataRow.Count > 0 Then
                                     Else
 
                                         Dim row As DataRow = eProductDataSet.HeaderTable.NewRow
-                                        row("Clave") = Funciones.sqlEscape(eProductcode)
+                                        row("Clave") = eProductcode
                                         row("Medida") = Funciones.sqlEscape(item.unidad)
                                         row("Descripcion") = Funciones.sqlEscape(item.descripcion)
                                         row("ValorUnitario") = item.valorUnitario
@@ -1871,15 +1874,17 @@ Namespace Business
 
                 If Not BookDataSet Is Nothing AndAlso Not BookDataSet.HeaderTable Is Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                     If Not _eProductDataSet Is Nothing AndAlso Not _eProductDataSet.HeaderTable Is Nothing AndAlso _eProductDataSet.HeaderTable.Rows.Count > 0 Then
-                        Dim Row As DataRow = BookDataSet.HeaderTable.NewRow
-                        For Each column As DataColumn In _eProductDataSet.HeaderTable.Columns
-                            Row(column.ColumnName) = _eProductDataSet.HeaderTable.Rows(0).Item(column.ColumnName)
-                        Next
+                        For Each SourceRow As DataRow In _eProductDataSet.HeaderTable.Rows
+                            Dim Row As DataRow = BookDataSet.HeaderTable.NewRow
+                            For Each column As DataColumn In _eProductDataSet.HeaderTable.Columns
+                                Row(column.ColumnName) = SourceRow.Item(column.ColumnName)
+                            Next
 
-                        Dim rows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + Row("Clave") + "'")
-                        If rows Is Nothing OrElse rows.Count < 1 Then
-                            BookDataSet.HeaderTable.Rows.Add(Row)
-                        End If
+                            Dim rows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + Row("Clave") + "'")
+                            If rows Is Nothing OrElse rows.Count < 1 Then
+                                BookDataSet.HeaderTable.Rows.Add(Row)
+                            End If
+                        Next
                     End If
                 Else
                     BookDataSet = _eProductDataSet
@@ -2025,7 +2030,7 @@ Namespace Business
                                     Dim eProductList As List(Of CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = eProductBAL.FindBy(eProductInfo)
                                     If Not eProductList Is Nothing AndAlso eProductList.Count > 0 Then
                                     Else
-                                        Dim eProductDataRow() As DataRow = eTrabajadorProductoDataSet.HeaderTable.Select("Clave = '" + eProductcode + "' ")
+                                        Dim eProductDataRow() As DataRow = eTrabajadorProductoDataSet.HeaderTable.Select("Clave = '" + eProductcode + "' AND CodigoProducto = 'D'")
                                         If Not eProductDataRow Is Nothing AndAlso eProductDataRow.Count > 0 Then
                                         Else
                                             Dim row As DataRow = eTrabajadorProductoDataSet.HeaderTable.NewRow
@@ -2248,15 +2253,17 @@ Namespace Business
 
                 If Not BookDataSet Is Nothing AndAlso Not BookDataSet.HeaderTable Is Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                     If Not _eProductTrabajadorDataSet Is Nothing AndAlso Not _eProductTrabajadorDataSet.HeaderTable Is Nothing AndAlso _eProductTrabajadorDataSet.HeaderTable.Rows.Count > 0 Then
-                        Dim Row As DataRow = BookDataSet.HeaderTable.NewRow
-                        For Each column As DataColumn In _eProductTrabajadorDataSet.HeaderTable.Columns
-                            Row(column.ColumnName) = _eProductTrabajadorDataSet.HeaderTable.Rows(0).Item(column.ColumnName)
-                        Next
+                        For Each SourceRow As DataRow In _eProductTrabajadorDataSet.HeaderTable.Rows
+                            Dim Row As DataRow = BookDataSet.HeaderTable.NewRow
+                            For Each column As DataColumn In _eProductTrabajadorDataSet.HeaderTable.Columns
+                                Row(column.ColumnName) = SourceRow.Item(column.ColumnName)
+                            Next
 
-                        Dim rows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + Row("Clave") + "'")
-                        If rows Is Nothing OrElse rows.Count < 1 Then
-                            BookDataSet.HeaderTable.Rows.Add(Row)
-                        End If
+                            Dim rows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + Row("Clave") + "'")
+                            If rows Is Nothing OrElse rows.Count < 1 Then
+                                BookDataSet.HeaderTable.Rows.Add(Row)
+                            End If
+                        Next
                     End If
                 Else
                     BookDataSet = _eProductTrabajadorDataSet
