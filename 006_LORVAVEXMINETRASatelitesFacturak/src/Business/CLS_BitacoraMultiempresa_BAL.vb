@@ -295,7 +295,7 @@ Namespace Business
                 _Template_Fields.isMandatory = True
                 _Template_Fields.FieldType = "TEXTO"
                 _Template_Fields.ActualizaChecka = True
-                _Template_Fields.TabIndex = 52
+                _Template_Fields.TabIndex = 56
                 _Template_Fields.Length = 800
                 _Template_Fields.FieldName = "Mensaje"
                 _Template_Fields.Coord_X = 5
