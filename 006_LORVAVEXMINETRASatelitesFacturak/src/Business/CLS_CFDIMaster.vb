@@ -28,7 +28,7 @@ Public Class CLS_CFDIMaster
     Public Sub DescargarCatalogosCfdi33(form As Form)
         Dim mBook As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book
         Try
-            ActualizarBooksCFDI33(form)
+            ActualizarBooksCFDI33(form, True)
             ActualizarBookClientesCfdi333()
             ActualizarBookProductosCfdi333()
 
@@ -143,6 +143,7 @@ Public Class CLS_CFDIMaster
 
             SplashScreenManager.CloseForm()
         Catch ex As Exception
+            SplashScreenManager.CloseForm(False)
             MessageBox.Show($"DescargarCatalogosCfdi33: {ex.Message}")
         End Try
     End Sub
@@ -278,9 +279,10 @@ Public Class CLS_CFDIMaster
     ''' This creates or verifies every catalog book structure, then the lookup helps that point at
     ''' those books, then the template field changes, operation types, menu option and ribbon
     ''' shortcut. The helps are created after VerifyStruct, which has received every structure
-    ''' first. Any failure skips the rest of the steps and the CloseForm call.
+    ''' first. Any failure skips the rest of the steps and the CloseForm call; it is shown in a
+    ''' message box, or passed on to the caller when rethrow is True.
     ''' </summary>
-    Public Sub ActualizarBooksCFDI33(form As Form)
+    Public Sub ActualizarBooksCFDI33(form As Form, Optional rethrow As Boolean = False)
         Dim mBook As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book
 
         Try
@@ -526,6 +528,7 @@ Public Class CLS_CFDIMaster
 
             SplashScreenManager.CloseForm()
         Catch ex As Exception
+            If rethrow Then Throw
             MessageBox.Show($"ActualizarBooksCFDI33: {ex.Message}")
         End Try
     End Sub
@@ -599,12 +602,13 @@ Public Class CLS_CFDIMaster
     ''' </summary>
     Public Sub TruncateLista(BookName As String)
         Dim mm As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString}.GetHeaderTableName(BookName)
-        Dim sb As New SqlConnection
-        sb.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString
-        sb.Open()
-        Dim sm As New SqlCommand("Truncate table " + mm, sb)
-        sm.ExecuteNonQuery()
-        sb.Close()
+        Using sb As New SqlConnection
+            sb.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString
+            sb.Open()
+            Dim sm As New SqlCommand("Truncate table " + mm, sb)
+            sm.ExecuteNonQuery()
+            sb.Close()
+        End Using
     End Sub
 
     ''' <summary>
@@ -629,7 +633,7 @@ Public Class CLS_CFDIMaster
     Public Sub UpdateBulk(BookName As String)
         Dim mm As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString}.GetHeaderTableName(BookName)
         Dim cve_bloq As String = CStr(New CoreFoundation.eBOOK.BusinessLayer.CLS_Book().GetBook(BookName).Id)
-        Dim sb As New SqlConnection
+        Using sb As New SqlConnection
         sb.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString
         sb.Open()
         ' Both statements run in one batch. Every row is inserted with NUM_DOC 0, so the first
@@ -641,6 +645,7 @@ Public Class CLS_CFDIMaster
         sd.Parameters.AddWithValue("@CveBloq", cve_bloq)
         sd.ExecuteNonQuery()
         sb.Close()
+        End Using
     End Sub
 
     ''' <summary>
