@@ -21,7 +21,7 @@ Public Class CLS_CFDIMaster40
     ''' </summary>
     Const _assemblyName As String = "Facturak"
 
-    Dim _splashScreenManager As DevExpress.XtraSplashScreen.SplashScreenManager = New DevExpress.XtraSplashScreen.SplashScreenManager
+    Dim _splashScreenManager As DevExpress.XtraSplashScreen.SplashScreenManager
 
 
     ''' <summary>
@@ -1058,7 +1058,7 @@ Public Class CLS_CFDIMaster40
             Dim sqltext As String = String.Format("select * from {0} where num_doc >= 0", headerName)
             Dim book = (New CoreFoundation.eBOOK.BusinessLayer.CLS_Book).GetBook(BookName)
             Dim CveBlq As String = CStr(book.Id)
-            Dim fecha As String = CStr(Date.ParseExact(Date.Now.ToShortDateString, "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo))
+            Dim fecha As String = CStr(Date.Today)
 
             ' Truncating before the Fill below means dt receives only the table's schema. Filling
             ' first would load the old rows, and the bulk copy would then write them a second
@@ -1148,12 +1148,13 @@ Public Class CLS_CFDIMaster40
         Try
             Dim headerName As String = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString}).GetHeaderTableName(BookName)
             If SqlHelper.CHKConnections Is Nothing OrElse SqlHelper.CHKConnections.ConnectionEbook Is Nothing Then
-                Dim cnn As New SqlConnection
-                cnn.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString
-                cnn.Open()
-                Dim cmd = New SqlCommand("Truncate table " & headerName, cnn)
-                cmd.ExecuteNonQuery()
-                cnn.Close()
+                Using cnn As New SqlConnection
+                    cnn.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString
+                    cnn.Open()
+                    Dim cmd = New SqlCommand("Truncate table " & headerName, cnn)
+                    cmd.ExecuteNonQuery()
+                    cnn.Close()
+                End Using
             Else
                 Dim cmd = New SqlCommand("Truncate table " & headerName, SqlHelper.CHKConnections.ConnectionEbook, SqlHelper.CHKConnections.TransactionEbook)
                 cmd.ExecuteNonQuery()
@@ -1195,12 +1196,13 @@ Public Class CLS_CFDIMaster40
             Dim strSQL As String = "UPDATE " & headerName & " SET NUM_DOC = CVE_ENC " &
                 "UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " & headerName & ") WHERE CVE_BLOQ = " & CveBlq
             If SqlHelper.CHKConnections Is Nothing OrElse SqlHelper.CHKConnections.ConnectionEbook Is Nothing Then
-                Dim cnn As New SqlConnection
-                cnn.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString
-                cnn.Open()
-                Dim cmd = New SqlCommand(strSQL, cnn)
-                cmd.ExecuteNonQuery()
-                cnn.Close()
+                Using cnn As New SqlConnection
+                    cnn.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString
+                    cnn.Open()
+                    Dim cmd = New SqlCommand(strSQL, cnn)
+                    cmd.ExecuteNonQuery()
+                    cnn.Close()
+                End Using
             Else
                 Dim cmd = New SqlCommand(strSQL, SqlHelper.CHKConnections.ConnectionEbook, SqlHelper.CHKConnections.TransactionEbook)
                 cmd.ExecuteNonQuery()
