@@ -333,6 +333,7 @@ Namespace Business
                 For Each field As CLS_ExternalTable_InfoBindingFieldsField In bindingFieldsInfo.Field
                     ' Si el vínculo de campo tiene un campo Origen de tip aux la columna no es obligatoria
                     If field.FieldName = "Origen" AndAlso (String.IsNullOrWhiteSpace(srvConfig.CustomField1) OrElse srvConfig.CustomField1.Trim.ToUpper <> "VARIADO") Then Continue For
+                    If String.IsNullOrWhiteSpace(field.BindingFieldName) Then Continue For
 
                     If Not columns.Contains(field.BindingFieldName.Trim) Then
                         If Not String.IsNullOrWhiteSpace(ColNotFound2) Then ColNotFound2 += ", "
@@ -476,7 +477,7 @@ Namespace Business
 
                 ' A Nothing filter asks for the minimum over the whole table.
                 Dim RowResult As DataTable = Me.m_InterfazSqlDal.GetComprobantes(TableName, SqlFields, Nothing)
-                If Not RowResult Is Nothing AndAlso RowResult.Rows.Count > 0 Then
+                If Not RowResult Is Nothing AndAlso RowResult.Rows.Count > 0 AndAlso Not IsDBNull(RowResult.Rows(0)(0)) Then
                     ' The single aggregate row holds the earliest day in its first column.
                     Return CDate(RowResult.Rows(0)(0))
                 End If
