@@ -137,8 +137,8 @@ Partial Public Class CLS_IoXMLBAL
                 .uuid = If(Row("uuid") IsNot DBNull.Value, Row("uuid").ToString.Trim, "")
                 .XML = Row("XML").ToString()
                 .VersionCFDI = Row("Version").ToString()
-                ' In this overload N is stored as "egreso", while the connection-string overload
-                ' stores it as "nomina". Unknown codes are kept as read, untrimmed.
+                ' N is stored as "nomina", as in the connection-string overload.
+                ' Unknown codes are kept as read, untrimmed.
                 If Trim(CStr(Row("TipoComprobante"))) = "I" Then
                     .TipoComprobante = "ingreso"
                 ElseIf Trim(CStr(Row("TipoComprobante"))) = "E" Then
@@ -148,7 +148,7 @@ Partial Public Class CLS_IoXMLBAL
                     .TipoComprobante = "traslado"
 
                 ElseIf Trim(CStr(Row("TipoComprobante"))) = "N" Then
-                    .TipoComprobante = "egreso"
+                    .TipoComprobante = "nomina"
                 ElseIf Trim(CStr(Row("TipoComprobante"))) = "P" Then
                     .TipoComprobante = "pago"
                 Else
