@@ -170,21 +170,23 @@ Partial Public Class CLS_IoXMLBAL
                 End If
                 .NoCertificadoSAT = result.Tables("TimbreFiscalDigital").Rows(0)("noCertificadoSAT").ToString
                 .Confirmacion = Comprobante.Confirmacion
-                ' CfdiRelacionados must be non-null here even when the invoice relates to no other
-                ' CFDI.
-                .CfdiRelacionadoTipoRelacion = Comprobante.CfdiRelacionados.TipoRelacion
-                Dim cuantos = Comprobante.CfdiRelacionados.CfdiRelacionado.Count
-                If cuantos > 0 Then
-                    Dim cadena As String = ""
-                    For i As Integer = 0 To cuantos - 1
+                ' CfdiRelacionados is absent when the invoice relates to no other CFDI; the
+                ' related fields are then left as they were.
+                If Comprobante.CfdiRelacionados IsNot Nothing Then
+                    .CfdiRelacionadoTipoRelacion = Comprobante.CfdiRelacionados.TipoRelacion
+                    Dim cuantos = Comprobante.CfdiRelacionados.CfdiRelacionado.Count
+                    If cuantos > 0 Then
+                        Dim cadena As String = ""
+                        For i As Integer = 0 To cuantos - 1
 
-                        ' Line feeds are removed and the UUIDs are joined with commas; for related
-                        ' UUIDs A, B and C the result is "A,B,C". With none, CfdiRelacionadoUUID
-                        ' is left as it was.
-                        cadena += Comprobante.CfdiRelacionados.CfdiRelacionado(i).UUID.Replace(vbLf, String.Empty) + IIf(i < cuantos - 1, ",", "")
+                            ' Line feeds are removed and the UUIDs are joined with commas; for related
+                            ' UUIDs A, B and C the result is "A,B,C". With none, CfdiRelacionadoUUID
+                            ' is left as it was.
+                            cadena += Comprobante.CfdiRelacionados.CfdiRelacionado(i).UUID.Replace(vbLf, String.Empty) + IIf(i < cuantos - 1, ",", "")
 
-                    Next
-                    .CfdiRelacionadoUUID = cadena
+                        Next
+                        .CfdiRelacionadoUUID = cadena
+                    End If
                 End If
 
                 .ReceptorRazonSocial = Comprobante.Receptor.Nombre
@@ -366,11 +368,15 @@ Partial Public Class CLS_IoXMLBAL
                                                                                                  Rnd))
         xmlDoc.Save(path)
         'Depues de guardado el archivo xml se procede a relanzar el proceso llamando esta misma funcion 
-        Dim data As CLS_gComprobanteInfo = CreategComprobanteObject(path, Id)
-        ' Removes the file once the file-based overload has returned its result.
-        If System.IO.File.Exists(path) Then
-            System.IO.File.Delete(path)
-        End If
+        Dim data As CLS_gComprobanteInfo = Nothing
+        Try
+            data = CreategComprobanteObject(path, Id)
+        Finally
+            ' Removes the file once the file-based overload has returned or thrown.
+            If System.IO.File.Exists(path) Then
+                System.IO.File.Delete(path)
+            End If
+        End Try
         Return data
     End Function
 
