@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports System.Xml
 Imports System.Xml.Serialization
 
@@ -39,7 +40,7 @@ Namespace Business
                             ' name, so the "cfdi" prefix must appear literally. Any element whose
                             ' name contains "cfdi:Complemento" also matches.
                             If (InStr(mainNode.Name.ToString.ToUpper, "cfdi:Complemento".ToUpper) > 0) AndAlso (mainNode.HasChildNodes) Then
-                                For Each childNode As XmlNode In mainNode.ChildNodes
+                                For Each childNode As XmlNode In mainNode.ChildNodes.Cast(Of XmlNode)().ToList()
                                     If (InStr(childNode.Name.ToString.ToUpper, "pago10:Pago".ToUpper) > 0) Or (InStr(childNode.Name.ToString.ToUpper, "pagos10:Pago".ToUpper) > 0) Then
                                         ' Returning here skips the write-back, so Conceptos nodes
                                         ' later in document order keep their item complements.
@@ -111,7 +112,7 @@ Namespace Business
                         For Each mainNode As XmlNode In parentNode.ChildNodes
 
                             If (InStr(mainNode.Name.ToString.ToUpper, "cfdi:Complemento".ToUpper) > 0) AndAlso (mainNode.HasChildNodes) Then
-                                For Each childNode As XmlNode In mainNode.ChildNodes
+                                For Each childNode As XmlNode In mainNode.ChildNodes.Cast(Of XmlNode)().ToList()
                                     If (InStr(childNode.Name.ToString.ToUpper, "nomina:Nomina".ToUpper) > 0 Or (InStr(childNode.Name.ToString.ToUpper, "nomina12:Nomina".ToUpper) > 0)) Then
                                         _Resultado = True
                                         Return _Resultado
