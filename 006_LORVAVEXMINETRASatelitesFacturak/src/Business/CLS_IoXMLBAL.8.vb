@@ -223,6 +223,7 @@ Namespace Business
 
                     For Each UUID In Arr
                         CFDInfo = New CLS_ComprobanteInfo
+                        BitacoraInfo = New CLS_BitacoraInfo
 
                         ' Each UUID gets a new transaction, which is disposed in Finally whether
                         ' the import succeeds or fails.
@@ -483,7 +484,7 @@ Namespace Business
             Public Function Save_Pago(ByVal Origen As String, ByVal ZalrevikonnectionString As String, ByVal Num_Doc As String, ByVal UUID As String) As Integer
                 Dim retorno As Integer = 0
                 Dim CFDInfo As CLS_ComprobanteInfo = Nothing
-                Dim Transaction As New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
+                Dim Transaction As CLS_SqlCommandWithTransaction = Nothing
                 Dim Bitacora As New CLS_BitacoraBAL With {.ConnectionString = ZalrevikonnectionString}
                 Dim BitacoraInfo As New CLS_BitacoraInfo
 
@@ -556,7 +557,9 @@ Namespace Business
                         End If
                     End If
                 Catch ex As Exception
-                    Transaction.RollBackTransaction()
+                    If Not Transaction Is Nothing Then
+                        Transaction.RollBackTransaction()
+                    End If
                     ' The log fields are filled here only when no event was set before the error.
                     ' The file name comes from CFDInfo when it was loaded.
                     If BitacoraInfo Is Nothing OrElse String.IsNullOrEmpty(BitacoraInfo.Evento) Then
@@ -572,6 +575,10 @@ Namespace Business
                         BitacoraInfo.XML = "0"
                     End If
                     BitacoraInfo.Message = ex.Message
+                    Try
+                        Bitacora.Save(BitacoraInfo)
+                    Catch
+                    End Try
                 Finally
                     If Not Transaction Is Nothing Then
                         Transaction.Dispose()
