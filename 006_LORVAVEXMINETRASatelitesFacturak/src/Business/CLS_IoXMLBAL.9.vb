@@ -30,7 +30,7 @@ Namespace Business
             Public Function Save_Pago_Zalrevik(ByVal Origen As String, ByVal ZalrevikonnectionString As String, ByVal Num_Doc As String, ByVal UUID As String, ByVal XML As String) As Integer
                 Dim saved As Integer = 0
                 Dim ComprobanteInfo As CLS_ComprobanteInfo = Nothing
-                Dim SqlCmdTrans As New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
+                Dim SqlCmdTrans As CLS_SqlCommandWithTransaction = Nothing
                 Dim BitacoraBAL As New CLS_BitacoraBAL With {.ConnectionString = ZalrevikonnectionString}
                 Dim BitacoraInfo As New CLS_BitacoraInfo
                 Try
@@ -72,7 +72,7 @@ Namespace Business
                     End If
 
                 Catch ex As Exception
-                    SqlCmdTrans.RollBackTransaction()
+                    If SqlCmdTrans IsNot Nothing Then SqlCmdTrans.RollBackTransaction()
                     If BitacoraInfo Is Nothing OrElse String.IsNullOrEmpty(BitacoraInfo.Evento) Then
                         BitacoraInfo.Evento = "Envío a Zalrevik"
                         BitacoraInfo.FechaDeEvento = Now.Date
@@ -84,6 +84,10 @@ Namespace Business
                         BitacoraInfo.XML = "0"
                     End If
                     BitacoraInfo.Message = ex.Message
+                    Try
+                        BitacoraBAL.Save(BitacoraInfo)
+                    Catch
+                    End Try
                 Finally
                     If SqlCmdTrans IsNot Nothing Then
                         SqlCmdTrans.Dispose()
@@ -230,9 +234,9 @@ Namespace Business
                                 ReciboBal.FillgMaestraObjectWithRecibo(gMaestraInfo, XML)
                             End If
                         End If
-                        ' Errors from File.Decrypt are ignored, so the record is still returned.
+                        ' Errors from File.Delete are ignored, so the record is still returned.
                         Try
-                            System.IO.File.Decrypt(XML)
+                            System.IO.File.Delete(XML)
                         Catch ex As Exception
 
                         End Try
@@ -257,6 +261,11 @@ Namespace Business
                             gMaestraInfo.MontoPago = ds.Tables("Pago").Rows(0)("Monto")
                             gMaestraInfo.FormaDePago = ds.Tables("Pago").Rows(0)("FormaDePagoP")
                         End If
+                        Try
+                            System.IO.File.Delete(XML)
+                        Catch ex As Exception
+
+                        End Try
                     End If
                     ' Every record must land in the 'Sin Clasificar' grouping of its origin and
                     ' type. An Id of 0 counts as not found.
@@ -425,6 +434,7 @@ Namespace Business
 
                     For Each UUID As String In arrUUIDs
                         ComprobanteInfo = New CLS_ComprobanteInfo
+                        BitacoraInfo = New CLS_BitacoraInfo
                         ' Each UUID gets its own transaction, so a failure only rolls back that
                         ' one document.
                         SqlCmdTrans = New CLS_SqlCommandWithTransaction(ConnectionString)
