@@ -90,9 +90,6 @@ Namespace Business
             BAL.RemoveComplementosNode(_ComprobanteInfo)
             Dim stream As New StringReader(_ComprobanteInfo.CFDXML)
             Dim ds As New DataSet
-            ' This read sits outside the Try, so a parse failure here reaches the caller without a
-            ' row or a log entry.
-            ds.ReadXml(stream)
             Dim fechaActual As Date
             '|== ERROR ==///
             Try
@@ -100,6 +97,16 @@ Namespace Business
                 If Me.IsValid(FilePath) = False Then
                     Return Nothing
                 End If
+                ' Read the same way IsValid does: a second attempt uses the rename handler.
+                Try
+                    ds.ReadXml(stream)
+                Catch ex As Exception
+                    cont = 0
+                    stream = New StringReader(_ComprobanteInfo.CFDXML)
+                    ds = New DataSet
+                    AddHandler ds.Tables.CollectionChanging, New CollectionChangeEventHandler(AddressOf Tables_CollectionChanging)
+                    ds.ReadXml(stream)
+                End Try
                 ' The three version checks are separate Ifs on the same attribute, so at most one
                 ' branch runs. Any other version leaves the row unfilled, and the log then records
                 ' "Archivo Invalido" and "Desconocido".
@@ -381,7 +388,7 @@ Namespace Business
                     BitacoraInfo.Usuario = "Desconocido"
                     BitacoraInfo.Evento = "Importación Web"
                     BitacoraBAL.Save(BitacoraInfo)
-                    If newRow.Item("IsValid") = 2 Then
+                    If Not IsDBNull(newRow.Item("IsValid")) AndAlso newRow.Item("IsValid") = 2 Then
                         If Not IsDBNull(newRow.Item("ResultMessage")) Then
                             If Not String.IsNullOrEmpty(newRow.Item("ResultMessage")) Then
                                 ' Only the message text is carried; the original exception type is
@@ -465,7 +472,11 @@ Namespace Business
                         ActualDataSet.ReadXml(stream)
                     End Try
 
-                    If Not ActualDataSet.Tables.Contains("Emisor") AndAlso ActualDataSet.Tables.Contains("Receptor") Then
+                    ' Tables are matched by name in any namespace: a payroll complement adds Emisor
+                    ' and Receptor tables of its own, and Tables.Contains is False for a name held
+                    ' in two namespaces.
+                    Dim tableNames = ActualDataSet.Tables.Cast(Of DataTable)().Select(Function(t) t.TableName).ToList()
+                    If Not (tableNames.Contains("Emisor") AndAlso tableNames.Contains("Receptor")) Then
                         Throw New Exception("Este documento no es valido.")
                     End If
 
