@@ -21,9 +21,9 @@ Partial Public Class CLS_ReciboBAL
 
         ' An unset Date defaults to year 1, below the 1753 minimum of a SQL Server datetime, so
         ' dates earlier than 1753 are not stored as they are.
-        Row.Item(FieldName.FechaPago) = CObj(IIf(Nomina.FechaPago.Year < 1753, 1754, Nomina.FechaPago))
-        Row.Item(FieldName.FechaInicialPago) = CObj(IIf(Nomina.FechaInicialPago.Year < 1753, 1754, Nomina.FechaInicialPago))
-        Row.Item(FieldName.FechaFinalPago) = CObj(IIf(Nomina.FechaFinalPago.Year < 1753, 1754, Nomina.FechaFinalPago))
+        Row.Item(FieldName.FechaPago) = CObj(IIf(Nomina.FechaPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaPago))
+        Row.Item(FieldName.FechaInicialPago) = CObj(IIf(Nomina.FechaInicialPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaInicialPago))
+        Row.Item(FieldName.FechaFinalPago) = CObj(IIf(Nomina.FechaFinalPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaFinalPago))
 
         Row.Item(FieldName.NumDiasPagados) = Nomina.NumDiasPagados
 
