@@ -188,7 +188,7 @@ Namespace Business
                                 End If
 
                                 If Ds.Tables.Contains("SubsidioAlEmpleo") Then
-                                    For Each itemSubsidio As DataRow In Ds.Tables("SubsidioAlEmpleo").Rows
+                                    For Each itemSubsidio As DataRow In FilasDeOtroPago(Ds.Tables("SubsidioAlEmpleo"), itemOtroPago)
                                         Dim oSubsidioAlEmpleo As New CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity
                                         If Ds.Tables("SubsidioAlEmpleo").Columns.Contains("SubsidioCausado") = True Then
                                             oSubsidioAlEmpleo.SubsidioCausado = itemSubsidio("SubsidioCausado")
@@ -199,7 +199,7 @@ Namespace Business
 
                                 If Ds.Tables.Contains("CompensacionSaldosAFavor") Then
 
-                                    For Each itemCompensacion As DataRow In Ds.Tables("CompensacionSaldosAFavor").Rows
+                                    For Each itemCompensacion As DataRow In FilasDeOtroPago(Ds.Tables("CompensacionSaldosAFavor"), itemOtroPago)
                                         Dim oCompensacionSaldosAFavor As New CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity
                                         If Ds.Tables("CompensacionSaldosAFavor").Columns.Contains("SaldoAFavor") = True Then
                                             oCompensacionSaldosAFavor.SaldoAFavor = itemCompensacion("SaldoAFavor")
@@ -632,6 +632,19 @@ Namespace Business
                 ' kept, so callers can only tell errors apart by the message text.
                 Throw New Exception(ex.Message & vbNewLine & ex.StackTrace)
             End Try
+        End Function
+
+        ''' <summary>
+        ''' Returns the rows of tabla that are children of filaOtroPago through a relation to
+        ''' its table. When no such relation exists, all rows of tabla are returned.
+        ''' </summary>
+        Private Function FilasDeOtroPago(ByVal tabla As DataTable, ByVal filaOtroPago As DataRow) As DataRow()
+            For Each relacion As DataRelation In tabla.ParentRelations
+                If relacion.ParentTable Is filaOtroPago.Table Then
+                    Return filaOtroPago.GetChildRows(relacion)
+                End If
+            Next
+            Return tabla.Select()
         End Function
 
     End Class
