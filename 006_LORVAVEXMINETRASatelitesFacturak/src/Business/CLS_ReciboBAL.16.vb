@@ -157,11 +157,10 @@ Partial Public Class CLS_ReciboBAL
                             If Ds.Tables("OtroPago").Columns.Contains("Importe") Then
                                 MyOtroPago.Importe = rowOtrosPagos.Item("Importe")
                             End If
-                            ' The SubsidioAlEmpleo table is not filtered by the current OtroPago
-                            ' row. Every OtroPago gets its own new object, filled from the last
-                            ' row of that table.
+                            ' SubsidioAlEmpleo rows are taken from the current OtroPago row through
+                            ' the table relation when one exists.
                             If Ds.Tables.Contains("SubsidioAlEmpleo") Then
-                                For Each rowSubsidio As DataRow In Ds.Tables("SubsidioAlEmpleo").Rows
+                                For Each rowSubsidio As DataRow In FilasHijas(rowOtrosPagos, Ds.Tables("SubsidioAlEmpleo"))
                                     Dim MySubsidioAlEmpleo As New CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity
                                     If Ds.Tables("SubsidioAlEmpleo").Columns.Contains("SubsidioCausado") Then
                                         MySubsidioAlEmpleo.SubsidioCausado = rowSubsidio.Item("SubsidioCausado")
@@ -170,11 +169,10 @@ Partial Public Class CLS_ReciboBAL
                                 Next
                             End If
 
-                            ' As with SubsidioAlEmpleo, rows are not matched to their parent
-                            ' OtroPago. Each OtroPago ends up with the values of the last
-                            ' CompensacionSaldosAFavor row.
+                            ' As with SubsidioAlEmpleo, rows are matched to their parent OtroPago
+                            ' through the table relation when one exists.
                             If Ds.Tables.Contains("CompensacionSaldosAFavor") Then
-                                For Each rowCompensacion As DataRow In Ds.Tables("CompensacionSaldosAFavor").Rows
+                                For Each rowCompensacion As DataRow In FilasHijas(rowOtrosPagos, Ds.Tables("CompensacionSaldosAFavor"))
                                     Dim MyCompensacionSaldosAFavor As New CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity
                                     If Ds.Tables("CompensacionSaldosAFavor").Columns.Contains("SaldoAFavor") Then
                                         MyCompensacionSaldosAFavor.SaldoAFavor = rowCompensacion.Item("SaldoAFavor")
@@ -562,6 +560,15 @@ Partial Public Class CLS_ReciboBAL
             ' appended to the message.
             Throw New Exception(ex.Message & ControlChars.CrLf & ex.StackTrace)
         End Try
+    End Function
+
+    Private Function FilasHijas(ByVal parentRow As DataRow, ByVal childTable As DataTable) As DataRow()
+        For Each rel As DataRelation In childTable.ParentRelations
+            If rel.ParentTable Is parentRow.Table Then
+                Return parentRow.GetChildRows(rel)
+            End If
+        Next
+        Return childTable.Select()
     End Function
 
 End Class
