@@ -260,7 +260,7 @@ Namespace Business
                 oField.FieldType = "TEXTO"
                 oField.Hide = False
                 oField.Length = 70
-                oField.Letter = "V"
+                oField.Letter = ""
                 oField.Read_Only = False
                 oField.SectionType = "E"
                 oField.TabIndex = 57
