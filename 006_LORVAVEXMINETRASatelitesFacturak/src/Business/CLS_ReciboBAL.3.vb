@@ -203,9 +203,13 @@ Namespace Business
 
             Row(FieldName.Email) = DBNull.Value
 
-            ' Subtotal is exempt plus taxed perceptions, e.g. 1,000 + 9,000 = 10,000. This line
-            ' reads PercepcionesEntity before the null checks below.
-            Row(FieldName.Subtotal) = Nomina.PercepcionesEntity.TotalExento + Nomina.PercepcionesEntity.TotalGravado
+            ' Subtotal is exempt plus taxed perceptions, e.g. 1,000 + 9,000 = 10,000. A missing
+            ' perceptions section gives 0.
+            If Nomina.PercepcionesEntity IsNot Nothing Then
+                Row(FieldName.Subtotal) = Nomina.PercepcionesEntity.TotalExento + Nomina.PercepcionesEntity.TotalGravado
+            Else
+                Row(FieldName.Subtotal) = 0
+            End If
             Row(FieldName.IVAImporte) = DBNull.Value
 
             Row(FieldName.ErrorMessage) = "Importado OK"
