@@ -15,9 +15,9 @@ Namespace Business
 			Row(FieldName.TipoNomina) = Nomina.TipoNomina
 			' Year < 1753 catches an unset Date, whose default is year 1. IIf evaluates both
 			' branches before choosing one.
-			Row(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, 1754, Nomina.FechaPago)
-			Row(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, 1754, Nomina.FechaInicialPago)
-			Row(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, 1754, Nomina.FechaFinalPago)
+			Row(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, #1/1/1754#, Nomina.FechaPago)
+			Row(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, #1/1/1754#, Nomina.FechaInicialPago)
+			Row(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, #1/1/1754#, Nomina.FechaFinalPago)
 			Row(FieldName.NumDiasPagados) = Nomina.NumDiasPagados
 
 			If (Nomina.Emisor IsNot Nothing) Then
