@@ -108,8 +108,8 @@ Namespace Business
 
                             End If
 
-                            If DS.Tables("Nomina").Columns.Contains("SalarioBaseCotApoor") Then
-                                .SalarioBaseCotApoor = CDec(DS.Tables("Nomina").Rows(0)("SalarioBaseCotApoor"))
+                            If DS.Tables("Nomina").Columns.Contains("SalarioBaseCotApor") Then
+                                .SalarioBaseCotApoor = CDec(DS.Tables("Nomina").Rows(0)("SalarioBaseCotApor"))
 
                             End If
                             If DS.Tables("Nomina").Columns.Contains("SalarioDiarioIntegrado") Then
