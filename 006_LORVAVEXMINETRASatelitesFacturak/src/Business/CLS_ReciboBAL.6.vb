@@ -90,7 +90,7 @@ Namespace Business
                                 Case "riesgopuesto"
                                     Nomina.RiesgoPuesto = Attribute.Value
 
-                                Case "salariobasecotapoor"
+                                Case "salariobasecotapor"
                                     Nomina.SalarioBaseCotApoor = Attribute.Value
 
                                 Case "salariodiariointegrado"
