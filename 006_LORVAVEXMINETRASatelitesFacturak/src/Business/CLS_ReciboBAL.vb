@@ -157,8 +157,8 @@ Partial Public Class CLS_ReciboBAL
             If Nomina.HorasExtraEntity IsNot Nothing AndAlso Nomina.HorasExtraEntity.Count > 0 Then
                 For Each item In Nomina.HorasExtraEntity
                     Dim row = _BookDataSet.HeaderTable.NewRow
-                    row(FieldName.TipoMovimiento) = "H"
                     row = FillRowInfo(Comprobante, Nomina, _BookDataSet.HeaderTable.NewRow, UUID)
+                    row(FieldName.TipoMovimiento) = "H"
                     ' Overtime rows carry days, hours, paid amount and overtime type. Concept, key
                     ' and exempt or taxed amounts are left as FillRowInfo set them.
                     row(FieldName.DiasHorasExtra) = item.Dias
@@ -239,8 +239,8 @@ Partial Public Class CLS_ReciboBAL
                 If NominaEntity.HorasExtraEntity IsNot Nothing AndAlso NominaEntity.HorasExtraEntity.Count > 0 Then
                     For Each item In NominaEntity.HorasExtraEntity
                         Dim row = _BookDataSet.HeaderTable.NewRow
-                        row(FieldName.TipoMovimiento) = "H"
                         row = FillRowInfo(Comprobante, NominaEntity, _BookDataSet.HeaderTable.NewRow, UUID)
+                        row(FieldName.TipoMovimiento) = "H"
                         row(FieldName.DiasHorasExtra) = item.Dias
                         row(FieldName.HorasExtra) = item.HorasExtra
                         row(FieldName.ImportePagadoHorasExtra) = item.ImportePagado
@@ -319,8 +319,8 @@ Partial Public Class CLS_ReciboBAL
             If Nomina.HorasExtraEntity IsNot Nothing AndAlso Nomina.HorasExtraEntity.Count > 0 Then
                 For Each item In Nomina.HorasExtraEntity
                     Dim row = _BookDataSet.HeaderTable.NewRow
-                    row(FieldName.TipoMovimiento) = "H"
                     row = FillRowInfo2_2(Comprobante, Nomina, _BookDataSet.HeaderTable.NewRow, UUID)
+                    row(FieldName.TipoMovimiento) = "H"
                     row(FieldName.DiasHorasExtra) = item.Dias
                     row(FieldName.HorasExtra) = item.HorasExtra
                     row(FieldName.ImportePagadoHorasExtra) = item.ImportePagado
