@@ -516,10 +516,10 @@ Public Class CLS_gMaestraBAL
                 gMaestraInfo.ID = NewId
                 ' Inside a transaction the attachment is tried even when NewId is not positive.
                 ' Without one, a non-positive NewId skips it. The PDF path is the XML path with
-                ' "xml" replaced by "pdf", for example factura.xml becomes factura.pdf.
-                ' String.Replace is case-sensitive, so a name ending in ".XML" finds no PDF and
+                ' its last "xml" replaced by "pdf", for example factura.xml becomes factura.pdf.
+                ' The match is case-sensitive, so a name ending in ".XML" finds no PDF and
                 ' nothing is attached.
-                If Not String.IsNullOrEmpty(FullFileNAme) AndAlso (NewId > 0 Or Not Transaction Is Nothing) AndAlso IO.File.Exists(FullFileNAme.Replace("xml", "pdf")) Then
+                If Not String.IsNullOrEmpty(FullFileNAme) AndAlso (NewId > 0 Or Not Transaction Is Nothing) AndAlso IO.File.Exists(ReplaceLastXml(FullFileNAme)) Then
                     ' The attachment object gets its own connection string (the system one), and
                     ' the Transaction object is never handed to it. Its write therefore happens
                     ' outside that transaction object.
@@ -535,8 +535,8 @@ Public Class CLS_gMaestraBAL
                     ' Only the file-name part is stored. That is the text after the last
                     ' backslash, with "xml" swapped for "pdf". The file bytes are read from the
                     ' full path on the next line.
-                    NewPDFAttach.FileName = FullFileNAme.Split("\"c).Last.Replace("xml", "pdf")
-                    NewPDFAttach.FileData = IO.File.ReadAllBytes(FullFileNAme.Replace("xml", "pdf"))
+                    NewPDFAttach.FileName = ReplaceLastXml(FullFileNAme.Split("\"c).Last)
+                    NewPDFAttach.FileData = IO.File.ReadAllBytes(ReplaceLastXml(FullFileNAme))
                     NewPDFAttach.ContentType = "PDF"
                     Dim NewIdPDF As Integer = PDFAttach.Save(NewPDFAttach)
                     ' IdPDF is set only when the attachment save returns a positive id. Otherwise
@@ -548,7 +548,7 @@ Public Class CLS_gMaestraBAL
                 ' This second write after the insert persists IdPDF and any other change made
                 ' above. It runs even when no PDF was found or attached.
                 If Transaction Is Nothing Then
-                    m_gMaestraDAL.Update(gMaestraInfo)
+                    m_gMaestraDAL.Update(gMaestraInfo, conn)
                 Else
                     m_gMaestraDAL.Update(gMaestraInfo, Transaction)
                 End If
@@ -556,6 +556,12 @@ Public Class CLS_gMaestraBAL
             End If
         End If
         Return m_gMaestraId
+    End Function
+
+    Private Function ReplaceLastXml(ByVal Value As String) As String
+        Dim Pos As Integer = Value.LastIndexOf("xml", StringComparison.Ordinal)
+        If Pos < 0 Then Return Value
+        Return Value.Substring(0, Pos) & "pdf" & Value.Substring(Pos + 3)
     End Function
 
     ''' <summary>
@@ -1362,14 +1368,14 @@ Public Class CLS_gMaestraBAL
     Public Function GerCreateGenericReporteFacturasDetallado(ByVal Satellite As Integer)
         Dim ReportId As Integer = 0
         Dim BSrv As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
-        Dim Sql As String = If(Satellite = 0, "EXEC SP_RPT_Zalrevik_Comprobantes @FHAINI,@FHAFIN ,@ORIGEN", "EXEC SP_RPT_AuditaNET_Comprobantes @FHAINI,@FHAFIN ,@ORIGEN")
+        Dim Sql As String = If(Satellite = 0, "EXEC SP_RPT_Zalrevik_Comprobantes @FECHA_I,@FECHA_F ,@ORIGEN", "EXEC SP_RPT_AuditaNET_Comprobantes @FECHA_I,@FECHA_F ,@ORIGEN")
         Dim cRep As New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
         Dim ReportName As String = String.Empty
         If Satellite = 0 Then
-            ReportName = GetGenericComprobantes_GDT
+            ReportName = GetGenericReporteFacturasDetallado_GDT
         End If
         If Satellite = 1 Then
-            ReportName = GetGenericComprobantes_AUD
+            ReportName = GetGenericReporteFacturasDetallado_AUD
         End If
         Dim Report As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo
         Report = cRep.GetReport(ReportName)
