@@ -313,7 +313,7 @@ Namespace Business.Zalrevik
                 Dim impRetenidosId As Integer = 0
                 Dim impTrasladadosId As Integer = 0
                 Dim complementoPagoId As Integer = 0
-                Dim otrosImpuestosRetenidosId As Integer = 0
+                Dim otrosImpuestosRetenidosId As Integer = -1
                 Dim otrosImpuestosTrasladadosId As Integer = 0
                 Dim docRelacionadosId As Integer = 0
                 Dim impGlobalesId As Integer = 0
@@ -422,10 +422,9 @@ Namespace Business.Zalrevik
                             For Each row As DataRow In dataSet.Tables("ComplementosPagosTraslado").Rows
                                 row.Item("NUM_DOC") = otrosImpuestosTrasladadosId + Convert.ToInt32(row.Item("NUM_DOC").ToString)
                                 ' Payment transfers point at the payment tax rows when those were
-                                ' renumbered, otherwise at the payment rows. A folio of 1 leaves
-                                ' otrosImpuestosRetenidosId at 0, which also selects the payment
-                                ' offset.
-                                row.Item("OperacionId") = If(otrosImpuestosRetenidosId > 0, otrosImpuestosRetenidosId, complementoPagoId) + Convert.ToInt32(row.Item("OperacionId").ToString)
+                                ' renumbered in this batch (a folio of 1 gives an offset of 0),
+                                ' otherwise at the payment rows, as the loader writes them.
+                                row.Item("OperacionId") = If(otrosImpuestosRetenidosId >= 0, otrosImpuestosRetenidosId, complementoPagoId) + Convert.ToInt32(row.Item("OperacionId").ToString)
                             Next
 
                         Case "ComplementosPagosRetencion"
@@ -433,7 +432,7 @@ Namespace Business.Zalrevik
                             impGlobalesId = impGlobalesId - 1
                             For Each row As DataRow In dataSet.Tables("ComplementosPagosRetencion").Rows
                                 row.Item("NUM_DOC") = impGlobalesId + Convert.ToInt32(row.Item("NUM_DOC").ToString)
-                                row.Item("OperacionId") = If(otrosImpuestosRetenidosId > 0, otrosImpuestosRetenidosId, complementoPagoId) + Convert.ToInt32(row.Item("OperacionId").ToString)
+                                row.Item("OperacionId") = If(otrosImpuestosRetenidosId >= 0, otrosImpuestosRetenidosId, complementoPagoId) + Convert.ToInt32(row.Item("OperacionId").ToString)
                             Next
 
                         Case "ComplementosPagosTotales"
@@ -525,9 +524,10 @@ Namespace Business.Zalrevik
                             Next
 
                         Case "UUIDRelacionadoCFDI"
-                            ' Here the folio is used without subtracting one, so a loaded NUM_DOC
-                            ' of 1 becomes folio + 1.
+                            ' As with the other tables, one is subtracted from the folio, so a
+                            ' loaded NUM_DOC of 1 becomes the folio.
                             idTipo = _importationDAL.GetFolioOnly(item.BookDestino, transacConnection)
+                            idTipo = idTipo - 1
                             For Each row As DataRow In dataSet.Tables("UUIDRelacionadoCFDI").Rows
                                 row.Item("NUM_DOC") = idTipo + Convert.ToInt32(row.Item("NUM_DOC").ToString)
                                 row.Item("IdTipo") = tipoRelacionId + Convert.ToInt32(row.Item("IdTipo").ToString)
@@ -585,7 +585,7 @@ Namespace Business.Zalrevik
                         ' Single quotes are doubled so that a key containing an apostrophe still
                         ' forms a valid DataTable filter expression.
                         Dim filterValue As String = row.Item(index).ToString.Replace("'", "''")
-                        expression.Add($"{colsName(index)}='{filterValue}'")
+                        expression.Add(If(row.IsNull(index), $"{colsName(index)} IS NULL", $"{colsName(index)}='{filterValue}'"))
                     Next
 
                     dtRes.ImportRow(dt.Select(String.Join(" AND ", expression))(0))
