@@ -159,7 +159,7 @@ Namespace BusinessLayer.Addendas
                 t7.FieldType = "TEXTO"
                 t7.isMandatory = False
                 t7.Length = 500
-                t7.Letter = "D"
+                t7.Letter = "Q"
                 t7.Read_Only = False
                 t7.SectionType = "E"
                 t7.TabIndex = 55
