@@ -278,6 +278,8 @@ Namespace BusinessLayer.Addendas
                 LtfNew.Coord_X = 0 : LtfNew.Coord_Y = 0 : LtfNew.Description = "Cantidad Unidad Compra"
                 LtfNew.Documentation = "Es la cantidad de unidades de compra o piezas dependiendo de la forma en que se entregue el producto." : LtfNew.FieldName = "CantidadUnidadCompra" : LtfNew.FieldType = "NUMERO"
                 LtfNew.isMandatory = True : LtfNew.Length = 50 : LtfNew.Letter = "I" : LtfNew.Read_Only = False
+                ' Of the detail fields, only this one and Importe are marked totalizable.
+                LtfNew.isTotalizable = True
                 LtfNew.SectionType = "D" : LtfNew.TabIndex = 30
                 Lfcs.Add(LtfNew)
 
@@ -285,8 +287,6 @@ Namespace BusinessLayer.Addendas
                 LtfNew.Coord_X = 0 : LtfNew.Coord_Y = 0 : LtfNew.Description = "Costo Neto Unidad Compra"
                 LtfNew.Documentation = "Cantidad que se surte en unidades de compra (Piezas totales / Capacidad de empaque)." : LtfNew.FieldName = "CostoNetoUnidadCompra" : LtfNew.FieldType = "NUMERO"
                 LtfNew.isMandatory = True : LtfNew.Length = 50 : LtfNew.Letter = "J" : LtfNew.Read_Only = False
-                ' Of the detail fields, only this one and Importe are marked totalizable.
-                LtfNew.isTotalizable = True
                 LtfNew.SectionType = "D" : LtfNew.TabIndex = 35
                 Lfcs.Add(LtfNew)
 
