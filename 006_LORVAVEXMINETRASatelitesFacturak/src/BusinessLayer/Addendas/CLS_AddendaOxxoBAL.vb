@@ -162,7 +162,7 @@ Public Class CLS_AddendaOxxoBAL
 			Campo.Documentation = "Orden de Compra OXXO es requerido solo cuando el tipo de localización es igual a C (CEDIS)"
 			Campo.FieldName = "ordenCompra"
 			Campo.FieldType = "TEXTO"
-			Campo.isMandatory = True
+			Campo.isMandatory = False
 			Campo.Length = 100
 			Campo.Letter = ""
 			Campo.Read_Only = False
@@ -179,7 +179,7 @@ Public Class CLS_AddendaOxxoBAL
 			Campo.Documentation = "GLN (Global Localization Number). Es requerido solo para proveedores de tipo 01 y 02. Este número lo asigna la AMECE a aquellos proveedores que están afiliados."
 			Campo.FieldName = "GLNemisor"
 			Campo.FieldType = "TEXTO"
-			Campo.isMandatory = True
+			Campo.isMandatory = False
 			Campo.Length = 100
 			Campo.Letter = ""
 			Campo.Read_Only = False
