@@ -470,7 +470,7 @@ Namespace BusinessLayer.Addendas
                 t7.Read_Only = False
                 t7.SectionType = "D"
 
-                t7.TabIndex = 115
+                t7.TabIndex = 120
                 t7.Width = 100
                 ListFields.Add(t7)
 
