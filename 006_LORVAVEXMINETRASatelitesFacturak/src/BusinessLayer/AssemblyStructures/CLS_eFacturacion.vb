@@ -783,7 +783,8 @@ Namespace BusinessLayer.AssemblyStructures
             Dim estuderInfoBAL As New CLS_ProductInfo
             Dim v As String = estuderInfoBAL.GetEntityObject().EstuderVersion
 
-            If (String.Compare(v, "3.6.6.3") <= 0) Then
+            Dim ver As Version = Nothing
+            If Version.TryParse(v, ver) AndAlso ver <= New Version("3.6.6.3") Then
                 'Cambiar el menu original de eFactura por la forma original de Clientes
                 Dim menu As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MENU_FILE
                 Dim info = New LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_MenuOptionInfo With {
@@ -1165,12 +1166,13 @@ Namespace BusinessLayer.AssemblyStructures
                         Info = New CLS_RibbonConfigurationInfo
 
                         ' Select returns an empty array when the option text is not in the menu
-                        ' table. GetValue(0) then throws IndexOutOfRangeException, which ends the
-                        ' loop in the Catch and keeps the ribbon items already inserted. Column 0
+                        ' table; such options are skipped. Column 0
                         ' is read as the menu id and column 1 as its text. Option names must
                         ' contain no apostrophe, because each is placed between quotes in the
                         ' filter.
-                        Dim row As DataRow = dtOptions.Select($"Opcion = '{itm}'").GetValue(0)
+                        Dim found As DataRow() = dtOptions.Select($"Opcion = '{itm}'")
+                        If found.Length = 0 Then Continue For
+                        Dim row As DataRow = found(0)
                         Dim menuId As Integer = row(0)
                         Dim menuOption As String = row(1)
 
