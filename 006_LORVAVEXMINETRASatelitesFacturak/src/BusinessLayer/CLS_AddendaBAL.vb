@@ -413,7 +413,7 @@ Namespace BusinessLayer
                     For n As Integer = 0 To Result.Tables("DETAILS").Rows.Count - 1
                         strNoCajaTarimaDet = Result.Tables("DETAILS").Rows(n)("NoCajaTarimaDet").ToString.Trim
                         strSucDistribDet = Result.Tables("DETAILS").Rows(n)("SucDistribDet").ToString.Trim
-                        Filter = String.Format("{0} and {1}", String.Format("{0} = '{1}'", "NoCajaTarimaDet", strNoCajaTarimaDet), String.Format("{0} = '{1}'", "SucDistribDet", strSucDistribDet)) 'Para evitar numero duplicados
+                        Filter = String.Format("{0} and {1}", String.Format("{0} = '{1}'", "NoCajaTarimaDet", Replace(strNoCajaTarimaDet, "'", "''")), String.Format("{0} = '{1}'", "SucDistribDet", Replace(strSucDistribDet, "'", "''"))) 'Para evitar numero duplicados
                         rows = MiDataTable.Select(Filter, "", DataViewRowState.CurrentRows)
                         If rows IsNot Nothing AndAlso rows.Length > 0 Then
                             Row = rows(0)
@@ -443,7 +443,7 @@ Namespace BusinessLayer
                 For n As Integer = 0 To Result.Tables("DETAILS").Rows.Count - 1
                     Dim ClaveProducto As String = Result.Tables("DETAILS").Rows(n)("ClaveProducto").ToString.Trim
                     'Buscar en el Datatable de arreglo iterativo
-                    Filter = String.Format("{0} = '{1}'", "ClaveProducto", ClaveProducto)
+                    Filter = String.Format("{0} = '{1}'", "ClaveProducto", Replace(ClaveProducto, "'", "''"))
                     rows = MiDataTable.Select(Filter, "", DataViewRowState.CurrentRows)
                     If rows IsNot Nothing AndAlso rows.Length > 0 Then
                         Row = rows(0)
@@ -489,7 +489,7 @@ Namespace BusinessLayer
                     For n As Integer = 0 To Result.Tables("DETAILS_CODEGROUPED").Rows.Count - 1
                         Dim FolioPedido As String = Result.Tables("DETAILS_CODEGROUPED").Rows(n)(NombreColumna).ToString.Trim
                         'Buscar en el Datatable de arreglo iterativo
-                        rows = MiDataTable.Select(String.Format("FolioPedido = '{0}'", FolioPedido), "", DataViewRowState.CurrentRows)
+                        rows = MiDataTable.Select(String.Format("FolioPedido = '{0}'", Replace(FolioPedido, "'", "''")), "", DataViewRowState.CurrentRows)
                         If rows IsNot Nothing AndAlso rows.Length > 0 Then
                             Row = rows(0)
                             Row("fCOUNT") += 1
@@ -571,7 +571,7 @@ Namespace BusinessLayer
                             For n As Integer = 0 To Result.Tables("AddendaDetail").Rows.Count - 1
                                 strNoCajaTarimaDet = Result.Tables("AddendaDetail").Rows(n)("NumeroCajaTarima").ToString.Trim
                                 strSucDistribDet = Result.Tables("AddendaDetail").Rows(n)("SucursalDistribuir").ToString.Trim
-                                Filter = String.Format("{0} and {1}", String.Format("{0} = '{1}'", "NoCajaTarimaDet", strNoCajaTarimaDet), String.Format("{0} = '{1}'", "SucDistribDet", strSucDistribDet)) 'Para evitar numero duplicados
+                                Filter = String.Format("{0} and {1}", String.Format("{0} = '{1}'", "NoCajaTarimaDet", Replace(strNoCajaTarimaDet, "'", "''")), String.Format("{0} = '{1}'", "SucDistribDet", Replace(strSucDistribDet, "'", "''"))) 'Para evitar numero duplicados
                                 rows = MiDataTable.Select(Filter, "", DataViewRowState.CurrentRows)
                                 If rows IsNot Nothing AndAlso rows.Length > 0 Then
                                     Row = rows(0)
@@ -602,7 +602,7 @@ Namespace BusinessLayer
                             For n As Integer = 0 To Result.Tables("AddendaDetail").Rows.Count - 1
                                 Dim Codigo As String = Result.Tables("AddendaDetail").Rows(n)("Codigo").ToString.Trim
                                 'Buscar en el Datatable de arreglo iterativo
-                                Filter = String.Format("{0} = '{1}'", "Codigo", Codigo)
+                                Filter = String.Format("{0} = '{1}'", "Codigo", Replace(Codigo, "'", "''"))
                                 rows = MiDataTable.Select(Filter, "", DataViewRowState.CurrentRows)
                                 If rows IsNot Nothing AndAlso rows.Length > 0 Then
                                     Row = rows(0)
@@ -639,7 +639,7 @@ Namespace BusinessLayer
                             For Each fila As DataRow In Result.Tables("AddendaDetail").Rows
                                 Dim folioPedido As String = fila("FolioPedido").ToString.Trim
                                 Dim codigo As String = fila("Codigo").ToString.Trim
-                                Dim coincidencias() As DataRow = MiDataTable.Select(String.Format("FolioPedido = '{0}' and Codigo = '{1}'", folioPedido, codigo), "", DataViewRowState.CurrentRows)
+                                Dim coincidencias() As DataRow = MiDataTable.Select(String.Format("FolioPedido = '{0}' and Codigo = '{1}'", Replace(folioPedido, "'", "''"), Replace(codigo, "'", "''")), "", DataViewRowState.CurrentRows)
 
                                 If coincidencias Is Nothing OrElse coincidencias.Length <= 0 Then
                                     Dim nuevaFila As DataRow = MiDataTable.NewRow
@@ -666,7 +666,7 @@ Namespace BusinessLayer
                             For n As Integer = 0 To Result.Tables("FolioPedidoCodigo").Rows.Count - 1
                                 Dim FolioPedido As String = Result.Tables("FolioPedidoCodigo").Rows(n)(NombreColumna).ToString.Trim
                                 'Buscar en el Datatable de arreglo iterativo
-                                rows = MiDataTable.Select(String.Format("FolioPedido = '{0}'", FolioPedido), "", DataViewRowState.CurrentRows)
+                                rows = MiDataTable.Select(String.Format("FolioPedido = '{0}'", Replace(FolioPedido, "'", "''")), "", DataViewRowState.CurrentRows)
                                 If rows IsNot Nothing AndAlso rows.Length > 0 Then
                                     Row = rows(0)
                                     Row("fCOUNT") += 1
@@ -772,7 +772,12 @@ Namespace BusinessLayer
                     ' table is repeated in full.
                     If TableName.ToLower.Trim = "details" Then
                         'Si es la tabla de detalles filtrar en detalle por lineas con importe a ocultar
-                        MyNewTable = MiDataTable.Copy().Select(String.Format("(ExcluirDelCFD<>{0} or ExcluirDelCFD is {1})", "1", "null")).CopyToDataTable()
+                        Dim FilteredRows() As DataRow = MiDataTable.Copy().Select(String.Format("(ExcluirDelCFD<>{0} or ExcluirDelCFD is {1})", "1", "null"))
+                        If FilteredRows.Length > 0 Then
+                            MyNewTable = FilteredRows.CopyToDataTable()
+                        Else
+                            MyNewTable = MiDataTable.Clone
+                        End If
                     Else
                         MyNewTable = MiDataTable.Copy
                     End If
@@ -828,10 +833,11 @@ Namespace BusinessLayer
                         NodoPedidoProveedor = Node.SelectSingleNode("//PedidoEmitidoProveedor")
                         If NodoNotaEntrada IsNot Nothing Then NodoNotaEntrada.ParentNode.RemoveChild(NodoNotaEntrada)
                         If NodoPedidoProveedor IsNot Nothing Then NodoPedidoProveedor.ParentNode.RemoveChild(NodoPedidoProveedor)
+                        NodoNotaEntrada = Nothing
                     End If
 
-                    ' NodoNotaEntrada still refers to the node found above, even when the previous
-                    ' block detached it.
+                    ' NodoNotaEntrada is cleared when the previous block detached it, so the Cita
+                    ' is kept in that case.
                     If NodoNotaEntrada IsNot Nothing AndAlso Not String.IsNullOrEmpty(NodoNotaEntrada.InnerText) Then
                         'Existe la nota de entrada, por ende debe de existir una cita
                         NodoCita = Node.SelectSingleNode("//Cita")
@@ -1090,7 +1096,7 @@ Namespace BusinessLayer
                         ' Both attribute orders are covered, since the text match depends on the
                         ' order in which they were written.
                         CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("ap:ap xmlns:ap=""http://www.tiendasneto.com/ap"" schemaLocation=""http://www.tiendasneto.com/ap addenda_prov.xsd"" ", "ap:ap ")
-                        CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("ap:ap schemaLocation=""http://www.tiendasneto.com/ap addenda_prov.xsd"" xmlns:ap=""http://www.tiendasneto.com/ap""  ", "ap:ap ")
+                        CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("ap:ap schemaLocation=""http://www.tiendasneto.com/ap addenda_prov.xsd"" xmlns:ap=""http://www.tiendasneto.com/ap"" ", "ap:ap ")
                     End If
                     If Addenda.Rfc = "IJD840224QD2" Or Addenda.Rfc = "SAJ991215FTA" Or Addenda.Rfc = "JDC960417VA1" Or Addenda.Rfc = "MJD960223MV9" Then
                         CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("ext:addendaJohnDeere xmlns:ext=""http://www.buzone.com.mx/XSD/AddendaJohnDeere/A"" schemaLocation=""http://www.buzone.com.mx/XSD/AddendaJohnDeere/A http://www.buzone.com.mx/XSD/AddendaJohnDeere/A/Addenda.xsd""", "ext:addendaJohnDeere")
