@@ -172,6 +172,7 @@ Public Class CLS_AddendaTypeBAL
             VerifyAddendaType("Walmart", "Addenda para Walmart")
             VerifyAddendaType("Santander", "Addenda para Santander")
             VerifyAddendaType("Enertek", "Addenda para Enertek")
+            Return True
 
         Catch ex As Exception
             Dim strError As String = String.Format("CLS_AddendaTypeBAL.VerifyData: {0}", ex.Message)
