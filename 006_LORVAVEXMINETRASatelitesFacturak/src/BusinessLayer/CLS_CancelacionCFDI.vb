@@ -959,7 +959,7 @@ Public Class CLS_CancelacionCFDI
                 ComprobanteInfo.FolioCancelacion = Folio
                 ' When the PAC text does not parse as ePSECFDI, TryParse sets PSECFDICAN to the
                 ' enum's default value.
-                [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatusInfo.PAC, ComprobanteInfo.PSECFDICAN)
+                [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatusInfo?.PAC, ComprobanteInfo.PSECFDICAN)
             Else
 
                 ' A query that does not find the comprobante cancelled takes the next CONS folio
@@ -979,7 +979,7 @@ Public Class CLS_CancelacionCFDI
                 .UUID_ = CancelacionInfo.UUID
                 .FolioSerie_ = serie_info.Serie
                 .FolioNumber_ = Folio
-                [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatusInfo.PAC, .PSECFDI_)
+                [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiStatusInfo?.PAC, .PSECFDI_)
 
             End With
             If CancelacionInfo.Details Is Nothing Then CancelacionInfo.Details = New List(Of EntityObjects.CLS_FacturasCancelacion_Info.DetailsInfo)
@@ -1281,8 +1281,8 @@ Public Class CLS_CancelacionCFDI
                                     ' line.
                                     current_uuid = "Error"
                                 Finally
-                                    total_updated += 1
-                                    Console.WriteLine($"Procesados {total_updated} de {dt.Rows.Count}: {current_uuid}")
+                                    Dim processed As Integer = Threading.Interlocked.Increment(total_updated)
+                                    Console.WriteLine($"Procesados {processed} de {dt.Rows.Count}: {current_uuid}")
                                 End Try
                             Next
                         End Sub)
