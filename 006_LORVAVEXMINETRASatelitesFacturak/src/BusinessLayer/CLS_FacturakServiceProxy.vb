@@ -200,7 +200,7 @@ Namespace BusinessLayer
                                 objProxy.Proxy = myProxy
                             End If
 
-                            updatedDatatable = objProxy.ValidateSATRequirementsWebService(eCFDDirection, sProcessedDirectory, ImportStatusCFD, dtCFDIn)
+                            updatedDatatable = objProxy.ValidateSATRequirementsDetallado(eCFDDirection, sProcessedDirectory, ImportStatusCFD, dtCFDIn)
 
                         End Using
 
