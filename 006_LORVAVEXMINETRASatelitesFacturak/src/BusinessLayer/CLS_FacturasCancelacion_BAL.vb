@@ -857,7 +857,7 @@ Namespace BusinessLayer
                     oBal.Save(oFile)
                 End If
             Catch exc As Exception
-
+                Throw New Exception(String.Format("SaveFile: {0}", exc.Message))
             End Try
         End Sub
 
