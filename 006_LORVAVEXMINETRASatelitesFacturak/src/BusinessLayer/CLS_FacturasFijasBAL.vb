@@ -45,6 +45,7 @@ Namespace BusinessLayer
                         booId = MOD_Funciones.CreateBook(BookName, "Pre-Facturas Fijas", True, Template, False, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)
                         ' CheckFields runs only when CreateBook returned a positive id.
                         If booId > 0 Then
+                            bSuccess = True
                             Dim DAL As CLS_OperacionDAO
                             DAL = New CLS_OperacionDAO
                             DAL.CheckFields(BookName)
@@ -55,7 +56,10 @@ Namespace BusinessLayer
                 Else
                     'no existen series configuradas
                 End If
+            Else
+                bSuccess = True
             End If
+            Return bSuccess
         End Function
 
         Public Function GetFacturasFijas(ByVal Filter As String) As DataTable
