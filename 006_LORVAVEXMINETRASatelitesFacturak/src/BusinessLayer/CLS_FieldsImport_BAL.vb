@@ -165,9 +165,9 @@ Namespace BusinessLayer
 
                     fieldsImport1.Detalle = New List(Of EntityObjects.CLS_FieldsImportDetail_Info)
 
-                    ' Matched on BookOrigen alone, so rows of any product with that source book
-                    ' are attached. A single quote in BookOrigen would end the filter literal.
-                    For Each rowDETALLES As DataRow In dtEQ.Select($"BookOrigen = '{rowFieldsImport("BookOrigen").ToString()}'")
+                    ' Matched on product, source book and target book, so only rows of this
+                    ' mapping are attached. Single quotes are doubled inside the filter literals.
+                    For Each rowDETALLES As DataRow In dtEQ.Select($"Producto = '{rowFieldsImport("Producto").ToString().Replace("'", "''")}' AND BookOrigen = '{rowFieldsImport("BookOrigen").ToString().Replace("'", "''")}' AND BookDestino = '{rowFieldsImport("BookDestino").ToString().Replace("'", "''")}'")
                         fieldsImportDetail = New EntityObjects.CLS_FieldsImportDetail_Info
                         fieldsImportDetail.CampoOrigen = rowDETALLES("CampoOrigen").ToString
                         fieldsImportDetail.CampoDestino = rowDETALLES("CampoDestino").ToString
