@@ -93,9 +93,15 @@ Public Class CLS_InterfaseBetaBAL
                         IO.Directory.CreateDirectory(StrOutputDirectory)
                     End If
 
-                    ' Dir returns only the first matching name. The pattern is a prefix, so serie
-                    ' A with folio 12 also matches A123.xml.
+                    ' Dir returns matching names one at a time. The pattern is a prefix, so serie
+                    ' A with folio 12 also matches A123.xml; names where a digit follows the folio are skipped.
                     Dim sDestinyFile As String = Dir(sInDirectory.Trim + sFileName + "*.xml", vbNormal)
+                    Do While sDestinyFile <> String.Empty AndAlso sDestinyFile.Length > sFileName.Length AndAlso Char.IsDigit(sDestinyFile(sFileName.Length))
+                        sDestinyFile = Dir()
+                    Loop
+                    If sDestinyFile = String.Empty Then
+                        Throw New Exception(String.Format("no existe el archivo XML {0} en el directorio de salida.", sFileName))
+                    End If
                     'Mover el archivo a configurado en la tabla del cliente campo Observaciones
                     FileCopy(sInDirectory + sDestinyFile, StrOutputDirectory + sDestinyFile)
                 End If
