@@ -31,8 +31,8 @@ Namespace BusinessLayer
 #Region "Properties"
 
         ''' <summary>
-        ''' Stored only on m_ListanegraDAL. Save builds its own DAO and adapter, so this value
-        ''' reaches Save only through the header-table lookup.
+        ''' Stored only on m_ListanegraDAL. Save passes this value to the header-table lookup,
+        ''' its own DAO and its adapter.
         ''' </summary>
         Public Property ConnectionString() As String
             Get
@@ -64,8 +64,8 @@ Namespace BusinessLayer
 
         ''' <summary>
         ''' Replaces the whole list on every call and returns 1 on success. The table is truncated
-        ''' before any download. Because of that order, a failed download or parse leaves it without
-        ''' the new rows, and the error is rethrown with the method name prefixed.
+        ''' only after all downloads are parsed, so a failed download or parse leaves the existing
+        ''' rows in place, and the error is rethrown with the method name prefixed.
         ''' </summary>
         Public Function Save() As Integer
             Try
@@ -77,12 +77,11 @@ Namespace BusinessLayer
                 ' below depends on.
                 Dim vSQLSelect As String = String.Format("select * from {0} where num_doc >= 0", TableName)
                 Dim CVE_BLOQ As String = New CLS_Book().GetBook(BookName).Id
-                ' ParseExact expects the short date string in day/month/year order. Every row from
+                ' Today's date, taken as the short date string. Every row from
                 ' this run gets the same FHA_ALTA.
-                Dim FHA_ALTA As String = DateTime.ParseExact(Date.Now.ToShortDateString(), "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
-                Dim DAL As New DataLayer.CLS_ListanegraDAO
-                DAL.TruncateLista()
-                Dim MyAdapter As New SqlDataAdapter(vSQLSelect, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                Dim FHA_ALTA As String = Date.Today
+                Dim DAL As New DataLayer.CLS_ListanegraDAO With {.ConnectionString = ConnectionString}
+                Dim MyAdapter As New SqlDataAdapter(vSQLSelect, ConnectionString)
                 Using MyBuilder As SqlCommandBuilder = New SqlCommandBuilder(MyAdapter)
                     ' Brackets quote column names in the generated SQL, so names that clash with
                     ' keywords still work.
@@ -93,6 +92,7 @@ Namespace BusinessLayer
                     MyAdapter.UpdateCommand = MyBuilder.GetUpdateCommand(True).Clone
                     Dim dtSearch As New DataTable("Search")
                     MyAdapter.Fill(dtSearch)
+                    dtSearch.Clear()
                     ' The five lists map in order to Tipo "1" through "5": non-compliant, not
                     ' located, presumed, definitive and Desvirtuaron.
                     Dim Url1 As String = "https://siat.sat.gob.mx/PTSC/consultapdc/articulo69/inc_fm_todos/fis_mor/efed/TODAS/globalIncumplidos.xlsx"
@@ -219,6 +219,7 @@ Namespace BusinessLayer
                     End Using
                     ' Nothing is inserted until all five files have been parsed. A failure in any
                     ' of them therefore writes none of the downloaded rows.
+                    DAL.TruncateLista()
                     DAL.BulkIns(dtSearch)
                     DAL.UpdateBulk()
                 End Using
