@@ -80,14 +80,15 @@ Namespace BusinessLayer
     End Function
 
     Public Function GetEntityObject(Id As Integer) As EntityObjects.CLS_QRCodeInfo
-      ' This uses its own DAO instance, so the ConnectionString set on this object does not reach
-      ' it.
+      ' This uses its own DAO instance, which is given the ConnectionString set on this object.
       Dim QRCodeDAL As New CLS_QRCodeDAO
+      QRCodeDAL.ConnectionString = ConnectionString
       Return QRCodeDAL.GetEntityObject(Id)
     End Function
 
     Public Function GetEntityObject(ComprobanteId As Integer, ComprobanteBookId As Integer, Direction As CLS_ComprobanteInfo.eCFDDirection) As EntityObjects.CLS_QRCodeInfo
       Dim QRCodeDAL As New CLS_QRCodeDAO
+      QRCodeDAL.ConnectionString = ConnectionString
       Return QRCodeDAL.GetEntityObject(ComprobanteId, ComprobanteBookId, Direction)
     End Function
 
