@@ -255,6 +255,7 @@ Public Class CLS_ReceivedComprobanteBAL
                 End If
             End If
 
+            Return True
         Catch ex As Exception
             Dim msg As String = String.Format("CLS_ReceivedComprobanteBAL.VerifySerieRECPAG: {0}", ex.Message)
             Console.WriteLine(msg)
@@ -488,6 +489,7 @@ Public Class CLS_ReceivedComprobanteBAL
                 reportBAL.Save(reportInfo, questions)
             End If
 
+            Return True
         Catch ex As Exception
             Dim msg As String = String.Format("CLS_ReceivedComprobanteBAL.VerifyReceivedCFDRows: {0}", ex.Message)
             Console.WriteLine(msg)
@@ -575,6 +577,7 @@ Public Class CLS_ReceivedComprobanteBAL
                 ' to TempPath. The two directories need not be the same.
                 rptFileName = IO.Path.Combine(gSystemConfig.TempDirectory, rptFileName)
                 Dim crReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument()
+                Try
                 crReport.Load(rptFileName)
                 crReport.SetDataSource(dsReport)
                 ' QR parameters are loaded once the data source is attached and before Export
@@ -593,6 +596,11 @@ Public Class CLS_ReceivedComprobanteBAL
                 crOptions = Nothing
                 ' The returned bytes are read back from the exported file on disk.
                 retObj = PROCNASA.BusinessLayer.CLS_FileAccess.GetFileAsByteArray(filename)
+                IO.File.Delete(filename)
+                Finally
+                    crReport.Close()
+                    crReport.Dispose()
+                End Try
             Else
                 Throw New Exception("No encontré un rpt publicado para las facturas recibidas.")
             End If
@@ -624,6 +632,7 @@ Public Class CLS_ReceivedComprobanteBAL
             If Not String.IsNullOrEmpty(rptFileName) Then
                 rptFileName = IO.Path.Combine(gSystemConfig.TempDirectory, rptFileName)
                 Dim crReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument()
+                Try
                 crReport.Load(rptFileName)
                 crReport.SetDataSource(dsReport)
                 comprobanteBAL.LoadQRCodeParameters(crReport, ListCFD)
@@ -638,6 +647,11 @@ Public Class CLS_ReceivedComprobanteBAL
                 crReport.Export()
                 crOptions = Nothing
                 retObj = PROCNASA.BusinessLayer.CLS_FileAccess.GetFileAsByteArray(filename)
+                IO.File.Delete(filename)
+                Finally
+                    crReport.Close()
+                    crReport.Dispose()
+                End Try
             Else
                 Throw New Exception("No encontré un rpt publicado para las facturas recibidas.")
             End If
@@ -1023,7 +1037,7 @@ Public Class CLS_ReceivedComprobanteBAL
             oButtons = btnBAL.FindBy(btnInfo)
             If oButtons Is Nothing OrElse oButtons.Count <= 0 Then
                 btnInfo.ExeFullPath = "eFacturas.exe"
-                btnInfo.ExeParameters = "&USR &PASS VFR &FOLIONUMBER"
+                btnInfo.ExeParameters = "&USR &PASS MFR &FOLIONUMBER"
                 btnInfo.ProcessType = CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.LoadFilePath
                 btnInfo.Prompt = "Visualizar XML"
                 Dim btnId As Integer = btnBAL.Save(btnInfo)
@@ -1148,7 +1162,7 @@ Public Class CLS_ReceivedComprobanteBAL
             oButtons = btnBAL.FindBy(btnInfo)
             If oButtons Is Nothing OrElse oButtons.Count <= 0 Then
                 btnInfo.ExeFullPath = "eFacturas.exe"
-                btnInfo.ExeParameters = "&USR &PASS VFR &FOLIONUMBER"
+                btnInfo.ExeParameters = "&USR &PASS MFR &FOLIONUMBER"
                 btnInfo.ProcessType = CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.LoadFilePath
                 btnInfo.Prompt = "Visualizar XML"
                 Dim btnId As Integer = btnBAL.Save(btnInfo)
