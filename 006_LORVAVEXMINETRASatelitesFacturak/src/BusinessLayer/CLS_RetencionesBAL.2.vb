@@ -84,9 +84,9 @@ Partial Public Class CLS_RetencionesBAL
 
             wRetencion.Periodo = New Retenciones.PeriodoEntity
             With wRetencion.Periodo
-                .Ejerc = If(itmBook.HeaderTable.Rows(0).Item("Ejercicio") IsNot DBNull.Value, itmBook.HeaderTable.Rows(0).Item("Ejercicio"), CInt(1))
+                .Ejerc = If(itmBook.HeaderTable.Rows(0).Item("Ejercicio") IsNot DBNull.Value, itmBook.HeaderTable.Rows(0).Item("Ejercicio"), CInt(2004))
                 .MesIni = If(itmBook.HeaderTable.Rows(0).Item("Mesinicial") IsNot DBNull.Value, itmBook.HeaderTable.Rows(0).Item("Mesinicial"), CInt(1))
-                .MesFin = If(itmBook.HeaderTable.Rows(0).Item("MesFinal") IsNot DBNull.Value, itmBook.HeaderTable.Rows(0).Item("MesFinal"), CInt(2004))
+                .MesFin = If(itmBook.HeaderTable.Rows(0).Item("MesFinal") IsNot DBNull.Value, itmBook.HeaderTable.Rows(0).Item("MesFinal"), CInt(1))
                 .MesIniSAT = If(itmBook.HeaderTable.Rows(0).Item("MesinicialSAT") IsNot DBNull.Value, itmBook.HeaderTable.Rows(0).Item("MesinicialSAT"), String.Empty)
                 .MesFinSAT = If(itmBook.HeaderTable.Rows(0).Item("MesFinalSAT") IsNot DBNull.Value, itmBook.HeaderTable.Rows(0).Item("MesFinalSAT"), String.Empty)
             End With
