@@ -198,7 +198,7 @@ Namespace BusinessLayer
                             ' its amounts falls back on its own to the Decimal.MinValue
                             ' placeholder.
                             .DividOUtil = If(tdsH.HeaderTable.Rows(i).Item("TipoSocDistrDiv") IsNot DBNull.Value, New Complemento.DividOUtilEntity With { _
-                                                                                                                  .CveTipDivOUtil = tdsH.HeaderTable.Rows(i).Item("MontISRAcredRet"), _
+                                                                                                                  .CveTipDivOUtil = If(tdsH.HeaderTable.Rows(i).Item("MontISRAcredRet") IsNot DBNull.Value, tdsH.HeaderTable.Rows(i).Item("MontISRAcredRet"), String.Empty), _
                                                                                                                   .MontDivAcumExt = If(tdsH.HeaderTable.Rows(i).Item("MontDivAcumExt") IsNot DBNull.Value, tdsH.HeaderTable.Rows(i).Item("MontDivAcumExt"), Decimal.MinValue), _
                                                                                                                   .MontDivAcumNal = If(tdsH.HeaderTable.Rows(i).Item("MontDivAcumNal") IsNot DBNull.Value, tdsH.HeaderTable.Rows(i).Item("MontDivAcumNal"), Decimal.MinValue), _
                                                                                                                   .MontISRAcredNal = If(tdsH.HeaderTable.Rows(i).Item("MontISRAcredNal") IsNot DBNull.Value, tdsH.HeaderTable.Rows(i).Item("MontISRAcredNal"), Decimal.MinValue), _
