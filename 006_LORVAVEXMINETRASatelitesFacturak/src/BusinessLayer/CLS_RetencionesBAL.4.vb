@@ -83,8 +83,12 @@ Namespace BusinessLayer
 
             Dim _GeneralConfigInfo As CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
 
-            ' Cancellation is refused only when the configuration is loaded and not in production
-            ' mode.
+            ' Cancellation is refused when the configuration cannot be loaded or is not in
+            ' production mode.
+            If _GeneralConfigInfo Is Nothing Then
+                Throw New Exception("No fue posible cargar la configuración general.")
+            End If
+
             If _GeneralConfigInfo IsNot Nothing AndAlso _GeneralConfigInfo.CFDIEnProduccion = False Then
                 Throw New Exception("No es posible cancelar en modo de pruebas.")
             End If
