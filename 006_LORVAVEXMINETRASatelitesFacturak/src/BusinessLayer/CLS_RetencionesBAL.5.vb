@@ -860,15 +860,17 @@ Partial Public Class CLS_RetencionesBAL
                 ' The icon is optional. When the resource file is missing, the button is still
                 ' saved, only without an IconPath.
                 If Not String.IsNullOrEmpty(mIconoFilePath) AndAlso IO.File.Exists(mIconoFilePath) Then
-                    'Se asigna la imagen cargada A NIVEL CORE
-
-                    buttonDAL.UploadIconImageFile(NewButtonId, mIconoFilePath, gUsuario.Iniciales)
-
                     filter.IconPath = mIconoFilePath
                 End If
 
 
                 NewButtonId = buttonDAL.Save(filter)
+
+                If Not String.IsNullOrEmpty(mIconoFilePath) AndAlso IO.File.Exists(mIconoFilePath) Then
+                    'Se asigna la imagen cargada A NIVEL CORE
+
+                    buttonDAL.UploadIconImageFile(NewButtonId, mIconoFilePath, gUsuario.Iniciales)
+                End If
 
 
             End If
