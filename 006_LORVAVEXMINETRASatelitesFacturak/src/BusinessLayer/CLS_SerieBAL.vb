@@ -206,7 +206,7 @@ Public Class CLS_SerieBAL
     End Function
     Public Function GetSerieByBookId(ByVal BookId As Integer) As CLS_SerieInfo
         Try
-            Dim Serie As CLS_SerieInfo = New CLS_SerieInfo()
+            Dim Serie As CLS_SerieInfo = Nothing
             Dim SerieList As New List(Of CLS_SerieInfo)
             SerieList = m_SerieDAO.GetSeries()
             For Each SerieForLoop In SerieList
@@ -263,20 +263,20 @@ Public Class CLS_SerieBAL
     End Function
 
     Public Function SetNextFolio(ByVal SerieInfo As CLS_SerieInfo) As Integer
-        m_SerieDAO.SetNextFolio(SerieInfo)
+        Return m_SerieDAO.SetNextFolio(SerieInfo)
     End Function
     Public Function SetNextFolio(ByVal SerieInfo As CLS_SerieInfo, ByVal CLS_SQLCommandWithTransaction As CLS_SqlCommandWithTransaction) As Integer
-        m_SerieDAO.SetNextFolio(SerieInfo, CLS_SQLCommandWithTransaction)
+        Return m_SerieDAO.SetNextFolio(SerieInfo, CLS_SQLCommandWithTransaction)
     End Function
     Public Function GetSeriesReciboNET() As List(Of CLS_SerieInfo)
         Return m_SerieDAO.GetSeriesReciboNET()
     End Function
     Public Function SetNextFolioTo(ByVal SerieInfo As CLS_SerieInfo, ByVal NextFolio As Long) As Integer
-        m_SerieDAO.SetNextFolioTo(SerieInfo, NextFolio)
+        Return m_SerieDAO.SetNextFolioTo(SerieInfo, NextFolio)
     End Function
 
     Public Function SetNextFolioToWithTransact(ByVal SerieInfo As CLS_SerieInfo, ByVal NextFolio As Integer, ByVal CLS_SQLCommandWithTransaction As CLS_SqlCommandWithTransaction) As Integer
-        m_SerieDAO.SetNextFolioTo(SerieInfo, NextFolio, CLS_SQLCommandWithTransaction)
+        Return m_SerieDAO.SetNextFolioTo(SerieInfo, NextFolio, CLS_SQLCommandWithTransaction)
     End Function
 
     Public Function SendFoliosRequest(ByVal SerieInfo As CLS_SerieInfo) As Integer
@@ -666,8 +666,10 @@ Public Class CLS_SerieBAL
                     SerieForLoop = m_SerieDAO.GetSerie(SerieForLoop.Id)
                     Dim TotalFolios As Integer = SerieForLoop.LastFolio - SerieForLoop.FirstFolio
                     Dim FoliosConsumidos As Integer = SerieForLoop.NextFolio - SerieForLoop.FirstFolio
-                    Dim Porciento As Integer = ((FoliosConsumidos * 100) / TotalFolios)
-                    mh.Add(SerieForLoop.Serie, Math.Truncate(Porciento))
+                    If TotalFolios <> 0 Then
+                        Dim Porciento As Integer = ((FoliosConsumidos * 100) / TotalFolios)
+                        mh.Add(SerieForLoop.Serie, Math.Truncate(Porciento))
+                    End If
                 Next
             End If
         End If
@@ -1091,7 +1093,7 @@ Public Class CLS_SerieBAL
 
     Public Function GetMontosNotasByUUIDCFDIRelacional(ByVal UUIDCFDIRelacional As String) As Decimal
         Dim SerieCollection As List(Of CLS_SerieInfo) = New CLS_SerieBAL().GetSeries()
-        If Not SerieCollection Is Nothing And SerieCollection.Count > 0 Then
+        If Not SerieCollection Is Nothing AndAlso SerieCollection.Count > 0 Then
             Dim SerieBal As New CLS_SerieBAL
             Dim TotalDescontadoNotas As Decimal = 0.0
             For SerieIndex As Integer = 1 To SerieCollection.Count
