@@ -60,7 +60,6 @@ Namespace BusinessLayer
 #Region "Find By"
 		Public Function GetSucursales() As List(Of CLS_SurcursalInfo)
 			Try
-				Me.m_SucursalDAO = New CLS_SucursalDAO
 				Return m_SucursalDAO.GetSucursales()
 			Catch ex As Exception
 				Throw ex
