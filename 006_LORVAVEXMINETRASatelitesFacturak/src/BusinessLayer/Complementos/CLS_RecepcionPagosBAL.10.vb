@@ -230,10 +230,10 @@ Namespace BusinessLayer.Complementos
 
                     If Not ACS Is Nothing Then
                         Dim DS As New CLS_BookDataset("ePoliza", "1 <0", "", Me.ConnectionString)
-                        ' Both totals are held as Single, so the derived rate carries Single
-                        ' rounding before it is rounded to 6 decimals.
-                        Dim ImporteMonedaExtranjera As Single = 0
-                        Dim ImporteMonedaNacional As Single = 0
+                        ' Both totals are held as Double, and the derived rate is rounded to 6
+                        ' decimals.
+                        Dim ImporteMonedaExtranjera As Double = 0
+                        Dim ImporteMonedaNacional As Double = 0
                         ' First pass over the documents. Only documents in a foreign currency paid
                         ' in MXN count as foreign; all others, including foreign documents paid in
                         ' a foreign currency, count as national. The condition must stay identical
@@ -362,6 +362,15 @@ Namespace BusinessLayer.Complementos
 
                         For Each _Pago In Pago
                             Dim DS As New CLS_BookDataset("ePoliza", "1 <0", "", Me.ConnectionString)
+                            Dim ImporteMonedaExtranjera As Double = 0
+                            Dim ImporteMonedaNacional As Double = 0
+                            For Each DoctoRelacionado In _Pago.Documentos
+                                If DoctoRelacionado.MonedaDR <> "MXN" AndAlso _Pago.MonedaP = "MXN" Then
+                                    ImporteMonedaExtranjera += DoctoRelacionado.ImpPagado
+                                Else
+                                    ImporteMonedaNacional += DoctoRelacionado.ImpPagado
+                                End If
+                            Next
 
                             For Each DoctoRelacionado In _Pago.Documentos
                                 Dim DRow As DataRow = DS.HeaderTable.NewRow
@@ -375,13 +384,11 @@ Namespace BusinessLayer.Complementos
                                 'SI EXISTE UN TIPO DE CAMBIO DE PAGO APLICAR ESE
                                 If Val(_Pago.TipoCambioP) > 1 Then
                                     DRow("Paridad") = Val(_Pago.TipoCambioP)
-                                ElseIf DoctoRelacionado.MonedaDR <> "MXN" AndAlso _Pago.MonedaP = "MXN" Then
-                                    ' Rate here is this payment's whole Monto over this single
-                                    ' document's paid amount. Example: Monto 18000 against
-                                    ' ImpPagado 1000 gives 18. This differs from the
-                                    ' single-payment version, which uses the totals of all
-                                    ' documents.
-                                    DRow("Paridad") = Math.Round((CDbl(_Pago.Monto) / CDbl(DoctoRelacionado.ImpPagado)), 6)
+                                ElseIf DoctoRelacionado.MonedaDR <> "MXN" AndAlso _Pago.MonedaP = "MXN" AndAlso ImporteMonedaExtranjera <> 0 Then
+                                    ' Rate here is this payment's Monto left after its MXN
+                                    ' documents, divided by the total of its foreign documents,
+                                    ' as in the single-payment version.
+                                    DRow("Paridad") = Math.Round(((CDbl(_Pago.Monto) - ImporteMonedaNacional) / ImporteMonedaExtranjera), 6)
                                 End If
 
                                 DRow("Moneda") = DoctoRelacionado.MonedaDR
