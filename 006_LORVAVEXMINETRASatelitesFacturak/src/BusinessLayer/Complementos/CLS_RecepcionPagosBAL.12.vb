@@ -214,6 +214,7 @@ Namespace BusinessLayer.Complementos
                         IdTmp = objManagerButtons.Save(objButtonInfoTmp)
                     Next
                 End If
+                Return True
             End If
         End Function
 
