@@ -277,6 +277,7 @@ Namespace BusinessLayer.Complementos
                 MessageBox.Show("Error al suprimir el pago", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             End If
+            Return ResultadoPago
         End Function
 
         ''' <summary>
