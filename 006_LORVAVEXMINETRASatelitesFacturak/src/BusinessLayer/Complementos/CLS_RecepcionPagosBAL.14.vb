@@ -314,12 +314,14 @@ Namespace BusinessLayer.Complementos
                         ' error.
                         strIconPath = GetResourceIcon_Path("BtnTimbRet")
                         If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
-                            buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
                             .IconPath = strIconPath
                         End If
                     End With
 
                     intButtonId = buttonBAL.Save(ButtonEO)
+                    If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
+                        buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
+                    End If
 
                 End If
 
@@ -363,12 +365,14 @@ Namespace BusinessLayer.Complementos
 
                         strIconPath = GetResourceIcon_Path("BtnVerXML")
                         If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
-                            buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
                             .IconPath = strIconPath
                         End If
                     End With
 
                     intButtonId = buttonBAL.Save(ButtonEO)
+                    If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
+                        buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
+                    End If
 
                 End If
 
@@ -412,12 +416,14 @@ Namespace BusinessLayer.Complementos
 
                         strIconPath = GetResourceIcon_Path("BtnExpXML")
                         If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
-                            buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
                             .IconPath = strIconPath
                         End If
                     End With
 
                     intButtonId = buttonBAL.Save(ButtonEO)
+                    If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
+                        buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
+                    End If
 
                 End If
 
@@ -460,12 +466,14 @@ Namespace BusinessLayer.Complementos
 
                         strIconPath = GetResourceIcon_Path("BtnExpPDF")
                         If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
-                            buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
                             .IconPath = strIconPath
                         End If
                     End With
 
                     intButtonId = buttonBAL.Save(ButtonEO)
+                    If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
+                        buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
+                    End If
 
                 End If
 
@@ -511,12 +519,14 @@ Namespace BusinessLayer.Complementos
 
                         strIconPath = GetResourceIcon_Path("BtnImport2Zalrevik")
                         If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
-                            buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
                             .IconPath = strIconPath
                         End If
                     End With
 
                     intButtonId = buttonBAL.Save(ButtonEO)
+                    If Not String.IsNullOrEmpty(strIconPath) AndAlso File.Exists(strIconPath) Then
+                        buttonBAL.UploadIconImageFile(intButtonId, strIconPath, gUsuario.Iniciales)
+                    End If
 
                 End If
 
@@ -568,6 +578,7 @@ Namespace BusinessLayer.Complementos
                 End If
             End If
 
+            Return IntegradorId > 0
         End Function
 
 
