@@ -81,7 +81,7 @@ Partial Public Class CLS_RecepcionPagosBAL
         ElseIf Pregunta Then
             MessageBox.Show("Error al suprimir el pago", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End If
-
+        Return result
     End Function
     Public Overridable Function RepSubPagosRecibidos() As Integer
         Dim _return As Integer = 0
