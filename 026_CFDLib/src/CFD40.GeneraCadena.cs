@@ -352,10 +352,9 @@ namespace CFDLib
                             if (part.NoIdentificacion != null)
                                 AddToList(part.NoIdentificacion);
                             var cantidad = part.Cantidad;
-                            // A part's quantity is formatted with "N6" and its commas are not
-                            // stripped. So 1234 becomes "1,234.000000" under a comma-grouping
-                            // culture.
-                            AddToList(cantidad.ToString("N6"));
+                            // A part's quantity is formatted with "N6" and its commas are
+                            // stripped, as the XML writes it.
+                            AddToList(cantidad.ToString("N6").Replace(",", ""));
                             if (part.Unidad != null)
                                 AddToList(part.Unidad);
                             AddToList(part.Descripcion);
