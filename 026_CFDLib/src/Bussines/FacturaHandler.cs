@@ -2334,7 +2334,7 @@ namespace CFDLib.Bussines
                 else
                     path = "pago10:Pago";
 
-                string att = GetAttributeFromNode(Dom, path, "FechaPago");
+                rp.FechaPago = GetAttributeFromNode(Dom, path, "FechaPago");
                 rp.Monto = GetAttributeFromNode(Dom, path, "Monto");
                 // MonedaP and FormaDePagoP are filled from the attributes of the same name.
                 rp.MonedaP = GetAttributeFromNode(Dom, path, "MonedaP");
@@ -2363,7 +2363,7 @@ namespace CFDLib.Bussines
                 else
                     path = "pago20:Pago";
 
-                string att = GetAttributeFromNode(Dom, path, "FechaPago");
+                rp.FechaPago = GetAttributeFromNode(Dom, path, "FechaPago");
                 rp.Monto = GetAttributeFromNode(Dom, path, "Monto");
                 rp.MonedaP = GetAttributeFromNode(Dom, path, "MonedaP");
                 rp.FormaDePagoP = GetAttributeFromNode(Dom, path, "FormaDePagoP");
@@ -2654,17 +2654,17 @@ namespace CFDLib.Bussines
 
 
         /// <summary>
-        /// An empty string is sent in place of the pfx bytes. The first element of the reply
-        /// becomes AcuseXml. The method always returns null.
+        /// The pfx bytes are sent in Base64. The first element of the reply becomes AcuseXml,
+        /// which is also returned.
         /// </summary>
         public string FacturaInteligenteCancelaCFDI(string user, string pass, string rfc, string[] uuid, byte[] pfx, string pfxPassword, out string AcuseXml)
         {
             using (CFDIFacturaInteligente.FI_TFD PAC = new CFDLib.CFDIFacturaInteligente.FI_TFD())
             {
-                string[] Resp = PAC.CancelarCFDI(user, pass, rfc, uuid, "", pfxPassword);
+                string[] Resp = PAC.CancelarCFDI(user, pass, rfc, uuid, Convert.ToBase64String(pfx), pfxPassword);
                 AcuseXml = Resp.GetValue(0).ToString();
             }
-            return null;
+            return AcuseXml;
         }
 
         /// <summary>
