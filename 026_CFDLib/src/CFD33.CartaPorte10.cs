@@ -492,10 +492,10 @@ namespace CFDLib
                         CfdiWriteAttribute(generar_cadena, writer, "PesoNeto", mercancia.DetalleMercancia.PesoNeto.ToString(formatTwoDecimals).Replace(",", ""));
                         CfdiWriteAttribute(generar_cadena, writer, "PesoTara", mercancia.DetalleMercancia.PesoTara.ToString(formatTwoDecimals).Replace(",", ""));
 
-                        // NumPiezas is left out when it is 0 or less. When written, it uses the
-                        // same decimal pattern as the weights.
+                        // NumPiezas is left out when it is 0 or less. When written, it is a whole
+                        // number, with no decimal pattern.
                         if (mercancia.DetalleMercancia.NumPiezas > 0)
-                            CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", mercancia.DetalleMercancia.NumPiezas.ToString(formatTwoDecimals).Replace(",", ""));
+                            CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", mercancia.DetalleMercancia.NumPiezas.ToString());
 
                         CfdiWriteEndElement(generar_cadena, writer);
                     }
