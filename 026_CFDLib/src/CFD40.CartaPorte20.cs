@@ -393,7 +393,7 @@ namespace CFDLib
                             CfdiWriteAttribute(generar_cadena, writer, "PesoTara", m.DetalleMercancia.PesoTara.ToString(formato_numero).Replace(",", ""));
 
                             if (m.DetalleMercancia.NumPiezas > 0)
-                            { CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", m.DetalleMercancia.NumPiezas.ToString(formato_numero).Replace(",", "")); }
+                            { CfdiWriteAttribute(generar_cadena, writer, "NumPiezas", m.DetalleMercancia.NumPiezas.ToString()); }
 
                         CfdiWriteEndElement(generar_cadena, writer);
                     }
