@@ -146,14 +146,13 @@ namespace CFDLib
 
                     bool permitir_domicilio = true;
                     // A location with TipoEstacion "02" on a rail shipment gets no Domicilio node.
-                    // Every other case writes it, and the next lines dereference u.Domicilio
-                    // without a null check.
+                    // Every other case writes it when u.Domicilio is set.
                     if (u.TipoEstacion == "02" && comprobante.Complemento.CartaPorte20.Mercancias.TransporteFerroviario != null)
                     {
                         permitir_domicilio = false;
                     }
 
-                    if (permitir_domicilio == true)
+                    if (permitir_domicilio == true && u.Domicilio != null)
                     {
                         CfdiWriteStartElement(generar_cadena, writer, "cartaporte20:Domicilio");
 
