@@ -32,18 +32,19 @@ namespace CFDLib
                 if (comprobante != null)
                 {
 
-                    // Text fields are compared only with string.Empty, so a null string is not
-                    // reported here.
-                    if (comprobante.Version == string.Empty) masters.Add("Version");
+                    // The header text fields below treat a null or empty value as missing. Sello is
+                    // compared only with string.Empty: it is still null here, as the seal is made
+                    // after this check.
+                    if (string.IsNullOrEmpty(comprobante.Version)) masters.Add("Version");
                     if (comprobante.Fecha.ToString("yyyy-MM-dd") == string.Empty) masters.Add("Fecha");
                     if (comprobante.Sello == string.Empty) masters.Add("Sello");
-                    if (comprobante.NoCertificado == string.Empty) masters.Add("NoCertificado");
-                    if (comprobante.Certificado == string.Empty) masters.Add("Certificado");
+                    if (string.IsNullOrEmpty(comprobante.NoCertificado)) masters.Add("NoCertificado");
+                    if (string.IsNullOrEmpty(comprobante.Certificado)) masters.Add("Certificado");
                     // Only a negative subtotal is reported, so a subtotal of zero passes.
                     if (comprobante.SubTotal < 0) masters.Add("SubTotal");
-                    if (comprobante.Moneda == string.Empty) masters.Add("Moneda");
-                    if (comprobante.TipoDeComprobante == string.Empty) masters.Add("TipoDeComprobante");
-                    if (comprobante.LugarExpedicion == string.Empty) masters.Add("LugarExpedicion");
+                    if (string.IsNullOrEmpty(comprobante.Moneda)) masters.Add("Moneda");
+                    if (string.IsNullOrEmpty(comprobante.TipoDeComprobante)) masters.Add("TipoDeComprobante");
+                    if (string.IsNullOrEmpty(comprobante.LugarExpedicion)) masters.Add("LugarExpedicion");
 
                     #region "Valida CFDI Relacionados"
                     // The related-documents block is validated only when both the container and
