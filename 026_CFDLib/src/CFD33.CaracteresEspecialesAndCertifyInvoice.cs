@@ -576,6 +576,9 @@ namespace CFDLib
                         var respCFDI = ws_cfdi.EmitirTimbrar("AAA010101AAA.Test.User", "YOUR_TEST_PASSWORD", reqKey, cfd.Xml); //reqKey=RETURN DE PROCEDUREPUUCHACE EN MINETRA_FACTURAK
                         if (!respCFDI.isError)
                         {
+                            cfdi_result = respCFDI.XML;
+                            WriteFile(cfdi_path_result, cfdi_result);
+                            cfd.CFDXML = ReadTextFile(cfdi_path_result);
                         }
                         else
                         {
