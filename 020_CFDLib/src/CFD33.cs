@@ -810,8 +810,8 @@ namespace CFDLib
                 {
                     // TEST Parameters
                     PAC = 5906390;                                                                           // Indica el PAC que timbra un test
-                    // The test reply is only checked for isError; cfd.CFDXML is not replaced, so
-                    // the UUID check below decides the outcome.
+                    // The test reply is checked for isError, then its stamped XML replaces
+                    // cfd.CFDXML, as in production.
                     using (CFDLib.CFDI33FactureHoyPruebas.WsEmisionTimbrado33 servicewb = new CFDI33FactureHoyPruebas.WsEmisionTimbrado33())
                     {
                         CFDLib.CFDI33FactureHoyPruebas.wsResponseBO wsResponseBO = servicewb.EmitirTimbrar("AAA010101AAA.Test.User", "<FH_TEST_PASSWORD>", PAC, cfd.Xml);
@@ -819,6 +819,8 @@ namespace CFDLib
                         {
                             throw new Exception(string.Format("FactureHoy.Resultado: {0}", wsResponseBO.message));
                         }
+                        WriteFile(FileNameXmlCfdiTemporal, wsResponseBO.XML);
+                        cfd.CFDXML = ReadTextFile(FileNameXmlCfdiTemporal);
                     }
                 }
                 #endregion "TEST"
