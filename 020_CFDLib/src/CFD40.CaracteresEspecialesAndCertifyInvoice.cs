@@ -731,6 +731,8 @@ namespace CFDLib
                         {
                             throw new Exception(string.Format("FactureHoy.Resultado: {0}", respuestaTim.message));
                         }
+                        WriteFile(filenameSignedXml, respuestaTim.XML);
+                        cfd.CFDXML = ReadTextFile(filenameSignedXml);
                     }
                 }
                 else if (EnProduccion)
