@@ -310,7 +310,7 @@ namespace CFDLib
 
                 var error = string.Format(
                     "Paso 4.3.1: CFD3 Timbrando enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}",
-                    Comprobante.Folio.ToString(), DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"),
+                    Comprobante.Folio, DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"),
                     "00:00:00");
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(error, "Facturak",
                     EventLogEntryType.Information, "Application");
@@ -338,7 +338,7 @@ namespace CFDLib
                 }
                 error = string.Format(
                     "Paso 4.3.2: CFD3 Termina enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}",
-                    Comprobante.Folio.ToString(), DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"),
+                    Comprobante.Folio, DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"),
                     "00:00:00");
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(error, "Facturak",
                     EventLogEntryType.Information, "Application");
