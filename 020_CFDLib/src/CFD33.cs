@@ -461,10 +461,8 @@ namespace CFDLib
                 }
                 cfd.CFDXML = cfd.CFDXML.Replace("utf-8", "UTF-8").Trim();
                 string Msg = "Paso 4.3.1: CFD3 Timbrando enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}";
-                // Comprobante.Folio is read without a null check, so an invoice with no Folio
-                // throws here, before any service call.
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(string.Format(Msg,
-                        Comprobante.Folio.ToString(),
+                        Comprobante.Folio,
                         DateTime.Now.ToString("dd/MM/yyyy"),
                         DateTime.Now.ToString("HH:mm:ss"),
                         "00:00:00"),
@@ -500,7 +498,7 @@ namespace CFDLib
                 }
                 Msg = "Paso 4.3.2: CFD3 Termina enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}";
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(string.Format(Msg,
-                        Comprobante.Folio.ToString(),
+                        Comprobante.Folio,
                         DateTime.Now.ToString("dd/MM/yyyy"),
                         DateTime.Now.ToString("HH:mm:ss"),
                         "00:00:00"),
