@@ -404,7 +404,7 @@ namespace CFDLib
                 }
                 cfd.CFDXML = cfd.CFDXML.Replace("utf-8", "UTF-8").Trim();
                 string pMensaje = "Paso 4.3.1: CFD3 Timbrando enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}";
-                object[] vParams = new string[]{ Comprobante.Folio.ToString(), System.DateTime.Now.ToString("dd/MM/yyyy"), System.DateTime.Now.ToString("HH:mm:ss"), "00:00:00" };
+                object[] vParams = new string[]{ Comprobante.Folio, System.DateTime.Now.ToString("dd/MM/yyyy"), System.DateTime.Now.ToString("HH:mm:ss"), "00:00:00" };
                 CLS_EventLog.WriteToEventLog(string.Format(pMensaje, vParams), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
 
                 string tken; 
@@ -438,7 +438,7 @@ namespace CFDLib
                 }
 
                 string pMensaje2 = "Paso 4.3.2: CFD3 Termina enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}";
-                vParams = new string[]{ Comprobante.Folio.ToString(), System.DateTime.Now.ToString("dd/MM/yyyy"), System.DateTime.Now.ToString("HH:mm:ss"), "00:00:00" };
+                vParams = new string[]{ Comprobante.Folio, System.DateTime.Now.ToString("dd/MM/yyyy"), System.DateTime.Now.ToString("HH:mm:ss"), "00:00:00" };
                 CLS_EventLog.WriteToEventLog(string.Format(pMensaje2, vParams), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
 
                 cfd.TimbreFiscalDigital = FacturaHandler.GetTimbreFiscalDigital(cfd.CFDXML);
