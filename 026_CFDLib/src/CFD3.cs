@@ -578,6 +578,8 @@ namespace CFDLib
                                                                         IdOrganization, cfd.Xml);
                         if (!resultado.isError)
                         {
+                            WriteFile(onlyXMLSignedFileName, resultado.XML);
+                            cfd.CFDXML = ReadTextFile(onlyXMLSignedFileName);
                         }
                         else
                         {
