@@ -406,9 +406,9 @@ namespace CFDLib.Bussines.Complementos
                         csAutotransp.IdentificacionVehicular = csIdVehicular;
                     }
 
-                    // Each Remolques element found becomes one trailer entry carrying its own
-                    // SubTipoRem and Placa.
-                    XElement[] eles_Remolques = Array.FindAll(ele_AutotranspFeds[0].Elements().ToArray(), x => x.Name == cartaporte + "Remolques");
+                    // Each Remolque child of the Remolques element becomes one trailer entry
+                    // carrying its own SubTipoRem and Placa.
+                    XElement[] eles_Remolques = ele_AutotranspFeds[0].Elements(cartaporte + "Remolques").Elements(cartaporte + "Remolque").ToArray();
 
                     if (eles_Remolques.Length > 0)
                     {
@@ -508,7 +508,7 @@ namespace CFDLib.Bussines.Complementos
 
                     }
 
-                    XElement[] eles_DerechosDePaso = Array.FindAll(eles_FerrovAux, x => x.Name == cartaporte + "DerechoDePaso");
+                    XElement[] eles_DerechosDePaso = Array.FindAll(eles_FerrovAux, x => x.Name == cartaporte + "DerechosDePaso");
 
                     if (eles_DerechosDePaso.Length > 0)
                     {
@@ -1100,7 +1100,7 @@ namespace CFDLib.Bussines.Complementos
                         csAutotransp.Seguros.PrimaSeguro = GetAttributeValueDecimal(ele_Seguros, "PrimaSeguro");
                     }
 
-                    XElement[] eles_Remolques = Array.FindAll(ele_AutotranspFeds[0].Elements().ToArray(), x => x.Name == cartaporte20 + "Remolques");
+                    XElement[] eles_Remolques = ele_AutotranspFeds[0].Elements(cartaporte20 + "Remolques").Elements(cartaporte20 + "Remolque").ToArray();
 
                     if (eles_Remolques.Length > 0)
                     {
@@ -1191,7 +1191,7 @@ namespace CFDLib.Bussines.Complementos
 
                     }
 
-                    XElement[] eles_DerechosDePaso = Array.FindAll(eles_FerrovAux, x => x.Name == cartaporte20 + "DerechoDePaso");
+                    XElement[] eles_DerechosDePaso = Array.FindAll(eles_FerrovAux, x => x.Name == cartaporte20 + "DerechosDePaso");
 
                     if (eles_DerechosDePaso.Length > 0)
                     {
@@ -1692,7 +1692,7 @@ namespace CFDLib.Bussines.Complementos
                         csAutotransp.Seguros.PrimaSeguro = GetAttributeValueDecimal(ele_Seguros, "PrimaSeguro");
                     }
 
-                    XElement[] eles_Remolques = Array.FindAll(ele_Autotranspotes[0].Elements().ToArray(), x => x.Name == cartaporte30 + "Remolques");
+                    XElement[] eles_Remolques = ele_Autotranspotes[0].Elements(cartaporte30 + "Remolques").Elements(cartaporte30 + "Remolque").ToArray();
 
                     if (eles_Remolques.Length > 0)
                     {
@@ -1781,7 +1781,7 @@ namespace CFDLib.Bussines.Complementos
 
                     }
 
-                    XElement[] eles_DerechosDePaso = Array.FindAll(eles_FerrovAux, x => x.Name == cartaporte30 + "DerechoDePaso");
+                    XElement[] eles_DerechosDePaso = Array.FindAll(eles_FerrovAux, x => x.Name == cartaporte30 + "DerechosDePaso");
 
                     if (eles_DerechosDePaso.Length > 0)
                     {
@@ -2310,7 +2310,7 @@ namespace CFDLib.Bussines.Complementos
                         csAutotransp.Seguros.PrimaSeguro = GetAttributeValueDecimal(ele_Seguros, "PrimaSeguro");
                     }
 
-                    XElement[] eles_Remolques = Array.FindAll(ele_Autotranspotes[0].Elements().ToArray(), x => x.Name == cartaporte31 + "Remolques");
+                    XElement[] eles_Remolques = ele_Autotranspotes[0].Elements(cartaporte31 + "Remolques").Elements(cartaporte31 + "Remolque").ToArray();
 
                     if (eles_Remolques.Length > 0)
                     {
@@ -2399,7 +2399,7 @@ namespace CFDLib.Bussines.Complementos
 
                     }
 
-                    XElement[] eles_DerechosDePaso = Array.FindAll(eles_FerrovAux, x => x.Name == cartaporte31 + "DerechoDePaso");
+                    XElement[] eles_DerechosDePaso = Array.FindAll(eles_FerrovAux, x => x.Name == cartaporte31 + "DerechosDePaso");
 
                     if (eles_DerechosDePaso.Length > 0)
                     {
