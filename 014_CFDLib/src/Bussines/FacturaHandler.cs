@@ -1506,7 +1506,7 @@ namespace CFDLib.Bussines
                             writer1.WriteString("1");
                             writer1.WriteEndAttribute();
                         }
-                        else if ((comprobante.TipoCambio > 0.0))
+                        else if ((comprobante.Version == "3.2") || (comprobante.TipoCambio > 0.0))
                         {
                             writer1.WriteStartAttribute("TipoCambio");
                             writer1.WriteString(comprobante.TipoCambio.ToString(format).Replace(",", "").Trim());
