@@ -2289,18 +2289,18 @@ namespace CFDLib.Bussines
                 AddToList(retencion.Emisor.NomDenRazSocE);
                 AddToList(retencion.Emisor.CURPE);
 
-                if (retencion.Receptor != null)
+                if (retencion.Receptor != null && !string.IsNullOrEmpty(retencion.Receptor.Nacionalidad))
                 {
                     AddToList(retencion.Receptor.Nacionalidad);
-                    // Unlike the XML writer, the chain chooses the national fields by the presence
-                    // of Nacional, not by the Nacionalidad text.
-                    if (retencion.Receptor.Nacional != null)
+                    // As in the XML writer, the Nacionalidad text chooses the national or the
+                    // foreign fields.
+                    if (string.Equals("NACIONAL", retencion.Receptor.Nacionalidad.Trim().ToUpper()) && retencion.Receptor.Nacional != null)
                     {
                         AddToList(retencion.Receptor.Nacional.RFCRecep);
                         AddToList(retencion.Receptor.Nacional.NomDenRazSocR);
                         AddToList(retencion.Receptor.Nacional.CURPR);
                     }
-                    else if(retencion.Receptor.Extranjero != null)
+                    else if(!string.Equals("NACIONAL", retencion.Receptor.Nacionalidad.Trim().ToUpper()) && retencion.Receptor.Extranjero != null)
                     {
                         AddToList(retencion.Receptor.Extranjero.NumRegIdTrib);
                         AddToList(retencion.Receptor.Extranjero.NomDenRazSocR);
@@ -2450,9 +2450,9 @@ namespace CFDLib.Bussines
                                 if(fideico.RetEfectFideicomiso != null)
                                 {
                                     // DescRetRelPagFideic on the next line is also added directly,
-                                    // so it keeps its own spacing and is not dropped when empty.
+                                    // so it is not dropped when empty; it is trimmed as in the XML.
                                     AddToList(Convert.ToDecimal(fideico.RetEfectFideicomiso.MontRetRelPagFideic) != -0.01M ? fideico.RetEfectFideicomiso.MontRetRelPagFideic.ToString(format).Replace(",", "") : "");
-                                    _fields.Add(fideico.RetEfectFideicomiso.DescRetRelPagFideic);
+                                    _fields.Add(fideico.RetEfectFideicomiso.DescRetRelPagFideic.Trim());
                                 }
                                 break;
                             case TipoComplementos.PLANES_DE_RETIRO:
@@ -2538,10 +2538,10 @@ namespace CFDLib.Bussines
                 AddToList(retencion.Emisor.NomDenRazSocE);
                 AddToList(retencion.Emisor.RegimenFiscalE);
 
-                if (retencion.Receptor != null)
+                if (retencion.Receptor != null && !string.IsNullOrEmpty(retencion.Receptor.Nacionalidad))
                 {
                     AddToList(retencion.Receptor.Nacionalidad);
-                    if (retencion.Receptor.Nacional != null)
+                    if (string.Equals("NACIONAL", retencion.Receptor.Nacionalidad.Trim().ToUpper()) && retencion.Receptor.Nacional != null)
                     {
                         AddToList(retencion.Receptor.Nacional.RFCRecep);
                         AddToList(retencion.Receptor.Nacional.NomDenRazSocR);
@@ -2549,7 +2549,7 @@ namespace CFDLib.Bussines
                         // DomicilioFiscalR follows the CURP. When it is empty, AddToList drops it.
                         AddToList(retencion.Receptor.Nacional.DomicilioFiscalR);
                     }
-                    else if (retencion.Receptor.Extranjero != null)
+                    else if (!string.Equals("NACIONAL", retencion.Receptor.Nacionalidad.Trim().ToUpper()) && retencion.Receptor.Extranjero != null)
                     {
                         AddToList(retencion.Receptor.Extranjero.NumRegIdTrib);
                         AddToList(retencion.Receptor.Extranjero.NomDenRazSocR);
@@ -2699,8 +2699,8 @@ namespace CFDLib.Bussines
                                 {
                                     AddToList(Convert.ToDecimal(fideico.RetEfectFideicomiso.MontRetRelPagFideic) != -0.01M ? fideico.RetEfectFideicomiso.MontRetRelPagFideic.ToString(format).Replace(",", "") : "");
                                     // This is also added directly, so an empty description still
-                                    // produces an empty slot.
-                                    _fields.Add(fideico.RetEfectFideicomiso.DescRetRelPagFideic);
+                                    // produces an empty slot. It is trimmed as in the XML.
+                                    _fields.Add(fideico.RetEfectFideicomiso.DescRetRelPagFideic.Trim());
                                 }
                                 break;
                             case TipoComplementos.PLANES_DE_RETIRO:
