@@ -439,7 +439,7 @@ namespace CFDLib
                 cfd.CFDXML = cfd.CFDXML.Replace("utf-8", "UTF-8").Trim();//Temporalmente hasta que se resuelva el tema de que si es UTF-8 o UTF8
 
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(string.Format("Paso 4.3.1: CFD3 Timbrando enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}",
-                    Comprobante.Folio.ToString(), DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
+                    Comprobante.Folio, DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
 
                 if (EnProduccion)
                 {
@@ -467,7 +467,7 @@ namespace CFDLib
                 }
 
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(string.Format("Paso 4.3.2: CFD3 Termina enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}",
-                    Comprobante.Folio.ToString(), DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
+                    Comprobante.Folio, DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", System.Diagnostics.EventLogEntryType.Information, "Application");
 
                 cfd.TimbreFiscalDigital = fH.GetTimbreFiscalDigital(cfd.CFDXML);
 
@@ -777,6 +777,7 @@ namespace CFDLib
                     cuentapac33 = 5906390;
                     using (CFDI33FactureHoyPruebas.WsEmisionTimbrado33 pac = new CFDI33FactureHoyPruebas.WsEmisionTimbrado33())
                     {
+                        cfd.Xml = Encoding.UTF8.GetBytes(cfd.CFDXML);
                         CFDI33FactureHoyPruebas.wsResponseBO result = pac.EmitirTimbrar("AAA010101AAA.Test.User", "FACTUREHOY_TEST_PASSWORD_PLACEHOLDER",
                             cuentapac33, cfd.Xml);
                         if (result.isError == true)
