@@ -376,7 +376,7 @@ namespace CFDLib
 
                 cfd.CFDXML = cfd.CFDXML.Replace("utf-8", "UTF-8").Trim();
 
-                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Paso 4.3.1: CFD3 Timbrando enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}", Comprobante.Folio.ToString(), DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", EventLogEntryType.Information, "Application");
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Paso 4.3.1: CFD3 Timbrando enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}", Comprobante.Folio, DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", EventLogEntryType.Information, "Application");
 
                 if (EnProduccion)
                 {
@@ -407,7 +407,7 @@ namespace CFDLib
                     }
                 }
 
-                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Paso 4.3.2: CFD3 Termina enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}", Comprobante.Folio.ToString(), DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", EventLogEntryType.Information, "Application");
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Paso 4.3.2: CFD3 Termina enviando documento a PAC Ecodex archivo {0} // {1} // {2} // {3}", Comprobante.Folio, DateTime.Now.ToString("dd/MM/yyyy"), DateTime.Now.ToString("HH:mm:ss"), "00:00:00"), "Facturak", EventLogEntryType.Information, "Application");
 
                 cfd.TimbreFiscalDigital = fc.GetTimbreFiscalDigital(cfd.CFDXML);
 
@@ -687,6 +687,7 @@ namespace CFDLib
                     tecnologia = 5906390;
                     using (CFDI33FactureHoyPruebas.WsEmisionTimbrado33 ws = new CFDI33FactureHoyPruebas.WsEmisionTimbrado33())
                     {
+                        cfd.Xml = System.Text.Encoding.UTF8.GetBytes(cfd.CFDXML);
                         CFDI33FactureHoyPruebas.wsResponseBO resultado = ws.EmitirTimbrar("AAA010101AAA.Test.User", "<PASSWORD_PRUEBAS>", tecnologia, cfd.Xml);
 
                         if (resultado.isError)
