@@ -478,9 +478,9 @@ namespace CFDLib
                         {
                             AddToList(parte.ClaveProdServ);
                             if (parte.NoIdentificacion != null) { AddToList(parte.NoIdentificacion); }
-                            // A part's quantity always uses six decimals, and the group separator
-                            // is not removed from it.
-                            AddToList(parte.Cantidad.ToString("N6"));
+                            // A part's quantity always uses six decimals, with the group separator
+                            // removed as in the XML.
+                            AddToList(parte.Cantidad.ToString("N6").Replace(",", ""));
                             if (parte.Unidad != null) { AddToList(parte.Unidad); }
                             AddToList(parte.Descripcion);
                             // A part's ValorUnitario and Importe are skipped when they are zero.
