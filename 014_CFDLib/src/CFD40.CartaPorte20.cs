@@ -43,10 +43,10 @@ namespace CFDLib
             // TranspInternac is written through the enum's ToString. The enum member names are
             // therefore the literal values that appear in the output.
             CfdiWriteAttribute(generar_cadena, writer, "TranspInternac", comprobante.Complemento.CartaPorte20.TranspInternac.ToString());
-            // The three customs-related attributes are written only when TranspInternac equals the
-            // member named No. The same test also controls TipoEstacion and FraccionArancelaria
-            // further down, so these rules must be changed together.
-            if (comprobante.Complemento.CartaPorte20.TranspInternac == Complementos.CartaPorte20.CartaPorteTranspInternac.No)
+            // The three customs-related attributes are written only for an international
+            // waybill (TranspInternac other than No). FraccionArancelaria further down follows
+            // the same rule.
+            if (comprobante.Complemento.CartaPorte20.TranspInternac != Complementos.CartaPorte20.CartaPorteTranspInternac.No)
             {
                 CfdiWriteAttribute(generar_cadena, writer, "EntradaSalidaMerc", comprobante.Complemento.CartaPorte20.EntradaSalidaMerc.ToString());
                 CfdiWriteAttribute(generar_cadena, writer, "ViaEntradaSalida", comprobante.Complemento.CartaPorte20.ViaEntradaSalida);
@@ -152,14 +152,13 @@ namespace CFDLib
                     }
                     bool guardarDomicilioUbic = true;
                     // For rail transport, a location whose TipoEstacion is "02" is written without
-                    // its address. Every other location always writes a Domicilio, which makes
-                    // item.Domicilio required here.
+                    // its address. Every other location writes its Domicilio when one is set.
                     if (item.TipoEstacion == "02" && comprobante.Complemento.CartaPorte20.Mercancias.TransporteFerroviario != null)
                     {
                         guardarDomicilioUbic = false;
                     }
                     // Domicilio
-                    if (guardarDomicilioUbic)
+                    if (guardarDomicilioUbic && item.Domicilio != null)
                     {
                         // Optional address parts are skipped when blank. Estado, Pais and
                         // CodigoPostal are always written, so they must be filled. The fields must
@@ -290,10 +289,10 @@ namespace CFDLib
                     {
                         CfdiWriteAttribute(generar_cadena, writer, "Moneda", item.Moneda);
                     }
-                    // The tariff fraction is written only when TranspInternac is No. The
+                    // The tariff fraction is written only for an international waybill. The
                     // foreign-trade UUID is added only when goods leave the country (Salida) and a
                     // UUID is given.
-                    if (comprobante.Complemento.CartaPorte20.TranspInternac == Complementos.CartaPorte20.CartaPorteTranspInternac.No)
+                    if (comprobante.Complemento.CartaPorte20.TranspInternac != Complementos.CartaPorte20.CartaPorteTranspInternac.No)
                     {
                         CfdiWriteAttribute(generar_cadena, writer, "FraccionArancelaria", item.FraccionArancelaria);
                         if (comprobante.Complemento.CartaPorte20.EntradaSalidaMerc == Complementos.CartaPorte20.CartaPorteEntradaSalidaMerc.Salida && !string.IsNullOrWhiteSpace(item.UUIDComercioExt))
