@@ -42,9 +42,9 @@ namespace CFDLib
 
                 if (comprobante != null)
                 {
-                    // String fields count as missing only when they equal string.Empty; a null
-                    // value is not added by these comparisons.
-                    if (comprobante.Version == string.Empty)
+                    // String fields count as missing when they are null or empty. Sello is the
+                    // exception: it is computed after this check, so a new invoice has none yet.
+                    if (string.IsNullOrEmpty(comprobante.Version))
                         lMancantes.Add("Version");
 
                     if (comprobante.Fecha.ToString("yyyy-MM-dd") == string.Empty)
@@ -53,23 +53,23 @@ namespace CFDLib
                     if (comprobante.Sello == string.Empty)
                         lMancantes.Add("Sello");
 
-                    if (comprobante.NoCertificado == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.NoCertificado))
                         lMancantes.Add("NoCertificado");
 
-                    if (comprobante.Certificado == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.Certificado))
                         lMancantes.Add("Certificado");
 
                     // SubTotal is reported only when negative, so a zero SubTotal passes.
                     if (comprobante.SubTotal < 0)
                         lMancantes.Add("SubTotal");
 
-                    if (comprobante.Moneda == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.Moneda))
                         lMancantes.Add("Moneda");
 
-                    if (comprobante.TipoDeComprobante == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.TipoDeComprobante))
                         lMancantes.Add("TipoDeComprobante");
 
-                    if (comprobante.LugarExpedicion == string.Empty)
+                    if (string.IsNullOrEmpty(comprobante.LugarExpedicion))
                         lMancantes.Add("LugarExpedicion");
 
                     // Related-CFDI checks run only when both the CfdiRelacionados node and its
