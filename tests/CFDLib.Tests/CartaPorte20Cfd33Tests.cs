@@ -60,4 +60,31 @@ public class CartaPorte20Cfd33Tests
         Assert.Contains("<cartaporte20:CartaPorte Version=\"2.0\" TranspInternac=\"No\" TotalDistRec=\"120.50\">", xml);
         Assert.Contains("PlacaVM=\"501AAA\"", xml);
     }
+
+    // Each identification guide of a good is an element of its own.
+    [Fact]
+    public void Two_identification_guides_of_a_good_make_two_elements()
+    {
+        Comprobante c = Traslado();
+        c.Complemento.CartaPorte20.Mercancias.Mercancia[0].GuiasIdentificacion = new[]
+        {
+            new CP.CartaPorteMercanciasMercanciaGuiasIdentificacion { NumeroGuiaIdentificacion = "GUIA000001", DescripGuiaIdentificacion = "Caja 1", PesoGuiaIdentificacion = 4m },
+            new CP.CartaPorteMercanciasMercanciaGuiasIdentificacion { NumeroGuiaIdentificacion = "GUIA000002", DescripGuiaIdentificacion = "Caja 2", PesoGuiaIdentificacion = 6m }
+        };
+        string xml = Encoding.UTF8.GetString(new CFD33().GeneraArchivoXml(c, 2, new ConfiguracionEntity()));
+
+        Assert.Contains("<cartaporte20:GuiasIdentificacion NumeroGuiaIdentificacion=\"GUIA000001\" DescripGuiaIdentificacion=\"Caja 1\" PesoGuiaIdentificacion=\"4\" />", xml);
+        Assert.Contains("<cartaporte20:GuiasIdentificacion NumeroGuiaIdentificacion=\"GUIA000002\" DescripGuiaIdentificacion=\"Caja 2\" PesoGuiaIdentificacion=\"6\" />", xml);
+    }
+
+    // GeneraFacturaEx checks the mandatory fields before it seals, so Sello is still unset there.
+    [Fact]
+    public void VerificarCamposMandatorios_reports_an_absent_Moneda_of_an_unsealed_CFDI33()
+    {
+        Comprobante c = Traslado();
+        c.Sello = null;
+        c.Moneda = null;
+        var ex = Assert.Throws<Exception>(() => new CFD33().VerificarCamposMandatorios(c, new ConfiguracionEntity()));
+        Assert.Equal("Faltan Campos mandatorios: Moneda", ex.Message);
+    }
 }
