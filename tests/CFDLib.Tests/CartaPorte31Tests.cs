@@ -50,7 +50,8 @@ public class CartaPorte31Tests
                         {
                             PermSCT = "TPAF01", NumPermisoSCT = "NumPermisoSCT",
                             IdentificacionVehicular = new CP.CartaPorteMercanciasAutotransporteIdentificacionVehicular { ConfigVehicular = "C2", PesoBrutoVehicular = 3.5m, PlacaVM = "501AAA", AnioModeloVM = 2020 },
-                            Seguros = new CP.CartaPorteMercanciasAutotransporteSeguros { AseguraRespCivil = "SW Seguros", PolizaRespCivil = "123456789" }
+                            Seguros = new CP.CartaPorteMercanciasAutotransporteSeguros { AseguraRespCivil = "SW Seguros", PolizaRespCivil = "123456789" },
+                            Remolques = new[] { new CP.CartaPorteMercanciasAutotransporteRemolque { SubTipoRem = "CTR004", Placa = "1AA2222" }, new CP.CartaPorteMercanciasAutotransporteRemolque { SubTipoRem = "CTR021", Placa = "3BB4444" } }
                         }
                     },
                     FiguraTransporte = new[]
@@ -82,6 +83,7 @@ public class CartaPorte31Tests
         Assert.Equal(new[] { 30m, 20m }, Array.ConvertAll(cp.Mercancias.Mercancia[1].CantidadTransporta, c => c.Cantidad));
         Assert.Equal(new[] { "DE000002", "DE000003" }, Array.ConvertAll(cp.Mercancias.Mercancia[1].CantidadTransporta, c => c.IDDestino));
         Assert.Equal("501AAA", cp.Mercancias.Autotransporte.IdentificacionVehicular.PlacaVM);
+        Assert.Equal(new[] { "1AA2222", "3BB4444" }, Array.ConvertAll(cp.Mercancias.Autotransporte.Remolques, r => r.Placa));
         Assert.Equal("URE180429TM6", cp.FiguraTransporte[0].RFCFigura);
         Assert.Equal("02", cp.FiguraTransporte[1].TipoFigura);
         Assert.Equal("PT01", cp.FiguraTransporte[1].PartesTransporte[0].ParteTransporte);
