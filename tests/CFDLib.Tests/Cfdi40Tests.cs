@@ -112,7 +112,7 @@ public class Cfdi40Tests : IDisposable
         c.Receptor.Rfc = "";
         c.Emisor = null;
         var ex = Assert.Throws<Exception>(() => new CFD40().VerificarCamposMandatorios(c, new ConfiguracionEntity()));
-        Assert.Equal("Faltan Campos mandatorios: Emisor, Receptor.Rfc", ex.Message);
+        Assert.Equal("Faltan Campos mandatorios: NoCertificado, Certificado, Emisor, Receptor.Rfc", ex.Message);
     }
 
     [Fact]
