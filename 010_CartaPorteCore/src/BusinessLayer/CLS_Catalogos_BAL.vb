@@ -393,7 +393,7 @@ Public Class CLS_Catalogos_BAL
 
             Catch ex As Exception
                 ' Undoes the truncate, the FOL_ACT reset and any rows written so far.
-                Transacion.RollBackTransaction()
+                If Transacion IsNot Nothing Then Transacion.RollBackTransaction()
                 Throw ex
             End Try
         Catch ex As Exception
