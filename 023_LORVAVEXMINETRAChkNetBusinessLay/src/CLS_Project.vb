@@ -349,7 +349,7 @@ Public Class CLS_Project
 
             ' Overall progress moves by 1 per step here. Value is never reset, so a second run
             ' on the same instance keeps counting from where the last one stopped.
-            ProgressRow.Maximum = 15
+            ProgressRow.Maximum = 17
             ProgressRow.Message = "Paso 1: Primero verificamos que la configuración del proyecto esté llena..."
             Application.DoEvents()
             If Project Is Nothing Then
