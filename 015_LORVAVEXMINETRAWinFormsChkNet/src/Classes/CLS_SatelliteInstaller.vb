@@ -55,6 +55,7 @@ Public Class CLS_SatelliteInstaller
             p = New CLS_Processes
 
             p.CallBack = Me.CallBack
+            p.doBackup = Me.doBackup
 
             myCHK = p.CheckConnection()
             If Not myCHK Then Return
@@ -1634,6 +1635,7 @@ Public Class CLS_SatelliteInstaller
                                     If verified Then Exit Do
 
                                 Loop While MessageBox.Show($"El proceso de verificación no se completó, ¿Desea volver a intentar desde el paso en el que se interrumpió?{vbNewLine}{vbNewLine}El Error: {temporalMessage}", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes
+                                If Not verified Then Throw New Exception($"El proceso de verificación no se completó. {temporalMessage}")
 
                             Else
 
