@@ -442,7 +442,7 @@ Public Class xCNC270010
                     ' An ERROR whose StrValue contains "Subproceso anulado", or any ERROR after
                     ' the user cancelled, shows no message and does not jump to the completion
                     ' page. The splash is hidden in every case.
-                    If Not e.Response.StrValue.Contains("Subproceso anulado") AndAlso
+                    If Not If(e.Response.StrValue, String.Empty).Contains("Subproceso anulado") AndAlso
                         Not Me.isCancelled Then
                         MessageBox.Show(e.Response.MssgGral, "Error", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
