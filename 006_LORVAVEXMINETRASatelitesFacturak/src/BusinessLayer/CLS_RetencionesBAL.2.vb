@@ -172,7 +172,7 @@ Partial Public Class CLS_RetencionesBAL
                         ' amounts each fall back to Decimal.MinValue on their own.
                         .DividOUtil = If(itmBook.HeaderTable.Rows(dividendo).Item("TipoSocDistrDiv") IsNot DBNull.Value,
                                New Retenciones.Complemento.DividOUtilEntity With {
-                                        .CveTipDivOUtil = itmBook.HeaderTable.Rows(dividendo).Item("MontISRAcredRet"),
+                                        .CveTipDivOUtil = If(itmBook.HeaderTable.Rows(dividendo).Item("MontISRAcredRet") IsNot DBNull.Value, itmBook.HeaderTable.Rows(dividendo).Item("MontISRAcredRet"), String.Empty),
                                         .MontDivAcumExt = If(itmBook.HeaderTable.Rows(dividendo).Item("MontDivAcumExt") IsNot DBNull.Value, itmBook.HeaderTable.Rows(dividendo).Item("MontDivAcumExt"), Decimal.MinValue),
                                         .MontDivAcumNal = If(itmBook.HeaderTable.Rows(dividendo).Item("MontDivAcumNal") IsNot DBNull.Value, itmBook.HeaderTable.Rows(dividendo).Item("MontDivAcumNal"), Decimal.MinValue),
                                         .MontISRAcredNal = If(itmBook.HeaderTable.Rows(dividendo).Item("MontISRAcredNal") IsNot DBNull.Value, itmBook.HeaderTable.Rows(dividendo).Item("MontISRAcredNal"), Decimal.MinValue),
