@@ -195,7 +195,7 @@ Namespace BusinessLayer
                             ' non-null. Its inner amounts fall back to Decimal.MinValue one by
                             ' one, so a row can carry DividOUtil with some amounts unset.
                             .DividOUtil = If(book.HeaderTable.Rows(i)("TipoSocDistrDiv") IsNot DBNull.Value, New CFDLib.Entities.Retenciones.Complemento.DividOUtilEntity With {
-                                                                                                                 .CveTipDivOUtil = CType(book.HeaderTable.Rows(i)("MontISRAcredRet"), String),
+                                                                                                                 .CveTipDivOUtil = If(book.HeaderTable.Rows(i)("MontISRAcredRet") IsNot DBNull.Value, book.HeaderTable.Rows(i)("MontISRAcredRet"), String.Empty),
                                                                                                                  .MontDivAcumExt = If(book.HeaderTable.Rows(i)("MontDivAcumExt") IsNot DBNull.Value, book.HeaderTable.Rows(i)("MontDivAcumExt"), Decimal.MinValue),
                                                                                                                  .MontDivAcumNal = If(book.HeaderTable.Rows(i)("MontDivAcumNal") IsNot DBNull.Value, book.HeaderTable.Rows(i)("MontDivAcumNal"), Decimal.MinValue),
                                                                                                                  .MontISRAcredNal = If(book.HeaderTable.Rows(i)("MontISRAcredNal") IsNot DBNull.Value, book.HeaderTable.Rows(i)("MontISRAcredNal"), Decimal.MinValue),
