@@ -82,10 +82,10 @@ Partial Public Class CLS_RetencionesBAL
             ''Periodo
             RetencionEntity.Periodo = New CFDLib.Entities.Retenciones.PeriodoEntity()
             With RetencionEntity.Periodo
-                ' A null fiscal year reads as 1 and a null start month reads as 1.
-                .Ejerc = If(Ds.HeaderTable.Rows(0)("Ejercicio") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("Ejercicio"), 1)
+                ' A null fiscal year reads as 2004 and a null start or final month reads as 1.
+                .Ejerc = If(Ds.HeaderTable.Rows(0)("Ejercicio") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("Ejercicio"), 2004)
                 .MesIni = If(Ds.HeaderTable.Rows(0)("Mesinicial") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("Mesinicial"), 1)
-                .MesFin = If(Ds.HeaderTable.Rows(0)("MesFinal") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("MesFinal"), 2004)
+                .MesFin = If(Ds.HeaderTable.Rows(0)("MesFinal") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("MesFinal"), 1)
                 ' The SAT month values are kept as strings and default to empty, apart from the
                 ' numeric months above.
                 .MesIniSAT = If(Ds.HeaderTable.Rows(0)("MesinicialSAT") IsNot DBNull.Value, Ds.HeaderTable.Rows(0)("MesinicialSAT"), String.Empty)
@@ -166,7 +166,7 @@ Partial Public Class CLS_RetencionesBAL
                         ' amounts default to Decimal.MinValue when null.
                         .DividOUtil = If(Ds.HeaderTable.Rows(i)("TipoSocDistrDiv") IsNot DBNull.Value,
                                          New CFDLib.Entities.Retenciones.Complemento.DividOUtilEntity() With {
-                                            .CveTipDivOUtil = Ds.HeaderTable.Rows(i)("MontISRAcredRet"),
+                                            .CveTipDivOUtil = If(Ds.HeaderTable.Rows(i)("MontISRAcredRet") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("MontISRAcredRet"), String.Empty),
                                             .MontDivAcumExt = If(Ds.HeaderTable.Rows(i)("MontDivAcumExt") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("MontDivAcumExt"), Decimal.MinValue),
                                             .MontDivAcumNal = If(Ds.HeaderTable.Rows(i)("MontDivAcumNal") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("MontDivAcumNal"), Decimal.MinValue),
                                             .MontISRAcredNal = If(Ds.HeaderTable.Rows(i)("MontISRAcredNal") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("MontISRAcredNal"), Decimal.MinValue),
