@@ -112,8 +112,11 @@ Namespace BusinessLayer
             Dim s_config_gen As CLS_GeneralConfigInfo
             s_config_gen = setBLL.LoadGeneralConfiguracion()
 
-            ' Test mode is refused before any certificate or provider work is done. When no
-            ' configuration is loaded, this check is skipped.
+            ' Test mode is refused before any certificate or provider work is done, and so is a
+            ' configuration that cannot be loaded.
+            If s_config_gen Is Nothing Then
+                Throw New Exception("No fue posible cargar la configuración general.")
+            End If
             If s_config_gen IsNot Nothing Then
                 If s_config_gen.CFDIEnProduccion = False Then
                     Throw New Exception("No es posible cancelar en modo de pruebas.")
