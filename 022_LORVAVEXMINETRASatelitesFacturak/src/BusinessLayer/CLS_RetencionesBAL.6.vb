@@ -74,11 +74,13 @@ Partial Public Class CLS_RetencionesBAL
                 ' without IconPath.
                 icoPath = GetResourceIcon_Path("BtnTimbRet")
                 If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
-                    btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                     btnInfo.IconPath = icoPath
                 End If
 
                 btnId = btnBAL.Save(btnInfo)
+                If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
+                    btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
+                End If
             End If
 
 
@@ -141,11 +143,13 @@ Partial Public Class CLS_RetencionesBAL
 
                     icoPath = GetResourceIcon_Path("BtnVerRPT")
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
-                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                         btnInfo.IconPath = icoPath
                     End If
 
                     btnId = btnBAL.Save(btnInfo)
+                    If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
+                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
+                    End If
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
@@ -190,11 +194,13 @@ Partial Public Class CLS_RetencionesBAL
 
                     icoPath = GetResourceIcon_Path("BtnVerXML")
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
-                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                         btnInfo.IconPath = icoPath
                     End If
 
                     btnId = btnBAL.Save(btnInfo)
+                    If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
+                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
+                    End If
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
@@ -239,11 +245,13 @@ Partial Public Class CLS_RetencionesBAL
 
                     icoPath = GetResourceIcon_Path("BtnCancelRet")
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
-                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                         btnInfo.IconPath = icoPath
                     End If
 
                     btnId = btnBAL.Save(btnInfo)
+                    If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
+                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
+                    End If
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
@@ -287,11 +295,13 @@ Partial Public Class CLS_RetencionesBAL
 
                     icoPath = GetResourceIcon_Path("BtnExpXML")
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
-                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                         btnInfo.IconPath = icoPath
                     End If
 
                     btnId = btnBAL.Save(btnInfo)
+                    If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
+                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
+                    End If
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
@@ -336,11 +346,13 @@ Partial Public Class CLS_RetencionesBAL
 
                     icoPath = GetResourceIcon_Path("BtnExpPDF")
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
-                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                         btnInfo.IconPath = icoPath
                     End If
 
                     btnId = btnBAL.Save(btnInfo)
+                    If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
+                        btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
+                    End If
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
