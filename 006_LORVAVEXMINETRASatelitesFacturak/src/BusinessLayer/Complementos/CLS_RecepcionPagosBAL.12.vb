@@ -67,13 +67,15 @@ Namespace BusinessLayer.Complementos
                     ' When the icon path is empty or the file is absent, the button is still
                     ' saved, just without an icon.
                     If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
-                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
-                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
                         ' IconPath keeps the local path of the file that was uploaded.
                         objButton.IconPath = ImageFilePath
                     End If
                     'guardamos en la base de datos.
                     IdTmp = objManagerButtons.Save(objButton)
+                    If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
+                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
+                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
+                    End If
                 End If
 
                 objButton = New CLS_ButtonInfo
@@ -101,12 +103,14 @@ Namespace BusinessLayer.Complementos
                     'definimos el nombre de la imagen que buscaremos para el boton
                     ImageFilePath = GetResourceIcon_Path("BtnVerXML")
                     If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
-                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
-                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
                         objButton.IconPath = ImageFilePath
                     End If
                     'guardamos en la base de datos.
                     IdTmp = objManagerButtons.Save(objButton)
+                    If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
+                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
+                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
+                    End If
                 End If
                 objButton = New CLS_ButtonInfo
                 objButton.IdConfiguracion = IntegradorId
@@ -133,12 +137,14 @@ Namespace BusinessLayer.Complementos
                     'definimos el nombre de la imagen que buscaremos para el boton
                     ImageFilePath = GetResourceIcon_Path("BtnExpXML")
                     If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
-                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
-                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
                         objButton.IconPath = ImageFilePath
                     End If
                     'guardamos en la base de datos.
                     IdTmp = objManagerButtons.Save(objButton)
+                    If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
+                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
+                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
+                    End If
                 End If
                 objButton = New CLS_ButtonInfo
                 objButton.IdConfiguracion = IntegradorId
@@ -165,12 +171,14 @@ Namespace BusinessLayer.Complementos
                     'definimos el nombre de la imagen que buscaremos para el boton
                     ImageFilePath = GetResourceIcon_Path("BtnExpPDF")
                     If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
-                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
-                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
                         objButton.IconPath = ImageFilePath
                     End If
                     'guardamos en la base de datos.
                     IdTmp = objManagerButtons.Save(objButton)
+                    If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
+                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
+                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
+                    End If
                 End If
                 objButton = New CLS_ButtonInfo
                 objButton.IdConfiguracion = IntegradorId
@@ -199,12 +207,14 @@ Namespace BusinessLayer.Complementos
                     'definimos el nombre de la imagen que buscaremos para el boton
                     ImageFilePath = GetResourceIcon_Path("RPT")
                     If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
-                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
-                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
                         objButton.IconPath = ImageFilePath
                     End If
                     'guardamos en la base de datos.
                     IdTmp = objManagerButtons.Save(objButton)
+                    If (Not String.IsNullOrEmpty(ImageFilePath)) AndAlso IO.File.Exists(ImageFilePath) Then
+                        'se sube la imagen a la bd y se liga con boton, esto se hara al usuario iniciales=bd
+                        objManagerButtons.UploadIconImageFile(IdTmp, ImageFilePath, PROCNASA.gUsuario.Iniciales)
+                    End If
                 Else
                     ' Only the Visualizar Factura button has its existing rows rewritten, so a
                     ' change of satellite reaches buttons saved earlier. The other four keep the
