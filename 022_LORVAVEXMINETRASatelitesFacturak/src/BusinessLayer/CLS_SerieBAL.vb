@@ -252,7 +252,7 @@ Namespace BusinessLayer
 
         Public Function GetSerieByBookId(BookId As Integer) As CLS_SerieInfo
             Try
-                Dim SerieInfo As New CLS_SerieInfo
+                Dim SerieInfo As CLS_SerieInfo = Nothing
                 Dim lst As New List(Of CLS_SerieInfo)
                 lst = m_SerieDAO.GetSeries()
 
@@ -322,11 +322,11 @@ Namespace BusinessLayer
         End Function
 
         Public Function SetNextFolio(SerieInfo As CLS_SerieInfo) As Integer
-            m_SerieDAO.SetNextFolio(SerieInfo)
+            Return m_SerieDAO.SetNextFolio(SerieInfo)
         End Function
 
         Public Function SetNextFolio(SerieInfo As CLS_SerieInfo, CLS_SQLCommandWithTransaction As CLS_SqlCommandWithTransaction) As Integer
-            m_SerieDAO.SetNextFolio(SerieInfo, CLS_SQLCommandWithTransaction)
+            Return m_SerieDAO.SetNextFolio(SerieInfo, CLS_SQLCommandWithTransaction)
         End Function
 
         Public Function GetSeriesReciboNET() As List(Of CLS_SerieInfo)
@@ -334,11 +334,11 @@ Namespace BusinessLayer
         End Function
 
         Public Function SetNextFolioTo(SerieInfo As CLS_SerieInfo, NextFolio As Long) As Integer
-            m_SerieDAO.SetNextFolioTo(SerieInfo, NextFolio)
+            Return m_SerieDAO.SetNextFolioTo(SerieInfo, NextFolio)
         End Function
 
         Public Function SetNextFolioToWithTransact(SerieInfo As CLS_SerieInfo, NextFolio As Integer, CLS_SQLCommandWithTransaction As CLS_SqlCommandWithTransaction) As Integer
-            m_SerieDAO.SetNextFolioTo(SerieInfo, NextFolio, CLS_SQLCommandWithTransaction)
+            Return m_SerieDAO.SetNextFolioTo(SerieInfo, NextFolio, CLS_SQLCommandWithTransaction)
         End Function
 
         Private Const LorvavexRequestFoliosMail = "solicitudes@folios.example"
@@ -772,7 +772,9 @@ Namespace BusinessLayer
                         Dim CantTotal As Integer = item.LastFolio - item.FirstFolio
                         Dim CantUsados As Integer = item.NextFolio - item.FirstFolio
 
-                        Table.Add(item.Serie, Math.Truncate((CantUsados * 100) / CantTotal))
+                        If CantTotal <> 0 Then
+                            Table.Add(item.Serie, Math.Truncate((CantUsados * 100) / CantTotal))
+                        End If
                     Next
                 End If
             End If
@@ -1244,7 +1246,7 @@ Namespace BusinessLayer
             Dim _Total As Decimal
 
             Dim Series As List(Of CLS_SerieInfo) = New CLS_SerieBAL().GetSeries
-            If Not Series Is Nothing And Series.Count > 0 Then
+            If Not Series Is Nothing AndAlso Series.Count > 0 Then
                 Dim FacturaBAL As New CLS_SerieBAL
                 Dim MontoTotal As Decimal = 0
 
