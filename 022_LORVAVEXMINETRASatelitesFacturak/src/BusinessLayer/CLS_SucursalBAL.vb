@@ -44,9 +44,6 @@ Namespace BusinessLayer
 
         Public Function GetSucursales() As List(Of CLS_SurcursalInfo)
             Try
-                ' This builds a fresh DAO, so a connection string assigned earlier through
-                ' ConnectionString is not carried into this call or later ones.
-                m_SucursalDAO = New CLS_SucursalDAO
                 Return m_SucursalDAO.GetSucursales
             Catch ex As Exception
                 Throw ex
