@@ -171,6 +171,7 @@ Namespace BusinessLayer
                     End If
 
                 End If
+                Return True
             Catch ex As Exception
                 Dim MsgException As String = String.Format("CLS_ReceivedComprobanteBAL.VerifySerieRECPAG: {0}", ex.Message)
                 Console.WriteLine(MsgException)
@@ -404,6 +405,7 @@ Namespace BusinessLayer
                         ReportBAL.Save(ReportInfo, Filters)
                     End With
                 End If
+                Return True
             Catch ex As Exception
 
                 Dim MsgException As String = String.Format("CLS_ReceivedComprobanteBAL.VerifyReceivedCFDRows: {0}", ex.Message)
@@ -508,6 +510,9 @@ Namespace BusinessLayer
                     DiskFileDestinationOptions1 = Nothing
                     'Obtención del archivo PDF.
                     FileContent = CLS_FileAccess.GetFileAsByteArray(strExportFile)
+                    ReportDocument.Close()
+                    ReportDocument.Dispose()
+                    File.Delete(strExportFile)
                 Else
                     Throw New Exception("No encontré un rpt publicado para las facturas recibidas.")
                 End If
@@ -551,6 +556,9 @@ Namespace BusinessLayer
                     DiskFileDestinationOptions1 = Nothing
                     'Obtención del archivo PDF.
                     FileContent = CLS_FileAccess.GetFileAsByteArray(strExportFile)
+                    ReportDocument.Close()
+                    ReportDocument.Dispose()
+                    File.Delete(strExportFile)
                 Else
                     Throw New Exception("No encontré un rpt publicado para las facturas recibidas.")
                 End If
@@ -896,7 +904,7 @@ Namespace BusinessLayer
                 eActionButtonCollection = eActionButtonDO.FindBy(eActionButtonInfo2)
                 If eActionButtonCollection Is Nothing OrElse eActionButtonCollection.Count <= 0 Then
                     eActionButtonInfo2.ExeFullPath = "eFacturas.exe"
-                    eActionButtonInfo2.ExeParameters = "&USR &PASS VFR &FOLIONUMBER"
+                    eActionButtonInfo2.ExeParameters = "&USR &PASS MFR &FOLIONUMBER"
                     eActionButtonInfo2.ProcessType = CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.SYSTEMEXE
                     eActionButtonInfo2.Prompt = "Visualizar XML"
                     Dim ButtonId As Integer = eActionButtonDO.Save(eActionButtonInfo2)
@@ -999,7 +1007,7 @@ Namespace BusinessLayer
                 eActionButtonCollection = eActionButtonDO.FindBy(eActionButtonInfo3)
                 If eActionButtonCollection Is Nothing OrElse eActionButtonCollection.Count <= 0 Then
                     eActionButtonInfo3.ExeFullPath = "eFacturas.exe"
-                    eActionButtonInfo3.ExeParameters = "&USR &PASS VFR &FOLIONUMBER"
+                    eActionButtonInfo3.ExeParameters = "&USR &PASS MFR &FOLIONUMBER"
                     eActionButtonInfo3.ProcessType = CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo.eType.SYSTEMEXE
                     eActionButtonInfo3.Prompt = "Visualizar XML"
                     Dim ButtonId As Integer = eActionButtonDO.Save(eActionButtonInfo3)
