@@ -268,4 +268,17 @@ Public Class TimbradoTests
         Dim row = New CLS_BookDataset("Retencion_Captura", "Num_doc = " & id, Nothing, cs).HeaderTable.Rows(0)
         Assert.Equal("", Convert.ToString(row("uuid")))
     End Sub
+
+    ' A dividend of the retention whose company type is given and its dividend type left empty: the retention is still read
+    ' for issuing (CLS_InvoicesRetencion reads it so), the dividend with an empty type.
+    <Fact>
+    Public Sub Retention_WithADividendOfNoType_IsRead()
+        Dim cs As String = Nothing
+        Dim id = NewRetention(cs)
+        CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_DividendosBAL.BookName, New List(Of CLS_FieldValues) From {
+            New CLS_FieldValues("NoRetencin", CDec(id), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numero),
+            New CLS_FieldValues("TipoSocDistrDiv", "Sociedad Nacional", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto)}, Nothing, cs)
+        Dim div = New CLS_RetencionesBAL().GetRetencion20(id).Complementos.OfType(Of CFDLib.Entities.Retenciones.Complemento.DividendosEntity)().Single().DividOUtil
+        Assert.Equal({"Sociedad Nacional", ""}, {div.TipoSocDistrDiv, div.CveTipDivOUtil})
+    End Sub
 End Class
