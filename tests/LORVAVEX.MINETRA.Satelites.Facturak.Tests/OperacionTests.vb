@@ -1,4 +1,5 @@
 Imports System.Data.SqlClient
+Imports LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
@@ -80,5 +81,16 @@ Public Class OperacionTests
         Assert.Equal(1, back.Detalle.Count)
         Assert.Equal("Dos", back.Detalle(0).Descripcion)
         Assert.Equal(2D, back.Detalle(0).Cantidad)
+    End Sub
+
+    ''' <summary>The branches are read from the database the object is given, also when the framework's configuration points at another.</summary>
+    <Fact>
+    Public Sub BranchesAreReadFromTheGivenDatabase()
+        Dim cs As String = Server & NewFacturakDatabase()
+        CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_SucursalBAL.BookName, New List(Of CLS_FieldValues) From {
+            New CLS_FieldValues("Nombre", "Matriz", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto)}, Nothing, cs)
+        Dim bal As New CLS_SucursalBAL With {.ConnectionString = cs}
+        NewFacturakDatabase()
+        Assert.Equal({"Matriz"}, bal.GetSucursales().Select(Function(b) b.Nombre))
     End Sub
 End Class
