@@ -91,13 +91,15 @@ Partial Public Class CLS_RecepcionPagosBAL
                     ' stored record's icon when a match was found.
                     lstrIconSaved = GetResourceIcon_Path("BtnCancelRet")
                     If Not String.IsNullOrEmpty(lstrIconSaved) AndAlso IO.File.Exists(lstrIconSaved) Then
-                        lobjButtonBL.UploadIconImageFile(lintIdSaved, lstrIconSaved, LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)
                         lobjButton.IconPath = lstrIconSaved
                     End If
 
                     ' Save runs after the icon step so that IconPath is already set on the object
                     ' being written.
                     lintIdSaved = lobjButtonBL.Save(lobjButton)
+                    If Not String.IsNullOrEmpty(lstrIconSaved) AndAlso IO.File.Exists(lstrIconSaved) Then
+                        lobjButtonBL.UploadIconImageFile(lintIdSaved, lstrIconSaved, LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
 
                 End With
             End If
@@ -135,11 +137,13 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                     lstrIconSaved = GetResourceIcon_Path("BtnTimbrado")
                     If Not String.IsNullOrEmpty(lstrIconSaved) AndAlso IO.File.Exists(lstrIconSaved) Then
-                        lobjButtonBL.UploadIconImageFile(lintIdSaved, lstrIconSaved, LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)
                         lobjButton.IconPath = lstrIconSaved
                     End If
 
                     lintIdSaved = lobjButtonBL.Save(lobjButton)
+                    If Not String.IsNullOrEmpty(lstrIconSaved) AndAlso IO.File.Exists(lstrIconSaved) Then
+                        lobjButtonBL.UploadIconImageFile(lintIdSaved, lstrIconSaved, LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
 
                 End With
             End If
@@ -177,11 +181,13 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                     lstrIconSaved = GetResourceIcon_Path("BtnEnvio")
                     If Not String.IsNullOrEmpty(lstrIconSaved) AndAlso IO.File.Exists(lstrIconSaved) Then
-                        lobjButtonBL.UploadIconImageFile(lintIdSaved, lstrIconSaved, LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)
                         lobjButton.IconPath = lstrIconSaved
                     End If
 
                     lintIdSaved = lobjButtonBL.Save(lobjButton)
+                    If Not String.IsNullOrEmpty(lstrIconSaved) AndAlso IO.File.Exists(lstrIconSaved) Then
+                        lobjButtonBL.UploadIconImageFile(lintIdSaved, lstrIconSaved, LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
 
                 End With
             End If
@@ -289,11 +295,13 @@ Partial Public Class CLS_RecepcionPagosBAL
                     ' either one does not affect the other.
                     lstrIconSaved = GetResourceIcon_Path("BtnCancelarVSAT")
                     If Not String.IsNullOrEmpty(lstrIconSaved) AndAlso IO.File.Exists(lstrIconSaved) Then
-                        lobjButtonBL.UploadIconImageFile(lintIdSaved, lstrIconSaved, LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)
                         lobjButton.IconPath = lstrIconSaved
                     End If
 
                     lintIdSaved = lobjButtonBL.Save(lobjButton)
+                    If Not String.IsNullOrEmpty(lstrIconSaved) AndAlso IO.File.Exists(lstrIconSaved) Then
+                        lobjButtonBL.UploadIconImageFile(lintIdSaved, lstrIconSaved, LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales)
+                    End If
 
                 End With
             End If
