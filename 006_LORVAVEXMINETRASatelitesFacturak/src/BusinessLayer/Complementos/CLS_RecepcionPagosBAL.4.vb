@@ -84,17 +84,14 @@ Partial Public Class CLS_RecepcionPagosBAL
                     ' nothing is uploaded and IconPath keeps any value the found record already
                     ' had.
                     If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
-                        ' The upload runs before Save, so it receives the id returned by the
-                        ' previous block's Save. For this first button ConfigId is still 0.
-                        ' Reordering the blocks changes which id each upload gets.
-                        Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
                         .IconPath = BtnIconPath
                     End If
                 End With
 
-                ' Save runs after the icon upload, and its return value becomes the ConfigId for
-                ' the next button's upload.
                 ConfigId = Button.Save(ButtonInfoTmp)
+                If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
+                    Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
+                End If
             Else
 
             End If
@@ -131,13 +128,14 @@ Partial Public Class CLS_RecepcionPagosBAL
                     .Enabled = True
                     BtnIconPath = GetResourceIcon_Path("BtnVerXML")
                     If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
-                        ' ConfigId here is the id returned by the Save of the view button above.
-                        Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
                         .IconPath = BtnIconPath
                     End If
                 End With
 
                 ConfigId = Button.Save(ButtonInfoTmp)
+                If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
+                    Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
+                End If
             Else
 
             End If
@@ -175,13 +173,14 @@ Partial Public Class CLS_RecepcionPagosBAL
                     BtnIconPath = GetResourceIcon_Path("BtnSuprimirPago")
 
                     If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
-                        ' ConfigId here is the id returned by the Save of the view-XML button.
-                        Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
                         .IconPath = BtnIconPath
                     End If
                 End With
 
                 ConfigId = Button.Save(ButtonInfoTmp)
+                If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
+                    Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
+                End If
             Else
             End If
 
@@ -215,13 +214,14 @@ Partial Public Class CLS_RecepcionPagosBAL
                     .Enabled = True
                     BtnIconPath = GetResourceIcon_Path("BtnExpXML")
                     If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
-                        ' ConfigId here is the id returned by the Save of the delete button.
-                        Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
                         .IconPath = BtnIconPath
                     End If
                 End With
 
                 ConfigId = Button.Save(ButtonInfoTmp)
+                If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
+                    Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
+                End If
             Else
             End If
 
@@ -255,13 +255,14 @@ Partial Public Class CLS_RecepcionPagosBAL
                     .Enabled = True
                     BtnIconPath = GetResourceIcon_Path("BtnExpPDF")
                     If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
-                        ' ConfigId here is the id returned by the Save of the download-XML button.
-                        Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
                         .IconPath = BtnIconPath
                     End If
                 End With
 
                 ConfigId = Button.Save(ButtonInfoTmp)
+                If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
+                    Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
+                End If
             Else
 
             End If
@@ -300,13 +301,14 @@ Partial Public Class CLS_RecepcionPagosBAL
                     .Enabled = True
                     BtnIconPath = GetResourceIcon_Path("BtnImport2Zalrevik")
                     If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
-                        ' ConfigId here is the id returned by the Save of the download-PDF button.
-                        Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
                         .IconPath = BtnIconPath
                     End If
                 End With
 
                 ConfigId = Button.Save(ButtonInfoTmp)
+                If Not String.IsNullOrEmpty(BtnIconPath) AndAlso File.Exists(BtnIconPath) Then
+                    Button.UploadIconImageFile(ConfigId, BtnIconPath, gUsuario.Iniciales)
+                End If
             Else
             End If
         End If
