@@ -359,7 +359,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
                 .isMandatory = True
                 .FieldType = "TEXTO"
                 .ActualizaChecka = True
-                .TabIndex = 52
+                .TabIndex = 56
                 .Length = 800
                 .FieldName = "Mensaje"
                 .Coord_X = 5
