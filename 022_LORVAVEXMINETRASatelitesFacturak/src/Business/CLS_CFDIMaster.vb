@@ -112,6 +112,7 @@ Public Class CLS_CFDIMaster
             DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm()
 
         Catch ex As Exception
+            DevExpress.XtraSplashScreen.SplashScreenManager.CloseForm(False)
             MessageBox.Show($"DescargarCatalogosCfdi33: {ex.Message}")
         Finally
         End Try
@@ -519,14 +520,15 @@ Public Class CLS_CFDIMaster
     Public Sub TruncateLista(ByVal BookName As String)
         Dim mgr = New eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
         Dim TableName = mgr.GetHeaderTableName(BookName)
-        Dim cp = New SqlConnection
-        cp.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+        Using cp = New SqlConnection
+            cp.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
 
-        cp.Open()
-        Dim sqlTruncate As String = "Truncate table " + TableName
-        Dim cmd As New SqlCommand(sqlTruncate, cp)
-        cmd.ExecuteNonQuery()
-        cp.Close()
+            cp.Open()
+            Dim sqlTruncate As String = "Truncate table " + TableName
+            Dim cmd As New SqlCommand(sqlTruncate, cp)
+            cmd.ExecuteNonQuery()
+            cp.Close()
+        End Using
     End Sub
 
     ''' <summary>
@@ -553,18 +555,19 @@ Public Class CLS_CFDIMaster
         Dim TableName = mgr.GetHeaderTableName(BookName)
         Dim BookId As String = New eBOOK.BusinessLayer.CLS_Book().GetBook(BookName).Id
 
-        Dim cp = New SqlConnection
-        cp.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
+        Using cp = New SqlConnection
+            cp.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
 
-        cp.Open()
-        ' Runs two statements in one batch. First NUM_DOC is copied from CVE_ENC. Then the book's
-        ' folio counter in dbCONF_BLOQ is set one past the highest NUM_DOC, so rows with CVE_ENC 1
-        ' to 250 give FOL_ACT 251. On an empty table MAX returns NULL, so FOL_ACT becomes NULL.
-        Dim sqlUpdate As String = "UPDATE " + TableName + " SET NUM_DOC = CVE_ENC UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " + TableName + ") WHERE CVE_BLOQ = @BookId"
-        Dim cmd2 As New SqlCommand(sqlUpdate, cp)
-        cmd2.Parameters.AddWithValue("@BookId", BookId)
-        cmd2.ExecuteNonQuery()
-        cp.Close()
+            cp.Open()
+            ' Runs two statements in one batch. First NUM_DOC is copied from CVE_ENC. Then the book's
+            ' folio counter in dbCONF_BLOQ is set one past the highest NUM_DOC, so rows with CVE_ENC 1
+            ' to 250 give FOL_ACT 251. On an empty table MAX returns NULL, so FOL_ACT becomes NULL.
+            Dim sqlUpdate As String = "UPDATE " + TableName + " SET NUM_DOC = CVE_ENC UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " + TableName + ") WHERE CVE_BLOQ = @BookId"
+            Dim cmd2 As New SqlCommand(sqlUpdate, cp)
+            cmd2.Parameters.AddWithValue("@BookId", BookId)
+            cmd2.ExecuteNonQuery()
+            cp.Close()
+        End Using
     End Sub
 
     ''' <summary>
