@@ -321,6 +321,8 @@ Namespace Business
                         ' upper-cased, equals "VARIADO"; " variado " also matches. A blank or
                         ' different value skips Origen even if it is mapped.
                         If BindingField.FieldName = "Origen" AndAlso (String.IsNullOrWhiteSpace(ServerConfig.CustomField1) OrElse ServerConfig.CustomField1.Trim.ToUpper <> "VARIADO") Then Continue For 'Skip Origen field is not "VARIADO"
+                        ' A field with no binding is read as a NULL column by GetComprobantes.
+                        If String.IsNullOrWhiteSpace(BindingField.BindingFieldName) Then Continue For
                         If Not ExistingColumns.Contains(BindingField.BindingFieldName.Trim) Then
                             If Not String.IsNullOrWhiteSpace(MissingColumns) Then MissingColumns &= ", "
                             MissingColumns &= BindingField.BindingFieldName.Trim
@@ -455,7 +457,7 @@ Namespace Business
                 ' With no filter, this takes the earliest day across the whole table.
                 Dim FieldList As String = String.Format("min(dateadd(DD,datediff(DD,0,cast({0} as date)),0)) as [FechaInicial]", BindingFieldDate)
                 Dim DataTable As DataTable = m_InterfazSqlDal.GetComprobantes(TableName, FieldList, Nothing)
-                If DataTable IsNot Nothing AndAlso DataTable.Rows.Count > 0 Then
+                If DataTable IsNot Nothing AndAlso DataTable.Rows.Count > 0 AndAlso Not IsDBNull(DataTable.Rows(0)(0)) Then
                     ' Reads the first cell of the single aggregate row.
                     Return CDate(DataTable.Rows(0)(0))
                 Else
