@@ -193,11 +193,9 @@ Namespace Business
                                     .TipoComprobante = "traslado"
                                 Else
                                     If Trim(Row("TipoComprobante")) = "N" Then
-                                        ' Here "N" is stored as "egreso". The overload that takes
-                                        ' a connection string stores "nomina", so the same row
-                                        ' gives a different TipoComprobante and group depending on
-                                        ' which overload is called.
-                                        .TipoComprobante = "egreso"
+                                        ' "N" is stored as "nomina", as in the overload that
+                                        ' takes a connection string.
+                                        .TipoComprobante = "nomina"
                                     Else
                                         If Trim(Row("TipoComprobante")) = "P" Then
                                             .TipoComprobante = "pago"
