@@ -194,19 +194,23 @@ Partial Public Class CLS_IoXMLBAL
 
                 .Confirmacion = Comprobante.Confirmacion
 
-                .CfdiRelacionadoTipoRelacion = Comprobante.CfdiRelacionados.TipoRelacion
-                ' Count is held as Object, so the comparison and the loop bound below are resolved
-                ' at run time. CfdiRelacionados must not be Nothing, or this line throws.
-                Dim cantidadRelacionados As Object = Comprobante.CfdiRelacionados.CfdiRelacionado.Count
-                If cantidadRelacionados > 0 Then
-                    Dim uuidsRelacionados As String = ""
-                    For indice As Integer = 0 To cantidadRelacionados - 1
-                        ' Line feeds are stripped, and commas go only between entries. For
-                        ' example, three related UUIDs A, B and C give "A,B,C", with no trailing
-                        ' comma.
-                        uuidsRelacionados += Comprobante.CfdiRelacionados.CfdiRelacionado(indice).UUID.Replace(vbLf, String.Empty) + IIf(indice < cantidadRelacionados - 1, ",", "")
-                    Next
-                    .CfdiRelacionadoUUID = uuidsRelacionados
+                ' CfdiRelacionados is Nothing when the invoice relates to no other CFDI; the
+                ' related fields are then left as they were.
+                If Comprobante.CfdiRelacionados IsNot Nothing Then
+                    .CfdiRelacionadoTipoRelacion = Comprobante.CfdiRelacionados.TipoRelacion
+                    ' Count is held as Object, so the comparison and the loop bound below are resolved
+                    ' at run time.
+                    Dim cantidadRelacionados As Object = Comprobante.CfdiRelacionados.CfdiRelacionado.Count
+                    If cantidadRelacionados > 0 Then
+                        Dim uuidsRelacionados As String = ""
+                        For indice As Integer = 0 To cantidadRelacionados - 1
+                            ' Line feeds are stripped, and commas go only between entries. For
+                            ' example, three related UUIDs A, B and C give "A,B,C", with no trailing
+                            ' comma.
+                            uuidsRelacionados += Comprobante.CfdiRelacionados.CfdiRelacionado(indice).UUID.Replace(vbLf, String.Empty) + IIf(indice < cantidadRelacionados - 1, ",", "")
+                        Next
+                        .CfdiRelacionadoUUID = uuidsRelacionados
+                    End If
                 End If
 
                 .ReceptorRazonSocial = Comprobante.Receptor.Nombre
@@ -380,10 +384,14 @@ Partial Public Class CLS_IoXMLBAL
         Dim FileName As String = IO.Path.Combine(IO.Directory.GetCurrentDirectory, String.Format("{0}.xml", Rnd()))
         xmlDoc.Save(FileName)
 
-        Dim gComprobante As Entity.CLS_gComprobanteInfo = CreategComprobanteObject(FileName, Id)
-
-        ' The temporary file is removed once the invoice object has been built from it.
-        If IO.File.Exists(FileName) Then IO.File.Delete(FileName)
+        Dim gComprobante As Entity.CLS_gComprobanteInfo = Nothing
+        Try
+            gComprobante = CreategComprobanteObject(FileName, Id)
+        Finally
+            ' The temporary file is removed once the invoice object has been built from it, or
+            ' when building it fails.
+            If IO.File.Exists(FileName) Then IO.File.Delete(FileName)
+        End Try
 
         Return gComprobante
     End Function
