@@ -232,18 +232,21 @@ Namespace Business
                     End If
                     .NoCertificadoSAT = ds.Tables("TimbreFiscalDigital").Rows(0)("noCertificadoSAT").ToString()
                     .Confirmacion = comprobante.Confirmacion
-                    .CfdiRelacionadoTipoRelacion = comprobante.CfdiRelacionados.TipoRelacion
-                    Dim totalCdiRelacionados As Integer = comprobante.CfdiRelacionados.CfdiRelacionado.Count
-                    If totalCdiRelacionados > 0 Then
-                        Dim UUIDs As String = ""
-                        ' Joins the UUIDs with a comma between them and none at the end, e.g.
-                        ' "A,B,C". When the count is zero, CfdiRelacionadoUUID keeps its previous
-                        ' value.
-                        For a As Integer = 0 To totalCdiRelacionados - 1
+                    ' CfdiRelacionados is Nothing when the invoice relates to no other CFDI.
+                    If comprobante.CfdiRelacionados IsNot Nothing Then
+                        .CfdiRelacionadoTipoRelacion = comprobante.CfdiRelacionados.TipoRelacion
+                        Dim totalCdiRelacionados As Integer = comprobante.CfdiRelacionados.CfdiRelacionado.Count
+                        If totalCdiRelacionados > 0 Then
+                            Dim UUIDs As String = ""
+                            ' Joins the UUIDs with a comma between them and none at the end, e.g.
+                            ' "A,B,C". When the count is zero, CfdiRelacionadoUUID keeps its previous
+                            ' value.
+                            For a As Integer = 0 To totalCdiRelacionados - 1
 
-                            UUIDs += comprobante.CfdiRelacionados.CfdiRelacionado(a).UUID + IIf(a < totalCdiRelacionados - 1, ",", "")
-                        Next
-                        .CfdiRelacionadoUUID = UUIDs
+                                UUIDs += comprobante.CfdiRelacionados.CfdiRelacionado(a).UUID + IIf(a < totalCdiRelacionados - 1, ",", "")
+                            Next
+                            .CfdiRelacionadoUUID = UUIDs
+                        End If
                     End If
 
 
