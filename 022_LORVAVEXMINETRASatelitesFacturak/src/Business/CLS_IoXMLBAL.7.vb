@@ -30,7 +30,7 @@ Namespace Business
                             ' Names are matched as case-insensitive substrings of the prefixed
                             ' name, so a different namespace prefix will not match.
                             If InStr(nodeLevel1.Name.ToString.ToUpper, "cfdi:Complemento".ToUpper) > 0 AndAlso nodeLevel1.HasChildNodes Then
-                                For Each nodeLevel2 As XmlNode In nodeLevel1.ChildNodes
+                                For Each nodeLevel2 As XmlNode In nodeLevel1.ChildNodes.Cast(Of XmlNode)().ToList()
                                     If InStr(nodeLevel2.Name.ToString.ToUpper, "pago10:Pago".ToUpper) > 0 Or InStr(nodeLevel2.Name.ToString.ToUpper, "pagos10:Pago".ToUpper) > 0 Then
                                         Return True
                                     Else
@@ -88,7 +88,7 @@ Namespace Business
                     If Not rootNode Is Nothing Then
                         For Each nodeLevel1 As XmlNode In rootNode.ChildNodes
                             If InStr(nodeLevel1.Name.ToString.ToUpper, "cfdi:Complemento".ToUpper) > 0 AndAlso nodeLevel1.HasChildNodes Then
-                                For Each nodeLevel2 As XmlNode In nodeLevel1.ChildNodes
+                                For Each nodeLevel2 As XmlNode In nodeLevel1.ChildNodes.Cast(Of XmlNode)().ToList()
                                     If InStr(nodeLevel2.Name.ToString.ToUpper, "nomina:Nomina".ToUpper) Or InStr(nodeLevel2.Name.ToString.ToUpper, "nomina12:Nomina".ToUpper) > 0 Then
                                         Return True
                                     ElseIf InStr(nodeLevel2.Name.ToString.ToUpper, "tfd:TimbreFiscalDigital".ToUpper) > 0 Or InStr(nodeLevel2.Name.ToString.ToUpper, "TimbreFiscalDigital".ToUpper) > 0 Then
