@@ -197,6 +197,7 @@ Partial Public Class CLS_IoXMLBAL
                 gRetencionesBAL.TypeModule = CLS_gRetencionesBAL.TypeSystem.Zalrevik
                 For Each UUID In UUIDs
                     objComprobante = New CLS_ComprobanteInfo
+                    objBitacoraInfo = New CLS_BitacoraInfo
                     ' Each UUID gets its own transaction. A failure rolls back only that invoice
                     ' and records it in hErrors under its UUID, and the loop then moves on to the
                     ' next UUID.
@@ -423,7 +424,7 @@ Partial Public Class CLS_IoXMLBAL
             Dim Pagos As Integer = 0
             Dim Detalle As String = ""
             Dim objComprobante As CLS_ComprobanteInfo = Nothing
-            Dim objTransactionPago = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
+            Dim objTransactionPago As CLS_SqlCommandWithTransaction = Nothing
             Dim objBitacoraBal = New CLS_BitacoraBAL With {.ConnectionString = ZalrevikonnectionString}
             Dim objBitacoraInfo As New CLS_BitacoraInfo
             Try
@@ -489,7 +490,7 @@ Partial Public Class CLS_IoXMLBAL
                     End If
                 End If
             Catch ex As Exception
-                objTransactionPago.RollBackTransaction()
+                If objTransactionPago IsNot Nothing Then objTransactionPago.RollBackTransaction()
                 If objBitacoraInfo Is Nothing OrElse String.IsNullOrEmpty(objBitacoraInfo.Evento) Then
                     objBitacoraInfo.Evento = "Envío a Zalrevik"
                     objBitacoraInfo.FechaDeEvento = Now.Date
@@ -503,6 +504,10 @@ Partial Public Class CLS_IoXMLBAL
                     objBitacoraInfo.XML = "0"
                 End If
                 objBitacoraInfo.Message = ex.Message
+                Try
+                    objBitacoraBal.Save(objBitacoraInfo)
+                Catch
+                End Try
             Finally
                 If objTransactionPago IsNot Nothing Then
                     objTransactionPago.Dispose()
