@@ -107,6 +107,10 @@ Namespace Business
                             BitacoraRec.XML = "0"
                         End If
                         BitacoraRec.Message = ex.Message
+                        Try
+                            BitacoraBAL.Save(BitacoraRec)
+                        Catch
+                        End Try
                     End Try
                 End Using
                 Return Envio
@@ -272,7 +276,7 @@ Namespace Business
                         End If
                         Try
 
-                            File.Decrypt(FileSec)
+                            File.Delete(FileSec)
                         Catch ex As Exception
 
                         End Try
@@ -305,6 +309,12 @@ Namespace Business
                                 End If
                             End If
                         End If
+                        Try
+
+                            File.Delete(FileSec)
+                        Catch ex As Exception
+
+                        End Try
                     End If
                     ' Comparing with Nothing means comparing with the type's default value, so an
                     ' Id of 0 for a numeric type counts as not found.
