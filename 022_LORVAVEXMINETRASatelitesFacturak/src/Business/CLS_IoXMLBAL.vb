@@ -79,15 +79,21 @@ Partial Public Class CLS_IoXMLBAL
         Dim sr As StringReader = New StringReader(currentComprobante.CFDXML)
         Dim xmlData As New DataSet()
 
-        ' This parse runs before the Try. If it fails, the exception reaches the caller and no log
-        ' entry is written.
-        xmlData.ReadXml(sr)
-
         Try
             ' IsValid never returns False: it either throws or returns True. It also refills
             ' ActualDataSet from this same file, and the version blocks below read dates and the
             ' stamp from it, so it must run before any of them.
             If IsValid(FilePath) = True Then
+                ' Read the same way IsValid does: a second attempt uses the rename handler.
+                Try
+                    xmlData.ReadXml(sr)
+                Catch ex As Exception
+                    cont = 0
+                    sr = New StringReader(currentComprobante.CFDXML)
+                    xmlData = New DataSet()
+                    AddHandler xmlData.Tables.CollectionChanging, AddressOf Tables_CollectionChanging
+                    xmlData.ReadXml(sr)
+                End Try
 
                 ' The three version checks are separate Ifs. Any other version leaves the row
                 ' empty apart from its defaults, and the log records it as "Archivo Invalido".
@@ -428,7 +434,7 @@ Partial Public Class CLS_IoXMLBAL
 
                 ' In web imports, a failed row is turned back into an exception after it is
                 ' logged. The throw replaces the return, so the caller gets no row.
-                If vRow("IsValid") = 2 AndAlso Not IsDBNull(vRow("ResultMessage")) AndAlso Not String.IsNullOrEmpty(vRow("ResultMessage")) Then
+                If Not IsDBNull(vRow("IsValid")) AndAlso vRow("IsValid") = 2 AndAlso Not IsDBNull(vRow("ResultMessage")) AndAlso Not String.IsNullOrEmpty(vRow("ResultMessage")) Then
                     Throw New Exception(vRow("ResultMessage"))
                 End If
             Else
@@ -494,9 +500,11 @@ Partial Public Class CLS_IoXMLBAL
                     ActualDataSet.ReadXml(sr)
                 End Try
 
-                ' This throws only when there is a Receptor table without an Emisor table. A
-                ' document with neither table passes this check.
-                If Not ActualDataSet.Tables.Contains("Emisor") AndAlso ActualDataSet.Tables.Contains("Receptor") Then
+                ' Both tables must be present. Tables are matched by name in any namespace, since a
+                ' payroll complement adds Emisor and Receptor tables of its own, and
+                ' Tables.Contains is False for a name held in two namespaces.
+                Dim tableNames = ActualDataSet.Tables.Cast(Of DataTable)().Select(Function(t) t.TableName).ToList()
+                If Not (tableNames.Contains("Emisor") AndAlso tableNames.Contains("Receptor")) Then
                     Throw New Exception("Este documento no es valido.")
                 End If
 
