@@ -40,15 +40,18 @@ Public Class CLS_AdditionalComponentsBAL
                 For Each E As Entity.CLS_gMaestraInfo In Entities
                     If Not String.IsNullOrEmpty(E.XML) Then
                         xmlpath = bal.DownloadXml(E.XML)
-                        ' If the import throws, the loop stops at this entity and its downloaded
-                        ' file is not deleted. Entities after it are not processed.
-                        FillAdditionalBooks(E.Origen, xmlpath)
-                        ' A failed delete is ignored, so a temporary file that cannot be removed
-                        ' does not stop the remaining entities from being imported.
+                        ' If the import throws, the loop stops at this entity, after its downloaded
+                        ' file is deleted. Entities after it are not processed.
                         Try
-                            System.IO.File.Delete(xmlpath)
-                        Catch ex As Exception
+                            FillAdditionalBooks(E.Origen, xmlpath)
+                        Finally
+                            ' A failed delete is ignored, so a temporary file that cannot be removed
+                            ' does not stop the remaining entities from being imported.
+                            Try
+                                System.IO.File.Delete(xmlpath)
+                            Catch ex As Exception
 
+                            End Try
                         End Try
                     End If
                 Next
@@ -1401,7 +1404,6 @@ Public Class CLS_AdditionalComponentsBAL
                             Dim ec As List(Of eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = bal.FindByCodes(codes)
 
                             For Each item As cfdv3_2.ComprobanteConcepto In D.Conceptos
-                                item.noIdentificacion = EVRERA.Funciones.sqlEscape(item.noIdentificacion)
                                 Dim Code As String = If(String.IsNullOrEmpty(item.noIdentificacion), "Sin clasificar", item.noIdentificacion)
 
                                 ' The match against the catalog ignores case through ToUpper. For
@@ -1410,7 +1412,7 @@ Public Class CLS_AdditionalComponentsBAL
                                 If ec.Exists(Function(x) x.Code.ToUpper = Code.ToUpper) Then
                                     'ya existe
                                 Else
-                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + item.noIdentificacion + "'")
+                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + Code + "'")
 
                                     If existe IsNot Nothing AndAlso existe.Count > 0 Then
                                         Continue For
@@ -1455,13 +1457,12 @@ Public Class CLS_AdditionalComponentsBAL
                             Dim ec As List(Of eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = bal.FindByCodes(codes)
 
                             For Each item As cfdv3_3.ComprobanteConcepto In D.Conceptos
-                                item.NoIdentificacion = EVRERA.Funciones.sqlEscape(item.NoIdentificacion)
                                 Dim Code As String = If(String.IsNullOrEmpty(item.NoIdentificacion), "Sin clasificar", item.NoIdentificacion)
 
                                 If ec.Exists(Function(x) x.Code.ToUpper = Code.ToUpper) Then
                                     'ya existe
                                 Else
-                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + item.NoIdentificacion + "'")
+                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + Code + "'")
 
                                     ' In this branch, a concept whose ClaveProdServ equals
                                     ' "01010101" is never added to the catalog, even when its code
@@ -1525,7 +1526,7 @@ Public Class CLS_AdditionalComponentsBAL
                                 If ec IsNot Nothing AndAlso ec.Count > 0 Then
                                     'ya existe
                                 Else
-                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + item.noIdentificacion + "'")
+                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + Code + "'")
 
                                     If existe IsNot Nothing AndAlso existe.Count > 0 Then
                                         Continue For
@@ -1565,7 +1566,7 @@ Public Class CLS_AdditionalComponentsBAL
                                 If ec IsNot Nothing AndAlso ec.Count > 0 Then
                                     'ya existe
                                 Else
-                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + item.NoIdentificacion + "'")
+                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + Code + "'")
 
                                     If existe IsNot Nothing AndAlso existe.Count > 0 Then
                                         Continue For
@@ -1620,17 +1621,19 @@ Public Class CLS_AdditionalComponentsBAL
 
             If BookDataSet IsNot Nothing AndAlso BookDataSet.HeaderTable IsNot Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                 If db IsNot Nothing AndAlso db.HeaderTable IsNot Nothing AndAlso db.HeaderTable.Rows.Count > 0 Then
-                    Dim NewRow As DataRow = BookDataSet.HeaderTable.NewRow()
+                    For Each SourceRow As DataRow In db.HeaderTable.Rows
+                        Dim NewRow As DataRow = BookDataSet.HeaderTable.NewRow()
 
-                    For Each col As DataColumn In db.HeaderTable.Columns
-                        NewRow(col.ColumnName) = db.HeaderTable.Rows(0).Item(col.ColumnName)
+                        For Each col As DataColumn In db.HeaderTable.Columns
+                            NewRow(col.ColumnName) = SourceRow.Item(col.ColumnName)
+                        Next
+
+                        Dim drows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + NewRow("Clave") + "'")
+
+                        If drows Is Nothing OrElse drows.Count < 1 Then
+                            BookDataSet.HeaderTable.Rows.Add(NewRow)
+                        End If
                     Next
-
-                    Dim drows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + NewRow("Clave") + "'")
-
-                    If drows Is Nothing OrElse drows.Count < 1 Then
-                        BookDataSet.HeaderTable.Rows.Add(NewRow)
-                    End If
                 End If
             Else
                 BookDataSet = db
@@ -1796,13 +1799,13 @@ Public Class CLS_AdditionalComponentsBAL
                                 Else
                                     ' A file has a single Emisor, so within one file Clave alone
                                     ' is enough to spot a repeated concept.
-                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + EVRERA.Funciones.sqlEscape(item.noIdentificacion) + "' ")
+                                    Dim existe As DataRow() = db.HeaderTable.Select("Clave = '" + item.noIdentificacion + "' ")
 
                                     If existe IsNot Nothing AndAlso existe.Count > 0 Then
                                         Continue For
                                     Else
                                         dn = db.HeaderTable.NewRow
-                                        dn("Clave") = EVRERA.Funciones.sqlEscape(Code)
+                                        dn("Clave") = Code
                                         dn("Medida") = EVRERA.Funciones.sqlEscape(item.unidad)
                                         dn("Descripcion") = EVRERA.Funciones.sqlEscape(item.descripcion)
                                         dn("ValorUnitario") = item.valorUnitario
@@ -1995,17 +1998,19 @@ Public Class CLS_AdditionalComponentsBAL
 
             If BookDataSet IsNot Nothing AndAlso BookDataSet.HeaderTable IsNot Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                 If db IsNot Nothing AndAlso db.HeaderTable IsNot Nothing AndAlso db.HeaderTable.Rows.Count > 0 Then
-                    Dim NewRow As DataRow = BookDataSet.HeaderTable.NewRow()
+                    For Each SourceRow As DataRow In db.HeaderTable.Rows
+                        Dim NewRow As DataRow = BookDataSet.HeaderTable.NewRow()
 
-                    For Each col As DataColumn In db.HeaderTable.Columns
-                        NewRow(col.ColumnName) = db.HeaderTable.Rows(0).Item(col.ColumnName)
+                        For Each col As DataColumn In db.HeaderTable.Columns
+                            NewRow(col.ColumnName) = SourceRow.Item(col.ColumnName)
+                        Next
+
+                        Dim drows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + NewRow("Clave") + "'")
+
+                        If drows Is Nothing OrElse drows.Count < 1 Then
+                            BookDataSet.HeaderTable.Rows.Add(NewRow)
+                        End If
                     Next
-
-                    Dim drows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + NewRow("Clave") + "'")
-
-                    If drows Is Nothing OrElse drows.Count < 1 Then
-                        BookDataSet.HeaderTable.Rows.Add(NewRow)
-                    End If
                 End If
             Else
                 BookDataSet = db
@@ -2184,10 +2189,8 @@ Public Class CLS_AdditionalComponentsBAL
                                             If ec IsNot Nothing AndAlso ec.Count > 0 Then
                                                 'ya existe
                                             Else
-                                                ' The in-file check compares Clave only, across
-                                                ' every kind. Example: a deduction whose Clave
-                                                ' equals a perception already added from this file
-                                                ' is skipped.
+                                                ' The in-file check compares Clave only; the
+                                                ' deduction check below also compares the kind.
                                                 Dim existe As DataRow() = dnew.HeaderTable.Select("Clave = '" + Clave + "' ")
 
                                                 If existe IsNot Nothing AndAlso existe.Count > 0 Then
@@ -2221,7 +2224,7 @@ Public Class CLS_AdditionalComponentsBAL
                                         If ec IsNot Nothing AndAlso ec.Count > 0 Then
                                             'ya existe
                                         Else
-                                            Dim existe As DataRow() = dnew.HeaderTable.Select("Clave = '" + Clave + "' ")
+                                            Dim existe As DataRow() = dnew.HeaderTable.Select("Clave = '" + Clave + "' AND CodigoProducto = 'D'")
 
                                             If existe IsNot Nothing AndAlso existe.Count > 0 Then
                                                 Continue For
@@ -2374,7 +2377,7 @@ Public Class CLS_AdditionalComponentsBAL
                                         If ec IsNot Nothing AndAlso ec.Count > 0 Then
                                             'ya existe
                                         Else
-                                            Dim existe As DataRow() = dnew.HeaderTable.Select("Clave = '" + Clave + "' ")
+                                            Dim existe As DataRow() = dnew.HeaderTable.Select("Clave = '" + Clave + "' AND CodigoProducto = 'D'")
 
                                             If existe IsNot Nothing AndAlso existe.Count > 0 Then
                                                 Continue For
@@ -2495,17 +2498,19 @@ Public Class CLS_AdditionalComponentsBAL
 
             If BookDataSet IsNot Nothing AndAlso BookDataSet.HeaderTable IsNot Nothing AndAlso BookDataSet.HeaderTable.Rows.Count > 0 Then
                 If db IsNot Nothing AndAlso db.HeaderTable IsNot Nothing AndAlso db.HeaderTable.Rows.Count > 0 Then
-                    Dim NewRow As DataRow = BookDataSet.HeaderTable.NewRow()
+                    For Each SourceRow As DataRow In db.HeaderTable.Rows
+                        Dim NewRow As DataRow = BookDataSet.HeaderTable.NewRow()
 
-                    For Each col As DataColumn In db.HeaderTable.Columns
-                        NewRow(col.ColumnName) = db.HeaderTable.Rows(0).Item(col.ColumnName)
+                        For Each col As DataColumn In db.HeaderTable.Columns
+                            NewRow(col.ColumnName) = SourceRow.Item(col.ColumnName)
+                        Next
+
+                        Dim drows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + NewRow("Clave") + "'")
+
+                        If drows Is Nothing OrElse drows.Count < 1 Then
+                            BookDataSet.HeaderTable.Rows.Add(NewRow)
+                        End If
                     Next
-
-                    Dim drows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + NewRow("Clave") + "'")
-
-                    If drows Is Nothing OrElse drows.Count < 1 Then
-                        BookDataSet.HeaderTable.Rows.Add(NewRow)
-                    End If
                 End If
             Else
                 BookDataSet = db
