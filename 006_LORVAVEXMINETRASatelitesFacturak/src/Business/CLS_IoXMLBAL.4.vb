@@ -205,16 +205,19 @@ Partial Public Class CLS_IoXMLBAL
                 .NoCertificadoSAT = DS.Tables("TimbreFiscalDigital").Rows(0).Item("noCertificadoSAT").ToString
                 .Confirmacion = Comprobante.Confirmacion
 
-                .CfdiRelacionadoTipoRelacion = Comprobante.CfdiRelacionados.TipoRelacion
-                ' Joins the related UUIDs with commas and no trailing comma, e.g. three relations
-                ' give "A,B,C". With none, CfdiRelacionadoUUID keeps its previous value.
-                Dim cantCFDI As Object = Comprobante.CfdiRelacionados.CfdiRelacionado.Count
-                If cantCFDI > 0 Then
-                    Dim cfdiUUID As String = ""
-                    For cont As Integer = 0 To cantCFDI - 1
-                        cfdiUUID += Comprobante.CfdiRelacionados.CfdiRelacionado(cont).UUID + IIf(cont < cantCFDI - 1, ",", "")
-                    Next
-                    .CfdiRelacionadoUUID = cfdiUUID
+                ' CfdiRelacionados is absent when the invoice relates to no other CFDI.
+                If Comprobante.CfdiRelacionados IsNot Nothing Then
+                    .CfdiRelacionadoTipoRelacion = Comprobante.CfdiRelacionados.TipoRelacion
+                    ' Joins the related UUIDs with commas and no trailing comma, e.g. three relations
+                    ' give "A,B,C". With none, CfdiRelacionadoUUID keeps its previous value.
+                    Dim cantCFDI As Object = Comprobante.CfdiRelacionados.CfdiRelacionado.Count
+                    If cantCFDI > 0 Then
+                        Dim cfdiUUID As String = ""
+                        For cont As Integer = 0 To cantCFDI - 1
+                            cfdiUUID += Comprobante.CfdiRelacionados.CfdiRelacionado(cont).UUID + IIf(cont < cantCFDI - 1, ",", "")
+                        Next
+                        .CfdiRelacionadoUUID = cfdiUUID
+                    End If
                 End If
                 .ReceptorRazonSocial = Comprobante.Receptor.Nombre
                 .ReceptorRFC = Comprobante.Receptor.Rfc
