@@ -127,4 +127,22 @@ Public Class ImportationTests
         Assert.Equal(New Object() {"1", "2"}, New Object() {fail.Rows(0)("NUM_DOC").ToString(), fail.Rows(1)("NUM_DOC").ToString()})
         Assert.Equal(0, Rows("gMaestra").Rows.Count)
     End Sub
+
+    ''' <summary>A 3.3 invoice that relates to no other CFDI (no CfdiRelacionados node) still gives its summary.</summary>
+    <Fact>
+    Public Sub CreategComprobanteObject3_3_InvoiceWithoutRelatedCfdi_GivesItsSummary()
+        Dim file As String = Path.Combine(dir, "r.xml")
+        IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""3.3"" Serie=""A"" Folio=""7""" &
+            " Fecha=""2021-03-05T10:00:00"" FormaPago=""03"" SubTotal=""100.00"" Moneda=""MXN"" Total=""116.00"" TipoDeComprobante=""I"" MetodoPago=""PUE"" LugarExpedicion=""64000"">" &
+            "<cfdi:Emisor Rfc=""" & Company & """ Nombre=""EMISORA"" RegimenFiscal=""601""/><cfdi:Receptor Rfc=""BBB020202BBB"" Nombre=""RECEPTORA"" UsoCFDI=""G03""/>" &
+            "<cfdi:Conceptos>" & Concepto & "</cfdi:Conceptos><cfdi:Impuestos TotalImpuestosTrasladados=""16.00""><cfdi:Traslados>" &
+            "<cfdi:Traslado Impuesto=""002"" TipoFactor=""Tasa"" TasaOCuota=""0.160000"" Importe=""16.00""/></cfdi:Traslados></cfdi:Impuestos><cfdi:Complemento>" &
+            "<tfd:TimbreFiscalDigital Version=""1.1"" UUID=""UUID-R"" FechaTimbrado=""2021-03-05T10:05:00"" RfcProvCertif=""SAT970701NN3"" SelloCFD=""S"" NoCertificadoSAT=""1"" SelloSAT=""T""/>" &
+            "</cfdi:Complemento></cfdi:Comprobante>")
+
+        Dim info = Business.CLS_IoXMLBAL.CreategComprobanteObject3_3(Nothing, file, 5)
+
+        Assert.Equal(New Object() {"UUID-R", "BBB020202BBB", 5}, New Object() {info.UUID, info.ReceptorRFC, info.IdgMaestra})
+    End Sub
 End Class
