@@ -638,6 +638,7 @@ Namespace BusinessLayer.Addendas
                     .Read_Only = False
                     .SectionType = "D"
                     .TabIndex = 30
+                    .isTotalizable = True
                 End With
 
                 LfieldList.Add(LField)
@@ -653,13 +654,12 @@ Namespace BusinessLayer.Addendas
                     .FieldType = "NUMERO"
                     .isMandatory = True
                     .Length = 50
-                    ' Letter J is the second operand of the Importe formula "I*J". This field and
-                    ' Importe are the only two in the collection marked isTotalizable.
+                    ' Letter J is the second operand of the Importe formula "I*J". CantidadUnidadCompra
+                    ' and Importe are the only two in the collection marked isTotalizable.
                     .Letter = "J"
                     .Read_Only = False
                     .SectionType = "D"
                     .TabIndex = 35
-                    .isTotalizable = True
                 End With
 
                 LfieldList.Add(LField)
