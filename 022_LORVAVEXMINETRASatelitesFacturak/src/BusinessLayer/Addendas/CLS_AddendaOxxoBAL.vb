@@ -162,7 +162,7 @@ Public Class CLS_AddendaOxxoBAL
                 .Documentation = "Orden de Compra OXXO es requerido solo cuando el tipo de localización es igual a C (CEDIS)"
                 .FieldName = "ordenCompra"
                 .FieldType = "TEXTO"
-                .isMandatory = True
+                .isMandatory = False
                 .Length = 100
                 .Letter = ""
                 .Read_Only = False
@@ -179,7 +179,7 @@ Public Class CLS_AddendaOxxoBAL
                 .Documentation = "GLN (Global Localization Number). Es requerido solo para proveedores de tipo 01 y 02. Este número lo asigna la AMECE a aquellos proveedores que están afiliados."
                 .FieldName = "GLNemisor"
                 .FieldType = "TEXTO"
-                .isMandatory = True
+                .isMandatory = False
                 .Length = 100
                 .Letter = ""
                 .Read_Only = False
