@@ -526,7 +526,7 @@ Namespace BusinessLayer.Addendas
                     .Letter = ""
                     .Read_Only = False
                     .SectionType = "D"
-                    .TabIndex = 115
+                    .TabIndex = 120
                     .Width = 100
 
                 End With
