@@ -465,8 +465,8 @@ Public Class CLS_AddendaBAL
                     Dim NoCajaTarima As String = DsAddenda.Tables("DETAILS").Rows(I)("NoCajaTarimaDet").ToString.Trim
                     Dim SucDeliver As String = DsAddenda.Tables("DETAILS").Rows(I)("SucDistribDet").ToString.Trim
                     Dim SQLFilter As String = String.Format("{0} and {1}",
-                                                            String.Format("{0} = '{1}'", "NoCajaTarimaDet", NoCajaTarima),
-                                                            String.Format("{0} = '{1}'", "SucDistribDet", SucDeliver))
+                                                            String.Format("{0} = '{1}'", "NoCajaTarimaDet", Replace(NoCajaTarima, "'", "''")),
+                                                            String.Format("{0} = '{1}'", "SucDistribDet", Replace(SucDeliver, "'", "''")))
 
                     Dim drRows As DataRow() = DtTemp.Select(SQLFilter, "", DataViewRowState.CurrentRows)
                     If Not drRows Is Nothing AndAlso drRows.Length > 0 Then
@@ -497,7 +497,7 @@ Public Class CLS_AddendaBAL
                 'Obtenemos el CodigoCode 
                 Dim ClaveProducto As String = DsAddenda.Tables("DETAILS").Rows(i).Item("ClaveProducto").ToString.Trim
                 'y verificamos si ya existe en la tabla DETAILS_CODEGROUPED
-                Dim drExist() As DataRow = DtTemp.Select(String.Format("{0} = '{1}'", "ClaveProducto", ClaveProducto), "", DataViewRowState.CurrentRows)
+                Dim drExist() As DataRow = DtTemp.Select(String.Format("{0} = '{1}'", "ClaveProducto", Replace(ClaveProducto, "'", "''")), "", DataViewRowState.CurrentRows)
                 If Not drExist Is Nothing AndAlso drExist.Length > 0 Then
                     'si existe
                     'recorre cada columna de la tabla DETAILS_CODEGROUPED
@@ -558,7 +558,7 @@ Public Class CLS_AddendaBAL
             If DsAddenda.Tables("DETAILS_CODEGROUPED") IsNot Nothing AndAlso DsAddenda.Tables("DETAILS_CODEGROUPED").Rows.Count > 0 AndAlso DsAddenda.Tables("DETAILS_CODEGROUPED").Columns.Contains(FolioPedidoId) Then
                 For I As Integer = 0 To DsAddenda.Tables("DETAILS_CODEGROUPED").Rows.Count - 1
                     Dim FolioPedido As String = DsAddenda.Tables("DETAILS_CODEGROUPED").Rows(I)(FolioPedidoId).ToString.Trim
-                    Dim drRows As DataRow() = DtTemp.Select(String.Format("FolioPedido = '{0}'", FolioPedido), "", DataViewRowState.CurrentRows)
+                    Dim drRows As DataRow() = DtTemp.Select(String.Format("FolioPedido = '{0}'", Replace(FolioPedido, "'", "''")), "", DataViewRowState.CurrentRows)
                     If Not drRows Is Nothing AndAlso drRows.Length > 0 Then
                         drRows(0)("fCOUNT") += 1
                     Else
@@ -647,8 +647,8 @@ Public Class CLS_AddendaBAL
                             Dim NoCajaTarima As String = DsAddenda.Tables("AddendaDetail").Rows(I)("NumeroCajaTarima").ToString.Trim
                             Dim SucDeliver As String = DsAddenda.Tables("AddendaDetail").Rows(I)("SucursalDistribuir").ToString.Trim
                             Dim SQLFilter As String = String.Format("{0} and {1}",
-                                                                    String.Format("{0} = '{1}'", "NoCajaTarimaDet", NoCajaTarima),
-                                                                    String.Format("{0} = '{1}'", "SucDistribDet", SucDeliver))
+                                                                    String.Format("{0} = '{1}'", "NoCajaTarimaDet", Replace(NoCajaTarima, "'", "''")),
+                                                                    String.Format("{0} = '{1}'", "SucDistribDet", Replace(SucDeliver, "'", "''")))
 
                             Dim drRows As DataRow() = DtTemp.Select(SQLFilter, "", DataViewRowState.CurrentRows)
                             If Not drRows Is Nothing AndAlso drRows.Length > 0 Then
@@ -681,7 +681,7 @@ Public Class CLS_AddendaBAL
                             'Obtenemos el CodigoCode 
                             Dim Codigo As String = DsAddenda.Tables("AddendaDetail").Rows(i).Item("Codigo").ToString.Trim
                             'y verificamos si ya existe en la tabla DETAILS_CODEGROUPED
-                            Dim drExist() As DataRow = DtTemp.Select(String.Format("{0} = '{1}'", "Codigo", Codigo), "", DataViewRowState.CurrentRows)
+                            Dim drExist() As DataRow = DtTemp.Select(String.Format("{0} = '{1}'", "Codigo", Replace(Codigo, "'", "''")), "", DataViewRowState.CurrentRows)
                             If Not drExist Is Nothing AndAlso drExist.Length > 0 Then
                                 'si existe
                                 'recorre cada columna de la tabla DETAILS_CODEGROUPED
@@ -733,7 +733,7 @@ Public Class CLS_AddendaBAL
                         For Each drAddendaDetail As DataRow In DsAddenda.Tables("AddendaDetail").Rows
                             Dim strFolioPedido As String = drAddendaDetail("FolioPedido").ToString.Trim
                             Dim strCodigo As String = drAddendaDetail("Codigo").ToString.Trim
-                            Dim drExist() As DataRow = DtTemp.Select(String.Format("FolioPedido = '{0}' and Codigo = '{1}'", strFolioPedido, strCodigo), "", DataViewRowState.CurrentRows)
+                            Dim drExist() As DataRow = DtTemp.Select(String.Format("FolioPedido = '{0}' and Codigo = '{1}'", Replace(strFolioPedido, "'", "''"), Replace(strCodigo, "'", "''")), "", DataViewRowState.CurrentRows)
                             If Not drExist Is Nothing AndAlso drExist.Length > 0 Then
                             Else
                                 Dim dr As DataRow = DtTemp.NewRow()
@@ -760,7 +760,7 @@ Public Class CLS_AddendaBAL
                     If DsAddenda.Tables("FolioPedidoCodigo") IsNot Nothing AndAlso DsAddenda.Tables("FolioPedidoCodigo").Rows.Count > 0 AndAlso DsAddenda.Tables("FolioPedidoCodigo").Columns.Contains(FolioPedidoId) Then
                         For I As Integer = 0 To DsAddenda.Tables("FolioPedidoCodigo").Rows.Count - 1
                             Dim FolioPedido As String = DsAddenda.Tables("FolioPedidoCodigo").Rows(I)(FolioPedidoId).ToString.Trim
-                            Dim drRows As DataRow() = DtTemp.Select(String.Format("FolioPedido = '{0}'", FolioPedido), "", DataViewRowState.CurrentRows)
+                            Dim drRows As DataRow() = DtTemp.Select(String.Format("FolioPedido = '{0}'", Replace(FolioPedido, "'", "''")), "", DataViewRowState.CurrentRows)
                             If Not drRows Is Nothing AndAlso drRows.Length > 0 Then
                                 drRows(0)("fCOUNT") += 1
                             Else
@@ -863,9 +863,10 @@ Public Class CLS_AddendaBAL
                 'líneas que no han sido marcadas como excluidas (ExcluirDelCFD <> 1)
                 If TableName.ToLower.Trim = "details" Then
                     ' Excluded detail lines (ExcluirDelCFD = 1) produce no copy, and a null flag
-                    ' counts as included. At least one detail line must remain, because
+                    ' counts as included. With no line left the table stays empty, since
                     ' CopyToDataTable throws on an empty row set.
-                    tmpdatatable = Data.Tables(TableName).Copy.Select(String.Format("(ExcluirDelCFD<>{0} or ExcluirDelCFD is {1})", "1", "null")).CopyToDataTable
+                    Dim drIncluded As DataRow() = Data.Tables(TableName).Copy.Select(String.Format("(ExcluirDelCFD<>{0} or ExcluirDelCFD is {1})", "1", "null"))
+                    tmpdatatable = If(drIncluded.Length > 0, drIncluded.CopyToDataTable, Data.Tables(TableName).Clone)
                 Else
                     'si es cualquier otro, se tomaran todos los registros del datatable
                     tmpdatatable = Data.Tables(TableName).Copy
@@ -911,6 +912,7 @@ Public Class CLS_AddendaBAL
                     xmlAttributePed = Node.SelectSingleNode("//PedidoEmitidoProveedor")
                     If Not xmlAttributeSuc Is Nothing Then
                         xmlAttributeSuc.ParentNode.RemoveChild(xmlAttributeSuc)
+                        xmlAttributeSuc = Nothing
                     End If
                     If Not xmlAttributePed Is Nothing Then
                         xmlAttributePed.ParentNode.RemoveChild(xmlAttributePed)
@@ -1184,7 +1186,7 @@ Public Class CLS_AddendaBAL
 
                 If Addenda.Rfc = "CSU090415RC2" Then
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("ap:ap xmlns:ap=""http://www.tiendasneto.com/ap"" schemaLocation=""http://www.tiendasneto.com/ap addenda_prov.xsd"" ", "ap:ap ")
-                    CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("ap:ap schemaLocation=""http://www.tiendasneto.com/ap addenda_prov.xsd"" xmlns:ap=""http://www.tiendasneto.com/ap""  ", "ap:ap ")
+                    CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("ap:ap schemaLocation=""http://www.tiendasneto.com/ap addenda_prov.xsd"" xmlns:ap=""http://www.tiendasneto.com/ap"" ", "ap:ap ")
                 End If
 
                 If Addenda.Rfc = "IJD840224QD2" Or Addenda.Rfc = "SAJ991215FTA" Or Addenda.Rfc = "JDC960417VA1" Or Addenda.Rfc = "MJD960223MV9" Then
