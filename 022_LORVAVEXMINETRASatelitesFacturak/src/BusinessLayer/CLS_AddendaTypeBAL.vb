@@ -219,6 +219,7 @@ Namespace BusinessLayer
                 VerifyAddendaType("Walmart", "Addenda para Walmart")
                 VerifyAddendaType("Santander", "Addenda para Santander")
                 VerifyAddendaType("Enertek", "Addenda para Enertek")
+                Return True
 
 
             Catch ex As Exception
