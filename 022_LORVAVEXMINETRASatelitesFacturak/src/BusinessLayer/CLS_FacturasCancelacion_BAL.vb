@@ -916,6 +916,7 @@ Public Class CLS_FacturasCancelacion_BAL
                 FileBAL.Save(FileAttach)
             End If
         Catch ex As Exception
+            Throw New Exception(String.Format("SaveFile:{0}", ex.Message))
         End Try
     End Sub
 
