@@ -47,11 +47,14 @@ Namespace BusinessLayer
                         If BookId > 0 Then
                             Dim OperationDAO As New CLS_OperacionDAO
                             OperationDAO.CheckFields(BookName)
+                            Return True
                         End If
                     End If
 
                 End If
+                Return False
             End If
+            Return True
         End Function
 
         Public Function GetFacturasFijas(Filter As String) As DataTable
