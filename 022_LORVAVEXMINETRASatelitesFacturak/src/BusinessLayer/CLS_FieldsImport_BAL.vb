@@ -141,7 +141,7 @@ Public Class CLS_FieldsImport_BAL
                     Temp.BookDestinoInterno = Maestra.GetHeaderTableName(DR("BookDestino").ToString)
                 End If
                 Temp.Detalle = New List(Of EntityObjects.CLS_FieldsImportDetail_Info)
-                For Each DRDET As DataRow In DT.Select(String.Format("BookOrigen = '{0}'", DR("BookOrigen").ToString))
+                For Each DRDET As DataRow In DT.Select(String.Format("Producto = '{0}' AND BookOrigen = '{1}' AND BookDestino = '{2}'", DR("Producto").ToString, DR("BookOrigen").ToString, DR("BookDestino").ToString))
                     TempDet = New EntityObjects.CLS_FieldsImportDetail_Info
                     TempDet.CampoOrigen = DRDET("CampoOrigen").ToString
                     TempDet.CampoDestino = DRDET("CampoDestino").ToString
