@@ -117,8 +117,13 @@ Namespace BusinessLayer
                         ' 5. Copy the XML File from Series Folder Path to Supplier Full Path Observaciones. 
                         '------------------------------------------------------------------------------------------
                         Dim FileName As String = Dir(SerieFolderPath.Trim & XmlFilegName & "*.xml")
-                        ' Dir returns only the first file matching "<Serie><Folio>*.xml", so at
-                        ' most one file is copied per call.
+                        ' Dir returns the files matching "<Serie><Folio>*.xml" one at a time; names
+                        ' where a digit follows the folio (folio 12 and A123.xml) belong to another
+                        ' folio and are skipped. At most one file is copied per call.
+                        Do While FileName <> String.Empty AndAlso FileName.Length > XmlFilegName.Length AndAlso Char.IsDigit(FileName(XmlFilegName.Length))
+                            FileName = Dir()
+                        Loop
+                        If FileName = String.Empty Then Throw New Exception(String.Format("no existe el archivo XML {0} en el directorio de salida.", XmlFilegName))
                         FileCopy(SerieFolderPath & FileName, SupplierFullPath & FileName)
 
                     End If
