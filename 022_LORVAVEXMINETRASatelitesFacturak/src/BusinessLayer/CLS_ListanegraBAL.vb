@@ -61,18 +61,12 @@ Namespace BusinessLayer
                 Dim strQuery = $"select * from {strTableName} where num_doc >= 0"
                 ' The book id is kept in a String despite the variable's prefix.
                 Dim intIdBook As String = New CoreFoundation.eBOOK.BusinessLayer.CLS_Book().GetBook(BookName).Id
-                ' ParseExact succeeds only when the current culture's short date is
-                ' day/month/four-digit year; otherwise it throws before the truncate. The Date
-                ' result is then turned back into a String in the current culture.
-                Dim fechaAlta As String = Date.ParseExact(Date.Now.ToShortDateString, "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
-                Dim objLista As New CLS_ListanegraDAO() 'LISTANEGRA
-                ' The list is emptied before any download. If a download or parse below throws,
-                ' nothing is inserted and the list stays empty until a later Save succeeds.
-                objLista.TruncateLista()
+                ' Today's date, turned into a String in the current culture.
+                Dim fechaAlta As String = Date.Today
+                Dim objLista As New CLS_ListanegraDAO() With {.ConnectionString = ConnectionString} 'LISTANEGRA
 
-                ' The adapter uses the system connection string, not the ConnectionString
-                ' property, while the book lookup above uses the property.
-                Dim cmdDA = New SqlDataAdapter(strQuery, [GLOBAL].CONFIG.SystemConnectionString) 'LISTANEGRA
+                ' The adapter uses the ConnectionString property, as the book lookup above does.
+                Dim cmdDA = New SqlDataAdapter(strQuery, ConnectionString) 'LISTANEGRA
 
                 Using cmdB = New SqlCommandBuilder(cmdDA)
                     ' Brackets quote the table and column names in the generated commands, so
@@ -88,6 +82,7 @@ Namespace BusinessLayer
 
                     Dim dtSearch = New DataTable("Search") 'LISTANEGRA
                     cmdDA.Fill(dtSearch)
+                    dtSearch.Clear()
 
                     ''descarga
                     Dim url69Incumplidos As String = My.Settings.SiatSatUrl & "PTSC/consultapdc/articulo69/inc_fm_todos/fis_mor/efed/TODAS/globalIncumplidos.xlsx"
@@ -227,8 +222,9 @@ Namespace BusinessLayer
                         Next
                     End Using
 
-                    ' Rows reach the database only here, after all five files have been read, so
-                    ' the lists are written together or not at all.
+                    ' The list is emptied and rows reach the database only here, after all five
+                    ' files have been read, so a failed download or parse keeps the stored list.
+                    objLista.TruncateLista()
                     objLista.BulkIns(dtSearch)
                     objLista.UpdateBulk()
                 End Using
