@@ -94,10 +94,9 @@ Namespace DataLayer
             Dim HeaderTableName As String
             Dim BusinessObject As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             HeaderTableName = BusinessObject.GetHeaderTableName(BookName)
-            ' The table name comes through ConnectionString, but rows are copied through
-            ' CONFIG.SystemConnectionString, so both must reach the same database. With no column
+            ' The table name and the rows both go through ConnectionString. With no column
             ' mappings set, columns map by position.
-            Using bulk As New SqlBulkCopy(CONFIG.SystemConnectionString)
+            Using bulk As New SqlBulkCopy(ConnectionString)
                 bulk.DestinationTableName = HeaderTableName
 
                 bulk.WriteToServer(dt)
@@ -112,7 +111,7 @@ Namespace DataLayer
             Dim CVE_BLOQ As String
             CVE_BLOQ = CStr(New CLS_Book().GetBook(BookName).Id)
             Dim conn As New SqlConnection
-            conn.ConnectionString = CONFIG.SystemConnectionString
+            conn.ConnectionString = ConnectionString
             conn.Open()
             ' One batch whose order matters: NUM_DOC is renumbered first, then FOL_ACT takes the
             ' new maximum plus one. A highest CVE_ENC of 250 gives FOL_ACT 251, and an empty table
@@ -129,7 +128,7 @@ Namespace DataLayer
             Dim BusinessObject As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             HeaderTableName = BusinessObject.GetHeaderTableName(BookName)
             Dim conn As New SqlConnection
-            conn.ConnectionString = CONFIG.SystemConnectionString
+            conn.ConnectionString = ConnectionString
             conn.Open()
             ' Empties the table for every list type at once and leaves FOL_ACT unchanged.
             Dim command As New SqlCommand("Truncate table " + HeaderTableName, conn)
