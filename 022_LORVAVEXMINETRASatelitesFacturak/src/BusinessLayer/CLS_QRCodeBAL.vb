@@ -61,12 +61,12 @@ Namespace BusinessLayer
         End Function
 
         Function GetEntityObject(ByVal Id As Integer) As CLS_QRCodeInfo
-            Dim _QRCodeDAL As New CLS_QRCodeDAO()
+            Dim _QRCodeDAL As New CLS_QRCodeDAO() With {.ConnectionString = ConnectionString}
             Return _QRCodeDAL.GetEntityObject(Id)
         End Function
 
         Function GetEntityObject(ByVal ComprobanteId As Integer, ByVal ComprobanteBookId As Integer, ByVal Direction As CLS_ComprobanteInfo.eCFDDirection) As CLS_QRCodeInfo
-            Dim _QRCodeDAL As New CLS_QRCodeDAO()
+            Dim _QRCodeDAL As New CLS_QRCodeDAO() With {.ConnectionString = ConnectionString}
             Return _QRCodeDAL.GetEntityObject(ComprobanteId, ComprobanteBookId, Direction)
         End Function
 
