@@ -34,6 +34,11 @@ Public Class CLS_IntefazGrupoDalmelioBAL
                 FacturakFileName &= ".xml"
 
                 Dim SourceFile As String = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.xml")
+                ' Names where a digit follows the folio belong to another folio (folio 12 and A123.xml).
+                Do While SourceFile <> String.Empty AndAlso SourceFile.Length > FileNamePDFXML.Length AndAlso Char.IsDigit(SourceFile(FileNamePDFXML.Length))
+                    SourceFile = Dir()
+                Loop
+                If SourceFile = String.Empty Then Throw New System.Exception($"no existe el archivo XML {FileNamePDFXML} en el directorio de salida.")
 
                 ' OutputDirectory is joined without a separator, so it must end with a backslash.
                 FileSystem.FileCopy(AddendaDirectory & SourceFile, gSystemConfig.OutputDirectory & FacturakFileName)
