@@ -760,7 +760,8 @@ Public Class CLS_eFacturacion
     Function UpdateOldVersionSteps() As Boolean
         Dim bsConfig = (New CoreFoundation.Estuder.BusinessLayer.CLS_ProductInfo())
         Dim cfg = bsConfig.GetEntityObject()
-        If String.Compare(cfg.EstuderVersion, "3.6.6.3") > 0 Then
+        Dim ver As Version = Nothing
+        If Not Version.TryParse(cfg.EstuderVersion, ver) OrElse ver > New Version("3.6.6.3") Then
             Return True
         End If
         Dim menuFileBAL As New CoreFoundation.Estuder.BusinessLayer.CLS_MENU_FILE()
@@ -1169,11 +1170,12 @@ Public Class CLS_eFacturacion
                     Dim rwMenu As DataRow
                     ' Each button is tied to a menu option by its exact text, so the menu must
                     ' already exist. If no option has that text, Select returns an empty array and
-                    ' GetValue(0) throws. The catch below then ends the loop, and the remaining
-                    ' buttons are skipped. If several options share a text, the first row returned
+                    ' the button is skipped. If several options share a text, the first row returned
                     ' is used. A name containing a single quote would have to be doubled to keep
                     ' the filter valid.
-                    rwMenu = dtMenuOption.Select(String.Format("Opcion = '{0}'", op)).GetValue(0)
+                    Dim rwFound As DataRow() = dtMenuOption.Select(String.Format("Opcion = '{0}'", op))
+                    If rwFound.Length = 0 Then Continue For
+                    rwMenu = rwFound(0)
                     Dim IdMenu As Integer
                     Dim OpcionMenu As String
                     ' This relies on column order: the first column is taken as the option Id and
