@@ -336,7 +336,7 @@ Namespace Business.Zalrevik
                 Dim ImpuestosRetencionesId = 0
                 Dim ComplementosPagosPagoId = 0
                 Dim ComplementosPagosDoctoRelacionadoId = 0
-                Dim ComplementosPagosImpuestosId = 0
+                Dim ComplementosPagosImpuestosId = -1
                 Dim ComplementosPagosTrasladoId = 0
                 Dim ComplementosPagosRetencionId = 0
                 Dim ComplementosPagosTotalesId = 0
@@ -457,9 +457,9 @@ Namespace Business.Zalrevik
                             For Each row As DataRow In dataSet.Tables("ComplementosPagosTraslado").Rows
                                 row.Item("NUM_DOC") = ComplementosPagosTrasladoId + Convert.ToInt32(row.Item("NUM_DOC").ToString())
                                 ' The parent is ComplementosPagosImpuestos when that book was
-                                ' numbered in this run (offset above 0), otherwise the payment
+                                ' numbered in this run (offset 0 or above), otherwise the payment
                                 ' row.
-                                row.Item("OperacionId") = If(ComplementosPagosImpuestosId > 0, ComplementosPagosImpuestosId, ComplementosPagosPagoId) + Convert.ToInt32(row.Item("OperacionId").ToString())
+                                row.Item("OperacionId") = If(ComplementosPagosImpuestosId >= 0, ComplementosPagosImpuestosId, ComplementosPagosPagoId) + Convert.ToInt32(row.Item("OperacionId").ToString())
                             Next
 
                         Case "ComplementosPagosRetencion"
@@ -468,7 +468,7 @@ Namespace Business.Zalrevik
 
                             For Each row As DataRow In dataSet.Tables("ComplementosPagosRetencion").Rows
                                 row.Item("NUM_DOC") = ComplementosPagosRetencionId + Convert.ToInt32(row.Item("NUM_DOC").ToString())
-                                row.Item("OperacionId") = If(ComplementosPagosImpuestosId > 0, ComplementosPagosImpuestosId, ComplementosPagosPagoId) + Convert.ToInt32(row.Item("OperacionId").ToString())
+                                row.Item("OperacionId") = If(ComplementosPagosImpuestosId >= 0, ComplementosPagosImpuestosId, ComplementosPagosPagoId) + Convert.ToInt32(row.Item("OperacionId").ToString())
                             Next
 
                         Case "ComplementosPagosTotales"
@@ -579,6 +579,7 @@ Namespace Business.Zalrevik
 
                         Case "UUIDRelacionadoCFDI"
                             UUIDRelacionadoCFDIId = _importationDAL.GetFolioOnly(RowField.BookDestino, transacConnection)
+                            UUIDRelacionadoCFDIId -= 1
 
                             For Each row As DataRow In dataSet.Tables("UUIDRelacionadoCFDI").Rows
                                 row.Item("NUM_DOC") = UUIDRelacionadoCFDIId + Convert.ToInt32(row.Item("NUM_DOC").ToString())
@@ -640,7 +641,7 @@ Namespace Business.Zalrevik
                     For k As Integer = 0 To colsName.Length - 1
                         ' Doubling single quotes keeps the filter expression valid when a value
                         ' contains a quote.
-                        dataCondition.Add($"{colsName(k)}='{row.Item(k).ToString().Replace("'", "''")}'")
+                        dataCondition.Add(If(row.IsNull(k), $"{colsName(k)} IS NULL", $"{colsName(k)}='{row.Item(k).ToString().Replace("'", "''")}'"))
                     Next k
 
                     ' The first row Select returns for each key is kept, and the other duplicates
