@@ -105,8 +105,12 @@ Namespace Business
             Row.Item(FieldName.CodigoPostal) = Comprobante.Receptor.Domicilio.codigoPostal
             Row.Item(FieldName.Email) = DBNull.Value
             ' The subtotal adds exempt and taxed perceptions only; deductions are applied in Total
-            ' below.
-            Row.Item(FieldName.Subtotal) = Nomina.PercepcionesEntity.TotalExento + Nomina.PercepcionesEntity.TotalGravado
+            ' below. A missing perceptions section gives 0.
+            If Nomina.PercepcionesEntity IsNot Nothing Then
+                Row.Item(FieldName.Subtotal) = Nomina.PercepcionesEntity.TotalExento + Nomina.PercepcionesEntity.TotalGravado
+            Else
+                Row.Item(FieldName.Subtotal) = 0
+            End If
             Row.Item(FieldName.IVAImporte) = DBNull.Value
             Row.Item(FieldName.ErrorMessage) = "Importado OK"
 
@@ -135,11 +139,11 @@ Namespace Business
             Row.Item(FieldName.NumSeguridadSocial) = Nomina.NumSeguridadSocial
             ' Years before 1753 fall below the lower bound of SQL Server datetime. An unset Date
             ' has year 1, so a missing pay date also takes the substitute value here.
-            Row.Item(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, 1754, Nomina.FechaPago)
+            Row.Item(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaPago)
 
-            Row.Item(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, 1754, Nomina.FechaInicialPago)
+            Row.Item(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaInicialPago)
 
-            Row.Item(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, 1754, Nomina.FechaFinalPago)
+            Row.Item(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaFinalPago)
 
             Row.Item(FieldName.NumDiasPagados) = Nomina.NumDiasPagados
             Row.Item(FieldName.Departamento) = Nomina.Departamento
@@ -221,11 +225,11 @@ Namespace Business
             Row.Item(FieldName.CURP) = Nomina.Curp
             Row.Item(FieldName.TipoRegimen) = Nomina.TipoRegimen
             Row.Item(FieldName.NumSeguridadSocial) = Nomina.NumSeguridadSocial
-            Row.Item(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, 1754, Nomina.FechaPago)
+            Row.Item(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaPago)
 
-            Row.Item(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, 1754, Nomina.FechaInicialPago)
+            Row.Item(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaInicialPago)
 
-            Row.Item(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, 1754, Nomina.FechaFinalPago)
+            Row.Item(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaFinalPago)
 
             Row.Item(FieldName.NumDiasPagados) = Nomina.NumDiasPagados
             Row.Item(FieldName.Departamento) = Nomina.Departamento
@@ -268,9 +272,9 @@ Namespace Business
 
             Row.Item(FieldName.Version) = Nomina.Version
             Row.Item(FieldName.TipoNomina) = Nomina.TipoNomina
-            Row.Item(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, 1754, Nomina.FechaPago)
-            Row.Item(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, 1754, Nomina.FechaInicialPago)
-            Row.Item(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, 1754, Nomina.FechaFinalPago)
+            Row.Item(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaPago)
+            Row.Item(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaInicialPago)
+            Row.Item(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaFinalPago)
             Row.Item(FieldName.NumDiasPagados) = Nomina.NumDiasPagados
 
             ' A missing Emisor, or a missing EntidadSNCF inside it, stores DBNull, so the row
