@@ -21,9 +21,9 @@ Namespace Business
             Row(FieldName.TipoNomina) = Nomina.TipoNomina
             ' IIf does not short-circuit, so both branches are always evaluated. Any date before
             ' year 1753 is replaced, including an unset Date, which has year 1.
-            Row(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, 1754, Nomina.FechaPago)
-            Row(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, 1754, Nomina.FechaInicialPago)
-            Row(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, 1754, Nomina.FechaFinalPago)
+            Row(FieldName.FechaPago) = IIf(Nomina.FechaPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaPago)
+            Row(FieldName.FechaInicialPago) = IIf(Nomina.FechaInicialPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaInicialPago)
+            Row(FieldName.FechaFinalPago) = IIf(Nomina.FechaFinalPago.Year < 1753, New Date(1754, 1, 1), Nomina.FechaFinalPago)
             Row(FieldName.NumDiasPagados) = Nomina.NumDiasPagados
 
             If Nomina.Emisor IsNot Nothing Then
