@@ -134,8 +134,8 @@ Namespace Business
                             If dsNomin.Tables("Nomina").Columns.Contains("RiesgoPuesto") Then
                                 .RiesgoPuesto = dsNomin.Tables("Nomina").Rows(0)("RiesgoPuesto")
                             End If
-                            If dsNomin.Tables("Nomina").Columns.Contains("SalarioBaseCotApoor") Then
-                                .SalarioBaseCotApoor = dsNomin.Tables("Nomina").Rows(0)("SalarioBaseCotApoor")
+                            If dsNomin.Tables("Nomina").Columns.Contains("SalarioBaseCotApor") Then
+                                .SalarioBaseCotApoor = dsNomin.Tables("Nomina").Rows(0)("SalarioBaseCotApor")
                             End If
                             If dsNomin.Tables("Nomina").Columns.Contains("SalarioDiarioIntegrado") Then
                                 .SalarioDiarioIntegrado = dsNomin.Tables("Nomina").Rows(0)("SalarioDiarioIntegrado")
