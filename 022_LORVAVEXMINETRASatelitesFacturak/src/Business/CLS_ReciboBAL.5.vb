@@ -100,7 +100,7 @@ Namespace Business
                                     Nomina.RiesgoPuesto = elementAtribute.Value
 
 
-                                Case "salariobasecotapoor"
+                                Case "salariobasecotapor"
                                     Nomina.SalarioBaseCotApoor = elementAtribute.Value
 
 
