@@ -43,7 +43,7 @@ Partial Public Class CLS_ReciboBAL
                         If Ds.Tables("Nomina").Columns.Contains("Puesto") Then .Puesto = Ds.Tables("Nomina").Rows(0).Item("Puesto")
                         If Ds.Tables("Nomina").Columns.Contains("RegistroPatronal") Then .RegistroPatronal = Ds.Tables("Nomina").Rows(0).Item("RegistroPatronal")
                         If Ds.Tables("Nomina").Columns.Contains("RiesgoPuesto") Then .RiesgoPuesto = Ds.Tables("Nomina").Rows(0).Item("RiesgoPuesto")
-                        If Ds.Tables("Nomina").Columns.Contains("SalarioBaseCotApoor") Then .SalarioBaseCotApoor = Ds.Tables("Nomina").Rows(0).Item("SalarioBaseCotApoor")
+                        If Ds.Tables("Nomina").Columns.Contains("SalarioBaseCotApor") Then .SalarioBaseCotApoor = Ds.Tables("Nomina").Rows(0).Item("SalarioBaseCotApor")
                         If Ds.Tables("Nomina").Columns.Contains("SalarioDiarioIntegrado") Then .SalarioDiarioIntegrado = Ds.Tables("Nomina").Rows(0).Item("SalarioDiarioIntegrado")
                         If Ds.Tables("Nomina").Columns.Contains("TipoContrato") Then .TipoContrato = Ds.Tables("Nomina").Rows(0).Item("TipoContrato")
                         If Ds.Tables("Nomina").Columns.Contains("TipoJornada") Then .TipoJornada = Ds.Tables("Nomina").Rows(0).Item("TipoJornada")
