@@ -178,7 +178,7 @@ Partial Public Class CLS_ReciboBAL
                             End If
 
                             If Ds.Tables.Contains("SubsidioAlEmpleo") Then
-                                For Each rowSub As DataRow In Ds.Tables("SubsidioAlEmpleo").Rows
+                                For Each rowSub As DataRow In FilasDeOtroPago(Ds.Tables("SubsidioAlEmpleo"), Row)
                                     Dim subsidioEmp As New CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity
                                     If Ds.Tables("SubsidioAlEmpleo").Columns.Contains("SubsidioCausado") Then
                                         subsidioEmp.SubsidioCausado = rowSub("SubsidioCausado")
@@ -188,7 +188,7 @@ Partial Public Class CLS_ReciboBAL
                             End If
 
                             If Ds.Tables.Contains("CompensacionSaldosAFavor") Then
-                                For Each rowComp As DataRow In Ds.Tables("CompensacionSaldosAFavor").Rows
+                                For Each rowComp As DataRow In FilasDeOtroPago(Ds.Tables("CompensacionSaldosAFavor"), Row)
                                     Dim compEmp As New CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity
                                     If Ds.Tables("CompensacionSaldosAFavor").Columns.Contains("SaldoAFavor") Then
                                         compEmp.SaldoAFavor = rowComp("SaldoAFavor")
@@ -583,6 +583,19 @@ Partial Public Class CLS_ReciboBAL
             ' trace appended to it.
             Throw New Exception(ex.Message & vbCrLf & ex.StackTrace)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Returns the rows of tabla that are children of filaOtroPago through a relation to
+    ''' its table. When no such relation exists, all rows of tabla are returned.
+    ''' </summary>
+    Private Function FilasDeOtroPago(ByVal tabla As DataTable, ByVal filaOtroPago As DataRow) As DataRow()
+        For Each relacion As DataRelation In tabla.ParentRelations
+            If relacion.ParentTable Is filaOtroPago.Table Then
+                Return filaOtroPago.GetChildRows(relacion)
+            End If
+        Next
+        Return tabla.Select()
     End Function
 
 End Class
