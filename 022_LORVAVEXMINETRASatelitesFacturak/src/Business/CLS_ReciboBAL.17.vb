@@ -87,11 +87,10 @@ Partial Public Class CLS_ReciboBAL
                             If Ds.Tables("OtroPago").Columns.Contains("Concepto") Then otrospagos.Concepto = row("Concepto")
                             If Ds.Tables("OtroPago").Columns.Contains("Importe") Then otrospagos.Importe = row("Importe")
 
-                            ' Each SubsidioAlEmpleo row replaces the previous one, so only the
-                            ' last row remains. The same table is read again for every OtroPago,
-                            ' so each item carries that same last value.
+                            ' Only the SubsidioAlEmpleo rows of this OtroPago are read; with
+                            ' several, each replaces the previous one.
                             If Ds.Tables.Contains("SubsidioAlEmpleo") Then
-                                For Each row2 As DataRow In Ds.Tables("SubsidioAlEmpleo").Rows
+                                For Each row2 As DataRow In FilasDeOtroPago(Ds.Tables("SubsidioAlEmpleo"), row)
                                     Dim sae As New CFDLib.Entities.Complementos.Nomina12.SubsidioAlEmpleoEntity
                                     If Ds.Tables("SubsidioAlEmpleo").Columns.Contains("SubsidioCausado") Then sae.SubsidioCausado = row2("SubsidioCausado")
 
@@ -99,10 +98,10 @@ Partial Public Class CLS_ReciboBAL
                                 Next
                             End If
 
-                            ' As with the subsidy, each row replaces the previous one, and every
-                            ' OtroPago gets the values of the last CompensacionSaldosAFavor row.
+                            ' As with the subsidy, only the CompensacionSaldosAFavor rows of
+                            ' this OtroPago are read.
                             If Ds.Tables.Contains("CompensacionSaldosAFavor") Then
-                                For Each row2 As DataRow In Ds.Tables("CompensacionSaldosAFavor").Rows
+                                For Each row2 As DataRow In FilasDeOtroPago(Ds.Tables("CompensacionSaldosAFavor"), row)
                                     Dim saf As New CFDLib.Entities.Complementos.Nomina12.CompensacionSaldosAFavorEntity
                                     If Ds.Tables("CompensacionSaldosAFavor").Columns.Contains("SaldoAFavor") Then saf.SaldoAFavor = row2("SaldoAFavor")
                                     If Ds.Tables("CompensacionSaldosAFavor").Columns.Contains("Año") Then saf.Año = row2("Año")
