@@ -240,8 +240,8 @@ Partial Public Class CLS_ReciboBAL
             orecord.Width = 112
             oCollection.Add(orecord)
 
-            ' IdBitacora and IdOperation share Coord_Y 525 and TabIndex 57. Their letters, S and
-            ' V, come from separate parts of the letter sequence.
+            ' IdBitacora and IdOperation share Coord_Y 525 and TabIndex 57. IdBitacora reads
+            ' column S; IdOperation has no column.
             orecord = New CLS_Template_Fields
             orecord.Coord_X = 300
             orecord.Coord_Y = 525
@@ -265,7 +265,7 @@ Partial Public Class CLS_ReciboBAL
             orecord.FieldType = "TEXTO"
             orecord.Hide = False
             orecord.Length = 70
-            orecord.Letter = "V"
+            orecord.Letter = ""
             orecord.Read_Only = False
             orecord.SectionType = "E"
             orecord.TabIndex = 57
