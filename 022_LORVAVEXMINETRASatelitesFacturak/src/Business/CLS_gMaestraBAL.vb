@@ -443,9 +443,9 @@ Namespace Business
                         ' With a Transaction the PDF is attached even when Insert returned 0 or
                         ' less, and IdSec then carries that value.
                         If gMaestraID > 0 Or Transaction IsNot Nothing Then
-                            ' Every lowercase "xml" in the path is replaced, folder names
-                            ' included, so "xml\a.xml" is looked up as "pdf\a.pdf".
-                            If System.IO.File.Exists(FullFileNAme.Replace("xml", "pdf")) Then
+                            ' Only the last lowercase "xml" in the path is replaced, so
+                            ' "xml\a.xml" is looked up as "xml\a.pdf".
+                            If System.IO.File.Exists(ReplaceLastXml(FullFileNAme)) Then
                                 ' The attachment is written through its own CLS_FileAttach on
                                 ' SystemConnectionString. It is not handed Transaction or conn.
                                 Dim FileAtachBal As New CoreFoundation.eBook.BusinessLayer.CLS_FileAttach() With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
@@ -454,8 +454,8 @@ Namespace Business
                                     .AttachDate = Now.Date
                                     .IdSec = gMaestraID
                                     .ProgramSec = "ZalrevikPDF"
-                                    .FileName = FullFileNAme.Split("\"c).Last().Replace("xml", "pdf")
-                                    .FileData = IO.File.ReadAllBytes(FullFileNAme.Replace("xml", "pdf"))
+                                    .FileName = ReplaceLastXml(FullFileNAme.Split("\"c).Last())
+                                    .FileData = IO.File.ReadAllBytes(ReplaceLastXml(FullFileNAme))
                                     .ContentType = "PDF"
                                 End With
                                 Dim IdPDFAtach As Integer = FileAtachBal.Save(FileAtachInfo)
@@ -466,14 +466,18 @@ Namespace Business
                             End If
                         End If
                     End If
-                    ' Without a Transaction this Update takes no conn, so it runs on the DAL's own
-                    ' ConnectionString rather than the conn used for the insert.
-                    If Transaction Is Nothing Then m_gMaestraDAL.Update(gMaestraInfo) Else m_gMaestraDAL.Update(gMaestraInfo, Transaction)
+                    ' Without a Transaction this Update runs on the conn used for the insert.
+                    If Transaction Is Nothing Then m_gMaestraDAL.Update(gMaestraInfo, conn) Else m_gMaestraDAL.Update(gMaestraInfo, Transaction)
                     Return gMaestraID
                 End If
             Else
                 Return 0
             End If
+        End Function
+        Private Function ReplaceLastXml(FileName As String) As String
+            Dim Pos As Integer = FileName.LastIndexOf("xml", StringComparison.Ordinal)
+            If Pos < 0 Then Return FileName
+            Return FileName.Substring(0, Pos) & "pdf" & FileName.Substring(Pos + 3)
         End Function
         ''' <summary>
         ''' Same flow as the overload above, with two differences. Calls without a Transaction use
@@ -1212,18 +1216,17 @@ Namespace Business
 #End Region
 
         ''' <summary>
-        ''' This registers under GetGenericComprobantes_GDT or _AUD, the same names
-        ''' GerCreateGenericComprobantes uses. Both methods force ActualizarPorChk to True, so
-        ''' whichever runs last decides the SQL and filters stored under that name.
+        ''' This registers under GetGenericReporteFacturasDetallado_GDT or _AUD and forces
+        ''' ActualizarPorChk to True, so each call stores its SQL and filters again.
         ''' </summary>
         Public Function GerCreateGenericReporteFacturasDetallado(Satellite As Integer)
             Dim ReportId As Integer = 0
             Dim Maestra As New CLS_MAESTRA
-            Dim StrSql As String = If(Satellite = 0, "EXEC SP_RPT_Zalrevik_Comprobantes @FHAINI,@FHAFIN ,@ORIGEN", "EXEC SP_RPT_AuditaNET_Comprobantes @FHAINI,@FHAFIN ,@ORIGEN")
+            Dim StrSql As String = If(Satellite = 0, "EXEC SP_RPT_Zalrevik_Comprobantes @FECHA_I,@FECHA_F ,@ORIGEN", "EXEC SP_RPT_AuditaNET_Comprobantes @FECHA_I,@FECHA_F ,@ORIGEN")
             Dim ReportBal As New CLS_ReportBAL
             Dim ReportName As String = String.Empty
-            If Satellite = 0 Then ReportName = GetGenericComprobantes_GDT
-            If Satellite = 1 Then ReportName = GetGenericComprobantes_AUD
+            If Satellite = 0 Then ReportName = GetGenericReporteFacturasDetallado_GDT
+            If Satellite = 1 Then ReportName = GetGenericReporteFacturasDetallado_AUD
             Dim ReportInfo As CLS_ReportInfo = ReportBal.GetReport(ReportName)
             If ReportInfo Is Nothing OrElse Not ReportInfo.Id > 0 Then ReportInfo = New CLS_ReportInfo
             ReportInfo.Name = ReportName
