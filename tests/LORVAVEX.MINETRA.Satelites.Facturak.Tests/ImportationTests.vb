@@ -145,4 +145,20 @@ Public Class ImportationTests
 
         Assert.Equal(New Object() {"UUID-R", "BBB020202BBB", 5}, New Object() {info.UUID, info.ReceptorRFC, info.IdgMaestra})
     End Sub
+
+    ''' <summary>A master record saved into another database, as the Zalrevik screens save theirs, leaves the system database's record of the same number as it was.</summary>
+    <Fact>
+    Public Sub Save_IntoOtherDatabase_LeavesSystemRecordAlone()
+        Dim other As String = "Zalrevik_" & Guid.NewGuid().ToString("N")
+        Using cn As New SqlConnection(Server & "master"), cmd As New SqlCommand("CREATE DATABASE " & other, cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        Call New CLS_Book(Server & other).VerifyBookStruct(New CLS_gMaestraBAL().GetBookStructure("Facturak"))
+        Dim bal As New CLS_gMaestraBAL
+        bal.Save(New Entity.CLS_gMaestraInfo With {.uuid = "UUID-S"}, Nothing, Nothing, cs)
+        bal.Save(New Entity.CLS_gMaestraInfo With {.uuid = "UUID-O"}, Nothing, Nothing, Server & other)
+
+        Assert.Equal("UUID-S", Rows("gMaestra").Rows(0)("UUID"))
+    End Sub
 End Class
