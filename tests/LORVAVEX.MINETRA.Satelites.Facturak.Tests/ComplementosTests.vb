@@ -64,4 +64,20 @@ Public Class ComplementosTests
         Assert.Equal(120000D, found.MontoAdquisicion)
         Assert.Null(bal.GetComplementoByOperationId(5, 10))
     End Sub
+
+    ''' <summary>A payroll 1.2 complement with two other payments, only the first with an employment subsidy: the second keeps none.</summary>
+    <Fact>
+    Public Sub PayrollSubsidyStaysWithItsOwnOtherPayment()
+        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99()
+        Dim ds As New DataSet
+        ds.ReadXml(New IO.StringReader("<Nomina Version=""1.2"" TipoNomina=""O""><OtrosPagos>" &
+            "<OtroPago TipoOtroPago=""002"" Clave=""A"" Concepto=""Subsidio"" Importe=""10""><SubsidioAlEmpleo SubsidioCausado=""10""/></OtroPago>" &
+            "<OtroPago TipoOtroPago=""999"" Clave=""B"" Concepto=""Otro"" Importe=""5""/></OtrosPagos></Nomina>"))
+        Dim comprobante As New Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante With {.Complemento = New Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteComplemento}
+
+        Dim nomina = New Satelites.Facturak.Business.CLS_ReciboBAL().CreateNomina12Object3_3(ds, comprobante)
+
+        Assert.Equal(10D, nomina.OtrosPagos(0).SubsidioAlEmpleo.SubsidioCausado)
+        Assert.Null(nomina.OtrosPagos(1).SubsidioAlEmpleo)
+    End Sub
 End Class
