@@ -80,8 +80,8 @@ Partial Public Class CLS_ReciboBAL
                     If Ds.Tables("Nomina").Columns.Contains("RiesgoPuesto") Then
                         .RiesgoPuesto = Ds.Tables("Nomina").Rows(0)("RiesgoPuesto")
                     End If
-                    If Ds.Tables("Nomina").Columns.Contains("SalarioBaseCotApoor") Then
-                        .SalarioBaseCotApoor = Ds.Tables("Nomina").Rows(0)("SalarioBaseCotApoor")
+                    If Ds.Tables("Nomina").Columns.Contains("SalarioBaseCotApor") Then
+                        .SalarioBaseCotApoor = Ds.Tables("Nomina").Rows(0)("SalarioBaseCotApor")
                     End If
                     If Ds.Tables("Nomina").Columns.Contains("SalarioDiarioIntegrado") Then
                         .SalarioDiarioIntegrado = Ds.Tables("Nomina").Rows(0)("SalarioDiarioIntegrado")
