@@ -373,20 +373,10 @@ Namespace Classes
         End Function
 
         Public Shared Function GetURLBySatelliteVersion(Satellite As String, Version As String) As CLS_InstalacionInfo
-            Dim WSSatellite As CLS_InstalacionInfo = Nothing
             Try
-                Using WebService = New Service()
-                    WebService.AuthSoapHdValue = New AuthSoapHd()
-                    WebService.AuthSoapHdValue.UserName = PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(WebServiceUser)
-                    WebService.AuthSoapHdValue.Password = PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(WebServicePass)
-                    WSSatellite = WebService.GetInstalacion(Satellite, Version)
-                End Using
-
                 ' Any exception is swallowed, so callers cannot tell a failure from a missing
                 ' record: both give Nothing.
-                If WSSatellite IsNot Nothing Then
-                    Return WSSatellite
-                End If
+                Return FetchInstalacion(Satellite, Version)
             Catch ex As Exception
 
             End Try
@@ -478,8 +468,8 @@ Namespace Classes
                     End If
                 Next
 
-                ' If the service is unreachable, GetURLBySatelliteVersion returns Nothing and
-                ' these lists stay empty. Nothing is deleted then, and the result is False.
+                ' If the service is unreachable, the keep-list lookups above throw, so nothing is
+                ' deleted and the result is False.
                 If files IsNot Nothing AndAlso files.Length > 0 AndAlso curentFilesList IsNot Nothing AndAlso curentFilesList.Count > 0 Then
                     ' When newVersion is given, files whose name contains "<programCode>.exe" are
                     ' kept. For programCode "ABC" that covers both "ABC.exe" and "ABC.exe.config".
@@ -513,7 +503,7 @@ Namespace Classes
         End Function
 
         Private Shared Function FetchInstalacion(Satellite As String, Version As String) As CLS_InstalacionInfo
-            ' Unlike GetURLBySatelliteVersion, a failed call throws instead of returning Nothing.
+            ' A failed call throws; GetURLBySatelliteVersion turns that into Nothing.
             Using WebService = New Service()
                 WebService.AuthSoapHdValue = New AuthSoapHd()
                 WebService.AuthSoapHdValue.UserName = PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(WebServiceUser)
