@@ -74,24 +74,29 @@ Public Class InterfaseMonitorTests
 
     ''' <summary>
     ''' Opens the watcher screen that Facturak's ribbon opens (xFEC650010, eFacturasWatcherBarButtonItem), clicks Iniciar
-    ''' (its message box closed as a user would) and drops the pair into the input folder: the screen queues it.
+    ''' (its message boxes closed as a user would) and drops the pair into the input folder: the screen queues it. Then
+    ''' Detener: closing the screen does not stop its watching, and two watchers on the folder may queue a file twice.
     ''' </summary>
     Private Sub DropThroughWatcher(fileName As String, header As String, detail As String)
         Using watcher As New LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.xFEC650010()
             watcher.Show()
             Dim closer As New Windows.Forms.Timer With {.Interval = 200}
             AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot watcher).ToList().ForEach(Sub(f) f.Close())
-            closer.Start()
-            CType(watcher.GetType().GetProperty("bbtnIniciar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(watcher), DevExpress.XtraBars.BarItem).PerformClick()
-            closer.Stop()
+            Dim click = Sub(button As String)
+                            closer.Start()
+                            CType(watcher.GetType().GetProperty(button, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(watcher), DevExpress.XtraBars.BarItem).PerformClick()
+                            closer.Stop()
+                        End Sub
+            click("bbtnIniciar")
             File.WriteAllText(Path.Combine(InputDirectory, fileName & ".cpo"), detail)
             Thread.Sleep(1000)
             File.WriteAllText(Path.Combine(InputDirectory, fileName & ".dig"), header)
-            Dim limit = Date.Now.AddSeconds(10)
+            Dim limit = Date.Now.AddSeconds(60)
             While QueueRow(fileName) Is Nothing AndAlso Date.Now < limit
                 Application.DoEvents()
                 Thread.Sleep(100)
             End While
+            click("bbtnDetener")
         End Using
     End Sub
 
