@@ -46,9 +46,8 @@ Partial Public Class CLS_RecepcionPagosBAL
         Else
             pago.Monto = IIf(Operation.Propina > 0, (Importe + Convert.ToDouble(Operation.Propina)).ToString("N2").Replace(",", ""), Importe.ToString("N2").Replace(",", ""))
         End If
-        If String.Compare(pago.MonedaP, "MXN", True) <> 0 OrElse String.Compare(pago.MonedaP, "PESOS", True) <> 0 Then
-            ' For MXN the rate was set to "" above, so this test is what skips the division for
-            ' pesos.
+        If String.Compare(pago.MonedaP, "MXN", True) <> 0 AndAlso String.Compare(pago.MonedaP, "PESOS", True) <> 0 Then
+            ' A blank or zero rate leaves the amount undivided.
             If pago.TipoCambioP <> "" AndAlso pago.TipoCambioP <> 0 Then
                 ' For example, 2000.00 at a rate of 20 gives 100.00.
                 pago.Monto = (pago.Monto / pago.TipoCambioP)
@@ -71,15 +70,15 @@ Partial Public Class CLS_RecepcionPagosBAL
         ' So the outstanding balance works out to exactly the credit already applied.
         doctorelacionado.ImpSaldoAnt = IIf(Operation.Propina > 0, (Importe + Convert.ToDouble(Operation.Propina)).ToString("N2").Replace(",", ""), Importe.ToString("N2").Replace(",", ""))
         doctorelacionado.PropinaAnt = Operation.ExtraNumerico1
+        ' PropinaPagada is set whether or not a credit note applies.
+        doctorelacionado.PropinaPagada = IIf(Operation.ExtraNumerico1 > 0, Operation.ExtraNumerico1.ToString("N2").Replace(",", ""), 0)
         If hayCreditoDisponible Then
             doctorelacionado.ImpPagado = IIf(Operation.Propina > 0, (tmpImporte + Convert.ToDouble(Operation.Propina)).ToString("N2").Replace(",", ""), tmpImporte.ToString("N2").Replace(",", ""))
         Else
             doctorelacionado.ImpPagado = IIf(Operation.Propina > 0, (Importe + Convert.ToDouble(Operation.Propina)).ToString("N2").Replace(",", ""), Importe.ToString("N2").Replace(",", ""))
-            ' PropinaPagada is set only when no credit note applies.
-            doctorelacionado.PropinaPagada = IIf(Operation.ExtraNumerico1 > 0, Operation.ExtraNumerico1.ToString("N2").Replace(",", ""), 0)
         End If
 
-        If String.Compare(doctorelacionado.MonedaDR, "MXN", True) <> 0 OrElse String.Compare(doctorelacionado.MonedaDR, "PESOS", True) <> 0 Then
+        If String.Compare(doctorelacionado.MonedaDR, "MXN", True) <> 0 AndAlso String.Compare(doctorelacionado.MonedaDR, "PESOS", True) <> 0 Then
             If doctorelacionado.TipoCambioDR <> "" AndAlso doctorelacionado.TipoCambioDR <> 0 Then
                 doctorelacionado.ImpSaldoAnt = (doctorelacionado.ImpSaldoAnt / doctorelacionado.TipoCambioDR)
                 doctorelacionado.ImpPagado = (doctorelacionado.ImpPagado / doctorelacionado.TipoCambioDR)
@@ -88,6 +87,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 If gGeneralConfig.TipoPagoClientes <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eTipoClientePago.Ninguno Then
                     doctorelacionado.PropinaAnt = (doctorelacionado.PropinaAnt / doctorelacionado.TipoCambioDR)
                     doctorelacionado.PropinaPagada = (doctorelacionado.PropinaPagada / doctorelacionado.TipoCambioDR)
+                    Importe = (Importe / doctorelacionado.TipoCambioDR)
                 End If
             End If
         End If
