@@ -321,6 +321,12 @@ Namespace BusinessLayer.Complementos
                         End If
                     Catch ex As Exception
                         Dim pErrorMessage As String = ex.Message
+                        Try
+                            Dim nuevo_BitacoraAddenda As New CLS_Bitacora
+                            nuevo_BitacoraAddenda.PushBitacora(1, CLS_BitacoraInfo.eType.CFD_CBB, pErrorMessage)
+                        Catch ex_addenda As Exception
+
+                        End Try
                     End Try
 
                     '-------------------------------
@@ -480,7 +486,7 @@ Namespace BusinessLayer.Complementos
                     ' connection. A failed rollback is ignored so the original error is the one
                     ' thrown.
                     If Not cLS_CHKConnections Is Nothing Then
-                        If Not cLS_CHKConnections.TransactionEbook.Connection Is Nothing Then
+                        If Not cLS_CHKConnections.TransactionEbook Is Nothing AndAlso Not cLS_CHKConnections.TransactionEbook.Connection Is Nothing Then
                             Try
                                 cLS_CHKConnections.CloseWithRollBack()
                             Catch ex_aux As Exception
@@ -494,7 +500,7 @@ Namespace BusinessLayer.Complementos
 
             Catch ex As Exception
                 If Not cLS_CHKConnections Is Nothing Then
-                    If Not cLS_CHKConnections.TransactionEbook.Connection Is Nothing Then cLS_CHKConnections.CloseWithRollBack()
+                    If Not cLS_CHKConnections.TransactionEbook Is Nothing AndAlso Not cLS_CHKConnections.TransactionEbook.Connection Is Nothing Then cLS_CHKConnections.CloseWithRollBack()
                 End If
 
 
