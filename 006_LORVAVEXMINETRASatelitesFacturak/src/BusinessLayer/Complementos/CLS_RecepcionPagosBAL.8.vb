@@ -33,7 +33,8 @@ Namespace BusinessLayer.Complementos
                     .ExportacionSAT = OperacionInfo.ExportacionSAT
 
                     ' Truncates the current local time to whole seconds.
-                    Dim FechaLocal As Date = New Date(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                    Dim Ahora As Date = Now
+                    Dim FechaLocal As Date = New Date(Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
                     ' Only this license serial gets a time zone chosen by the issuer's postal
                     ' code. Any other postal code under it keeps the machine's local time.
                     If CONFIG.LicenseSerial = "PIV9-2060-1SJ0-0000" Then
