@@ -34,7 +34,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                                                 ) As Integer
 
         Dim lstForCorreo As New List(Of String)
-        Dim rptTmp As New ReportDocument
+        Dim rptTmp As ReportDocument = Nothing
         Dim ReporteDestino As Pshared.DiskFileDestinationOptions
         Dim cComprobante As New CLS_ComprobanteBAL
         Dim cRules As New CLS_EmailRulerBAL
@@ -300,7 +300,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                                     End If
 
-                                    rptTmp = New ReportDocument
+                                    rptTmp = Nothing
                                     Dim params As Hashtable = New Hashtable
                                     ' The report's @NUM_DOC parameter receives the payment id, not
                                     ' the document number.
@@ -378,6 +378,10 @@ Partial Public Class CLS_RecepcionPagosBAL
                                     rptTmp.Dispose()
                                     ReporteDestino = Nothing
                                 Catch exp As Exception
+                                    If rptTmp IsNot Nothing Then
+                                        rptTmp.Close()
+                                        rptTmp.Dispose()
+                                    End If
                                     Throw New Exception(String.Format("Error en la generación del PDF {0}", exp.Message))
                                 End Try
 
@@ -641,7 +645,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
 
                     If oGeneralConfig.SavePDFInDB And ComprobanteInfo.PDFFile.Trim = "" Then
-                        ComprobanteInfo.PDFFile = String.Format("{0}", FullXMLFileName)
+                        ComprobanteInfo.PDFFile = String.Format("{0}", IIf(Not String.IsNullOrEmpty(FullInterfaseFileName), FullInterfaseFileName & ".pdf", FullPDFFileName))
 
                         If Not String.IsNullOrEmpty(ComprobanteInfo.PDFFile) AndAlso File.Exists(ComprobanteInfo.PDFFile) Then
                             Dim ofile As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileFieldAttachmentBAL With {.ConnectionString = Me.ConnectionString}
