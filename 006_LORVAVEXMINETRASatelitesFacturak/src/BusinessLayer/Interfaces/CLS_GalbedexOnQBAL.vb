@@ -561,9 +561,9 @@ Namespace BusinessLayer.Interfaces
                 SavePrefactura(dtArchivoCSV, fileInfo.Name, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             End If
 
-            ' DirectorioDeEntrada is concatenated directly, so it must end with a path separator
-            ' for "Procesados" to be created inside it.
-            Dim sDestinationFolder As String = RenvovikOnQConfigInfo.DirectorioDeEntrada & "Procesados\"
+            ' DirectorioDeEntrada is trimmed and passed through mod_path_, as in the other entry
+            ' points, so "Procesados" is created inside it.
+            Dim sDestinationFolder As String = PROCNASA.Funciones.mod_path_(RenvovikOnQConfigInfo.DirectorioDeEntrada.Trim) & "Procesados\"
             If Not Directory.Exists(sDestinationFolder) Then
                 Directory.CreateDirectory(sDestinationFolder)
             End If
@@ -616,7 +616,7 @@ Namespace BusinessLayer.Interfaces
                     Dim rows() As DataRow = dtCatalagoProductos.Select(String.Format("CodigoProducto LIKE '{0}%'", PROCNASA.Funciones.sqlEscape(Mid(sConcepto, 1, 6))), "", DataViewRowState.CurrentRows)
                     If Not rows Is Nothing AndAlso rows.Length > 0 Then
                         Dim sClaveCatalago As String = rows(0)("clave").ToString()
-                        Dim iTipoCuenta As Int16 = Convert.ToInt16(IIf(IsDBNull(rows(0)("TipoCuenta").ToString), "0", rows(0)("TipoCuenta").ToString))
+                        Dim iTipoCuenta As Int16 = Convert.ToInt16(IIf(IsDBNull(rows(0)("TipoCuenta").ToString), "0", If(String.IsNullOrEmpty(rows(0)("TipoCuenta").ToString), "0", rows(0)("TipoCuenta").ToString)))
                         If sClaveCatalago = "HAB" Then
                             dr("IsProcessed") = True
                             dtResidente.ImportRow(dr)
@@ -650,7 +650,7 @@ Namespace BusinessLayer.Interfaces
         ''' Saves the full file (table 2) on the system connection, HAB rows (table 0) on the first
         ''' configured OnQ connection and the remaining rows (table 1) on the second. Connections
         ''' are those found for ProgramName "Facturak" and ProgramSectionName "OnQ", in the order
-        ''' FindBy returns them. A missing or empty DataSet, or no configured connection, throws.
+        ''' FindBy returns them. A missing or empty DataSet, or fewer than two configured connections, throws.
         ''' </summary>
         Public Function SavePrefactura(ByVal dsArchivoCSV As DataSet, ByVal FileName As String) As Boolean
             Dim Result As Boolean
@@ -659,7 +659,7 @@ Namespace BusinessLayer.Interfaces
                 Dim DatabaseConnection As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_DatabaseConnection
                 Dim ListDatabaseConnectionInfo = DatabaseConnection.FindBy(New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo With {.ProgramName = "Facturak", .ProgramSectionName = "OnQ"})
 
-                If Not ListDatabaseConnectionInfo Is Nothing AndAlso ListDatabaseConnectionInfo.Count > 0 Then
+                If Not ListDatabaseConnectionInfo Is Nothing AndAlso ListDatabaseConnectionInfo.Count > 1 Then
 
                     Dim dtHostalPrincipal As DataTable = dsArchivoCSV.Tables(2)
                     SavePrefactura(dtHostalPrincipal, FileName, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
@@ -885,8 +885,7 @@ Namespace BusinessLayer.Interfaces
                     oOperacionBAL.Save(oSerie, oPrefactura)
                 End If
 
-                ' sInputDirectory here is the trimmed value after mod_path_, unlike GetDataXLS,
-                ' which appends to the raw setting.
+                ' sInputDirectory here is the trimmed value after mod_path_, as in GetDataXLS.
                 Dim sDestinationFolder As String = sInputDirectory & "Procesados\"
                 If Not Directory.Exists(sDestinationFolder) Then
                     Directory.CreateDirectory(sDestinationFolder)
@@ -1024,10 +1023,13 @@ Namespace BusinessLayer.Interfaces
                         detail.Unidades = IIf(Not String.IsNullOrEmpty(sNombre), sNombre, "NO APLICA")
 
                         ' The exclusion and zero checks run last. For types 1 to 3, TotalIva and
-                        ' ExtraNumerico1 have already received this line's share by then.
+                        ' ExtraNumerico1 have already received this line's share by then; a line
+                        ' left off takes its IVA back out of TotalIva.
                         If Not IsRefoundCashConcept(detail.Identificacion) AndAlso detail.Importe <> 0 Then
                             Prefactura.Detalle.Add(detail)
                             Prefactura.Subtotal += detail.Importe
+                        Else
+                            Prefactura.TotalIva -= detail.IvaImporte
                         End If
                     End If
                 Else
@@ -1086,7 +1088,7 @@ Namespace BusinessLayer.Interfaces
                     Dim rows() As DataRow = dtCatalagoProductos.Select(String.Format("CodigoProducto LIKE '{0}%'", PROCNASA.Funciones.sqlEscape(Mid(sConceptoPartial, 1, 20))))
                     If Not rows Is Nothing AndAlso rows.Length > 0 Then
                         Dim sClaveCatalago As String = rows(0)("clave").ToString()
-                        Dim iTipoCuenta As Int16 = Convert.ToInt16(IIf(IsDBNull(rows(0)("TipoCuenta").ToString), "0", rows(0)("TipoCuenta").ToString))
+                        Dim iTipoCuenta As Int16 = Convert.ToInt16(IIf(IsDBNull(rows(0)("TipoCuenta").ToString), "0", If(String.IsNullOrEmpty(rows(0)("TipoCuenta").ToString), "0", rows(0)("TipoCuenta").ToString)))
 
                         If sClaveCatalago = "ISH" Then
                             Prefactura.ISHImporte += sImporte
@@ -1261,7 +1263,7 @@ Namespace BusinessLayer.Interfaces
                             Dim rows() As DataRow = dtCatalagoProductos.Select("CodigoProducto LIKE '" & PROCNASA.Funciones.sqlEscape(Mid(sConceptoPartial, 1, 6)) & "%'")
                             If Not rows Is Nothing AndAlso rows.Length > 0 Then
                                 Dim sClaveCatalago As String = rows(0)("clave").ToString()
-                                Dim iTipoCuenta As Int16 = Convert.ToInt16(IIf(IsDBNull(rows(0)("TipoCuenta").ToString), "0", rows(0)("TipoCuenta").ToString))
+                                Dim iTipoCuenta As Int16 = Convert.ToInt16(IIf(IsDBNull(rows(0)("TipoCuenta").ToString), "0", If(String.IsNullOrEmpty(rows(0)("TipoCuenta").ToString), "0", rows(0)("TipoCuenta").ToString)))
 
                                 If sClaveCatalago = "ISH" Then
                                     oPrefactura.ISHImporte += dr(37)
@@ -1281,18 +1283,18 @@ Namespace BusinessLayer.Interfaces
                                     If iTipoCuenta = 0 Then
                                         detail.Importe = dr(37)
                                     ElseIf iTipoCuenta = 1 Then
-                                        detail.Importe = dr(37) - (Convert.ToDouble(dr(37)) * oPrefactura.TasaIva)
-                                        oPrefactura.TotalIva += Convert.ToDouble(dr(37)) * oPrefactura.TasaIva
+                                        detail.Importe = dr(37) - (Convert.ToDouble(dr(37)) * (oPrefactura.TasaIva / 100))
+                                        oPrefactura.TotalIva += Convert.ToDouble(dr(37)) * (oPrefactura.TasaIva / 100)
                                     ElseIf iTipoCuenta = 2 Then
-                                        detail.Importe = dr(37) - (Convert.ToDouble(dr(37)) * oPrefactura.TasaIva) - (Convert.ToDouble(dr(37)) * oPrefactura.ExtraNumerico2)
-                                        oPrefactura.ExtraNumerico1 += Convert.ToDouble(dr(37)) * oPrefactura.ExtraNumerico2
+                                        detail.Importe = dr(37) - (Convert.ToDouble(dr(37)) * (oPrefactura.TasaIva / 100)) - (Convert.ToDouble(dr(37)) * (oPrefactura.ExtraNumerico2 / 100))
+                                        oPrefactura.ExtraNumerico1 += Convert.ToDouble(dr(37)) * (oPrefactura.ExtraNumerico2 / 100)
                                     Else
                                         detail.Importe = dr(37)
                                     End If
 
                                     ' The counter reaches the row count only after every exclusion
                                     ' row has been compared and none had the same ClaveProducto.
-                                    ' Only then is the line added.
+                                    ' Only then, or when the table has no rows, is the line added.
                                     Dim i As Integer = 0
                                     For Each rowCuentas As DataRow In oCLS_GalbedexOnQBAL.GetDetailsTable().Rows
                                         If rowCuentas("ClaveProducto") <> detail.Identificacion And detail.Cantidad > 0 Then
@@ -1303,6 +1305,10 @@ Namespace BusinessLayer.Interfaces
                                             End If
                                         End If
                                     Next
+                                    If oCLS_GalbedexOnQBAL.GetDetailsTable().Rows.Count = 0 Then
+                                        oPrefactura.Detalle.Add(detail)
+                                        oPrefactura.Subtotal += dr(37)
+                                    End If
                                     i = 0
                                 End If
                             Else
@@ -1325,13 +1331,17 @@ Namespace BusinessLayer.Interfaces
                                         End If
                                     End If
                                 Next
+                                If oCLS_GalbedexOnQBAL.GetDetailsTable().Rows.Count = 0 Then
+                                    oPrefactura.Detalle.Add(detail)
+                                    oPrefactura.Subtotal += dr(37)
+                                End If
                                 i = 0
                             End If
                         End If
                     End If
                 Next
 
-                If bAddData Then
+                If bAddData AndAlso oPrefactura.Detalle.Count > 0 Then
                     oPrefactura.TotalImporte = oPrefactura.Subtotal + oPrefactura.ISHImporte + oPrefactura.TotalIva
 
                     Dim oSerie As New CLS_SerieInfo
@@ -1628,7 +1638,7 @@ Namespace BusinessLayer.Interfaces
                     ' row adds no invoice line.
                     Dim sFilter As String = String.Format("trans_id = {0}  and accounting_id_desc = '{1}' and ledger_entry_amount={2} AND entry_id>{3}",
                                                           dr("trans_id").ToString.Trim(),
-                                                          dr("accounting_id_desc").ToString.Trim(),
+                                                          PROCNASA.Funciones.sqlEscape(dr("accounting_id_desc").ToString.Trim()),
                                                           If(dr("ledger_entry_amount") < 0, dr("ledger_entry_amount").ToString.Trim(), (dr("ledger_entry_amount") * -1).ToString.Trim()),
                                                           dr("entry_id").ToString.Trim())
                     Dim vRows As DataRow() = dtDataTransacciones.Select(sFilter)
@@ -1666,7 +1676,7 @@ Namespace BusinessLayer.Interfaces
                     ' description carries its negated amount.
                     Dim sFilter As String = String.Format("trans_id = {0}  and accounting_id_desc = '{1}' and ledger_entry_amount=-{2}",
                                                   dr("trans_id").ToString.Trim(),
-                                                  dr("accounting_id_desc").ToString.Trim(),
+                                                  PROCNASA.Funciones.sqlEscape(dr("accounting_id_desc").ToString.Trim()),
                                                   dr("ledger_entry_amount").ToString.Trim())
                     Dim vRows As DataRow() = dtDataTransacciones.Select(sFilter)
                     If vRows Is Nothing OrElse vRows.Length <= 0 Then
