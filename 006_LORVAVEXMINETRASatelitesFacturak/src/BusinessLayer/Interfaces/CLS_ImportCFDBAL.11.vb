@@ -338,9 +338,9 @@ Partial Public Class CLS_ImportCFDBAL
     End Function
 
     ''' <summary>
-    ''' Searches every occurrence of KeyWord, ignoring case, and returns the first number after it
-    ''' that passes the rules, or an empty string. Leading zeros are dropped, and digits may be
-    ''' split by a space, '=', '-', ':' or a line feed. The number must start with 45 or 8. Example:
+    ''' Searches every occurrence of KeyWord, ignoring case and spaces, and returns the first number
+    ''' after it that passes the rules, or an empty string. Leading zeros are dropped, and digits may
+    ''' be split by a space, '=', '-', ':' or a line break. The number must start with 45 or 8. Example:
     ''' "OC: 0045-00123456" gives "4500123456".
     ''' </summary>
     Public Function FindOCNHByKeyWord(Content As String, KeyWord As String, Margin As Integer) As String
@@ -373,15 +373,16 @@ Partial Public Class CLS_ImportCFDBAL
             Next
 
             Content = sbDoubleCheck.ToString
-            Dim AllowedChars As New List(Of String)(New String() {" ", "=", "-", ":", ControlChars.Lf, vbCrLf})
+            Dim AllowedChars As New List(Of String)(New String() {" ", "=", "-", ":", ControlChars.Lf, ControlChars.Cr, vbCrLf})
             Dim KeyWordIndex As Integer = 0
+            Dim SearchKeyWord As String = KeyWord.Replace(" ", String.Empty)
 
             While KeyWordIndex >= 0
-                KeyWordIndex = Content.ToUpper.IndexOf(KeyWord.ToUpper)
+                KeyWordIndex = Content.ToUpper.IndexOf(SearchKeyWord.ToUpper)
                 If KeyWordIndex >= 0 Then
                     ' Cuts the text past this occurrence so a failed candidate moves the search on
                     ' to the next occurrence.
-                    Content = Content.ToString.Substring(KeyWordIndex + KeyWord.Length)
+                    Content = Content.ToString.Substring(KeyWordIndex + SearchKeyWord.Length)
 
                     For i As Integer = 0 To Content.Length - 1
                         Dim Letter As Char = Content(i)
@@ -577,11 +578,15 @@ Partial Public Class CLS_ImportCFDBAL
                 ' value is written back once that call returns.
                 PrevNumDoc = CfdRow("NUM_DOC")
                 CfdRow("NUM_DOC") = ComprobanteInfo.Id
-                ValInternaNH(CfdRow)
-                CfdRow("NUM_DOC") = PrevNumDoc
+                Try
+                    ValInternaNH(CfdRow)
+                Finally
+                    CfdRow("NUM_DOC") = PrevNumDoc
+                End Try
                 Revalidated = True
             End If
         Catch
+            Throw
         Finally
             If Revalidated Then
                 Throw New Exception(String.Empty)
