@@ -26,7 +26,6 @@ Namespace BusinessLayer.Interfaces
                 'Validar que la Tabla Bindeada este llena para hacer la Iteración
                 If Me.ImportCFDXMLTable IsNot Nothing AndAlso Me.ImportCFDXMLTable.Rows.Count > 0 AndAlso Me.ImportCFDXMLTable.Columns.Contains("CfdFileName") Then
                     Dim total As Integer = 0
-                    Dim incremento As Integer = CInt(100 / ImportCFDXMLTable.Rows.Count)
 
                     ProgressTable.Rows(0)("Minimum") = total
                     ProgressTable.Rows(0)("Value") = total
@@ -393,7 +392,7 @@ siguiente2:
 
                             End If
                         Catch ex As Exception
-
+                            HasError = True
                             SetVerificationStatus(row, 6, False, String.Format("Contenido: {0}", ex.Message))
                         End Try
 
@@ -435,7 +434,7 @@ siguiente2:
                             SetVerificationStatus(row, 777, False, "")
                         End If
                         'Al final de cada ciclo aumentar el progress
-                        If total <= 100 Then total += incremento
+                        total = (ImportCFDXMLTable.Rows.IndexOf(row) + 1) * 100 \ ImportCFDXMLTable.Rows.Count
                         ProgressTable.Rows(0)("Value") = total
                     Next
                 End If
