@@ -51,11 +51,11 @@ Namespace BusinessLayer.Interfaces
                                   Replace("Ã" & ChrW(156), "Ü").
                                   Replace("Ã¼", "ü").
                                   Replace("â?º", "›").
+                                  Replace("Âª" & ChrW(153), "ª").
                                   Replace("Â", "").
                                   Replace("Â°", "°").
                                   Replace("Ã" & ChrW(136), "È").
                                   Replace("Ã" & ChrW(153), "Ù").
-                                  Replace("Âª" & ChrW(153), "ª").
                                   Replace("Ã" & ChrW(131) & ChrW(141), "Í").
                                   Replace("Ã" & ChrW(131) & ChrW(137), "É").
                                   Replace("Ã" & ChrW(131) & ChrW(147), "Ó")
