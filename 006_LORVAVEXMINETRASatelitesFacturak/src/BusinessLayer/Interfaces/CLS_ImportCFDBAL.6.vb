@@ -116,6 +116,7 @@ Namespace BusinessLayer.Interfaces
                     End If
                     CLS_FileAccess.MoveToDirectory(XMLPath, ProcessedPath)
                 End If
+                Return True
             Catch ex As Exception
                 Dim aMessage As String = String.Format("CLS_ImportCFDBAL.MoveToProcessedFolder: {0}", ex.Message)
                 Console.WriteLine(aMessage)
@@ -202,7 +203,10 @@ Namespace BusinessLayer.Interfaces
                 End If
                 Return True
             Catch ex As Exception
-
+                Dim aMessage As String = String.Format("CLS_ImportCFDBAL.MoveToErrorFolder2: {0}", ex.Message)
+                Console.WriteLine(aMessage)
+                BIt.PushBitacora(99, 6, aMessage)
+                Return False
             End Try
         End Function
         Public Function MoveToDeleteFolder(ByVal XMLPath As String) As Boolean
