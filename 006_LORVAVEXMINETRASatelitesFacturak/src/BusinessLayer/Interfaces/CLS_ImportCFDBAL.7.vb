@@ -151,7 +151,7 @@ Namespace BusinessLayer.Interfaces
             Dim ds As DataSet = New DataSet
             Dim stream As System.IO.StringReader = New System.IO.StringReader(XML)
             ' Parsing happens outside the Try, so malformed XML reaches the caller. Failures after
-            ' this point return the table empty or partly filled.
+            ' this point are logged and also reach the caller.
             ds.ReadXml(stream)
             Dim results As DataTable = New DataTable
             Try
@@ -171,7 +171,7 @@ Namespace BusinessLayer.Interfaces
                     Dim Rows() As DataRow = ds.Tables("Impuestos").Select("Comprobante_Id = 0")
                     ' If Impuestos exists but has no matching row or no TotalImpuestosTrasladados,
                     ' IVA stays DBNull. A document without Impuestos gets 0 instead.
-                    If Rows IsNot Nothing AndAlso Rows.Length > 0 Then
+                    If Rows IsNot Nothing AndAlso Rows.Length > 0 AndAlso ds.Tables("Impuestos").Columns.Contains("TotalImpuestosTrasladados") AndAlso Not IsDBNull(Rows(0)("TotalImpuestosTrasladados")) Then
                         row("IVA") = CDbl(Rows(0)("TotalImpuestosTrasladados"))
                     End If
                 Else
@@ -181,7 +181,9 @@ Namespace BusinessLayer.Interfaces
                 results.Rows.Add(row)
                 Return results
             Catch ex As Exception
-                Return results
+                Dim exMessage As String = String.Format("CLS_ImportCFDBAL.GetXmlData: {0}", ex.Message)
+                System.Console.WriteLine(exMessage)
+                Throw New Exception(exMessage)
             End Try
         End Function
 
