@@ -106,13 +106,13 @@ Namespace BusinessLayer.Interfaces
                                             For Each providerRow As DataRow In ImportCFDXMLTable.Rows
                                                 If sEmisorRFC = providerRow("EmisorRFC").ToString().Trim() Then
 
-                                                    Dim oCFDData As DataTable _
-                                                        = GetXmlData(providerRow("CFDXMLString").ToString())
                                                     If (gInterfaseBetaConfig Is Nothing) Then
                                                         gInterfaseBetaConfig = (New CLS_InterfaseBetaConfigBAL()).LoadConfiguration
                                                     End If
                                                     If gInterfaseBetaConfig.AttachResultFile Then
                                                         Try
+                                                            Dim oCFDData As DataTable _
+                                                                = GetXmlData(providerRow("CFDXMLString").ToString())
                                                             Dim oReportBal As New eBook.BusinessLayer.CLS_ReportBAL()
                                                             Dim oReportInfo As eBook.EntityObjects.CLS_ReportInfo _
                                                                 = oReportBal.GetReport("GetResultFileValidation")
@@ -207,7 +207,7 @@ Namespace BusinessLayer.Interfaces
                             Else
                                 ' XML Structure invalid
                                 Dim sEmisorEmail As String = oRow("EmisorEmail").ToString().Trim()
-                                If (Not String.IsNullOrEmpty(sEmisorEmail)) Then
+                                If (Not String.IsNullOrEmpty(sEmisorEmail) AndAlso Not oBodyTemplate Is Nothing) Then
                                     Dim aEmailAddress As String() = Split(sEmisorEmail, ";")
                                     Dim oEmisorEmailsAddressesList As New List(Of String)
                                     If (Not aEmailAddress Is Nothing AndAlso aEmailAddress.Length > 0) Then
@@ -306,6 +306,7 @@ Namespace BusinessLayer.Interfaces
 
                 For Each row As DataRow In Rows
                     Dim sUUID As String = row("UUID").ToString().Trim()
+                    oOperacionPolizaRecibidasInfo = Nothing
                     If (Not String.IsNullOrEmpty(sUUID)) Then
                         oOperacionPolizaRecibidasInfo = New CLS_OperacionInfo()
                         oOperacionPolizaRecibidasInfo = oOperacionBAL.GetOperacionPolizaCXCByUUID(oSerieInfo, sUUID)
