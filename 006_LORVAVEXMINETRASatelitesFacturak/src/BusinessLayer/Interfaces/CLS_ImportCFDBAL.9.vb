@@ -253,7 +253,7 @@ Partial Public Class CLS_ImportCFDBAL
         ImportCFDXMLDAO.Update()
 
 
-        Return Nothing
+        Return True
     End Function
     Public Function DeleteInvalid() As Boolean
 
@@ -263,10 +263,10 @@ Partial Public Class CLS_ImportCFDBAL
             ' current rows are considered.
             For Each Row As DataRow In ImportCFDXMLTable.Select("Imported = False or CFDStruct = False or OriginalString = False or Certificate = False or Folios = False or DigitalSeal = False or BasicContent = False", "", DataViewRowState.CurrentRows)
                 Row("Imported") = True
-                ' NUM_DOC is negated to mark the row deleted, so 15 becomes -15. A row with
-                ' another False flag still matches on a later call, and that call flips the sign
-                ' back. A DBNull NUM_DOC throws.
-                Row("NUM_DOC") = Convert.ToInt32(Row("NUM_DOC")) * -1
+                ' NUM_DOC is made negative to mark the row deleted, so 15 becomes -15. A row with
+                ' another False flag still matches on a later call, and its value stays
+                ' negative. A DBNull NUM_DOC throws.
+                Row("NUM_DOC") = -Math.Abs(Convert.ToInt32(Row("NUM_DOC")))
                 MoveToDeleteFolder(Row("CFDFileName").ToString.Trim())
                 Dim ProcdFileName As String = Path.Combine(ProcessedDirectory, $"{CFDDirection.ToString()}\Eliminados\{Row("FileName").ToString()}")
                 Row("CFDFileName") = Path.Combine(ProcessedDirectory, $"{CFDDirection.ToString()}\Eliminados\{Row("FileName").ToString()}")
@@ -404,9 +404,9 @@ Partial Public Class CLS_ImportCFDBAL
 
                 Dim fragment As XmlDocumentFragment = doc.CreateDocumentFragment()
                 fragment.InnerXml = (Complemento.Complemento).Trim()
-                ' The root gets a copy of the same content appended as its last child, so <a/> is
-                ' returned as <a><a /></a>.
-                root.AppendChild(fragment)
+                ' The root is replaced by the same content parsed as a fragment, so the content
+                ' appears once.
+                doc.ReplaceChild(fragment, root)
                 Writer = New StringWriter()
                 XMLTextWriter = New XmlTextWriter(Writer)
                 doc.WriteTo(XMLTextWriter)
@@ -473,7 +473,7 @@ Partial Public Class CLS_ImportCFDBAL
                 XMLString = XMLString.Replace("Ã±", "ñ")
                 XMLString = XMLString.Replace("Âº", "º")
                 XMLString = XMLString.Replace("Ã" & ChrW(&H81), "Á")
-                XMLString = XMLString.Replace("Ã‰" & ChrW(&H89), "É")
+                XMLString = XMLString.Replace("Ã" & ChrW(&H89), "É")
                 XMLString = XMLString.Replace("Ã" & ChrW(&H8D), "Í")
                 XMLString = XMLString.Replace("Ã" & ChrW(&H93), "Ó")
                 XMLString = XMLString.Replace("Ã" & ChrW(&H94), "Ô")
