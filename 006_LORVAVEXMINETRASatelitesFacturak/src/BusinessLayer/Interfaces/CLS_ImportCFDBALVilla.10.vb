@@ -203,7 +203,7 @@ Namespace BusinessLayer.Interfaces
                                 PROCNASA.GLOBAL.CONFIG.LicenseSerial = "OHX8-8051-9DW9-0003" Then
                                     TargetDirectory = Path.Combine(Me.ProcessedDirectory, String.Format("{0}\{1}", Me.CFDDirection.ToString, Format(Row("InvoiceDate"), "yyyy")))
                                 Else
-                                    TargetDirectory = Path.Combine(Me.ProcessedDirectory, String.Format("{0}\{1}\{2}", Me.CFDDirection.ToString, IIf(Me.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, RFC, ""), Format(Row("InvoiceDate"), "yyyyMM")))
+                                    TargetDirectory = Path.Combine(Me.ProcessedDirectory, String.Format("{0}\{1}\{2}", Me.CFDDirection.ToString, IIf(Me.CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, RFC, ""), YearMonth))
                                 End If
 
                                 Dim strEstadoCF As String = "Error: guardado previamente"
@@ -278,6 +278,8 @@ Namespace BusinessLayer.Interfaces
                 ' A single Update after the loop saves every row. Per-row exceptions are caught
                 ' above, so one bad file does not stop the others from being saved.
                 Me.ImportCFDXMLDAO.Update()
+
+                Return True
 
             End If
 
@@ -516,7 +518,7 @@ Namespace BusinessLayer.Interfaces
                     XMLString = XMLString.Replace("Ã±", "ñ")
                     XMLString = XMLString.Replace("Âº", "º")
                     XMLString = XMLString.Replace("Ã" & ChrW(&H81), "Á")
-                    XMLString = XMLString.Replace("Ã‰" & ChrW(&H89), "É")
+                    XMLString = XMLString.Replace("Ã" & ChrW(&H89), "É")
                     XMLString = XMLString.Replace("Ã" & ChrW(&H8D), "Í")
                     XMLString = XMLString.Replace("Ã" & ChrW(&H93), "Ó")
                     XMLString = XMLString.Replace("Ã" & ChrW(&H94), "Ô")
