@@ -73,8 +73,8 @@ Partial Public Class CLS_ImportCFDBALVilla
                         ' starts with `1160.50"` and total3 becomes 1160.50.
                         Dim total3 As Decimal = CDec(total2.Substring(0, total2.IndexOf("""")))
                         Dim Estatus As String = um.EstatusAnteSAT(m_ComprobanteInfo.EmisorRFC.ToString, m_ComprobanteInfo.ReceptorRfc.ToString, Convert.ToDouble(total3), m_ComprobanteInfo.UUID)
-                        ' Any other answer, including an empty one, is stored as NO ENCONTRADO
-                        ' while est stays True. The invoice is then marked not cancelled below.
+                        ' Any other answer, including an empty one, is set as NO ENCONTRADO and
+                        ' res = 0, so the invoice is counted as not found and left unsaved.
                         If Estatus = "VIGENTE" Or Estatus = "CANCELADO" Then
                             If Estatus = "VIGENTE" Then
                                 est = True
@@ -85,6 +85,7 @@ Partial Public Class CLS_ImportCFDBALVilla
                             m_ComprobanteInfo.EstatusSAT = Estatus
                         Else
                             m_ComprobanteInfo.EstatusSAT = "NO ENCONTRADO"
+                            res = 0
                         End If
 
                         If res <> 0 Then
@@ -120,6 +121,7 @@ Partial Public Class CLS_ImportCFDBALVilla
                 Next
                 Dim MM As String
                 MM = "El proceso de validación ha finalizado, se encontraron: " & vbCrLf & ComprobantesCancelados.ToString & " comprobantes cancelados en SAT." & vbCrLf & ComprobantesYaCancelados.ToString & " comprobantes cancelados en el Sistema." & vbCrLf & ComprobantesVigentesRecuperados.ToString & " comprobantes NO encontrados en el SAT." & vbCrLf & "Los comprobantes han sido actualizados en base a la información del SAT, de la siguiente manera: " & vbCrLf & ComprobantesCancelados.ToString & " comprobantes cancelados en SAT." & vbCrLf & ComprobantesCancelados.ToString & " comprobantes cancelados en el Sistema." & vbCrLf
+                bResult = True
             End If
         Catch ex As Exception
         End Try
@@ -128,10 +130,10 @@ Partial Public Class CLS_ImportCFDBALVilla
 
     Public Function GenericPDF(ByVal m_ComprobanteInfo As CLS_ComprobanteInfo, ByVal CfdDirection As CLS_ComprobanteInfo.eCFDDirection, ByVal directorio As String) As Boolean
         Dim bResult As Boolean
+        Dim report As ReportDocument = Nothing
         Try
             If m_ComprobanteInfo IsNot Nothing Then
                 Dim eported As Boolean = False
-                Dim report As ReportDocument
                 report = New ReportDocument()
                 Dim oDisOpts12 As DiskFileDestinationOptions
                 oDisOpts12 = Nothing
@@ -163,6 +165,7 @@ Partial Public Class CLS_ImportCFDBALVilla
 
                             If bData IsNot Nothing Then
                                 CLS_FileAccess.WriteFile(directorio, bData)
+                                bResult = True
                             End If
                             Exit Try
                         End If
@@ -221,6 +224,11 @@ Partial Public Class CLS_ImportCFDBALVilla
                 bResult = True
             End If
         Catch ex As Exception
+        Finally
+            If report IsNot Nothing Then
+                report.Close()
+                report.Dispose()
+            End If
         End Try
         ' Any exception above is swallowed before bResult is set, so a failure returns False.
         Return bResult
