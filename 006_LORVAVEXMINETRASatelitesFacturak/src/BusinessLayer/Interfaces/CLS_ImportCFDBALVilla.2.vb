@@ -31,7 +31,8 @@ Partial Public Class CLS_ImportCFDBALVilla
             If ImportCFDXMLTable IsNot Nothing AndAlso ImportCFDXMLTable.Rows.Count > 0 AndAlso ImportCFDXMLTable.Columns.Contains("CfdFileName") Then
 
                 Dim pos As Integer = 0
-                Dim incrementos As Integer = Math.Round(100 / ImportCFDXMLTable.Rows.Count)
+                Dim incrementos As Double = 100 / ImportCFDXMLTable.Rows.Count
+                Dim acumulado As Double = 0
                 ProgressTable.Rows(0)("Minimum") = pos
                 ProgressTable.Rows(0)("Value") = pos
 
@@ -470,6 +471,7 @@ OriginalSkipped:
                             End If
                         End If
                     Catch ex As Exception
+                        archivoError = True
                         SetVerificationStatus(dr, 6, False, String.Format("Contenido: {0}", ex.Message))
                     End Try
 
@@ -522,7 +524,8 @@ OriginalSkipped:
                     End If
 
                     If pos <= 100 Then
-                        pos = pos + incrementos
+                        acumulado = acumulado + incrementos
+                        pos = CInt(Math.Round(acumulado))
                     End If
                     ProgressTable.Rows(0)("Value") = pos
 
