@@ -28,6 +28,7 @@ Namespace BusinessLayer.Interfaces
 
                 If Not File.Exists(configFile) Then
                     Dim wr As New StreamWriter(configFile)
+                    wr.Close()
 
                 End If
 
