@@ -141,6 +141,8 @@ Partial Public Class CLS_ImportCFDBALVilla
                 If Not IO.Directory.Exists(ProcFolder) Then IO.Directory.CreateDirectory(ProcFolder)
                 CLS_FileAccess.MoveToDirectory(XMLPath, ProcFolder)
             End If
+
+            Return True
         Catch ex As Exception
             Dim ErorMsg = String.Format("CLS_ImportCFDBALVilla.MoveToProcessedFolder: {0}", ex.Message)
             Console.WriteLine(ErorMsg)
@@ -335,8 +337,9 @@ Partial Public Class CLS_ImportCFDBALVilla
                             ' Forzar el uso de TLS 1.2
                             System.Net.ServicePointManager.SecurityProtocol = System.Net.SecurityProtocolType.Tls11 Or System.Net.SecurityProtocolType.Tls12
                             ' Create a new WebClient instance.
-                            Dim myWebClient As New System.Net.WebClient()
-                            myWebClient.DownloadFile("https://www.sat.gob.mx/sitio_internet/cfd/4/cadenaoriginal_4_0/cadenaoriginal_4_0.xslt", filepath)
+                            Using myWebClient As New System.Net.WebClient()
+                                myWebClient.DownloadFile("https://www.sat.gob.mx/sitio_internet/cfd/4/cadenaoriginal_4_0/cadenaoriginal_4_0.xslt", filepath)
+                            End Using
                         Catch ex As Exception
                             CLS_FileAccess.WriteTextFile(filepath, My.Resources.cadenaoriginal_4_0)
                         End Try
