@@ -197,7 +197,7 @@ Namespace BusinessLayer.Interfaces
                 Dim IVA As DataRow()
 
                 ' The row is added only after every field is read. Any failure inside the Try
-                ' therefore returns the three columns with zero rows.
+                ' is therefore thrown to the caller instead of returning a table with zero rows.
                 xmlRow = xmlTable.NewRow()
                 xmlRow("Certificado") = dsCFD.Tables("Comprobante").Rows(0)("NoCertificado").ToString()
                 xmlRow("Subtotal") = CDbl(dsCFD.Tables("Comprobante").Rows(0)("Subtotal"))
@@ -206,8 +206,9 @@ Namespace BusinessLayer.Interfaces
                     ' Comprobante_Id is the key column ReadXml generates for nested elements; 0
                     ' selects the Impuestos belonging to the first Comprobante.
                     IVA = dsCFD.Tables("Impuestos").Select("Comprobante_Id = 0")
-                    ' If Impuestos exists but no row matches, IVA stays DBNull rather than 0.
-                    If IVA IsNot Nothing AndAlso IVA.Length > 0 Then xmlRow("IVA") = CDbl(IVA(0)("TotalImpuestosTrasladados"))
+                    ' If Impuestos exists but no row matches or has no TotalImpuestosTrasladados, IVA
+                    ' stays DBNull rather than 0.
+                    If IVA IsNot Nothing AndAlso IVA.Length > 0 AndAlso dsCFD.Tables("Impuestos").Columns.Contains("TotalImpuestosTrasladados") AndAlso Not IsDBNull(IVA(0)("TotalImpuestosTrasladados")) Then xmlRow("IVA") = CDbl(IVA(0)("TotalImpuestosTrasladados"))
                 Else
                     ' With no Impuestos element at all, IVA is set to 0.
                     xmlRow("IVA") = 0
@@ -217,7 +218,8 @@ Namespace BusinessLayer.Interfaces
 
                 Return xmlTable
             Catch ex As Exception
-                Return xmlTable
+                Console.WriteLine(String.Format("CLS_ImportCFDBALVilla.GetXmlData: {0}", ex.Message))
+                Throw New Exception(ex.Message)
             End Try
 
         End Function
