@@ -140,8 +140,6 @@ Partial Public Class CLS_ImportCFDBALVilla
 
                                     For Each dr2 As DataRow In ImportCFDXMLTable.Rows
                                         If vRFCEmisor = dr2("EmisorRFC").ToString().Trim() Then
-                                            Dim vXMLData As DataTable = GetXmlData(dr2("CFDXMLString").ToString())
-
                                             If (gInterfaseBetaConfig Is Nothing) Then
                                                 gInterfaseBetaConfig = New CLS_InterfaseBetaConfigBAL().LoadConfiguration()
                                             End If
@@ -149,6 +147,7 @@ Partial Public Class CLS_ImportCFDBALVilla
                                             If (gInterfaseBetaConfig.AttachResultFile) Then
                                                 'adjuntar el acuse de validacion
                                                 Try
+                                                    Dim vXMLData As DataTable = GetXmlData(dr2("CFDXMLString").ToString())
 
                                                     ''cargar reporte desde BD
                                                     Dim rptBAL As New CLS_ReportBAL()
@@ -258,7 +257,7 @@ Partial Public Class CLS_ImportCFDBALVilla
 
 
                         'validar que tiene encaso de tener mas de un email
-                        If (Not String.IsNullOrEmpty(vEmailString)) Then
+                        If (Not String.IsNullOrEmpty(vEmailString) AndAlso Not vEmailTemplateInfo Is Nothing AndAlso vEmailTemplateInfo.Id > 0) Then
                             'mandar un email por cada correo
                             Dim vEmails() As String = Split(vEmailString, ";")
                             Dim vEmailsList As New List(Of String)
@@ -271,7 +270,7 @@ Partial Public Class CLS_ImportCFDBALVilla
                                 Dim vEndUserSupplierBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.EndUserSupplier()
                                 Dim oContact As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo = New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo()
 
-                                If Not IsDBNull(dr("EmisorClave")) Then
+                                If Not IsDBNull(dr("EmisorClave")) AndAlso Not String.IsNullOrEmpty(dr("EmisorClave").ToString().Trim()) Then
                                     oContact = vEndUserSupplierBAL.GetContactInfoByClaveSupplier(CInt(dr("EmisorClave").ToString().Trim()))
                                 Else
                                     oContact = Nothing
@@ -352,6 +351,7 @@ Partial Public Class CLS_ImportCFDBALVilla
             For Each dr As DataRow In Rows
 
                 Dim vUUID As String = dr("UUID").ToString.Trim
+                vOperacionInfo = Nothing
                 If Not String.IsNullOrEmpty(vUUID) Then
                     vOperacionInfo = New CLS_OperacionInfo
 
