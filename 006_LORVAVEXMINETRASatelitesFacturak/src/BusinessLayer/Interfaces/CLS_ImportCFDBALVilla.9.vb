@@ -22,7 +22,7 @@ Partial Public Class CLS_ImportCFDBALVilla
             Dim Sb As New StringBuilder()
             Sb.AppendLine("<table align=""center"" style=""border: 1px solid #000000; font-family: Arial; font-size: 10px; text-align: center; "" border=""1"">")
             Sb.AppendLine("<tr>")
-            ' Licensed mode adds Receptor RFC and drops Registrada, so both modes have 18 columns;
+            ' Licensed mode adds Receptor RFC and drops Registrada, so both modes have 19 columns;
             ' the row cells below must follow the same order.
             Sb.AppendLine("<td>No.Control</td>" &
                         "<td>Version</td>" &
@@ -51,7 +51,8 @@ Partial Public Class CLS_ImportCFDBALVilla
                 ' or a longer value, the result is an empty string.
                 Dim TipoDeComprobante = System.Text.RegularExpressions.Regex.Match(Row("CFDXMLString").ToString().Trim(), "TipoDeComprobante=""(\w)""").Groups(1).Value
                 If String.IsNullOrEmpty(ReceptorRFC) Then
-                    Sb.AppendLine(String.Format("<td align=""center"" colspan=16>{0} ESTRUCTURA DEL XML INVALIDA</td>", System.Net.WebUtility.HtmlEncode(Row("FileName").ToString())))
+                    Sb.AppendLine("<tr>")
+                    Sb.AppendLine(String.Format("<td align=""center"" colspan=19>{0} ESTRUCTURA DEL XML INVALIDA</td>", System.Net.WebUtility.HtmlEncode(Row("FileName").ToString())))
                 Else
                     Sb.AppendLine("<tr>")
                     Sb.AppendLine(String.Format("<td align=""center"">{0}</td>", IIf(Not IsDBNull(Row.Item("NUM_DOC")) AndAlso Not String.IsNullOrEmpty(CStr(Row.Item("NUM_DOC"))), System.Net.WebUtility.HtmlEncode(Row.Item("NUM_DOC").ToString().Trim()), "")))
