@@ -51,6 +51,10 @@ Public Class CLS_IntefazGrupoDalmelioBAL
 
                 '1) Jalamos los archivos desde el directorio Temporal a el [directorio Destino] (con el nombre definido por el operador al momento de realizar la interfase)
                 Dim FilePDF As String = Dir(Path.Trim + ArchivoNombre + "*.xml", FileAttribute.Normal)
+                ' Skips names where the folio continues with more digits (e.g. "A125" for "A12").
+                Do While FilePDF <> "" AndAlso Char.IsDigit(FilePDF(ArchivoNombre.Length))
+                    FilePDF = Dir()
+                Loop
                 ' The name is appended directly to OutputDirectory, so that setting needs its
                 ' trailing separator.
                 FileCopy(Path + FilePDF, gSystemConfig.OutputDirectory + NombreArchPDF)
