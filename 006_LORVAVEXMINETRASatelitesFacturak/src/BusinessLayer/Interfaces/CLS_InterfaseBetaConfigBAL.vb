@@ -180,7 +180,7 @@ Public Class CLS_InterfaseBetaConfigBAL
                 .Letter = "C"
                 .Read_Only = False
                 .SectionType = "E"
-                .TabIndex = 20
+                .TabIndex = 22
 
                 Fields.Add(BaseDocs)
             End With
