@@ -15,10 +15,11 @@ Namespace BusinessLayer.Interfaces
         ''' column.
         ''' </summary>
         Public Function CreateInterfazFileReport(ByVal Data As DataTable, ByVal fileName As String) As Object
+            Dim oFile As StreamWriter = Nothing
             Try
                 ' StreamWriter(path) creates the file, or overwrites an existing one, and writes
                 ' UTF-8.
-                Dim oFile As StreamWriter = New StreamWriter(fileName)
+                oFile = New StreamWriter(fileName)
                 For Each oRow As DataRowView In Data.DefaultView
                     Dim sLine As StringBuilder = New StringBuilder()
                     Dim sData, sFolio As StringBuilder
@@ -93,6 +94,8 @@ Namespace BusinessLayer.Interfaces
                 Return oFile
             Catch ex As Exception
                 Throw ex
+            Finally
+                If oFile IsNot Nothing Then oFile.Close()
             End Try
 
 
