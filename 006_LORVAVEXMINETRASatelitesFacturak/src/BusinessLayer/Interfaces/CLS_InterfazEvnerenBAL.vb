@@ -24,8 +24,9 @@ Namespace BusinessLayer.Interfaces
         ''' starts and ends with a pipe.
         ''' </summary>
         Function CreateInterfazSapReport(Data As DataTable, fileName As String)
+            Dim oFile As StreamWriter = Nothing
             Try
-                Dim oFile As StreamWriter = New StreamWriter(fileName)
+                oFile = New StreamWriter(fileName)
 
                 ' The sort groups lines by company, then document date, then issuer RFC. It stays
                 ' set on the caller's DataView after the method returns.
@@ -114,6 +115,7 @@ Namespace BusinessLayer.Interfaces
 
                 Return oFile
             Catch ex As Exception
+                If oFile IsNot Nothing Then oFile.Close()
                 Throw ex
             End Try
         End Function
