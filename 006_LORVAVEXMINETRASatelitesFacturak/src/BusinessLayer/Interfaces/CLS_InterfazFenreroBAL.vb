@@ -69,9 +69,9 @@ Public Class CLS_InterfazFenreroBAL
                                 End If
 
                                 ' Dir returns only the first file whose name starts with the
-                                ' series-and-folio prefix.
-                                Dim FileXML As String = Dir(Path.Trim + ArchivoNombre + "*.xml", FileAttribute.Normal)
-                                Dim FilePDF As String = Dir(Path.Trim + ArchivoNombre + "*.pdf", FileAttribute.Normal)
+                                ' series-and-folio prefix that is not followed by another digit.
+                                Dim FileXML As String = FindInvoiceFile(Path.Trim, ArchivoNombre, ".xml")
+                                Dim FilePDF As String = FindInvoiceFile(Path.Trim, ArchivoNombre, ".pdf")
 
                                 FileCopy(Path + FileXML, PathOS + FileXML)
                                 FileCopy(Path + FilePDF, PathOS + FilePDF)
@@ -86,8 +86,8 @@ Public Class CLS_InterfazFenreroBAL
                                 IO.Directory.CreateDirectory(PrinterName)
                             End If
 
-                            Dim FileXML As String = Dir(Path.Trim + ArchivoNombre + "*.xml", FileAttribute.Normal)
-                            Dim FilePDF As String = Dir(Path.Trim + ArchivoNombre + "*.pdf", FileAttribute.Normal)
+                            Dim FileXML As String = FindInvoiceFile(Path.Trim, ArchivoNombre, ".xml")
+                            Dim FilePDF As String = FindInvoiceFile(Path.Trim, ArchivoNombre, ".pdf")
 
                             FileCopy(Path + FileXML, PrinterName + FileXML)
                             FileCopy(Path + FilePDF, PrinterName + FilePDF)
@@ -101,8 +101,8 @@ Public Class CLS_InterfazFenreroBAL
                             IO.Directory.CreateDirectory(PrinterName)
                         End If
 
-                        Dim FileXML As String = Dir(Path.Trim + ArchivoNombre + "*.xml", FileAttribute.Normal)
-                        Dim FilePDF As String = Dir(Path.Trim + ArchivoNombre + "*.pdf", FileAttribute.Normal)
+                        Dim FileXML As String = FindInvoiceFile(Path.Trim, ArchivoNombre, ".xml")
+                        Dim FilePDF As String = FindInvoiceFile(Path.Trim, ArchivoNombre, ".pdf")
 
                         FileCopy(Path + FileXML, PrinterName + FileXML)
                         FileCopy(Path + FilePDF, PrinterName + FilePDF)
@@ -120,8 +120,8 @@ Public Class CLS_InterfazFenreroBAL
                         IO.Directory.CreateDirectory(PrinterName)
                     End If
 
-                    Dim FileXML As String = Dir(Path.Trim + ArchivoNombre + "*.xml", FileAttribute.Normal)
-                    Dim FilePDF As String = Dir(Path.Trim + ArchivoNombre + "*.pdf", FileAttribute.Normal)
+                    Dim FileXML As String = FindInvoiceFile(Path.Trim, ArchivoNombre, ".xml")
+                    Dim FilePDF As String = FindInvoiceFile(Path.Trim, ArchivoNombre, ".pdf")
 
                     FileCopy(Path + FileXML, PrinterName + FileXML)
                     FileCopy(Path + FilePDF, PrinterName + FilePDF)
@@ -141,6 +141,14 @@ Public Class CLS_InterfazFenreroBAL
 
 
     End Sub
+
+    Private Shared Function FindInvoiceFile(ByVal Folder As String, ByVal Prefix As String, ByVal Extension As String) As String
+        Dim Found As String = Dir(Folder + Prefix + "*" + Extension, FileAttribute.Normal)
+        Do While Found <> "" AndAlso Found.Length > Prefix.Length AndAlso Char.IsDigit(Found(Prefix.Length))
+            Found = Dir()
+        Loop
+        Return Found
+    End Function
 
 End Class
 End Namespace
