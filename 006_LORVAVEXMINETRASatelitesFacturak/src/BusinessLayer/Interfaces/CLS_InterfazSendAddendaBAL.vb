@@ -96,6 +96,7 @@ Namespace BusinessLayer.Interfaces
                             Try
                                 'carga la prefactura
                                 SQLOperacionInfo = New CLS_InterfaseGenericOperationInfo
+                                drMessage = Nothing
                                 Dim Operacion As New CLS_OperacionInfo
 
                                 ' IIf evaluates both branches before choosing. A null Id or Fecha
@@ -136,6 +137,8 @@ Namespace BusinessLayer.Interfaces
                                     ' XML just read from the file takes precedence over the stored
                                     ' text, so the addenda is sent with the file's content.
                                     Comprobante.CFDXML = CStr(IIf(Not IsDBNull(dr("CFDXMLString")), dr("CFDXMLString"), Comprobante.CFDXML))
+                                Else
+                                    Throw New Exception($"No se encontró el comprobante con UUID [{dr("UUID")}].")
                                 End If
 
                                 ' An empty code means there is no retailer addenda, and the
@@ -171,6 +174,9 @@ Namespace BusinessLayer.Interfaces
                                 End If
 
                                 SQLOperacionInfo.IsError = True
+                                If drMessage Is Nothing Then
+                                    drMessage = SetNewMensaje(SQLOperacionInfo, 0, False, "Procesando archivo (0).")
+                                End If
                                 Call SetNewMensaje(drMessage, 999, True, ex.Message)
 
                                 ' Failed rows are still marked processed; IsError and
@@ -644,9 +650,11 @@ Namespace BusinessLayer.Interfaces
             Dim TFD As CFDLib.Entities.TimbreFiscalDigitalEntity = HFBAL.GetTimbreFiscalDigital(Row("CFDXMLString").ToString.Trim)
 
             ' UUID is written only when the column exists and a timbre was found; otherwise it
-            ' keeps whatever value the reused row already held.
+            ' is cleared so the reused row does not keep a previous value.
             If Row IsNot Nothing AndAlso Row.Table.Columns.Contains("UUID") AndAlso TFD IsNot Nothing Then
                 Row("UUID") = TFD.UUID
+            ElseIf Row IsNot Nothing AndAlso Row.Table.Columns.Contains("UUID") Then
+                Row("UUID") = DBNull.Value
             End If
 
             Return Row
