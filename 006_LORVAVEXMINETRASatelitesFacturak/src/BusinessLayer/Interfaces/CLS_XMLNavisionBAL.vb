@@ -287,10 +287,10 @@ Public Class CLS_XMLNavisionBAL
                     Dim detalle As New CLS_OperacionDetalleInfo
                     detalle.Cantidad = CDec(Row("quantity"))
                     detalle.Descripcion = $"{Row("Type")}, {Row("accountID")}"
-                    ' Unit value and amount both take amountForeignCurrency, and quantity is not
-                    ' multiplied in. For quantity 2 and amount 150, the line amount is 150 and
+                    ' Amount takes amountForeignCurrency, and the unit value is that amount divided
+                    ' by quantity. For quantity 2 and amount 150, the line amount is 150 and
                     ' Subtotal grows by 150.
-                    detalle.ValorUnitario = CDec(Row("amountForeignCurrency"))
+                    detalle.ValorUnitario = If(detalle.Cantidad <> 0, CDec(Row("amountForeignCurrency")) / detalle.Cantidad, CDec(Row("amountForeignCurrency")))
                     detalle.Importe = CDec(Row("amountForeignCurrency"))
                     detalle.Unidades = "Servicio"
                     operacion.Detalle.Add(detalle)
