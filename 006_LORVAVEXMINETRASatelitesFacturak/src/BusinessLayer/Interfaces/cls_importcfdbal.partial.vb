@@ -48,7 +48,8 @@ Namespace BusinessLayer.Interfaces
                     ' A row with no emitter RFC is treated as unparseable XML and shows only the
                     ' encoded file name.
                     If (String.IsNullOrEmpty(RFC)) Then
-                        ResultBody.AppendLine(String.Format("<td align=""center"" colspan=16>{0} ESTRUCTURA DEL XML INVALIDA</td>", WebUtility.HtmlEncode(row("FileName").ToString())))
+                        ResultBody.AppendLine("<tr>")
+                        ResultBody.AppendLine(String.Format("<td align=""center"" colspan=19>{0} ESTRUCTURA DEL XML INVALIDA</td>", WebUtility.HtmlEncode(row("FileName").ToString())))
                     Else
                         ResultBody.AppendLine("<tr>")
 
@@ -83,7 +84,7 @@ Namespace BusinessLayer.Interfaces
                         End If
 
                         ' Total
-                        ResultBody.AppendLine(String.Format("<td align=""center"">{0}</td>", IIf(Not (IsDBNull(row("TotalAmount"))) AndAlso row("TotalAmount"), Double.Parse(row("TotalAmount").ToString()).ToString("c2"), 0)))
+                        ResultBody.AppendLine(String.Format("<td align=""center"">{0}</td>", If(Not (IsDBNull(row("TotalAmount"))) AndAlso row("TotalAmount"), Double.Parse(row("TotalAmount").ToString()).ToString("c2"), "0")))
 
                         ' Tipo de Comprobante
                         ResultBody.AppendLine(String.Format("<td align=""center"">{0}</td>", TipoComprobante.ToString().Trim))
