@@ -139,7 +139,7 @@ Public Class CLS_InterfaseBAL
                                 Case TypeCFD.Egreso
                                     mComprobanteBAL.SendByMail3(mComprobanteInfo, mOperationInfo, gSystemConfig.AutomaticSendToMailNota, gSystemConfig.AutomaticSendToPrinterNota, gSystemConfig.PrinterNameNotas, "", "", "")
                                 Case Else
-                                    mComprobanteBAL.SendByMail3(mComprobanteInfo, mOperationInfo, True, True, gSystemConfig.AutomaticSendToPrinterFactura, "", "", "")
+                                    mComprobanteBAL.SendByMail3(mComprobanteInfo, mOperationInfo, True, True, gSystemConfig.PrinterNameFacturas, "", "", "")
                             End Select
 
                             SetNewMensaje(mFileInfo, 3, True, "Impresión/Envio de forma correcta(5)")
@@ -251,6 +251,8 @@ Public Class CLS_InterfaseBAL
             If mArrayOfString.Length < 46 Then
                 Throw New Exception(String.Format("Encabezado contiene {0} col, se requiere {1} col.", mArrayOfString.Length, 46))
             End If
+            ' Pieces 46 to 52 (remarks 4 and 5, extra numbers) may be missing; they are read as empty.
+            If mArrayOfString.Length < 53 Then mArrayOfString = mArrayOfString.Concat(Enumerable.Repeat(String.Empty, 53 - mArrayOfString.Length)).ToArray()
 
 
             Dim mIdSerie As String
@@ -404,7 +406,7 @@ Public Class CLS_InterfaseBAL
     End Sub
 
     Public Sub GetInfoDetailsFromFile(ByVal FileInfo As CLS_FileInfo)
-        Dim mFileIn As StreamReader
+        Dim mFileIn As StreamReader = Nothing
 
         Try
             mFileIn = New System.IO.StreamReader(FileInfo.FileDetalle, Encoding.Default)
@@ -464,11 +466,15 @@ Public Class CLS_InterfaseBAL
 
         Catch ex As Exception
             Throw ex
+        Finally
+            If mFileIn IsNot Nothing Then
+                mFileIn.Close()
+            End If
         End Try
     End Sub
 
     Public Sub GetInfoCCEFromFile(ByVal FileInfo As CLS_FileInfo)
-        Dim mFileIn As StreamReader
+        Dim mFileIn As StreamReader = Nothing
 
         Try
             mFileIn = New System.IO.StreamReader(FileInfo.FileCCE, Encoding.Default)
@@ -568,6 +574,10 @@ Public Class CLS_InterfaseBAL
 
         Catch ex As Exception
             Throw ex
+        Finally
+            If mFileIn IsNot Nothing Then
+                mFileIn.Close()
+            End If
         End Try
     End Sub
 
@@ -693,7 +703,7 @@ Public Class CLS_InterfaseBAL
             End If
         End If
 
-        mSourceFileE = FileInfo.FileDetalle
+        mSourceFileE = FileInfo.FileCCE
         mDestinationFileC = mDirectory & FileInfo.FileName & ".com"
         mTempFile = mDirectory & FileInfo.FileName & ".bk3"
 
