@@ -47,8 +47,8 @@ Namespace BusinessLayer.Interfase
                 End If
 
                 ' This loop has no exit condition. It ends only when an exception reaches the
-                ' handler at the end of the method, which swallows it and returns. So anything
-                ' thrown outside a row's own Try stops all further passes without a log entry.
+                ' handler at the end of the method, which writes it to the event log and returns.
+                ' So anything thrown outside a row's own Try stops all further passes.
                 ' That covers the connection check, reading the pending rows, loading the
                 ' interface configuration, or a failing fallback update.
                 Do
@@ -522,12 +522,12 @@ Namespace BusinessLayer.Interfase
                                         If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
                                             Dim lstFeedBack As New List(Of String)
                                             lstFeedBack.Add(row("FacturakFileNameTXT").ToString())
-                                            lstFeedBack.Add(tmpComprobante.UUID)
-                                            lstFeedBack.Add(tmpComprobante.FolioSeries)
-                                            lstFeedBack.Add(tmpComprobante.FolioNumber)
+                                            lstFeedBack.Add("")
+                                            lstFeedBack.Add(oInterfaseFile.Serie.Serie)
+                                            lstFeedBack.Add(row("NoFacturaFolio").ToString())
                                             lstFeedBack.Add("001")
                                             lstFeedBack.Add(String.Format("{0} ({1})", "OK", "Finalizado correctamente."))
-                                            lstFeedBack.Add(tmpComprobante.FechaTimbrado.ToString("yyyy/MM/dd"))
+                                            lstFeedBack.Add("")
                                             ExecuteFeedBackProcess(Nothing, Nothing, lstFeedBack)
                                         End If
 
@@ -577,7 +577,7 @@ Namespace BusinessLayer.Interfase
                                     End If
                                     ComprobantesBal.SendByMail3(tmpComprobante, Operaciones, gSystemConfig.AutomaticSendToMailNota, gSystemConfig.AutomaticSendToPrinterNota, gSystemConfig.PrinterNameNotas, "", msg_importacion, row("FacturakFileNameTXT").ToString())
                                 Case Else
-                                    ComprobantesBal.SendByMail3(tmpComprobante, Operaciones, True, True, gSystemConfig.AutomaticSendToPrinterFactura, "", msg_importacion, row("FacturakFileNameTXT").ToString())
+                                    ComprobantesBal.SendByMail3(tmpComprobante, Operaciones, True, True, gSystemConfig.PrinterNameFacturas, "", msg_importacion, row("FacturakFileNameTXT").ToString())
                             End Select
 
                             SetNewMensaje(dr, 3, True, "Impresión/Envio de forma correcta(5)")
@@ -732,7 +732,12 @@ Namespace BusinessLayer.Interfase
                                 Dim Operaciones As New CLS_OperacionInfo
                                 Dim OperacionBal As New CLS_OperacionBAL
                                 Dim Id As Integer = 0
+                                savePagCube = False
                                 Try
+                                    oInterfaseFile = New EntityObjects.CLS_InterfaseGenericOperationInfo
+                                    If Not IsDBNull(row("NUM_DOC")) Then
+                                        oInterfaseFile.Id = CInt(row("NUM_DOC"))
+                                    End If
                                     'Obteniendo la Configuracion Regional de Facturak.
                                     gSystemConfig = GetCompanyFacturakDatabasePago(row, configs)
 
@@ -1171,6 +1176,7 @@ Namespace BusinessLayer.Interfase
                                         lstArgs(0).Id = 0
 
                                         If Not oInterfaseFile.esEditable Then
+                                            savePagCube = True
                                             SetNewMensaje(dr, 2, False, "Generando sello digital CFD (3)")
                                             oAddenda = GetAddendaToOperacion(Operaciones)
                                             Dim SerieComprobante As CLS_SerieInfo
@@ -1631,6 +1637,7 @@ Namespace BusinessLayer.Interfase
                                                             End If
                                                         End If
                                                     Else
+                                                        ComprobanteInfo = New CLS_ComprobanteInfo
                                                         'validaciones para DraroTro (incidencia 5483)
                                                         If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
                                                             Dim lstFeedBack As New List(Of String)
@@ -1815,7 +1822,11 @@ Namespace BusinessLayer.Interfase
                     System.Threading.Thread.Sleep(5000)
                 Loop
             Catch ex As Exception
-
+                PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(ex.Message,
+                                                "WelvoNia",
+                                                EventLogEntryType.Error,
+                                                "Application")
+                SetNewMensaje(String.Format("Error en proceso: {0}", ex.Message))
             End Try
         End Sub
 
