@@ -265,7 +265,7 @@ Namespace BusinessLayer.Interfase
                                     End If
                                     comprobanteBAL.SendByMail3(comprobante, operacion, gSystemConfig.AutomaticSendToMailNota, gSystemConfig.AutomaticSendToPrinterNota, gSystemConfig.PrinterNameNotas, "", CorreoErrores, dr("FacturakFileNameTXT").ToString)
                                 Case Else
-                                    comprobanteBAL.SendByMail3(comprobante, operacion, True, True, gSystemConfig.AutomaticSendToPrinterFactura, "", CorreoErrores, dr("FacturakFileNameTXT").ToString)
+                                    comprobanteBAL.SendByMail3(comprobante, operacion, True, True, gSystemConfig.PrinterNameFacturas, "", CorreoErrores, dr("FacturakFileNameTXT").ToString)
                             End Select
                             SetNewMensaje(newMensaje, 3, True, "Impresión/Envio de forma correcta(5)")
 
@@ -638,6 +638,7 @@ Namespace BusinessLayer.Interfase
                                             operation.FacturakFhaHoraCFD = comprobante.FechaTimbrado
 
                                             SetNewMensaje(newMensaje, 3, False, "Imprimiendo comprobante (6)")
+                                            Dim envioPagoCorrecto As Boolean = True
                                             If gSystemConfig.AutomaticSendToMailPagos OrElse gSystemConfig.AutomaticSendToPrinterPagos Then
                                                 Try
                                                     Dim RecepcionPagosBAL As New Facturak.BusinessLayer.Complementos.CLS_RecepcionPagosBAL
@@ -659,9 +660,13 @@ Namespace BusinessLayer.Interfase
                                                                                       correosDestino,
                                                                                       True, False, False, "", "")
                                                 Catch ex As Exception
+                                                    envioPagoCorrecto = False
+                                                    SetNewMensaje(newMensaje, 999, True, ex.Message)
                                                 End Try
                                             End If
-                                            SetNewMensaje(newMensaje, 3, True, "Impresión/Envio de forma correcta(6)")
+                                            If envioPagoCorrecto Then
+                                                SetNewMensaje(newMensaje, 3, True, "Impresión/Envio de forma correcta(6)")
+                                            End If
                                             ExecuteFeedBackProcess(operation, comprobante, Nothing)
 
                                             Try
@@ -919,6 +924,7 @@ Namespace BusinessLayer.Interfase
                     Threading.Thread.Sleep(5000)
                 Loop
             Catch ex As Exception
+                SetNewMensaje(String.Format("Error en proceso de interfase: {0}", ex.Message))
             End Try
         End Sub
     End Class
