@@ -73,7 +73,7 @@ Namespace BusinessLayer.Interfase
                 Dim folioPoliza As String = dRow("cxcFolioPoliza").ToString().Trim
                 Dim UUIDFacturak As String = dRow("FolioNumber").ToString.Trim
                 Dim folioSerie As String = dRow("FolioSerie").ToString.Trim
-                Dim TotalAPagar As Decimal = IIf(Not IsDBNull(dRow("TotalAPagar")), Convert.ToDecimal(dRow("TotalAPagar")), 0)
+                Dim TotalAPagar As Decimal = If(Not IsDBNull(dRow("TotalAPagar")), Convert.ToDecimal(dRow("TotalAPagar")), 0D)
                 Dim ResidenciaFiscal As String = dRow("ResidenciaFiscal").ToString().Trim
                 Dim NumRegIdTrib As String = dRow("NumRegIdTrib").ToString().Trim
                 Dim NoDeOrden As String = IIf(Not IsDBNull(dRow("NoDeOrden")), dRow("NoDeOrden").ToString.Trim, "")
@@ -131,7 +131,7 @@ Namespace BusinessLayer.Interfase
                 Dim folioNumber As String = dRow("FolioNumber").ToString.Trim
                 Dim folioSerie As String = dRow("FolioSerie").ToString.Trim
                 ' A NULL TotalAPagar is reported as 0.
-                Dim TotalAPagar As Decimal = IIf(Not IsDBNull(dRow("TotalAPagar")), Convert.ToDecimal(dRow("TotalAPagar")), 0)
+                Dim TotalAPagar As Decimal = If(Not IsDBNull(dRow("TotalAPagar")), Convert.ToDecimal(dRow("TotalAPagar")), 0D)
                 Dim ResidenciaFiscal As String = dRow("ResidenciaFiscal").ToString().Trim
                 Dim NumRegIdTrib As String = dRow("NumRegIdTrib").ToString().Trim
                 Dim NoDeOrden As String = IIf(Not IsDBNull(dRow("NoDeOrden")), dRow("NoDeOrden").ToString.Trim, "")
