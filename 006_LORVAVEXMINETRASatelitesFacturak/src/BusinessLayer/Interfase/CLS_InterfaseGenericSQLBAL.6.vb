@@ -253,8 +253,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
     ''' <summary>
     ''' This builds a log entry for account creation. Position indexes Detalle and is used only by
-    ''' the product event. Any exception is swallowed, so callers may receive a partly filled
-    ''' object.
+    ''' the product event. Any exception is rethrown with the method name as prefix.
     ''' </summary>
     Public Function FillBitacoraObject(OperacionInfo As CLS_OperacionInfo, Evento As String, Optional Position As Integer = 0) As CLS_BitacoraWelvoNiaInfo
         Dim infoCliente As New CLS_ClienteInfo
@@ -277,11 +276,9 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                         If Not String.IsNullOrWhiteSpace(infoCliente.CveCtaContable) Then
                             tieneCuentaContable = True
                         End If
-                        ' IIf evaluates both branches before choosing, so
-                        ' CveCtaContable.ToString.Trim runs even when the client has no account.
-                        ' If it is Nothing, the exception is swallowed below and the entry is
-                        ' returned without a description or message.
-                        .Descripcion = IIf(tieneCuentaContable,
+                        ' If evaluates only the chosen branch, so CveCtaContable.ToString.Trim
+                        ' runs only when the client has an account.
+                        .Descripcion = If(tieneCuentaContable,
                                                String.Format("Se generó una cuenta contable: {0} al cliente: {1}",
                                                              infoCliente.CveCtaContable.ToString.Trim,
                                                              OperacionInfo.Receptor.RazonSocial),
@@ -290,8 +287,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                     Case "Genera CtaContable a Producto"
                         Dim ProductoBAL As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ProductoBAL()
                         Dim dtProducto As DataTable = ProductoBAL.cxc_ObtenProductosByClave(OperacionInfo.Detalle(Position).Codigo)
-                        ' A product code with no rows throws, and the error is swallowed like the
-                        ' client case.
+                        ' A product code with no rows throws, and the error is rethrown below.
                         If Not String.IsNullOrWhiteSpace(dtProducto.Rows(0).Item("CveCtaContable").ToString.Trim) Then
                             tieneCuentaContable = True
                         End If
@@ -308,7 +304,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                "Cuenta contable generada: No")
             End With
         Catch ex As Exception
-
+            Throw New Exception("FillBitacoraObject: " & ex.Message, ex)
         End Try
         Return BitacoraInfo
     End Function
