@@ -46,6 +46,7 @@ Namespace BusinessLayer.Interfase
                 ' A ledger account is created only when the record exists and its CveCtaContable
                 ' is empty or whitespace; otherwise nothing changes.
                 If BookDocument.dtEnc.Rows.Count > 0 Then
+                    CreateCuentaContable = False
                     If BookDocument.dtEnc.Rows(0)("CveCtaContable").ToString.Trim() = "" Then
                         Dim bookInfoConfigGral = (New CLS_Book).GetBook("eConfigGral")
                         Dim BookDocumentConfigGral As New CLS_Book_Document(bookInfoConfigGral)
@@ -98,10 +99,10 @@ Namespace BusinessLayer.Interfase
                            New CLS_BookDataset(bookname, String.Format("num_doc>0 And num_doc = {0}", Num_Doc)),
                             ctaSinfoeTools.GetCuentaInfo(CveSCtaContable), Num_Doc,
                             tblName, FieldForLargeDescrip, ByAutoAccount, CtaMayorDefault)
+                            CreateCuentaContable = True
 
                         End If
                     End If
-                    CreateCuentaContable = False
                 End If
 
             Catch ex As Exception
