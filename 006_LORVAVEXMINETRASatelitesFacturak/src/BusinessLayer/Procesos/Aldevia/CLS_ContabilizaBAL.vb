@@ -50,11 +50,11 @@ Namespace BusinessLayer.Procesos.Aldevia
                                                             If(rowFactura.Table.Columns.Contains("SerieReferencia") AndAlso Not IsDBNull(rowFactura.Item("SerieReferencia")), rowFactura.Item("SerieReferencia"), "")))
                     id = If(rowFactura.Table.Columns.Contains("FolioNumber") AndAlso Not IsDBNull(rowFactura.Item("FolioNumber")), rowFactura.Item("FolioNumber"),
                                                             If(rowFactura.Table.Columns.Contains("NumReferencia") AndAlso Not IsDBNull(rowFactura.Item("NumReferencia")), rowFactura.Item("NumReferencia"), ""))
-                    ' The amount is taken from Saldo first, then TotalAPagar, then the Cargo or
-                    ' Credito column.
+                    ' The amount is taken from Saldo first, then TotalAPagar, then the Cargo,
+                    ' Credito or Abono column.
                     MontoAPagar = If(rowFactura.Table.Columns.Contains("Saldo") AndAlso Not IsDBNull(rowFactura.Item("Saldo")), rowFactura.Item("Saldo"),
                                                             If(rowFactura.Table.Columns.Contains("TotalAPagar") AndAlso Not IsDBNull(rowFactura.Item("TotalAPagar")), rowFactura.Item("TotalAPagar"),
-                                                            If(rowFactura.Table.Columns.Contains("Cargo") OrElse rowFactura.Table.Columns.Contains("Abono"), If(Not IsDBNull(rowFactura.Item("Cargo")), rowFactura.Item("Cargo"), rowFactura.Item("Credito")), "")))
+                                                            If(rowFactura.Table.Columns.Contains("Cargo") OrElse rowFactura.Table.Columns.Contains("Abono"), If(rowFactura.Table.Columns.Contains("Cargo") AndAlso Not IsDBNull(rowFactura.Item("Cargo")), rowFactura.Item("Cargo"), If(rowFactura.Table.Columns.Contains("Credito") AndAlso Not IsDBNull(rowFactura.Item("Credito")), rowFactura.Item("Credito"), If(rowFactura.Table.Columns.Contains("Abono") AndAlso Not IsDBNull(rowFactura.Item("Abono")), rowFactura.Item("Abono"), 0))), "")))
                     ' The receptor name is taken from ReceptorName, then ReferPoliza, then
                     ' NombreComercial, and is "" otherwise.
                     ReceptorNames = If(rowFactura.Table.Columns.Contains("ReceptorName") AndAlso Not IsDBNull(rowFactura.Item("ReceptorName")), rowFactura.Item("ReceptorName"),
@@ -101,7 +101,7 @@ Namespace BusinessLayer.Procesos.Aldevia
                     For Each row As DataRow In dtDet.Rows
 
                         ' A null Importe posts as 0.
-                        Dim ImporteDet As Decimal = IIf(IsDBNull(row("Importe")), 0, (row("Importe") * fact))
+                        Dim ImporteDet As Decimal = If(IsDBNull(row("Importe")), 0, (row("Importe") * fact))
                         Dim cveProd As String = row("ClaveProducto").ToString.Trim
                         Dim prodReg = ObtenProducto(cveProd)
                         ' Inside the loop, the service becomes the product key and the department
@@ -114,8 +114,8 @@ Namespace BusinessLayer.Procesos.Aldevia
                         ' below requires the product to exist in eProduct; if it does not, an
                         ' exception is raised.
                         Dim book_eProduct = New CLS_BookDataset("eProduct", String.Format("Clave = '{0}'", cveProd.Replace("'", "''")))
-                        Dim CveCtaContable As String = book_eProduct.HeaderTable.Rows(0)("CveCtaContable")
-                        Dim CveDepto As String = book_eProduct.HeaderTable.Rows(0)("CveDepto")
+                        Dim CveCtaContable As String = book_eProduct.HeaderTable.Rows(0)("CveCtaContable").ToString
+                        Dim CveDepto As String = book_eProduct.HeaderTable.Rows(0)("CveDepto").ToString
                         Dim CveCtaIngresos As String = CveCtaContable
                         If CveDepartamentoContable.ToString.Trim = "" Then
                             CveDepartamentoContable = ObtenDeptoVacio(serieFact)
@@ -364,7 +364,7 @@ Namespace BusinessLayer.Procesos.Aldevia
                     End If
                     If Not String.IsNullOrWhiteSpace(Estatus) AndAlso Estatus = "C" Then
                         .ReferenciaMovto = "CANCELA FAC/" & SerieFactura & NumFactura & If(Not String.IsNullOrWhiteSpace(ReceptorName), ReceptorName, "")
-                    Else
+                    ElseIf EsCancelacion = True Then
                         If Estatus = "P" Then
                             .ReferenciaMovto = "CANCELA PAG/" & SerieFactura & NumFactura & If(Not String.IsNullOrWhiteSpace(ReceptorName), ReceptorName, "")
                         Else
@@ -412,10 +412,10 @@ Namespace BusinessLayer.Procesos.Aldevia
                             End If
 
                         Else
-                            ' On this side only the literal status "Polizas" puts a non-negative
-                            ' amount into Credito. Every other status, including blank, "F" and
-                            ' "P", posts it as Cargo.
-                            If Estatus = "Polizas" Then 'cargo para acreditar
+                            ' On this side only the status "P" puts a non-negative amount into
+                            ' Credito. Every other status, including blank and "F", posts it as
+                            ' Cargo.
+                            If Estatus = "P" Then 'cargo para acreditar
                                 .Credito = CantidadAbonar
                                 .Cargo = 0
                             Else
@@ -473,7 +473,7 @@ Namespace BusinessLayer.Procesos.Aldevia
                     End If
                     If Estatus = "C" Then
                         .ReferenciaMovto = "CANCELA FAC/" & SerieFactura & NumFactura & If(Not String.IsNullOrWhiteSpace(ReceptorName), ReceptorName, "")
-                    Else
+                    ElseIf EsCancelacion = True Then
                         If Estatus = "P" Then
                             .ReferenciaMovto = "CANCELA PAG/" & SerieFactura & NumFactura & If(Not String.IsNullOrWhiteSpace(ReceptorName), ReceptorName, "")
                         Else
