@@ -74,7 +74,7 @@ Partial Public Class CLS_ContabilizaBAL
             If NumeroPoliza = 0 Then Return "No se pudo obtener siguiente Folio de Póliza a utilizar"
 
             'Se Obtiene el Numero del Cliente desde la Nota para Insertar sus Movimientos....
-            Dim CriteriaWhere As String = IIf(IsDBNull(NotaRow("IdCliente")) OrElse NotaRow("IdCliente") = 0, $"RFC = '{NotaRow("RFC").ToString.Replace("'", "''")}'", $"RFC = '{NotaRow("RFC").ToString.Replace("'", "''")}' and num_doc = {CLng(NotaRow("IdCliente"))}")
+            Dim CriteriaWhere As String = If(IsDBNull(NotaRow("IdCliente")) OrElse NotaRow("IdCliente") = 0, $"RFC = '{NotaRow("RFC").ToString.Replace("'", "''")}'", $"RFC = '{NotaRow("RFC").ToString.Replace("'", "''")}' and num_doc = {CLng(NotaRow("IdCliente"))}")
             Dim ClienteBookDs As New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eClient", CriteriaWhere)
             ' The first matching customer is used. If none matches, Rows(0) throws.
             Dim CveContaCliente As String = ClienteBookDs.HeaderTable.Rows(0)("CveCtaContable").ToString.Trim
@@ -112,6 +112,7 @@ Partial Public Class CLS_ContabilizaBAL
             Dim Error_System As String = PolizaBal.Save(PolizasList, Nothing)
 
             Dim MensajeRes As String = IIf(String.IsNullOrEmpty(Error_System), NotaRow("FolioNumber"), Error_System)
+            If Not String.IsNullOrEmpty(Error_System) Then Return Error_System
 
             ' Once saved, the entry number is written back to the note header, so the note carries
             ' the folio of its posting or cancellation entry.
@@ -224,7 +225,7 @@ Partial Public Class CLS_ContabilizaBAL
             End If
 
             Dim FolioFactura As String = FacturaRow("FolioNumber")
-            Dim SerieFactura As String = FacturaRow("FolioSerie")
+            Dim SerieFactura As String = FacturaRow("FolioSerie").ToString
 
             Dim ePolizaRow As DataRow = ExisteCancelacionDeFacturaEnPolizas(FolioFactura, SerieFactura)
             If ePolizaRow IsNot Nothing Then
