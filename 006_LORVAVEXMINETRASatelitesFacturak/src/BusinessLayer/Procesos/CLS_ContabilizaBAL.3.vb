@@ -227,7 +227,7 @@ Namespace BusinessLayer.Procesos
 
                     Dim TotaldePagoFactura As Double = rowFactura("TotalAPagar")
                     Dim FacturaMoneda As String = IIf(IsDBNull(rowFactura("Moneda")), "", rowFactura("Moneda"))
-                    Dim FacturaParidad As Double = IIf(IsDBNull(rowFactura("Paridad")), "", rowFactura("Paridad"))
+                    Dim FacturaParidad As Double = IIf(IsDBNull(rowFactura("Paridad")), 0, rowFactura("Paridad"))
 
 
                     ' When the flag is S, USD totals are divided by the rate and posted in USD.
