@@ -200,7 +200,7 @@ Namespace BusinessLayer.Procesos
                     Dim Tc As Double
                     Importe = rowFactura.Item("TotalAPagar")
                     Moneda = IIf(IsDBNull(rowFactura.Item("Moneda")), "", rowFactura.Item("Moneda"))
-                    Tc = IIf(IsDBNull(rowFactura.Item("Paridad")), "", rowFactura.Item("Paridad"))
+                    Tc = IIf(IsDBNull(rowFactura.Item("Paridad")), 0, rowFactura.Item("Paridad"))
                     ' With "S", USD invoices are booked in dollars, presumably so a separate
                     ' complementary entry can carry the peso difference; other currencies keep the
                     ' invoice amount.
