@@ -53,7 +53,7 @@ Namespace BusinessLayer.Procesos
 				Return polizaInfo
 
 			Catch ex As Exception
-				Throw New Exception(String.Format("inserta_ImpDerecho:    " & ex.Message))
+				Throw New Exception("inserta_ImpDerecho:    " & ex.Message)
 			End Try
 
 		End Function
@@ -283,7 +283,7 @@ Namespace BusinessLayer.Procesos
 				' A missing currency becomes "", which is not "MXN", so it goes through the
 				' foreign-currency conversion in the pesos branch.
 				monedaFactura = IIf(IsDBNull(rowFactura("Moneda")), "", rowFactura("Moneda"))
-				paridadFactura = IIf(IsDBNull(rowFactura("Paridad")), "", rowFactura("Paridad"))
+				paridadFactura = IIf(IsDBNull(rowFactura("Paridad")), 0.0#, rowFactura("Paridad"))
 
 				' With "S", only USD is divided by the rate, so the line stays in dollars. Other
 				' non-MXN currencies keep their original amount.
