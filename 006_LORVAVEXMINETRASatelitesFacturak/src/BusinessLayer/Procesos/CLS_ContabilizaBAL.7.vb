@@ -178,7 +178,7 @@ Namespace BusinessLayer.Procesos
 
                 'Validamos que la fechaPoliza sea mayor igual a MesAñoProceso
                 If Month(FechaPoliza) <> MesProceso OrElse Year(FechaPoliza) <> AnioProceso Then
-                    If Year(FechaPoliza) <= AnioProceso AndAlso Month(FechaPoliza) < MesProceso Then
+                    If Year(FechaPoliza) < AnioProceso OrElse (Year(FechaPoliza) = AnioProceso AndAlso Month(FechaPoliza) < MesProceso) Then
                         Throw New Exception("Fecha de Póliza no debe ser Anterior al Periodo Mes y Anio Proceso del Sistema ( Mes: " & MesProceso & " y Anio: " & AnioProceso & " ).")
                     End If
                 End If
