@@ -215,7 +215,7 @@ Partial Public Class CLS_ContabilizaBAL
 
                     If StatusFactura = "C" Then
                         'Si la factura es una BAJA esta variable se marca como true para que no contabilice los conceptos individuales
-                        GeneraAbono = (Not IsDBNull("FolioSerie") AndAlso drEnc("Observaciones25") = "BAJA")
+                        GeneraAbono = (Not IsDBNull(drEnc("Observaciones25")) AndAlso drEnc("Observaciones25") = "BAJA")
                     End If
 
                 End If
