@@ -33,9 +33,10 @@ Namespace BusinessLayer.Procesos
                 Dim FolioPoliza As Long
                 Dim parid As Double
 
-                ' Only month numbers are compared, not years. A cancellation always counts as the
+                ' Month and year are both compared. A cancellation always counts as the
                 ' same month, so it keeps the payment date.
-                Dim MesIgual As Boolean = IIf(DateAndTime.Month(FechaPago) = DateAndTime.Month(fechaTimbrado) Or EsCancelacion, True, False)
+                If fechaTimbrado = Nothing Then fechaTimbrado = FechaPago
+                Dim MesIgual As Boolean = IIf((DateAndTime.Month(FechaPago) = DateAndTime.Month(fechaTimbrado) AndAlso DateAndTime.Year(FechaPago) = DateAndTime.Year(fechaTimbrado)) Or EsCancelacion, True, False)
                 Dim timbradoMayorMesPago As Boolean = If(fechaTimbrado > CDate(DateSerial(DateAndTime.Year(FechaPago), DateAndTime.Month(FechaPago) + 1, 0)), True, False)
                 Dim fechaTimb As Date = fechaTimbrado
                 Dim limitTimbrado As Date
@@ -64,7 +65,7 @@ Namespace BusinessLayer.Procesos
                     If String.IsNullOrEmpty(bkDoc.dtEnc.Rows(0).Item("CveCtaUtilidadPerdidaDolares")) Then Throw New Exception("La Factura tiene Moneda Dólares, y se configuró asiento contable pero Cuenta Utilidad/Perdida no está en el book 'eConfigGral'")
                 End If
                 If FolioPoliza = 0 Then
-                    ret = "No se pudo obtener siguiente Folio de Póliza a utilizar"
+                    Throw New Exception("No se pudo obtener siguiente Folio de Póliza a utilizar")
                     Exit Try
                 End If
 
@@ -181,7 +182,7 @@ Namespace BusinessLayer.Procesos
 
                     Dim FacturasAPolizasDolares As String = ""
                     If bkDoc.dtEnc.Rows(0).Item("FacturasAPolizasDolares") IsNot Nothing AndAlso bkDoc.dtEnc.Rows(0).Item("FacturasAPolizasDolares") IsNot DBNull.Value Then FacturasAPolizasDolares = bkDoc.dtEnc.Rows(0).Item("FacturasAPolizasDolares")
-                    If String.IsNullOrWhiteSpace(FacturasAPolizasDolares) AndAlso String.Compare(FacturasAPolizasDolares, "S", True) = 0 Then
+                    If Not String.IsNullOrWhiteSpace(FacturasAPolizasDolares) AndAlso String.Compare(FacturasAPolizasDolares, "S", True) = 0 Then
                         If Not String.IsNullOrEmpty(MonedaRef_for) AndAlso String.Compare(Moneda, "MXN", True) Then
                             Dim perdCamb As Double = (MontoPagoTotal - AbonoRef_for) - (AbonoRef_for * (parid - paridadXML_Pago))
                             PolizaInfoList.Add(InsertaPagoFacturaCxC_ComplementariaDolares(bkDoc.dtEnc.Rows(0).Item("CveCtaDolaresComplem"), NumRef_for, perdCamb, Facturas, SerieRef_for, fechaPoliza, FolioPoliza, IdCapturaDePoliza, EsCancelacion))
@@ -203,14 +204,14 @@ Namespace BusinessLayer.Procesos
 
                 Dim CxCContabilizaCtasOrden As String = ""
                 If bkDoc.dtEnc.Rows(0).Item("CxCContabilizaCtasOrden") IsNot Nothing AndAlso bkDoc.dtEnc.Rows(0).Item("CxCContabilizaCtasOrden") IsNot DBNull.Value Then CxCContabilizaCtasOrden = bkDoc.dtEnc.Rows(0).Item("CxCContabilizaCtasOrden")
-                If String.IsNullOrWhiteSpace(CxCContabilizaCtasOrden) AndAlso String.Compare(CxCContabilizaCtasOrden, "S", True) = 0 Then
+                If Not String.IsNullOrWhiteSpace(CxCContabilizaCtasOrden) AndAlso String.Compare(CxCContabilizaCtasOrden, "S", True) = 0 Then
                     With bkDoc.dtEnc.Rows(0)
                         If Not IsDBNull(.Item("CtaDevengarOrden")) Then
                             PolizaInfoList.Add(InsertaPagoFacturaCxC_CargoCtaDevengarOrden(.Item("CtaDevengarOrden"), MontoPagoTotal, Facturas, SerieFacturas, fechaPoliza, FolioPoliza, IdCapturaDePoliza, EsCancelacion, servs, numRegistro))
                             numRegistro += 1
                             Dim facturak As New CLS_ComprobanteBAL
                             For Each fila As DataRow In eFacturasPagar_DataSet.HeaderTable.Rows
-                                If Not IsDBNull(fila("CveBusqueda1") And Not IsDBNull(fila("CveBusqueda2"))) Then
+                                If Not IsDBNull(fila("CveBusqueda1")) AndAlso Not IsDBNull(fila("CveBusqueda2")) Then
                                     Dim SerieRef As String = fila("SerieReferencia")
                                     Dim NumRef As String = fila("NumReferencia")
                                     Dim AbonoRef As Double = IIf(IsDBNull(fila("Credito")), 0, fila("Credito"))
@@ -242,7 +243,7 @@ Namespace BusinessLayer.Procesos
                                     Throw New Exception("ContabilizaPagoCxC: No se logro capturar los ingresos a la poliza de la cuenta por devengar.")
                                 End If
                             Next
-                            PolizaInfoList.Add(InsertaPagoFacturaCxC_CargoBANCO(.Item("CtaBancoOrden"), MontoPagoTotal, Facturas, fechaPoliza, FolioPoliza, IdCapturaDePoliza, EsCancelacion, servs, , numRegistro))
+                            PolizaInfoList.Add(InsertaPagoFacturaCxC_CargoBANCO(.Item("CtaBancoOrden"), MontoPagoTotal, Facturas, fechaPoliza, IdCapturaDePoliza, FolioPoliza, EsCancelacion, servs, , numRegistro))
                             numRegistro += 1
                             PolizaInfoList.Add(InsertaPagoFacturaCxC_CreditoCLIENTE("", .Item("CtaClienteOrden"), Facturas, MontoPagoTotal, Facturas, SerieFacturas, "", parid, fechaPoliza, FolioPoliza, IdCapturaDePoliza, EsCancelacion, servs, , numRegistro))
                         Else
