@@ -175,7 +175,7 @@ Public Class CLS_ContabilizaBAL
             End If
             ' Both foreign-currency accounts must be non-empty and then exist at level 8 in the
             ' account catalog.
-            If _Moneda = "USD" Then
+            If _Moneda <> "MXN" Then
                 If CveCtaMonedaExtranjera = "" Then Return "El cliente no tiene configurada Cuenta de: CveCtaMonedaExtranjera"
                 If CveCtaMonedaExtranjeraComplementaria = "" Then Return "El cliente no tiene configurada Cuenta de: CveCtaComplementaria_MEXT"
 
@@ -198,7 +198,7 @@ Public Class CLS_ContabilizaBAL
             End If
 
             ' Any Moneda other than MXN takes the foreign-currency branch, including an empty or
-            ' null Moneda. The account checks above run only for USD.
+            ' null Moneda. The account checks above run for the same cases.
             If _Moneda <> "MXN" Then
                 polizasInfoList.Add(InsertaMovtoCargoClienteMonedaExtranejera("F", StatusFactura, rowFactura, CveCtaMonedaExtranjera, numDoc))
             End If
