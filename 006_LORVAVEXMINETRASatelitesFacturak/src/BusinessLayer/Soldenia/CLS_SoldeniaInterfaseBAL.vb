@@ -138,7 +138,7 @@ Public Class CLS_SoldeniaInterfaseBAL
                             Case TypeCFD.Egreso
                                 Comp.SendByMail3(comprobanteInfo, Operacion, gSystemConfig.AutomaticSendToMailNota, gSystemConfig.AutomaticSendToPrinterNota, gSystemConfig.PrinterNameNotas, "", "", "")
                             Case Else
-                                Comp.SendByMail3(comprobanteInfo, Operacion, True, True, CStr(gSystemConfig.AutomaticSendToPrinterFactura), "", "", "")
+                                Comp.SendByMail3(comprobanteInfo, Operacion, True, True, gSystemConfig.PrinterNameFacturas, "", "", "")
                         End Select
 
                         SetNewMensaje(IFile, 3, True, "")
@@ -601,7 +601,7 @@ Public Class CLS_SoldeniaInterfaseBAL
     End Sub
 
     Public Sub GetInfoDetailsFromFile(FileInfo As CLS_FileInfo) Implements IFacturakFilesInterfase.GetInfoDetailsFromFile
-        Dim FileReader As StreamReader
+        Dim FileReader As StreamReader = Nothing
         Dim Linea As String
         Dim GrupoFaltante As Boolean = False
         Dim GrupoLotes As Boolean = False
@@ -691,6 +691,8 @@ Public Class CLS_SoldeniaInterfaseBAL
             FileReader.Close()
         Catch Ex As Exception
             Throw Ex
+        Finally
+            If FileReader IsNot Nothing Then FileReader.Close()
         End Try
     End Sub
 
@@ -850,33 +852,33 @@ Public Class CLS_SoldeniaInterfaseBAL
                     If AddendaBAL.GetAddenda(New CLS_AddendaInfo With {.Rfc = "SIH9511279T7", .TipoComprobante = 1}) IsNot Nothing Then
                         If FileInfo.TypeOperacion = TypeCFD.Ingreso Then
                             'Fecha Inicio y final
-                            If StringParse.Length >= 8 Then
+                            If StringParse.Length >= 13 Then
                                 FileInfo.NumeroRemision = StringParse(11).Trim
                             End If
 
-                            If StringParse.Length >= 9 Then
+                            If StringParse.Length >= 10 Then
                                 FileInfo.Observaciones4 = StringParse(8).Trim
                             End If
 
-                            If StringParse.Length >= 11 Then
+                            If StringParse.Length >= 12 Then
                                 FileInfo.Observaciones6 = StringParse(10).Trim
                             End If
 
-                            If StringParse.Length >= 12 Then
+                            If StringParse.Length >= 13 Then
                                 ' Convert.ToInt32 throws on anything but integer text, which sends
                                 ' the file to the error path.
                                 FileInfo.ExtraNumerico1 = Convert.ToInt32(StringParse(11))
                             End If
 
-                            If StringParse.Length >= 13 Then
+                            If StringParse.Length >= 14 Then
                                 FileInfo.Observaciones7 = StringParse(12).Trim
                             End If
 
-                            If StringParse.Length >= 14 Then
+                            If StringParse.Length >= 15 Then
                                 FileInfo.Observaciones9 = StringParse(13).Trim
                             End If
 
-                            If StringParse.Length >= 15 Then
+                            If StringParse.Length >= 16 Then
                                 FileInfo.Observaciones8 = StringParse(14).Trim
                             End If
 
@@ -889,7 +891,7 @@ Public Class CLS_SoldeniaInterfaseBAL
                     End If
 
                 Case "FBE9110215Z3"
-                    If AddendaBAL.GetAddenda(New CLS_AddendaInfo With {.Rfc = "FBE9110215Z3", .TipoComprobante = 1}) IsNot Nothing AndAlso StringParse.Length >= 11 Then
+                    If AddendaBAL.GetAddenda(New CLS_AddendaInfo With {.Rfc = "FBE9110215Z3", .TipoComprobante = 1}) IsNot Nothing AndAlso StringParse.Length >= 13 Then
                         FileInfo.NumeroRemision = StringParse(11).Trim
                     End If
 
@@ -957,6 +959,7 @@ Public Class CLS_SoldeniaInterfaseBAL
         Catch ex As Exception
             Dim newException As Exception
             newException = New CoreException("[" & FileInfo.FileName & "]" & ex.Message, "RelocateErrorFilesTo")
+            CLS_EventLog.WriteToEventLog(newException.Message, "WelvoNia", EventLogEntryType.Error, "Application")
         End Try
 
     End Sub
@@ -1016,6 +1019,7 @@ Public Class CLS_SoldeniaInterfaseBAL
         Catch ex As Exception
             Dim newException As Exception
             newException = New CoreException("[" & FileInfo.FileName & "]" & ex.Message, "RelocateErrorFilesTo")
+            Throw newException
         End Try
     End Sub
 
