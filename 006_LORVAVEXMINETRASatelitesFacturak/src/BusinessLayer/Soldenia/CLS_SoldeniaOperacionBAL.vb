@@ -239,8 +239,8 @@ Namespace BusinessLayer.Soldenia
                         ' Signs with the restored key and the folio data above, and returns the
                         ' signed entity with seal, original string and XML.
                         cfdxml = cfd.GeneraFacturaEx(CertificadoEntity, FoliosEntity, comprobante, keyFile, xmlPath)
-                        cfdxml.Fecha = comprobante.Fecha
                         If cfdxml IsNot Nothing Then
+                            cfdxml.Fecha = comprobante.Fecha
                             Dim ComprobanteInfo = New CLS_ComprobanteInfo()
                             ComprobanteInfo.CertificateSerialNumber = cfdxml.NoCertificado
                             ' The XML is trimmed before storage.
