@@ -209,7 +209,7 @@ Public Class CLS_ImportTHRowFromViewBAL
                             Case Else
 
                                 If Not IsDBNull(RowFromView("PERIODICIDAD_NOMINA")) Then
-                                    .PeriodicidadPago = RowFromView("PERIODICIDAD_PAGO")
+                                    .PeriodicidadPago = RowFromView("PERIODICIDAD_NOMINA")
                                 Else
                                     .PeriodicidadPago = ""
                                 End If
@@ -388,7 +388,7 @@ Public Class CLS_ImportTHRowFromViewBAL
 
                             Case Else
                                 If Not IsDBNull(RowFromView("PERIODICIDAD_NOMINA")) Then
-                                    .PeriodicidadPago = RowFromView("PERIODICIDAD_PAGO")
+                                    .PeriodicidadPago = RowFromView("PERIODICIDAD_NOMINA")
                                 Else
                                     .PeriodicidadPago = ""
                                 End If
