@@ -123,6 +123,8 @@ Public Class CLS_ImportTxtFileBAL
                 ' Callers receive a plain Exception carrying the original message.
                 Throw New Exception(ex.Message)
 
+            Finally
+                If stReader IsNot Nothing Then stReader.Close()
             End Try
 
         End If
@@ -307,6 +309,8 @@ Public Class CLS_ImportTxtFileBAL
             Catch ex As System.Exception
                 Throw New Exception(ex.Message)
 
+            Finally
+                If stReader IsNot Nothing Then stReader.Close()
             End Try
 
         End If
