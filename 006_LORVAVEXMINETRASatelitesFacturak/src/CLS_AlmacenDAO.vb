@@ -101,6 +101,7 @@ Public Class CLS_AlmacenDAO
                     infoListObject.Servidor = IIf(Not IsDBNull(drSucursal.Item("Servidor")), drSucursal.Item("Servidor"), "")
                     infoListObject.UsuarioConexion = IIf(Not IsDBNull(drSucursal.Item("UsuarioConexion")), drSucursal.Item("UsuarioConexion"), "")
                     infoListObject.Pass = IIf(Not IsDBNull(drSucursal.Item("Pass")), drSucursal.Item("Pass"), "")
+                    infoListObject.BaseDatos = IIf(Not IsDBNull(drSucursal.Item("BaseDatos")), drSucursal.Item("BaseDatos"), "")
                     infoListObject.Departamento = IIf(Not IsDBNull(drSucursal.Item("Departamento")), drSucursal.Item("Departamento"), "")
                     infoListObject.Documento = IIf(Not IsDBNull(drSucursal.Item("Documento")), drSucursal.Item("Documento"), "")
                     infoListObject.IDAlmacen = IIf(Not IsDBNull(drSucursal.Item("IDAlmacen")), drSucursal.Item("IDAlmacen"), "")
