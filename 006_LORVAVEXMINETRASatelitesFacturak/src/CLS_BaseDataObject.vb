@@ -52,18 +52,21 @@ Public Class CLS_BaseDataObject
             sqlCommand = New SqlClient.SqlCommand(CommandText, sqlConnection)
         End If
 
+        Try
         ' Single statements get 120 seconds. ExecuteDatatable allows 480 for larger reads.
         sqlCommand.CommandTimeout = 120
         If ParamNames IsNot Nothing Then SetCommandParameters(sqlCommand, ParamNames, ParamValues)
 
         result = sqlCommand.ExecuteNonQuery()
 
+        Finally
         ' Only a connection opened by this call is closed and disposed here.
         If PROCNASA.DataAccess.SqlHelper.CHKConnections Is Nothing Then
             sqlConnection.Close() : If sqlConnection IsNot Nothing Then sqlConnection.Dispose()
         End If
 
         If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
+        End Try
 
         Return result
     End Function
@@ -88,16 +91,19 @@ Public Class CLS_BaseDataObject
             sqlCommand = New SqlClient.SqlCommand(CommandText, sqlConnection)
         End If
 
+        Try
         sqlCommand.CommandTimeout = 120
         If ParamNames IsNot Nothing Then SetCommandParameters(sqlCommand, ParamNames, ParamValues)
 
         result = sqlCommand.ExecuteScalar()
 
+        Finally
         If PROCNASA.DataAccess.SqlHelper.CHKConnections Is Nothing Then
             sqlConnection.Close() : If sqlConnection IsNot Nothing Then sqlConnection.Dispose()
         End If
 
         If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
+        End Try
 
         Return result
     End Function
@@ -123,6 +129,7 @@ Public Class CLS_BaseDataObject
             sqlCommand = New SqlClient.SqlCommand(CommandText, sqlConnection)
         End If
 
+        Try
         ' Longer than the 120 seconds used by ExecuteNonQuery and ExecuteScalar, so large result
         ' sets can finish loading.
         sqlCommand.CommandTimeout = 480
@@ -133,12 +140,14 @@ Public Class CLS_BaseDataObject
         sqlAdapter = New SqlClient.SqlDataAdapter(sqlCommand)
         sqlAdapter.Fill(dataTable)
 
+        Finally
         If PROCNASA.DataAccess.SqlHelper.CHKConnections Is Nothing Then
             sqlConnection.Close() : If sqlConnection IsNot Nothing Then sqlConnection.Dispose()
         End If
 
         If sqlCommand IsNot Nothing Then sqlCommand.Dispose()
         If sqlAdapter IsNot Nothing Then sqlAdapter.Dispose()
+        End Try
 
         Return dataTable
     End Function
