@@ -266,6 +266,10 @@ Public Class CLS_CertificadoBAL
 
             ' States 1 to 8 throw with their own message. Any other nonzero state falls through
             ' and Nothing is returned.
+            If certInfo Is Nothing Then
+                Throw New Exception("No fue posible extraer la información del certificado.")
+            End If
+
             Select Case certInfo.State
                 Case 1
                     Throw New Exception("Contraseña incorrecta")
@@ -378,7 +382,7 @@ Public Class CLS_CertificadoBAL
             Dim iret As Integer
 
             Dim bname As String = String.Format("{0}", CLS_CertificadoDAO.BookName)
-            Dim FBook As New CLS_Book
+            Dim FBook As New CLS_Book With {.ConnectionString = Me.ConnectionString}
 
             ' True becomes -1 here because the return type is Integer. Callers see -1 when the
             ' book already exists and the CreateBook result otherwise.
@@ -389,7 +393,7 @@ Public Class CLS_CertificadoBAL
             ' Fields are checked only when book creation returns a positive value.
             If iret > 0 Then
 
-                Dim FBDao As New CLS_CertificadoDAO
+                Dim FBDao As New CLS_CertificadoDAO With {.ConnectionString = Me.ConnectionString}
                 FBDao.CheckFields()
 
             End If
@@ -573,10 +577,10 @@ Public Class CLS_CertificadoBAL
 
             CLS_FTP.DownLoadFile("ftp://ftp2.sat.gob.mx/agti_ftp/cfds_ftp/CSD.txt", localPath, "", "")
 
-            ' The writer appends, so CSD2.txt keeps the lines from earlier runs ahead of the newly
-            ' downloaded ones, and the whole file is loaded each time. Both sides use the system
+            ' The writer overwrites, so CSD2.txt holds only the newly downloaded lines, and the
+            ' whole file is loaded each time. Both sides use the system
             ' ANSI code page.
-            Using reader2 As StreamWriter = New StreamWriter(completeLocalPath, True, System.Text.Encoding.Default)
+            Using reader2 As StreamWriter = New StreamWriter(completeLocalPath, False, System.Text.Encoding.Default)
                 Using reader As StreamReader = New StreamReader(localPath, System.Text.Encoding.Default)
                     While (reader.EndOfStream = False)
                         reader2.WriteLine(reader.ReadLine())
