@@ -173,11 +173,12 @@ Public Class CLS_CertificadoDAO
             Dim _info As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
             Dim _mae = _info.GetHeaderTableName(m_BookNamePrefix)
             ' Both bounds are strict. For a certificate valid from 01/01/2024 00:00:00, an invoice
-            ' dated exactly 01/01/2024 00:00:00 does not match. The / in the format is the current
-            ' culture's date separator, and the server must read the literal as month-first. The
+            ' dated exactly 01/01/2024 00:00:00 does not match. The date literal uses the ISO
+            ' form yyyy-MM-ddTHH:mm:ss with the invariant culture, which the server reads the
+            ' same way under any date format setting. The
             ' query has no ORDER BY, so when several active rows cover the date, which one is
             ' returned is not fixed here.
-            Dim _reader_info = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("select top 1 * from {0} where (num_doc>0) AND ACTIVE = 1 and ValidFrom < '{1}' and ValidTo > '{1}';", _mae, Format(InvoiceDate, "MM/dd/yyyy HH:mm:ss")), Me.ConnectionString)
+            Dim _reader_info = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("select top 1 * from {0} where (num_doc>0) AND ACTIVE = 1 and ValidFrom < '{1}' and ValidTo > '{1}';", _mae, InvoiceDate.ToString("yyyy-MM-dd'T'HH':'mm':'ss", Globalization.CultureInfo.InvariantCulture)), Me.ConnectionString)
 
             If _reader_info IsNot Nothing Then
                 If _reader_info.Rows.Count > 0 Then
@@ -525,7 +526,7 @@ Public Class CLS_CertificadoDAO
             SQL.AppendLine("begin ")
             SQL.AppendLine($"     ALTER TABLE {T_Name} ADD {"PfxFile"} image ")
             SQL.AppendLine("end")
-            PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(SQL.ToString, SystemConnectionString)
+            PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
 
         Catch ex As Exception
             Throw ex
