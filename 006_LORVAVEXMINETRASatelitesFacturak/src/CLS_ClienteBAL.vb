@@ -20,25 +20,38 @@ Public Class CLS_ClienteBAL
         End Get
         Set(value As String)
             m_ClienteDAO.ConnectionString = value
+            m_ConnectionString = value
         End Set
     End Property
+    Dim m_ConnectionString As String = Nothing
+    Private Function NewClienteDAO() As CLS_ClienteDAO
+        Dim dao As New CLS_ClienteDAO()
+        If m_ConnectionString IsNot Nothing Then
+            dao.ConnectionString = m_ConnectionString
+        End If
+        Return dao
+    End Function
     ''' <summary>
     ''' Inserts the client when it is not found, or updates it while keeping the stored ledger
     ''' account.
     ''' </summary>
     Public Function SaveOrUpdate(ClienteInfo As CLS_ClienteInfo) As Integer
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Dim result As Integer
             If Not ExisteCliente(ClienteInfo) Then
                 result = m_ClienteDAO.Insert(ClienteInfo, "")
             Else
                 Dim ClientInfo As CLS_ClienteInfo
-                ' The stored record is looked up by RFC only, and its CveCtaContable is copied
+                ' The stored record is looked up as in ExisteCliente, and its CveCtaContable is copied
                 ' over the incoming one. An update through this path therefore keeps the
                 ' ledger account already assigned, including one created by
                 ' CuentaContableClienAutomatico.
-                ClientInfo = m_ClienteDAO.GetClienteByRfc(ClienteInfo.Rfc)
+                If ClienteInfo.ClaveCliente = "0" OrElse String.IsNullOrEmpty(ClienteInfo.ClaveCliente) Then
+                    ClientInfo = m_ClienteDAO.GetClienteByRfc(ClienteInfo.Rfc)
+                Else
+                    ClientInfo = m_ClienteDAO.GetClienteByRfcClave(ClienteInfo.Rfc, ClienteInfo.ClaveCliente)
+                End If
                 ClienteInfo.CveCtaContable = ClientInfo.CveCtaContable
                 result = m_ClienteDAO.Update(ClienteInfo, "")
             End If
@@ -53,7 +66,7 @@ Public Class CLS_ClienteBAL
     ''' </summary>
     Public Function Save(ClienteInfo As CLS_ClienteInfo) As Integer
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Dim result As Integer
             If Not ExisteCliente(ClienteInfo) Then
                 result = m_ClienteDAO.Insert(ClienteInfo, "")
@@ -73,9 +86,9 @@ Public Class CLS_ClienteBAL
     ''' </summary>
     Public Function SaveToFillCatalog(ClienteInfo As CLS_ClienteInfo) As Integer
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             ' A blank RFC skips everything and returns 0. Any exception in this method is
-            ' swallowed and also yields 0.
+            ' passed on to the caller.
             If ClienteInfo.Rfc.Trim <> "" Then
 
                 If Not ExisteCliente(ClienteInfo) Then
@@ -93,12 +106,12 @@ Public Class CLS_ClienteBAL
                 End If
             End If
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
     Public Function SaveToFillCatalogByClave(ClienteInfo As CLS_ClienteInfo) As Integer
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Dim lstCliente As CLS_ClienteInfo = m_ClienteDAO.GetClienteByClave(ClienteInfo.ClaveCliente)
             ' The record is inserted only when the key is not found. For an existing key the
             ' function returns 0, not the existing Id.
@@ -111,7 +124,7 @@ Public Class CLS_ClienteBAL
                 Return Result
             End If
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
     Public Function SaveToFillCatalogByFind(ClienteInfo As CLS_ClienteInfo) As Integer
@@ -124,7 +137,7 @@ Public Class CLS_ClienteBAL
             oClientInfo.RazonSocial = ClienteInfo.RazonSocial
             oClientInfo.DomicilioFical = ClienteInfo.DomicilioFical
 
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Dim lstCliente As List(Of CLS_ClienteInfo) = m_ClienteDAO.FindBy(oClientInfo)
             ' An insert happens only when FindBy returns Nothing. Any returned list, even an
             ' empty one, makes the function return 0 without inserting.
@@ -137,7 +150,7 @@ Public Class CLS_ClienteBAL
                 Return Result
             End If
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
     ''' <summary>
@@ -165,6 +178,9 @@ Public Class CLS_ClienteBAL
                     Dim litactivo = New LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_LicenseServiceProxy()
                     litactivo.LicenseServiceActive()
                     ProyectoSesion = litactivo.GetProject(idSINF)
+                End If
+                If ProyectoSesion Is Nothing Then
+                    Throw New Exception($"No encontré el proyecto [{idSINF}]")
                 End If
                 ' This assigns the shared gSinfConnectionString, so every later user of that
                 ' global in the process sees the project's eBook server.
@@ -265,7 +281,7 @@ Public Class CLS_ClienteBAL
     ''' </summary>
     Public Function SaveToFillCatalog(ClienteInfo As CLS_ClienteInfo, remoteConnection As String) As Integer
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             ' Existence is checked against the remote database given by remoteConnection. An
             ' existing client gets no portal user, and the function returns 0.
             If Not ExisteCliente(ClienteInfo, remoteConnection) Then
@@ -293,7 +309,7 @@ Public Class CLS_ClienteBAL
     End Function
     Public Function GetClienteByClave(ClaveCliente As String) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Return m_ClienteDAO.GetClienteByClave(ClaveCliente)
         Catch ex As Exception
             Throw ex
@@ -301,7 +317,7 @@ Public Class CLS_ClienteBAL
     End Function
     Public Function GetClienteByReferencia(Referencia As String) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Return m_ClienteDAO.GetClienteByReferencia(Referencia)
         Catch ex As Exception
             Throw ex
@@ -309,7 +325,7 @@ Public Class CLS_ClienteBAL
     End Function
     Public Function GetClienteByRfc(RFC As String) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Return m_ClienteDAO.GetClienteByRfc(RFC)
         Catch ex As Exception
             Throw ex
@@ -317,7 +333,7 @@ Public Class CLS_ClienteBAL
     End Function
     Public Function GetClienteByRfcNum_Doc(RFC As String, NumeroDocumento As String) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Return m_ClienteDAO.GetClienteByRfc(RFC, NumeroDocumento)
         Catch ex As Exception
             Throw ex
@@ -331,7 +347,7 @@ Public Class CLS_ClienteBAL
     Private Function ExisteCliente(ClienteInfo As CLS_ClienteInfo, Optional remoteConnection As String = "") As Boolean
         Try
             Dim Cliente As CLS_ClienteInfo
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             If remoteConnection = "" Then
                 ' A ClaveCliente of "0" or empty counts as no key, and the match is made by
                 ' RFC alone. Any other key is matched together with the RFC.
@@ -369,14 +385,14 @@ Public Class CLS_ClienteBAL
     End Function
     Public Function GetCatalogoDeClientes() As DataTable
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Return m_ClienteDAO.GetCatalogoDeClientes()
         Catch ex As Exception
             Throw ex
         End Try
     End Function
     Public Function FindBy(ClientInfo As CLS_ClienteInfo) As List(Of CLS_ClienteInfo)
-        Dim clientdao As New CLS_ClienteDAO
+        Dim clientdao As CLS_ClienteDAO = NewClienteDAO()
         Return clientdao.FindBy(ClientInfo)
     End Function
     Public Function AddInvoicesByClientButtonToIntegrador(IntegradorId As Integer) As Boolean
@@ -413,9 +429,8 @@ Public Class CLS_ClienteBAL
                     oButtonInfo.ProcessType = CLS_ButtonInfo.eType.Minetra
                     oButtonInfo.UpdateAfterExecution = False
                     idresult = oButtonBAL.Save(oButtonInfo)
-                    ' The icon file is produced only here. If the main-section button already
-                    ' existed, ResourceIconPath stays empty and the detail button below gets
-                    ' no icon.
+                    ' The icon file is produced here. If the main-section button already
+                    ' existed, the detail button below produces it instead.
                     ResourceIconPath = Me.GetResourceIcon_Path("BtnFacturasXCliente")
                     If Not String.IsNullOrEmpty(ResourceIconPath) Then
                         If File.Exists(ResourceIconPath) Then
@@ -446,6 +461,9 @@ Public Class CLS_ClienteBAL
                     oButtonInfo.ProcessType = CLS_ButtonInfo.eType.Minetra
                     oButtonInfo.UpdateAfterExecution = False
                     idresult = oButtonBAL.Save(oButtonInfo)
+                    If String.IsNullOrEmpty(ResourceIconPath) Then
+                        ResourceIconPath = Me.GetResourceIcon_Path("BtnFacturasXCliente")
+                    End If
                     If Not String.IsNullOrEmpty(ResourceIconPath) Then
                         If File.Exists(ResourceIconPath) Then
                             oButtonBAL.UploadIconImageFile(idresult, ResourceIconPath, LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales)
@@ -534,7 +552,7 @@ Public Class CLS_ClienteBAL
 
     Public Sub VerifyValidaCtaContable()
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             m_ClienteDAO.VerifyValidaCtaContable()
         Catch ex As Exception
             Throw ex
@@ -543,7 +561,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfc(RFC As String, IDCliente As Integer) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Return m_ClienteDAO.GetClienteByRfc(RFC, IDCliente)
         Catch ex As Exception
             Throw ex
@@ -552,7 +570,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfcClave(RFC As String, IDCliente As Integer) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Return m_ClienteDAO.GetClienteByRfcClave(RFC, IDCliente)
         Catch ex As Exception
             Throw ex
@@ -565,7 +583,7 @@ Public Class CLS_ClienteBAL
     End Function
     Public Function UpdateClientEmail(Id As Integer, Email As String) As Object
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = NewClienteDAO()
             Return m_ClienteDAO.UpdateClientEmail(Id, Email)
         Catch ex As Exception
             Throw ex
