@@ -315,7 +315,7 @@ Public Class CLS_ClienteDAO
                     filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Name", .Name, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                     filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Password", .Password, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                     filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Position", .Position, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
-                    filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("PostCode", .Position, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+                    filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("PostCode", .PostCode, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                     filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("StateId", .StateId, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                     filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Street", .Street, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
                     filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Telephone", .Telephone, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
@@ -430,8 +430,9 @@ Public Class CLS_ClienteDAO
                 oCliente.Observaciones = dt.Rows(0).Item("Observaciones").ToString.Trim
                 oCliente.ClaveCliente = dt.Rows(0).Item("ClaveCliente").ToString.Trim
                 oCliente.ClaveProveedor = dt.Rows(0).Item("ClaveProveedor").ToString.Trim
+                oCliente.ControlInterno = dt.Rows(0).Item("RefCliente").ToString.Trim
                 If dt.Columns.Contains("CveCtaContable") Then
-                    oCliente.ControlInterno = dt.Rows(0).Item("ClaveCliente").ToString.Trim
+                    oCliente.CveCtaContable = dt.Rows(0).Item("CveCtaContable").ToString.Trim
                 End If
                 If dt.Columns.Contains("NumCopias") Then
                     ' Val reads the leading number and stops at the first other character: "3"
@@ -528,8 +529,8 @@ Public Class CLS_ClienteDAO
                 SQL = String.Format("select * from {0} where (Rfc='{1}')and(num_doc>0)", _TableName, Replace(Rfc, "'", "''"))
             Else
                 ' Here IDCliente narrows the match by the ClaveCliente column and is inserted
-                ' unquoted. GetClienteByRfc(Rfc, IDCliente) instead narrows by num_doc.
-                SQL = String.Format("select * from {0} where (Rfc='{1}')and(num_doc>0) and ClaveCliente={2}", _TableName, Replace(Rfc, "'", "''"), IDCliente)
+                ' as a quoted text literal. GetClienteByRfc(Rfc, IDCliente) instead narrows by num_doc.
+                SQL = String.Format("select * from {0} where (Rfc='{1}')and(num_doc>0) and ClaveCliente='{2}'", _TableName, Replace(Rfc, "'", "''"), IDCliente)
             End If
 
 
@@ -1128,9 +1129,9 @@ Public Class CLS_ClienteDAO
     ''' </summary>
     ''' <remarks></remarks>
     Public Sub UpdateKeyClient()
-        ' Sets ClaveCliente to the row's num_doc for every client with NUM_DOC>0, not only those
-        ' lacking a key. For example, num_doc 42 ends with ClaveCliente '42', and any key typed by
-        ' hand is replaced.
+        ' Sets ClaveCliente to the row's num_doc for every client with NUM_DOC>0 whose key is
+        ' NULL or empty. For example, num_doc 42 ends with ClaveCliente '42', and any key typed by
+        ' hand is kept.
         Try
             Dim TableName As String = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(m_BookNamePrefix)
             Dim SQL As New System.Text.StringBuilder
@@ -1142,7 +1143,7 @@ Public Class CLS_ClienteDAO
             ' reaches 0. Deleting by NUM_DOC removes every copy of a repeated value, so each pass
             ' shrinks the copy and the loop ends. #TMPCLIENT is scoped to the session, so if it
             ' already exists on this connection, SELECT INTO fails.
-            SQL.Append(String.Format("SELECT *  INTO #TMPCLIENT FROM {0} WHERE NUM_DOC>0 ", TableName))
+            SQL.Append(String.Format("SELECT *  INTO #TMPCLIENT FROM {0} WHERE NUM_DOC>0 AND ISNULL(ClaveCliente,'')='' ", TableName))
             SQL.Append("SELECT @COUNTCLIENT=COUNT(*) FROM #TMPCLIENT ")
             SQL.Append("WHILE @COUNTCLIENT>0 ")
             SQL.Append("BEGIN ")

@@ -13,6 +13,7 @@ Namespace LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks
         Public Property Fax As String = ""
         Public Property FaxExtension As String = ""
         Public Property Position As String = ""
+        Public Property PostCode As String = ""
         Public Property Street As String = ""
         Public Property Telephone As String = ""
         Public Property Telephone2 As String = ""
