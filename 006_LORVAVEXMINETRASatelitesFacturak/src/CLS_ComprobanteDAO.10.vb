@@ -270,7 +270,7 @@ Partial Public Class CLS_ComprobanteDAO
             dtResultado = ExecuteDatatable(strSQL1exceptacions, Nothing, Nothing)
 
         Catch ex As Exception
-            Throw New Exception(ex.StackTrace)
+            Throw
         End Try
 
         Return dtResultado
@@ -409,7 +409,7 @@ Partial Public Class CLS_ComprobanteDAO
             End If
 
         Catch ex As Exception
-            Throw New Exception(ex.StackTrace)
+            Throw
         End Try
 
         Return dtResultado
