@@ -262,7 +262,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Dim excludeReceptorPaymentCheck As String = String.Empty
             If Not _book Is Nothing Then
-                excludeReceptorPaymentCheck = String.Format(" WHERE tbl.OperationBookId <> {0} ", _book.Id)
+                excludeReceptorPaymentCheck = String.Format(" AND ISNULL(tbl.OperationBookId,0) <> {0} ", _book.Id)
             End If
 
             Dim _OperType As String = _Maestra.GetHeaderTableName("eFact_OperType")
@@ -358,7 +358,7 @@ Partial Public Class CLS_ComprobanteDAO
                                     "tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,tbl.isCancelledSAT,tbl.CancelledOnSAT,tbl.IsProgramado,tbl.isPaid,tbl.PaidOn, " & _
                                     "tbl.CVE_BLOQ as BookId, tbl.OperationBookId, tbl.OperationId, tbl.Moneda, tbl.Paridad, tbl.Departamento,tbl.IsInZalrevik,tbl.IsCancelledInZalrevik,FE_Operation.*  " & _
                                     "from {0} tbl {1} where (tbl.num_doc>0) and (tbl.isSent<>1 or tbl.isSent is null) and tbl.FolioSeries in " & _
-                                    "(select us.serie from {2} us where us.asignadoausuario=''{3}'')' ", _Prefix, _SelectFrom, _tableserie, Replace(gUsuario.Login, "'", "''''")))
+                                    "(select us.serie from {2} us where us.asignadoausuario=''{3}'')" & excludeReceptorPaymentCheck & "' ", _Prefix, _SelectFrom, _tableserie, Replace(gUsuario.Login, "'", "''''")))
 
                     Else
                         _SelectFrom = " LEFT OUTER JOIN #FE_Operation FE_Operation " & _
@@ -370,7 +370,8 @@ Partial Public Class CLS_ComprobanteDAO
                                         "tbl.UUID,tbl.InvoiceDate, tbl.FechaTimbrado,tbl.ReceptorRFC,tbl.ReceptorName,tbl.SubTotal,tbl.Descuento,tbl.IVA,tbl.Total,tbl.isSent, " & _
                                         "tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,tbl.isCancelledSAT,tbl.CancelledOnSAT,tbl.IsProgramado,tbl.isPaid,tbl.PaidOn, " & _
                                         "tbl.CVE_BLOQ as BookId, tbl.OperationBookId, tbl.OperationId, tbl.Moneda, tbl.Paridad, tbl.Departamento,tbl.IsInZalrevik,tbl.IsCancelledInZalrevik,FE_Operation.*  " & _
-                                        "from {0} tbl {1} where (tbl.num_doc>0) and (tbl.isSent<>1 or tbl.isSent is null)  '{2}", _Prefix, _SelectFrom, vbCrLf))
+                                        "from {0} tbl {1} where (tbl.num_doc>0) and (tbl.isSent<>1 or tbl.isSent is null) and tbl.FolioSeries in " & _
+                                        "(select us.serie from {3} us where us.asignadoausuario=''{4}'')" & excludeReceptorPaymentCheck & "  '{2}", _Prefix, _SelectFrom, vbCrLf, _tableserie, Replace(gUsuario.Login, "'", "''''")))
 
                     End If
 
@@ -387,7 +388,7 @@ Partial Public Class CLS_ComprobanteDAO
                                     "tbl.UUID,tbl.InvoiceDate, tbl.FechaTimbrado,tbl.ReceptorRFC,tbl.ReceptorName,tbl.SubTotal,tbl.Descuento,tbl.IVA,tbl.Total,tbl.isSent, " & _
                                     "tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,tbl.isCancelledSAT,tbl.CancelledOnSAT,tbl.IsProgramado,tbl.isPaid,tbl.PaidOn, " & _
                                     "tbl.CVE_BLOQ as BookId, tbl.OperationBookId, tbl.OperationId, tbl.Moneda, tbl.Paridad, tbl.Departamento,tbl.IsInZalrevik,tbl.IsCancelledInZalrevik,FE_Operation.*  " & _
-                                    "from {0} tbl {1} where (tbl.num_doc>0) and (tbl.isSent<>1 or tbl.isSent is null) ' ", _Prefix, _SelectFrom))
+                                    "from {0} tbl {1} where (tbl.num_doc>0) and (tbl.isSent<>1 or tbl.isSent is null)" & excludeReceptorPaymentCheck & "' ", _Prefix, _SelectFrom))
 
                     Else
                         _SelectFrom = " LEFT OUTER JOIN #FE_Operation FE_Operation " & _
@@ -399,7 +400,7 @@ Partial Public Class CLS_ComprobanteDAO
                                        "tbl.UUID,tbl.InvoiceDate, tbl.FechaTimbrado,tbl.ReceptorRFC,tbl.ReceptorName,tbl.SubTotal,tbl.Descuento,tbl.IVA,tbl.Total,tbl.isSent, " & _
                                        "tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,tbl.isCancelledSAT,tbl.CancelledOnSAT,tbl.IsProgramado,tbl.isPaid,tbl.PaidOn, " & _
                                        "tbl.CVE_BLOQ as BookId, tbl.OperationBookId, tbl.OperationId, tbl.Moneda, tbl.Paridad, tbl.Departamento,tbl.IsInZalrevik,tbl.IsCancelledInZalrevik,FE_Operation.*  " & _
-                                       "from {0} tbl {1} where (tbl.num_doc>0) and (tbl.isSent<>1 or tbl.isSent is null)  '{2}", _Prefix, _SelectFrom, vbCrLf))
+                                       "from {0} tbl {1} where (tbl.num_doc>0) and (tbl.isSent<>1 or tbl.isSent is null)" & excludeReceptorPaymentCheck & "  '{2}", _Prefix, _SelectFrom, vbCrLf))
                     End If
 
                 End If
@@ -408,7 +409,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Next
 
-            _Sql.Append(" set @sql = @sql + ' select * from #FE_Operation" & excludeReceptorPaymentCheck & " ' " & vbCrLf)
+            _Sql.Append(" set @sql = @sql + ' select * from #FE_Operation ' " & vbCrLf)
             _Sql.Append(" set @sql = @sql + ' Drop Table #FE_Operation '" & vbCrLf)
             _Sql.Append(" exec(@sql)" & vbCrLf)
 
