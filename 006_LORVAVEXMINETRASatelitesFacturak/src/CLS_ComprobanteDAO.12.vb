@@ -93,7 +93,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             EndDate = EndDate.AddMinutes(59)
             EndDate = EndDate.AddSeconds(59)
-            EndDate = EndDate.AddMilliseconds(999)
+            EndDate = EndDate.AddMilliseconds(997)
 
 
             Dim FechaInicial As String = StartDate.Year.ToString() & "-" & StartDate.Month.ToString() & "-" & StartDate.Day.ToString() & " " & StartDate.Hour.ToString() & ":" & StartDate.Minute.ToString() & ":" & StartDate.Second.ToString() & "." & StartDate.Millisecond.ToString()
@@ -316,7 +316,7 @@ Partial Public Class CLS_ComprobanteDAO
         Dim sqlQuery As String
 
         Dim dtRes As New DataTable
-        Dim fDate As DateTime = FechaInicial
+        Dim fDate As DateTime = New DateTime(FechaInicial.Year, FechaInicial.Month, 1)
         Dim strBooks As String = String.Empty
 
         Dim dao As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
@@ -325,7 +325,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Select Case Direccion
                 Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
-                    Do While fDate < FechaFinal
+                    Do While fDate <= FechaFinal
                         strBooks &= String.Format("'{0}{1}{2}',", m_BookNamePrefix, fDate.Year.ToString("0000"), fDate.Month.ToString("00"))
                         fDate = fDate.AddMonths(1)
                     Loop
@@ -342,7 +342,7 @@ Partial Public Class CLS_ComprobanteDAO
                         sqlQuery = String.Empty
                         For Each row As DataRow In dtBooks.Rows
                             nomTable = String.Format("dbENC{0}", row("cve_bloq").ToString())
-                            sqlQuery &= String.Format("select * from {0} where (num_doc>0)and(InvoiceDate between '{1}' and '{2}')", nomTable, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.ToString("yyyy-MM-dd"))
+                            sqlQuery &= String.Format("select * from {0} where (num_doc>0)and(InvoiceDate >= '{1}' and InvoiceDate < '{2}')", nomTable, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.AddDays(1).ToString("yyyy-MM-dd"))
                             sqlQuery &= " union "
                         Next
                         sqlQuery = sqlQuery.Substring(0, sqlQuery.Length - 7)
@@ -351,7 +351,7 @@ Partial Public Class CLS_ComprobanteDAO
                     End If
                 Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                     Dim nomTable As String = dao.GetHeaderTableName("eFact_ReceivedCFD")
-                    sqlQuery = String.Format("select * from {0} where (num_doc>0)and(InvoiceDate between '{1}' and '{2}')", nomTable, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.ToString("yyyy-MM-dd"))
+                    sqlQuery = String.Format("select * from {0} where (num_doc>0)and(InvoiceDate >= '{1}' and InvoiceDate < '{2}')", nomTable, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.AddDays(1).ToString("yyyy-MM-dd"))
                     dtRes = SqlHelper.ExecuteDatatable(sqlQuery, Me.ConnectionString)
             End Select
 
