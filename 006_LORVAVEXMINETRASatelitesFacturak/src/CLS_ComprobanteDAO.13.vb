@@ -40,7 +40,7 @@ Partial Public Class CLS_ComprobanteDAO
     End Function
 
     ''' <summary>
-    ''' Flips ValInterna for the row with num_doc Id. A NULL value becomes 0, since NULL &lt;&gt; 1
+    ''' Flips ValInterna for the row with num_doc Id. A NULL value becomes 1, since NULL = 1
     ''' is unknown and the ELSE branch is taken.
     ''' </summary>
     Public Function UpdateValInterna(ByVal Book_Name As String, ByVal Id As Integer) As Boolean
@@ -51,7 +51,7 @@ Partial Public Class CLS_ComprobanteDAO
             }
             Dim header As String = GntrBiz.GetHeaderTableName(Book_Name)
 
-            SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET ValInterna = (CASE WHEN ValInterna <> 1 THEN 1 ELSE 0 END) where num_doc={1}", header, Id),
+            SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET ValInterna = (CASE WHEN ValInterna = 1 THEN 0 ELSE 1 END) where num_doc={1}", header, Id),
                   ConnectionString
             )
             ' True only means nothing threw. An Id that matches no row still returns True.
@@ -329,7 +329,7 @@ Partial Public Class CLS_ComprobanteDAO
                 ' The login has its quotes doubled twice because it sits in a literal inside @sql,
                 ' which is itself inside the batch text. ''{1}'' becomes a single quote pair once
                 ' @sql runs.
-                str &= " " & vbTab & vbTab & "set @sql = ' SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' into #FE_Operation  from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) AND ISCANCELLED=1 '" & String.Format(" and ExpedidoEn in (select sucursal from {0} where AsignadoAUsuario=''{1}'') ", tbl_UserSucursal, Replace(gUsuario.Login, "'", "''''")) & "'"
+                str &= " " & vbTab & vbTab & "set @sql = ' SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' into #FE_Operation  from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) AND ISCANCELLED=1 " & String.Format(" and ExpedidoEn in (select sucursal from {0} where AsignadoAUsuario=''{1}'') ", tbl_UserSucursal, Replace(gUsuario.Login, "'", "''''")) & "'"
 
             Else
                 str &= " " & vbTab & vbTab & "set @sql = ' SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' into #FE_Operation  from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) AND ISCANCELLED=1 '"
@@ -338,7 +338,7 @@ Partial Public Class CLS_ComprobanteDAO
             str &= "     End"
             str &= "   Else begin "
             If useSucursales Then
-                str &= "     set @sql =  @sql + ' insert into #FE_Operation SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) AND ISCANCELLED=1 '" & String.Format(" and ExpedidoEn in (select sucursal from {0} where AsignadoAUsuario=''{1}'') ", tbl_UserSucursal, Replace(gUsuario.Login, "'", "''''")) & "'"
+                str &= "     set @sql =  @sql + ' insert into #FE_Operation SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) AND ISCANCELLED=1 " & String.Format(" and ExpedidoEn in (select sucursal from {0} where AsignadoAUsuario=''{1}'') ", tbl_UserSucursal, Replace(gUsuario.Login, "'", "''''")) & "'"
 
             Else
                 str &= "     set @sql =  @sql + ' insert into #FE_Operation SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) AND ISCANCELLED=1 '"
