@@ -551,7 +551,11 @@ Partial Public Class CLS_ComprobanteDAO
                 CheckFieldinTemplate(i, FieldType.Texto, fname, idbook, fdesc, 2000)
                 i += 1
                 fname = "AcuseCancelado"
-                fdecl = "[" & fname & "] nvarchar(MAX)"
+                If islowerthan Then
+                    fdecl = String.Format("[{0}] text", fname)
+                Else
+                    fdecl = String.Format("[{0}] nvarchar(MAX)", fname)
+                End If
                 fdesc = "Guarda el Acuse de Cancelación"
                 If (Not dtsch.Columns.Contains(fname)) Then
                     FieldDecls &= IIf(FieldDecls.Trim = "", fdecl, ", " & fdecl)
