@@ -589,7 +589,7 @@ Partial Public Class CLS_ComprobanteDAO
                 oDOC_Num.Nombre = sFieldName
                 oDOC_Num.O_Num = "1"
                 oDOC_Num.Oculto = "No"
-                oDOC_Num.OrdenCalculo = 1
+                oDOC_Num.OrdenCalculo = 3
                 oDOC_Num.Plantilla = TemplateId
                 oDOC_Num.SoloLectura = "Si"
                 oDOC_Num.Tab_Bng = 0
