@@ -231,7 +231,7 @@ Partial Public Class CLS_ComprobanteDAO
             SqlHelper.ExecuteNonQuery(strQuery, Me.ConnectionString)
             Return 0
         Catch ex As Exception
-            Return 0
+            Throw ex
         End Try
     End Function
 #End Region
@@ -271,7 +271,7 @@ Partial Public Class CLS_ComprobanteDAO
             End If
             Return result
         Catch ex As Exception
-            Return result
+            Throw ex
         End Try
     End Function
 

@@ -600,7 +600,7 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>
-        ''' Always returns 0, whatever the DAO call does.
+        ''' Returns 0 once the DAO call has run; a failed update raises its error.
         ''' </summary>
         Public Function MarcaEmployeeEspirit(ByVal CveTrabajador As String) As Integer
             Dim valor As Integer
