@@ -153,10 +153,10 @@ Partial Public Class CLS_ComprobanteDAO
             sSql &= String.Format("DELETE FROM #Temp_Comprobantes FROM #Temp_Comprobantes C INNER JOIN #Temp_SeriesPagos S ON C.FolioSeries = S.Series;") & vbCrLf
             ''este proceso antes colocaba los importes en positivo, pero para el calculo de saldos se multiplicaba negativamente
             sSql &= String.Format("UPDATE #Temp_Comprobantes SET Subtotal=Subtotal * -1, IVA = IVA * -1, Total=Total * -1 WHERE OperationType=2") & vbCrLf
-            Dim sQueryPropina As String = IIf(gGeneralConfig.TipoPagoClientes = CLS_GeneralConfigInfo.eTipoClientePago.ManejaPropina, " ,isnull(PropinaPagada,0) as Propina,isnull(GranTotal,0) as GranTotal ", String.Empty)
+            Dim sTmpId As String = Guid.NewGuid().ToString("N")
             ' At this point payment series are already removed and OperationType 2 amounts are
             ' already negated. Invoices are linked to related documents only by UUID.
-            sSql &= String.Format("SELECT OperacionId, IdDocumento, cast(ImpPagado as float) as ImpPagado " & sQueryPropina & ", isnull(PropinaPagada,0) as Propina, isnull(GranTotal,0) as GranTotal into #Temp_DR from #Temp_Comprobantes C inner join {0} DR on C.UUID = DR.IdDocumento and DR.Num_Doc>0;", RecepcionPagosDoctoRelacionadoTable) & vbCrLf
+            sSql &= String.Format("SELECT OperacionId, IdDocumento, cast(ImpPagado as float) as ImpPagado , isnull(PropinaPagada,0) as Propina, isnull(GranTotal,0) as GranTotal into #Temp_DR from #Temp_Comprobantes C inner join {0} DR on C.UUID = DR.IdDocumento and DR.Num_Doc>0;", RecepcionPagosDoctoRelacionadoTable) & vbCrLf
             ' A payment header with no comprobante gets 0 for its id and book, which the cursor
             ' below then skips.
             sSql &= String.Format("SELECT DR.*,PP.FHA_ALTA,PP.FechaPago, ISNULL(PP.ComprobanteId, 0) AS ComprobanteId, ISNULL(PP.ComprobanteBookId, 0) AS ComprobanteBookId into #Temp_Pagos from #Temp_DR DR inner join {0} PP on DR.OperacionId = PP.Num_Doc  where PP.num_Doc>0;", RecepcionPagosPagoTable) & vbCrLf
@@ -174,7 +174,7 @@ Partial Public Class CLS_ComprobanteDAO
             ' The INTO goes only on the first UNION branch, and the table is global (##) because a
             ' local # table made inside EXEC is dropped when that EXEC ends, before the later
             ' statements could read it.
-            sSql &= String.Format("SET @QUERY_INTO = N' INTO ##Temp_RelacionComprobantes '") & vbCrLf
+            sSql &= String.Format("SET @QUERY_INTO = N' INTO ##Temp_RelacionComprobantes_" & sTmpId & " '") & vbCrLf
             ' Payment rows with ComprobanteBookId 0, including those defaulted by ISNULL above,
             ' are left out because they name no header table to join.
             sSql &= String.Format("DECLARE #CURSORCOMPROBANTEBOOKID CURSOR LOCAL FOR SELECT DISTINCT( ComprobanteBookId ) AS ComprobanteBookId FROM #Temp_Pagos WHERE ISNULL(ComprobanteBookId,0 ) <>0") & vbCrLf
@@ -202,15 +202,15 @@ Partial Public Class CLS_ComprobanteDAO
             ' which is why the next block tests OBJECT_ID first.
             sSql &= String.Format("EXEC(@QUERY)") & vbCrLf
             'RELACION DE  OPERACIONES DE PAGOS CON COMPROBANTES
-            sSql &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionComprobantes') IS NOT NULL") & vbCrLf
+            sSql &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionComprobantes_" & sTmpId & "') IS NOT NULL") & vbCrLf
             sSql &= String.Format("BEGIN") & vbCrLf
             ' This second stage repeats the same cursor pattern per OperationBookId and adds the
             ' ledger folios by matching series and number.
             sSql &= String.Format("DECLARE @OPERACIONBOOKID INTEGER") & vbCrLf
             sSql &= String.Format("SET @CONT=0") & vbCrLf
             sSql &= String.Format("SET @QUERY = N''") & vbCrLf
-            sSql &= String.Format("SET @QUERY_INTO = N' INTO ##Temp_RelacionOperaciones '") & vbCrLf
-            sSql &= String.Format("DECLARE #CURSOROPERACIONBOOKID CURSOR LOCAL FOR SELECT DISTINCT( OperationBookId ) AS OperacionBookId FROM ##Temp_RelacionComprobantes WHERE ISNULL(OperationBookId,0 ) <>0") & vbCrLf
+            sSql &= String.Format("SET @QUERY_INTO = N' INTO ##Temp_RelacionOperaciones_" & sTmpId & " '") & vbCrLf
+            sSql &= String.Format("DECLARE #CURSOROPERACIONBOOKID CURSOR LOCAL FOR SELECT DISTINCT( OperationBookId ) AS OperacionBookId FROM ##Temp_RelacionComprobantes_" & sTmpId & " WHERE ISNULL(OperationBookId,0 ) <>0") & vbCrLf
             sSql &= String.Format("OPEN #CURSOROPERACIONBOOKID") & vbCrLf
             sSql &= String.Format("FETCH NEXT FROM #CURSOROPERACIONBOOKID INTO @OPERACIONBOOKID") & vbCrLf
             sSql &= String.Format("WHILE @@FETCH_STATUS = 0") & vbCrLf
@@ -221,7 +221,7 @@ Partial Public Class CLS_ComprobanteDAO
             sSql &= String.Format("		SET @QUERY = @QUERY + N' UNION ' + CHAR(13)") & vbCrLf
             sSql &= String.Format("		SET @QUERY_INTO = N''") & vbCrLf
             sSql &= String.Format("	END") & vbCrLf
-            sSql &= String.Format(" SET @QUERY = @QUERY + N' SELECT RC.*, cxcFolioPoliza, cxcFolioPolizaCanc '+@QUERY_INTO+' FROM ##Temp_RelacionComprobantes RC INNER JOIN dbENC' + CAST(@OPERACIONBOOKID AS NVARCHAR(50)) + ' O ON RC.FolioSeries = O.FolioSerie AND RC.FolioNumber = O.FolioNumber '") & vbCrLf
+            sSql &= String.Format(" SET @QUERY = @QUERY + N' SELECT RC.*, cxcFolioPoliza, cxcFolioPolizaCanc '+@QUERY_INTO+' FROM ##Temp_RelacionComprobantes_" & sTmpId & " RC INNER JOIN dbENC' + CAST(@OPERACIONBOOKID AS NVARCHAR(50)) + ' O ON RC.FolioSeries = O.FolioSerie AND RC.FolioNumber = O.FolioNumber '") & vbCrLf
             sSql &= String.Format(" FETCH NEXT FROM #CURSOROPERACIONBOOKID INTO @OPERACIONBOOKID") & vbCrLf
             sSql &= String.Format("END") & vbCrLf
             sSql &= String.Format("CLOSE #CURSOROPERACIONBOOKID") & vbCrLf
@@ -229,20 +229,20 @@ Partial Public Class CLS_ComprobanteDAO
             sSql &= String.Format("EXEC(@QUERY)") & vbCrLf
             ' This is the only statement in the batch that returns rows, so it becomes the Pag
             ' table. IdDocumento is renamed UUID so it lines up with Compr.UUID in the relation.
-            sSql &= String.Format("select IdDocumento as [UUID], uuid as [PUUID], FechaPago as [PFecha],InvoiceDate as [TFecha], ImpPagado as [PImporte],FolioSeries, FolioNumber, IsCancelled, ComprobanteBookId as [PBookId],ComprobanteId as [PBookId],cxcFolioPoliza, cxcFolioPolizaCanc, Propina, GranTotal   from ##Temp_RelacionOperaciones") & vbCrLf
+            sSql &= String.Format("select IdDocumento as [UUID], uuid as [PUUID], FechaPago as [PFecha],InvoiceDate as [TFecha], ImpPagado as [PImporte],FolioSeries, FolioNumber, IsCancelled, ComprobanteBookId as [PBookId],ComprobanteId as [PId],cxcFolioPoliza, cxcFolioPolizaCanc, Propina, GranTotal   from ##Temp_RelacionOperaciones_" & sTmpId) & vbCrLf
             sSql &= String.Format("END") & vbCrLf
             ' #Temp_Comprobantes is left out of these drops on purpose, because the following
             ' batch on the same connection selects from it.
             sSql &= String.Format("drop table #Temp_SeriesPagos") & vbCrLf
             sSql &= String.Format("drop table #Temp_DR") & vbCrLf
             sSql &= String.Format("drop table #Temp_Pagos") & vbCrLf
-            sSql &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionComprobantes') IS NOT NULL") & vbCrLf
+            sSql &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionComprobantes_" & sTmpId & "') IS NOT NULL") & vbCrLf
             sSql &= String.Format("BEGIN") & vbCrLf
-            sSql &= String.Format("drop table ##Temp_RelacionComprobantes") & vbCrLf
+            sSql &= String.Format("drop table ##Temp_RelacionComprobantes_" & sTmpId) & vbCrLf
             sSql &= String.Format("END") & vbCrLf
-            sSql &= String.Format("if OBJECT_ID('tempdb..##Temp_RelacionOperaciones') IS NOT NULL") & vbCrLf
+            sSql &= String.Format("if OBJECT_ID('tempdb..##Temp_RelacionOperaciones_" & sTmpId & "') IS NOT NULL") & vbCrLf
             sSql &= String.Format("BEGIN") & vbCrLf
-            sSql &= String.Format("drop table ##Temp_RelacionOperaciones") & vbCrLf
+            sSql &= String.Format("drop table ##Temp_RelacionOperaciones_" & sTmpId) & vbCrLf
             sSql &= String.Format("END") & vbCrLf
             sSql &= String.Format("drop table #Temp") & vbCrLf
             sSql &= String.Format("drop table #Temp_Cuentas") & vbCrLf
@@ -374,7 +374,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Return ds
         Catch ex As Exception
-
+            Throw
         Finally
             ConnectionTmp.Close()
         End Try
