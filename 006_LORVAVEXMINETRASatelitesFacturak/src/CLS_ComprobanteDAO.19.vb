@@ -180,6 +180,7 @@ Partial Public Class CLS_ComprobanteDAO
             queryRef = String.Format("update {0} set referencia = '{1}' where uuid in ({2})", tblHeaderName, If(referencia, "").Replace("'", "''"), QuoteUuidList(ListaUUIDs))
             rows = SqlHelper.ExecuteNonQuery(queryRef, ConnectionString)
         Catch ex As Exception
+            Throw ex
         End Try
         Return rows
     End Function
