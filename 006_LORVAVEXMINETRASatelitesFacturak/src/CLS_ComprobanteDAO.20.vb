@@ -168,7 +168,7 @@ Partial Public Class CLS_ComprobanteDAO
                     End If
                 Next
                 nrows += 1
-                If nrows = dt.Rows.Count - 1 Then
+                If nrows >= dt.Rows.Count Then
                     Exit For
                 End If
             Next
