@@ -86,7 +86,8 @@ Partial Public Class CLS_ComprobanteDAO
                     qryBooks = String.Format(" {0} union select OperationBookId from {1} where operationbookid is not null group by OperationBookId ", qryBooks, TblTRS)
                 End If
             Next
-            ' With no active books this check is skipped and the batch is still built.
+            ' With no active books there is no table to read, so Nothing is returned.
+            If String.IsNullOrEmpty(qryBooksTotal) Then Return Nothing
             If Not String.IsNullOrEmpty(qryBooksTotal) Then
                 Dim tblCountBooks As DataTable = SqlHelper.ExecuteDatatable(qryBooksTotal, Me.ConnectionString)
                 If tblCountBooks Is Nothing OrElse tblCountBooks.Rows.Count <= 0 Then Return Nothing
@@ -138,7 +139,7 @@ Partial Public Class CLS_ComprobanteDAO
                         ' books.
                         qrySQL &= String.Format("set @sql = @sql + '  " & IIf(CountLoop = 1, "", "UNION") & " select tbl.CVE_BLOQ,tbl.NUM_DOC,tbl.USUARIO,tbl.ULTIMOUSR,tbl.Email,tbl.Email,isnull(tbl.FolioSeries,'''') as FolioSeries,CONVERT(nvarchar(50),tbl.FolioNumber) AS FolioNumber, ISNULL( tbl.UUID,'''') AS UUID,tbl.InvoiceDate," & _
                                                                                  " tbl.FechaTimbrado,tbl.ReceptorRFC,tbl.ReceptorName,tbl.SubTotal,tbl.Descuento,tbl.IVA,tbl.Total," & _
-                                                                                "tbl.isSent, tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,isnull(tbl.EstatusCancelacion,0) ,tbl.isCancelledSAT,tbl.CancelledOnSAT," & _
+                                                                                "tbl.isSent, tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,isnull(tbl.EstatusCancelacion,0) as EstatusCancelacion ,tbl.isCancelledSAT,tbl.CancelledOnSAT," & _
                                                                                 "tbl.IsProgramado,tbl.isPaid,tbl.PaidOn, tbl.CVE_BLOQ as BookId, tbl.OperationBookId, tbl.OperationId, tbl.Moneda, tbl.Paridad," & _
                                                                                 "tbl.Departamento,tbl.IsInZalrevik,tbl.IsCancelledInZalrevik,FE_Operation.*,isnull(sum(isnull(Ep.cargo, 0)) - sum(isnull(Ep.credito, 0)), 0) as SALDO,cast((case when isnull(sum(isnull(Ep.cargo, 0)) - sum(isnull(Ep.credito, 0)), 0)=0 then 1 else 0 end) as bit) as LIQUIDADO " & _
                                                                             "from {0} tbl  " & _
