@@ -270,6 +270,8 @@ Partial Public Class CLS_ComprobanteDAO
 
             End With
 
+            Return SBRecord.ToString
+
         Catch ex As Exception
 
             Throw ex
