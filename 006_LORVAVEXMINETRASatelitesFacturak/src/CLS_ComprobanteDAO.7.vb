@@ -202,13 +202,13 @@ Partial Public Class CLS_ComprobanteDAO
 
     ''' <summary>
     ''' Searches every active ledger by UUID and includes cancelled invoices. All queries go through
-    ''' ConnectionString.
+    ''' the given transaction object.
     ''' </summary>
     Public Function GetComprobante(ByVal UUID As String, ByVal Transaction As CLS_SqlCommandWithTransaction) As CLS_ComprobanteInfo
         Dim ret As CLS_ComprobanteInfo = Nothing
         Try
             If Not String.IsNullOrEmpty(UUID) Then
-                Dim dt_Libros As DataTable = SqlHelper.ExecuteDatatable("select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc", ConnectionString)
+                Dim dt_Libros As DataTable = Transaction.ExecuteDatable("select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc")
                 Dim cmd As New System.Text.StringBuilder
                 If dt_Libros IsNot Nothing AndAlso dt_Libros.Rows.Count > 0 Then
                     For Each row As DataRow In dt_Libros.Rows
@@ -221,7 +221,7 @@ Partial Public Class CLS_ComprobanteDAO
                     Next
                 End If
                 If Not String.IsNullOrEmpty(cmd.ToString.Trim) Then
-                    Dim dt As DataTable = SqlHelper.ExecuteDatatable(cmd.ToString, ConnectionString, 600)
+                    Dim dt As DataTable = Transaction.ExecuteDatable(cmd.ToString)
                     If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                         ret = GetComprobante(dt.Rows(0))
                     End If
@@ -511,9 +511,9 @@ Partial Public Class CLS_ComprobanteDAO
                         cmd.AppendLine("union all ")
                     End If
                     ' dateadd/datediff strips the time of day, so an invoice issued at 23:59 on
-                    ' the cut-off day is still included. The cut-off is written month first, so
-                    ' month 3, day 7 becomes "03/07/" followed by the year.
-                    cmd.AppendLine(String.Format("select InvoiceDate as Fecha, FolioSeries as Serie, FolioNumber as Folio, IsCancelled as EstaCancelado, ReceptorRFC as RFC, ReceptorName as RazonSocial, Total, UUID from {0} where dateadd(dd, datediff(dd, 0, invoicedate), 0) <= '{1}' and num_doc > 0", row("tab_enc").ToString().Trim(), FechaCorte.ToString("MM/dd/yyyy")))
+                    ' the cut-off day is still included. The cut-off is written in ISO 8601 form
+                    ' (yyyy-MM-ddTHH:mm:ss), so it reads the same under any date format.
+                    cmd.AppendLine(String.Format("select InvoiceDate as Fecha, FolioSeries as Serie, FolioNumber as Folio, IsCancelled as EstaCancelado, ReceptorRFC as RFC, ReceptorName as RazonSocial, Total, UUID from {0} where dateadd(dd, datediff(dd, 0, invoicedate), 0) <= '{1}' and num_doc > 0", row("tab_enc").ToString().Trim(), FechaCorte.Date.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)))
                 End If
             Next
         End If
