@@ -387,14 +387,14 @@ Partial Public Class CLS_ComprobanteDAO
                 ' The login is quoted twice because it sits inside a literal nested in the dynamic
                 ' @sql string. A login a'b becomes a''''b in this batch, a''b inside @sql, and
                 ' compares as a'b when exec runs.
-                sql &= " " & vbTab & vbTab & "set @sql = ' insert into #FE_Operation SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + '  from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) " & String.Format(" and ExpedidoEn in (select TOP(1) sucursal from {0} where AsignadoAUsuario=''{1}'') ", UserDepartamentoTbl, Replace([GLOBAL].gUsuario.Login, "'", "''''")) & "'"
+                sql &= " " & vbTab & vbTab & "set @sql = ' insert into #FE_Operation SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + '  from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) " & String.Format(" and ExpedidoEn in (select sucursal from {0} where AsignadoAUsuario=''{1}'') ", UserDepartamentoTbl, Replace([GLOBAL].gUsuario.Login, "'", "''''")) & "'"
             Else
                 sql &= " " & vbTab & vbTab & "set @sql = ' insert into #FE_Operation  SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + '  from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) '"
             End If
             sql &= "     End"
             sql &= "   Else begin "
             If DepartamentoUsr = True Then
-                sql &= "     set @sql =  @sql + ' insert into #FE_Operation SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) " & String.Format(" and ExpedidoEn in (select TOP(1) sucursal from {0} where AsignadoAUsuario=''{1}'') ", UserDepartamentoTbl, Replace([GLOBAL].gUsuario.Login, "'", "''''")) & "'"
+                sql &= "     set @sql =  @sql + ' insert into #FE_Operation SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) " & String.Format(" and ExpedidoEn in (select sucursal from {0} where AsignadoAUsuario=''{1}'') ", UserDepartamentoTbl, Replace([GLOBAL].gUsuario.Login, "'", "''''")) & "'"
             Else
                 sql &= "     set @sql =  @sql + ' insert into #FE_Operation SELECT CVE_BLOQ AS OperationBookId, NUM_DOC AS OperationId, ' + @campos + ' from ' + @tabla  + ' WHERE (NUM_DOC > 0) AND (IsGenerated = 1) '"
             End If
@@ -437,6 +437,7 @@ Partial Public Class CLS_ComprobanteDAO
                 Return result
 
             Catch ex As Exception
+                Throw
             End Try
 
             Return result
