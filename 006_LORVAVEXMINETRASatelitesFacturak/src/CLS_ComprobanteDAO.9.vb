@@ -126,7 +126,7 @@ Partial Public Class CLS_ComprobanteDAO
                 BookId = row("cve_bloq")
                 BookTableName = facmgr.GetHeaderTableName(BookId)
 
-                Dim ujoin As String = " LEFT OUTER JOIN #FE_Operation FE_Operation ON tbl.OperationBookId = FE_Operation.OperationBookId AND tbl.OperationId = FE_Operation.OperationId "
+                Dim ujoin As String = If(hasUserPerSucursal, " INNER JOIN ", " LEFT OUTER JOIN ") & "#FE_Operation FE_Operation ON tbl.OperationBookId = FE_Operation.OperationBookId AND tbl.OperationId = FE_Operation.OperationId "
                 ' The series restriction applies as soon as GetUserSerie("0=0") returns any
                 ' assignment. A user with no assigned series then gets no rows from this book.
                 If (hasRestriccionSeriesPerUser) Then
@@ -188,6 +188,7 @@ Partial Public Class CLS_ComprobanteDAO
                 End If
             Next rowBook
         End If
+        Return True
 
     End Function
 
@@ -332,7 +333,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim facmgr As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim BookName As String = m_BookNamePrefix & Format(Anio, "0#") & Format(Mes, "0#")
             Dim HeaderTableName As String = facmgr.GetHeaderTableName(BookName)
-            Dim SqlOpType As String = "declare @OperationType nvarchar "
+            Dim SqlOpType As String = "declare @OperationType nvarchar(max) "
             Dim eFactOperTypeTableName = facmgr.GetHeaderTableName("eFact_OperType")
 
             SqlOpType &= String.Format("Select @OperationType = NUM_DOC  from {0} WHERE TypeDescription = 'PAGOS';", eFactOperTypeTableName)
