@@ -483,7 +483,7 @@ Public Class CLS_ConfiguracionBAL
             'Pagos
             fieldi = New CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields
             fieldi.Coord_X = 0
-            fieldi.Coord_Y = 140
+            fieldi.Coord_Y = 660
             fieldi.Description = "Envio [Auto] Pagos:"
             fieldi.FieldName = "CorreoEnvioPagosAuto"
             fieldi.FieldType = "CLAVE"
@@ -498,7 +498,7 @@ Public Class CLS_ConfiguracionBAL
 
             fieldi = New CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields
             fieldi.Coord_X = 0
-            fieldi.Coord_Y = 200
+            fieldi.Coord_Y = 680
             fieldi.Description = "Impresion [Auto Pagos]:"
             fieldi.FieldName = "ImpresionAutoPagos"
             fieldi.FieldType = "CLAVE"
