@@ -177,6 +177,8 @@ Public Class CLS_ConfiguracionDAL
                     .NumberOfCopiesFactura = IIf(Not IsDBNull(r("NumCopias")), r("NumCopias"), 1)
                     .NumberOfCopiesFactura = IIf(.NumberOfCopiesFactura <= 0, 1, .NumberOfCopiesFactura)
 
+                    .Attemps = IIf(Not IsDBNull(r("Attemps")), r("Attemps"), 1)
+
                     .AutomaticSendToMailNota = IIf(r("CorreoEnvioNotaAuto").ToString.Trim.ToUpper = "SI", True, False)
                     .AutomaticSendToPrinterNota = IIf(r("ImpresionAutoNC").ToString.Trim.ToUpper = "SI", True, False)
 
@@ -235,6 +237,8 @@ Public Class CLS_ConfiguracionDAL
                     ' Clave is the value GetConfiguracionInterfaseByClave filters on, so
                     ' SucursalPrefix decides which branch finds this record.
                     lstFieldValues.Add(New CLS_FieldValues("Clave", .SucursalPrefix, FieldType.NumericField))
+                    lstFieldValues.Add(New CLS_FieldValues("ErrorMailAdmon", .ErrorMailAdmon, FieldType.StringField))
+                    lstFieldValues.Add(New CLS_FieldValues("ImpresoraAux", .PrinterNameFacturasAux, FieldType.StringField))
                     lstFieldValues.Add(New CLS_FieldValues("EmailDefault", .DefaultMail, FieldType.StringField))
                     lstFieldValues.Add(New CLS_FieldValues("FeedBackProcess", CInt(.FeedBackProcess), FieldType.IntField))
                     lstFieldValues.Add(New CLS_FieldValues("ImportProcess", CInt(.ImportProcess), FieldType.IntField))
@@ -301,6 +305,8 @@ Public Class CLS_ConfiguracionDAL
                     ' num_doc is sent as a field and also passed as the key below, so both carry
                     ' the same Id.
                     lstFieldValues.Add(New CLS_FieldValues("num_doc", .Id, FieldType.IntField))
+                    lstFieldValues.Add(New CLS_FieldValues("ErrorMailAdmon", .ErrorMailAdmon, FieldType.StringField))
+                    lstFieldValues.Add(New CLS_FieldValues("ImpresoraAux", .PrinterNameFacturasAux, FieldType.StringField))
                     lstFieldValues.Add(New CLS_FieldValues("CorreoEnvioNotaAuto", IIf(.AutomaticSendToMailNota, "SI", "NO"), FieldType.NumericField))
                     lstFieldValues.Add(New CLS_FieldValues("CorreoEnvioAuto", IIf(.AutomaticSendToMailFactura, "SI", "NO"), FieldType.NumericField))
                     lstFieldValues.Add(New CLS_FieldValues("ImpresionAuto", IIf(.AutomaticSendToPrinterFactura, "SI", "NO"), FieldType.NumericField))
