@@ -95,7 +95,7 @@ Public Class CLS_Configurar_Formulario_BAL
     Public Function ValidarTipoBusquedaDefaultRecibidos() As Integer
 
         Dim Result As Integer = 0
-        Dim BAL As New CLS_Configurar_Formulario_BAL()
+        Dim BAL As CLS_Configurar_Formulario_BAL = Me
 
         Dim Dt As DataTable = BAL.GetComponente("XFEC630016", "B")
 
