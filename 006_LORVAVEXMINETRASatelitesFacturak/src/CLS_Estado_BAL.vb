@@ -193,7 +193,7 @@ Public Class CLS_Estado_BAL
 	End Function
 
 	Public Function ExisteClaveEstado(ByVal codigo As String) As Boolean
-		Call GetSimpleHelpTable()
+		Dim dtMENSAJES As DataTable = GetSimpleHelpTable()
 		' Single quotes in the code are doubled so it stays one literal in the filter, and
 		' Nothing is searched as an empty code.
 		Dim rows() As DataRow = dtMENSAJES.Select(String.Format("{0} = '{1}'", "Clave", If(codigo, String.Empty).Replace("'", "''")), "", DataViewRowState.CurrentRows)
