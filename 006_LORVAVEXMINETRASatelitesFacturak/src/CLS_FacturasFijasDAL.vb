@@ -57,7 +57,7 @@ Public Class CLS_FacturasFijasDAL
             strSQL.AppendLine("BEGIN TRY ")
             strSQL.AppendLine("  BEGIN TRAN GPEDIDO ")
             strSQL.AppendLine("      DECLARE @FOL_ACT AS INT;")
-            strSQL.AppendLine("      SELECT @FOL_ACT = FOL_ACT FROM dbCONF_BLOQ WHERE CVE_BLOQ = 465;")
+            strSQL.AppendLine("      SELECT @FOL_ACT = FOL_ACT FROM dbCONF_BLOQ WITH (UPDLOCK, HOLDLOCK) WHERE CVE_BLOQ = 465;")
             strSQL.AppendFormat("      INSERT INTO {0}", strPedidos)
             strSQL.AppendLine("      (CVE_BLOQ,NUM_DOC,FHA_ALTA, USUARIO, CONT_ENC,")
             strSQL.AppendLine("      RazonSocial, ResponsableVent, IdCliente, Equipo, FechaInicio, ")
@@ -89,11 +89,11 @@ Public Class CLS_FacturasFijasDAL
             strSQL.AppendLine("  END TRY")
             strSQL.AppendLine("BEGIN CATCH")
             strSQL.AppendLine("  ROLLBACK TRAN GPEDIDO;")
-            strSQL.AppendLine("  Select ERROR_MESSAGE() As ERRORMESSAGE;  ")
+            strSQL.AppendLine("  THROW;  ")
             strSQL.AppendLine("END CATCH")
 
             Dim obj As Object = SqlHelper.ExecuteScalar(strSQL.ToString(), ConnectionString)
-            Short.TryParse(obj, intFolio)
+            Integer.TryParse(obj, intFolio)
         Catch ex As Exception
             Throw New Exception($"GeneratePedido: {ex.Message}")
         End Try
