@@ -20,8 +20,8 @@ Public Class CLS_FileInfoDAO
         Try
             ' File names go in as parameters, with Nothing stored as an empty string. The
             ' flags are written as 1 or 0, and Fecha as month/day/year text.
-            SQL = "insert into dbFilesProcessed(fileName,fileNameEnc,fileNameDet,fileNameCCE,isProcessed,ID_Operation,ID_Comprobante,Error,fecha)"
-            SQL = SQL & String.Format("values(@FileName,@FileEncabezado,@FileDetalle,@FileCCE,{0},{1},{2},'{3}','{4}');", _
+            SQL = "insert into dbFilesProcessed(fileName,fileNameEnc,fileNameDet,fileNameCCE,isProcessed,ID_Operation,ID_Comprobante,Error,fecha,FolioSerie,FolioNumber)"
+            SQL = SQL & String.Format("values(@FileName,@FileEncabezado,@FileDetalle,@FileCCE,{0},{1},{2},'{3}','{4}',@FolioSerie,@FolioNumber);", _
                                       IIf(FilesInfo.IsProcessed, 1, 0), _
                                       FilesInfo.OperationID, _
                                       FilesInfo.ComprobanteID, _
@@ -36,6 +36,8 @@ Public Class CLS_FileInfoDAO
                     Comm.Parameters.AddWithValue("@FileEncabezado", If(FilesInfo.FileEncabezado, ""))
                     Comm.Parameters.AddWithValue("@FileDetalle", If(FilesInfo.FileDetalle, ""))
                     Comm.Parameters.AddWithValue("@FileCCE", If(FilesInfo.FileCCE, ""))
+                    Comm.Parameters.AddWithValue("@FolioSerie", If(FilesInfo.FolioSerie, ""))
+                    Comm.Parameters.AddWithValue("@FolioNumber", FilesInfo.FolioNumber)
                     cnn.Open()
                     nId = Comm.ExecuteScalar
                     FilesInfo.ID = nId
