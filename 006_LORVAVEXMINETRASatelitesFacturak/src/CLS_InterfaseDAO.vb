@@ -121,8 +121,8 @@ Public Class CLS_InterfaseDAO
                     drRow.Item("fileNameEnc") = longname
                     ' The detail and CCE paths come from the .dig path by swapping the extension;
                     ' whether those files exist is not checked here.
-                    drRow.Item("fileNameDet") = longname.Replace(".dig", ".cpo")
-                    drRow.Item("fileNameCCE") = longname.Replace(".dig", ".com")
+                    drRow.Item("fileNameDet") = IO.Path.ChangeExtension(longname, ".cpo")
+                    drRow.Item("fileNameCCE") = IO.Path.ChangeExtension(longname, ".com")
                     drRow.Item("isProcessed") = 0
                     drRow.Item("isGenerated") = 0
                     drRow.Item("ID_Operation") = 0
