@@ -113,7 +113,7 @@ Partial Public Class CLS_OperacionDAO
                         If _DataTable.Columns.Contains("RegimenFiscalReceptor") AndAlso Not IsDBNull(.Item("RegimenFiscalReceptor")) Then
                             _OperacionInfo.Receptor.RegimenFiscalReceptor = .Item("RegimenFiscalReceptor")
                         End If
-                        _OperacionInfo.Receptor.RegimenFiscalReceptor = IIf(Not IsDBNull(.Item("RegimenFiscalReceptor")), .Item("RegimenFiscalReceptor").ToString(), "")
+                        If _DataTable.Columns.Contains("RegimenFiscalReceptor") Then _OperacionInfo.Receptor.RegimenFiscalReceptor = IIf(Not IsDBNull(.Item("RegimenFiscalReceptor")), .Item("RegimenFiscalReceptor").ToString(), "")
 
                         ' Null amounts and rates become 0, so totals always hold a number.
                         _OperacionInfo.Subtotal = IIf(Not IsDBNull(.Item("TOT_importe")), .Item("TOT_importe"), 0)
