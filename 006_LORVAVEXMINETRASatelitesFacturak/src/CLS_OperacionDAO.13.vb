@@ -53,8 +53,8 @@ Partial Public Class CLS_OperacionDAO
                             OperacionInfo.cxcFolioPoliza = IIf(IsDBNull(.Item("cxcFolioPoliza")), "", .Item("cxcFolioPoliza").ToString)
                             OperacionInfo.cxcFolioPolizaCanc = IIf(IsDBNull(.Item("cxcFolioPolizaCanc")), "", .Item("cxcFolioPolizaCanc").ToString)
 
-                            OperacionInfo.FormaPago = IIf(Not IsDBNull(.Item("FormaDePago").ToString()), .Item("FormaDePago").ToString(), ".")
-                            OperacionInfo.MetodoPago = IIf(Not IsDBNull(.Item("MetodoDePago").ToString()), .Item("MetodoDePago").ToString(), ".")
+                            OperacionInfo.FormaPago = IIf(Not IsDBNull(.Item("FormaDePago")), .Item("FormaDePago").ToString(), ".")
+                            OperacionInfo.MetodoPago = IIf(Not IsDBNull(.Item("MetodoDePago")), .Item("MetodoDePago").ToString(), ".")
 
                         End With
                     End If
