@@ -75,7 +75,7 @@ Partial Public Class CLS_OperacionDAO
         Catch ex As Exception
         End Try
 
-        ' Only Codigo, Pedimento, FhaPedimento and Aduana switch their column type on this flag.
+        ' Only Codigo, Pedimento, FhaPedimento, Aduana and DescripcionLarga switch their column type on this flag.
         vIsLowerThan2005 = MOD_Funciones.SQLIsLowerThan2005(vSQLServerVersion)
 
         ' Every check and write below depends on this guard. When the schema could not be read,
@@ -890,7 +890,11 @@ Partial Public Class CLS_OperacionDAO
             '------------------------------------------------------------------------------------------------------
             fieldName = "DescripcionLarga"
             '------------------------------------------------------------------------------------------------------
-            fieldDefinition = String.Format("[{0}] nvarchar(MAX)", fieldName)
+            If vIsLowerThan2005 Then
+                fieldDefinition = String.Format("[{0}] text", fieldName)
+            Else
+                fieldDefinition = String.Format("[{0}] nvarchar(MAX)", fieldName)
+            End If
             fieldDocumentation = ""
 
             If Not theTable.Columns.Contains(fieldName) Then
@@ -2447,6 +2451,7 @@ Partial Public Class CLS_OperacionDAO
                 vTxtErrors &= IIf(vTxtErrors.Trim = "", fieldDefinition, ", " & fieldDefinition)
             End If
 
+            theTemplateField = New CLS_TemplateFieldInfo
             theTemplateField.FieldName = fieldName
             theTemplateField.TemplateId = TemplateId
             theTemplateField.SectionType = "D"
@@ -2489,6 +2494,7 @@ Partial Public Class CLS_OperacionDAO
                 vTxtErrors &= IIf(vTxtErrors.Trim = "", fieldDefinition, ", " & fieldDefinition)
             End If
 
+            theTemplateField = New CLS_TemplateFieldInfo
             theTemplateField.FieldName = fieldName
             theTemplateField.TemplateId = TemplateId
             theTemplateField.SectionType = "D"
@@ -2574,6 +2580,7 @@ Partial Public Class CLS_OperacionDAO
                 vTxtErrors &= IIf(vTxtErrors.Trim = "", fieldDefinition, ", " & fieldDefinition)
             End If
 
+            theTemplateField = New CLS_TemplateFieldInfo
             theTemplateField.FieldName = fieldName
             theTemplateField.TemplateId = TemplateId
             theTemplateField.SectionType = "D"
