@@ -41,7 +41,7 @@ Partial Public Class CLS_OperacionDAO
             Encabezado.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Calle", .Receptor.DomicilioFical.Calle, eBOOK.DataLayer.ModEnums.FieldType.cmpChar))
             Encabezado.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NoExterior", .Receptor.DomicilioFical.noExterior, eBOOK.DataLayer.ModEnums.FieldType.cmpChar))
             Encabezado.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NoInterior", .Receptor.DomicilioFical.noInterior, eBOOK.DataLayer.ModEnums.FieldType.cmpChar))
-            Encabezado.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Referencia", .Receptor.ClaveCliente, eBOOK.DataLayer.ModEnums.FieldType.cmpChar))
+            Encabezado.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Referencia", .Receptor.DomicilioFical.Referencia, eBOOK.DataLayer.ModEnums.FieldType.cmpChar))
             Encabezado.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Colonia", .Receptor.DomicilioFical.Colonia, eBOOK.DataLayer.ModEnums.FieldType.cmpChar))
             Encabezado.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Localidad", .Receptor.DomicilioFical.Localidad, eBOOK.DataLayer.ModEnums.FieldType.cmpChar))
             Encabezado.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Municipio", .Receptor.DomicilioFical.Municipio, eBOOK.DataLayer.ModEnums.FieldType.cmpChar))
