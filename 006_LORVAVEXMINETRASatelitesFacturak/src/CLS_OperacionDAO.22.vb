@@ -48,7 +48,7 @@ Partial Public Class CLS_OperacionDAO
             ValuesHeader.Add(New CLS_FieldValues("Calle", .Receptor.DomicilioFical.Calle))
             ValuesHeader.Add(New CLS_FieldValues("NoExterior", .Receptor.DomicilioFical.noExterior))
             ValuesHeader.Add(New CLS_FieldValues("NoInterior", .Receptor.DomicilioFical.noInterior))
-            ValuesHeader.Add(New CLS_FieldValues("Referencia", .Receptor.ClaveCliente))
+            ValuesHeader.Add(New CLS_FieldValues("Referencia", .Receptor.DomicilioFical.Referencia))
             ValuesHeader.Add(New CLS_FieldValues("Colonia", .Receptor.DomicilioFical.Colonia))
             ValuesHeader.Add(New CLS_FieldValues("Localidad", .Receptor.DomicilioFical.Localidad))
             ValuesHeader.Add(New CLS_FieldValues("Municipio", .Receptor.DomicilioFical.Municipio))
