@@ -166,11 +166,11 @@ Partial Public Class CLS_OperacionDAO
                             _CamposElemento.Add(New CLS_FieldValues("NumeroSerie", .NumeroSerie))
 
                         End With
-                        ' Descriptions are written only when the header was inserted in this call.
-                        ' If the complement already existed, its descriptions are neither updated
-                        ' nor added, even for a good that is new to it. Calling this again for the
+                        ' Descriptions are written only when the header or the good was inserted in this call.
+                        ' For a good that already existed, its descriptions are neither updated
+                        ' nor added. Calling this again for the
                         ' same operation therefore does not duplicate descriptions.
-                        If ComplementoId <= 0 Then
+                        If ComplementoId <= 0 OrElse MercanciaOriginal.Count = 0 Then
                             CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BusinessLayer.Complementos.CLS_DescripcionEspecificaBAL.BookName, _CamposElemento)
                         End If
                     End If
@@ -179,6 +179,7 @@ Partial Public Class CLS_OperacionDAO
 
             Next
 
+            Return True
         Catch ex As Exception
             Throw ex
         End Try
