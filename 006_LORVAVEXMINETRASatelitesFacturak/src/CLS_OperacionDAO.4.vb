@@ -74,7 +74,7 @@ Partial Public Class CLS_OperacionDAO
             ' row is then found again by its operation id.
             Dim rowsResult As DataRow() = BookDataset.HeaderTable.Select("OperacionID = " & OperacionInfo.Id)
 
-            Dim numcceMaster As Integer = rowsResult(0)("NUM_DOC")
+            Dim numcceMaster As Integer = rowsResult(rowsResult.Length - 1)("NUM_DOC")
 
             ' Mercancias
             Dim numImpuestos = 0
