@@ -65,7 +65,7 @@ Partial Public Class CLS_OperacionDAO
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("numIVA", Convert.ToInt32(.TasaIva), ModEnums.FieldType.Number))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NodeOrden", .NumeroOrden))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NoControl", .NumeroControl))
-			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NoRemision", .NumeroControl))
+			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("NoRemision", .NumeroRemision))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("MotivoDescuento", .MotivoDescuento))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("deDescuento", .DescuentoPorciento, ModEnums.FieldType.Number))
 			fieldValuesList.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Descuento", .DescuentoImporte, ModEnums.FieldType.Number))
