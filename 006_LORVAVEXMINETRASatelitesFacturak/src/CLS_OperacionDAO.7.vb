@@ -22,7 +22,7 @@ Partial Public Class CLS_OperacionDAO
             Dim ColumnValues As List(Of CLS_FieldValues)
 
             Dim NewBookName As String = String.Format("{0}{1}", Me.m_BookNamePrefix, OperacionInfo.TipoComprobante.TipoCfd.ToString)
-            NewBookName = String.Format("{0}{1}{2}", NewBookName, OperacionInfo.FechaFactura.Year.ToString("yy"), OperacionInfo.FechaFactura.Month.ToString("MM"))
+            NewBookName = String.Format("{0}{1}{2}", NewBookName, OperacionInfo.FechaFactura.ToString("yy"), OperacionInfo.FechaFactura.ToString("MM"))
             ' The write targets the book given by OperacionInfo.BookId, and OperacionInfo.Id picks
             ' the document within it.
             Dim BookId As Integer = OperacionInfo.BookId
