@@ -140,7 +140,7 @@ Partial Public Class CLS_OperacionDAO
                If OperacionInfo.IsCancelled AndAlso CDate(OperacionInfo.CancelledOn) <> Nothing Then ListOfValues.Add(New CLS_FieldValues("CancelledOn", OperacionInfo.CancelledOn, FieldType.Fecha))
                'Actualizar campos
                ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), FieldType.Numerico))
-               If OperacionInfo.IsCancelledonSAT AndAlso CDate(OperacionInfo.CancelledOnSAT) <> Nothing Then ListOfValues.Add(New CLS_FieldValues("CancelledOnSAT", OperacionInfo.CancelledOnSAT, FieldType.Fecha))
+               If OperacionInfo.IsCancelledonSAT AndAlso Not String.IsNullOrWhiteSpace(OperacionInfo.CancelledOnSAT) AndAlso CDate(OperacionInfo.CancelledOnSAT) <> Nothing Then ListOfValues.Add(New CLS_FieldValues("CancelledOnSAT", OperacionInfo.CancelledOnSAT, FieldType.Fecha))
                UpdateStatusCanceladoCFDI = UpdateinBook(OperacionInfo.BookId, ListOfValues, , OperacionInfo.Id)
            Catch ex As Exception
                ' Prefixes the method name to the message so the caller can tell which update
