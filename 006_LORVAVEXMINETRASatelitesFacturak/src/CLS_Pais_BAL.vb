@@ -184,7 +184,7 @@ Public Class CLS_Pais_BAL
 	End Function
 
 	Public Function ExisteCodigoPais(ByVal codigo As String) As Boolean
-		Call GetSimpleHelpTable()
+		Dim dtMENSAJES As DataTable = GetSimpleHelpTable()
 		' Quotes in the code are doubled to keep the filter literal intact, and a Nothing code
 		' is searched as empty.
 		Dim rows() As DataRow = dtMENSAJES.Select(String.Format("{0} = '{1}'", "Clave", If(codigo, String.Empty).Replace("'", "''")), "", DataViewRowState.CurrentRows)
