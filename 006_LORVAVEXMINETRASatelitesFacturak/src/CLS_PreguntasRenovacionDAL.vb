@@ -23,6 +23,7 @@ Public Class CLS_PreguntasRenovacionDAL
                 dtHeaderBook = SqlHelper.ExecuteDatatable("select clave as clave_encuesta, Estado as estado_encuesta from dbenc850 where Estado='Activo' and CLAVE = 'Renovacion' ", [GLOBAL].CONFIG.SystemConnectionString)
 
                 Dim dtNuevo = SqlHelper.ExecuteDatatable($"select * from dbenc169 where num_doc = {operationId}", [GLOBAL].CONFIG.SystemConnectionString)
+                If dtNuevo.Rows.Count = 0 Then Return New List(Of CLS_PreguntasRenovacionInfo)
 
                 Dim dc As New DataColumn
                 dc.ColumnName = "idUsuario"
