@@ -32,8 +32,8 @@ Public Class CLS_PrintRuleDAO
             If Not String.IsNullOrEmpty(HeadTableName) AndAlso Not String.IsNullOrEmpty(DetTableName) Then
                 ' Header and detail rows are linked by num_doc, which is read back as the rule
                 ' Id.
-                Dim rsHead As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", HeadTableName, Id), CONFIG.SystemConnectionString)
-                Dim rsDet As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", DetTableName, Id), CONFIG.SystemConnectionString)
+                Dim rsHead As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", HeadTableName, Id), ConnectionString)
+                Dim rsDet As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", DetTableName, Id), ConnectionString)
                 If rsHead IsNot Nothing AndAlso rsHead.Rows.Count > 0 Then
                     Dim infoData As New CLS_RuleInfo
                     GetHeaderInfo(infoData, rsHead.Rows(0))
