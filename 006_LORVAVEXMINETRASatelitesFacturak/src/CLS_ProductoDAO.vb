@@ -63,7 +63,7 @@ Public Class CLS_ProductoDAO
 
     ''' <summary>
     ''' Returns the first product whose Clave equals the trimmed key, or Nothing. Any error is
-    ''' caught and also yields Nothing, so a failed query looks the same as a missing product.
+    ''' passed on to the caller, so a failed query is not taken for a missing product.
     ''' </summary>
     Public Function GetProductoByClaveIdentificacion(ByVal Clave As String) As CE.DefaultBooks.CLS_ProductInfo
         Dim Producto As CE.DefaultBooks.CLS_ProductInfo = Nothing
@@ -81,7 +81,7 @@ Public Class CLS_ProductoDAO
             End If
 
         Catch
-            Producto = Nothing
+            Throw
         End Try
 
         Return Producto
@@ -123,8 +123,8 @@ Public Class CLS_ProductoDAO
 
     ''' <summary>
     ''' Seeds the demo product P001 and the advance products ANT001 and ANT002, each only when
-    ''' its key is not found. Products already present are left untouched. Because a lookup
-    ''' error returns Nothing, a failing query leads to an insert attempt.
+    ''' its key is not found. Products already present are left untouched. A lookup error is
+    ''' passed on, so a failing query stops the seeding instead of leading to an insert.
     ''' </summary>
     Public Sub VerifyDefaultProduct()
         Const IdentificationCode As String = "P001"
