@@ -20,8 +20,8 @@ Public Class CLS_ProyectosDAO
             Dim Datos As New CLS_ProyectosInfo
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                 Datos.Id = CInt(dt.Rows(0).Item("num_doc"))
-                Datos.Clave = CStr(dt.Rows(0).Item("Clave"))
-                Datos.Descripcion = CStr(dt.Rows(0).Item("Descripcion"))
+                Datos.Clave = CStr(IIf(IsDBNull(dt.Rows(0).Item("Clave")), "", dt.Rows(0).Item("Clave")))
+                Datos.Descripcion = CStr(IIf(IsDBNull(dt.Rows(0).Item("Descripcion")), "", dt.Rows(0).Item("Descripcion")))
             End If
             Return Datos
         Catch ex As Exception
@@ -37,8 +37,8 @@ Public Class CLS_ProyectosDAO
             Dim Datos As New CLS_ProyectosInfo
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                 Datos.Id = CInt(IIf(IsDBNull(dt.Rows(0).Item("num_doc")), 0, dt.Rows(0).Item("num_doc")))
-                Datos.Clave = CStr(IIf(IsDBNull(dt.Rows(0).Item("Clave")), 0, dt.Rows(0).Item("Clave")))
-                Datos.Descripcion = CStr(IIf(IsDBNull(dt.Rows(0).Item("Descripcion")), 0, dt.Rows(0).Item("Descripcion")))
+                Datos.Clave = CStr(IIf(IsDBNull(dt.Rows(0).Item("Clave")), "", dt.Rows(0).Item("Clave")))
+                Datos.Descripcion = CStr(IIf(IsDBNull(dt.Rows(0).Item("Descripcion")), "", dt.Rows(0).Item("Descripcion")))
             End If
             Return Datos
         Catch ex As Exception
@@ -148,9 +148,9 @@ Public Class CLS_ProyectosDAO
             Dim TableName As String = eBOOK.DataLayer.Functions.GetHeaderTableName(BookName, ConnString)
             Dim dt As DataTable = SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where num_doc = {1}", TableName, EntityObject.Id), ConnString)
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
-                Update(EntityObject, ConnString)
+                Result = Update(EntityObject, ConnString)
             Else
-                Insert(EntityObject, ConnString)
+                Result = Insert(EntityObject, ConnString)
             End If
             Return Result
         Catch ex As Exception
