@@ -456,9 +456,7 @@ Public Class CLS_SucursalDAO
             Next
 
             If Not filters Is Nothing AndAlso filters.Count > 0 Then
-                For iTemp As Integer = 0 To filters.Count - 1
-                    filter.FilterCollection.RemoveAt(iTemp)
-                Next
+                If Not filter.FilterCollection Is Nothing Then filter.FilterCollection.Clear()
             End If
 
 
