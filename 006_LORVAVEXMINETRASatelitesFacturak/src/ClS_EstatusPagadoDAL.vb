@@ -127,6 +127,7 @@ Public Class ClS_EstatusPagadoDAL
                     Me.Insert(Item)
                 Next
             End If
+            Return True
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
