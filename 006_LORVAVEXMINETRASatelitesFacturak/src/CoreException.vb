@@ -41,10 +41,10 @@ Public Class CoreException : Inherits Exception
             Using connection As New SqlClient.SqlConnection([GLOBAL].CONFIG.SystemConnectionString)
                 Using command As New SqlClient.SqlCommand(sql, connection)
                     ' Date and time are sent as text, formatted MM/dd/yyyy and HH:mm:ss. Now is
-                    ' read once for each, so a call made across midnight can store the earlier day
-                    ' with a time just after 00:00:00.
-                    command.Parameters.AddWithValue("@Fecha", Format(Now.Date, "MM/dd/yyyy"))
-                    command.Parameters.AddWithValue("@Hora", Format(Now, "HH:mm:ss"))
+                    ' read once and both values come from that single reading.
+                    Dim ahora As DateTime = Now
+                    command.Parameters.AddWithValue("@Fecha", Format(ahora.Date, "MM/dd/yyyy"))
+                    command.Parameters.AddWithValue("@Hora", Format(ahora, "HH:mm:ss"))
                     ' A parameter whose value is Nothing is not sent by SqlClient, so Nothing is
                     ' turned into an empty string.
                     command.Parameters.AddWithValue("@Origen", If(m_source, ""))
