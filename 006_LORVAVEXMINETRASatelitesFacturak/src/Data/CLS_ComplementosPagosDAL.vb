@@ -311,10 +311,12 @@ Public Class CLS_ComplementosPagosDAL
         Try
             Dim _maestra As New eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
             tableName = _maestra.GetHeaderTableName(m_BookName)
-            strsql = String.Format("select * from {0} where (num_doc > 0) and (OperacionGenericId={1});", tableName, GenericOperationId)
-            dt = ExecuteDatatable(strsql, Nothing, Nothing)
-            If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
-                li = GetEntityObject(dt.Rows(0))
+            If Not String.IsNullOrEmpty(tableName) Then
+                strsql = String.Format("select * from {0} where (num_doc > 0) and (OperacionGenericId={1});", tableName, GenericOperationId)
+                dt = ExecuteDatatable(strsql, Nothing, Nothing)
+                If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
+                    li = GetEntityObject(dt.Rows(0))
+                End If
             End If
             Return li
         Catch ex As Exception
