@@ -379,7 +379,7 @@ Namespace Data
 		End Function
 
 		''' <summary>
-		''' Returns the number of rows hidden. Errors are rethrown, unlike the other Delete
+		''' Returns the number of rows hidden. Errors are rethrown, as in the other Delete
 		''' overloads.
 		''' </summary>
 		Public Function Delete(Id As Integer) As Integer
@@ -414,9 +414,9 @@ Namespace Data
 				End If
 
 			Catch ex As Exception
+				Throw New Exception(ex.Message)
 			End Try
-			' An exception here is caught without being rethrown, and Return Nothing in an Integer
-			' function gives 0. A failure therefore reads the same as "no rows changed".
+			' Return Nothing in an Integer function gives 0 when the table name is blank.
 			Return Nothing
 		End Function
 
@@ -432,6 +432,7 @@ Namespace Data
 				End If
 
 			Catch ex As Exception
+				Throw New Exception(ex.Message)
 			End Try
 			Return Nothing
 		End Function
