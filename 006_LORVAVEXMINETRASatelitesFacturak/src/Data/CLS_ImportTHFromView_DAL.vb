@@ -30,7 +30,7 @@ Public Class CLS_ImportTHFromView_DAL
         Dim oConnection As New Oracle.ManagedDataAccess.Client.OracleConnection
 
         Try
-            Filter = String.Format(" WHERE ((ORIGEN='Cliente' AND {0}=:RFC) OR (ORIGEN='Proveedor' AND {1}=:RFC)) AND {2} BETWEEN TO_DATE ('{3}', 'yyyy/mm/dd') AND TO_DATE ('{4}', 'yyyy/mm/dd')" _
+            Filter = String.Format(" WHERE ((ORIGEN='Cliente' AND {0}=:RFC) OR (ORIGEN='Proveedor' AND {1}=:RFC)) AND {2} >= TO_DATE ('{3}', 'yyyy/mm/dd') AND {2} < TO_DATE ('{4}', 'yyyy/mm/dd') + 1" _
                                     , "RFC_EMISOR" _
                                     , "RFC_RECEPTOR" _
                                     , FechaBusquedaField _
@@ -79,7 +79,7 @@ Public Class CLS_ImportTHFromView_DAL
         Dim FechaFinalString As String = FechaFinal.ToString("yyyy/MM/dd")
 
         Try
-            Filter = String.Format(" WHERE ({0}='{2}' OR {1}='{2}') AND {3} BETWEEN '{4}' AND  '{5}'" _
+            Filter = String.Format(" WHERE ({0}='{2}' OR {1}='{2}') AND {3} >= '{4}' AND {3} < DATEADD(day, 1, '{5}')" _
                                     , "RFC_EMISOR" _
                                     , "RFC_RECEPTOR" _
                                     , If(RFC, String.Empty).Replace("'", "''") _
