@@ -337,8 +337,7 @@ Public Class CLS_ImpuestoProducto_DAL
     ''' <summary>
     ''' Runs one batch in a single transaction. It reads fol_act from the active dbconf_bloq row of
     ''' BookName, runs the inserts, and stores the advanced folio. On a SQL error the batch is
-    ''' rolled back inside the script and nothing reaches the caller, so the rows of that batch are
-    ''' simply not written.
+    ''' rolled back inside the script and the error is raised again, so the caller gets an exception.
     ''' </summary>
     Private Sub EjecutaInserciones(ByVal InsertScript As StringBuilder)
         Try
@@ -353,6 +352,8 @@ Public Class CLS_ImpuestoProducto_DAL
             CommandSQL.AppendLine("end try ")
             CommandSQL.AppendLine("begin catch ")
             CommandSQL.AppendLine("rollback tran; ")
+            CommandSQL.AppendLine("declare @ErrMsg nvarchar(4000); set @ErrMsg = ERROR_MESSAGE(); ")
+            CommandSQL.AppendLine("raiserror(@ErrMsg, 16, 1); ")
             CommandSQL.AppendLine("end catch ")
 
             If Not String.IsNullOrEmpty(CommandSQL.ToString) Then SqlHelper.ExecuteNonQuery(CommandSQL.ToString, Me.ConnectionString, 999)
