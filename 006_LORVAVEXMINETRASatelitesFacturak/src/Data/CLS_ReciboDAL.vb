@@ -257,7 +257,7 @@ Public Class CLS_ReciboDAL
                                               "END", HeaderTableName, EscapeSqlText(claveNomina))
             SqlHelper.ExecuteNonQuery(SQL, m_ConnectionString)
         Catch ex As Exception
-
+            Throw New Exception(String.Format("ChkIfIsInDB: {0}", ex.Message))
         End Try
     End Sub
 
