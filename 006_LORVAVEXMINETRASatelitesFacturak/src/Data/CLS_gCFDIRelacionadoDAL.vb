@@ -151,9 +151,9 @@ Namespace Data
 				Dim table As String = GetHeaderTableName(BookName)
 				If Not String.IsNullOrEmpty(table) Then
 					' Soft delete: NUM_DOC turns negative, so GetEntityObjects stops listing these
-					' rows. Running it again on the same operation negates once more, and the rows
-					' become positive and listed again. Returns the number of rows updated.
-					Dim varResult = SqlHelper.ExecuteScalar(String.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE OPERACIONID = {1}; SELECT @@RowCount ", table, Id), ConnectionString, 0)
+					' rows. Running it again on the same operation leaves rows that are already
+					' negative as they are. Returns the number of rows updated.
+					Dim varResult = SqlHelper.ExecuteScalar(String.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE OPERACIONID = {1} AND NUM_DOC > 0; SELECT @@RowCount ", table, Id), ConnectionString, 0)
 					Return CInt(varResult)
 				End If
 			Catch ex As Exception
