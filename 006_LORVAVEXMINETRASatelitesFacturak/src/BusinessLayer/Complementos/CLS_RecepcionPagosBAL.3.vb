@@ -307,6 +307,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             End If
 
 
+            lblnAdd = True
         End If
         Return lblnAdd
     End Function
