@@ -313,6 +313,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             End If
         End If
 
+        Return IntegradorId > 0
     End Function
 
     ''' <summary>
