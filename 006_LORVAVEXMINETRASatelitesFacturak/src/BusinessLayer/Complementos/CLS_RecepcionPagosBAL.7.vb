@@ -312,7 +312,8 @@ Partial Public Class CLS_RecepcionPagosBAL
                         .Version = "3.3"
                 End Select
 
-                Dim m_FechaFactura As DateTime = New Date(DateAndTime.Now.Year, DateAndTime.Now.Month, DateAndTime.Now.Day, DateAndTime.Now.Hour, DateAndTime.Now.Minute, DateAndTime.Now.Second)
+                Dim m_Ahora As DateTime = DateAndTime.Now
+                Dim m_FechaFactura As DateTime = New Date(m_Ahora.Year, m_Ahora.Month, m_Ahora.Day, m_Ahora.Hour, m_Ahora.Minute, m_Ahora.Second)
                 If LORVAVEX.PROCNASA.GLOBAL.CONFIG.LicenseSerial = "PIV9-2060-1SJ0-0000" Then
                     ' Verificamos si código postal es el de sur de méxico para actualizar su horario
                     If EmisorInfo.DomicilioFical.CodigoPostal = "22106" Then
