@@ -567,13 +567,13 @@ Public Class CLS_ComplementosPagosBAL
                     Throw New Exception("No se pudo generar [CFD] en este momento. Intente nuevamente.")
                 End If
             Catch ex As Exception
-                If chkConnections IsNot Nothing AndAlso chkConnections.TransactionEbook.Connection IsNot Nothing Then
+                If chkConnections IsNot Nothing AndAlso chkConnections.TransactionEbook IsNot Nothing AndAlso chkConnections.TransactionEbook.Connection IsNot Nothing Then
                     Try : chkConnections.CloseWithRollBack() : Catch : End Try
                 End If
                 Throw ex
             End Try
         Catch ex As Exception
-            If chkConnections IsNot Nothing AndAlso chkConnections.TransactionEbook.Connection IsNot Nothing Then chkConnections.CloseWithRollBack()
+            If chkConnections IsNot Nothing AndAlso chkConnections.TransactionEbook IsNot Nothing AndAlso chkConnections.TransactionEbook.Connection IsNot Nothing Then chkConnections.CloseWithRollBack()
             Dim bitacora As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora()
             Try
                 bitacora.PushBitacora(1, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.eError, ex.Message)
@@ -601,7 +601,8 @@ Public Class CLS_ComplementosPagosBAL
                         .Version = "3.3"
                 End Select
 
-                .Fecha = New Date(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                Dim Ahora As Date = Now
+                .Fecha = New Date(Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
                 .SubTotal = OperacionInfo.Subtotal
                 .Moneda = OperacionInfo.Moneda
                 .Total = OperacionInfo.TotalImporte
