@@ -158,6 +158,7 @@ Public Class ClS_EstatusPagadoDAL
                     Insert(oItem)
                 Next
             End If
+            Return True
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
