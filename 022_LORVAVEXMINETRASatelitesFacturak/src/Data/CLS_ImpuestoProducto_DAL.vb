@@ -389,6 +389,8 @@ Public Class CLS_ImpuestoProducto_DAL
             sb.AppendLine("end try ")
             sb.AppendLine("begin catch ")
             sb.AppendLine("rollback tran; ")
+            sb.AppendLine("declare @ErrMsg nvarchar(4000); set @ErrMsg = ERROR_MESSAGE(); ")
+            sb.AppendLine("raiserror(@ErrMsg, 16, 1); ")
             sb.AppendLine("end catch ")
             If Not String.IsNullOrEmpty(sb.ToString()) Then
                 SqlHelper.ExecuteNonQuery(sb.ToString(), ConnectionString, 999)
