@@ -549,7 +549,7 @@ Namespace Data
                 recordsUpdated = SqlHelper.ExecuteNonQuery(sqlQuery, m_ConnectionString)
 
             Catch ex As Exception
-
+                Throw New Exception(String.Format("ChkIfIsInDB: {0}", ex.Message))
             End Try
 
         End Sub
