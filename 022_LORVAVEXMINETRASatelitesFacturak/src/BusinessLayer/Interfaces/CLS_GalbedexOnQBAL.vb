@@ -631,9 +631,9 @@ Namespace BusinessLayer.Interfaces
             Else
                 SavePrefactura(dtArchivoCSV, fileInfo.Name, [GLOBAL].CONFIG.SystemConnectionString)
             End If
-            ' The folder name is appended without a separator, so DirectorioDeEntrada must end in
-            ' a backslash for "Procesados" to be created inside it.
-            Dim DirectorioSalida As String = RenvovikOnQConfigInfo.DirectorioDeEntrada & "Procesados\"
+            ' DirectorioDeEntrada is trimmed and passed through mod_path_, as in the other entry
+            ' points, so "Procesados" is created inside it.
+            Dim DirectorioSalida As String = Funciones.mod_path_(RenvovikOnQConfigInfo.DirectorioDeEntrada.Trim) & "Procesados\"
             If Not Directory.Exists(DirectorioSalida) Then Directory.CreateDirectory(DirectorioSalida)
             Dim FileNameDestiny As String = Path.Combine(DirectorioSalida, fileInfo.Name)
             ' File.Move throws when the destination exists, so an earlier file of the same name is
@@ -689,7 +689,7 @@ Namespace BusinessLayer.Interfaces
                     Dim drProducts() As DataRow = dtCatalagoProductos.Select(String.Format("CodigoProducto LIKE '{0}%'", Funciones.sqlEscape(Mid(sConceptoLimpio, 1, 6))), "", DataViewRowState.CurrentRows)
                     If Not drProducts Is Nothing AndAlso drProducts.Length > 0 Then
                         Dim clave As String = drProducts(0)("clave").ToString
-                        Dim TipoCuenta As Integer = Convert.ToInt16(IIf(IsDBNull(drProducts(0)("TipoCuenta").ToString), "0", drProducts(0)("TipoCuenta").ToString))
+                        Dim TipoCuenta As Integer = Convert.ToInt16(IIf(IsDBNull(drProducts(0)("TipoCuenta").ToString), "0", If(String.IsNullOrEmpty(drProducts(0)("TipoCuenta").ToString), "0", drProducts(0)("TipoCuenta").ToString)))
                         If clave = "HAB" Then
                             rDr("IsProcessed") = True
                             dtArchivoCSVHAB.ImportRow(rDr)
@@ -722,14 +722,14 @@ Namespace BusinessLayer.Interfaces
         ''' <summary>
         ''' Saves the split tables to three connections: table 2 to the system connection, table 0
         ''' to the first configured connection and table 1 to the second. It needs at least two
-        ''' connection entries for Facturak/OnQ, otherwise Lista(1) throws.
+        ''' connection entries for Facturak/OnQ; with fewer it throws before saving anything.
         ''' </summary>
         Public Function SavePrefactura(ByVal dsArchivoCSV As DataSet, ByVal FileName As String) As Boolean
             If Not dsArchivoCSV Is Nothing AndAlso dsArchivoCSV.Tables.Count > 0 Then
                 Dim DB As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_DatabaseConnection
                 Dim Lista As List(Of LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo)
                 Lista = DB.FindBy(New eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo With {.ProgramName = "Facturak", .ProgramSectionName = "OnQ"})
-                If Not Lista Is Nothing AndAlso Lista.Count > 0 Then
+                If Not Lista Is Nothing AndAlso Lista.Count > 1 Then
                     Dim dtOtros As DataTable = dsArchivoCSV.Tables(2)
                     SavePrefactura(dtOtros, FileName, [GLOBAL].CONFIG.SystemConnectionString)
                     Dim dtRenvovikInn As DataTable = dsArchivoCSV.Tables(0)
@@ -1087,11 +1087,14 @@ Namespace BusinessLayer.Interfaces
                         Detalle.Unidades = IIf(Not String.IsNullOrEmpty(Unidades), Unidades, "NO APLICA")
 
                         ' Only positive net amounts become lines, and claves listed in the
-                        ' configuration detail table are left out. The ISH and EXE branches above
-                        ' accumulate amounts without a sign check.
+                        ' configuration detail table are left out; a line left off takes its VAT
+                        ' back out of TotalIva. The ISH and EXE branches above accumulate amounts
+                        ' without a sign check.
                         If Not IsRefoundCashConcept(Detalle.Identificacion) AndAlso Detalle.Importe > 0 Then
                             Prefactura.Detalle.Add(Detalle)
                             Prefactura.Subtotal += Detalle.Importe
+                        Else
+                            Prefactura.TotalIva -= Detalle.IvaImporte
                         End If
                     End If
 
@@ -1149,7 +1152,7 @@ Namespace BusinessLayer.Interfaces
                     Dim drProducts() As DataRow = dtCatalagoProductos.Select(String.Format("CodigoProducto LIKE '{0}%'", Funciones.sqlEscape(Mid(sConceptoLimpio, 1, 20))))
                     If Not drProducts Is Nothing AndAlso drProducts.Length > 0 Then
                         Dim clave As String = drProducts(0)("clave").ToString
-                        Dim TipoCuenta As Integer = Convert.ToInt16(IIf(IsDBNull(drProducts(0)("TipoCuenta").ToString), "0", drProducts(0)("TipoCuenta").ToString))
+                        Dim TipoCuenta As Integer = Convert.ToInt16(IIf(IsDBNull(drProducts(0)("TipoCuenta").ToString), "0", If(String.IsNullOrEmpty(drProducts(0)("TipoCuenta").ToString), "0", drProducts(0)("TipoCuenta").ToString)))
                         If clave = "ISH" Then
                             Prefactura.ISHImporte += sImporte
                         ElseIf clave = "IVA" Then
@@ -1327,7 +1330,7 @@ Namespace BusinessLayer.Interfaces
                             Dim drProducts() As DataRow = dtCatalagoProductos.Select("CodigoProducto LIKE '" & Funciones.sqlEscape(Mid(sConceptoLimpio, 1, 6)) & "%'")
                             If Not drProducts Is Nothing AndAlso drProducts.Length > 0 Then
                                 Dim clave As String = drProducts(0)("clave").ToString
-                                Dim TipoCuenta As Integer = Convert.ToInt16(IIf(IsDBNull(drProducts(0)("TipoCuenta").ToString), "0", drProducts(0)("TipoCuenta").ToString))
+                                Dim TipoCuenta As Integer = Convert.ToInt16(IIf(IsDBNull(drProducts(0)("TipoCuenta").ToString), "0", If(String.IsNullOrEmpty(drProducts(0)("TipoCuenta").ToString), "0", drProducts(0)("TipoCuenta").ToString)))
                                 If clave = "ISH" Then
                                     nPrefactura.ISHImporte += rDr(37)
                                 ElseIf clave = "IVA" Then
@@ -1345,18 +1348,18 @@ Namespace BusinessLayer.Interfaces
                                     If TipoCuenta = 0 Then
                                         Detalle.Importe = rDr(37)
                                     ElseIf TipoCuenta = 1 Then
-                                        Detalle.Importe = rDr(37) - (rDr(37) * (nPrefactura.TasaIva))
-                                        nPrefactura.TotalIva += (rDr(37) * (nPrefactura.TasaIva))
+                                        Detalle.Importe = rDr(37) - (rDr(37) * (nPrefactura.TasaIva / 100))
+                                        nPrefactura.TotalIva += (rDr(37) * (nPrefactura.TasaIva / 100))
                                     ElseIf TipoCuenta = 2 Then
-                                        Detalle.Importe = rDr(37) - (rDr(37) * (nPrefactura.TasaIva)) - (rDr(37) * (nPrefactura.ExtraNumerico2))
-                                        nPrefactura.ExtraNumerico1 += (rDr(37) * (nPrefactura.ExtraNumerico2))
+                                        Detalle.Importe = rDr(37) - (rDr(37) * (nPrefactura.TasaIva / 100)) - (rDr(37) * (nPrefactura.ExtraNumerico2 / 100))
+                                        nPrefactura.ExtraNumerico1 += (rDr(37) * (nPrefactura.ExtraNumerico2 / 100))
                                     Else
                                         Detalle.Importe = rDr(37)
                                     End If
                                     ' A line is added only when no row of the configuration detail
                                     ' table has its clave. The counter reaches the table's row
                                     ' count only if every row differs. When that table has no
-                                    ' rows, no line is ever added.
+                                    ' rows, the line is added after the loop.
                                     Dim RelacionationIndex As Integer = 0
                                     For Each rDrsub As DataRow In tmp.GetDetailsTable().Rows
                                         If rDrsub("ClaveProducto") <> Detalle.Identificacion And Detalle.Cantidad > 0 Then
@@ -1368,6 +1371,10 @@ Namespace BusinessLayer.Interfaces
                                             End If
                                         End If
                                     Next
+                                    If tmp.GetDetailsTable().Rows.Count = 0 Then
+                                        nPrefactura.Detalle.Add(Detalle)
+                                        nPrefactura.Subtotal += rDr(37)
+                                    End If
                                     RelacionationIndex = 0
                                 End If
 
@@ -1390,15 +1397,19 @@ Namespace BusinessLayer.Interfaces
                                         End If
                                     End If
                                 Next
+                                If tmp.GetDetailsTable().Rows.Count = 0 Then
+                                    nPrefactura.Detalle.Add(Detalle)
+                                    nPrefactura.Subtotal += rDr(37)
+                                End If
                                 RelacionationIndex = 0
                             End If
 
                         End If
                     End If
                 Next
-                ' For every file with rows, the save and the move run whether or not any detail
-                ' line was added.
-                If IsRelationation Then
+                ' The save and the move run only when at least one detail line was added;
+                ' otherwise the file stays in the input folder.
+                If IsRelationation AndAlso nPrefactura.Detalle.Count > 0 Then
                     nPrefactura.TotalImporte = nPrefactura.Subtotal + nPrefactura.ISHImporte + nPrefactura.TotalIva
                     Dim ValorSerie As New CLS_SerieInfo
                     Dim serieBAL As New CLS_SerieBAL
