@@ -86,13 +86,13 @@ Partial Public Class CLS_RecepcionPagosBAL
         ' paid.
         DoctoRelacionado.ImpSaldoAnt = IIf(Operation.Propina > 0, (TotalImporte + Operation.Propina).ToString("N2").Replace(",", ""), TotalImporte.ToString("N2").Replace(",", ""))
         DoctoRelacionado.PropinaAnt = Operation.ExtraNumerico1
+        ' The paid tip is set on both paths.
+        DoctoRelacionado.PropinaPagada = IIf(Operation.ExtraNumerico1 > 0, Operation.ExtraNumerico1.ToString("N2").Replace(",", ""), 0)
 
         If IsTwoPayment Then
             DoctoRelacionado.ImpPagado = IIf(Operation.Propina > 0, (TotalComplemento + Operation.Propina).ToString("N2").Replace(",", ""), TotalComplemento.ToString("N2").Replace(",", ""))
         Else
             DoctoRelacionado.ImpPagado = IIf(Operation.Propina > 0, (TotalImporte + Operation.Propina).ToString("N2").Replace(",", ""), TotalImporte.ToString("N2").Replace(",", ""))
-            ' The paid tip is set only on the single-payment path.
-            DoctoRelacionado.PropinaPagada = IIf(Operation.ExtraNumerico1 > 0, Operation.ExtraNumerico1.ToString("N2").Replace(",", ""), 0)
         End If
 
         If String.Compare(DoctoRelacionado.MonedaDR, "MXN", True) <> 0 AndAlso String.Compare(DoctoRelacionado.MonedaDR, "PESOS", True) <> 0 Then
@@ -103,6 +103,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 If MOD_General.gGeneralConfig.TipoPagoClientes Then
                     DoctoRelacionado.PropinaAnt /= CDbl(DoctoRelacionado.TipoCambioDR)
                     DoctoRelacionado.PropinaPagada /= CDbl(DoctoRelacionado.TipoCambioDR)
+                    TotalImporte /= CDbl(DoctoRelacionado.TipoCambioDR)
                 End If
             End If
         End If
