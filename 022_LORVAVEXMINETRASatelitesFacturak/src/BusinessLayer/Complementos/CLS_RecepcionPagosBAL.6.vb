@@ -472,8 +472,8 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                 'Se generan Addedas para Facturas
                 Try
-                    ' Addenda failures are caught and kept in ErrorAddenda. They never stop the
-                    ' receipt from being saved. A TipoComprobante of 0 matches every operation
+                    ' Addenda failures are caught, kept in ErrorAddenda and logged. They never stop
+                    ' the receipt from being saved. A TipoComprobante of 0 matches every operation
                     ' type, and AddendaComplemento = 1 skips the addenda.
                     If Not AddendaInfo Is Nothing Then
 
@@ -486,6 +486,11 @@ Partial Public Class CLS_RecepcionPagosBAL
                     End If
                 Catch ex As Exception
                     ErrorAddenda = ex.Message
+                    Try
+                        Dim BitacoraAddenda As New CLS_Bitacora
+                        BitacoraAddenda.PushBitacora(1, CLS_BitacoraInfo.eType.CFD_CBB, ErrorAddenda)
+                    Catch
+                    End Try
                 End Try
 
                 If CFD IsNot Nothing Then
@@ -644,7 +649,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             Catch ex As Exception
                 ' Rollback is attempted only while the ebook transaction still holds a connection.
                 ' A rollback error here is ignored so the original exception propagates.
-                If Not CHKs Is Nothing AndAlso Not CHKs.TransactionEbook.Connection Is Nothing Then
+                If Not CHKs Is Nothing AndAlso Not CHKs.TransactionEbook Is Nothing AndAlso Not CHKs.TransactionEbook.Connection Is Nothing Then
                     Try
                         CHKs.CloseWithRollBack()
                     Catch
@@ -653,7 +658,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 Throw ex
             End Try
         Catch ex As Exception
-            If Not CHKs Is Nothing AndAlso Not CHKs.TransactionEbook.Connection Is Nothing Then
+            If Not CHKs Is Nothing AndAlso Not CHKs.TransactionEbook Is Nothing AndAlso Not CHKs.TransactionEbook.Connection Is Nothing Then
                 CHKs.CloseWithRollBack()
             End If
 
