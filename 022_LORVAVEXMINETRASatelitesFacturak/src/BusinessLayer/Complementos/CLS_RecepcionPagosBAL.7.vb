@@ -290,7 +290,8 @@ Partial Public Class CLS_RecepcionPagosBAL
                     Case Else
                         'No se hace nada
                 End Select
-                Dim FechaActual As DateTime = New DateTime(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                Dim Ahora As DateTime = Now
+                Dim FechaActual As DateTime = New DateTime(Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
                 If PROCNASA.[GLOBAL].CONFIG.LicenseSerial = "PIV9-2060-1SJ0-0000" Then
                     If EmisorInfo.DomicilioFical.CodigoPostal = "22106" Then
                         FechaActual = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "Pacific Standard Time (Mexico)")
