@@ -27,7 +27,8 @@ Namespace BusinessLayer.Complementos
                     .ExportacionSAT = OperacionInfo.ExportacionSAT
                     ' Rebuilding from the parts drops milliseconds, so Fecha always holds whole
                     ' seconds.
-                    Dim fecha As Date = New DateTime(Now.Year, Now.Month, Now.Day, Now.Hour, Now.Minute, Now.Second)
+                    Dim Ahora As Date = Now
+                    Dim fecha As Date = New DateTime(Ahora.Year, Ahora.Month, Ahora.Day, Ahora.Hour, Ahora.Minute, Ahora.Second)
 
                     ' Only under this license serial is the issue date moved to a time zone chosen
                     ' by the issuer's postal code. A postal code not listed here keeps the local
