@@ -258,6 +258,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
         End If
 
+        Return IntegradorId > 0
     End Function
 
 End Class
