@@ -287,6 +287,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End If
                 SavedButtonId = _FacturaBookBtn.Save(SchBtn)
             End If
+            bRet = True
         End If
         Return bRet
     End Function
