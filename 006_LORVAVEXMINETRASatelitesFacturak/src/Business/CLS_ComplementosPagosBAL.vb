@@ -681,7 +681,7 @@ Namespace Business
                         Throw New Exception("No se pudo generar [CFD] en este momento. Intente nuevamente.")
                     End If
                 Catch ex As Exception
-                    If _CHKConnection IsNot Nothing AndAlso _CHKConnection.TransactionEbook.Connection IsNot Nothing Then
+                    If _CHKConnection IsNot Nothing AndAlso _CHKConnection.TransactionEbook IsNot Nothing AndAlso _CHKConnection.TransactionEbook.Connection IsNot Nothing Then
                         Try
                             _CHKConnection.CloseWithRollBack()
                         Catch ex2 As Exception
@@ -691,7 +691,7 @@ Namespace Business
                     Throw ex
                 End Try
             Catch ex As Exception
-                If _CHKConnection IsNot Nothing AndAlso _CHKConnection.TransactionEbook.Connection IsNot Nothing Then
+                If _CHKConnection IsNot Nothing AndAlso _CHKConnection.TransactionEbook IsNot Nothing AndAlso _CHKConnection.TransactionEbook.Connection IsNot Nothing Then
                     _CHKConnection.CloseWithRollBack()
                 End If
                 Dim Bitacora As New CLS_Bitacora
@@ -724,7 +724,8 @@ Namespace Business
                         'Dentro de estelibro pueden existir registros con la versión anterior a Abril 2022 y las nuevas versiones ya que los complementos de pago funcionan para ambos casos. Si se toma la fecha de la operación en lugar del reloj del servidor, Primero con la versión 3.3 se generarían complementos de pagos retroactivos a la versión 4.0 que no dejarían facturar el complemento de pago normal con CFDI. Y el receptor podría decir que no tiene toda la información conforme a las leyes aduaneras lo cual sería irreparable.
                     End Select
 
-                    .Fecha = New DateTime(DateAndTime.Now.Year, DateAndTime.Now.Month, DateAndTime.Now.Day, DateAndTime.Now.Hour, DateAndTime.Now.Minute, DateAndTime.Now.Second)
+                    Dim FechaReloj As DateTime = DateAndTime.Now
+                    .Fecha = New DateTime(FechaReloj.Year, FechaReloj.Month, FechaReloj.Day, FechaReloj.Hour, FechaReloj.Minute, FechaReloj.Second)
                     .SubTotal = OperacionInfo.Subtotal
                     .Moneda = OperacionInfo.Moneda
                     .Total = OperacionInfo.TotalImporte
