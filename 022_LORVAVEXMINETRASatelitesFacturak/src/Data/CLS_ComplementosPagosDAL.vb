@@ -421,15 +421,16 @@ Public Class CLS_ComplementosPagosDAL
             libDal.ConnectionString = ConnectionString
 
             strTable = libDal.GetHeaderTableName(m_BookName)
+            If Not String.IsNullOrEmpty(strTable) Then
+                strWhere = String.Format("select * from {0} where (num_doc > 0) and (OperacionGenericId={1});",
+                                         strTable, GenericOperationId)
 
-            strWhere = String.Format("select * from {0} where (num_doc > 0) and (OperacionGenericId={1});",
-                                     strTable, GenericOperationId)
-
-            DT = ExecuteDatatable(strWhere, Nothing, Nothing)
-            If Not DT Is Nothing Then
-                If DT.Rows.Count > 0 Then
-                    ' Mapping the header also loads its whole payment tree.
-                    item = GetEntityObject(DT.Rows(0))
+                DT = ExecuteDatatable(strWhere, Nothing, Nothing)
+                If Not DT Is Nothing Then
+                    If DT.Rows.Count > 0 Then
+                        ' Mapping the header also loads its whole payment tree.
+                        item = GetEntityObject(DT.Rows(0))
+                    End If
                 End If
             End If
 
