@@ -308,15 +308,15 @@ Partial Public Class CLS_ImportCFDBALVilla
             'Reconstruir content
             Content = FixedContent.ToString
 
-            Dim InvalidChars() As String = {" ", "=", "-", ":", vbLf, vbCrLf}
+            Dim InvalidChars() As String = {" ", "=", "-", ":", vbLf, vbCr, vbCrLf}
 
             'Incluir búsqueda de todos los KeyWords
             Dim Index As Integer = 0
             While Index >= 0
                 'Buscar KeyWord desde donde esta localizada la última posición de la keyword encontrada
-                Index = Content.ToUpper.IndexOf(KeyWord.ToUpper)
+                Index = Content.ToUpper.IndexOf(KeyWord.Replace(" ", String.Empty).ToUpper)
                 If Index >= 0 Then
-                    Content = Content.ToString.Substring(Index + KeyWord.Length)
+                    Content = Content.ToString.Substring(Index + KeyWord.Replace(" ", String.Empty).Length)
 
                     For iChar As Integer = 0 To Content.Length - 1
                         Dim CharValue As Char = Content.Chars(iChar)
@@ -468,13 +468,16 @@ Partial Public Class CLS_ImportCFDBALVilla
                 Dim OldNumDoc As Object = CfdRow("NUM_DOC")
                 CfdRow("NUM_DOC") = ComprobanteInfo.Id
 
-                ValInternaNH(CfdRow)
-
-                CfdRow("NUM_DOC") = OldNumDoc
+                Try
+                    ValInternaNH(CfdRow)
+                Finally
+                    CfdRow("NUM_DOC") = OldNumDoc
+                End Try
 
                 HasChanges = True
             End If
         Catch
+            Throw
         Finally
             If HasChanges Then Throw New Exception("")
         End Try
