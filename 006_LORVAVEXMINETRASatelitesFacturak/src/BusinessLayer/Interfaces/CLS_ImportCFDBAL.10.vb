@@ -88,9 +88,9 @@ Namespace BusinessLayer.Interfaces
                                 ' UUID, so the total parsed above must match the stamped amount.
                                 Dim SAT As String = comprobanteBAL.EstatusAnteSAT(comprobanteInfo.EmisorRFC.ToString(), comprobanteInfo.ReceptorRfc.ToString(), didTotal, comprobanteInfo.UUID)
 
-                                ' Any other reply, including an empty one, is stored as "NO
-                                ' ENCONTRADO". Valido keeps its True default, so such an invoice
-                                ' is written back with both cancel flags cleared.
+                                ' Any other reply, including an empty one, is set as "NO
+                                ' ENCONTRADO" and SatValido = 0, so the invoice is counted as not
+                                ' found and left unsaved.
                                 If SAT = "VIGENTE" Or SAT = "CANCELADO" Then
                                     If SAT = "VIGENTE" Then
                                         Valido = True
@@ -101,6 +101,7 @@ Namespace BusinessLayer.Interfaces
                                     comprobanteInfo.EstatusSAT = SAT
                                 Else
                                     comprobanteInfo.EstatusSAT = "NO ENCONTRADO"
+                                    SatValido = 0
                                 End If
 
                                 If SatValido Then
@@ -152,11 +153,13 @@ Namespace BusinessLayer.Interfaces
                     Next
 
                     Dim mensajefinal As String = "El proceso de validación ha finalizado, " + "se encontraron: " + vbNewLine + intDescanceladosChecar.ToString + " comprobantes cancelados en SAT." + vbNewLine + intcanceladosChecar.ToString() + " comprobantes cancelados en el Sistema." + vbNewLine + intNoEncontrados.ToString() + " comprobantes NO encontrados en el SAT." + vbNewLine + "Los comprobantes han sido actualizados en base a la información del SAT, de la siguiente manera: " + vbNewLine + intDescanceladosChecar.ToString() + " comprobantes cancelados en SAT." + vbNewLine + intDescanceladosChecar.ToString() + " comprobantes cancelados en el Sistema." + vbNewLine
+                    RetVal = True
 
                 End If
 
             Catch ex As Exception
             End Try
+            Return RetVal
 
         End Function
 
@@ -166,10 +169,11 @@ Namespace BusinessLayer.Interfaces
         ''' </summary>
         Public Function GenericPDF(ByVal m_ComprobanteInfo As CLS_ComprobanteInfo, ByVal CfdDirection As CLS_ComprobanteInfo.eCFDDirection, ByVal directorio As String) As Boolean
             Dim RetVal As Boolean
+            Dim oReport As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
             Try
                 If Not m_ComprobanteInfo Is Nothing Then
 
-                    Dim oReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument()
+                    oReport = New CrystalDecisions.CrystalReports.Engine.ReportDocument()
                     Dim fiOpt As CrystalDecisions.Shared.DiskFileDestinationOptions
                     Dim SerieInfo As CLS_SerieInfo
                     Dim ComprobanteBAL As New CLS_ComprobanteBAL()
@@ -202,6 +206,7 @@ Namespace BusinessLayer.Interfaces
                                 If Not buffer Is Nothing Then
                                     'Si se cargó correctamente lo escribimos en la carpeta de salida
                                     CLS_FileAccess.WriteFile(directorio, buffer)
+                                    RetVal = True
                                 End If
                                 Return RetVal
                             End If
@@ -271,6 +276,11 @@ Namespace BusinessLayer.Interfaces
                 End If
             Catch ex As Exception
 
+            Finally
+                If oReport IsNot Nothing Then
+                    oReport.Close()
+                    oReport.Dispose()
+                End If
             End Try
             Return RetVal
         End Function
