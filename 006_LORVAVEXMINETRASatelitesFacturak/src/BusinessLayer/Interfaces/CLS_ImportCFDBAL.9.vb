@@ -172,10 +172,9 @@ Partial Public Class CLS_ImportCFDBAL
                             TargetDirectory = Path.Combine(ProcessedDirectory, $"{CFDDirection.ToString()}\{Format(row("InvoiceDate"), "yyyy")}")
                         Else
 
-                            ' Unlike the imported branch, this always uses a yyyyMM folder and
-                            ' ignores NoSortNoMonth. An empty SortBy leaves a doubled backslash in
-                            ' the path.
-                            TargetDirectory = Path.Combine(ProcessedDirectory, $"{CFDDirection.ToString()}\{IIf(CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, SortBy, "")}\{Format(row("InvoiceDate"), "yyyyMM")}")
+                            ' Like the imported branch, the month level follows NoSortNoMonth.
+                            ' An empty SortBy leaves a doubled backslash in the path.
+                            TargetDirectory = Path.Combine(ProcessedDirectory, $"{CFDDirection.ToString()}\{IIf(CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, SortBy, "")}\{YearMonth}")
 
                         End If
                         Dim PasoPor As String = "Error: guardado previamente"
