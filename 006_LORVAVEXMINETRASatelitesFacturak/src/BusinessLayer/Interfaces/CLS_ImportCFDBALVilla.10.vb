@@ -290,13 +290,13 @@ Namespace BusinessLayer.Interfaces
             If Not Me.ImportCFDXMLTable Is Nothing AndAlso Me.ImportCFDXMLTable.Rows.Count > 0 Then
 
                 ' This matches rows that failed any check. A row still failing another check is
-                ' matched again on a later call, and its NUM_DOC sign flips again.
+                ' matched again on a later call, and its NUM_DOC stays negative.
                 For Each Row As DataRow In Me.ImportCFDXMLTable.Select("Imported = False or CFDStruct = False or OriginalString = False or Certificate = False or Folios = False or DigitalSeal = False or BasicContent = False", "", DataViewRowState.CurrentRows)
 
                     Row("Imported") = True
                     ' 15 becomes -15. A null NUM_DOC throws outside any Try, so Update is not
                     ' reached.
-                    Row("NUM_DOC") = Convert.ToInt32(Row("NUM_DOC")) * -1
+                    Row("NUM_DOC") = -Math.Abs(Convert.ToInt32(Row("NUM_DOC")))
 
                     Call MoveToDeleteFolder(Row("CFDFileName").ToString.Trim)
 
@@ -425,8 +425,8 @@ Namespace BusinessLayer.Interfaces
 
         ''' <summary>
         ''' The argument is late-bound and must expose a string Complemento. An empty value returns
-        ''' Nothing. The fragment is a second copy of the same XML appended inside its own root, so
-        ''' "&lt;a/&gt;" yields "&lt;a&gt;&lt;a /&gt;&lt;/a&gt;".
+        ''' Nothing. The root is replaced by the same XML parsed as a fragment, so the content
+        ''' appears once.
         ''' </summary>
         Public Function BuildComplement(ByVal Complemento) As Object
 
@@ -443,7 +443,7 @@ Namespace BusinessLayer.Interfaces
                     Dim xfrag As XmlDocumentFragment = doc.CreateDocumentFragment()
 
                     xfrag.InnerXml = Complemento.Complemento.Trim
-                    root.AppendChild(xfrag)
+                    doc.ReplaceChild(xfrag, root)
                     Dim xmlTW As XmlTextWriter
                     Dim sw As New System.IO.StringWriter()
                     xmlTW = New XmlTextWriter(sw)
