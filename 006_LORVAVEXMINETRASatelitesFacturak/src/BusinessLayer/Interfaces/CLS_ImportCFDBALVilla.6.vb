@@ -228,6 +228,10 @@ Partial Public Class CLS_ImportCFDBALVilla
 
             Return True
         Catch ex As Exception
+            Dim ErorMsg = String.Format("CLS_ImportCFDBALVilla.MoveToErrorFolder2: {0}", ex.Message)
+            Console.WriteLine(ErorMsg)
+            TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, ErorMsg)
+            Return False
         End Try
     End Function
 
