@@ -218,7 +218,7 @@ Namespace BusinessLayer.Interfaces
                                         Dim oProviderBal As New eBook.BusinessLayer.DefaultBooks.EndUserSupplier()
                                         Dim oProviderEmailsCollection As New eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo()
 
-                                        If (Not IsDBNull(oRow("EmisorClave"))) Then
+                                        If (Not IsDBNull(oRow("EmisorClave")) AndAlso Not String.IsNullOrEmpty(oRow("EmisorClave").ToString().Trim())) Then
                                             oProviderEmailsCollection =
                                                     oProviderBal.GetContactInfoByClaveSupplier(CInt(oRow("EmisorClave").ToString().Trim()))
                                         Else
