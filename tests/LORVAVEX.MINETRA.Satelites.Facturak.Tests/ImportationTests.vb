@@ -161,4 +161,14 @@ Public Class ImportationTests
 
         Assert.Equal("UUID-S", Rows("gMaestra").Rows(0)("UUID"))
     End Sub
+
+    ''' <summary>The order number in an invoice's text is found after a keyword of several words, and after a Windows line break.</summary>
+    <Fact>
+    Public Sub FindOCNHByKeyWord_MultiWordKeywordOrCrLf_FindsTheOrderNumber()
+        Dim bal As New BusinessLayer.Interfaces.CLS_ImportCFDBAL()
+
+        Assert.Equal("4500123456", bal.FindOCNHByKeyWord("ORDEN DE COMPRA: 4500123456", "ORDEN DE COMPRA"))
+        Assert.Equal("4500123456", bal.FindOCNHByKeyWord("OC" & vbCrLf & "4500123456", "OC"))
+    End Sub
+
 End Class
