@@ -171,4 +171,24 @@ Public Class ImportationTests
         Assert.Equal("4500123456", bal.FindOCNHByKeyWord("OC" & vbCrLf & "4500123456", "OC"))
     End Sub
 
+    ''' <summary>The administrators' result table of an import lists a row whose total is unknown with a total of 0.</summary>
+    <Fact>
+    Public Sub CreateHTMLResultBodyAdmin_RowWithoutTotal_ShowsZero()
+        Dim t As New DataTable
+        For Each c In {"EmisorRFC", "CFDXMLString", "FileName", "NUM_DOC", "Version", "Serie", "Folio", "InvoiceDate", "EmisorClave", "EmisorRazonSocial", "ReceptorRFC", "Complemento", "ResultMessage"}
+            t.Columns.Add(c)
+        Next
+        t.Columns.Add("TotalAmount", GetType(Decimal))
+        For Each c In {"CFDStruct", "OriginalString", "Certificate", "Folios", "DigitalSeal", "BasicContent", "IsValid", "Imported"}
+            t.Columns.Add(c, GetType(Boolean))
+        Next
+        Dim row As DataRow = t.Rows.Add()
+        row("EmisorRFC") = "BBB020202BBB"
+        row("NUM_DOC") = "7"
+
+        Dim html As String = New BusinessLayer.Interfaces.CLS_ImportCFDBAL().CreateHTMLResultBodyAdmin(New DataRow() {row})
+
+        Assert.Contains("<td align=""center"">BBB020202BBB</td>", html)
+        Assert.Contains("<td align=""center"">0</td>", html)
+    End Sub
 End Class
