@@ -23,10 +23,6 @@ Namespace BusinessLayer.Interfaces
                 ' With no rows or no CfdFileName column, nothing is checked and True is returned.
                 If ImportCFDXMLTable IsNot Nothing AndAlso ImportCFDXMLTable.Rows.Count > 0 AndAlso ImportCFDXMLTable.Columns.Contains("CfdFileName") Then
                     Dim progressValue As Integer = 0
-                    ' CInt rounds half to even, so the step can miss or overshoot 100. For
-                    ' example, 3 rows give 33 and end at 99, 6 rows give 17, and 200 or more rows
-                    ' give 0. The guard above ensures the count is at least 1.
-                    Dim progressStep As Integer = CInt(100 / ImportCFDXMLTable.Rows.Count)
                     ProgressTable.Rows(0)("Minimum") = progressValue
                     ProgressTable.Rows(0)("Value") = progressValue
 
@@ -396,8 +392,9 @@ Namespace BusinessLayer.Interfaces
                                 If String.IsNullOrEmpty(fechaTimbrado) Then Throw New Exception("La Fecha de Timbrado está vacía.")
                             End If
                         Catch ex As Exception
-                            ' A failure here overwrites step 6 as failed but does not set
-                            ' hasErrors, so step 777 can still report success.
+                            ' A failure here overwrites step 6 as failed and sets hasErrors, so
+                            ' step 777 reports the failure.
+                            hasErrors = True
                             SetVerificationStatus(row, 6, False, String.Format("Contenido: {0}", ex.Message))
                         End Try
 
@@ -438,9 +435,7 @@ Namespace BusinessLayer.Interfaces
                             SetVerificationStatus(row, 777, False, "")
                         End If
 
-                        ' The limit is checked before adding, so the value can end above 100. With
-                        ' 6 rows it goes from 85 to 102.
-                        If Not (progressValue > 100) Then progressValue += progressStep
+                        progressValue = (ImportCFDXMLTable.Rows.IndexOf(row) + 1) * 100 \ ImportCFDXMLTable.Rows.Count
                         ProgressTable(0)("Value") = progressValue
                     Next
                 End If
