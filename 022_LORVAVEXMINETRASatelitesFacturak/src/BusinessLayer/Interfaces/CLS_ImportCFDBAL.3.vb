@@ -46,11 +46,11 @@ Partial Public Class CLS_ImportCFDBAL
         Resultado = Resultado.Replace("Ã" & ChrW(156), "Ü")
         Resultado = Resultado.Replace("Ã¼", "ü")
         Resultado = Resultado.Replace("â?º", "›")
+        Resultado = Resultado.Replace("Âª" & ChrW(153), "ª")
         Resultado = Resultado.Replace("Â", "")
         Resultado = Resultado.Replace("Â°", "°")
         Resultado = Resultado.Replace("Ã" & ChrW(136), "È")
         Resultado = Resultado.Replace("Ã" & ChrW(153), "Ù")
-        Resultado = Resultado.Replace("Âª" & ChrW(153), "ª")
 
         ' ya hubo un caso de tipo de comprobante no valido para pagos= NO E, NO I, NO P
         Resultado = Resultado.Replace("Ã" & ChrW(131) & ChrW(141), "Í")
