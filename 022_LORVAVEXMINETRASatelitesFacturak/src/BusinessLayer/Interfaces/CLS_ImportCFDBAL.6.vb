@@ -155,6 +155,7 @@ Partial Public Class CLS_ImportCFDBAL
                 End If
                 CLS_FileAccess.MoveToDirectory(XMLPath, CStr(TargetDirectory))
             End If
+            Return True
         Catch ex As Exception
             Dim Msg = String.Format("CLS_ImportCFDBAL.MoveToProcessedFolder: {0}", ex.Message)
             Console.WriteLine(Msg)
@@ -270,6 +271,10 @@ Partial Public Class CLS_ImportCFDBAL
             Return True
 
         Catch ex As Exception
+            Dim Msg = String.Format("CLS_ImportCFDBAL.MoveToErrorFolder2: {0}", ex.Message)
+            Console.WriteLine(Msg)
+            _Estuder.PushBitacora(99, 6, Msg)
+            Return False
         End Try
 
     End Function
