@@ -313,24 +313,24 @@ Namespace BusinessLayer.Interfaces
                     ' nested under other elements have no Comprobante_Id value and are not
                     ' matched.
                     Dim Filtro As DataRow() = _DataSet.Tables("Impuestos").Select("Comprobante_Id = 0")
-                    ' When an Impuestos table exists but none of its rows belongs to the root, IVA
-                    ' stays DBNull rather than 0.
-                    If Filtro IsNot Nothing AndAlso Filtro.Length > 0 Then
+                    ' When an Impuestos table exists but none of its rows belongs to the root or has
+                    ' TotalImpuestosTrasladados, IVA stays DBNull rather than 0.
+                    If Filtro IsNot Nothing AndAlso Filtro.Length > 0 AndAlso _DataSet.Tables("Impuestos").Columns.Contains("TotalImpuestosTrasladados") AndAlso Not IsDBNull(Filtro(0).Item("TotalImpuestosTrasladados")) Then
                         NuevaFila.Item("IVA") = CType(Filtro(0).Item("TotalImpuestosTrasladados"), Double)
                     End If
                 Else
                     NuevaFila.Item("IVA") = 0
                 End If
 
-                ' Rows.Add is the last step of the Try, so any failure before it returns the table
-                ' with its three columns but no rows. Examples are a missing attribute, a
-                ' non-numeric amount or a missing TotalImpuestosTrasladados column. Callers must
-                ' check Rows.Count before reading row 0.
+                ' Rows.Add is the last step of the Try, so any failure before it, such as a missing
+                ' attribute or a non-numeric amount, is logged and reaches the caller.
                 Comprobante.Rows.Add(NuevaFila)
 
                 Return Comprobante
             Catch ex As Exception
-                Return Comprobante
+                Dim exMessage As String = String.Format("CLS_ImportCFDBAL.GetXmlData: {0}", ex.Message)
+                System.Console.WriteLine(exMessage)
+                Throw New Exception(exMessage)
             End Try
         End Function
 
