@@ -86,14 +86,13 @@ Namespace BusinessLayer.Interfaces
 
 											For Each TmpImportCFDRow As DataRow In ImportCFDXMLTable.Rows
 												If EmisorRFC = TmpImportCFDRow("EmisorRFC").ToString().Trim() Then
-													Dim ImportCFDXMLTableRow As DataTable = GetXmlData(TmpImportCFDRow("CFDXMLString").ToString())
-
 													If gInterfaseBetaConfig Is Nothing Then
 														gInterfaseBetaConfig = New CLS_InterfaseBetaConfigBAL().LoadConfiguration()
 													End If
 
 													If gInterfaseBetaConfig.AttachResultFile Then
 														Try
+															Dim ImportCFDXMLTableRow As DataTable = GetXmlData(TmpImportCFDRow("CFDXMLString").ToString())
 
 															Dim ReportBAL As CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL = New CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL
 															Dim ReportInfo As CoreFoundation.eBook.EntityObjects.CLS_ReportInfo = ReportBAL.GetReport("GetResultFileValidation")
@@ -159,7 +158,7 @@ Namespace BusinessLayer.Interfaces
 								End If
 							Else
 								Dim TmpEmisorEmailList As String = ImportCFDRow("EmisorEmail").ToString().Trim()
-								If Not String.IsNullOrEmpty(TmpEmisorEmailList) Then
+								If Not String.IsNullOrEmpty(TmpEmisorEmailList) AndAlso Not ResultSupplierEmailTemplate Is Nothing Then
 									Dim TmpEmisorEmailListItems() As String = Split(TmpEmisorEmailList, ";")
 									Dim EmisorEmailList As List(Of String) = New List(Of String)
 									If Not TmpEmisorEmailListItems Is Nothing AndAlso TmpEmisorEmailListItems.Length > 0 Then
@@ -168,7 +167,7 @@ Namespace BusinessLayer.Interfaces
 										Next
 										Dim SupplierBAL = New CoreFoundation.eBook.BusinessLayer.DefaultBooks.EndUserSupplier
 										Dim ProveedorUser As CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo = New CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo()
-										If Not IsDBNull(ImportCFDRow("EmisorClave")) Then
+										If Not IsDBNull(ImportCFDRow("EmisorClave")) AndAlso Not String.IsNullOrEmpty(ImportCFDRow("EmisorClave").ToString().Trim()) Then
 											ProveedorUser = SupplierBAL.GetContactInfoByClaveSupplier(CInt(ImportCFDRow("EmisorClave").ToString().Trim()))
 										Else
 											ProveedorUser = Nothing
@@ -228,6 +227,7 @@ Namespace BusinessLayer.Interfaces
 
 				For Each RowTable As DataRow In Rows
 					Dim UUID As String = RowTable("UUID").ToString().Trim()
+					OperacionInfo = Nothing
 					If Not String.IsNullOrEmpty(UUID) Then
 						OperacionInfo = New CLS_OperacionInfo()
 						OperacionInfo = OperacionController.GetOperacionPolizaCXCByUUID(SerieInfo, UUID)
