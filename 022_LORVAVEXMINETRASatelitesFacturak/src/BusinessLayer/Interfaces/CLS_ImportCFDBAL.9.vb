@@ -78,7 +78,8 @@ Namespace BusinessLayer.Interfaces
                     ' An empty issuer RFC is taken to mean the XML could not be parsed, so only
                     ' the file name is shown.
                     If String.IsNullOrEmpty(EmisorRFC) Then
-                        Html.AppendLine(String.Format("<td align=""center"" colspan=16>{0} ESTRUCTURA DEL XML INVALIDA</td>", WebUtility.HtmlEncode(Row("FileName").ToString)))
+                        Html.AppendLine("<tr>")
+                        Html.AppendLine(String.Format("<td align=""center"" colspan=19>{0} ESTRUCTURA DEL XML INVALIDA</td>", WebUtility.HtmlEncode(Row("FileName").ToString)))
                     Else
                         Html.AppendLine("<tr>")
                         Html.AppendLine(String.Format("<td align=""center"">{0}</td>", WebUtility.HtmlEncode(CStr(IIf(Not IsDBNull(Row("NUM_DOC")) AndAlso Not String.IsNullOrEmpty(CStr(Row("NUM_DOC"))), Row("NUM_DOC").ToString.Trim, "")))))
@@ -94,7 +95,7 @@ Namespace BusinessLayer.Interfaces
                         If NordavelLicencia Then Html.AppendLine(String.Format("<td align=""center"">{0}</td>", WebUtility.HtmlEncode(Row("ReceptorRFC").ToString.Trim)))
                         ' CBool is True for any nonzero amount, so both zero and null print 0.
                         ' Other amounts are formatted as currency in the current culture.
-                        Html.AppendLine(String.Format("<td align=""center"">{0}</td>", IIf(Not IsDBNull(Row("TotalAmount")) AndAlso CBool(Row("TotalAmount")), Double.Parse(Row("TotalAmount").ToString()).ToString("c2"), 0)))
+                        Html.AppendLine(String.Format("<td align=""center"">{0}</td>", If(Not IsDBNull(Row("TotalAmount")) AndAlso CBool(Row("TotalAmount")), Double.Parse(Row("TotalAmount").ToString()).ToString("c2"), "0")))
 
                         Html.AppendLine(String.Format("<td align=""center"">{0}</td>", WebUtility.HtmlEncode(TipoComprobante.ToString.Trim)))
 
