@@ -162,14 +162,14 @@ Partial Public Class CLS_ImportCFDBAL
                         ' (not valid). A row whose Imported is null and whose IsValid is null or
                         ' true matches neither branch, and its files stay where they are.
                         If Not IsDBNull(dr("Imported")) AndAlso Not dr("Imported") OrElse Not IsDBNull(dr("IsValid")) AndAlso Not dr("IsValid") Then
-                            ' A duplicate is filed as processed, not as an error. The folder here
-                            ' always ends in yyyyMM, whatever ImportProcessSortBy says.
+                            ' A duplicate is filed as processed, not as an error, in the same
+                            ' year or year-month folder as an imported row.
                             If dr("ResultMessage").ToString.Contains("Importación: El comprobante ya se ha guardado previamente") Then
 
                                 If PROCNASA.GLOBAL.CONFIG.LicenseSerial = "CLNT-0001-0000-0000" Or PROCNASA.GLOBAL.CONFIG.LicenseSerial = "CLNT-0002-0000-0000" Then
                                     strTargetDirectory = Path.Combine(ProcessedDirectory, $"{CFDDirection.ToString}\{Format(dr("InvoiceDate"), "yyyy")}")
                                 Else
-                                    strTargetDirectory = Path.Combine(ProcessedDirectory, $"{CFDDirection.ToString}\{IIf(CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, _FileName, "")}\{Format(dr("InvoiceDate"), "yyyyMM")}")
+                                    strTargetDirectory = Path.Combine(ProcessedDirectory, $"{CFDDirection.ToString}\{IIf(CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, _FileName, "")}\{_InvoiceDate}")
                                 End If
 
                                 Dim Msgerror As String = "Error: guardado previamente"
@@ -229,6 +229,7 @@ Partial Public Class CLS_ImportCFDBAL
             ' The table is saved once, after every row. An exception thrown inside the catch stops
             ' the loop before this save.
             ImportCFDXMLDAO.Update()
+            Return True
         End If
     End Function
 
@@ -242,9 +243,8 @@ Partial Public Class CLS_ImportCFDBAL
             Dim drInvalid() As DataRow = ImportCFDXMLTable.Select("Imported = False or CFDStruct = False or OriginalString = False or Certificate = False or Folios = False or DigitalSeal = False or BasicContent = False", "", DataViewRowState.CurrentRows)
             For Each dr As DataRow In drInvalid
                 dr("Imported") = True
-                ' Negating is not idempotent: 125 becomes -125, and selecting the same row again
-                ' gives 125.
-                dr("NUM_DOC") = Convert.ToInt32(dr("NUM_DOC")) * -1
+                ' 125 becomes -125, and selecting the same row again keeps it negative.
+                dr("NUM_DOC") = -Math.Abs(Convert.ToInt32(dr("NUM_DOC")))
                 ' The file is moved using its current CFDFileName path. The recorded path is
                 ' rebuilt from the original FileName.
                 MoveToDeleteFolder(dr("CFDFileName").ToString().Trim())
@@ -373,8 +373,8 @@ Partial Public Class CLS_ImportCFDBAL
 
     ''' <summary>
     ''' Complemento is late-bound, so a missing Complemento member fails only at run time. The same
-    ''' XML is loaded as the document and also appended under its own root. For example,
-    ''' "&lt;a/&gt;" is written as "&lt;a&gt;&lt;a /&gt;&lt;/a&gt;". Blank input returns Nothing.
+    ''' XML is loaded as the document and its root is replaced by the same XML parsed as a
+    ''' fragment, so the content appears once. Blank input returns Nothing.
     ''' </summary>
     Function BuildComplement(Complemento As Object)
 
@@ -390,7 +390,7 @@ Partial Public Class CLS_ImportCFDBAL
                 Dim EstadoCuentaNode As XmlNode = RootCloned.DocumentElement
                 Dim fragComplemento = RootCloned.CreateDocumentFragment()
                 fragComplemento.InnerXml = Complemento.Complemento.Trim
-                EstadoCuentaNode.AppendChild(fragComplemento)
+                RootCloned.ReplaceChild(fragComplemento, EstadoCuentaNode)
 
                 Dim stringWriter = New StringWriter
                 Dim xmlTextWriter = New XmlTextWriter(stringWriter)
@@ -464,7 +464,7 @@ Partial Public Class CLS_ImportCFDBAL
                 strXML = strXML.Replace("Ã±", "ñ")
                 strXML = strXML.Replace("Âº", "º")
                 strXML = strXML.Replace("Ã" & ChrW(129), "Á")
-                strXML = strXML.Replace("Ã‰" & ChrW(137), "É")
+                strXML = strXML.Replace("Ã" & ChrW(137), "É")
                 strXML = strXML.Replace("Ã" & ChrW(141), "Í")
                 strXML = strXML.Replace("Ã" & ChrW(147), "Ó")
                 strXML = strXML.Replace("Ã" & ChrW(148), "Ô")
