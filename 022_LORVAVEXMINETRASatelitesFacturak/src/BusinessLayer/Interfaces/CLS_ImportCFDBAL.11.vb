@@ -76,15 +76,16 @@ Namespace BusinessLayer.Interfaces
                             Dim mTotal As Decimal = mSubstringTotal
                             mEstatus = m_ComprobanteBAL.EstatusAnteSAT(m_ComprobanteInfo.EmisorRFC.ToString, m_ComprobanteInfo.ReceptorRfc.ToString(), mTotal, m_ComprobanteInfo.UUID)
 
-                            ' Any other answer, including an empty or error status, is stored as
-                            ' NO ENCONTRADO. Vigente keeps its True default, so such a record is
-                            ' marked not cancelled below.
+                            ' Any other answer, including an empty or error status, is set as
+                            ' NO ENCONTRADO and ComparteRFCEmisor = False, so the record is counted
+                            ' as not found and left unsaved.
                             If mEstatus = "VIGENTE" Or mEstatus = "CANCELADO" Then
                                 If mEstatus = "VIGENTE" Then Vigente = True
                                 If mEstatus = "CANCELADO" Then Vigente = False
                                 m_ComprobanteInfo.EstatusSAT = mEstatus
                             Else
                                 m_ComprobanteInfo.EstatusSAT = "NO ENCONTRADO"
+                                ComparteRFCEmisor = False
                             End If
 
                             'En caso de que estuviera Cancelado en el sistema pero vigente en el SAT, se regresa a vigente
@@ -133,6 +134,7 @@ Namespace BusinessLayer.Interfaces
                     StrMsgsgBox &= "Los comprobantes han sido actualizados en base a la información del SAT, de la siguiente manera: " & vbCrLf
                     StrMsgsgBox &= Cancelados.ToString & " comprobantes cancelados en SAT." & vbCrLf
                     StrMsgsgBox &= Cancelados.ToString & " comprobantes cancelados en el Sistema." & vbCrLf
+                    Return True
                 End If
             Catch ex As Exception
 
@@ -148,9 +150,10 @@ Namespace BusinessLayer.Interfaces
         ''' is filled and exported. Exceptions are swallowed.
         ''' </summary>
         Public Overloads Function GenericPDF(ByVal m_ComprobanteInfo As CLS_ComprobanteInfo, ByVal CfdDirection As CLS_ComprobanteInfo.eCFDDirection, ByVal directorio As String) As Boolean
+            Dim m_ReportDocument As ReportDocument = Nothing
             Try
                 If Not m_ComprobanteInfo Is Nothing Then
-                    Dim m_ReportDocument As New ReportDocument
+                    m_ReportDocument = New ReportDocument
                     Dim m_DiskFileDestinationOptions As DiskFileDestinationOptions = Nothing
                     Dim m_SerieInfo As CLS_SerieInfo
                     Dim CfdBAL As New CLS_ComprobanteBAL
@@ -178,6 +181,7 @@ Namespace BusinessLayer.Interfaces
 
                                 If PDFFromDB IsNot Nothing Then
                                     CLS_FileAccess.WriteFile(directorio, PDFFromDB)
+                                    Return True
                                 End If
                                 Exit Function
                             End If
@@ -231,6 +235,11 @@ Namespace BusinessLayer.Interfaces
                 End If
             Catch ex As Exception
 
+            Finally
+                If m_ReportDocument IsNot Nothing Then
+                    m_ReportDocument.Close()
+                    m_ReportDocument.Dispose()
+                End If
             End Try
         End Function
 
