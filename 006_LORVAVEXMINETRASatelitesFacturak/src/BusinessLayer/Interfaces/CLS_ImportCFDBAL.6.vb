@@ -304,9 +304,10 @@ Namespace BusinessLayer.Interfaces
                                 ' This changes the protocol setting for the whole process, not
                                 ' just this download.
                                 ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls11 Or SecurityProtocolType.Tls12
-                                Dim webClient As New Net.WebClient
                                 Dim ruta As String = "https://www.sat.gob.mx/sitio_internet/cfd/4/cadenaoriginal_4_0/cadenaoriginal_4_0.xslt"
-                                webClient.DownloadFile(ruta, aXSLTFilePath)
+                                Using webClient As New Net.WebClient
+                                    webClient.DownloadFile(ruta, aXSLTFilePath)
+                                End Using
                             Catch ex As Exception
                                 CLS_FileAccess.WriteTextFile(aXSLTFilePath, My.Resources.cadenaoriginal_4_0)
                             End Try
