@@ -1498,6 +1498,7 @@ Public Class xFEC610114
             ' Nothing through the empty Catch.
             If Not System.IO.File.Exists(sFile) Then
                 Dim sw As New IO.StreamWriter(sFile)
+                sw.Close()
             End If
             Dim cia As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL
             Dim ciaInfo As New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CompaniaInfo
