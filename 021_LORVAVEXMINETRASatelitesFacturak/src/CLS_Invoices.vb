@@ -2150,7 +2150,7 @@ Public Class CLS_Invoices
     End Function
     ''' <summary>
     ''' Same check as ValidarContraElSAT without any message box. Every exception is swallowed, so
-    ''' one bad entry silently stops the remaining ids. The return value is always False.
+    ''' one bad entry silently stops the remaining ids. Returns True once every id is checked.
     ''' </summary>
     Public Function ValidarContraElSATSinMsj(IdComprobantesRecibidos As String) As Boolean
         Dim fIsOK As Boolean
@@ -2205,11 +2205,11 @@ Public Class CLS_Invoices
                             TempComprobanteInfo.EstatusSAT = ResultadoValidacionAnterior
                         Else
                             TempComprobanteInfo.EstatusSAT = "NO ENCONTRADO"
+                            FlagEjecutaValidacion = 0
                         End If
 
-                        ' FlagEjecutaValidacion is fixed at 1, so every found record is written
-                        ' back. Any SAT answer other than CANCELADO leaves validationFlag True,
-                        ' and the record is saved as not cancelled, "NO ENCONTRADO" included.
+                        ' FlagEjecutaValidacion is 0 only for "NO ENCONTRADO", which is counted as
+                        ' not found and not written back. VIGENTE saves the record as not cancelled.
                         If FlagEjecutaValidacion <> 0 Then
                             If validationFlag = False Then
                                 Publicados = Publicados + 1
@@ -2233,6 +2233,7 @@ Public Class CLS_Invoices
                     End If
                 Next
                 Dim td As String = String.Concat("El proceso de validación ha finalizado, se encontraron: " & vbNewLine & Publicados.ToString & " comprobantes cancelados en SAT." & vbNewLine, Cancelados.ToString & " comprobantes cancelados en el Sistema." & vbNewLine, NonExist.ToString & " comprobantes NO encontrados en el SAT." & vbNewLine, "Los comprobantes han sido actualizados en base a la información del SAT, de la siguiente manera: " & vbNewLine, Publicados.ToString & " comprobantes cancelados en SAT." & vbNewLine, Publicados.ToString & " comprobantes cancelados en el Sistema." & vbNewLine)
+                fIsOK = True
             End If
         Catch ex As Exception
         End Try
