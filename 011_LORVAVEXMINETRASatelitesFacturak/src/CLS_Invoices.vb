@@ -1727,10 +1727,10 @@ Public Class CLS_Invoices
 
     End Function
     ''' <summary>
-    ''' Works like ValidarContraElSAT but shows nothing, with these differences. op_found_sat starts
-    ''' True and is never cleared, so every answer is saved. Any answer other than "CANCELADO"
-    ''' leaves _vigente True and clears both flags. The not-found counter stays 0, and the summary
-    ''' text is built but never shown. Exceptions are swallowed, and the result is always False.
+    ''' Works like ValidarContraElSAT but shows nothing. An answer other than "VIGENTE" or
+    ''' "CANCELADO" clears op_found_sat, so the record is counted as not found and not saved. The
+    ''' summary text is built but never shown. Exceptions are swallowed and give False; a finished
+    ''' run gives True.
     ''' </summary>
     Public Function ValidarContraElSATSinMsj(ByVal IdComprobantesRecibidos As String) As Boolean
         Dim _ComprobantesCanceladosEnSAT = 0
@@ -1761,8 +1761,8 @@ Public Class CLS_Invoices
                         End If
 
                         Dim _vigente As Boolean = True
-                        ' Because this stays True, every record fetched above goes on to
-                        ' SetComprobanteVigente, whatever the SAT answered.
+                        ' Cleared when the SAT does not find the invoice, so only a VIGENTE or
+                        ' CANCELADO answer goes on to SetComprobanteVigente.
                         Dim op_found_sat As Boolean = True
                         Dim _cadenacomp As String = _ComprobanteInfo.CFDXML.ToLower().Replace(vbCrLf, " ")
                         ' The XML is lowercased and CR/LF pairs become spaces first. The search
@@ -1783,6 +1783,7 @@ Public Class CLS_Invoices
 
                         Else
                             _ComprobanteInfo.EstatusSAT = "NO ENCONTRADO"
+                            op_found_sat = False
                         End If
                         If (op_found_sat = True) Then
                             If (_vigente = False) Then
@@ -1825,6 +1826,7 @@ Public Class CLS_Invoices
                 msg = msg + "Los comprobantes han sido actualizados en base a la información del SAT, de la siguiente manera: " & ControlChars.NewLine
                 msg = msg & _ComprobantesCanceladosEnSAT.ToString() & " comprobantes cancelados en SAT." & ControlChars.NewLine
                 msg = msg & _ComprobantesCanceladosEnSAT.ToString() & " comprobantes cancelados en el Sistema." & ControlChars.NewLine
+                Return True
 
             End If
         Catch ex As Exception
