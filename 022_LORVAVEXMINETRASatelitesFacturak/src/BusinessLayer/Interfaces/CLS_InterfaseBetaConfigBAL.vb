@@ -193,7 +193,7 @@ Public Class CLS_InterfaseBetaConfigBAL
                 .Letter = "C"
                 .Read_Only = False
                 .SectionType = "E"
-                .TabIndex = 20
+                .TabIndex = 22
             End With
             NFields.Add(NField)
 
