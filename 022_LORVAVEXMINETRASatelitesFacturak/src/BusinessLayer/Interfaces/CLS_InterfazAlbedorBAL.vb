@@ -16,10 +16,11 @@ Public Class CLS_InterfazAlbedorBAL
     ''' <remarks></remarks>
     Public Function CreateInterfazFileReport(ByVal Data As DataTable,
                                              ByVal fileName As String)
+        Dim sw As System.IO.StreamWriter = Nothing
         Try
             ' This StreamWriter creates the file or overwrites an existing one. An empty table
             ' leaves an empty file.
-            Dim sw As New System.IO.StreamWriter(fileName)
+            sw = New System.IO.StreamWriter(fileName)
             Dim bufferA, bufferB, bufferC, bufferD, bufferE As System.Text.StringBuilder
             Dim line As String
             Dim sRfcEmisor, sRfcReceptor As String
@@ -77,6 +78,8 @@ Public Class CLS_InterfazAlbedorBAL
 
         Catch ex As Exception
             Throw ex
+        Finally
+            If sw IsNot Nothing Then sw.Close()
         End Try
     End Function
 
