@@ -25,8 +25,9 @@ Public Class CLS_InterfazEvnerenBAL
     ''' <remarks></remarks>
     Public Function CreateInterfazSapReport(ByVal Data As DataTable,
                                        ByVal fileName As String)
+        Dim sw As System.IO.StreamWriter = Nothing
         Try
-            Dim sw As New System.IO.StreamWriter(fileName)
+            sw = New System.IO.StreamWriter(fileName)
             Dim bufferA, bufferB, bufferC, bufferD, bufferE As System.Text.StringBuilder
             Dim line As String
             Dim sRfcEmisor As String
@@ -91,6 +92,7 @@ Public Class CLS_InterfazEvnerenBAL
             Return sw
 
         Catch ex As Exception
+            If sw IsNot Nothing Then sw.Close()
             Throw ex
         End Try
     End Function
