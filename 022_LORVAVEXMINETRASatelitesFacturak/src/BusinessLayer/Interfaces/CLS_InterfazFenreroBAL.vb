@@ -54,8 +54,8 @@ Public Class CLS_InterfazFenreroBAL
                                 ' Dir returns only the file name, so the source folder is
                                 ' prepended again for the copy. The same name is kept at the
                                 ' destination.
-                                Dim SourceFileXML As String = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.xml")
-                                Dim SourceFilePDF As String = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.pdf")
+                                Dim SourceFileXML As String = FindInvoiceFile(AddendaDirectory.Trim, FileNamePDFXML, ".xml")
+                                Dim SourceFilePDF As String = FindInvoiceFile(AddendaDirectory.Trim, FileNamePDFXML, ".pdf")
 
                                 FileSystem.FileCopy(AddendaDirectory & SourceFileXML, ActualizedInvoicedFilesSourceDirectory & SourceFileXML)
                                 FileSystem.FileCopy(AddendaDirectory & SourceFilePDF, ActualizedInvoicedFilesSourceDirectory & SourceFilePDF)
@@ -67,8 +67,8 @@ Public Class CLS_InterfazFenreroBAL
                             If Not IO.Directory.Exists(InvoicedFilesSourceDirectory) Then
                                 IO.Directory.CreateDirectory(InvoicedFilesSourceDirectory)
                             End If
-                            Dim SourceFileXML As String = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.xml")
-                            Dim SourceFilePDF As String = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.pdf")
+                            Dim SourceFileXML As String = FindInvoiceFile(AddendaDirectory.Trim, FileNamePDFXML, ".xml")
+                            Dim SourceFilePDF As String = FindInvoiceFile(AddendaDirectory.Trim, FileNamePDFXML, ".pdf")
 
                             FileSystem.FileCopy(AddendaDirectory & SourceFileXML, InvoicedFilesSourceDirectory & SourceFileXML)
                             FileSystem.FileCopy(AddendaDirectory & SourceFilePDF, InvoicedFilesSourceDirectory & SourceFilePDF)
@@ -80,8 +80,8 @@ Public Class CLS_InterfazFenreroBAL
                             IO.Directory.CreateDirectory(InvoicedFilesSourceDirectory)
                         End If
                         ' With no order number, both files go directly into the repository root.
-                        Dim SourceFileXML As String = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.xml")
-                        Dim SourceFilePDF As String = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.pdf")
+                        Dim SourceFileXML As String = FindInvoiceFile(AddendaDirectory.Trim, FileNamePDFXML, ".xml")
+                        Dim SourceFilePDF As String = FindInvoiceFile(AddendaDirectory.Trim, FileNamePDFXML, ".pdf")
 
                         FileSystem.FileCopy(AddendaDirectory & SourceFileXML, InvoicedFilesSourceDirectory & SourceFileXML)
                         FileSystem.FileCopy(AddendaDirectory & SourceFilePDF, InvoicedFilesSourceDirectory & SourceFilePDF)
@@ -102,8 +102,8 @@ Public Class CLS_InterfazFenreroBAL
                     Dim SourceFileXML As String
                     Dim SourceFilePDF As String
 
-                    SourceFileXML = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.xml")
-                    SourceFilePDF = Dir(AddendaDirectory.Trim & FileNamePDFXML & "*.pdf")
+                    SourceFileXML = FindInvoiceFile(AddendaDirectory.Trim, FileNamePDFXML, ".xml")
+                    SourceFilePDF = FindInvoiceFile(AddendaDirectory.Trim, FileNamePDFXML, ".pdf")
 
                     FileSystem.FileCopy(AddendaDirectory & SourceFileXML, InvoicedFilesSourceDirectory & SourceFileXML)
                     FileSystem.FileCopy(AddendaDirectory & SourceFilePDF, InvoicedFilesSourceDirectory & SourceFilePDF)
@@ -120,6 +120,18 @@ Public Class CLS_InterfazFenreroBAL
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' First file in Folder named Prefix, then anything, then Extension, skipping names where a digit
+    ''' follows the prefix (they belong to another folio: folio 12 and A123.xml).
+    ''' </summary>
+    Private Shared Function FindInvoiceFile(ByVal Folder As String, ByVal Prefix As String, ByVal Extension As String) As String
+        Dim Found As String = Dir(Folder & Prefix & "*" & Extension)
+        Do While Found <> String.Empty AndAlso Found.Length > Prefix.Length AndAlso Char.IsDigit(Found(Prefix.Length))
+            Found = Dir()
+        Loop
+        Return Found
+    End Function
 
 End Class
 #End Region
