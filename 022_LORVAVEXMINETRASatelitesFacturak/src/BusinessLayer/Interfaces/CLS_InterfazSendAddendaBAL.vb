@@ -74,6 +74,7 @@ Namespace BusinessLayer.Interfaces
                         Try
                             'Obtengo la información del proceso padre.
                             myOperation = New CLS_InterfaseGenericOperationInfo
+                            DrMensaje = Nothing
                             With myOperation
                                 Dim OperacionInfo As New CLS_OperacionInfo
                                 ' IIf evaluates both arguments, which is harmless here because
@@ -94,8 +95,8 @@ Namespace BusinessLayer.Interfaces
                                 myOperation = DAO.GetGenericSQLOperation(myOperation)
 
                                 ' One row is reused for every invoice. Each call overwrites the
-                                ' file fields, but UUID is only overwritten when a stamp is found
-                                ' in the file.
+                                ' file fields, and UUID is cleared when no stamp is found in the
+                                ' file.
                                 valRow = GetRowToValidateFromFile(myOperation.FacturakFileNameTXT, valRow)
                                 Dim ErrorCount As Integer = 0
                                 If ImportValidationBAL.IsValidForImport(ImportValidationBAL.LoadComprobante(myOperation.FacturakFileNameTXT, valRow("Version").ToString), valRow, ErrorCount) Then
@@ -114,6 +115,8 @@ Namespace BusinessLayer.Interfaces
                                     ' IIf evaluates both branches. When the file text is DBNull,
                                     ' the XML already stored on the invoice is kept.
                                     Comprobante.CFDXML = IIf(Not IsDBNull(valRow("CFDXMLString")), valRow("CFDXMLString"), Comprobante.CFDXML)
+                                Else
+                                    Throw New Exception(String.Format("No se encontró el comprobante con UUID [{0}].", valRow("UUID")))
                                 End If
 
                                 Dim AddendaTypeCode As String = AddendaTypeBAL.GetAddendaTypeCode(Comprobante)
@@ -147,6 +150,9 @@ Namespace BusinessLayer.Interfaces
 
                             'Inicio contaminando el objeto de mensaje con la descripción de la excepción
                             myOperation.IsError = True 'Con esto me aseguro de que el mover archivos me ponga la carpeta de no-procesados
+                            If DrMensaje Is Nothing Then
+                                DrMensaje = SetNewMensaje(myOperation, 0, False, "Procesando archivo (0).")
+                            End If
                             SetNewMensaje(DrMensaje, 999, True, NewException.Message)
                             'Reporto el error
                             myOperation.FacturakProcesado = True
@@ -536,9 +542,12 @@ Namespace BusinessLayer.Interfaces
             Row("CFDXMLString") = CLS_ImportCFDBAL.ReadTextFile(FileName)
             Dim Handler As New CFDLib.Bussines.FacturaHandler
             Dim Timbre As CFDLib.Entities.TimbreFiscalDigitalEntity = Handler.GetTimbreFiscalDigital(Row("CFDXMLString").ToString.Trim)
-            ' UUID is only written when the table has that column and a stamp was found.
+            ' UUID is written when the table has that column and a stamp was found; without a
+            ' stamp it is cleared, so the reused row does not keep a previous value.
             If Row IsNot Nothing AndAlso Row.Table.Columns.Contains("UUID") AndAlso Timbre IsNot Nothing Then
                 Row("UUID") = Timbre.UUID
+            ElseIf Row IsNot Nothing AndAlso Row.Table.Columns.Contains("UUID") Then
+                Row("UUID") = DBNull.Value
             End If
 
             Return Row
