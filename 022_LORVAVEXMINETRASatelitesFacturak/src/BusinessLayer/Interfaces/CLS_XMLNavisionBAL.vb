@@ -313,12 +313,12 @@ Namespace BusinessLayer.Interfaces
                     For Each dr As DataRow In dtLines.Rows
                         operacionDetalleInfo = New CLS_OperacionDetalleInfo
                         With operacionDetalleInfo
-                            ' Importe takes amountForeignCurrency as it is, not Cantidad ×
-                            ' ValorUnitario. For example, quantity 2 with amount 100 gives
-                            ' ValorUnitario 100 and Importe 100.
+                            ' Importe takes amountForeignCurrency as it is, and ValorUnitario is
+                            ' that amount divided by Cantidad. For example, quantity 2 with
+                            ' amount 100 gives ValorUnitario 50 and Importe 100.
                             .Cantidad = CDec(dr("quantity"))
                             .Descripcion = String.Format("{0}, {1}", dr("Type"), dr("accountID"))
-                            .ValorUnitario = CDec(dr("amountForeignCurrency"))
+                            .ValorUnitario = If(.Cantidad <> 0, CDec(dr("amountForeignCurrency")) / .Cantidad, CDec(dr("amountForeignCurrency")))
                             .Importe = CDec(dr("amountForeignCurrency"))
                             .Unidades = "Servicio"
                         End With
