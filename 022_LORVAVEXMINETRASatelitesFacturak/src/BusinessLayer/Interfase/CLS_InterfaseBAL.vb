@@ -112,7 +112,7 @@ Public Class CLS_InterfaseBAL
                                 oComprobanteBAL.SendByMail3(comprobanteInfo, infoOperacion, gSystemConfig.AutomaticSendToMailNota, gSystemConfig.AutomaticSendToPrinterNota,
                                                             gSystemConfig.PrinterNameNotas, "", "", "")
                             Case Else
-                                oComprobanteBAL.SendByMail3(comprobanteInfo, infoOperacion, True, True, gSystemConfig.AutomaticSendToPrinterFactura, "", "", "")
+                                oComprobanteBAL.SendByMail3(comprobanteInfo, infoOperacion, True, True, gSystemConfig.PrinterNameFacturas, "", "", "")
                         End Select
 
                         SetNewMensaje(filex, 3, True, "Impresión/Envio de forma correcta(5)")
@@ -208,6 +208,8 @@ Public Class CLS_InterfaseBAL
                 mensaje = String.Format("Encabezado contiene {0} col, se requiere {1} col.", fields.Length, 46)
                 Throw New Exception(mensaje)
             End If
+            ' Fields 46 to 52 (remarks 4 and 5, extra numbers) may be missing; they are read as empty.
+            If fields.Length < 53 Then fields = fields.Concat(Enumerable.Repeat(String.Empty, 53 - fields.Length)).ToArray()
 
             Dim oSucursalBL As CLS_SucursalBAL = New CLS_SucursalBAL
 
@@ -345,7 +347,7 @@ Public Class CLS_InterfaseBAL
 
 
     Public Sub GetInfoDetailsFromFile(ByVal FileInfo As CLS_FileInfo) Implements IFacturakFilesInterfase.GetInfoDetailsFromFile
-        Dim objFile As IO.StreamReader
+        Dim objFile As IO.StreamReader = Nothing
         Dim rowData As String
         Dim fields() As String
         Dim IsError As Boolean = False
@@ -403,11 +405,13 @@ Public Class CLS_InterfaseBAL
             objFile.Close()
         Catch ex As Exception
             Throw ex
+        Finally
+            If objFile IsNot Nothing Then objFile.Close()
         End Try
     End Sub
 
     Public Sub GetInfoCCEFromFile(ByVal FileInfo As CLS_FileInfo) Implements IFacturakFilesInterfase.GetInfoCCEFromFile
-        Dim objFile As IO.StreamReader
+        Dim objFile As IO.StreamReader = Nothing
         Dim rowData As String
         Dim fields() As String
         Dim IsError As Boolean = False
@@ -498,6 +502,8 @@ Public Class CLS_InterfaseBAL
             objFile.Close()
         Catch ex As Exception
             Throw ex
+        Finally
+            If objFile IsNot Nothing Then objFile.Close()
         End Try
     End Sub
 
