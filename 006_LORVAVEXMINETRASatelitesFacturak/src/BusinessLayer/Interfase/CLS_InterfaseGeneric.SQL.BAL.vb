@@ -455,7 +455,7 @@ Namespace BusinessLayer.Interfase
                                     Case TypeCFD.Traslado
                                         InterfaseCartaPorteBal.SendByMail(theComprobanteInfo, gSystemConfig.AutomaticSendToMailFactura)
                                     Case Else
-                                        theComprobanteBAL.SendByMail3(theComprobanteInfo, theOperationInfo, True, True, gSystemConfig.AutomaticSendToPrinterFactura, "", "", "")
+                                        theComprobanteBAL.SendByMail3(theComprobanteInfo, theOperationInfo, True, True, gSystemConfig.PrinterNameFacturas, "", "", "")
                                 End Select
                                 SetNewMensaje(dr, 3, True, "Impresión/Envio de forma correcta(5)")
                                 ExecuteFeedBackProcess(theInterfaseInfo, theComprobanteInfo, Nothing)
