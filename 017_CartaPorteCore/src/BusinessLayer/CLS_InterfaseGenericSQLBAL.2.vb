@@ -537,7 +537,7 @@ Namespace BusinessLayer
                                             MOD_General.gSystemConfig.AutomaticSendToMailNota, MOD_General.gSystemConfig.AutomaticSendToPrinterNota,
                                             MOD_General.gSystemConfig.PrinterNameNotas, "", "", "")
                                     Case Else
-                                        oComprobanteBL.SendByMail3(comprobanteInfo, OperacionInfo, True, True, MOD_General.gSystemConfig.AutomaticSendToPrinterFactura, "", "", "")
+                                        oComprobanteBL.SendByMail3(comprobanteInfo, OperacionInfo, True, True, MOD_General.gSystemConfig.PrinterNameFacturas, "", "", "")
                                 End Select
 
                                 SetNewMensaje(currentRowMsj, 3, True, "Impresión/Envio de forma correcta(5)")
