@@ -528,7 +528,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                 End If
                                 oComprobanteBAL.SendByMail3(lComprobante, lOperacion, gSystemConfig.AutomaticSendToMailNota, gSystemConfig.AutomaticSendToPrinterNota, gSystemConfig.PrinterNameNotas, "", strReimprimir, itemRow("FacturakFileNameTXT").ToString)
                             Case Else
-                                oComprobanteBAL.SendByMail3(lComprobante, lOperacion, True, True, gSystemConfig.AutomaticSendToPrinterFactura, "", strReimprimir, itemRow("FacturakFileNameTXT").ToString)
+                                oComprobanteBAL.SendByMail3(lComprobante, lOperacion, True, True, gSystemConfig.PrinterNameFacturas, "", strReimprimir, itemRow("FacturakFileNameTXT").ToString)
                         End Select
 
                         LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 3, True, "Impresión/Envio de forma correcta(5)")
