@@ -388,7 +388,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                         InterfaseCartaPorteBal.SendByMail(Comprobante, gSystemConfig.AutomaticSendToMailFactura)
 
                                     Case Else
-                                        rnComprobante.SendByMail3(Comprobante, Operacion, True, True, gSystemConfig.AutomaticSendToPrinterFactura, "", "", "")
+                                        rnComprobante.SendByMail3(Comprobante, Operacion, True, True, gSystemConfig.PrinterNameFacturas, "", "", "")
                                 End Select
 
                                 SetNewMensaje(MensajeTrapingDeErrorConTrancision, 3, True, "Impresión/Envio de forma correcta(" & 5 & ")")
