@@ -570,7 +570,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                             Case Else
                                 ' Types other than Ingreso and Egreso always ask for both mail and
                                 ' print.
-                                oComprobanteBalCFDI.SendByMail3(oComprobante, oOperacion, True, True, gSystemConfig.AutomaticSendToPrinterFactura, "", sProceso, oDtRowInvoice("FacturakFileNameTXT").ToString)
+                                oComprobanteBalCFDI.SendByMail3(oComprobante, oOperacion, True, True, gSystemConfig.PrinterNameFacturas, "", sProceso, oDtRowInvoice("FacturakFileNameTXT").ToString)
                         End Select
                         SetNewMensaje(oDtRowMsgHeader, 3, True, String.Format("Impresión/Envio de forma correcta(5)"))
 
