@@ -452,8 +452,8 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
 
     ''' <summary>
-    ''' Builds a log entry for the accounting-account events. Any exception is swallowed, so the
-    ''' caller always gets an object back, possibly only partly filled.
+    ''' Builds a log entry for the accounting-account events. Any exception is rethrown with the
+    ''' method name as prefix.
     ''' </summary>
     Function FillBitacoraObject(ByVal OperacionInfo As LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo, ByVal Evento As String, Optional ByVal Position As Integer = 0) As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Interfaces.CLS_BitacoraWelvoNiaInfo
         Dim cliente As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ClienteInfo
@@ -478,18 +478,16 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                             cuenta = True
                         End If
 
-                        ' IIf evaluates both branches, so CveCtaContable.ToString runs even when
-                        ' cuenta is False. If it throws, the catch below leaves UsuarioEvento and
-                        ' Message unset.
-                        .Descripcion = IIf(cuenta, String.Format("Se generó una cuenta contable: {0} al cliente: {1}", cliente.CveCtaContable.ToString.Trim, OperacionInfo.Receptor.RazonSocial), String.Format("No se generó una cuenta contable al cliente: {0}", OperacionInfo.Receptor.RazonSocial))
+                        ' If evaluates only the chosen branch, so CveCtaContable.ToString runs
+                        ' only when the client has an account.
+                        .Descripcion = If(cuenta, String.Format("Se generó una cuenta contable: {0} al cliente: {1}", cliente.CveCtaContable.ToString.Trim, OperacionInfo.Receptor.RazonSocial), String.Format("No se generó una cuenta contable al cliente: {0}", OperacionInfo.Receptor.RazonSocial))
 
 
                     Case "Genera CtaContable a Producto"
                         Dim productoBAL As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ProductoBAL
                         Dim tblProd As DataTable
                         ' Position indexes OperacionInfo.Detalle and defaults to 0. An empty
-                        ' product table makes Rows(0) throw, which the catch below silently
-                        ' absorbs.
+                        ' product table makes Rows(0) throw, which the catch below rethrows.
                         tblProd = productoBAL.cxc_ObtenProductosByClave(OperacionInfo.Detalle(Position).Codigo)
                         If Not String.IsNullOrWhiteSpace(tblProd.Rows(0).Item("CveCtaContable").ToString.Trim) Then
                             cuenta = True
@@ -506,6 +504,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
             End With
         Catch ex As Exception
+            Throw New Exception("FillBitacoraObject: " & ex.Message, ex)
         End Try
 
         Return objBitacora
