@@ -44,7 +44,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
             Dim FacturakPoliza As String = FacRel.Item("cxcFolioPoliza").ToString.Trim
             Dim FacturakFolioSerie As String = FacRel.Item("FolioSerie").ToString.Trim
             Dim FacturakFolio As String = FacRel.Item("FolioNumber").ToString.Trim
-            Dim TotalAPagar As Decimal = IIf(Not IsDBNull(FacRel.Item("TotalAPagar")), Convert.ToDecimal(FacRel.Item("TotalAPagar")), 0)
+            Dim TotalAPagar As Decimal = If(Not IsDBNull(FacRel.Item("TotalAPagar")), Convert.ToDecimal(FacRel.Item("TotalAPagar")), 0D)
             Dim FacturakResidenciaFiscal As String = FacRel.Item("ResidenciaFiscal").ToString.Trim()
             Dim FacturakNumRegIdTrib As String = FacRel.Item("NumRegIdTrib").ToString.Trim()
             ' A null order number becomes an empty string.
@@ -105,7 +105,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
             ' returns. Renaming or reordering must keep those positions.
             Dim FacturakFolioSerie As String = FacRel.Item("FolioNumber").ToString.Trim
             Dim FacturakFolio As String = FacRel.Item("FolioSerie").ToString.Trim
-            Dim TotalAPagar As Decimal = IIf(Not IsDBNull(FacRel.Item("TotalAPagar")), Convert.ToDecimal(FacRel.Item("TotalAPagar")), 0)
+            Dim TotalAPagar As Decimal = If(Not IsDBNull(FacRel.Item("TotalAPagar")), Convert.ToDecimal(FacRel.Item("TotalAPagar")), 0D)
             Dim FacturakResidenciaFiscal As String = FacRel.Item("ResidenciaFiscal").ToString.Trim()
             Dim FacturakNumRegIdTrib As String = FacRel.Item("NumRegIdTrib").ToString.Trim()
             Dim NumeroOrdenItem As String = IIf(Not IsDBNull(FacRel.Item("NoDeOrden")), FacRel.Item("NoDeOrden").ToString.Trim(), "")
