@@ -57,6 +57,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
             '1.- Si existe el Cliente O PRODUCTO continuo
             If oDocPadron.dtEnc.Rows.Count > 0 Then
+                CreateCuentaContable = False
                 '2.- Si el cliente NO tiene Cuenta Contable continuo 
                 If oDocPadron.dtEnc.Rows(0).Item("CveCtaContable").ToString.Trim = "" Then
                     '3.- Creo la cuenta Contable para el cliente o producto
@@ -108,9 +109,9 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                         ' The num_doc>0 condition means a Num_Doc of zero or less selects no rows.
                         Dim oBookDataSet As New CLS_BookDataset(bookName, $"num_doc>0 And num_doc = {Num_Doc}")
                         oExtract.AltaCuenta_Automatica(oBookDataSet, oExtract.GetCuentaInfo(CveSubCuenta), Num_Doc, Nombre, RazonSocial, TipoPers, CveConcepto)
+                        CreateCuentaContable = True
                     End If
                 End If
-                CreateCuentaContable = False
                 Exit Function
             End If
         Catch ex As Exception
