@@ -226,7 +226,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                         ClienteInfo = ClienteBAL.GetClienteByRfc(OperacionInfo.Receptor.Rfc)
 
                         If (Not String.IsNullOrWhiteSpace(ClienteInfo.CveCtaContable)) Then Isvalor = True
-                        .Descripcion = IIf(Isvalor = True, String.Format("Se generó una cuenta contable: {0} al cliente: {1}", ClienteInfo.CveCtaContable.ToString.Trim, OperacionInfo.Receptor.RazonSocial), _
+                        .Descripcion = If(Isvalor = True, String.Format("Se generó una cuenta contable: {0} al cliente: {1}", ClienteInfo.CveCtaContable.ToString.Trim, OperacionInfo.Receptor.RazonSocial), _
                                                            String.Format("No se generó una cuenta contable al cliente: {0}", OperacionInfo.Receptor.RazonSocial))
                     Case "Genera CtaContable a Producto"
                         Dim ProductoBAL As New CLS_ProductoBAL
@@ -243,7 +243,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 .Message = IIf(Isvalor = True, "Cuenta contable generada: ok", "Cuenta contable generada: No")
             End With
         Catch ex As Exception
-
+            Throw New Exception("FillBitacoraObject: " & ex.Message, ex)
         End Try
         Return InfoBitacora
     End Function
