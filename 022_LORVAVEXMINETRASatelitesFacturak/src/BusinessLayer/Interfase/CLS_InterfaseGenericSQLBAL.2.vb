@@ -102,6 +102,7 @@ Namespace BusinessLayer.Interfase
                             Dim BookDs As New CLS_BookDataset(nameBook, String.Format("num_doc>0 And num_doc = {0}", Num_Doc))
 
                             CtaCont.AltaCuenta_Automatica(BookDs, CtaCont.GetCuentaInfo(cveMayor_), Num_Doc, CampoDescrip, CampoDescripLarga, Lastnivel, CtaContaBAN_CTE_DSCT)
+                            Return True
                         End If
                     End If
                 End If
