@@ -1289,9 +1289,10 @@ Namespace BusinessLayer.Interfase
                                         If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
                                             importMsg = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak.ToString()
                                         End If
+                                        Dim envioPagoCorrecto As Boolean = True
                                         If gSystemConfig.AutomaticSendToMailPagos OrElse gSystemConfig.AutomaticSendToPrinterPagos Then
-                                            ' Mail and print failures are ignored; the payment is
-                                            ' still reported as processed.
+                                            ' A mail or print failure is shown as the row's error;
+                                            ' the payment is still reported as processed.
                                             Try
                                                 Dim rcpBAL As New Complementos.CLS_RecepcionPagosBAL
                                                 Dim msgEmail As String = String.Empty
@@ -1312,11 +1313,15 @@ Namespace BusinessLayer.Interfase
                                                 End If
 
                                             Catch ex As Exception
+                                                envioPagoCorrecto = False
+                                                SetNewMensaje(dr, 999, True, ex.Message)
                                             End Try
 
                                         End If
 
-                                        SetNewMensaje(dr, 3, True, "Impresión/Envio de forma correcta(6)")
+                                        If envioPagoCorrecto Then
+                                            SetNewMensaje(dr, 3, True, "Impresión/Envio de forma correcta(6)")
+                                        End If
 
                                         'validaciones para DraroTro (incidencia 5483)
                                         If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
