@@ -874,6 +874,7 @@ Namespace BusinessLayer.Interfase
                                     theInterfaseInfo.FacturakFhaHoraCFD = theComprobanteInfoCFDPago.FechaTimbrado
                                     SetNewMensaje(dr, 3, False, "Imprimiendo comprobante (6)")
 
+                                    Dim envioPagoCorrecto As Boolean = True
                                     If gSystemConfig.AutomaticSendToMailPagos OrElse gSystemConfig.AutomaticSendToPrinterPagos Then
                                         Try
                                             Dim ComplementoBAL As New CLS_RecepcionPagosBAL
@@ -884,15 +885,19 @@ Namespace BusinessLayer.Interfase
                                             ' The receptor address is joined with DefaultMail
                                             ' using ";". With receptor "A" and default "B" the
                                             ' result is "A;B". With no receptor it is "B". If both
-                                            ' are equal, or both are empty, it is empty. Send
-                                            ' errors are ignored.
+                                            ' are equal, or both are empty, it is empty. A send
+                                            ' error is shown as the row's error.
                                             emailDest = If(String.Compare(emailDest, gSystemConfig.DefaultMail) <> 0, $"{emailDest}{If(Not String.IsNullOrEmpty(gSystemConfig.DefaultMail), If(Not String.IsNullOrEmpty(emailDest), $";{gSystemConfig.DefaultMail}", gSystemConfig.DefaultMail), String.Empty)}", String.Empty)
                                             ComplementoBAL.EnvioCorreoPago(theDoctos.Item(0).Id, emailDest, True, False, False, "", "")
                                         Catch ex As Exception
+                                            envioPagoCorrecto = False
+                                            SetNewMensaje(dr, 999, True, ex.Message)
                                         End Try
                                     End If
 
-                                    SetNewMensaje(dr, 3, True, "Impresión/Envio de forma correcta(6)")
+                                    If envioPagoCorrecto Then
+                                        SetNewMensaje(dr, 3, True, "Impresión/Envio de forma correcta(6)")
+                                    End If
                                     ExecuteFeedBackProcess(theInterfaseInfo, theComprobanteInfoCFDPago, Nothing)
                                     ' A failure sending to Zalrevik is only logged in the bitácora
                                     ' and does not fail the payment.
