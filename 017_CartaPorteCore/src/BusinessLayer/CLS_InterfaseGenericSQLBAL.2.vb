@@ -1076,8 +1076,9 @@ Namespace BusinessLayer
                                     ObjInterfase.FacturakFhaHoraCFD = ComprobanteInfo.FechaTimbrado
                                     SetNewMensaje(currentRowMsj, 3, False, "Imprimiendo comprobante (6)")
 
-                                    ' Mail and print failures are swallowed, so the payment still
-                                    ' counts as processed.
+                                    ' A mail or print failure is shown as the row's error; the
+                                    ' payment still counts as processed.
+                                    Dim envioPagoCorrecto As Boolean = True
                                     If MOD_General.gSystemConfig.AutomaticSendToMailPagos OrElse MOD_General.gSystemConfig.AutomaticSendToPrinterPagos Then
                                         Try
                                             'Si se envia confiduracion automatica y envio por correo (ENVIA EL PDF PORQUE NO SE HA TIMBRADO EL PAGO "PRE_PAGO")
@@ -1094,11 +1095,14 @@ Namespace BusinessLayer
 
                                             oRecepcionPagosBAL.EnvioCorreoPago(DiFacturas(0).Id, ListaCorreos, True, False, False, "", "")
                                         Catch ex As Exception
-
+                                            envioPagoCorrecto = False
+                                            SetNewMensaje(currentRowMsj, 999, True, ex.Message)
                                         End Try
 
                                     End If
-                                    SetNewMensaje(currentRowMsj, 3, True, "Impresión/Envio de forma correcta(6)")
+                                    If envioPagoCorrecto Then
+                                        SetNewMensaje(currentRowMsj, 3, True, "Impresión/Envio de forma correcta(6)")
+                                    End If
 
                                     'Esta linea manda a bitácora de cambios
                                     Me.ExecuteFeedBackProcess(ObjInterfase, ComprobanteInfo, Nothing)
