@@ -1185,8 +1185,9 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                     ' The recipient list starts with the receiver's e-mail, and
                                     ' DefaultMail is appended after ";" when not already contained
                                     ' in it. Example: receiver "R" and default "D" give "R;D", and
-                                    ' an empty receiver gives "D". Any send error is ignored, so
-                                    ' the payment still reports success.
+                                    ' an empty receiver gives "D". A send error is shown as the
+                                    ' row's error; the payment still reports success.
+                                    Dim envioPagoCorrecto As Boolean = True
                                     If gSystemConfig.AutomaticSendToMailPagos OrElse gSystemConfig.AutomaticSendToPrinterPagos Then
                                         Try
                                             Dim oRecepcionPagosBAL1 As New CLS_RecepcionPagosBAL
@@ -1206,9 +1207,13 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
 
                                         Catch ex As Exception
+                                            envioPagoCorrecto = False
+                                            LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 999, True, ex.Message)
                                         End Try
                                     End If
-                                    LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 3, True, "Impresión/Envio de forma correcta(6)")
+                                    If envioPagoCorrecto Then
+                                        LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 3, True, "Impresión/Envio de forma correcta(6)")
+                                    End If
 
 
                                     If gSystemConfig.ImportProcess = 30 Then
