@@ -248,8 +248,8 @@ Public Class CLS_SoldeniaOperacionBAL
                         pathxml = String.Format("{0}\factura.xml", TempPath)
 
                         cfdxmlresults = CFD.GeneraFacturaEx(Certificado, FolioLorvavex, ComprobanteToCFD, certificado_path, pathxml)
-                        cfdxmlresults.Fecha = ComprobanteToCFD.Fecha 'store comprobante date
                         If Not cfdxmlresults Is Nothing Then
+                            cfdxmlresults.Fecha = ComprobanteToCFD.Fecha 'store comprobante date
                             NewComprobante = New CLS_ComprobanteInfo
                             NewComprobante.CertificateSerialNumber = cfdxmlresults.NoCertificado
                             NewComprobante.CFDXML = cfdxmlresults.CFDXML.Trim
