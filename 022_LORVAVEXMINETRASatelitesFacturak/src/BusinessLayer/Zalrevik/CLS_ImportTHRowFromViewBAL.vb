@@ -78,7 +78,7 @@ Public Class CLS_ImportTHRowFromViewBAL
                             End With
                         Case Else
                             With NewGMaestraFromView
-                                .PeriodicidadPago = If(IsDBNull(RowFromView.Item("PERIODICIDAD_NOMINA")) = False, RowFromView.Item("PERIODICIDAD_PAGO"), "")
+                                .PeriodicidadPago = If(IsDBNull(RowFromView.Item("PERIODICIDAD_NOMINA")) = False, RowFromView.Item("PERIODICIDAD_NOMINA"), "")
                                 .XML = If(IsDBNull(RowFromView.Item("XML_CADENA")) = False, RowFromView.Item("XML_CADENA"), "")
                             End With
                     End Select
@@ -124,7 +124,7 @@ Public Class CLS_ImportTHRowFromViewBAL
                                 .PeriodicidadPago = If(IsDBNull(RowFromView.Item("PERIODICIDAD_PAGO")) = False, RowFromView.Item("PERIODICIDAD_PAGO"), "")
                                 .XML = If(IsDBNull(RowFromView.Item("XML_VALUE")) = False, RowFromView.Item("XML_VALUE"), "")
                             Case Else
-                                .PeriodicidadPago = If(IsDBNull(RowFromView.Item("PERIODICIDAD_NOMINA")) = False, RowFromView.Item("PERIODICIDAD_PAGO"), "")
+                                .PeriodicidadPago = If(IsDBNull(RowFromView.Item("PERIODICIDAD_NOMINA")) = False, RowFromView.Item("PERIODICIDAD_NOMINA"), "")
                                 .XML = If(IsDBNull(RowFromView.Item("XML_CADENA")) = False, RowFromView.Item("XML_CADENA"), "")
                         End Select
                     End With
