@@ -104,6 +104,8 @@ Public Class CLS_ImportTxtFileBAL
             ' passed on.
             Throw New Exception(ex.Message)
 
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
         Return ComprobanteInfo
     End Function
@@ -259,6 +261,8 @@ Public Class CLS_ImportTxtFileBAL
         Catch ex As Exception
             Throw New Exception(ex.Message)
 
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
         Return ComprobanteInfo
     End Function
