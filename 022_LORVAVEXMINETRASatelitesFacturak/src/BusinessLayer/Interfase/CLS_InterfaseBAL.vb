@@ -584,10 +584,11 @@ Public Class CLS_InterfaseBAL
             FileInfo.FileDetalle = targetDetFileName
             FileInfo.FileCCE = targetCceFileName
         Catch ex As Exception
-            ' Every error is caught and not rethrown, so a failed move never interrupts the
-            ' caller's catch block. If the failure happens part way through, the file paths on
-            ' FileInfo keep their old values.
+            ' Every error is caught, written to the event log and not rethrown, so a failed move
+            ' never interrupts the caller's catch block. If the failure happens part way
+            ' through, the file paths on FileInfo keep their old values.
             ex = New CoreException("[" & FileInfo.FileName & "]" & ex.Message, "RelocateErrorFilesTo")
+            LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
         End Try
     End Sub
 
