@@ -649,6 +649,7 @@ Public Class CLS_InterfaseBAL
             FileInfo.FileCCE = mDestinationFileC
         Catch ex As Exception
             ex = New CoreException("[" & FileInfo.FileName & "]" & ex.Message, "RelocateErrorFilesTo")
+            LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
         End Try
     End Sub
 
