@@ -126,6 +126,30 @@ Public Class InterfaseMonitorTests
         Assert.Equal("A", QueueRow("F0001")("FolioSerie").ToString())
     End Sub
 
+    ''' <summary>
+    ''' A header of 46 fields, as few as the check asks for (no remarks 4-5, extra numbers nor field 53), in a serie of its
+    ''' own (B): the worker reads it and saves the operation in serie B's book before sealing it.
+    ''' </summary>
+    <Fact>
+    Public Sub HeaderOfFortySixFieldsBecomesAnOperation()
+        PrepareDatabase()
+        Call New CLS_SerieBAL().Save(New CLS_SerieInfo With {.Serie = "B", .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Ingreso, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True}, True)
+        Dim f(45) As String
+        f(1) = "F" : f(2) = "0" : f(3) = "B" : f(4) = "1" : f(6) = "01" : f(8) = "PUE" : f(10) = "MXN" : f(11) = "1"
+        f(15) = "C2" : f(16) = "XAXX010101000" : f(17) = "Cliente" : f(18) = "Cliente SA" : f(28) = "64000"
+        f(34) = "100" : f(39) = "16" : f(40) = "16" : f(41) = "116"
+        DropThroughWatcher("F0046", String.Join("|", f), "||1|PZA|P1|P1|Producto|100|0|0|16|16|100|obs" & vbCrLf)
+
+        Dim row = RunMonitorUntilDone("F0046")
+
+        Assert.NotNull(row)
+        Assert.True(CBool(row("Guardado")), CStr(row("Proceso")))
+        Dim serie = New CLS_SerieBAL().GetSeriesBySerie("B")
+        Dim operation = DataAccess.SqlHelper.ExecuteDatatable("select * from " & New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA().GetHeaderTableName(serie.BookId), [GLOBAL].CONFIG.SystemConnectionString)
+        Assert.Equal(1, operation.Rows.Count)
+        Assert.Equal(116.0, CDbl(operation.Rows(0)("TotalaPagar")))
+    End Sub
+
     ''' <summary>A header with too few fields: logged as an error, queued as failed and moved to the input folder's error\.</summary>
     <Fact>
     Public Sub MalformedFileIsLoggedAndMovedToTheErrorFolder()
