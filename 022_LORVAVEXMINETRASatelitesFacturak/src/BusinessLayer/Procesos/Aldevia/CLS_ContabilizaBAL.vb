@@ -183,11 +183,11 @@ Public Class CLS_ContabilizaBAL
                                                 If(rowFactura.Table.Columns.Contains("NumReferencia") AndAlso Not IsDBNull(rowFactura("NumReferencia")), rowFactura("NumReferencia"), ""))
 
                 ' Saldo is tried before TotalAPagar so a partly paid invoice is posted for its
-                ' outstanding balance. Cargo or Credito are read only when neither of those
+                ' outstanding balance. Cargo, Credito or Abono are read only when neither of those
                 ' columns has a value.
                 TotalAPagarFact = If(rowFactura.Table.Columns.Contains("Saldo") AndAlso Not IsDBNull(rowFactura("Saldo")), rowFactura("Saldo"),
                                                 If(rowFactura.Table.Columns.Contains("TotalAPagar") AndAlso Not IsDBNull(rowFactura("TotalAPagar")), rowFactura("TotalAPagar"),
-                                                   If((rowFactura.Table.Columns.Contains("Cargo") OrElse rowFactura.Table.Columns.Contains("Abono")), If(Not IsDBNull(rowFactura("Cargo")), rowFactura("Cargo"), rowFactura("Credito")), "")))
+                                                   If((rowFactura.Table.Columns.Contains("Cargo") OrElse rowFactura.Table.Columns.Contains("Abono")), If(rowFactura.Table.Columns.Contains("Cargo") AndAlso Not IsDBNull(rowFactura("Cargo")), rowFactura("Cargo"), If(rowFactura.Table.Columns.Contains("Credito") AndAlso Not IsDBNull(rowFactura("Credito")), rowFactura("Credito"), If(rowFactura.Table.Columns.Contains("Abono") AndAlso Not IsDBNull(rowFactura("Abono")), rowFactura("Abono"), 0))), "")))
 
                 ClienteName = If(rowFactura.Table.Columns.Contains("ReceptorName") AndAlso Not IsDBNull(rowFactura("ReceptorName")), rowFactura("ReceptorName"),
                                             If(rowFactura.Table.Columns.Contains("ReferPoliza") AndAlso Not IsDBNull(rowFactura("ReferPoliza")), rowFactura("ReferPoliza"),
@@ -244,7 +244,7 @@ Public Class CLS_ContabilizaBAL
                 Dim porcImporte As Double = (totalImporte / TotalAPagar)
                 For Each rowx As DataRow In dtDet.Rows
                     ' A DBNull Importe posts 0 for that line.
-                    Dim CantidadAbonar As Decimal = CDec(IIf(IsDBNull(rowx("Importe")), 0, rowx("Importe") * porcImporte))
+                    Dim CantidadAbonar As Decimal = CDec(If(IsDBNull(rowx("Importe")), 0, rowx("Importe") * porcImporte))
                     Dim CveConceptoServicio As String = rowx("ClaveProducto").ToString().Trim()
                     ObtenProducto(CveConceptoServicio)
                     ' From here the service is the product key and the department comes from the
@@ -253,8 +253,8 @@ Public Class CLS_ContabilizaBAL
                     SERVICIO = CveConceptoServicio
                     DEPTO = ObtenDepartamento_eProduct(CveConceptoServicio)
                     Dim eProductCarga As New eBook.BusinessLayer.CLS_BookDataset("eProduct", $"Clave = '{CveConceptoServicio.Replace("'", "''")}'")
-                    Dim CveCtaIngreso As String = eProductCarga.HeaderTable.Rows(0)("CveCtaContable")
-                    Dim CveDeptoeProduct As String = eProductCarga.HeaderTable.Rows(0)("CveDepto")
+                    Dim CveCtaIngreso As String = eProductCarga.HeaderTable.Rows(0)("CveCtaContable").ToString()
+                    Dim CveDeptoeProduct As String = eProductCarga.HeaderTable.Rows(0)("CveDepto").ToString()
 
                     Dim CuentaContableCliente As String = CveCtaIngreso
                     If DEPTO.ToString().Trim() = "" Then
@@ -417,7 +417,7 @@ Public Class CLS_ContabilizaBAL
                 End If
                 If Not String.IsNullOrWhiteSpace(Estatus) AndAlso Estatus = "C" Then '4/enero/2019
                     .ReferenciaMovto = "CANCELA FAC/" & SerieFactura & NumFactura & If(Not String.IsNullOrWhiteSpace(ReceptorName), ReceptorName, "")
-                Else
+                ElseIf EsCancelacion Then
                     If Estatus = "P" Then
                         .ReferenciaMovto = "CANCELA PAG/" & SerieFactura & NumFactura & If(Not String.IsNullOrWhiteSpace(ReceptorName), ReceptorName, "")
                     Else
@@ -445,7 +445,7 @@ Public Class CLS_ContabilizaBAL
                 .IdCapturaContable = IdCapturaContable
                 .NumMovimiento = 1
                 ' A cancellation posts the amount as a credit, or as a charge for Estatus "P".
-                ' Otherwise a non-negative amount is a charge, or a credit for "Polizas". A
+                ' Otherwise a non-negative amount is a charge, or a credit for "P". A
                 ' negative amount is negated and goes to the charge side for "P" and the credit
                 ' side for anything else, so -150 with "F" becomes a credit of 150.
                 If EsCancelacion Then
@@ -458,7 +458,7 @@ Public Class CLS_ContabilizaBAL
                     End If
                 Else
                     If Not CantidadAbonar < 0 Then
-                        If Estatus = "Polizas" Then
+                        If Estatus = "P" Then
                             .Credito = CantidadAbonar
                             .Cargo = 0
                         Else
@@ -528,7 +528,7 @@ Public Class CLS_ContabilizaBAL
                 End If
                 If Not String.IsNullOrWhiteSpace(Estatus) AndAlso Estatus = "C" Then '4/enero/2019
                     .ReferenciaMovto = "CANCELA FAC/" & SerieFactura & NumFactura & If(Not String.IsNullOrWhiteSpace(ReceptorName), ReceptorName, "")
-                Else
+                ElseIf EsCancelacion Then
                     If Estatus = "P" Then
                         .ReferenciaMovto = "CANCELA PAG/" & SerieFactura & NumFactura & If(Not String.IsNullOrWhiteSpace(ReceptorName), ReceptorName, "")
                     Else
