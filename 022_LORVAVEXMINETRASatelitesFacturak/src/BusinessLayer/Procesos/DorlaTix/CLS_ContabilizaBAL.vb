@@ -200,8 +200,7 @@ Namespace BusinessLayer.Procesos.DorlaTix
                 Dim Moneda As String = IIf(IsDBNull(ComprobanteInfo.Item("Moneda")), "", ComprobanteInfo.Item("Moneda")).ToString.ToUpper
 
                 ' Moneda is null-safe and upper-cased. Only MXN checks the client's peso account
-                ' here, and only USD checks the foreign accounts below, so any other currency is
-                ' posted on the foreign accounts without that check.
+                ' here; any other currency checks the foreign accounts below.
                 If Moneda = "MXN" Then
                     StrRes = Valida_CuentaCliente(ComprobanteInfo)
                     If StrRes <> "" Then Return StrRes
@@ -239,9 +238,9 @@ Namespace BusinessLayer.Procesos.DorlaTix
                     CtaComplementar = Rows(0).Item("CtaComplementar").ToString().Trim()
                 End If
 
-                ' Both foreign accounts must be set, exist and be level 8 before a USD invoice is
-                ' posted.
-                If Moneda = "USD" Then
+                ' Both foreign accounts must be set, exist and be level 8 before a non-MXN invoice
+                ' is posted.
+                If Moneda <> "MXN" Then
 
                     If CtaMonedaExtran = "" Then
                         Return "El cliente no tiene configurada Cuenta de: CveCtaMonedaExtranjera"
