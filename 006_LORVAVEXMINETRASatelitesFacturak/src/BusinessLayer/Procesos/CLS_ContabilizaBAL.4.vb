@@ -318,7 +318,7 @@ Namespace BusinessLayer.Procesos
                 Return newRegDetInfo
 
             Catch ex As Exception
-                Throw New Exception(String.Format("inserta_ImpDerecho:    " & ex.Message))
+                Throw New Exception("inserta_ImpDerecho:    " & ex.Message)
 
             End Try
         End Function
@@ -379,7 +379,7 @@ Namespace BusinessLayer.Procesos
                 Return newRegDetInfo
 
             Catch ex As Exception
-                Throw New Exception(String.Format("inserta_ISH: " & ex.Message))
+                Throw New Exception("inserta_ISH: " & ex.Message)
             End Try
         End Function
 #End Region
