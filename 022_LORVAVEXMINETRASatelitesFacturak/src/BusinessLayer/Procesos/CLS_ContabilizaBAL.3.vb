@@ -213,7 +213,7 @@ Partial Public Class CLS_ContabilizaBAL
 
                 Dim ImporteFactura As Double = rowFactura("TotalAPagar")
                 Dim Moneda As String = If(IsDBNull(rowFactura("Moneda")), "", rowFactura("Moneda"))
-                Dim Paridad As Double = If(IsDBNull(rowFactura("Paridad")), "", rowFactura("Paridad"))
+                Dim Paridad As Double = If(IsDBNull(rowFactura("Paridad")), 0, rowFactura("Paridad"))
 
                 If ConfigGralCxCInfo.FacturasAPolizasDolaresAsientoComplementaria = "S" Then
 
