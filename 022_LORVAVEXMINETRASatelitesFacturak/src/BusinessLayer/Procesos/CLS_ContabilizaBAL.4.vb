@@ -157,7 +157,7 @@ Partial Public Class CLS_ContabilizaBAL
                 importe = rowFactura.Item("TotalAPagar")
 
                 Dim moneda As String = IIf(IsDBNull(rowFactura.Item("Moneda")), "", rowFactura.Item("Moneda"))
-                Dim paridad As Double = IIf(IsDBNull(rowFactura.Item("Paridad")), "", rowFactura.Item("Paridad"))
+                Dim paridad As Double = IIf(IsDBNull(rowFactura.Item("Paridad")), 0, rowFactura.Item("Paridad"))
 
 
                 ' With the complementary-entry setting "S", a USD amount is turned into dollars,
@@ -267,7 +267,7 @@ Partial Public Class CLS_ContabilizaBAL
             Return ISH
 
         Catch ex As Exception
-            Throw New Exception(String.Format("inserta_ISH: " + ex.Message))
+            Throw New Exception("inserta_ISH: " + ex.Message)
         End Try
     End Function
     ''' <summary>
@@ -319,7 +319,7 @@ Partial Public Class CLS_ContabilizaBAL
             Return Imp_Derecho
 
         Catch ex As Exception
-            Throw New Exception(String.Format("inserta_ImpDerecho:    " + ex.Message))
+            Throw New Exception("inserta_ImpDerecho:    " + ex.Message)
         End Try
     End Function
     ''' <summary>
