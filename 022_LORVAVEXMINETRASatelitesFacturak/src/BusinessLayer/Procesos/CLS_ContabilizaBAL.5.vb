@@ -115,9 +115,8 @@ Partial Public Class CLS_ContabilizaBAL
                 MontoMovimientoRef = CDbl(rowFactura("TotalAPagar"))
                 'Monto y Moneda pasan en la referencia
                 Dim MonedaMovimientoRef As String = CStr(IIf(IsDBNull(rowFactura("Moneda")), "", rowFactura("Moneda")))
-                ' Paridad must be present. An empty value fails conversion and surfaces as an
-                ' inserta_Cargo error.
-                Dim ParidadMovimientoRef As Double = CDbl(IIf(IsDBNull(rowFactura("Paridad")), "", rowFactura("Paridad")))
+                ' A missing Paridad counts as 0.
+                Dim ParidadMovimientoRef As Double = CDbl(IIf(IsDBNull(rowFactura("Paridad")), 0, rowFactura("Paridad")))
 
                 If (Me.ConfigGralCxCInfo.FacturasAPolizasDolaresAsientoComplementaria = "S") Then
                     'SI LA MONEDA DEL XML FUE EN DLLS ENTONCES SE DEBE DE COLOCAR EN LA POLIZA EL MONTO EN DLLS PUES ESA INFORMACION ES LA QUE LLEVA EL XML
