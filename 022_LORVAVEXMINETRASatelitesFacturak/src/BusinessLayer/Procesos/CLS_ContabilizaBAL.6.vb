@@ -304,7 +304,7 @@ Namespace BusinessLayer.Procesos
                 ' rejected and a posting dated month 6 or later goes through; a date inside the
                 ' period skips the check.
                 If Month(FechaPoliza) <> MesProceso Or Year(FechaPoliza) <> AnioProceso Then
-                    If Year(FechaPoliza) <= AnioProceso And Month(FechaPoliza) < MesProceso Then
+                    If Year(FechaPoliza) < AnioProceso Or (Year(FechaPoliza) = AnioProceso And Month(FechaPoliza) < MesProceso) Then
                         Throw New Exception(String.Concat("Fecha de Póliza no debe ser Anterior al Periodo Mes y Anio Proceso del Sistema ( Mes: ", MesProceso, " y Anio: ", AnioProceso, " )."))
                     End If
                 End If
