@@ -33,12 +33,14 @@ Namespace BusinessLayer.Procesos
 
                 Dim tempfechaPoliza As Date
                 ' The entry date is the payment date when the payment and the stamping fall in the
-                ' same month number, when this is a cancellation, or when the stamping falls
+                ' same month of the same year (a missing stamping date counts as the payment
+                ' date), when this is a cancellation, or when the stamping falls
                 ' within five days after the payment month ends. Otherwise the stamping date is
                 ' used. DateSerial with day 0 gives the last day of the previous month: for a
                 ' payment on 30 Mar, DateSerial(y, 4, 0) is 31 Mar. A stamping on 4 Apr (not after
                 ' 5 Apr) keeps 30 Mar, while a stamping on 10 Apr moves the entry to 10 Apr.
-                If Month(FechaPago) = Month(fechaTimbrado) Or EsCancelacion = True Or (fechaTimbrado > DateSerial(Year(FechaPago), Month(FechaPago) + 1, 0) And fechaTimbrado <= DateSerial(Year(FechaPago), Month(FechaPago) + 1, 0).AddDays(5)) Then
+                If fechaTimbrado = Nothing Then fechaTimbrado = FechaPago
+                If (Month(FechaPago) = Month(fechaTimbrado) And Year(FechaPago) = Year(fechaTimbrado)) Or EsCancelacion = True Or (fechaTimbrado > DateSerial(Year(FechaPago), Month(FechaPago) + 1, 0) And fechaTimbrado <= DateSerial(Year(FechaPago), Month(FechaPago) + 1, 0).AddDays(5)) Then
                     tempfechaPoliza = FechaPago
                 Else
                     tempfechaPoliza = fechaTimbrado
@@ -212,7 +214,7 @@ Namespace BusinessLayer.Procesos
                     '-------------   4) Manejo de complementaria en cuenta en dólares páso abajo ----------------------------------
                     Dim Facturas2PolizasDolares As String = ""
                     If ConfigGral_Book.dtEnc.Rows(0)("FacturasAPolizasDolares") IsNot Nothing AndAlso ConfigGral_Book.dtEnc.Rows(0)("FacturasAPolizasDolares") IsNot DBNull.Value Then Facturas2PolizasDolares = ConfigGral_Book.dtEnc.Rows(0)("FacturasAPolizasDolares")
-                    If String.IsNullOrWhiteSpace(Facturas2PolizasDolares) AndAlso String.Compare(Facturas2PolizasDolares, "S", True) = 0 Then
+                    If Not String.IsNullOrWhiteSpace(Facturas2PolizasDolares) AndAlso String.Compare(Facturas2PolizasDolares, "S", True) = 0 Then
                         If Not String.IsNullOrEmpty(Moneda2) AndAlso String.Compare(Moneda, "MXN", True) <> 0 Then
 
                             ' Aquí se genera la Factura/Contrarecibo complementaria en Dólares en POLIZA1, con saldo principal en Dólares
@@ -249,7 +251,7 @@ Namespace BusinessLayer.Procesos
                 ' income lines per detail, a second bank charge, and a customer credit, each on
                 ' its own line number.
                 If ConfigGral_Book.dtEnc.Rows(0)("CxCContabilizaCtasOrden") IsNot Nothing AndAlso ConfigGral_Book.dtEnc.Rows(0)("CxCContabilizaCtasOrden") IsNot DBNull.Value Then modalidadTraslado_Poliza = ConfigGral_Book.dtEnc.Rows(0)("CxCContabilizaCtasOrden")
-                If String.IsNullOrWhiteSpace(modalidadTraslado_Poliza) AndAlso String.Compare(modalidadTraslado_Poliza, "S", True) = 0 Then
+                If Not String.IsNullOrWhiteSpace(modalidadTraslado_Poliza) AndAlso String.Compare(modalidadTraslado_Poliza, "S", True) = 0 Then
                     With ConfigGral_Book.dtEnc.Rows(0)
 
                         '---- validar que se hayan capturado las cuentas. '
@@ -261,7 +263,7 @@ Namespace BusinessLayer.Procesos
                             '------ GUARDAR COMPROBANTE SIN disminuir el saldo de la cta. por devengar 
                             Dim CBAL As New eBook.BusinessLayer.Facturak.CLS_ComprobanteBAL
                             For Each drowFactura As DataRow In eFacturasPagar_DataSet.HeaderTable.Rows
-                                If Not IsDBNull(drowFactura("CveBusqueda1") And Not IsDBNull(drowFactura("CveBusqueda2"))) Then
+                                If Not IsDBNull(drowFactura("CveBusqueda1")) AndAlso Not IsDBNull(drowFactura("CveBusqueda2")) Then
 
                                     Dim SerieFactura2 As String = drowFactura("SerieReferencia")
                                     Dim NumFactura2 As String = drowFactura("NumReferencia")
@@ -315,7 +317,7 @@ Namespace BusinessLayer.Procesos
                             Next
 
                             '--- generacion de los creditos en cta. de clientes.
-                            PolizaList.Add(InsertaPagoFacturaCxC_CargoBANCO(.Item("CtaBancoOrden"), MontoPagoTotal, NumFactura, tempfechaPoliza, FolioPoliza, IdCapturaPoliza, EsCancelacion, ServicioCopa_PagoProvedor, "", DetalleLineaPoliza))
+                            PolizaList.Add(InsertaPagoFacturaCxC_CargoBANCO(.Item("CtaBancoOrden"), MontoPagoTotal, NumFactura, tempfechaPoliza, IdCapturaPoliza, FolioPoliza, EsCancelacion, ServicioCopa_PagoProvedor, "", DetalleLineaPoliza))
                             DetalleLineaPoliza += 1
 
                             ' The order-account customer credit carries no UUID and no currency,
