@@ -129,6 +129,7 @@ Namespace BusinessLayer.Procesos
                 Dim folio As String = PolizaBOOK.Save(ListaNotasDePoliza, Nothing)
 
                 Dim msgFolio As String = IIf(String.IsNullOrEmpty(folio), nota("FolioNumber"), folio)
+                If Not String.IsNullOrEmpty(folio) Then Return folio
 
                 'Se hace solo cuando es normal. Para no considerarla contabilizada si es activa o cancelada.
                 If StatusNotaCredito = "N" Then
@@ -254,7 +255,7 @@ Namespace BusinessLayer.Procesos
                 End If
 
                 Dim FolioFactura As String = RowFactura("FolioNumber")
-                Dim SerieFactura As String = RowFactura("FolioSerie")
+                Dim SerieFactura As String = RowFactura("FolioSerie").ToString
 
                 Dim RowPoliza As DataRow = ExisteCancelacionDeFacturaEnPolizas(FolioFactura, SerieFactura)
                 If Not RowPoliza Is Nothing Then
