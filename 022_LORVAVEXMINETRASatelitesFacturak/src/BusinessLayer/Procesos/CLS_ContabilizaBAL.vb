@@ -140,7 +140,7 @@ Namespace BusinessLayer.Procesos
                                 ' Only cancellations can set this flag, when Observaciones25 is
                                 ' BAJA. Then the line items are not posted and only the baja
                                 ' account charge is added.
-                                EmisionAnioAnterior = If(IsDBNull("FolioSerie") = False AndAlso FacturaRow("Observaciones25") = "BAJA", 1, 0)
+                                EmisionAnioAnterior = If(IsDBNull(FacturaRow("Observaciones25")) = False AndAlso FacturaRow("Observaciones25") = "BAJA", 1, 0)
                             End If
                         End If
                     End If
