@@ -268,7 +268,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Return Me.ExecuteDatatable(l_SQL, Nothing, Nothing)
         Catch ex As Exception
-            Throw New Exception(ex.StackTrace)
+            Throw
         End Try
     End Function
 
