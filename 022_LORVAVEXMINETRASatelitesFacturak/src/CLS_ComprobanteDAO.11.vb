@@ -137,7 +137,7 @@ Partial Public Class CLS_ComprobanteDAO
 
 
         Catch ex As Exception
-            Throw New Exception(ex.StackTrace)
+            Throw
         End Try
         Return Nothing
     End Function
