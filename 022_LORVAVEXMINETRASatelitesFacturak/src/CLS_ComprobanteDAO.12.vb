@@ -280,7 +280,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim fechaFinal As Date = fechaActual.AddHours(23)
             fechaFinal = fechaFinal.AddMinutes(59)
             fechaFinal = fechaFinal.AddSeconds(59)
-            fechaFinal = fechaFinal.AddMilliseconds(999)
+            fechaFinal = fechaFinal.AddMilliseconds(997)
 
             Dim ffDesde As String = fechaActual.Year.ToString & "-" & fechaActual.Month.ToString & "-" & fechaActual.Day.ToString _
             & " " & fechaActual.Hour.ToString & ":" & fechaActual.Minute.ToString & ":" & fechaActual.Second.ToString & "." & fechaActual.Millisecond.ToString
