@@ -165,7 +165,7 @@ Partial Public Class CLS_ComprobanteDAO
             Dim Result As DataTable
             Result = New DataTable
             Dim myDate As New Date
-            myDate = FechaInicial
+            myDate = New Date(FechaInicial.Year, FechaInicial.Month, 1)
             Dim periodos As String = String.Empty
             Dim oMaestra As New CLS_MAESTRA
             oMaestra.ConnectionString = ConnectionString
@@ -173,7 +173,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Select Case Direccion
                 Case CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
-                    While myDate < FechaFinal
+                    While myDate <= FechaFinal
                         periodos = periodos & String.Format("'{0}{1}{2}',", m_BookNamePrefix, myDate.Year.ToString("0000"), myDate.Month.ToString("00"))
                         myDate = myDate.AddMonths(1)
                     End While
@@ -184,7 +184,7 @@ Partial Public Class CLS_ComprobanteDAO
                         SQL = String.Empty
                         For Each fila As DataRow In dt.Rows
                             bookName = String.Format("dbENC{0}", fila("cve_bloq").ToString)
-                            SQL &= String.Format("select * from {0} where (num_doc>0)and(InvoiceDate between '{1}' and '{2}')", bookName, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.ToString("yyyy-MM-dd"))
+                            SQL &= String.Format("select * from {0} where (num_doc>0)and(InvoiceDate >= '{1}' and InvoiceDate < '{2}')", bookName, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.AddDays(1).ToString("yyyy-MM-dd"))
                             SQL += " union "
                         Next
                         SQL = SQL.Substring(0, SQL.Length - 7)
@@ -192,7 +192,7 @@ Partial Public Class CLS_ComprobanteDAO
                     End If
                 Case CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas
                     TableName = oMaestra.GetHeaderTableName("eFact_ReceivedCFD")
-                    SQL = String.Format("select * from {0} where (num_doc>0)and(InvoiceDate between '{1}' and '{2}')", TableName, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.ToString("yyyy-MM-dd"))
+                    SQL = String.Format("select * from {0} where (num_doc>0)and(InvoiceDate >= '{1}' and InvoiceDate < '{2}')", TableName, FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.AddDays(1).ToString("yyyy-MM-dd"))
                     Result = SqlHelper.ExecuteDatatable(SQL, ConnectionString)
             End Select
 
@@ -260,7 +260,7 @@ Partial Public Class CLS_ComprobanteDAO
             oMaestra.ConnectionString = ConnectionString
             Dim TableName As String
             TableName = oMaestra.GetHeaderTableName(Book_Name)
-            SQL = String.Format("UPDATE {0} SET ValInterna = (CASE WHEN ValInterna <> 1 THEN 1 ELSE 0 END) where num_doc={1}", TableName, Id)
+            SQL = String.Format("UPDATE {0} SET ValInterna = (CASE WHEN ValInterna = 1 THEN 0 ELSE 1 END) where num_doc={1}", TableName, Id)
             SqlHelper.ExecuteNonQuery(SQL, ConnectionString)
             Return True
         Catch
