@@ -559,7 +559,11 @@ Partial Public Class CLS_ComprobanteDAO
 
                 order += 1
                 colName = "AcuseCancelado"
-                colDefinition = "[" & colName & "] nvarchar(MAX)"
+                If sqloldversion Then
+                    colDefinition = $"[{colName}] text"
+                Else
+                    colDefinition = $"[{colName}] nvarchar(MAX)"
+                End If
                 colDescription = "Guarda el Acuse de Cancelación"
                 If Not Template.Columns.Contains(colName) Then
                     ColumnsDefinitions &= IIf(ColumnsDefinitions.Trim = "", colDefinition, ", " & colDefinition)
