@@ -224,7 +224,7 @@ Partial Public Class CLS_ComprobanteDAO
             sqlString = String.Format("update eEmployee set EstatusMigracionEspirit = 1 where (num_doc > 0) and (NumEmpleado = '{0}') ;", Replace(CveTrabajador.Trim, "'", "''"))
             SqlHelper.ExecuteNonQuery(sqlString, ConnectionString)
         Catch ex As Exception
-            Return 0
+            Throw ex
         End Try
         Return 0
     End Function
@@ -263,7 +263,7 @@ Partial Public Class CLS_ComprobanteDAO
             End If
             Return CresFact06
         Catch ex As Exception
-            Return CresFact06
+            Throw ex
         End Try
     End Function
 
