@@ -85,10 +85,10 @@ Partial Public Class CLS_ComprobanteDAO
             ' e.g. Total 500 becomes -500 for OperationType 2. The balance columns are
             ' untouched.
             Query &= String.Format("UPDATE #Temp_Comprobantes SET Subtotal=Subtotal * -1, IVA = IVA * -1, Total=Total * -1 WHERE OperationType=2") & vbCrLf
-            Dim PropinaPagos As String = If(gGeneralConfig.TipoPagoClientes <> CLS_GeneralConfigInfo.eTipoClientePago.pagoFacturaPagos, " ,isnull(PropinaPagada,0) as Propina,isnull(GranTotal,0) as GranTotal ", String.Empty)
+            Dim sTmpId As String = Guid.NewGuid().ToString("N")
             ' Payments are tied to invoices through the related-document id equal to the
             ' invoice UUID.
-            Query &= String.Format("SELECT OperacionId, IdDocumento, cast(ImpPagado as float) as ImpPagado {1}, isnull(PropinaPagada,0) as Propina, isnull(GranTotal,0) as GranTotal into #Temp_DR from #Temp_Comprobantes C inner join {0} DR on C.UUID = DR.IdDocumento and DR.Num_Doc>0;", DRTableName, PropinaPagos) & vbCrLf
+            Query &= String.Format("SELECT OperacionId, IdDocumento, cast(ImpPagado as float) as ImpPagado, isnull(PropinaPagada,0) as Propina, isnull(GranTotal,0) as GranTotal into #Temp_DR from #Temp_Comprobantes C inner join {0} DR on C.UUID = DR.IdDocumento and DR.Num_Doc>0;", DRTableName) & vbCrLf
             ' Null receipt ids become 0 so the cursor's "<> 0" filter skips payments with no
             ' linked receipt.
             Query &= String.Format("SELECT DR.*,PP.FHA_ALTA,PP.FechaPago, ISNULL(PP.ComprobanteId, 0) AS ComprobanteId, ISNULL(PP.ComprobanteBookId, 0) AS ComprobanteBookId into #Temp_Pagos from #Temp_DR DR inner join {0} PP on DR.OperacionId = PP.Num_Doc  where PP.num_Doc>0;", PagosTableName) & vbCrLf
@@ -104,7 +104,7 @@ Partial Public Class CLS_ComprobanteDAO
             ' would vanish when EXEC ends. The global ## table outlives that scope, so the
             ' following statements can read it. Only the first cursor pass keeps the INTO
             ' clause; later passes clear it, so the whole UNION lands in that one table.
-            Query &= String.Format("SET @QUERY_INTO = N' INTO ##Temp_RelacionComprobantes '") & vbCrLf
+            Query &= String.Format("SET @QUERY_INTO = N' INTO ##Temp_RelacionComprobantes_" & sTmpId & " '") & vbCrLf
             Query &= String.Format("DECLARE #CURSORCOMPROBANTEBOOKID CURSOR LOCAL FOR SELECT DISTINCT( ComprobanteBookId ) AS ComprobanteBookId FROM #Temp_Pagos WHERE ISNULL(ComprobanteBookId,0 ) <>0") & vbCrLf
             Query &= String.Format("OPEN #CURSORCOMPROBANTEBOOKID") & vbCrLf
             Query &= String.Format("FETCH NEXT FROM #CURSORCOMPROBANTEBOOKID INTO @COMPROBANTEBOOKID") & vbCrLf
@@ -130,13 +130,13 @@ Partial Public Class CLS_ComprobanteDAO
             ' EXEC of a NULL or empty string runs nothing. In that case the ## table is never
             ' created and the block below is skipped.
             Query &= String.Format("EXEC(@QUERY)") & vbCrLf
-            Query &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionComprobantes') IS NOT NULL") & vbCrLf
+            Query &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionComprobantes_" & sTmpId & "') IS NOT NULL") & vbCrLf
             Query &= String.Format("BEGIN") & vbCrLf
             Query &= String.Format("DECLARE @OPERACIONBOOKID INTEGER") & vbCrLf
             Query &= String.Format("SET @CONT=0") & vbCrLf
             Query &= String.Format("SET @QUERY = N''") & vbCrLf
-            Query &= String.Format("SET @QUERY_INTO = N' INTO ##Temp_RelacionOperaciones '") & vbCrLf
-            Query &= String.Format("DECLARE #CURSOROPERACIONBOOKID CURSOR LOCAL FOR SELECT DISTINCT( OperationBookId ) AS OperacionBookId FROM ##Temp_RelacionComprobantes WHERE ISNULL(OperationBookId,0 ) <>0") & vbCrLf
+            Query &= String.Format("SET @QUERY_INTO = N' INTO ##Temp_RelacionOperaciones_" & sTmpId & " '") & vbCrLf
+            Query &= String.Format("DECLARE #CURSOROPERACIONBOOKID CURSOR LOCAL FOR SELECT DISTINCT( OperationBookId ) AS OperacionBookId FROM ##Temp_RelacionComprobantes_" & sTmpId & " WHERE ISNULL(OperationBookId,0 ) <>0") & vbCrLf
             Query &= String.Format("OPEN #CURSOROPERACIONBOOKID") & vbCrLf
             Query &= String.Format("FETCH NEXT FROM #CURSOROPERACIONBOOKID INTO @OPERACIONBOOKID") & vbCrLf
             Query &= String.Format("WHILE @@FETCH_STATUS = 0") & vbCrLf
@@ -147,7 +147,7 @@ Partial Public Class CLS_ComprobanteDAO
             Query &= String.Format("		SET @QUERY = @QUERY + N' UNION ' + CHAR(13)") & vbCrLf
             Query &= String.Format("		SET @QUERY_INTO = N''") & vbCrLf
             Query &= String.Format("	END") & vbCrLf
-            Query &= String.Format(" SET @QUERY = @QUERY + N' SELECT RC.*, cxcFolioPoliza, cxcFolioPolizaCanc '+@QUERY_INTO+' FROM ##Temp_RelacionComprobantes RC INNER JOIN dbENC' + CAST(@OPERACIONBOOKID AS NVARCHAR(50)) + ' O ON RC.FolioSeries = O.FolioSerie AND RC.FolioNumber = O.FolioNumber '") & vbCrLf
+            Query &= String.Format(" SET @QUERY = @QUERY + N' SELECT RC.*, cxcFolioPoliza, cxcFolioPolizaCanc '+@QUERY_INTO+' FROM ##Temp_RelacionComprobantes_" & sTmpId & " RC INNER JOIN dbENC' + CAST(@OPERACIONBOOKID AS NVARCHAR(50)) + ' O ON RC.FolioSeries = O.FolioSerie AND RC.FolioNumber = O.FolioNumber '") & vbCrLf
             Query &= String.Format(" FETCH NEXT FROM #CURSOROPERACIONBOOKID INTO @OPERACIONBOOKID") & vbCrLf
             Query &= String.Format("END") & vbCrLf
             Query &= String.Format("CLOSE #CURSOROPERACIONBOOKID") & vbCrLf
@@ -155,18 +155,18 @@ Partial Public Class CLS_ComprobanteDAO
             Query &= String.Format("EXEC(@QUERY)") & vbCrLf
             ' IdDocumento is renamed UUID so it matches the invoice UUID in the parent table.
             ' PUUID carries the receipt's own UUID.
-            Query &= String.Format("select IdDocumento as [UUID], uuid as [PUUID], FechaPago as [PFecha],InvoiceDate as [TFecha], ImpPagado as [PImporte],FolioSeries, FolioNumber, IsCancelled, ComprobanteBookId as [PBookId],ComprobanteId as [PBookId],cxcFolioPoliza, cxcFolioPolizaCanc, Propina, GranTotal   from ##Temp_RelacionOperaciones") & vbCrLf
+            Query &= String.Format("select IdDocumento as [UUID], uuid as [PUUID], FechaPago as [PFecha],InvoiceDate as [TFecha], ImpPagado as [PImporte],FolioSeries, FolioNumber, IsCancelled, ComprobanteBookId as [PBookId],ComprobanteId as [PId],cxcFolioPoliza, cxcFolioPolizaCanc, Propina, GranTotal   from ##Temp_RelacionOperaciones_" & sTmpId) & vbCrLf
             Query &= String.Format("END") & vbCrLf
             Query &= String.Format("drop table #Temp_SeriesPagos") & vbCrLf
             Query &= String.Format("drop table #Temp_DR") & vbCrLf
             Query &= String.Format("drop table #Temp_Pagos") & vbCrLf
-            Query &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionComprobantes') IS NOT NULL") & vbCrLf
+            Query &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionComprobantes_" & sTmpId & "') IS NOT NULL") & vbCrLf
             Query &= String.Format("BEGIN") & vbCrLf
-            Query &= String.Format("drop table ##Temp_RelacionComprobantes") & vbCrLf
+            Query &= String.Format("drop table ##Temp_RelacionComprobantes_" & sTmpId) & vbCrLf
             Query &= String.Format("END") & vbCrLf
-            Query &= String.Format("if OBJECT_ID('tempdb..##Temp_RelacionOperaciones') IS NOT NULL") & vbCrLf
+            Query &= String.Format("if OBJECT_ID('tempdb..##Temp_RelacionOperaciones_" & sTmpId & "') IS NOT NULL") & vbCrLf
             Query &= String.Format("BEGIN") & vbCrLf
-            Query &= String.Format("drop table ##Temp_RelacionOperaciones") & vbCrLf
+            Query &= String.Format("drop table ##Temp_RelacionOperaciones_" & sTmpId) & vbCrLf
             Query &= String.Format("END") & vbCrLf
             Query &= String.Format("drop table #Temp") & vbCrLf
             Query &= String.Format("drop table #Temp_Cuentas") & vbCrLf
