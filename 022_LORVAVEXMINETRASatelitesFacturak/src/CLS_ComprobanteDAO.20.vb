@@ -159,7 +159,7 @@ Partial Public Class CLS_ComprobanteDAO
 			Dim query As String = String.Format("update {0} set referencia = '{1}' where uuid in ({2})", BookHead, If(referencia, String.Empty).Replace("'", "''"), ToSqlStringList(ListaUUIDs))
 			Return SqlHelper.ExecuteNonQuery(query, ConnectionString)
 		Catch ex As Exception
-
+			Throw ex
 		End Try
 	End Function
 
