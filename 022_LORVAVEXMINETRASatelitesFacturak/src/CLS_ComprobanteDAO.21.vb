@@ -182,7 +182,7 @@ Partial Public Class CLS_ComprobanteDAO
                     End If
                 Next
                 cont += 1
-                If cont = (dt.Rows.Count - 1) Then
+                If cont >= dt.Rows.Count Then
                     Exit For
                 End If
             Next
