@@ -73,7 +73,8 @@ Partial Public Class CLS_ComprobanteDAO
       Next
 
       ' If no header table has a non-null OperationBookId, the method stops here with Nothing
-      ' rather than an empty table.
+      ' rather than an empty table, and so it does when no active book exists.
+      If String.IsNullOrEmpty(ConsultaJoinOCxBloqueValidandoSiExistenOC) Then Return Nothing
       If Not String.IsNullOrEmpty(ConsultaJoinOCxBloqueValidandoSiExistenOC) Then
         dt = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(ConsultaJoinOCxBloqueValidandoSiExistenOC, ConnectionString)
         If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
@@ -131,7 +132,7 @@ Partial Public Class CLS_ComprobanteDAO
           strQuery = strQuery &
                     String.Format("set @sql = @sql + '  " & IIf(intIndice = 1, "", "UNION") & " select tbl.CVE_BLOQ,tbl.NUM_DOC,tbl.USUARIO,tbl.ULTIMOUSR,tbl.Email,tbl.Email,isnull(tbl.FolioSeries,'''') as FolioSeries,tbl.FolioNumber, ISNULL( tbl.UUID,'''') AS UUID,tbl.InvoiceDate," &
                                   " tbl.FechaTimbrado,tbl.ReceptorRFC,tbl.ReceptorName,tbl.SubTotal,tbl.Descuento,tbl.IVA,tbl.Total," &
-                                  "tbl.isSent, tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,isnull(tbl.EstatusCancelacion,0) ,tbl.isCancelledSAT,tbl.CancelledOnSAT," &
+                                  "tbl.isSent, tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,isnull(tbl.EstatusCancelacion,0) as EstatusCancelacion ,tbl.isCancelledSAT,tbl.CancelledOnSAT," &
                                   "tbl.IsProgramado,tbl.isPaid,tbl.PaidOn, tbl.CVE_BLOQ as BookId, tbl.OperationBookId, tbl.OperationId, tbl.Moneda, tbl.Paridad," &
                                   "tbl.Departamento,tbl.IsInZalrevik,tbl.IsCancelledInZalrevik,FE_Operation.*,isnull(sum(isnull(Ep.cargo, 0)) - sum(isnull(Ep.credito, 0)), 0) as SALDO,cast((case when isnull(sum(isnull(Ep.cargo, 0)) - sum(isnull(Ep.credito, 0)), 0)=0 then 1 else 0 end) as bit) as LIQUIDADO " &
                                   "from {0} tbl  " &
