@@ -282,6 +282,7 @@ Partial Public Class CLS_ComprobanteDAO
                 invoiceRow.Append(.IsCancelled.ToString)
                 invoiceRow.Append("|")
             End With
+            Return invoiceRow.ToString
         Catch ex As Exception
             Throw ex
         End Try
