@@ -290,7 +290,7 @@ Partial Public Class CLS_ComprobanteDAO
                                           "from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) " & _
                                           "where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' " & _
                                           "order by b.cve_bloq desc"
-                Dim dtTablasEncabezado As DataTable = SqlHelper.ExecuteDatatable(sConsulta, Me.ConnectionString)
+                Dim dtTablasEncabezado As DataTable = Transaction.ExecuteDatable(sConsulta)
                 Dim sQuery As New StringBuilder
                 If dtTablasEncabezado IsNot Nothing AndAlso dtTablasEncabezado.Rows.Count > 0 Then
                     For Each Fila As DataRow In dtTablasEncabezado.Rows
@@ -302,7 +302,7 @@ Partial Public Class CLS_ComprobanteDAO
                 End If
 
                 If Not String.IsNullOrEmpty(sQuery.ToString.Trim) Then
-                    Dim dtComprobantes As DataTable = SqlHelper.ExecuteDatatable(sQuery.ToString, Me.ConnectionString, 600)
+                    Dim dtComprobantes As DataTable = Transaction.ExecuteDatable(sQuery.ToString)
                     If dtComprobantes IsNot Nothing AndAlso dtComprobantes.Rows.Count > 0 Then
                         oComprobante = Me.GetComprobante(dtComprobantes.Rows(0))
                     End If
@@ -532,9 +532,9 @@ Partial Public Class CLS_ComprobanteDAO
                     ' aliases are the column names callers of this table read. Cancelled invoices
                     ' are included and only flagged in EstaCancelado. dateadd(dd, datediff(dd, 0,
                     ' invoicedate), 0) drops the time of day, so invoices issued at any hour of
-                    ' the cutoff day are included. The cutoff is sent as an MM/dd/yyyy literal,
-                    ' which SQL Server reads using the session's DATEFORMAT setting.
-                    sQuery.AppendLine(String.Format("select InvoiceDate as Fecha, FolioSeries as Serie, FolioNumber as Folio, IsCancelled as EstaCancelado, ReceptorRFC as RFC, ReceptorName as RazonSocial, Total, UUID from {0} where dateadd(dd, datediff(dd, 0, invoicedate), 0) <= '{1}' and num_doc > 0", Fila("tab_enc").ToString.Trim(), FechaCorte.ToString("MM/dd/yyyy")))
+                    ' the cutoff day are included. The cutoff is sent as an ISO 8601 literal
+                    ' (yyyy-MM-ddTHH:mm:ss), which SQL Server reads the same under any DATEFORMAT.
+                    sQuery.AppendLine(String.Format("select InvoiceDate as Fecha, FolioSeries as Serie, FolioNumber as Folio, IsCancelled as EstaCancelado, ReceptorRFC as RFC, ReceptorName as RazonSocial, Total, UUID from {0} where dateadd(dd, datediff(dd, 0, invoicedate), 0) <= '{1}' and num_doc > 0", Fila("tab_enc").ToString.Trim(), FechaCorte.Date.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)))
                 End If
             Next
         End If
