@@ -522,7 +522,7 @@ Partial Public Class CLS_ComprobanteDAO
             Try
                 Result = Me.ExecuteDatatable(Sql, Nothing, Nothing)
             Catch ex As Exception
-
+                Throw
             End Try
 
             Return Result
