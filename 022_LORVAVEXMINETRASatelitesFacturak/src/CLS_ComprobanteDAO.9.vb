@@ -132,10 +132,10 @@ Partial Public Class CLS_ComprobanteDAO
             For Each dr As DataRow In dtBases.Rows
                 BookId = dr("cve_bloq")
                 TableName = oMaestra.GetHeaderTableName(BookId)
-                ' The LEFT join keeps invoices that have no matching operation row. For those,
-                ' including operations left out by the branch filter, the FE_Operation columns
-                ' are null.
-                Dim joinString As String = " LEFT OUTER JOIN #FE_Operation FE_Operation ON tbl.OperationBookId = FE_Operation.OperationBookId AND tbl.OperationId = FE_Operation.OperationId "
+                ' Without the branch filter the LEFT join keeps invoices that have no matching
+                ' operation row, with the FE_Operation columns null. With it, the INNER join
+                ' keeps only those of the user's branches.
+                Dim joinString As String = If(bFilterBySucursal, " INNER JOIN ", " LEFT OUTER JOIN ") & "#FE_Operation FE_Operation ON tbl.OperationBookId = FE_Operation.OperationBookId AND tbl.OperationId = FE_Operation.OperationId "
                 If bFilterBySeries Then
                     Query += String.Format("set @sql = @sql + ' select tbl.CVE_BLOQ,tbl.NUM_DOC,tbl.USUARIO,tbl.ULTIMOUSR,tbl.Email,tbl.FolioSeries,tbl.FolioNumber, tbl.UUID,tbl.InvoiceDate, tbl.FechaTimbrado,tbl.ReceptorRFC,tbl.ReceptorName,tbl.SubTotal,tbl.Descuento,tbl.IVA,tbl.Total,tbl.isSent, tbl.NoControl,tbl.NoDeOrden,tbl.NoRemision,tbl.isCancelled,tbl.CancelledOn,tbl.isCancelledSAT,tbl.CancelledOnSAT,tbl.IsProgramado,tbl.isPaid,tbl.PaidOn, tbl.CVE_BLOQ as BookId, tbl.OperationBookId, tbl.OperationId, tbl.Moneda, tbl.Paridad, tbl.Departamento,tbl.IsInZalrevik,tbl.IsCancelledInZalrevik,FE_Operation.* from {0} tbl {1} where (tbl.num_doc>0) and isnull(tbl.IsSent,0)=0 and tbl.FolioSeries in (select us.serie from {2} us where us.asignadoausuario=''{3}'') {4} ' ", TableName, joinString, TableNameSeries, Replace(PROCNASA.GLOBAL.gUsuario.Login, "'", "''''"), ExtraWhere)
                 Else
@@ -181,6 +181,7 @@ Partial Public Class CLS_ComprobanteDAO
                 End If
             Next
         End If
+        Return True
     End Function
 
     Public Function GetComprobantesEmitidosTable33(Anio As Integer, Mes As Integer, BaseDatos As String) As DataTable
