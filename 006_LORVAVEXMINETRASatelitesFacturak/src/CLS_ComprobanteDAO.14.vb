@@ -136,12 +136,12 @@ Partial Public Class CLS_ComprobanteDAO
                 HeaderTableName = oMaestraDAO.GetHeaderTableName(BookId)
 
                 ' The comparison is strict, so invoices stamped exactly at InitialDate are left
-                ' out. The date is passed as text in month/day/year order.
+                ' out. The date is passed as ISO 8601 text, read the same under any date format.
                 sSql = sSql & String.Format("select FolioSeries,FolioNumber,InvoiceDate " & _
                                             "from {0} where (num_doc>0)and({1}>'{2}')", _
                                             HeaderTableName, _
                                             "InvoiceDate", _
-                                            Format(InitialDate, "MM/dd/yyyy HH:mm:ss"))
+                                            InitialDate.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
                 sSql = sSql & IIf(iTotalBooks > iBook, String.Format("{0} {1} {0}", vbCrLf, sUnion), "")
                 iBook = iBook + 1
             Next
