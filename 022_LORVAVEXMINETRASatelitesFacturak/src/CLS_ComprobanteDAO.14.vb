@@ -362,9 +362,9 @@ Partial Public Class CLS_ComprobanteDAO
             For Each dr As DataRow In dt.Rows
                 iBooKId = dr.Item("cve_bloq")
                 strTable = MaestraDAO.GetHeaderTableName(iBooKId)
-                ' The comparison is strictly greater than. The date is written month/day/year, so
-                ' the server must read it in that order.
-                SQL &= String.Format("select FolioSeries,FolioNumber,InvoiceDate from {0} where (num_doc>0)and({1}>'{2}')", strTable, "InvoiceDate", Format(InitialDate, "MM/dd/yyyy HH:mm:ss"))
+                ' The comparison is strictly greater than. The date is written in ISO 8601 form, so
+                ' the server reads it the same under any date format.
+                SQL &= String.Format("select FolioSeries,FolioNumber,InvoiceDate from {0} where (num_doc>0)and({1}>'{2}')", strTable, "InvoiceDate", InitialDate.ToString("yyyy-MM-ddTHH:mm:ss", System.Globalization.CultureInfo.InvariantCulture))
                 SQL &= IIf(NoRegs > Counter, String.Format("{0} {1} {0}", vbCrLf, Union), "")
                 Counter += 1
             Next
