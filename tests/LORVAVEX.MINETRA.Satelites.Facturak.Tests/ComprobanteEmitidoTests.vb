@@ -235,4 +235,15 @@ Public Class ComprobanteEmitidoTests
         Assert.Contains("Presione el boton para continuar|Proceso de envío terminado correctamente.", boxes)
         Assert.Single(MailsTo(customer))
     End Sub
+
+    ' The period list of issued invoices (xFEC820110) accepts a single day: from today to today it holds the invoice
+    ' stamped today.
+    <Fact>
+    Public Sub IssuedList_OfASingleDay_HoldsThatDaysInvoice()
+        Dim cs As String = Nothing
+        Dim invoice = NewInvoice(cs)
+        Dim day = invoice.InvoiceDate.Date
+        Dim list = New CLS_ComprobanteBAL().GetComprobantesTable(day, day, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
+        Assert.Contains(invoice.UUID, list.Rows.Cast(Of DataRow)().Select(Function(r) Convert.ToString(r("UUID"))))
+    End Sub
 End Class
