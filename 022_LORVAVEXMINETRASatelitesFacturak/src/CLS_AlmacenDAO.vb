@@ -85,6 +85,7 @@ Public Class CLS_AlmacenDAO
                     AlmacenInfo.Servidor = IIf(Not IsDBNull(dr("Servidor")), dr("Servidor"), "")
                     AlmacenInfo.UsuarioConexion = IIf(Not IsDBNull(dr("UsuarioConexion")), dr("UsuarioConexion"), "")
                     AlmacenInfo.Pass = IIf(Not IsDBNull(dr("Pass")), dr("Pass"), "")
+                    AlmacenInfo.BaseDatos = IIf(Not IsDBNull(dr("BaseDatos")), dr("BaseDatos"), "")
                     AlmacenInfo.Departamento = IIf(Not IsDBNull(dr("Departamento")), dr("Departamento"), "")
                     AlmacenInfo.Documento = IIf(Not IsDBNull(dr("Documento")), dr("Documento"), "")
                     AlmacenInfo.IDAlmacen = IIf(Not IsDBNull(dr("IDAlmacen")), dr("IDAlmacen"), "")
