@@ -54,6 +54,7 @@ Public Class CLS_BaseDataObject
 
             command = New SqlCommand(CommandText, conn)
         End If
+        Try
         ' 120 seconds, instead of the 30-second SqlCommand default.
         command.CommandTimeout = 120
 
@@ -61,6 +62,7 @@ Public Class CLS_BaseDataObject
 
         result = command.ExecuteNonQuery()
 
+        Finally
         ' Only a connection opened by this call is closed. Shared connections stay open.
         If SqlHelper.CHKConnections Is Nothing Then
             conn.Close()
@@ -68,6 +70,7 @@ Public Class CLS_BaseDataObject
         End If
 
         If command IsNot Nothing Then command.Dispose()
+        End Try
 
         Return result
     End Function
@@ -96,18 +99,21 @@ Public Class CLS_BaseDataObject
             command = New SqlCommand(CommandText, conn)
         End If
 
+        Try
         command.CommandTimeout = 120
 
         If ParamNames IsNot Nothing Then SetCommandParameters(command, ParamNames, ParamValues)
 
         result = command.ExecuteScalar()
 
+        Finally
         If SqlHelper.CHKConnections Is Nothing Then
             conn.Close()
             If conn IsNot Nothing Then conn.Dispose()
         End If
 
         If command IsNot Nothing Then command.Dispose()
+        End Try
 
         Return result
     End Function
@@ -130,6 +136,7 @@ Public Class CLS_BaseDataObject
             command = New SqlCommand(CommandText, conn)
         End If
 
+        Try
         ' 480 seconds, longer than the other calls, because the whole result set is read into
         ' memory.
         command.CommandTimeout = 480
@@ -140,12 +147,14 @@ Public Class CLS_BaseDataObject
 
         DataAdapter.Fill(result)
 
+        Finally
         If SqlHelper.CHKConnections Is Nothing Then
             conn.Close()
             If conn IsNot Nothing Then conn.Dispose()
         End If
         If command IsNot Nothing Then command.Dispose()
         If DataAdapter IsNot Nothing Then DataAdapter.Dispose()
+        End Try
 
         Return result
     End Function
