@@ -165,6 +165,10 @@ Public Class CLS_CertificadoBAL
                 CertificadoInfoAProcesar.PrivateKeyLength = CertificateInfo.PrivateKeyLength
             End If
 
+            If CertificateInfo Is Nothing Then
+                Throw New Exception("No fue posible extraer la información del certificado.")
+            End If
+
             Select Case CertificateInfo.State
                 Case Cryptography.Enums.ProcessStatus.PasswordIncorrect
                     Throw New Exception("Contraseña incorrecta")
@@ -253,13 +257,13 @@ Public Class CLS_CertificadoBAL
         Dim Result As Integer
         Try
             Dim BookName As String = String.Format("{0}", CLS_CertificadoDAO.BookName)
-            Dim CertificateBookBAL As New CLS_Book
+            Dim CertificateBookBAL As New CLS_Book With {.ConnectionString = Me.ConnectionString}
             If Not CertificateBookBAL.ChkifBookExists(BookName) Then
 
                 Result = MOD_Funciones.CreateBook(BookName, "Certificados", True, False, 370, Me.ConnectionString)
                 'Crear campos
                 If Result > 0 Then
-                    Dim CertificateDao As New CLS_CertificadoDAO
+                    Dim CertificateDao As New CLS_CertificadoDAO With {.ConnectionString = Me.ConnectionString}
                     CertificateDao.CheckFields()
                 End If
 
@@ -429,7 +433,7 @@ Public Class CLS_CertificadoBAL
             'Mandar llamar el ftp para bajar el archivo
             CLS_FTP.DownLoadFile("ftp://ftp2.sat.gob.mx/agti_ftp/cfds_ftp/CSD.txt", strFTPfile, "", "")
 
-            Using objWriter As New System.IO.StreamWriter(strFileLocalV2, True, System.Text.Encoding.Default)
+            Using objWriter As New System.IO.StreamWriter(strFileLocalV2, False, System.Text.Encoding.Default)
                 Using objStream As StreamReader = New StreamReader(strFTPfile, System.Text.Encoding.Default)
                     Do While objStream.EndOfStream = False
                         objWriter.WriteLine(objStream.ReadLine)
