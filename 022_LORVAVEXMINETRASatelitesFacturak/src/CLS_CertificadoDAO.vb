@@ -149,10 +149,11 @@ Public Class CLS_CertificadoDAO
             Dim Bookbuilter As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
             Dim TableName As String = Bookbuilter.GetHeaderTableName(m_BookNamePrefix)
             ' Both date bounds are strict, so a certificate is not picked on the exact instant of
-            ' its ValidFrom or ValidTo. The date is sent in MM/dd/yyyy text form, so the server
-            ' must read it month first. With no ORDER BY, which of several overlapping active
-            ' certificates comes back is not fixed. Nothing is returned when none matches.
-            Dim sqlCmd As String = String.Format("select top 1 * from {0} where (num_doc>0) AND ACTIVE = 1 and ValidFrom < '{1}' and ValidTo > '{1}';", TableName, Format(InvoiceDate, "MM/dd/yyyy HH:mm:ss"))
+            ' its ValidFrom or ValidTo. The date is sent in the ISO form yyyy-MM-ddTHH:mm:ss, which
+            ' the server reads the same way under any date format setting. With no ORDER BY,
+            ' which of several overlapping active certificates comes back is not fixed. Nothing is
+            ' returned when none matches.
+            Dim sqlCmd As String = String.Format("select top 1 * from {0} where (num_doc>0) AND ACTIVE = 1 and ValidFrom < '{1}' and ValidTo > '{1}';", TableName, InvoiceDate.ToString("yyyy-MM-dd'T'HH':'mm':'ss", Globalization.CultureInfo.InvariantCulture))
 
             Dim oDt As DataTable = SqlHelper.ExecuteDatatable(sqlCmd, Me.ConnectionString)
             If oDt IsNot Nothing AndAlso oDt.Rows.Count > 0 Then
@@ -455,8 +456,8 @@ Public Class CLS_CertificadoDAO
             Dim TableName As String = Bookbuilder.GetHeaderTableName(BookName)
             Dim strSQL As New System.Text.StringBuilder
             ' Each column is added only when INFORMATION_SCHEMA does not list it yet, so the batch
-            ' can run again without error. The check and the ALTER both run on the system
-            ' connection string.
+            ' can run again without error. The check and the ALTER both run on this object's
+            ' connection string, where the table lives.
             strSQL.AppendLine(String.Format("if (not exists(select top 1 data_type from INFORMATION_SCHEMA.COLUMNS where (table_name='{0}')and(column_name='{1}'))) ", TableName, "KeyConfigFile"))
             strSQL.AppendLine("begin ")
             strSQL.AppendLine(String.Format("     ALTER TABLE {0} ADD {1} image ", TableName, "KeyConfigFile"))
@@ -465,7 +466,7 @@ Public Class CLS_CertificadoDAO
             strSQL.AppendLine("begin ")
             strSQL.AppendLine(String.Format("     ALTER TABLE {0} ADD {1} image ", TableName, "PfxFile"))
             strSQL.AppendLine("end")
-            SqlHelper.ExecuteNonQuery(strSQL.ToString, LORVAVEX.PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)
+            SqlHelper.ExecuteNonQuery(strSQL.ToString, ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
