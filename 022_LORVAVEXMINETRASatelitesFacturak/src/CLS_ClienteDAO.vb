@@ -249,7 +249,7 @@ Public Class CLS_ClienteDAO
                     lstFields.Add(New CLS_FieldValues("Name", .Name, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                     lstFields.Add(New CLS_FieldValues("Password", .Password, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                     lstFields.Add(New CLS_FieldValues("Position", .Position, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
-                    lstFields.Add(New CLS_FieldValues("PostCode", .Position, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
+                    lstFields.Add(New CLS_FieldValues("PostCode", .PostCode, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                     lstFields.Add(New CLS_FieldValues("StateId", .StateId, eBOOK.DataLayer.ModEnums.FieldType.NUMERICO))
                     lstFields.Add(New CLS_FieldValues("Street", .Street, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                     lstFields.Add(New CLS_FieldValues("Telephone", .Telephone, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
@@ -351,8 +351,9 @@ Public Class CLS_ClienteDAO
                 ClienteInfo.Observaciones = dt.Rows(0).Item("Observaciones").ToString.Trim
                 ClienteInfo.ClaveCliente = dt.Rows(0).Item("ClaveCliente").ToString.Trim
                 ClienteInfo.ClaveProveedor = dt.Rows(0).Item("ClaveProveedor").ToString.Trim
+                ClienteInfo.ControlInterno = dt.Rows(0).Item("RefCliente").ToString.Trim
                 If dt.Columns.Contains("CveCtaContable") Then
-                    ClienteInfo.ControlInterno = dt.Rows(0).Item("ClaveCliente").ToString.Trim
+                    ClienteInfo.CveCtaContable = dt.Rows(0).Item("CveCtaContable").ToString.Trim
                 End If
 
 
@@ -454,7 +455,7 @@ Public Class CLS_ClienteDAO
             If IDCliente = 0 Then
                 query = String.Format("select * from {0} where (Rfc='{1}')and(num_doc>0)", HeaderTableName, Replace(Rfc, "'", "''"))
             Else
-                query = String.Format("select * from {0} where (Rfc='{1}')and(num_doc>0) and ClaveCliente={2}", HeaderTableName, Replace(Rfc, "'", "''"), IDCliente)
+                query = String.Format("select * from {0} where (Rfc='{1}')and(num_doc>0) and ClaveCliente='{2}'", HeaderTableName, Replace(Rfc, "'", "''"), IDCliente)
             End If
 
             dt = SqlHelper.ExecuteDatatable(query, remoteConn)
