@@ -569,7 +569,7 @@ Public Class CLS_ConfiguracionBAL
             templateField = New eBook.BusinessLayer.CLS_Template_Fields
             With templateField
                 .Coord_X = 0
-                .Coord_Y = 140
+                .Coord_Y = 660
                 .Description = "Envio [Auto] Pagos:"
                 .FieldName = "CorreoEnvioPagosAuto"
                 .FieldType = "CLAVE"
@@ -586,7 +586,7 @@ Public Class CLS_ConfiguracionBAL
 
             With templateField
                 .Coord_X = 0
-                .Coord_Y = 200
+                .Coord_Y = 680
                 .Description = "Impresion [Auto Pagos]:"
                 .FieldName = "ImpresionAutoPagos"
                 .FieldType = "CLAVE"
@@ -602,7 +602,7 @@ Public Class CLS_ConfiguracionBAL
             templateField = New eBook.BusinessLayer.CLS_Template_Fields
 
             ' Mandatory SINO field. Its TabIndex 41 places it right after ImpresionAuto (40) in
-            ' tab order even though it is drawn last, at Coord_Y 640.
+            ' tab order even though it is drawn far below it, at Coord_Y 640.
             With templateField
                 .Coord_X = 0
                 .Coord_Y = 640
