@@ -542,8 +542,8 @@ Namespace BusinessLayer
                 campo = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields
                 With campo
                     .Coord_X = 0
-                    ' Coord_Y 140 and TabIndex 30 are the same values CorreoEnvioAuto uses.
-                    .Coord_Y = 140
+                    ' TabIndex 30 is the same value CorreoEnvioAuto uses.
+                    .Coord_Y = 660
                     .Description = "Envio [Auto] Pagos:"
                     .FieldName = "CorreoEnvioPagosAuto"
                     .FieldType = "CLAVE"
@@ -560,8 +560,8 @@ Namespace BusinessLayer
                 campo = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields
                 With campo
                     .Coord_X = 0
-                    ' Coord_Y 200 and TabIndex 40 are the same values ImpresionAuto uses.
-                    .Coord_Y = 200
+                    ' TabIndex 40 is the same value ImpresionAuto uses.
+                    .Coord_Y = 680
                     .Description = "Impresion [Auto Pagos]:"
                     .FieldName = "ImpresionAutoPagos"
                     .FieldType = "CLAVE"
@@ -589,7 +589,7 @@ Namespace BusinessLayer
                     .Read_Only = False
                     .SectionType = "E"
                     ' TabIndex 41 sorts next to ImpresionAuto's 40, although the field is placed
-                    ' last at Coord_Y 640.
+                    ' far below it, at Coord_Y 640.
                     .TabIndex = 41
                 End With
                 Template_Fields.Add(campo)
