@@ -66,6 +66,8 @@ Public Class CLS_ConfiguracionDAL
                     ' matching row.
                     lFvItms.Add(New CLS_FieldValues("Clave", .SucursalPrefix, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtString))
                     lFvItms.Add(New CLS_FieldValues("EmailDefault", .DefaultMail, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtText))
+                    lFvItms.Add(New CLS_FieldValues("ErrorMailAdmon", .ErrorMailAdmon, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtText))
+                    lFvItms.Add(New CLS_FieldValues("ImpresoraAux", .PrinterNameFacturasAux, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtText))
                     lFvItms.Add(New CLS_FieldValues("FeedBackProcess", .FeedBackProcess, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtNumeric))
                     lFvItms.Add(New CLS_FieldValues("ImportProcess", .ImportProcess, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtNumeric))
                     lFvItms.Add(New CLS_FieldValues("DirEntrada", .InputDirectory, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtText))
@@ -137,6 +139,8 @@ Public Class CLS_ConfiguracionDAL
                     lPrpItms.Add(New CLS_FieldValues("AutoIniciar", IIf(.AutoStart, "SI", "NO"), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtString))
                     lPrpItms.Add(New CLS_FieldValues("Clave", .SucursalPrefix, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtString))
                     lPrpItms.Add(New CLS_FieldValues("EmailDefault", .DefaultMail, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtText))
+                    lPrpItms.Add(New CLS_FieldValues("ErrorMailAdmon", .ErrorMailAdmon, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtText))
+                    lPrpItms.Add(New CLS_FieldValues("ImpresoraAux", .PrinterNameFacturasAux, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtText))
                     lPrpItms.Add(New CLS_FieldValues("FeedBackProcess", .FeedBackProcess, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtNumeric))
                     lPrpItms.Add(New CLS_FieldValues("ImportProcess", .ImportProcess, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtNumeric))
                     lPrpItms.Add(New CLS_FieldValues("DirEntrada", .InputDirectory, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.edtText))
@@ -218,8 +222,6 @@ Public Class CLS_ConfiguracionDAL
                     .OutputDirectory = drwRow("DirSalida").ToString().Trim
                     .TempDirectory = drwRow("DirTemporal").ToString().Trim
                     .DefaultMail = drwRow("EmailDefault").ToString().Trim
-                    ' ErrorMailAdmon and ImpresoraAux are read here but never written by
-                    ' Insert or Update. Their values in the row are kept as they are.
                     .ErrorMailAdmon = drwRow("ErrorMailAdmon").ToString().Trim
                     .MessageToClient = drwRow("MensajeCliente").ToString().Trim
                     ' The comparison ignores case and surrounding spaces. Any other text,
@@ -316,6 +318,7 @@ Public Class CLS_ConfiguracionDAL
                     .PrinterNameFacturasAux = drwRow("ImpresoraAux").ToString().Trim
                     .NumberOfCopiesFactura = IIf(Not IsDBNull(drwRow("NumCopias")), drwRow("NumCopias"), 1)
                     .NumberOfCopiesFactura = IIf(.NumberOfCopiesFactura <= 0, 1, .NumberOfCopiesFactura)
+                    .Attemps = IIf(Not IsDBNull(drwRow("Attemps")), drwRow("Attemps"), 1)
                     .AutomaticSendToMailNota = IIf(drwRow("CorreoEnvioNotaAuto").ToString().Trim.ToUpper = "SI", True, False)
                     .AutomaticSendToPrinterNota = IIf(drwRow("ImpresionAutoNC").ToString().Trim.ToUpper = "SI", True, False)
                     .PrinterNameNotas = drwRow("ImpresoraNC").ToString().Trim
