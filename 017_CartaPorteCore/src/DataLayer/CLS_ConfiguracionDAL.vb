@@ -158,6 +158,7 @@ Namespace DataLayer
                         .PrinterNameFacturasAux = dRow("ImpresoraAux").ToString.Trim
                         .NumberOfCopiesFactura = IIf(Not IsDBNull(dRow("NumCopias")), dRow("NumCopias"), 1)
                         .NumberOfCopiesFactura = IIf(.NumberOfCopiesFactura <= 0, 1, .NumberOfCopiesFactura)
+                        .Attemps = IIf(Not IsDBNull(dRow("Attemps")), dRow("Attemps"), 1)
 
                         .AutomaticSendToMailNota = IIf(dRow("CorreoEnvioNotaAuto").ToString.Trim.ToUpper = "SI", True, False)
                         .AutomaticSendToPrinterNota = IIf(dRow("ImpresionAutoNC").ToString.Trim.ToUpper = "SI", True, False)
@@ -208,6 +209,8 @@ Namespace DataLayer
                         m_Objects.Add(New CLS_FieldValues("AutoIniciar", IIf(.AutoStart, "SI", "NO"), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.T_STRING))
                         m_Objects.Add(New CLS_FieldValues("Clave", .SucursalPrefix, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.T_STRING))
                         m_Objects.Add(New CLS_FieldValues("EmailDefault", .DefaultMail, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NORMAL))
+                        m_Objects.Add(New CLS_FieldValues("ErrorMailAdmon", .ErrorMailAdmon, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NORMAL))
+                        m_Objects.Add(New CLS_FieldValues("ImpresoraAux", .PrinterNameFacturasAux, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NORMAL))
                         m_Objects.Add(New CLS_FieldValues("FeedBackProcess", .FeedBackProcess, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.T_NUMERIC))
                         m_Objects.Add(New CLS_FieldValues("ImportProcess", .ImportProcess, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.T_NUMERIC))
                         m_Objects.Add(New CLS_FieldValues("DirEntrada", .InputDirectory, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NORMAL))
@@ -270,6 +273,8 @@ Namespace DataLayer
                         m_Objects.Add(New CLS_FieldValues("AutoIniciar", IIf(.AutoStart, "SI", "NO"), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.T_STRING))
                         m_Objects.Add(New CLS_FieldValues("Clave", .SucursalPrefix, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.T_STRING))
                         m_Objects.Add(New CLS_FieldValues("EmailDefault", .DefaultMail, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NORMAL))
+                        m_Objects.Add(New CLS_FieldValues("ErrorMailAdmon", .ErrorMailAdmon, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NORMAL))
+                        m_Objects.Add(New CLS_FieldValues("ImpresoraAux", .PrinterNameFacturasAux, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NORMAL))
                         m_Objects.Add(New CLS_FieldValues("FeedBackProcess", .FeedBackProcess, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.T_NUMERIC))
                         m_Objects.Add(New CLS_FieldValues("ImportProcess", .ImportProcess, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.T_NUMERIC))
                         m_Objects.Add(New CLS_FieldValues("DirEntrada", .InputDirectory, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NORMAL))
