@@ -90,7 +90,7 @@ Public Class CLS_Configurar_Formulario_BAL
     ''' </summary>
     Public Function ValidarTipoBusquedaDefaultRecibidos() As Integer ''4.3.0.17
         Dim NuevoVal As Integer = 0
-        Dim ConfigFormularioBAL As New CLS_Configurar_Formulario_BAL
+        Dim ConfigFormularioBAL As CLS_Configurar_Formulario_BAL = Me
         ' "B" is the row type this method reads as the default search method, and it is one
         ' character long, which fits the Tipo field below (Length = 1).
         Dim dtb As DataTable = ConfigFormularioBAL.GetComponente("XFEC630016", "B")
