@@ -140,5 +140,6 @@ Public Class CLS_EstatusCobranzaDAL
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
+        Return True
     End Function
 End Class
