@@ -60,7 +60,7 @@ Public Class CLS_FacturasFijasDAL
             sSQL.AppendLine("BEGIN TRY ")
             sSQL.AppendLine("  BEGIN TRAN GPEDIDO ")
             sSQL.AppendLine("      DECLARE @FOL_ACT AS INT;")
-            sSQL.AppendLine("      SELECT @FOL_ACT = FOL_ACT FROM dbCONF_BLOQ WHERE CVE_BLOQ = 465;")
+            sSQL.AppendLine("      SELECT @FOL_ACT = FOL_ACT FROM dbCONF_BLOQ WITH (UPDLOCK, HOLDLOCK) WHERE CVE_BLOQ = 465;")
             sSQL.AppendFormat("      INSERT INTO {0}", LbPedidos)
             sSQL.AppendLine("      (CVE_BLOQ,NUM_DOC,FHA_ALTA, USUARIO, CONT_ENC,")
             sSQL.AppendLine("      RazonSocial, ResponsableVent, IdCliente, Equipo, FechaInicio, ")
@@ -92,7 +92,7 @@ Public Class CLS_FacturasFijasDAL
             sSQL.AppendLine("  END TRY")
             sSQL.AppendLine("BEGIN CATCH")
             sSQL.AppendLine("  ROLLBACK TRAN GPEDIDO;")
-            sSQL.AppendLine("  Select ERROR_MESSAGE() As ERRORMESSAGE;  ")
+            sSQL.AppendLine("  THROW;  ")
             sSQL.AppendLine("END CATCH")
             Dim ResultSet = PROCNASA.DataAccess.SqlHelper.ExecuteScalar(sSQL.ToString, ConnectionString)
             Dim Pedido As Integer = 0
