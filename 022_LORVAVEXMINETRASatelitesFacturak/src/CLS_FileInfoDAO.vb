@@ -17,8 +17,8 @@ Public Class CLS_FileInfoDAO
 
             ' Flags go in as 1 or 0. Fecha goes in as MM/dd/yyyy text, so the server must read it
             ' month first: day 7 of March is sent as 03/07 followed by the year.
-            sqlquery = "insert into dbFilesProcessed(fileName,fileNameEnc,fileNameDet,fileNameCCE,isProcessed,ID_Operation,ID_Comprobante,Error,fecha)"
-            sqlquery &= String.Format("values(@fileName,@fileNameEnc,@fileNameDet,@fileNameCCE,{0},{1},{2},'{3}','{4}');",
+            sqlquery = "insert into dbFilesProcessed(fileName,fileNameEnc,fileNameDet,fileNameCCE,isProcessed,ID_Operation,ID_Comprobante,Error,fecha,FolioSerie,FolioNumber)"
+            sqlquery &= String.Format("values(@fileName,@fileNameEnc,@fileNameDet,@fileNameCCE,{0},{1},{2},'{3}','{4}',@folioSerie,@folioNumber);",
                                       IIf(FilesInfo.IsProcessed, 1, 0),
                                       FilesInfo.OperationID,
                                       FilesInfo.ComprobanteID,
@@ -36,6 +36,8 @@ Public Class CLS_FileInfoDAO
                     cm.Parameters.AddWithValue("@fileNameEnc", If(FilesInfo.FileEncabezado, String.Empty))
                     cm.Parameters.AddWithValue("@fileNameDet", If(FilesInfo.FileDetalle, String.Empty))
                     cm.Parameters.AddWithValue("@fileNameCCE", If(FilesInfo.FileCCE, String.Empty))
+                    cm.Parameters.AddWithValue("@folioSerie", If(FilesInfo.FolioSerie, String.Empty))
+                    cm.Parameters.AddWithValue("@folioNumber", FilesInfo.FolioNumber)
                     cn.Open()
                     rc = cm.ExecuteScalar()
                     FilesInfo.ID = rc
