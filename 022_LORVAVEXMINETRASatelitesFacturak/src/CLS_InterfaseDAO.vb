@@ -141,10 +141,10 @@ Public Class CLS_InterfaseDAO
                     row("ID") = 0
                     row("fileName") = FileName
                     row("fileNameEnc") = archivo
-                    ' The detail and CCE paths are derived by replacing every ".dig" in the full
-                    ' path with ".cpo" and ".com".
-                    row("fileNameDet") = archivo.Replace(".dig", ".cpo")
-                    row("fileNameCCE") = archivo.Replace(".dig", ".com")
+                    ' The detail and CCE paths are derived by swapping the file's extension for
+                    ' ".cpo" and ".com".
+                    row("fileNameDet") = IO.Path.ChangeExtension(archivo, ".cpo")
+                    row("fileNameCCE") = IO.Path.ChangeExtension(archivo, ".com")
                     row("isProcessed") = 0
                     row("isGenerated") = 0
                     row("ID_Operation") = 0
