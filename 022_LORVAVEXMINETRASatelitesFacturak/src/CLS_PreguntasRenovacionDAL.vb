@@ -31,6 +31,7 @@ Public Class CLS_PreguntasRenovacionDAL
 
                 Dim QueryTickets As String = String.Format("select * from dbenc169 where num_doc = {0}", operationId)
                 Dim dtTickets As DataTable = DataAccess.SqlHelper.ExecuteDatatable(QueryTickets, CONFIG.SystemConnectionString)
+                If dtTickets.Rows.Count = 0 Then Return New List(Of CLS_PreguntasRenovacionInfo)
 
                 Dim dc As New DataColumn
                 dc.ColumnName = "idUsuario"
