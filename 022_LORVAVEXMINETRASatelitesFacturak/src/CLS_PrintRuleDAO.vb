@@ -25,8 +25,7 @@ Public Class CLS_PrintRuleDAO
 
     ''' <summary>
     ''' Returns Nothing when no header has this Id. Throws when either table name cannot be
-    ''' resolved. Table names are resolved with Me.ConnectionString but read with
-    ''' CONFIG.SystemConnectionString, so both must reach the same database.
+    ''' resolved. Table names are resolved and read with Me.ConnectionString.
     ''' </summary>
     Public Function GetPrintRule(Id As Integer) As CLS_RuleInfo
         Dim rc As CLS_RuleInfo = Nothing
@@ -44,9 +43,9 @@ Public Class CLS_PrintRuleDAO
 
             If Not String.IsNullOrEmpty(headerTableName) AndAlso Not String.IsNullOrEmpty(detailTableName) Then
                 sqlquery = $"Select * from {headerTableName} where num_doc = {Id}"
-                dt = DataAccess.SqlHelper.ExecuteDatatable(sqlquery, CONFIG.SystemConnectionString)
+                dt = DataAccess.SqlHelper.ExecuteDatatable(sqlquery, Me.ConnectionString)
                 sqlquery = $"Select * from {detailTableName} where num_doc = {Id}"
-                dDetails = DataAccess.SqlHelper.ExecuteDatatable(sqlquery, CONFIG.SystemConnectionString)
+                dDetails = DataAccess.SqlHelper.ExecuteDatatable(sqlquery, Me.ConnectionString)
 
                 If (dt IsNot Nothing) AndAlso (dt.Rows.Count > 0) Then
                     rc = New CLS_RuleInfo
