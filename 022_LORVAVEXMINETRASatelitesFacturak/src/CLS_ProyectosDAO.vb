@@ -41,8 +41,8 @@ Public Class CLS_ProyectosDAO
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                 With dt
                     EntityObject.Id = .Rows(0)("num_doc")
-                    EntityObject.Clave = .Rows(0)("Clave")
-                    EntityObject.Descripcion = .Rows(0)("Descripcion")
+                    EntityObject.Clave = IIf(IsDBNull(.Rows(0)("Clave")) = True, "", .Rows(0)("Clave"))
+                    EntityObject.Descripcion = IIf(IsDBNull(.Rows(0)("Descripcion")) = True, "", .Rows(0)("Descripcion"))
                 End With
             End If
             Return EntityObject
@@ -69,8 +69,8 @@ Public Class CLS_ProyectosDAO
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
                 With dt
                     EntityObject.Id = IIf(IsDBNull(.Rows(0)("num_doc")) = True, 0, .Rows(0)("num_doc"))
-                    EntityObject.Clave = IIf(IsDBNull(.Rows(0)("Clave")) = True, 0, .Rows(0)("Clave"))
-                    EntityObject.Descripcion = IIf(IsDBNull(.Rows(0)("Descripcion")) = True, 0, .Rows(0)("Descripcion"))
+                    EntityObject.Clave = IIf(IsDBNull(.Rows(0)("Clave")) = True, "", .Rows(0)("Clave"))
+                    EntityObject.Descripcion = IIf(IsDBNull(.Rows(0)("Descripcion")) = True, "", .Rows(0)("Descripcion"))
                 End With
             End If
 
@@ -214,9 +214,9 @@ Public Class CLS_ProyectosDAO
             Dim strQuery As String = String.Format("Select * from {0} where num_doc = {1}", tableName, EntityObject.Id)
             Dim dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(strQuery, ConnString)
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
-                Update(EntityObject, ConnString)
+                Total = Update(EntityObject, ConnString)
             Else
-                Insert(EntityObject, ConnString)
+                Total = Insert(EntityObject, ConnString)
             End If
             Return Total
         Catch ex As Exception
