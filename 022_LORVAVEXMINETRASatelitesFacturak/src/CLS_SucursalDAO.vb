@@ -458,9 +458,7 @@ Public Class CLS_SucursalDAO
             Next
 
             If Not tmpList Is Nothing AndAlso tmpList.Count > 0 Then
-                For i As Integer = 0 To tmpList.Count - 1
-                    tmpFilter.FilterCollection.RemoveAt(i)
-                Next
+                If Not tmpFilter.FilterCollection Is Nothing Then tmpFilter.FilterCollection.Clear()
             End If
             ' A fresh collection means only the details built from SucursalesList are saved with
             ' this filter.
