@@ -47,8 +47,9 @@ Public Class CoreException
             Dim origen_d As String = sqlEscape(m_source)
             sql = "insert into dbInterfaseBitacora(Fecha, Hora, Origen, Mensaje) "
             ' Date and time go in separate text columns, the date as month/day/year and the time
-            ' as a 24-hour clock, both taken from the current clock.
-            sql &= String.Format("values ('{0}','{1}','{2}','{3}')", Format(Now.Date, "MM/dd/yyyy"), Format(Now(), "HH:mm:ss"), origen_d, mensaje)
+            ' as a 24-hour clock, both taken from one reading of the current clock.
+            Dim ahora As DateTime = Now
+            sql &= String.Format("values ('{0}','{1}','{2}','{3}')", Format(ahora.Date, "MM/dd/yyyy"), Format(ahora, "HH:mm:ss"), origen_d, mensaje)
             '</Descripción>CoreExceptionPushBitacora
 
             '///////////////////////////////////////////////////////////////
