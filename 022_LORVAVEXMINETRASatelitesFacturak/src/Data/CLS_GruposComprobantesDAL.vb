@@ -418,8 +418,8 @@ Public Class CLS_GruposComprobantesDAL
 
             If Not String.IsNullOrEmpty(HeaderTableName) Then
                 ' Only live rows (NUM_DOC > 0) are flagged, so repeating the call returns 0. T-SQL
-                ' accepts the trailing SELECT without a semicolon. Errors are not rethrown here;
-                ' failure, an unresolved table name and "nothing flagged" all give 0.
+                ' accepts the trailing SELECT without a semicolon. Errors are rethrown; an
+                ' unresolved table name and "nothing flagged" both give 0.
                 Dim strSQL As String = String.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC>0 AND {3} = {1} AND {4} = {2} SELECT @@RowCount ",
                                                       HeaderTableName,
                                                     gMaestraId,
@@ -431,12 +431,13 @@ Public Class CLS_GruposComprobantesDAL
             End If
 
         Catch ex As Exception
+            Throw New Exception(ex.Message)
         End Try
     End Function
     ''' <summary>
     ''' The type of the second argument picks the overload: Delete(Integer, Integer) removes one
     ''' invoice from one group, while Delete(Integer, String) flags every live row of the group.
-    ''' Errors give 0 as well.
+    ''' Errors are rethrown, as in the other overloads.
     ''' </summary>
     Public Function Delete(ByVal GroupNameId As Integer, ByVal conn As String) As Integer
         Try
@@ -458,6 +459,7 @@ Public Class CLS_GruposComprobantesDAL
             End If
 
         Catch ex As Exception
+            Throw New Exception(ex.Message)
         End Try
     End Function
 
