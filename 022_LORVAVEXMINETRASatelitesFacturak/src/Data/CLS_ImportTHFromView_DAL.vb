@@ -41,7 +41,7 @@ Namespace Data
             Try
 
                 'Crear filtro default de acuerdo a RFC
-                vFilter = String.Format(" WHERE ((ORIGEN='Cliente' AND {0}=:RFC) OR (ORIGEN='Proveedor' AND {1}=:RFC)) AND {3} BETWEEN TO_DATE ('{4}', 'yyyy/mm/dd') AND TO_DATE ('{5}', 'yyyy/mm/dd')", "RFC_EMISOR", "RFC_RECEPTOR", RFC, FechaBusquedaField, Format(CDate(vFechaInicial), "yyyy/MM/dd"), Format(CDate(vFechaFinal), "yyyy/MM/dd"))
+                vFilter = String.Format(" WHERE ((ORIGEN='Cliente' AND {0}=:RFC) OR (ORIGEN='Proveedor' AND {1}=:RFC)) AND {3} >= TO_DATE ('{4}', 'yyyy/mm/dd') AND {3} < TO_DATE ('{5}', 'yyyy/mm/dd') + 1", "RFC_EMISOR", "RFC_RECEPTOR", RFC, FechaBusquedaField, Format(CDate(vFechaInicial), "yyyy/MM/dd"), Format(CDate(vFechaFinal), "yyyy/MM/dd"))
 
                 Connection.ConnectionString = m_ConnectionString
                 Dim sql As String = String.Format("SELECT * FROM {0} {1}", Vista, vFilter)
@@ -87,7 +87,7 @@ Namespace Data
             Try
 
                 'Crear filtro default de acuerdo a RFC
-                vFilter = String.Format(" WHERE ({0}='AAA010101AAA' OR {1}='AAA010101AAA') AND {3} BETWEEN '{4}' AND  '{5}'", "RFC_EMISOR", "RFC_RECEPTOR", RFC, FechaBusquedaField, vFechaInicial, vFechaFinal)
+                vFilter = String.Format(" WHERE ({0}='AAA010101AAA' OR {1}='AAA010101AAA') AND {3} >= '{4}' AND {3} < DATEADD(day, 1, '{5}')", "RFC_EMISOR", "RFC_RECEPTOR", RFC, FechaBusquedaField, vFechaInicial, vFechaFinal)
 
                 Dim sql As String = String.Format("SELECT * FROM {0} {1}", Vista, vFilter)
 
