@@ -67,8 +67,8 @@ Public Class CLS_ProductoDAO
     End Function
 
     ''' <summary>
-    ''' Returns Nothing both when no product has this Clave and when any exception occurs, so a
-    ''' failed query looks like a missing product.
+    ''' Returns Nothing when no product has this Clave. Any exception is passed on to the caller,
+    ''' so a failed query is not taken for a missing product.
     ''' </summary>
     Public Function GetProductoByClaveIdentificacion(Clave As String) As CLS_ProductInfo
         Dim ProductInfo As CLS_ProductInfo = Nothing
@@ -83,7 +83,7 @@ Public Class CLS_ProductoDAO
             End If
 
         Catch ex As Exception
-            ProductInfo = Nothing
+            Throw
         End Try
         Return ProductInfo
     End Function
@@ -108,8 +108,8 @@ Public Class CLS_ProductoDAO
 
     ''' <summary>
     ''' Seeds P001, ANT001 and ANT002, each inserted only when the lookup by its key returns
-    ''' Nothing. That lookup also returns Nothing on a query error, so a failed read still leads to
-    ''' an insert.
+    ''' Nothing. A query error in that lookup is passed on, so a failed read stops the seeding
+    ''' instead of leading to an insert.
     ''' </summary>
     Public Sub VerifyDefaultProduct()
         Dim ProductInfo = GetProductoByClaveIdentificacion("P001")
