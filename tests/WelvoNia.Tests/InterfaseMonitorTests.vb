@@ -166,4 +166,21 @@ Public Class InterfaseMonitorTests
         Assert.True(File.Exists(Path.Combine(InputDirectory, "error", "BAD01.dig")))
         Assert.True(File.Exists(Path.Combine(InputDirectory, "error", "BAD01.cpo")))
     End Sub
+
+    ''' <summary>The interface settings saved and saved again as the configuration screen saves them (CLS_ConfiguracionBAL.Save): the
+    ''' monitor loads back the administrator's error address and the second printer it was given.</summary>
+    <Fact>
+    Public Sub SavedSettingsKeepTheErrorAddressAndTheSecondPrinter()
+        NewFacturakDatabase()
+        Dim bal As New CLS_ConfiguracionBAL()
+        Dim config As New CLS_ConfiguracionInfo With {.SucursalPrefix = "A", .ErrorMailAdmon = "admin@example.com", .PrinterNameFacturasAux = "Especiales"}
+        config.Id = bal.Save(config)
+        Dim back = bal.LoadConfiguracionInterfase()
+        Assert.Equal("admin@example.com", back.ErrorMailAdmon)
+        Assert.Equal("Especiales", back.PrinterNameFacturasAux)
+
+        back.ErrorMailAdmon = "soporte@example.com"
+        bal.Save(back)
+        Assert.Equal("soporte@example.com", bal.LoadConfiguracionInterfase().ErrorMailAdmon)
+    End Sub
 End Class
