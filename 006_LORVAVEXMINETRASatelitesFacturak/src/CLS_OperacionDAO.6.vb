@@ -28,7 +28,7 @@ Partial Public Class CLS_OperacionDAO
     Public Overridable Function UpdateOperacionComprobante(ByVal OperacionInfo As CLS_OperacionInfo) As Integer
         Try
             Dim lBookName As String = String.Format("{0}{1}", m_BookNamePrefix, OperacionInfo.TipoComprobante.TipoCfd.ToString())
-            lBookName = String.Format("{0}{1}{2}", lBookName, OperacionInfo.FechaFactura.Year.ToString("yy"), OperacionInfo.FechaFactura.Month.ToString("MM"))
+            lBookName = String.Format("{0}{1}{2}", lBookName, OperacionInfo.FechaFactura.ToString("yy"), OperacionInfo.FechaFactura.ToString("MM"))
             Dim lBookId As Integer = OperacionInfo.BookId
             Dim lValues As New List(Of CLS_FieldValues)
             With OperacionInfo
