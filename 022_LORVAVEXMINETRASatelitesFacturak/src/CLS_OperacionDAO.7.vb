@@ -8,7 +8,7 @@ Partial Public Class CLS_OperacionDAO
         Try
 
             Dim BookName As String = String.Format("{0}{1}", m_BookNamePrefix, OperacionInfo.TipoComprobante.TipoCfd.ToString)
-            BookName = String.Format("{0}{1}{2}", BookName, OperacionInfo.FechaFactura.Year.ToString("yy"), OperacionInfo.FechaFactura.Month.ToString("MM"))
+            BookName = String.Format("{0}{1}{2}", BookName, OperacionInfo.FechaFactura.ToString("yy"), OperacionInfo.FechaFactura.ToString("MM"))
 
             Dim intResult As Integer
 
