@@ -20,7 +20,7 @@ Partial Public Class CLS_OperacionDAO
 
             _BookName = String.Format("{0}{1}", m_BookNamePrefix, OperacionInfo.TipoComprobante.TipoCfd.ToString)
 
-            _BookName = String.Format("{0}{1}{2}", _BookName, OperacionInfo.FechaFactura.Year.ToString("yy"), OperacionInfo.FechaFactura.Month.ToString("MM"))
+            _BookName = String.Format("{0}{1}{2}", _BookName, OperacionInfo.FechaFactura.ToString("yy"), OperacionInfo.FechaFactura.ToString("MM"))
 
             ' The row is written to the book recorded on the invoice itself, so BookId must
             ' already be set before this method is called.
