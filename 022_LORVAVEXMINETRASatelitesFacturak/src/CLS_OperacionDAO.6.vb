@@ -78,7 +78,7 @@ Partial Public Class CLS_OperacionDAO
             lstCampos.Add(New CLS_FieldValues("numIVA", Convert.ToInt32(.TasaIva), FieldType.Numeric))
             lstCampos.Add(New CLS_FieldValues("NodeOrden", .NumeroOrden))
             lstCampos.Add(New CLS_FieldValues("NoControl", .NumeroControl))
-            lstCampos.Add(New CLS_FieldValues("NoRemision", .NumeroControl))
+            lstCampos.Add(New CLS_FieldValues("NoRemision", .NumeroRemision))
 
             lstCampos.Add(New CLS_FieldValues("MotivoDescuento", .MotivoDescuento))
             lstCampos.Add(New CLS_FieldValues("deDescuento", .DescuentoPorciento, FieldType.Numeric))
