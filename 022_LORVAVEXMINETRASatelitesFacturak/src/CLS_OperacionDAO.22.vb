@@ -42,7 +42,7 @@ Partial Public Class CLS_OperacionDAO
             CamposyValores.Add(New CLS_FieldValues("Calle", .Receptor.DomicilioFical.calle))
             CamposyValores.Add(New CLS_FieldValues("NoExterior", .Receptor.DomicilioFical.noExterior))
             CamposyValores.Add(New CLS_FieldValues("NoInterior", .Receptor.DomicilioFical.noInterior))
-            CamposyValores.Add(New CLS_FieldValues("Referencia", .Receptor.ClaveCliente))
+            CamposyValores.Add(New CLS_FieldValues("Referencia", .Receptor.DomicilioFical.Referencia))
             CamposyValores.Add(New CLS_FieldValues("Colonia", .Receptor.DomicilioFical.colonia))
             CamposyValores.Add(New CLS_FieldValues("Localidad", .Receptor.DomicilioFical.localidad))
             CamposyValores.Add(New CLS_FieldValues("Municipio", .Receptor.DomicilioFical.municipio))
