@@ -57,7 +57,7 @@ Partial Public Class CLS_OperacionDAO
             ' The header is read back after Update, and its NUM_DOC becomes the OperacionId of
             ' every good row. This is how the goods are linked to this header.
             Dim cce_rows As DataRow() = BookDataset.HeaderTable.Select("OperacionID = " & OperacionInfo.Id)
-            Dim cce_id As Integer = cce_rows(0).Item("NUM_DOC")
+            Dim cce_id As Integer = cce_rows(cce_rows.Length - 1).Item("NUM_DOC")
 
             Dim mercancia_index As Integer = 0
             For Each mercancia As CLS_Mercancia In OperacionInfo.CCE.Item(0).Mercancias
