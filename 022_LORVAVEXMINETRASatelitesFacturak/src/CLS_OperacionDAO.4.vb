@@ -229,7 +229,7 @@ Partial Public Class CLS_OperacionDAO
                             End With
 
 
-                            If ComplementoId > 0 Then
+                            If ComplementoId > 0 AndAlso ListMerc.Count > 0 Then
                             Else
                                 Functions.InsertinBook(CLS_DescripcionEspecificaBAL.BookName, Values, Nothing)
                             End If
@@ -239,7 +239,7 @@ Partial Public Class CLS_OperacionDAO
 
             Next
 
-
+            Return True
         Catch ex As Exception
 
             Throw ex
