@@ -792,9 +792,12 @@ Partial Public Class CLS_OperacionDAO
             End If
 
             fieldName = "DescripcionLarga"
-            ' DescripcionLarga uses nvarchar(MAX) with no version branch, and is created hidden
-            ' with width 4000.
-            fieldScheme = "[" & fieldName & "] nvarchar(MAX)"
+            ' DescripcionLarga is created hidden with width 4000.
+            If IsLowerThan2005 Then
+                fieldScheme = String.Format("[{0}] text", fieldName)
+            Else
+                fieldScheme = "[" & fieldName & "] nvarchar(MAX)"
+            End If
             documentation = ""
             If Not GetDetailTableSchema.Columns.Contains(fieldName) Then
                 addedList &= IIf(addedList.Trim = "", fieldScheme, ", " & fieldScheme)
@@ -2176,11 +2179,7 @@ Partial Public Class CLS_OperacionDAO
             If Not GetDetailTableSchema.Columns.Contains(fieldName) Then
                 addedList &= IIf(addedList.Trim = "", fieldScheme, ", " & fieldScheme)
             End If
-            ' field4 is not recreated before this search, so it still carries every property left
-            ' on it by the last CLS_TemplateFieldInfo block: either the Medida search object or
-            ' the full Medida definition that was just inserted. Only FieldName, TemplateId and
-            ' SectionType are overwritten here. The same carry-over applies to the
-            ' TipoIEPSTrasladado and ObjetoImpuesto searches below.
+            field4 = New CLS_TemplateFieldInfo
             field4.FieldName = fieldName
             field4.TemplateId = TemplateId
             field4.SectionType = "D"
@@ -2220,6 +2219,7 @@ Partial Public Class CLS_OperacionDAO
             If Not GetDetailTableSchema.Columns.Contains(fieldName) Then
                 addedList &= IIf(addedList.Trim = "", fieldScheme, ", " & fieldScheme)
             End If
+            field4 = New CLS_TemplateFieldInfo
             field4.FieldName = fieldName
             field4.TemplateId = TemplateId
             field4.SectionType = "D"
@@ -2298,6 +2298,7 @@ Partial Public Class CLS_OperacionDAO
             If Not GetDetailTableSchema.Columns.Contains(fieldName) Then
                 addedList &= IIf(addedList.Trim = "", fieldScheme, ", " & fieldScheme)
             End If
+            field4 = New CLS_TemplateFieldInfo
             field4.FieldName = fieldName
             field4.TemplateId = TemplateId
             field4.SectionType = "D"
