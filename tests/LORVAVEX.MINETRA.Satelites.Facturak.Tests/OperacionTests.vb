@@ -83,6 +83,25 @@ Public Class OperacionTests
         Assert.Equal(2D, back.Detalle(0).Cantidad)
     End Sub
 
+    ''' <summary>A saved pre-invoice saved again keeps its remission number apart from its control number.</summary>
+    <Fact>
+    Public Sub SavingAgainKeepsTheRemissionNumber()
+        Dim cs As String = Server & FacturakDatabase()
+        Dim serie As CLS_SerieInfo = NewSerie(cs, "R")
+        Dim op As New CLS_OperacionInfo With {.FormaPago = "01", .MetodoPago = "PUE", .Moneda = "MXN", .NumeroControl = "CTL-1", .NumeroRemision = "REM-7",
+            .Subtotal = 100D, .TotalIva = 16D, .TotalImporte = 116D}
+        op.Receptor.Rfc = "XAXX010101000"
+        op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Uno", .Cantidad = 1D, .ValorUnitario = 100D, .Importe = 100D})
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim id As Integer = bal.Save(serie, op)
+
+        bal.Save(serie, bal.GetOperacion(serie, id))
+
+        Dim back As CLS_OperacionInfo = bal.GetOperacion(serie, id)
+        Assert.Equal("CTL-1", back.NumeroControl)
+        Assert.Equal("REM-7", CStr(back.NumeroRemision))
+    End Sub
+
     ''' <summary>The branches are read from the database the object is given, also when the framework's configuration points at another.</summary>
     <Fact>
     Public Sub BranchesAreReadFromTheGivenDatabase()
