@@ -52,8 +52,15 @@ Public Class InterfaseMonitorTests
                 If row IsNot Nothing AndAlso (CStr(row("Proceso")).StartsWith("Procesado") OrElse CStr(row("Proceso")).StartsWith("Error")) AndAlso Recorded(QueueRow(fileName)) Then Exit While
                 Thread.Sleep(100)
             End While
+            ' The worker is stopped before the next test drops its file: a worker still running would take that file before
+            ' the next monitor opens, and the new monitor's message grid would never show it. The worker writes to this
+            ' form's grid, so this thread keeps pumping while it waits for the worker to end.
             worker.Abort()
-            worker.Join(5000)
+            Dim ended = Date.Now.AddSeconds(60)
+            While worker.IsAlive AndAlso Date.Now < ended
+                Application.DoEvents()
+                Thread.Sleep(50)
+            End While
         End Using
         Return row
     End Function
