@@ -494,6 +494,9 @@ Namespace Data
 					Next
 
 					campos = GetCamposOrigenInsertUpdate(ID_Conf)
+					Dim fieldnamesImp As New CLS_gMaestraInfo.FieldNames
+					Dim detUuid As CLS_gConf_ImportVirtualDETInfo = GetEntityObjectDET(ID_Conf, fieldnamesImp.uuid)
+					Dim campoUuid As String = If(detUuid Is Nothing, "UUID", EscapeIdentifier(detUuid.Origin_Field))
 
 					' The whole import is sent as one batch on the system connection. The temp
 					' table #IMP_V_GM and the variables @Actualizados and @SegActualizados exist
@@ -542,7 +545,7 @@ Namespace Data
 					sqlfinal = sqlfinal + String.Format("    INSERT {0} ({1})  ", dtderudest, GetCamposDetino(ID_Conf)) + vbCrLf
 					' Only rows whose UUID is not yet in the destination are inserted, so rows
 					' already matched by the update above are not added a second time.
-					sqlfinal = sqlfinal + String.Format("    SELECT {0} FROM #IMP_V_GM V where V.UUID not in  (select UUID from {1})", GetCamposOrigenInsertUpdate2(ID_Conf), dtderudest) + vbCrLf
+					sqlfinal = sqlfinal + String.Format("    SELECT {0} FROM #IMP_V_GM V where V.[{2}] not in  (select UUID from {1})", GetCamposOrigenInsertUpdate2(ID_Conf), dtderudest, campoUuid) + vbCrLf
 					' @@RowCount must be read right after the INSERT. Any statement placed between
 					' them resets it, and the folio counter below would take the wrong value.
 					sqlfinal = sqlfinal + "    SET @Actualizados = @@RowCount" + vbCrLf
@@ -562,7 +565,7 @@ Namespace Data
 					' First load: every row of #IMP_V_GM whose UUID is not in dbENC{BookidDestino}
 					' is inserted.
 					sqlfinal = sqlfinal + String.Format("    INSERT {0} ({1})  ", dtderudest, GetCamposDetino(ID_Conf)) + vbCrLf
-					sqlfinal = sqlfinal + String.Format("    SELECT {0} FROM #IMP_V_GM V where V.UUID not in  (select UUID from dbENC{1})", GetCamposOrigenInsertUpdate2(ID_Conf), BookidDestino) + vbCrLf
+					sqlfinal = sqlfinal + String.Format("    SELECT {0} FROM #IMP_V_GM V where V.[{2}] not in  (select UUID from dbENC{1})", GetCamposOrigenInsertUpdate2(ID_Conf), BookidDestino, campoUuid) + vbCrLf
 					sqlfinal = sqlfinal + "    SET @Actualizados = @@RowCount" + vbCrLf
 					sqlfinal = sqlfinal + String.Format("    UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' ", dtderudest, BookidDestino, Replace(gUsuario.Login, "'", "''")) + vbCrLf
 					' On the insert-only path FOL_ACT is set to the inserted count, not added to
@@ -706,7 +709,6 @@ Namespace Data
 								Or detrow("Destination_Field").ToString = fieldnames.MontoPago _
 								Or detrow("Destination_Field").ToString = fieldnames.PolizaGenerada _
 								Or detrow("Destination_Field").ToString = fieldnames.IdPDF _
-								Or detrow("Destination_Field").ToString = fieldnames.Año _
 								Or detrow("Destination_Field").ToString = fieldnames.IsValid _
 								Or detrow("Destination_Field").ToString = fieldnames.CanceladoContabilizado _
 								Or detrow("Destination_Field").ToString = fieldnames.Sucursal Then
@@ -720,7 +722,6 @@ Namespace Data
 								Or detrow("Destination_Field").ToString = fieldnames.Serie _
 								Or detrow("Destination_Field").ToString = fieldnames.uuid _
 								Or detrow("Destination_Field").ToString = fieldnames.XML _
-								Or detrow("Destination_Field").ToString = fieldnames.Mes _
 								Or detrow("Destination_Field").ToString = fieldnames.Moneda _
 								Or detrow("Destination_Field").ToString = fieldnames.Informacion _
 								Or detrow("Destination_Field").ToString = fieldnames.ClaveNomina _
@@ -1123,7 +1124,7 @@ Namespace Data
 						' the current login.
 						sqlfinal = sqlfinal + String.Format("UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}'", dtderudestErr, bookID, Replace(gUsuario.Login, "'", "''")) + vbCrLf
 						'Actualiza el numero de movivos del libro
-						sqlfinal = sqlfinal + String.Format("UPDATE dbCONF_BLOQ SET FOL_ACT =  @SegActualizados WHERE CVE_BLOQ = {0}", bookID) + vbCrLf
+						sqlfinal = sqlfinal + String.Format("UPDATE dbCONF_BLOQ SET FOL_ACT = (FOL_ACT + @SegActualizados) WHERE CVE_BLOQ = {0}", bookID) + vbCrLf
 					End If
 
 				Next
