@@ -54,10 +54,10 @@ Namespace DataLayer
                 ' whole import is sent as one batch.
                 For Each fila As DataRow In TablaMunicipio.Rows
 
-                    ' Duplicate check is on Municipio alone. Because statements run in order, a
+                    ' Duplicate check is on Municipio and Estado. Because statements run in order, a
                     ' key repeated within the input is inserted once.
-                    Statement.AppendLine(String.Format("if not exists(select num_doc from {1} where Municipio = '{0}') ",
-                                                      SqlText(fila.Item(0)), m_BookName))
+                    Statement.AppendLine(String.Format("if not exists(select num_doc from {1} where Municipio = '{0}' and Estado = '{2}') ",
+                                                      SqlText(fila.Item(0)), m_BookName, SqlText(fila.Item(1))))
 
                     Statement.AppendLine(String.Format("insert into {0}(Usuario, Municipio, Estado, Descripcion)", m_BookName))
 
