@@ -44,7 +44,7 @@ Namespace DataLayer
             If Not TablaCodigoPostal Is Nothing AndAlso TablaCodigoPostal.Rows.Count > 0 Then
                 ' Columns are read by position as CodigoPostal, Estado, Municipio, Localidad.
                 For Each _Row As DataRow In TablaCodigoPostal.Rows
-                    sb_Sql.AppendLine(String.Format("if not exists(select num_doc from {1} where Clave = '{0}') ", SqlText(_Row(0)), m_BookName))
+                    sb_Sql.AppendLine(String.Format("if not exists(select num_doc from {1} where CodigoPostal = '{0}') ", SqlText(_Row(0)), m_BookName))
                     sb_Sql.AppendLine(String.Format("insert into {0}(Usuario, CodigoPostal, Estado, Municipio, Localidad)", m_BookName))
                     sb_Sql.AppendLine(String.Format("values('{0}', '{1}', '{2}', '{3}', '{4}')", SqlText([GLOBAL].gUsuario.Iniciales), SqlText(_Row(0)), SqlText(_Row(1)), SqlText(_Row(2)), SqlText(_Row(3))))
                 Next
