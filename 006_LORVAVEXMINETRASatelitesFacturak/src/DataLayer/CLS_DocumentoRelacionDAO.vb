@@ -271,7 +271,7 @@ Public Class CLS_DocumentoRelacionDAO
             Dim MaestraDao As New CLS_MAESTRA With {
                         .ConnectionString = Me.ConnectionString
                     }
-            Dim Monto As Double
+            Dim Monto As Decimal
             Dim sFiltro = "and IsGenerated = 1"
 
             Dim DocumentosRelacion As List(Of CLS_DocumentoRelacionInfo) = GetDocumentosRelacionTable(ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
@@ -280,13 +280,13 @@ Public Class CLS_DocumentoRelacionDAO
                 Monto = 0
                 Dim dtAnticipos As DataTable = GetDocumentosRelacionTableAnticipos(CInt(Documento.ComprobanteBookId), CInt(Documento.ComprobanteId), sFiltro)
                 For Each item As DataRow In dtAnticipos.Rows
-                    Monto += item("Monto")
+                    Monto += CDec(item("Monto"))
                 Next
                 Dim HeaderTableName = MaestraDao.GetHeaderTableName(CInt(Documento.ComprobanteBookId))
                 PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("Update {0} set {1} = {2} where num_doc = {3}",
                                                                         HeaderTableName,
                                                                         "EstatusRelacion",
-                                                                        If(Documento.Total = Monto, 1, 0),
+                                                                        If(CDec(Documento.Total) = Monto, 1, 0),
                                                                         Documento.ComprobanteId.ToString()), ConnectionString, 99)
 
             Next
