@@ -493,9 +493,10 @@ Public Class CLS_FacturasCancelacion_DAL
                 Dim strColumnName As String = String.Format("{0}='{1}'", IIf(tipoComprobante = 0, "RFCEmisor", "RFCReceptor"), Replace(ClientInfo.Rfc, "'", "''"))
                 Dim EstatusCancelacion As Integer = 6
                 ' The dateadd/datediff pair cuts each bound down to midnight, so the time parts
-                ' written by ToString never reach the comparison. Rows with EstatusCancelacion 6
-                ' are left out.
-                Dim Query As String = String.Format("Select * from {0} where NUM_DOC>0 AND EstatusCancelacion <> {5} AND {1} AND {2} BETWEEN dateadd(dd, datediff(dd, 0, '{3}'), 0) and dateadd(dd, datediff(dd, 0, '{4}'), 0)",
+                ' written by ToString never reach the comparison. The end bound is the midnight
+                ' after the final day, so the whole final day is included. Rows with
+                ' EstatusCancelacion 6 are left out.
+                Dim Query As String = String.Format("Select * from {0} where NUM_DOC>0 AND EstatusCancelacion <> {5} AND {1} AND {2} >= dateadd(dd, datediff(dd, 0, '{3}'), 0) and {2} < dateadd(dd, datediff(dd, 0, '{4}') + 1, 0)",
                                                     HeaderTableName,
                                                     strColumnName,
                                                     "FechaSolicitud",
@@ -551,7 +552,7 @@ Public Class CLS_FacturasCancelacion_DAL
                 ' This filters on FechaEmision instead of FechaSolicitud, applies no status
                 ' exclusion and returns the raw table.
                 Dim strColumnName As String = String.Format("{0}='{1}'", IIf(tipoComprobante = 0, "RFCEmisor", "RFCReceptor"), Replace(ClientInfo.Rfc, "'", "''"))
-                Return SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where NUM_DOC>0 AND {1} AND {2} BETWEEN dateadd(dd, datediff(dd, 0, '{3}'), 0) and dateadd(dd, datediff(dd, 0, '{4}'), 0)",
+                Return SqlHelper.ExecuteDatatable(String.Format("Select * from {0} where NUM_DOC>0 AND {1} AND {2} >= dateadd(dd, datediff(dd, 0, '{3}'), 0) and {2} < dateadd(dd, datediff(dd, 0, '{4}') + 1, 0)",
                                                     HeaderTableName,
                                                     strColumnName,
                                                     "FechaEmision",
@@ -586,7 +587,7 @@ Public Class CLS_FacturasCancelacion_DAL
             If Clasificaciones IsNot Nothing AndAlso Clasificaciones.Count > 0 Then
                 Dim Filtro As String = String.Empty
                 For Each Cla In Clasificaciones
-                    If Not String.IsNullOrWhiteSpace(Filtro) Then Filtro &= ","
+                    If Not String.IsNullOrWhiteSpace(Filtro) AndAlso Not String.IsNullOrWhiteSpace(Cla) Then Filtro &= ","
                     If Not String.IsNullOrWhiteSpace(Cla) Then
                         Filtro &= String.Format("'{0}'", Replace(Cla, "'", "''"))
                     End If
