@@ -99,7 +99,7 @@ Namespace DataLayer
 					dataFields.Add(New CLS_FieldValues("AppendTaxAlways", CStr(.AppendTaxAlways), FieldType.dbBoolean))
 					dataFields.Add(New CLS_FieldValues("GenericPDF", CStr(IIf(.GenericPDF, 1, 0)), FieldType.dbIntV))
 
-					dataFields.Add(New CLS_FieldValues("SeriePAGDefault", .SeriePAGDefault, FieldType.dbIntV))
+					dataFields.Add(New CLS_FieldValues("SeriePAGDefault", .SeriePAGDefault, FieldType.dbChar))
 					dataFields.Add(New CLS_FieldValues("TipoPagoClientes", CStr(.TipoPagoClientes), FieldType.dbIntV))
 					dataFields.Add(New CLS_FieldValues("CorreosPago", .CorreosPago, FieldType.dbChar))
 					dataFields.Add(New CLS_FieldValues("PSECFDIconsultas", CStr(.PSECFDIconsultas), FieldType.dbIntV))
