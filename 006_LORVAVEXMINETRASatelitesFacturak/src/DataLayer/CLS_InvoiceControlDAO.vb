@@ -18,6 +18,7 @@ Public Class CLS_InvoiceControlDAO
     Public Shared Function CreateInvoiceControlTable() As Boolean
         Try
             SqlHelper.ExecuteNonQuery(My.Resources.CreateInvoiceControlTable, CONFIG.SystemConnectionString)
+            Return True
         Catch ex As Exception
             Dim msg As String = String.Format("CLS_InvoiceControlDAO.CreateInvoiceControlTable: {0}", ex.Message)
             Console.WriteLine(msg)
@@ -29,7 +30,7 @@ Public Class CLS_InvoiceControlDAO
         Try
             Dim sqlBuilder As New Text.StringBuilder
             Dim dt As DataTable
-            dt = DataAccess.SqlHelper.ExecuteDatatable(String.Format("select * from dbInvoiceControl where serie = '{0}' and folio = '{1}'", Replace(serie, "'", "''"), Replace(folio, "'", "''")), ConnectionString, 90)
+            dt = DataAccess.SqlHelper.ExecuteDatatable(String.Format("select * from dbInvoiceControl where serie = '{0}' and folio = '{1}' and RFCEmisor = '{2}'", Replace(serie, "'", "''"), Replace(folio, "'", "''"), Replace(rfcEmisor, "'", "''")), ConnectionString, 90)
             If dt Is Nothing OrElse dt.Rows.Count <= 0 Then
                 sqlBuilder.AppendFormat("Insert Into {0}{1}", BookName, vbNewLine)
                 sqlBuilder.AppendFormat("({0},{1},{2},{3},{4}){5}", FieldNames.Serie, FieldNames.Folio, FieldNames.CreationDate, FieldNames.RFCEmisor, FieldNames.IsProcessed, vbNewLine)
@@ -50,7 +51,7 @@ Public Class CLS_InvoiceControlDAO
         Try
             Dim sqlBuilder As New Text.StringBuilder
             Dim dt As DataTable
-            dt = DataAccess.SqlHelper.ExecuteDatatable(String.Format("select * from dbInvoiceControl where serie = '{0}' and folio = '{1}'", Replace(serie, "'", "''"), Replace(folio, "'", "''")), ConnectionString, 90)
+            dt = DataAccess.SqlHelper.ExecuteDatatable(String.Format("select * from dbInvoiceControl where serie = '{0}' and folio = '{1}' and RFCEmisor = '{2}'", Replace(serie, "'", "''"), Replace(folio, "'", "''"), Replace(rfcEmisor, "'", "''")), ConnectionString, 90)
             If dt Is Nothing OrElse dt.Rows.Count <= 0 Then
                 sqlBuilder.AppendFormat("Insert Into {0}{1}", BookName, vbNewLine)
                 sqlBuilder.AppendFormat("({0},{1},{2},{3},{4}){5}", FieldNames.Serie, FieldNames.Folio, FieldNames.CreationDate, FieldNames.RFCEmisor, FieldNames.IsProcessed, vbNewLine)
