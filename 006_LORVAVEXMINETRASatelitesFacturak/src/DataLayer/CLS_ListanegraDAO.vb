@@ -111,8 +111,11 @@ Public Class CLS_ListanegraDAO
        " UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " & HeaderTable & ") WHERE CVE_BLOQ = " & bookId
 
     Dim commandUpdate As New System.Data.SqlClient.SqlCommand(Cmd, sqlConn)
-    commandUpdate.ExecuteNonQuery()
-    sqlConn.Close()
+    Try
+      commandUpdate.ExecuteNonQuery()
+    Finally
+      sqlConn.Close()
+    End Try
 
   End Sub
 
@@ -127,8 +130,11 @@ Public Class CLS_ListanegraDAO
     ' Removes every row, including those with num_doc = 0, and leaves FOL_ACT in dbCONF_BLOQ
     ' unchanged.
     Dim commandTruncate As New System.Data.SqlClient.SqlCommand("Truncate table " & HeaderTable, sqlConn)
-    commandTruncate.ExecuteNonQuery()
-    sqlConn.Close()
+    Try
+      commandTruncate.ExecuteNonQuery()
+    Finally
+      sqlConn.Close()
+    End Try
 
   End Sub
 
