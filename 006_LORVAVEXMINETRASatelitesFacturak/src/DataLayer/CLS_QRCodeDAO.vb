@@ -33,14 +33,16 @@ Public Class CLS_QRCodeDAO
             Dim TableName As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
             Dim commandText As New StringBuilder
             ' The delete and the counter update run as one batch. Fol_Act is lowered by one
-            ' whether or not the delete matched a row.
+            ' only when a deleted row holds the latest document number.
+            commandText.AppendLine(String.Format("declare @Num_doc int; select @Num_doc = max(num_doc) from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", TableName, ComprobanteInfo.Id, ComprobanteInfo.ComprobanteBookId))
             commandText.AppendLine(String.Format("Delete from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", TableName, ComprobanteInfo.Id, ComprobanteInfo.ComprobanteBookId))
-            commandText.AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = '" & BookName & "' ")
+            commandText.AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = '" & BookName & "' and Fol_Act = @Num_doc + 1 ")
             SqlHelper.ExecuteNonQuery(commandText.ToString(), ConnectionString)
             ' Returns 1 once the batch runs without an exception and 0 when one is caught. The
             ' number of deleted rows is never checked.
             Resultado = 1
         Catch ex As Exception
+            Console.WriteLine(String.Format("CLS_QRCodeDAO.DeleteQRCode: {0}", ex.Message))
         End Try
         Return Resultado
     End Function
@@ -56,15 +58,16 @@ Public Class CLS_QRCodeDAO
         Try
             Dim TableName As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
             Dim commandText As New StringBuilder
+            commandText.AppendLine(String.Format("declare @Num_doc int; select @Num_doc = max(num_doc) from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", TableName, Id, BookId))
             commandText.AppendLine(String.Format("Delete from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", TableName, Id, BookId))
             ' Same batch as the overload above, built from explicit ids instead of a
             ' CLS_ComprobanteInfo.
-            commandText.AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = '" & BookName & "' ")
+            commandText.AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = '" & BookName & "' and Fol_Act = @Num_doc + 1 ")
             SqlHelper.ExecuteNonQuery(commandText.ToString(), ConnectionString)
             Resultado = 1
 
         Catch ex As Exception
-
+            Console.WriteLine(String.Format("CLS_QRCodeDAO.DeleteQRCode: {0}", ex.Message))
         End Try
         Return Resultado
     End Function
@@ -81,7 +84,7 @@ Public Class CLS_QRCodeDAO
 
             Dim TableName As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
             If String.IsNullOrEmpty(TableName) Then
-                Throw New Exception(String.Format("No fue posible encontrar la tabla de encabezado del book {0}", TableName))
+                Throw New Exception(String.Format("No fue posible encontrar la tabla de encabezado del book {0}", BookName))
             End If
 
             ' Default user initials, used when there is no current user or the user's initials are
@@ -107,7 +110,7 @@ Public Class CLS_QRCodeDAO
                     ' 41 gives a row with Num_doc 41, leaves fol_act at 42, and returns 41.
                     .AppendLine("begin tran")
                     ' Only an active counter row (estatus 'A') for this book is read.
-                    .AppendLine(String.Format("select @NextFolio = fol_act, @Cve_bloq = cve_bloq from dbconf_bloq where des_bloq = '{0}' and estatus = 'A';", BookName))
+                    .AppendLine(String.Format("select @NextFolio = fol_act, @Cve_bloq = cve_bloq from dbconf_bloq with (updlock) where des_bloq = '{0}' and estatus = 'A';", BookName))
                     .AppendLine("if @@error > 0 rollback tran;")
                     .AppendLine(String.Format("insert into {0} (Cve_bloq, Num_doc, Fha_alta, Usuario, {1}, {2}, {3}, {4}) values (@Cve_bloq, @NextFolio, getdate(), @Usuario, @ComprobanteBookId, @ComprobanteId, @Direction, @QRCode)", TableName, "ComprobanteBookId", "ComprobanteId", "Direction", "QRCode"))
                     .AppendLine("if @@error > 0 rollback tran;")
@@ -170,7 +173,7 @@ Public Class CLS_QRCodeDAO
         Try
             Dim TableName As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
             If String.IsNullOrEmpty(TableName) Then
-                Throw New Exception(String.Format("No fue posible encontrar la tabla de encabezado del book {0}", TableName))
+                Throw New Exception(String.Format("No fue posible encontrar la tabla de encabezado del book {0}", BookName))
             End If
 
             Connection = New SqlConnection(ConnectionString)
@@ -181,9 +184,9 @@ Public Class CLS_QRCodeDAO
             command.CommandType = CommandType.Text
 
             ' The WHERE clause matches on the same values that SET assigns, so the key columns
-            ' keep their values. Only FHA_CAMBIO and QRCode actually change. FHA_CAMBIO is written
-            ' as a literal in MM/dd/yyyy HH:mm:ss format taken from the client clock.
-            command.CommandText = String.Format("UPDATE {0} SET FHA_CAMBIO = '{1}', ComprobanteBookId = @ComprobanteBookId, ComprobanteId = @ComprobanteId, Direction = @Direction, QRCode = @QRCode WHERE ComprobanteId = @ComprobanteId and ComprobanteBookId = @ComprobanteBookId and Direction = @Direction; select num_doc from {0} WHERE ComprobanteId = @ComprobanteId and ComprobanteBookId = @ComprobanteBookId and Direction = @Direction", TableName, Format(Now, "MM/dd/yyyy HH:mm:ss"))
+            ' keep their values. Only FHA_CAMBIO and QRCode actually change. FHA_CAMBIO is passed
+            ' as a date parameter taken from the client clock.
+            command.CommandText = String.Format("UPDATE {0} SET FHA_CAMBIO = @FHA_CAMBIO, ComprobanteBookId = @ComprobanteBookId, ComprobanteId = @ComprobanteId, Direction = @Direction, QRCode = @QRCode WHERE ComprobanteId = @ComprobanteId and ComprobanteBookId = @ComprobanteBookId and Direction = @Direction; select num_doc from {0} WHERE ComprobanteId = @ComprobanteId and ComprobanteBookId = @ComprobanteBookId and Direction = @Direction", TableName)
 
             ' Returns the num_doc of the matched row. When no row matches, ExecuteScalar gives
             ' Nothing, which converts to 0.
@@ -192,12 +195,14 @@ Public Class CLS_QRCodeDAO
                 .Parameters.Add(New SqlParameter("@ComprobanteId", SqlDbType.Float, 50, "ComprobanteId"))
                 .Parameters.Add(New SqlParameter("@Direction", SqlDbType.Float, 50, "Direction"))
                 .Parameters.Add(New SqlParameter("@QRCode", SqlDbType.VarBinary, Integer.MaxValue, "QRCode"))
+                .Parameters.Add(New SqlParameter("@FHA_CAMBIO", SqlDbType.DateTime))
 
                 'Se actualizan los parametros del comando
                 .Parameters("@ComprobanteBookId").Value = QRCodeInfo.ComprobanteBookId
                 .Parameters("@ComprobanteId").Value = QRCodeInfo.ComprobanteId
                 .Parameters("@Direction").Value = QRCodeInfo.Direction
                 .Parameters("@QRCode").Value = QRCodeInfo.QRCode
+                .Parameters("@FHA_CAMBIO").Value = Now
 
                 'Se actualiza el objeto de negocios
                 Result = .ExecuteScalar()
@@ -287,7 +292,7 @@ Public Class CLS_QRCodeDAO
             Dim TableName As String = New CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(BookName)
             ' Looks up the row by comprobante, book and direction. Returns Nothing when there is
             ' no match, and only the first row is used when there are several.
-            Dim Table As DataTable = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where {1}={2} and {3}={4} and {5}={6};", TableName, "ComprobanteId", ComprobanteId, "ComprobanteBookId", ComprobanteBookId, "Direction", Direction), CONFIG.SystemConnectionString)
+            Dim Table As DataTable = SqlHelper.ExecuteDatatable(String.Format("select * from {0} where {1}={2} and {3}={4} and {5}={6};", TableName, "ComprobanteId", ComprobanteId, "ComprobanteBookId", ComprobanteBookId, "Direction", CInt(Direction)), CONFIG.SystemConnectionString)
             Dim QRCodeInfo As CLS_QRCodeInfo = Nothing
             If Not Table Is Nothing Then
                 If Table.Rows.Count > 0 Then
