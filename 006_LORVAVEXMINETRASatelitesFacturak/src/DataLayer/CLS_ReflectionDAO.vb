@@ -27,8 +27,9 @@ Public Class CLS_ReflectionDAO
             ' GetManifestResourceStream returns Nothing for an unknown name. In that case Nothing
             ' is returned instead of raising an error.
             If Not ScriptStream Is Nothing Then
-                Dim StreamReader As New IO.StreamReader(ScriptStream)
-                EmbeddedScript = StreamReader.ReadToEnd
+                Using StreamReader As New IO.StreamReader(ScriptStream)
+                    EmbeddedScript = StreamReader.ReadToEnd
+                End Using
             End If
         Catch ex As Exception
             Dim Message As String = String.Format("CLS_eFacturacion.InstallBackgroundImage: {0}", ex.Message)
