@@ -151,6 +151,7 @@ Namespace DataLayer
         Public Shared Function getRetencionEmitidaScript(conString As String) As String
             Dim bookId = New CLS_Book().GetId(BookName)
             Dim companytable = (New CLS_MAESTRA With {.ConnectionString = conString}).GetHeaderTableName("eFact_CompanyInfo")
+            Dim retenciontable = (New CLS_MAESTRA With {.ConnectionString = conString}).GetHeaderTableName(BookName)
 
             Dim stx As New System.Text.StringBuilder
             stx.AppendLine("--CREAR TABLA TEMPORAL CON EL RESULTADO DEL CÓDIGO QR")
@@ -167,20 +168,20 @@ Namespace DataLayer
             stx.AppendLine(" MONTOTOTAL AS [TOTAL], MONTOTOTALRETEN AS [TOTAL_RETENIDO], SELLO AS [SELLO_DE_CFDI], SELLOSAT AS ")
             stx.AppendLine("[SELLO_DE_SAT], ")
             stx.AppendLine(" FECHATIMB AS [FECHA_TIMBRADO], RFC  AS [RFC], RAZONSOCIAL AS [RAZON_SOCIAL], NUMCERT AS [NO_SERIECFDI], ")
-            ' Only the exterior number has a fallback ('SN'). Under default null concatenation,
-            ' any other NULL address part makes ADRESS NULL.
-            stx.AppendLine(" ('CALLE ' + CALLE + ' NO. EXTERIOR ' + ISNULL(NOEXTERIOR,'SN') + ' COLONIA ' + COLONIA + ' MUNICIPIO ")
-            stx.AppendLine("' + MUNICIPIO + ' ESTADO ' +")
-            stx.AppendLine(" ESTADO + ' ' + PAIS + ' CP. ' + CODIGOPOSTAL) AS [ADRESS], ")
+            ' The exterior number falls back to 'SN'; any other NULL address part is treated as
+            ' an empty string, so ADRESS is never NULL.
+            stx.AppendLine(" ('CALLE ' + ISNULL(CALLE,'') + ' NO. EXTERIOR ' + ISNULL(NOEXTERIOR,'SN') + ' COLONIA ' + ISNULL(COLONIA,'') + ' MUNICIPIO ")
+            stx.AppendLine("' + ISNULL(MUNICIPIO,'') + ' ESTADO ' +")
+            stx.AppendLine(" ISNULL(ESTADO,'') + ' ' + ISNULL(PAIS,'') + ' CP. ' + ISNULL(CODIGOPOSTAL,'')) AS [ADRESS], ")
             stx.AppendLine("RAZNSOCIALRECEP AS [RS_RECEPTOR], ")
             stx.AppendLine(" QR ")
-            ' The book name itself is used as the table name here, not the header table name.
-            stx.AppendLine(String.Format("FROM {0} ", BookName))
+            ' The header table name of the book is used as the table name here.
+            stx.AppendLine(String.Format("FROM {0} ", retenciontable))
             ' The company data always comes from company row NUM_DOC = 1.
             stx.AppendLine(String.Format("JOIN {0} ON {0}.NUM_DOC = 1 ", companytable))
             stx.AppendLine("JOIN #RESULTADOS ON COMPROBANTEID = @DOC ")
             ' Receipts not yet issued (ISGENERATED other than 1) return no row.
-            stx.AppendLine(String.Format("WHERE ISGENERATED=1 AND {0}.NUM_DOC = @DOC", BookName))
+            stx.AppendLine(String.Format("WHERE ISGENERATED=1 AND {0}.NUM_DOC = @DOC", retenciontable))
             stx.AppendLine("")
             stx.AppendLine("--BORRAR TABLA TEMPORAL ")
             ' The temp table is dropped at the end, so the batch can be run again on the same
