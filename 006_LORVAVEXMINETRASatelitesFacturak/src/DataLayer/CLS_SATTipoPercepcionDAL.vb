@@ -22,13 +22,13 @@ Namespace DataLayer
         Public Function VerifyData(TablaTipoPercepcion As DataTable) As Boolean
             Dim SQL As New StringBuilder
             If TablaTipoPercepcion IsNot Nothing AndAlso TablaTipoPercepcion.Rows.Count > 0 Then
-                ' Runs alone before the inserts, so the table is empty while they are built and
-                ' sent.
+                ' Runs in the same transaction as the inserts, so a failure restores the previous
+                ' rows.
+                SQL.AppendLine("set xact_abort on")
+                SQL.AppendLine("begin transaction")
                 SQL.AppendLine($"truncate table {m_BookName}")
-                SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
 
 
-                SQL = New StringBuilder
                 With TablaTipoPercepcion
                     For Each DRFila As DataRow In TablaTipoPercepcion.Rows
                         ' With the table emptied, this only drops a Clave repeated within the
@@ -45,6 +45,7 @@ Namespace DataLayer
                 SQL.AppendLine($"select @NextFolio = Max(num_doc) from {m_BookName} ")
                 ' The folio is the highest num_doc plus one, e.g. 30 gives 31.
                 SQL.AppendLine($"update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{m_BookName}'")
+                SQL.AppendLine("commit transaction")
             End If
             SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
             Return True
