@@ -421,8 +421,10 @@ Namespace DataLayer
             Dim query As New StringBuilder
             query.AppendFormat("declare @FolioNumber bigint {0}", vbCrLf)
             query.AppendFormat("declare @FolioActual bigint {0}", vbCrLf)
+            query.AppendFormat("set xact_abort on {0}", vbCrLf)
+            query.AppendFormat("begin tran {0}", vbCrLf)
             query.AppendFormat("set @FolioNumber = {1} {0}", vbCrLf, CLng(FolioNumber))
-            query.AppendFormat("set @FolioActual = (Select NextFolio from {1} where IsNull(Series,'') = '{2}' AND NUM_DOC > 0) {0}", vbCrLf, LocalTableName, SafeSerie)
+            query.AppendFormat("set @FolioActual = (Select NextFolio from {1} with (updlock, holdlock) where IsNull(Series,'') = '{2}' AND NUM_DOC > 0) {0}", vbCrLf, LocalTableName, SafeSerie)
             query.AppendFormat("If exists (select num_doc from {1} where IsNull(Series,'') = '{2}' AND NUM_DOC > 0) {0}", vbCrLf, LocalTableName, SafeSerie)
             query.AppendFormat("If @FolioNumber > 0 {0}", vbCrLf)
             query.AppendFormat("Begin {0}", vbCrLf)
@@ -438,6 +440,8 @@ Namespace DataLayer
             query.AppendFormat("Update {1} set NextFolio = NextFolio + 1 where IsNull(Series,'') = '{2}' {0}", vbCrLf, LocalTableName, SafeSerie)
             query.AppendFormat("Select @FolioActual As [Folio] {0}", vbCrLf)
             query.AppendFormat("End {0}", vbCrLf)
+
+            query.AppendFormat("commit tran {0}", vbCrLf)
 
             Return CLng(SqlHelper.ExecuteScalar(query.ToString(), ConnectionString))
         End Function
