@@ -415,7 +415,7 @@ Public Class CLS_TipoComprobanteDAO
             TipoLocal = TiposData.Find(AddressOf tipo.FindBy)
             ' When PAGOS is inserted here, its new id in imx becomes the IdSec of the layout
             ' attachment.
-            If (TipoLocal Is Nothing) Then imx = tiposDAO.Insert(tipo)
+            If (TipoLocal Is Nothing) Then imx = tiposDAO.Insert(tipo) Else imx = 0
 
             '############# Insertando layout para pagos.
             Dim bytes As Byte() = My.Resources.RPT_FacturakPagos_14
