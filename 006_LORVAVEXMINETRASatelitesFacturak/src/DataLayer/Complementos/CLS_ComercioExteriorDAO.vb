@@ -97,6 +97,10 @@ Public Class CLS_ComercioExteriorDAO
             'Construimos Sentencia
             headerTable = (New CLS_MAESTRA() With {.ConnectionString = Me.ConnectionString}).GetHeaderTableName(CLS_ComercioExteriorDAO.BookName)
 
+            If String.IsNullOrEmpty(headerTable) Then
+                Return ce
+            End If
+
             ' Only rows with positive num_doc are read. Per the remarks, cancelled documents fail
             ' that test.
             filter = String.Format("select * from {0} where (num_doc > 0) and (OperacionGenericId={1});", _
