@@ -126,6 +126,9 @@ Public Class CLS_PorCuentadeTercerosDAO
             Dim _bookManager As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim _PorCuentaTerceroList As New List(Of CLS_PorCuentadeTercerosInfo)
             Dim _tableName As String = _bookManager.GetHeaderTableName(m_BookName)
+            If String.IsNullOrEmpty(_tableName) Then
+                Return Nothing
+            End If
 
             ' NUM_DOC>0 keeps rows without a positive key out of every lookup in this class.
             _sql = String.Format("select * from {0} where NUM_DOC>0 AND (OperacionId={1} AND OperacionBookId={2});", _tableName, OperacionId, OperacionBookId)
