@@ -18,7 +18,7 @@ Namespace DataLayer.Complementos
             Try
 
                 Dim Result As DataTable
-                Dim dtNotasCredito As DataTable
+                Dim dtNotasCredito As DataTable = GetNotasCreditoByUUUID(UUID)
                 If Not dtNotasCredito Is Nothing Then
                     If dtNotasCredito.Rows.Count > 0 Then
                         Dim query As New StringBuilder
