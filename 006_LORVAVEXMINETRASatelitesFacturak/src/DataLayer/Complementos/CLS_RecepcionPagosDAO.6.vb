@@ -181,6 +181,7 @@ Namespace DataLayer.Complementos
                 Return sQry.ToString
 
             Catch ex As Exception
+                Throw ex
             End Try
         End Function
 
