@@ -285,7 +285,7 @@ Namespace DataLayer.Complementos
                         sb.AppendLine(String.Format("select SUM(Saldo) AS TotalPagado from #TMP2"))
                         sb.AppendLine(String.Format("drop table #TMP2"))
                         Dim dtNotasCargoAnterior As DataTable = ExecuteDatatable(sb.ToString, Nothing, Nothing)
-                        If Not dtPagoAnterior Is Nothing Then
+                        If Not dtPagoAnterior Is Nothing AndAlso dtPagoAnterior.Rows.Count > 0 Then
                             ' Folds the notes into the previous installment. Example: paid 300 and
                             ' notes 100 give 400. A prior ImpSaldoAnt of 1000 then becomes 600,
                             ' and a prior ImpSaldoInsoluto of 700 becomes 600.
@@ -317,7 +317,9 @@ Namespace DataLayer.Complementos
                         dtPagoConNotas = ExecuteDatatable(sb.ToString, Nothing, Nothing)
                     End If
                     Dim sValidacion As String = ""
-                    If Not dtPagoConNotas Is Nothing AndAlso dtPagoConNotas.Rows.Count > 1 Then
+                    ' The notes-adjusted balances are checked only against a previous installment;
+                    ' without one they hold the notes total alone, not the document's balance.
+                    If Not dtPagoConNotas Is Nothing AndAlso dtPagoConNotas.Rows.Count > 0 AndAlso Not dtPagoAnterior Is Nothing AndAlso dtPagoAnterior.Rows.Count > 0 Then
                         If ImpSaldoAnt <> Convert.ToDecimal(dtPagoConNotas.Rows(0)("ImpSaldoInsoluto")) Then
                             sValidacion = "El saldo anterior no coincide con el saldo insoluto de la parcialidad anterior. "
                         End If
