@@ -1,5 +1,7 @@
 Imports System.Data.SqlClient
 Imports LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer
+Imports LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak
+Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer
 Imports LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos
 Imports LORVAVEX.PROCNASA
@@ -79,5 +81,31 @@ Public Class ComplementosTests
 
         Assert.Equal(10D, nomina.OtrosPagos(0).SubsidioAlEmpleo.SubsidioCausado)
         Assert.Null(nomina.OtrosPagos(1).SubsidioAlEmpleo)
+    End Sub
+
+    ''' <summary>An invoice with a stamped credit note in each of two credit-note series (each series its own book): the payment
+    ''' complement finds both notes.</summary>
+    <Fact>
+    Public Sub CreditNotesOfAnInvoiceAreFoundInEveryCreditNoteSeries()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        For Each s In {"NCA", "NCB"}
+            Dim serie As New CLS_SerieInfo With {.Serie = s, .Rfc = "AAA010101AAA", .OperationType = TypeCFD.Egreso, .FirstFolio = 1,
+                .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+                .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}
+            Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(serie, True)
+            Dim op As New CLS_OperacionInfo With {.FormaPago = "01", .MetodoPago = "PUE", .Moneda = "MXN", .UUIDCFDIRelacionado = "UUID-FACTURA-1",
+                .Subtotal = 100D, .TotalIva = 16D, .TotalImporte = 116D}
+            op.Receptor.Rfc = "XAXX010101000"
+            op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Descuento", .Cantidad = 1D, .ValorUnitario = 100D, .Importe = 100D})
+            Dim nota As CLS_OperacionInfo = bal.GetOperacion(serie, bal.Save(serie, op))
+            nota.IsGenerated = True
+            nota.InvoiceDate = Now
+            bal.UpdateStatusGenerado(nota)
+        Next
+
+        Dim notas As DataTable = New Satelites.Facturak.DataLayer.Complementos.CLS_RecepcionPagosDAO With {.ConnectionString = cs}.GetNotasCreditoByUUUID("UUID-FACTURA-1")
+
+        Assert.Equal(2, notas.Rows.Count)
     End Sub
 End Class

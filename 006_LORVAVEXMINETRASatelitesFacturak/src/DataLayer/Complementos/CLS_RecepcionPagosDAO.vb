@@ -770,14 +770,19 @@ Namespace DataLayer.Complementos
                 Dim result As DataTable = ExecuteDatatable(building.ToString(), Nothing, Nothing)
 
                 If (Not result Is Nothing AndAlso result.Rows.Count > 0) Then
-                    Dim builder As New StringBuilder
                     For Each row As DataRow In result.Rows
+                        Dim builder As New StringBuilder
                         Dim oBook As CoreFoundation.eBook.EntityObjects.CLS_BookInfo
                         ' BookId of the folio row is converted to Int32. A DBNull or non-numeric
                         ' value throws, which ends the scan and leaves the result as it was.
                         oBook = New CoreFoundation.eBOOK.BusinessLayer.CLS_Book With {.ConnectionString = MyBase.ConnectionString}.GetBook(Convert.ToInt32(row("BookId")))
                         builder.AppendLine(String.Format("select * from {0} where UUIDCFDIRelacionado = '{1}' and isGenerated = 1 ", oBook.HeaderTableName, If(UUID, "").Replace("'", "''")))
-                        result2 = ExecuteDatatable(builder.ToString(), Nothing, Nothing)
+                        Dim bookResult As DataTable = ExecuteDatatable(builder.ToString(), Nothing, Nothing)
+                        If result2 Is Nothing Then
+                            result2 = bookResult
+                        ElseIf bookResult IsNot Nothing Then
+                            result2.Merge(bookResult)
+                        End If
                     Next
                 End If
             Catch ex As Exception
