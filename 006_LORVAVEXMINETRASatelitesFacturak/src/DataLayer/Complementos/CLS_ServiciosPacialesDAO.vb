@@ -49,6 +49,7 @@ Namespace DataLayer.Complementos
                           }
                 Dim ServiciosPacilesTable As String = oMaestra.GetHeaderTableName(CLS_ServiciosPacialesDAO.BookName)
 
+                If String.IsNullOrEmpty(ServiciosPacilesTable) Then Return item
                 Dim sqlCheck As String = String.Format("select * from {0} where (OperacionGenericId={1});", ServiciosPacilesTable, GenericOperationId)
                 dt = ExecuteDatatable(sqlCheck, Nothing, Nothing)
                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
