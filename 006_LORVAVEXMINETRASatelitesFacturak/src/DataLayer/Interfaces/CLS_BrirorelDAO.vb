@@ -110,6 +110,7 @@ Partial Public Class CLS_BrirorelDAO
                                             End If
 
                                             ' Only the first retention is read into IvaRetenido.
+                                            .IvaRetenido = 0
                                             If oComprobante.Impuestos IsNot Nothing AndAlso oComprobante.Impuestos.Retenciones IsNot Nothing AndAlso oComprobante.Impuestos.Retenciones.Count > 0 Then
                                                 Dim oRetencion As cfdv3_2.ComprobanteImpuestosRetencion
 
@@ -120,10 +121,9 @@ Partial Public Class CLS_BrirorelDAO
                                             End If
 
                                             .Subtotal = Val(oComprobante.subTotal)
-                                            ' IvaRetenido must be set before this line. For
-                                            ' example, total 1160 with 160 retained gives
-                                            ' TotalImporte 1000.
-                                            .TotalImporte = oComprobante.total - .IvaRetenido
+                                            ' The document total already excludes retentions,
+                                            ' so it is taken as is.
+                                            .TotalImporte = oComprobante.total
                                             .esEditable = False
 
 
@@ -160,6 +160,7 @@ Partial Public Class CLS_BrirorelDAO
                                             'Receptor
                                             .Receptor.Rfc = oComprobante.Receptor.rfc
                                             .Receptor.RazonSocial = oComprobante.Receptor.nombre
+                                            If oComprobante.Receptor.Domicilio IsNot Nothing Then
                                             .Receptor.DomicilioFical.Calle = oComprobante.Receptor.Domicilio.calle
                                             ' Val turns the postal code into a number. "01234"
                                             ' becomes 1234, and non-numeric text becomes 0.
@@ -170,6 +171,7 @@ Partial Public Class CLS_BrirorelDAO
                                             .Receptor.DomicilioFical.Municipio = oComprobante.Receptor.Domicilio.municipio
                                             .Receptor.DomicilioFical.noExterior = oComprobante.Receptor.Domicilio.noExterior
                                             .Receptor.DomicilioFical.Pais = oComprobante.Receptor.Domicilio.pais
+                                            End If
 
                                             .ExpedidoEn = .Sucursal
 
@@ -205,20 +207,21 @@ Partial Public Class CLS_BrirorelDAO
                                             End If
 
                                             ArchivoDestino = Path.Combine(vFiles, vFileInfo.Name)
+                                            ' This replaces the bare name set above with the
+                                            ' archived path, where the file is moved once it is
+                                            ' stored.
+                                            .FacturakFileNameTXT = $"{mod_path_(vFiles)}{vFileInfo.Name}"
+
+                                            ' Insert runs before the move, so an insert failure
+                                            ' reaches the catch with the file still in the
+                                            ' input folder.
+                                            Insert(FacturakOperationInfo)
+
                                             ' File.Move fails when the target exists, so a file
                                             ' archived earlier under the same name is deleted
                                             ' first.
                                             If File.Exists(ArchivoDestino) Then File.Delete(ArchivoDestino)
                                             File.Move(vArchivo, $"{mod_path_(vFiles)}{vFileInfo.Name}")
-                                            ' This replaces the bare name set above with the
-                                            ' archived path, because the file no longer sits in
-                                            ' the input folder.
-                                            .FacturakFileNameTXT = $"{mod_path_(vFiles)}{vFileInfo.Name}"
-
-                                            ' Insert runs after the move, so an insert failure
-                                            ' reaches the catch with the file already in the
-                                            ' archive.
-                                            Insert(FacturakOperationInfo)
                                         End With
 
                                     End If
