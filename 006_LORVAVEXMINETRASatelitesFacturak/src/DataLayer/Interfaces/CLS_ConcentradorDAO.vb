@@ -236,7 +236,7 @@ Public Class CLS_ConcentradorDAO
                     fields.Add(New Common.DataLayer.CLS_FieldValues("Pedimento", IIf(IsDBNull(row("Pedimento")), "", row("Pedimento"))))
                     fields.Add(New Common.DataLayer.CLS_FieldValues("FhaPedimento", IIf(IsDBNull(row("FhaPedimento")), "", row("FhaPedimento"))))
                     fields.Add(New Common.DataLayer.CLS_FieldValues("Aduana", IIf(IsDBNull(row("Aduana")), "", row("Aduana"))))
-                    fields.Add(New Common.DataLayer.CLS_FieldValues("IsPaid", IIf(IsDBNull(row("IsPaid")), 1, 0), eBOOK.DataLayer.ModEnums.FieldType.NumericType))
+                    fields.Add(New Common.DataLayer.CLS_FieldValues("IsPaid", If(IsDBNull(row("IsPaid")), 0, If(CBool(row("IsPaid")), 1, 0)), eBOOK.DataLayer.ModEnums.FieldType.NumericType))
                     fields.Add(New Common.DataLayer.CLS_FieldValues("UUID", IIf(IsDBNull(row("UUID")), "", row("UUID"))))
                     fields.Add(New Common.DataLayer.CLS_FieldValues("FechaTimbrado", IIf(IsDBNull(row("FechaTimbrado")), "", row("FechaTimbrado")), eBOOK.DataLayer.ModEnums.FieldType.DateType))
                     fields.Add(New Common.DataLayer.CLS_FieldValues("EmisorClave", IIf(IsDBNull(row("EmisorClave")), "", row("EmisorClave"))))
@@ -399,7 +399,7 @@ Public Class CLS_ConcentradorDAO
                     .Pedimento = IIf(IsDBNull(row("Pedimento")), "", row("Pedimento")),
                     .FechaPedimento = IIf(IsDBNull(row("FhaPedimento")), "", row("FhaPedimento")),
                     .Aduana = IIf(IsDBNull(row("Aduana")), "", row("Aduana")),
-                    .IsPaid = IIf(IsDBNull(row("IsPaid")), 1, 0),
+                    .IsPaid = If(IsDBNull(row("IsPaid")), 0, If(CBool(row("IsPaid")), 1, 0)),
                     .UUID = IIf(IsDBNull(row("UUID")), "", row("UUID")),
                     .FechaTimbrado = IIf(IsDBNull(row("FechaTimbrado")), "1900-01-01", row("FechaTimbrado")),
                     .EmisorClave = IIf(IsDBNull(row("EmisorClave")), "", row("EmisorClave")),
