@@ -154,7 +154,7 @@ Namespace DataLayer.Interfaces
                                             ' unset. A value that is not numeric makes CDbl throw.
                                             If cliente IsNot Nothing AndAlso CDbl(cliente) > 0 Then
                                                 For Each clienteRow As DataRow In CPClientes.Rows
-                                                    If clienteRow("cCodigoc01").ToString.Trim = cliente.ToString.Trim Then
+                                                    If clienteRow("cIdClien01").ToString.Trim = cliente.ToString.Trim Then
                                                         .Receptor.Rfc = clienteRow("cRFC").ToString.Trim
                                                         .Receptor.RazonSocial = clienteRow("cRazonSo01").ToString.Trim
                                                         Exit For
