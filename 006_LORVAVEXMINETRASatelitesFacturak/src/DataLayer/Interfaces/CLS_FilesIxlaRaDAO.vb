@@ -61,8 +61,8 @@ Public Class CLS_FilesIxlaRaDAO
                                 ' Sibling files share the base name: a.dig pairs with a.CPO
                                 ' (details, required) and a.USD (used-vehicle complement,
                                 ' optional).
-                                Dim CpoFile As String = Replace(mFileInfo.FullName, mFileInfo.Extension, ".CPO")
-                                Dim UsdFile As String = Replace(mFileInfo.FullName, mFileInfo.Extension, ".USD")
+                                Dim CpoFile As String = System.IO.Path.ChangeExtension(mFileInfo.FullName, ".CPO")
+                                Dim UsdFile As String = System.IO.Path.ChangeExtension(mFileInfo.FullName, ".USD")
 
                                 'Validamos que los archivos existan..
                                 If System.IO.File.Exists(DigFile) AndAlso System.IO.File.Exists(CpoFile) Then
@@ -70,6 +70,7 @@ Public Class CLS_FilesIxlaRaDAO
                                     Dim mFileReader As New System.IO.StreamReader(DigFile, System.Text.Encoding.UTF7)
                                     Dim digFileReader As New System.IO.StreamReader(CpoFile, System.Text.Encoding.UTF7)
 
+                                    Try
                                     If mFileReader IsNot Nothing Then
                                         Dim row As String() = Nothing
                                         Dim data As String = mFileReader.ReadToEnd
@@ -471,8 +472,10 @@ Public Class CLS_FilesIxlaRaDAO
                                             digFileReader.Close()
                                             Dim commando As New Text.StringBuilder
                                             ' Header and details are sent as a single batch inside
-                                            ' one explicit transaction. Commit or rollback is
-                                            ' decided by @@error after the if block.
+                                            ' one explicit transaction. With xact_abort on, any
+                                            ' failing statement rolls back the whole transaction
+                                            ' and raises the error.
+                                            commando.AppendLine("set xact_abort on;")
                                             commando.AppendLine("begin tran;")
                                             commando.Append(cmd.ToString)
                                             commando.AppendLine("if @@error = 0")
@@ -540,10 +543,14 @@ Public Class CLS_FilesIxlaRaDAO
                                                     System.IO.File.Move(UsdFile, String.Format("{0}{1}", Funciones.mod_path_(mPath), Replace(mFileInfo.Name, mFileInfo.Extension, ".USD")))
                                                 End If
                                             Catch ex As Exception
-
+                                                MOD_Interfase.SetNewMensaje(String.Format("Error al mover los archivos: {0}", ex.Message))
                                             End Try
                                         End If
                                     End If
+                                    Finally
+                                        mFileReader.Close()
+                                        digFileReader.Close()
+                                    End Try
                                 Else
                                     ' Without the .CPO nothing is imported. The per-file handler
                                     ' logs the message, and the .dig stays in place for the next
@@ -621,7 +628,7 @@ Public Class CLS_FilesIxlaRaDAO
                     mAutoUsado.NumeroSerie = Funciones.sqlEscape(row(1).Trim)
                     mAutoUsado.Marca = Funciones.sqlEscape(row(2).Trim)
                     mAutoUsado.Tipo = Funciones.sqlEscape(row(3).Trim)
-                    mAutoUsado.NumeroMotor = If(Funciones.sqlEscape(row(4).Trim).Length <= 17, Funciones.sqlEscape(row(4).Trim), Funciones.sqlEscape(row(4).Trim).Substring(1, 17))
+                    mAutoUsado.NumeroMotor = If(Funciones.sqlEscape(row(4).Trim).Length <= 17, Funciones.sqlEscape(row(4).Trim), Funciones.sqlEscape(row(4).Trim).Substring(0, 17))
                     mAutoUsado.ClaveVehicular = Funciones.sqlEscape(row(5).Trim)
                     mAutoUsado.Modelo = Funciones.sqlEscape(row(6).Trim)
                     mAutoUsado.NIV = String.Empty
@@ -642,6 +649,7 @@ Public Class CLS_FilesIxlaRaDAO
                 End If
             End If
         Catch ex As Exception
+            MOD_Interfase.SetNewMensaje(String.Format("Error en complemento de autos usados: {0}", ex.Message))
             Return 0
         End Try
     End Function
