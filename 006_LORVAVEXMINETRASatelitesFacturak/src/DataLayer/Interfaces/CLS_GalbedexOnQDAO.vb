@@ -61,7 +61,7 @@ Public Class CLS_GalbedexOnQDAO
                         .Serie = CStr(row.Item("Serie"))
                     End If
                     ' Only the value 1 counts as true; any other number gives False.
-                    If row.Item("PreFactPorUser") = 1 Then
+                    If Not IsDBNull(row.Item("PreFactPorUser")) AndAlso row.Item("PreFactPorUser") = 1 Then
                         .PreFactPorUser = True
                     Else
                         .PreFactPorUser = False
@@ -69,7 +69,7 @@ Public Class CLS_GalbedexOnQDAO
                     If Not IsDBNull(row.Item("TipoInterfaz")) Then
                         .TipoInterfaz = CInt(row.Item("TipoInterfaz"))
                     End If
-                    If row.Item("FacturaMasDeUnaRazon") = 1 Then
+                    If Not IsDBNull(row.Item("FacturaMasDeUnaRazon")) AndAlso row.Item("FacturaMasDeUnaRazon") = 1 Then
                         .FacturaMasDeUnaRazonSocial = True
                     Else
                         .FacturaMasDeUnaRazonSocial = False
