@@ -22,6 +22,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     ' 14:07:09', so the server must read it as month/day/year.
                     If CDate(.FacturakFhaHoraCFD) <> Date.MinValue Then sqlString.AppendLine(String.Format(",{0} = '{1}'", "FacturakFhaHoraCFD", Format(.FacturakFhaHoraCFD, "MM/dd/yyyy HH:mm:ss")))
                     'Procesa el schema 
+                    FillEncabezadoSchema()
                     If Not m_EncabezadoSchema Is Nothing Then
                         ' Optional columns are written only when the cached schema lists them.
                         ' While m_EncabezadoSchema is Nothing, all three are left out of the
@@ -66,6 +67,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     sqlString.AppendLine(String.Format(",{0} = '{1}' ", "FacturakSerieFolio", PROCNASA.Funciones.sqlEscape(.FacturakSerieFolio)))
                     If CDate(.FacturakFhaHoraCFD) <> Date.MinValue Then sqlString.AppendLine(String.Format(",{0} = '{1}'", "FacturakFhaHoraCFD", Format(.FacturakFhaHoraCFD, "MM/dd/yyyy HH:mm:ss")))
                     'Procesa el schema 
+                    FillEncabezadoSchema()
                     If Not m_EncabezadoSchema Is Nothing Then
                         ' These checks use the FacturaEncabezado schema, not PagoEncabezado.
                         ' FacturakError, FacturakErrorMessage and FacturakUUID are written to
@@ -182,7 +184,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 If DataArray.Length > Position Then
                     ' A mandatory field that is empty raises an error naming its position.
                     If IsMandatory Then
-                        If String.IsNullOrEmpty(DataArray(Position).ToString.Trim) AndAlso DataArray(Position).ToArray.Length = 0 Then
+                        If String.IsNullOrEmpty(DataArray(Position).ToString.Trim) OrElse DataArray(Position).ToArray.Length = 0 Then
                             Throw New Exception(String.Format("El valor en la posición {0} es obligatorio, favor de agregar el valor correspondiente.", Position))
                         End If
                     End If
