@@ -79,12 +79,12 @@ Partial Public Class Engine
         Return sb.ToString()
     End Function
 
-    ' Dates written as yyyy/MM/dd, MM/dd/yyyy or yyyy-MM-ddTHH:mm:ss are read by SQL Server as dates; here they become
+    ' Dates written as yyyy/MM/dd, MM/dd/yyyy, yyyyMMdd or yyyy-MM-ddTHH:mm:ss are read by SQL Server as dates; here they become
     ' the stored form yyyy-MM-dd HH:mm:ss.fff, so that they compare with stored dates.
     Private Shared Function DateLiteral(s As String) As String
         Dim d As DateTime
-        If s.Length >= 10 AndAlso s.Length <= 23 AndAlso Regex.IsMatch(s, "^(\d{4}/\d\d/\d\d|\d\d/\d\d/\d{4}|\d{4}-\d\d-\d\dT\d)") AndAlso
-           DateTime.TryParseExact(s, {"yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss", "yyyy/MM/dd HH:mm", "MM/dd/yyyy", "MM/dd/yyyy HH:mm:ss", "MM/dd/yyyy HH:mm",
+        If s.Length >= 8 AndAlso s.Length <= 23 AndAlso Regex.IsMatch(s, "^(\d{4}/\d\d/\d\d|\d\d/\d\d/\d{4}|\d{4}-\d\d-\d\dT\d|(19|20)\d{6}$)") AndAlso
+           DateTime.TryParseExact(s, {"yyyyMMdd", "yyyy/MM/dd", "yyyy/MM/dd HH:mm:ss", "yyyy/MM/dd HH:mm", "MM/dd/yyyy", "MM/dd/yyyy HH:mm:ss", "MM/dd/yyyy HH:mm",
                                       "yyyy-MM-ddTHH:mm:ss", "yyyy-MM-ddTHH:mm:ss.fff", "yyyy-MM-ddTHH:mm"}, CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then
             Return d.ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture)
         End If

@@ -88,7 +88,7 @@ Namespace DataLayer.Interfaces
                                 If Not m_DetalleSchema.Columns.Contains("Observaciones5") Then Consulta &= String.Format("{0}{1} nvarchar(500)", IIf(Not String.IsNullOrEmpty(Consulta), ",", ""), "Observaciones5")
                             End If
 
-                            If ProductInfo.EstuderVersion <= "3.6.0.7" AndAlso m_EncabezadoSchema IsNot Nothing Then
+                            If ProductInfo.EstuderVersion <= "3.6.0.7" AndAlso m_DetalleSchema IsNot Nothing Then
                                 If Not m_DetalleSchema.Columns.Contains("Observaciones6") Then Consulta &= String.Format("{0}{1} nvarchar(500)", IIf(Not String.IsNullOrEmpty(Consulta), ",", ""), "Observaciones6")
                                 If Not m_DetalleSchema.Columns.Contains("Observaciones7") Then Consulta &= String.Format("{0}{1} nvarchar(500)", IIf(Not String.IsNullOrEmpty(Consulta), ",", ""), "Observaciones7")
                                 If Not m_DetalleSchema.Columns.Contains("Observaciones8") Then Consulta &= String.Format("{0}{1} nvarchar(500)", IIf(Not String.IsNullOrEmpty(Consulta), ",", ""), "Observaciones8")
@@ -100,7 +100,7 @@ Namespace DataLayer.Interfaces
                                 If Not m_DetalleSchema.Columns.Contains("ExtraNumerico9") Then Consulta &= String.Format("{0}{1} float", IIf(Not String.IsNullOrEmpty(Consulta), ",", ""), "ExtraNumerico9")
                                 If Not m_DetalleSchema.Columns.Contains("ExtraNumerico10") Then Consulta &= String.Format("{0}{1} float", IIf(Not String.IsNullOrEmpty(Consulta), ",", ""), "ExtraNumerico10")
                             End If
-                            If ProductInfo.EstuderVersion <= "3.6.3.6" AndAlso m_EncabezadoSchema IsNot Nothing Then
+                            If ProductInfo.EstuderVersion <= "3.6.3.6" AndAlso m_DetalleSchema IsNot Nothing Then
                                 If Not m_DetalleSchema.Columns.Contains("CuentaPredial") Then Consulta &= String.Format("{0}{1} nvarchar(500)", IIf(Not String.IsNullOrEmpty(Consulta), ",", ""), "CuentaPredial")
                             End If
                             ' Detail columns from all the version blocks are sent together in one
@@ -181,7 +181,7 @@ Namespace DataLayer.Interfaces
                         Consulta.AppendLine(String.Format("and {0} = '{1}' ", "Serie", Replace(CStr(.Serie.Serie), "'", "''")))
                         ' dateadd/datediff truncates Fecha to midnight, so a row stored at 14:30
                         ' matches the literal for that same day.
-                        Consulta.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "Fecha", Format(.FechaFactura, "MM/dd/yyyy")))
+                        Consulta.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "Fecha", Format(.FechaFactura, "yyyyMMdd")))
                         Dim dtfacturaEncabezado As DataTable = SqlHelper.ExecuteDatatable(Consulta.ToString, ConnectionString)
                         If dtfacturaEncabezado IsNot Nothing AndAlso dtfacturaEncabezado.Rows.Count > 0 Then
                             ' SQLOperation is replaced by an object built from the first matching
@@ -221,7 +221,7 @@ Namespace DataLayer.Interfaces
         Public Function getFacturaRel(ByVal UUID As String, ByVal BookId As Integer, Optional ConnString As String = "") As DataRow
             Try
                 Dim Consulta = String.Format("select * from dbENC{0} where UUID = '{1}' And Num_Doc > 0", BookId, Replace(UUID, "'", "''"))
-                Dim dtENC = SqlHelper.ExecuteDatatable(Consulta, ConnString)
+                Dim dtENC As DataTable = SqlHelper.ExecuteDatatable(Consulta, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
                 If dtENC IsNot Nothing AndAlso dtENC.Rows.Count > 0 Then Return dtENC.Rows(0)
                 ' This throw is caught by the Catch below and rethrown with a method-name prefix,
                 ' so callers always receive the wrapped message.
