@@ -101,7 +101,7 @@ Namespace DataLayer.Interfaces
             Try
                 Dim sql As String = String.Format("SELECT top 1 EDICPXML FROM EDICARTAPORTE WHERE EncabezadoID = {0}", EncabezadoId).ToString
                 Dim result = SqlHelper.ExecuteScalar(sql, Me.ConnectionString)
-                Return result.ToString
+                Return Convert.ToString(result)
             Catch ex As Exception
 
                 Dim rMsg As String = String.Format("CLS_GenericSQLInterfaseDAO.GetEdiCartaPorte: {0}", ex.Message)
