@@ -48,7 +48,7 @@ Namespace DataLayer.Interfaces
                                     Exit For
                                 End If
                             Next
-                            If dt Is Nothing Or dt.Rows.Count = 0 Then
+                            If dt Is Nothing OrElse dt.Rows.Count = 0 Then
                                 Throw New Exception(String.Format("No Existe el Detalle de la factura {0}", IdEncabezado))
                             End If
                             If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
@@ -77,10 +77,10 @@ Namespace DataLayer.Interfaces
                                             Dim mer As New CLS_Mercancia
                                             mer.NoIdentificacion = row("NoIdentificacion").ToString.Trim
                                             mer.FraccionArancelaria = row("FraccionArancelaria").ToString.Trim
-                                            mer.CantidadAduana = IIf(row("CantidadAduana").ToString.Trim <> "", Convert.ToDecimal(row("CantidadAduana").ToString.Trim), 0)
+                                            mer.CantidadAduana = If(row("CantidadAduana").ToString.Trim <> "", Convert.ToDecimal(row("CantidadAduana").ToString.Trim), 0D)
                                             mer.UnidadAduana = row("UnidadAduana").ToString.Trim
-                                            mer.ValorUnitarioAduana = IIf(row("ValorUnitarioAduana").ToString.Trim <> "", Convert.ToDecimal(row("ValorUnitarioAduana").ToString.Trim), 0)
-                                            mer.ValorDolares = IIf(row("ValorDolares").ToString.Trim <> "", Convert.ToDecimal(row("ValorDolares").ToString.Trim), 0)
+                                            mer.ValorUnitarioAduana = If(row("ValorUnitarioAduana").ToString.Trim <> "", Convert.ToDecimal(row("ValorUnitarioAduana").ToString.Trim), 0D)
+                                            mer.ValorDolares = If(row("ValorDolares").ToString.Trim <> "", Convert.ToDecimal(row("ValorDolares").ToString.Trim), 0D)
                                             mer.DescripcionesEspecificas = New List(Of CLS_DescripcionEspecifica)
                                             mer.DescripcionesEspecificas.Add(des)
                                             merca.Add(mer)
@@ -98,8 +98,8 @@ Namespace DataLayer.Interfaces
                                         .Incoterm = dt.Rows(0)("Incoterm").ToString.Trim
                                         If dt.Rows(0)("Subdivision").ToString.Trim <> "" Then .Subdivision = Convert.ToInt32(dt.Rows(0)("Subdivision").ToString.Trim)
                                         .Observaciones = dt.Rows(0)("Observaciones").ToString.Trim
-                                        .TipoCambioUSD = IIf(dt.Rows(0)("TipoCambioUSD").ToString.Trim <> "", Convert.ToDecimal(dt.Rows(0)("TipoCambioUSD").ToString.Trim), 0)
-                                        .TotalUSD = IIf(dt.Rows(0)("TotalUSD").ToString.Trim <> "", Convert.ToDecimal(dt.Rows(0)("TotalUSD").ToString.Trim), 0)
+                                        .TipoCambioUSD = If(dt.Rows(0)("TipoCambioUSD").ToString.Trim <> "", Convert.ToDecimal(dt.Rows(0)("TipoCambioUSD").ToString.Trim), 0D)
+                                        .TotalUSD = If(dt.Rows(0)("TotalUSD").ToString.Trim <> "", Convert.ToDecimal(dt.Rows(0)("TotalUSD").ToString.Trim), 0D)
                                         .Emisor.Curp = dt.Rows(0)("EmisorCurp").ToString.Trim
                                         .Emisor.Domicilio.Calle = dt.Rows(0)("CalleEmisor").ToString.Trim
                                         .Emisor.Domicilio.NumeroExterior = dt.Rows(0)("NumeroExteriorEmisor").ToString.Trim
@@ -167,7 +167,7 @@ Namespace DataLayer.Interfaces
             strSQL.AppendLine(String.Format("nivelsum between (select nivelsum from {0} where CveCtaContable = '{1}' and num_doc > 0) and 7 ", BookCuentas, Replace(CtaPartida, "'", "''")))
             strSQL.AppendLine(String.Format("order by nivelsum desc", ""))
             Dim dt As DataTable = SqlHelper.ExecuteDatatable(strSQL.ToString(), ConnectionString)
-            If Not dt Is Nothing And dt.Rows.Count > 0 Then
+            If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 Return dt.Rows(0)("CveCtaContable")
             Else
                 Return Nothing
@@ -180,7 +180,7 @@ Namespace DataLayer.Interfaces
             strSQL.AppendLine(String.Format("where descripcion like '%{0}%'", Replace(Descripcion, "'", "''")))
             strSQL.AppendLine(String.Format("order by nivelsum desc", ""))
             Dim dt As DataTable = SqlHelper.ExecuteDatatable(strSQL.ToString(), FacturakConnectionString)
-            If Not dt Is Nothing And dt.Rows.Count > 0 Then
+            If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 Return dt.Rows(0)("cvectacontable")
             Else
                 Return Nothing
