@@ -91,7 +91,7 @@ Namespace DataLayer.Interfaces
                             Dim oSucursalBAL As New CLS_SucursalBAL : oSucursalBAL.ConnectionString = FacturakConnectionString
                             ' An empty connection string falls back to this class's
                             ' ConnectionString.
-                            If oSucursalBAL.ConnectionString Is Nothing Then oSucursalBAL.ConnectionString = ConnectionString
+                            If String.IsNullOrEmpty(oSucursalBAL.ConnectionString) Then oSucursalBAL.ConnectionString = ConnectionString
                             Dim oSucursalInfo = oSucursalBAL.GetSucursal(branchWarehouseCode)
                             If oSucursalInfo Is Nothing Then
                                 Throw New Exception(String.Format("No fue posible encontrar la sucursal [{0}].", branchWarehouseCode))
@@ -264,7 +264,6 @@ Namespace DataLayer.Interfaces
                             .IvaRetenido = .IvaRetenido * .Paridad
                             .IsrRetenido = .IsrRetenido * .Paridad
                             .IepsImporte = .IepsImporte * .Paridad
-                            .IepsPorciento = .IepsPorciento * .Paridad
                             .TotalIva = .TotalIva * .Paridad
                             .TotalImporte = .TotalImporte * .Paridad
                             .ISHImporte = .ISHImporte * .Paridad
