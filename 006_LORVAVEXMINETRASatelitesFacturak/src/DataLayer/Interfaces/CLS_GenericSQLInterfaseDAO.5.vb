@@ -32,10 +32,9 @@ Namespace DataLayer.Interfaces
                         .CuentaPago = Row.Item("CuentaPago").ToString.Trim
 
                         .RFC = Row.Item("RFC").ToString.Trim
-                        ' Without a FechaPago value, the current time is kept in the current
-                        ' culture's default format. Only a stored date is turned into the
-                        ' "yyyy-MM-ddTHH:mm:ss" form.
-                        .FechaPago = CStr(DateTime.Now)
+                        ' Without a FechaPago value, the current time is used. Both the current
+                        ' time and a stored date are turned into the "yyyy-MM-ddTHH:mm:ss" form.
+                        .FechaPago = DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss")
                         If Not IsDBNull(Row.Item("FechaPago")) Then
                             .FechaPago = Row.Item("FechaPago").ToString.Trim
                             ' The text is parsed with the current culture, so a day/month order
@@ -52,12 +51,12 @@ Namespace DataLayer.Interfaces
 
                         .MonedaP = Row.Item("MonedaP").ToString.Trim
 
-                        ' Both currency branches read TipoCambioP. A null or empty rate becomes
-                        ' "", which makes Convert.ToDecimal throw and aborts the whole row.
+                        ' For a currency other than MXN, a null or empty rate becomes "", which
+                        ' makes Convert.ToDecimal throw and aborts the whole row.
                         If .MonedaP.ToString <> "MXN" Then
                             .TipoCambioP = CStr(Convert.ToDecimal(Row.Item("TipoCambioP").ToString.Trim))
                         ElseIf .MonedaP.ToString = "MXN" Then
-                            If String.IsNullOrEmpty(.MonedaP.ToString) Then
+                            If String.IsNullOrEmpty(Row.Item("TipoCambioP").ToString.Trim) Then
                                 .TipoCambioP = CStr(1)
                             Else
                                 .TipoCambioP = CStr(Convert.ToDecimal(Row.Item("TipoCambioP").ToString.Trim))
