@@ -170,10 +170,11 @@ Namespace DataLayer.Interfaces
                             SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(det.UnidadAduana))))
                             SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(det.ValorUnitarioAduana))))
                             SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(det.ValorDolares))))
-                            SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(det.DescripcionesEspecificas(0).Marca))))
-                            SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(det.DescripcionesEspecificas(0).Modelo))))
-                            SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(det.DescripcionesEspecificas(0).SubModelo))))
-                            SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(det.DescripcionesEspecificas(0).NumeroSerie))))
+                            Dim hasDesc As Boolean = det.DescripcionesEspecificas IsNot Nothing AndAlso det.DescripcionesEspecificas.Count > 0
+                            SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(If(hasDesc, det.DescripcionesEspecificas(0).Marca, Nothing)))))
+                            SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(If(hasDesc, det.DescripcionesEspecificas(0).Modelo, Nothing)))))
+                            SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(If(hasDesc, det.DescripcionesEspecificas(0).SubModelo, Nothing)))))
+                            SBInsert.Append(String.Format(",'{0}'", sqlEscape(Convert.ToString(If(hasDesc, det.DescripcionesEspecificas(0).NumeroSerie, Nothing)))))
                             SBInsert.Append(",@IdEncabezado")
                             SBInsert.Append(")")
                         Next
@@ -274,11 +275,11 @@ Namespace DataLayer.Interfaces
                         SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones3", sqlEscape(.Observaciones3)))
                         SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones4", sqlEscape(.Observaciones4)))
                         SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones5", sqlEscape(.Observaciones5)))
-                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones5", sqlEscape(.Observaciones6)))
-                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones5", sqlEscape(.Observaciones7)))
-                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones5", sqlEscape(.Observaciones8)))
-                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones5", sqlEscape(.Observaciones9)))
-                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones5", sqlEscape(.Observaciones10)))
+                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones6", sqlEscape(.Observaciones6)))
+                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones7", sqlEscape(.Observaciones7)))
+                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones8", sqlEscape(.Observaciones8)))
+                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones9", sqlEscape(.Observaciones9)))
+                        SBInsert.Append(String.Format("{0} = '{1}', ", "Observaciones10", sqlEscape(.Observaciones10)))
 
                         SBInsert.Append(String.Format("{0} = '{1}', ", "ExtraNumerico1", .ExtraNumerico1))
                         SBInsert.Append(String.Format("{0} = '{1}', ", "ExtraNumerico2", .ExtraNumerico2))
@@ -325,6 +326,7 @@ Namespace DataLayer.Interfaces
                         Throw New Exception("La factura que se intenta insertar no contiene detalles.")
                     End If
                     Dim SBInsert As New System.Text.StringBuilder
+                    SBInsert.AppendLine("set xact_abort on;")
                     SBInsert.AppendLine("begin tran;")
                     SBInsert.AppendLine(Me.GetInsertHeaderScript(SQLOperationInfo))
                     SBInsert.AppendLine("if @@error > 0")
