@@ -323,6 +323,9 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
 
 
                 Dim SerieBal As New CLS_SerieBAL
+                If Not String.IsNullOrWhiteSpace(ConnString) Then
+                    SerieBal.ConnectionString = ConnString
+                End If
 
                 Dim serieInfo As CLS_SerieInfo = SerieBal.GetSeriesBySerie(pagoSerie)
 
@@ -380,8 +383,8 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
 
     ''' <summary>
     ''' Returns the folio for a control number in book dbENC{BookId}, or "" when NoControl is empty.
-    ''' Every failure is swallowed and also yields "", including a non-numeric BookId, no matching
-    ''' row or a connection error.
+    ''' Also returns "" when no row matches. Other failures, including a non-numeric BookId or a
+    ''' connection error, are rethrown with only their message.
     ''' </summary>
     Public Function GetFoliobyNoControl(BookId As String, NoControl As String, ConnString As String) As String
         Dim FolioReturn As String = ""
@@ -392,9 +395,18 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 Dim Query As String = String.Format("Select FolioNumber From dbENC{0} WHERE NoControl = '{1}' And Num_Doc > 0;", Long.Parse(BookId), NoControl.Replace("'", "''"))
                 ' This falls back to ConnectionString rather than FacturakConnectionString when
                 ' ConnString is blank.
-                FolioReturn = SqlHelper.ExecuteDatatable(Query.ToString, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString)).Rows(0)("FolioNumber").ToString.Trim
+                Dim dtFolio As DataTable = SqlHelper.ExecuteDatatable(Query.ToString, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
+                If dtFolio IsNot Nothing AndAlso dtFolio.Rows.Count > 0 Then
+                    FolioReturn = dtFolio.Rows(0)("FolioNumber").ToString.Trim
+                End If
             End If
         Catch ex As Exception
+
+            Dim msg As String
+            msg = String.Format("CLS_GenericSQLInterfaseDAO.GetFoliobyNoControl: {0}", ex.Message)
+
+            Console.WriteLine(msg)
+            Throw New Exception(msg)
 
         End Try
         Return (FolioReturn)
