@@ -40,6 +40,7 @@ Public Class CLS_GrupoVelberoDAO
                     If DiskFiles IsNot Nothing AndAlso DiskFiles.Length > 0 Then
                         For Each DiskFilePath As String In DiskFiles
                             Dim txtFile As New FileInfo(DiskFilePath)
+                            RutaArchivosProcesados = mod_path_(gSystemConfig.InputDirectory)
                             Try
                                 ' The extension check ignores case, so ".XML" also qualifies.
                                 ' Other files stay in the folder untouched.
