@@ -236,6 +236,7 @@ Namespace DataLayer.Interfaces
                 Dim paramNumDoc As New SqlParameter("@Identity", SqlDbType.Int, 0, "NUM_DOC")
                 paramNumDoc.Direction = ParameterDirection.Output
                 daImportCFDXML.InsertCommand.Parameters.Add(paramNumDoc)
+                daImportCFDXML.InsertCommand.UpdatedRowSource = UpdateRowSource.OutputParameters
                 ' Builder-generated delete and update commands compare the original values in the
                 ' WHERE clause. A row changed elsewhere since loading matches nothing, and Update
                 ' raises a DBConcurrencyException.
@@ -281,6 +282,7 @@ Namespace DataLayer.Interfaces
                 Dim paramNumDoc As New SqlParameter("@Identity", SqlDbType.Int, 0, "NUM_DOC")
                 paramNumDoc.Direction = ParameterDirection.Output
                 daImportCFDXML.InsertCommand.Parameters.Add(paramNumDoc)
+                daImportCFDXML.InsertCommand.UpdatedRowSource = UpdateRowSource.OutputParameters
                 daImportCFDXML.DeleteCommand = sqlCMDB.GetDeleteCommand(True)
                 daImportCFDXML.UpdateCommand = sqlCMDB.GetUpdateCommand(True)
                 m_ImportCFDXMLTable = New DataTable("ImportCFDXMLTable")
@@ -353,6 +355,7 @@ Namespace DataLayer.Interfaces
                 ' Uses the system connection string from the global configuration, not this
                 ' instance's ConnectionString.
                 PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(My.Resources.CreateImportingReportTable, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)
+                Return True
             Catch ex As Exception
                 Dim strError As String = String.Format("ImportCFDXMLDAO.CreateImportCFDXMLTable: {0}", ex.Message)
                 Console.WriteLine(strError)
