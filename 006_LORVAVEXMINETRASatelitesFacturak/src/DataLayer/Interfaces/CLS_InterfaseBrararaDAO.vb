@@ -39,7 +39,7 @@ Public Class CLS_InterfaseBrararaDAO
                     If interfaceConfg IsNot Nothing AndAlso interfaceConfg.Id > 0 Then
                         Dim connectionString As String = DataAccess.MSAccess.AccessConnectionString(interfaceConfg.DatabasePath, "")
                         ' The header query returns only receipts whose folio is greater than
-                        ' LastFolio, sorted by FolioRecibo. Each insert below moves LastFolio
+                        ' LastFolio, sorted by the numeric folio. Each insert below moves LastFolio
                         ' forward in that order.
                         Dim _headers As DataTable = DataAccess.MSAccess.ExecuteDataTable(connectionString, Me.GetHeaderScript(interfaceConfg), 0, 0)
 
@@ -255,7 +255,7 @@ Public Class CLS_InterfaseBrararaDAO
                 ' value saved to LastFolio agree. IdEmpresa and LastFolio are written into the
                 ' text as numbers.
                 sqlScript.AppendLine(String.Format("where CveEmpresa = {0} and iif([FolioRecibo] is not null and FolioRecibo <> '', CLng(FolioRecibo), 0) > {1}", m_InterfaseConfigurationInfo.IdEmpresa, m_InterfaseConfigurationInfo.LastFolio))
-                sqlScript.AppendLine("order by FolioRecibo")
+                sqlScript.AppendLine("order by iif([FolioRecibo] is not null and FolioRecibo <> '', CLng(FolioRecibo), 0)")
 
             Case CLS_InterfaseBrararaInfo.eBrararaMode.Brarara2
 
@@ -267,7 +267,7 @@ Public Class CLS_InterfaseBrararaDAO
                 sqlScript.AppendLine("From Recibos")
                 sqlScript.AppendLine("inner join Clientes on Recibos.CveCliente = Clientes.CveCliente")
                 sqlScript.AppendLine(String.Format("where CveEmpresa = {0} and iif([FolioRecibo] is not null and FolioRecibo <> '', CLng(FolioRecibo), 0) > {1}", m_InterfaseConfigurationInfo.IdEmpresa, m_InterfaseConfigurationInfo.LastFolio))
-                sqlScript.AppendLine("order by FolioRecibo")
+                sqlScript.AppendLine("order by iif([FolioRecibo] is not null and FolioRecibo <> '', CLng(FolioRecibo), 0)")
 
         End Select
 
