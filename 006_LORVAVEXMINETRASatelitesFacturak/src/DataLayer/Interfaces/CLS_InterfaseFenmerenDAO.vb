@@ -44,6 +44,7 @@ Namespace DataLayer.Interfaces
                         If files IsNot Nothing AndAlso files.Length > 0 Then
                             For Each item In files
                                 Dim File As New FileInfo(item)
+                                myDirectoryTree = ""
                                 Dim fDatos As StreamReader = Nothing
                                 Dim fConceptos As StreamReader = Nothing
                                 Dim fComplemento As StreamReader = Nothing
@@ -384,8 +385,8 @@ Namespace DataLayer.Interfaces
                                                                         .Subdivision = Convert.ToInt32(varsDett(9).Trim())
                                                                     End If
                                                                     .Observaciones = varsDett(10).Trim()
-                                                                    .TipoCambioUSD = IIf(Not String.IsNullOrEmpty(varsDett(11).Trim()), Convert.ToDecimal(varsDett(11).Trim()), 0)
-                                                                    .TotalUSD = IIf(Not String.IsNullOrEmpty(varsDett(12).Trim()), Convert.ToDecimal(varsDett(12).Trim()), 0)
+                                                                    .TipoCambioUSD = If(Not String.IsNullOrEmpty(varsDett(11).Trim()), Convert.ToDecimal(varsDett(11).Trim()), 0D)
+                                                                    .TotalUSD = If(Not String.IsNullOrEmpty(varsDett(12).Trim()), Convert.ToDecimal(varsDett(12).Trim()), 0D)
                                                                     .Emisor = New CLS_Emisor
                                                                     .Emisor.Curp = varsDett(13).Trim()
 
@@ -416,7 +417,7 @@ Namespace DataLayer.Interfaces
                                                                     ' fields 32, 33, 37, 40 and 41, and the next block
                                                                     ' starts at 44. Fields 30 and 31 are not read.
                                                                     Dim countX As Integer = 32
-                                                                    While (varsDett.Count >= countX + 1)
+                                                                    While (varsDett.Count >= countX + 10)
                                                                         Dim myMercancia As New CLS_Mercancia
                                                                         myMercancia.NoIdentificacion = varsDett(countX).Trim()
                                                                         myMercancia.FraccionArancelaria = varsDett(countX + 1).Trim()
