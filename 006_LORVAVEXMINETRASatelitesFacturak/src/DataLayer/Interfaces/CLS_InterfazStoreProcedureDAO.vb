@@ -95,7 +95,7 @@ Namespace DataLayer.Interfaces
             Dim DocumentId As Integer
             Dim THeaderTable As String
             Try
-                Dim daoBook As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
+                Dim daoBook As New CLS_MAESTRA With {.ConnectionString = CONFIG.SystemConnectionString}
 
                 THeaderTable = daoBook.GetHeaderTableName(CLS_InterfazStoreProcedureDAO.BookName)
 
