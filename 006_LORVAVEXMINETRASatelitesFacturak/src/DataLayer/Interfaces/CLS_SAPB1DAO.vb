@@ -105,14 +105,17 @@ Namespace DataLayer.Interfaces
                     $" left outer join octg FormaPago on (Enc.GroupNum = FormaPago.GroupNum)" &
                     $" left outer join ocpr Contactos on (Enc.cntctcode = Contactos.cntctcode)" &
                     $" {IIf(DocEntry IsNot Nothing AndAlso Not IsDBNull(DocEntry) AndAlso IsNumeric(DocEntry),
-                    $" where Enc.docentry > {DocEntry}", "")}",
+                    $" where Enc.docentry > {DocEntry}", "")} order by Enc.docentry",
                     Me.SAPConnectionString)
 
                 If DtByInv IsNot Nothing AndAlso DtByInv.Rows.Count > 0 Then
 
                     ' Each document has its own Try. A failing document is reported through
-                    ' SetNewMensaje and the loop moves on to the next one.
+                    ' SetNewMensaje. If its header was already inserted, the header and its lines
+                    ' are removed and the loop stops; otherwise it moves on to the next one.
                     For Each DrInv As DataRow In DtByInv.Rows
+
+                        Dim ID As Integer = 0
 
                         Try
 
@@ -132,9 +135,9 @@ Namespace DataLayer.Interfaces
                             Sql.Append($"'{1}','{Format(DrInv("DOCDATE"), "MM/dd/yyyy")}','{"PAGO EN UNA SOLA EXHIBICIÓN"}',")  'ClaveSucursal','Fecha','FormaDePago',
                             Sql.Append($"'{SqlText(DrInv("PYMNTGROUP").ToString.Trim)}','{SqlText(DrInv("PEYMETHOD"))}','{SqlText(Mid(DrInv("COMMENTS").ToString.Trim, 1, 50))}',") 'CondicionesDePago','MetodoDePago','MotivoDeDescuento',
                             ' Moneda is MXN only when the ERP currency is MXP; any other currency
-                            ' is left blank. DOCNUM goes into NoDeControl, which the watermark
+                            ' is left blank. DOCENTRY goes into NoDeControl, which the watermark
                             ' query converts to int.
-                            Sql.Append($"'{IIf(DrInv("DOCCUR").ToString.Trim = "MXP", "MXN", "")}','{DrInv("DOCRATE")}','{DrInv("DOCNUM")}',") 'Moneda','TipoDeCambio','NoDeControl',
+                            Sql.Append($"'{IIf(DrInv("DOCCUR").ToString.Trim = "MXP", "MXN", "")}','{DrInv("DOCRATE")}','{DrInv("DOCENTRY")}',") 'Moneda','TipoDeCambio','NoDeControl',
                             Sql.Append($"'{0}','{0}','{SqlText(DrInv("CARDCODE"))}',") 'NoDeOrden','NoDeRemision','ReceptorClave',
                             Sql.Append($"'{SqlText(DrInv("LICTRADNUM"))}','{SqlText(DrInv("CARDNAME").ToString.Trim)}','{SqlText(DrInv("CARDNAME"))}',") 'ReceptorRFC','ReceptorNombreComercial','ReceptorRazonSocial',
                             Sql.Append($"'{SqlText(DrInv("ADDRESS").ToString.Trim)}',") 'ReceptorCalle
@@ -165,7 +168,7 @@ Namespace DataLayer.Interfaces
                             ' The insert and the identity select go in one batch, so ExecuteScalar
                             ' returns the new header Id. Every detail row links back to the header
                             ' through that Id in IDEncabezado.
-                            Dim ID As Integer = SqlHelper.ExecuteScalar(Sql.ToString, Me.InterfaseConnString)
+                            ID = SqlHelper.ExecuteScalar(Sql.ToString, Me.InterfaseConnString)
 
                             Dim DtByInv1 As DataTable = SAPLinesByDocEntry("select * from inv1 where DOCENTRY = @DocEntry", DrInv("DOCENTRY"))
 
@@ -226,6 +229,10 @@ Namespace DataLayer.Interfaces
 
                         Catch ex As Exception
                             SetNewMensaje($"Error en importación: {ex.Message}")
+                            If ID > 0 Then
+                                SqlHelper.ExecuteScalar($"delete from FacturaDetalle where IDEncabezado = {ID}; delete from FacturaEncabezado where id = {ID};", Me.InterfaseConnString)
+                                Exit For
+                            End If
                         End Try
 
                     Next
@@ -258,12 +265,14 @@ Namespace DataLayer.Interfaces
                     $" left outer join nnm1 Serie on (Enc.Series = Serie.Series)" &
                     $" left outer join octg FormaPago on (Enc.GroupNum = FormaPago.GroupNum)" &
                     $" {IIf(DocEntry IsNot Nothing AndAlso Not IsDBNull(DocEntry) AndAlso IsNumeric(DocEntry),
-                    $" where Enc.docentry > {DocEntry}", "")}",
+                    $" where Enc.docentry > {DocEntry}", "")} order by Enc.docentry",
                     Me.SAPConnectionString)
 
                 If DtByCredit IsNot Nothing AndAlso DtByCredit.Rows.Count > 0 Then
 
                     For Each DrCredit As DataRow In DtByCredit.Rows
+
+                        Dim ID As Integer = 0
 
                         Try
 
@@ -278,7 +287,7 @@ Namespace DataLayer.Interfaces
                             Sql.Append($"'{"CR"}','{0}','{SqlText(DrCredit("SERIESNAME"))}',")                                        'TipoDocumento','NoFacturaFolio','Serie',
                             Sql.Append($"'{1}','{Format(DrCredit("DOCDATE"), "MM/dd/yyyy")}','{"PAGO EN UNA SOLA EXHIBICIÓN"}',")  'ClaveSucursal','Fecha','FormaDePago',
                             Sql.Append($"'{SqlText(DrCredit("PYMNTGROUP").ToString.Trim)}','{SqlText(DrCredit("PEYMETHOD"))}','{SqlText(Mid(DrCredit("COMMENTS").ToString.Trim, 1, 50))}',") 'CondicionesDePago','MetodoDePago','MotivoDeDescuento',
-                            Sql.Append($"'{IIf(DrCredit("DOCCUR").ToString.Trim = "MXP", "MXN", "")}','{DrCredit("DOCRATE")}','{DrCredit("DOCNUM")}',") 'Moneda','TipoDeCambio','NoDeControl',
+                            Sql.Append($"'{IIf(DrCredit("DOCCUR").ToString.Trim = "MXP", "MXN", "")}','{DrCredit("DOCRATE")}','{DrCredit("DOCENTRY")}',") 'Moneda','TipoDeCambio','NoDeControl',
                             Sql.Append($"'{0}','{0}','{SqlText(DrCredit("CARDCODE"))}',") 'NoDeOrden','NoDeRemision','ReceptorClave',
                             Sql.Append($"'{SqlText(DrCredit("LICTRADNUM"))}','{SqlText(DrCredit("CARDNAME"))}','{SqlText(DrCredit("CARDNAME"))}',") 'ReceptorRFC','ReceptorNombreComercial','ReceptorRazonSocial',
                             Sql.Append($"'{SqlText(DrCredit("ADDRESS"))}',") 'ReceptorCalle
@@ -302,7 +311,7 @@ Namespace DataLayer.Interfaces
 
                             'Envía la consulta
                             Sql.AppendLine("SELECT @@identity as Id;")
-                            Dim ID As Integer = SqlHelper.ExecuteScalar(Sql.ToString, Me.InterfaseConnString)
+                            ID = SqlHelper.ExecuteScalar(Sql.ToString, Me.InterfaseConnString)
 
                             Dim DtByCredit1 As DataTable = SAPLinesByDocEntry("select * from rin1 where DOCENTRY = @DocEntry", DrCredit("DOCENTRY"))
 
@@ -352,6 +361,10 @@ Namespace DataLayer.Interfaces
 
                         Catch ex As Exception
                             SetNewMensaje($"Error en importación: {ex.Message}")
+                            If ID > 0 Then
+                                SqlHelper.ExecuteScalar($"delete from FacturaDetalle where IDEncabezado = {ID}; delete from FacturaEncabezado where id = {ID};", Me.InterfaseConnString)
+                                Exit For
+                            End If
                         End Try
 
                     Next
