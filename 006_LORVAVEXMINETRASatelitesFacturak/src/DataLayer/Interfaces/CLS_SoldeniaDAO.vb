@@ -52,6 +52,7 @@ Namespace DataLayer.Interfaces
 
                                 Dim mFileInfo As New System.IO.FileInfo(mDirName)
                                 Dim mFileStream As StreamReader = Nothing
+                                op = Nothing
 
                                 Try
 
@@ -198,7 +199,9 @@ Namespace DataLayer.Interfaces
                                                 ' mueve los archivos al directorio especificado
 
                                                 '--------------------- saver 
-                                                Insert(op)
+                                                If op IsNot Nothing Then
+                                                    Insert(op)
+                                                End If
                                                 '--------------------- saver 
 
                                             End If
@@ -292,10 +295,12 @@ Namespace DataLayer.Interfaces
                 item = HeaderFileStream.ReadLine()
 
 
-                ' And evaluates both sides, so any line shorter than two characters throws and
-                ' fails the whole file. A line is a section header when it ends with "]" or its
-                ' second character is "[".
-                If (item.Substring(1, 1) <> "[" And item.Substring(item.Length - 1, 1) <> "]") Then
+                ' Blank lines are skipped. A line is a section header when it starts with "[" or
+                ' ends with "]".
+                If item.Trim().Length = 0 Then
+                    Continue Do
+                End If
+                If (Not item.StartsWith("[") AndAlso Not item.EndsWith("]")) Then
                     ' Only the first two ";" fields are used. A line with no ";" throws on
                     ' rowItems(1), and a value containing ";" is cut at it.
                     rowItems = item.Split(";")
@@ -322,7 +327,7 @@ Namespace DataLayer.Interfaces
             ' detail before any field line is read. The next line is read at the end of each pass,
             ' so the file's last line never reaches the Select.
             Do While Not HeaderFileStream.EndOfStream
-                If (item.Substring(1, 1) <> "[" And item.Substring(item.Length - 1, 1) <> "]") Then
+                If (Not item.StartsWith("[") AndAlso Not item.EndsWith("]")) Then
                     rowItems = item.Split(";")
                     ' Field names not listed here are ignored.
                     Select Case rowItems(0).ToString.ToUpper
@@ -349,8 +354,10 @@ Namespace DataLayer.Interfaces
             rowItems = item.Split(";")
             ' The last line's second field becomes the last detail's Importe, whatever its field
             ' name. If the file ends right after "[CONCEPTO]", no detail exists and this line
-            ' throws NullReferenceException.
-            dtlDetail.Importe = GetDecimalValue(rowItems, 1)
+            ' is skipped.
+            If dtlDetail IsNot Nothing Then
+                dtlDetail.Importe = GetDecimalValue(rowItems, 1)
+            End If
             '------------------------------------------
 
         End Function
