@@ -71,11 +71,12 @@ Public Class CLS_TacticaDAO
         Try
             VerifyTacticaConnectionString()
 
-            Dim LastFolio = SqlHelper.ExecuteScalar("Select isnull(max(convert(int, NoDeControl)),0) from FacturaEncabezado where TipoDocumento = 'F';", InterfaseConnString)
+            Dim LastFolio = SqlHelper.ExecuteScalar("Select isnull(max(convert(int, NoDeControl)),0) from FacturaEncabezado where TipoDocumento in ('F','CR','CA');", InterfaseConnString)
             Dim dtEncabezado = SqlHelper.ExecuteDatatable(QueryEncabezado(LastFolio), TacticaConnectionString)
             If (Not dtEncabezado Is Nothing AndAlso dtEncabezado.Rows.Count > 0) Then
 
                 For Each row As DataRow In dtEncabezado.Rows
+                    Dim IdEncabezado As Integer = 0
                     Try
                         Dim strQuery As New StringBuilder
                         Dim strQueryEncabezado As String = "INSERT INTO [FacturaEncabezado] ([TipoDocumento],[NoFacturaFolio],[Serie],[ClaveSucursal],[Fecha],[FormaDePago],[CondicionesDePago],[MetodoDePago],[MotivoDeDescuento],[Moneda],[TipoDeCambio],[NoDeControl],[NoDeOrden],[NoDeRemision],[ReceptorClave],[ReceptorRFC],[ReceptorNombreComercial], " _
@@ -108,7 +109,7 @@ Public Class CLS_TacticaDAO
                             .Append(");")
                             .AppendLine("SELECT @@identity as Id;")
                         End With
-                        Dim IdEncabezado As Integer = SqlHelper.ExecuteScalar(strQuery.ToString, InterfaseConnString)
+                        IdEncabezado = SqlHelper.ExecuteScalar(strQuery.ToString, InterfaseConnString)
                         Dim dtDetalle = SqlHelper.ExecuteDatatable(QueryDetalle(row.Item("RECID").ToString), TacticaConnectionString)
                         If (Not dtDetalle Is Nothing AndAlso dtDetalle.Rows.Count > 0) Then
 
@@ -132,6 +133,9 @@ Public Class CLS_TacticaDAO
 
                     Catch ex As Exception
                         SetNewMensaje(String.Format("Error en importación: {0}", ex.Message))
+                        If IdEncabezado > 0 Then
+                            SqlHelper.ExecuteScalar(String.Format("DELETE FROM [FacturaDetalle] WHERE [IDEncabezado] = {0}; DELETE FROM [FacturaEncabezado] WHERE [Id] = {0};", IdEncabezado), InterfaseConnString)
+                        End If
                     End Try
                 Next
             End If
