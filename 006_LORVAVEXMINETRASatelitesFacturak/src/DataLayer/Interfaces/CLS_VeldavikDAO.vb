@@ -31,7 +31,7 @@ Namespace DataLayer.Interfaces
         Public Sub ImportDocuments()
 
             ' Nothing is done when gSystemConfig is missing. Any exception not handled per file,
-            ' such as an unreadable input folder, is swallowed and the run ends without a message.
+            ' such as an unreadable input folder, is mailed and reported as a message, and the run ends.
             Try
 
                 If (MOD_General.gSystemConfig IsNot Nothing) Then
@@ -59,6 +59,7 @@ Namespace DataLayer.Interfaces
 
                                 Dim oFileInfo As New FileInfo(strFile)
                                 Dim oStreamReader As StreamReader = Nothing
+                                strFolioSerie = String.Empty
                                 ' Path of the companion XML with the same base name, e.g.
                                 ' "A100.txt" gives "A100.xml". It is looked for later in the input
                                 ' folder.
@@ -130,10 +131,9 @@ Namespace DataLayer.Interfaces
                                                                 .RfcEmisor = If(oCLS_ConfiguracionInfo.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.MultiEmpresa, GetStringValue(arrTrama, 1), GetCompanyEmisorRfc())
                                                                 .FolioSerie = GetStringValue(arrTrama, 2)
                                                                 ' Used to name the archive and error folders. It is
-                                                                ' declared outside the file loop and not cleared per
-                                                                ' file. A file without a COMPROBANTE line therefore
-                                                                ' uses the previous file's value, or an empty one if
-                                                                ' no earlier file set it, giving a folder named "_".
+                                                                ' cleared at the start of each file, so a file
+                                                                ' without a COMPROBANTE line uses an empty value,
+                                                                ' giving a folder named "_".
                                                                 strFolioSerie = GetStringValue(arrTrama, 2)
                                                                 .Receptor.Rfc = GetStringValue(arrTrama, 3)
                                                                 .Version = GetStringValue(arrTrama, 4)
@@ -406,8 +406,10 @@ Namespace DataLayer.Interfaces
 
                                     System.IO.File.Move(strFullDirectoryPath & sArchivoError, String.Format("{0}{1}", PROCNASA.Funciones.mod_path_(strFullDirectoryPathError), sArchivoError))
 
-                                    ' Only an XML still under its input path is moved here. One
-                                    ' already moved into the archive folder stays there.
+                                    ' An XML still under its input path is moved here. Otherwise
+                                    ' one already moved into the archive folder is moved from there.
+                                    Dim sArchivedXML As String = System.IO.Path.Combine(strFullDirectoryPath, System.IO.Path.GetFileName(strFileXML))
+                                    If Not System.IO.File.Exists(strFileXML) AndAlso System.IO.File.Exists(sArchivedXML) Then strFileXML = sArchivedXML
                                     If System.IO.File.Exists(strFileXML) Then
                                         Dim sNewPathXMLError As String = System.IO.Path.Combine(strFullDirectoryPathError, System.IO.Path.GetFileName(strFileXML))
 
@@ -695,6 +697,9 @@ Namespace DataLayer.Interfaces
 
             Catch ex As Exception
 
+                Dim strRunMessage As String = "ErrorImportacion:" & ex.Message
+                CoreException.CoreException_EnviarCorreoError(strRunMessage, "")
+                MOD_Interfase.SetNewMensaje(strRunMessage)
 
             End Try
 
@@ -776,8 +781,8 @@ Namespace DataLayer.Interfaces
         End Function
 
         ''' <summary>
-        ''' Thousands commas are removed before parsing. Too short an array throws, but unreadable
-        ''' text does not (see Val below).
+        ''' Thousands commas are removed before parsing. Too short an array throws, and so does
+        ''' non-empty text that is not a number.
         ''' </summary>
         Public Function GetDecimalValue(ByVal DataArray() As String, ByVal Position As Integer) As Decimal
 
@@ -792,12 +797,12 @@ Namespace DataLayer.Interfaces
                             str = str.Replace(",", "")
                         End If
 
-                        If IsNumeric(Val(str)) Then
+                        Dim decParsed As Decimal
+                        If String.IsNullOrWhiteSpace(str) OrElse Decimal.TryParse(str, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, decParsed) Then
 
-                            ' Val reads the leading number with a period as decimal mark and
-                            ' returns 0 for text it cannot read, so a malformed field yields 0 or
-                            ' a partial value instead of an error. E.g. "1,234.50" becomes 1234.5
-                            ' after the comma strip, "12abc" becomes 12, and "" becomes 0.
+                            ' Val reads the number with a period as decimal mark. Only empty text
+                            ' or a well-formed number gets here. E.g. "1,234.50" becomes 1234.5
+                            ' after the comma strip, and "" becomes 0.
                             Return CDec(Val(str.ToString.Trim))
 
                         Else
