@@ -107,7 +107,7 @@ Namespace DataLayer.Interfaces
                                                         If Not IsDBNull(dtConfig.Rows(0)("Paridad")) Then
                                                             .Paridad = dtConfig.Rows(0)("Paridad")
                                                         End If
-                                                        .Subtotal = CDec(Val(SqlTable_Header.Rows(0)("SubTotal")))
+                                                        .Subtotal = CDec(Val(SqlTable_Header.Rows(0)("SubTotal").ToString.Replace(",", "")))
                                                         .TasaIva = SqlTable_Header.Rows(0)("IVAPCT")
                                                         .TotalImporte = SqlTable_Header.Rows(0)("Total")
                                                         .TotalIva = SqlTable_Header.Rows(0)("Iva")
@@ -135,6 +135,7 @@ Namespace DataLayer.Interfaces
                                                         .Receptor.DomicilioFical.Municipio = SqlTable_Domicilio.Rows(0)("municipio").ToString.Trim
                                                         .Receptor.DomicilioFical.noExterior = SqlTable_Domicilio.Rows(0)("noExterior").ToString.Trim
                                                         .Receptor.DomicilioFical.Pais = SqlTable_Domicilio.Rows(0)("pais").ToString.Trim
+                                                        .Impuestos.Clear()
                                                         Dim Impuesto As New CLS_ImpuestoInfo
                                                         Impuesto.Importe = CDec(SqlTable_Header.Rows(0)("Iva"))
                                                         Impuesto.Tasa = CDec(SqlTable_Header.Rows(0)("IVAPCT"))
@@ -284,6 +285,7 @@ Namespace DataLayer.Interfaces
                                                         .TotalImporte = 0.0
                                                         .TotalIva = 0.0
                                                         .ISHImporte = 0.0
+                                                        .ExtraNumerico2 = 0.0
                                                         ' TotalImporte is zero at this point, so it becomes
                                                         ' minus the exempt amount. It is overwritten by the
                                                         ' full total computed after the detail loop.
@@ -317,6 +319,7 @@ Namespace DataLayer.Interfaces
                                                         .Receptor.DomicilioFical.Pais = SqlTable_Domicilio.Rows(0)("pais").ToString.Trim
                                                         .Receptor.DomicilioFical.Pais = IIf(.Receptor.DomicilioFical.Pais <> String.Empty, .Receptor.DomicilioFical.Pais, "Mexico")
                                                         .Receptor.Email = SqlTable_Domicilio.Rows(0)("MailHuesped").ToString.Trim()
+                                                        .Impuestos.Clear()
                                                         Dim Impuesto As New CLS_ImpuestoInfo
                                                         Impuesto.Importe = CDec(SqlTable_Header.Rows(0)("Iva"))
                                                         Impuesto.Tasa = CDec(SqlTable_Header.Rows(0)("IVAPCT"))
@@ -520,7 +523,7 @@ Namespace DataLayer.Interfaces
                 If InStr(DetalleInfo.Descripcion.Trim.ToLower(), "tip") > 0 Then
                     SqlOperationInfo.ExtraNumerico2 += DetalleInfo.Importe
                     Return True
-                ElseIf InStr("0111,0113,0115,030,700", DetalleInfo.Codigo.Trim) > 0 OrElse
+                ElseIf InStr(",0111,0113,0115,030,700,", "," & DetalleInfo.Codigo.Trim & ",") > 0 OrElse
                     DetalleInfo.Observaciones6.Trim = "10" Then
                     ' In this branch Importe is kept as it is and IVA is added on top. Example:
                     ' Importe 100, TasaIva 16 gives IvaImporte 16. With ISHPorciento 3, the
@@ -532,7 +535,7 @@ Namespace DataLayer.Interfaces
                     ' detail loop.
                     SqlOperationInfo.ISHImporte += (DetalleInfo.Importe * (SqlOperationInfo.ISHPorciento / 100))
                     Return False
-                ElseIf InStr("6004", DetalleInfo.Codigo.Trim) > 0 Then
+                ElseIf DetalleInfo.Codigo.Trim = "6004" Then
                     DetalleInfo.Importe = DetalleInfo.Importe 'Precio con iva
                     DetalleInfo.IvaPorciento = SqlOperationInfo.TasaIva
                     DetalleInfo.IvaImporte = DetalleInfo.Importe * (DetalleInfo.IvaPorciento / 100)
