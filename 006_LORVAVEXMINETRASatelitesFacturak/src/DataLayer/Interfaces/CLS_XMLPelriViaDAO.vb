@@ -34,12 +34,10 @@ Namespace DataLayer.Interfaces
                                 Dim vRuta As String = vFile
                                 Dim vXML As XMLPelriVia.Comprobante
                                 Dim vXMLError As String = ""
-                                ' Deserializing runs outside the per-file Try, so a read or parse
-                                ' failure here skips the per-file handler and ends the whole loop
-                                ' through the outer Catch, which rethrows.
-                                vXML = XMLPelriVia.Comprobante.Deserialize(CLS_Xml.GetXMLString(vRuta, vXMLError))
-
+                                ' Deserializing runs inside the per-file Try, so a read or parse
+                                ' failure here goes to the per-file handler and the loop goes on.
                                 Try
+                                    vXML = XMLPelriVia.Comprobante.Deserialize(CLS_Xml.GetXMLString(vRuta, vXMLError))
 
                                     If vXML IsNot Nothing Then
                                         'se crea una intancia del objeto general de interfase para copiarle los datos
@@ -134,9 +132,9 @@ Namespace DataLayer.Interfaces
 
                                             'se completa el domicilio del receptor
                                             .Receptor.DomicilioFical.Calle = vXML.Receptor(0).Domicilio(0).calle
-                                            ' Val drops leading zeros, so a postal code "01234" is
-                                            ' stored as "1234".
-                                            .Receptor.DomicilioFical.CodigoPostal = CStr(Val(vXML.Receptor(0).Domicilio(0).codigoPostal))
+                                            ' The postal code is kept as text, so a postal code
+                                            ' "01234" is stored as "01234".
+                                            .Receptor.DomicilioFical.CodigoPostal = vXML.Receptor(0).Domicilio(0).codigoPostal
                                             .Receptor.DomicilioFical.Colonia = vXML.Receptor(0).Domicilio(0).colonia
                                             .Receptor.DomicilioFical.Estado = vXML.Receptor(0).Domicilio(0).estado
                                             .Receptor.DomicilioFical.Localidad = ""
@@ -198,11 +196,11 @@ Namespace DataLayer.Interfaces
                                                 File.Delete(vPath)
                                             End If
 
-                                            ' The move happens before Insert, so if Insert fails
-                                            ' the Catch runs with the file already in the archive
+                                            ' The move happens after Insert, so if Insert fails
+                                            ' the Catch runs with the file still in the input
                                             ' folder.
-                                            File.Move(vFile, String.Format("{0}{1}", mod_path_(vPathToSave), vInputFileINFO.Name))
                                             Insert(vOperationInfo)
+                                            File.Move(vFile, String.Format("{0}{1}", mod_path_(vPathToSave), vInputFileINFO.Name))
                                         End With
 
                                     End If
