@@ -36,6 +36,7 @@ Namespace DataLayer.Interfaces
                             Dim ProductDT As DataTable = GetProductTable()
                             For Each fileName As String In mFilesArray
                                 Dim mFileInfo As New IO.FileInfo(fileName)
+                                FinalDirectory = mod_path_(gSystemConfig.InputDirectory)
                                 Try
                                     If String.Compare(mFileInfo.Extension, ".xml", True) = 0 Then
                                         Dim mDataSet As New DataSet
@@ -138,6 +139,7 @@ Namespace DataLayer.Interfaces
                                                             ' Lines are cleared first so that a reused record
                                                             ' does not keep the charges from its earlier import.
                                                             .Detalle.Clear()
+                                                            .ISHImporte = 0
                                                             If mDataSet.Tables.Contains("positive_charge") AndAlso mDataSet.Tables("positive_charge").Rows.Count > 0 Then
                                                                 For Each CargoRow As DataRow In mDataSet.Tables("positive_charge").Rows
                                                                     Dim ProductRow As DataRow = GetProductRow(ProductDT, CargoRow("CODE").ToString.Trim)
@@ -195,9 +197,9 @@ Namespace DataLayer.Interfaces
                                     End If
                                 Catch ex As Exception
                                     ' A failure in one file is reported and the loop goes on with
-                                    ' the next file. FinalDirectory is only set when a file
-                                    ' reaches the move step, so here it is "" or the folder set
-                                    ' for an earlier file.
+                                    ' the next file. FinalDirectory starts as the input folder for
+                                    ' each file and is changed only when the file reaches the move
+                                    ' step, so here it is the folder that holds this file.
                                     Dim MsgEx As String = "ErrorImportacion:" + mFileInfo.Name + ":" + ex.Message
                                     ex = New CoreException(ex.Message, MsgEx)
                                     CoreException.CoreException_MoverArchivosImportacion_AError(mFileInfo.Name, FinalDirectory)
