@@ -32,6 +32,7 @@ Namespace DataLayer.Interfaces
                     For Each fileName In files
 
                         Dim currFileInfo As New System.IO.FileInfo(fileName)
+                        MoveDirectoryTo = ""
                         Dim mStream As StreamReader = Nothing
                         Dim mStreamDetalle As StreamReader = Nothing
                         Try
