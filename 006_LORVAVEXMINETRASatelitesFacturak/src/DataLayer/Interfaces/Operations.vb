@@ -7,8 +7,8 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces
 Namespace DataLayer.Interfaces
    ''' <summary>
    ''' Imports version 2.2 invoice XML files from the configured input folder. Each file's folio and
-   ''' series pick an existing record or start a new one. The file is then archived under a month
-   ''' and series folder and the record is inserted. A failure on one file is handled per file and
+   ''' series pick an existing record or start a new one. The record is then inserted and the file
+   ''' is archived under a month and series folder. A failure on one file is handled per file and
    ''' the loop moves on.
    ''' </summary>
    Public Class CLS_XmlCfdV22
@@ -32,11 +32,11 @@ Namespace DataLayer.Interfaces
                      For Each xmlFileName As String In xmlFiles
                         Dim xmlFileInfo As New System.IO.FileInfo(xmlFileName)
                         Dim xmlFile As String = xmlFileName
-                        ' Deserialization runs outside the per-file Try. An exception here is not
-                        ' handled per file: it reaches the outer handler, which ends the loop over
-                        ' the remaining files and rethrows.
-                        Dim xmlCfd As cfdv2_2.Comprobante = cfdv2_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(xmlFile, ""))
+                        ' Deserialization runs inside the per-file Try, so an exception here is
+                        ' handled per file and the loop moves on.
+                        Dim xmlCfd As cfdv2_2.Comprobante = Nothing
                         Try
+                           xmlCfd = cfdv2_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(xmlFile, ""))
                            If Not xmlCfd Is Nothing Then
                               Dim Folio As String = xmlCfd.folio
                               ' A missing series becomes "". The lookup uses the trimmed value,
@@ -65,8 +65,9 @@ Namespace DataLayer.Interfaces
                                  End If
                                  .NumeroControl = Folio
                                  .NumCtaPago = xmlCfd.NumCtaPago
-                                 ' Only the first transferred tax is read, and it is appended to
-                                 ' the record's tax list.
+                                 ' The record's tax list is cleared, then only the first
+                                 ' transferred tax is read and added to it.
+                                 .Impuestos.Clear()
                                  If Not xmlCfd.Impuestos Is Nothing AndAlso Not xmlCfd.Impuestos.Traslados Is Nothing AndAlso xmlCfd.Impuestos.Traslados.Count > 0 Then
                                     Dim xmlImpuesto As cfdv2_2.ComprobanteImpuestosTraslado = xmlCfd.Impuestos.Traslados(0)
                                     If Not xmlImpuesto Is Nothing Then
@@ -79,7 +80,8 @@ Namespace DataLayer.Interfaces
                                     End If
                                  End If
                                  ' Only the first withholding is read. With none, IvaRetenido
-                                 ' keeps its prior value, which is 0 on a new record.
+                                 ' is 0.
+                                 .IvaRetenido = 0
                                  If Not xmlCfd.Impuestos Is Nothing AndAlso Not xmlCfd.Impuestos.Retenciones Is Nothing AndAlso xmlCfd.Impuestos.Retenciones.Count > 0 Then
                                     Dim xmlImpuesto As cfdv2_2.ComprobanteImpuestosRetencion = xmlCfd.Impuestos.Retenciones(0)
                                     If Not xmlImpuesto Is Nothing Then
@@ -120,9 +122,9 @@ Namespace DataLayer.Interfaces
                                  .Receptor.Rfc = xmlCfd.Receptor.rfc
                                  .Receptor.RazonSocial = xmlCfd.Receptor.nombre
                                  .Receptor.DomicilioFical.Calle = xmlCfd.Receptor.Domicilio.calle
-                                 ' Val reads only leading digits, so a postal code like "01234" is
-                                 ' stored as "1234", and a non-numeric one as "0".
-                                 .Receptor.DomicilioFical.CodigoPostal = CStr(Val(xmlCfd.Receptor.Domicilio.codigoPostal))
+                                 ' The postal code is stored as read, so a code like "01234" keeps
+                                 ' its leading zero.
+                                 .Receptor.DomicilioFical.CodigoPostal = CStr(xmlCfd.Receptor.Domicilio.codigoPostal)
                                  .Receptor.DomicilioFical.Colonia = xmlCfd.Receptor.Domicilio.colonia
                                  .Receptor.DomicilioFical.Estado = xmlCfd.Receptor.Domicilio.estado
                                  .Receptor.DomicilioFical.Localidad = xmlCfd.Receptor.Domicilio.localidad
@@ -171,6 +173,9 @@ Namespace DataLayer.Interfaces
                                  If System.IO.Directory.Exists(NewDirectory) = False Then
                                     System.IO.Directory.CreateDirectory(NewDirectory)
                                  End If
+                                 ' Insert runs before the file is moved, so an Insert failure
+                                 ' leaves the file in the input folder.
+                                 Insert(NewDocument)
                                  Dim DestFileName As String = System.IO.Path.Combine(NewDirectory, xmlFileInfo.Name)
                                  ' In .NET Framework, File.Move throws if the target exists, so a
                                  ' file re-imported in the same month and series replaces the
@@ -178,10 +183,7 @@ Namespace DataLayer.Interfaces
                                  If System.IO.File.Exists(DestFileName) Then
                                     System.IO.File.Delete(DestFileName)
                                  End If
-                                 ' The file is moved before Insert runs, so an Insert failure
-                                 ' happens after the file has already left the input folder.
                                  System.IO.File.Move(xmlFileName, String.Format("{0}{1}", mod_path_(NewDirectory), xmlFileInfo.Name))
-                                 Insert(NewDocument)
                               End With
                            End If
                         Catch ex As Exception
@@ -249,10 +251,11 @@ Namespace DataLayer.Interfaces
                      For Each xmlFileName As String In xmlFiles
                         Dim xmlFileInfo As New System.IO.FileInfo(xmlFileName)
                         Dim xmlFile As String = xmlFileName
-                        ' As in the 2.2 importer, a deserialization exception is outside the
-                        ' per-file Try and ends the whole run.
-                        Dim xmlCfd As cfdv3_2.Comprobante = cfdv3_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(xmlFile, ""))
+                        ' As in the 2.2 importer, a deserialization exception is inside the
+                        ' per-file Try and is handled per file.
+                        Dim xmlCfd As cfdv3_2.Comprobante = Nothing
                         Try
+                           xmlCfd = cfdv3_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(xmlFile, ""))
                            If Not xmlCfd Is Nothing Then
                               Dim Folio As String = xmlCfd.folio
                               ' The series is used as read. A missing series passes Nothing to the
@@ -279,6 +282,7 @@ Namespace DataLayer.Interfaces
                                  End If
                                  .NumeroControl = Folio
                                  .NumCtaPago = xmlCfd.NumCtaPago
+                                 .Impuestos.Clear()
                                  If Not xmlCfd.Impuestos Is Nothing AndAlso Not xmlCfd.Impuestos.Traslados Is Nothing AndAlso xmlCfd.Impuestos.Traslados.Count > 0 Then
                                     Dim xmlImpuesto As cfdv3_2.ComprobanteImpuestosTraslado = xmlCfd.Impuestos.Traslados(0)
                                     If Not xmlImpuesto Is Nothing Then
@@ -290,6 +294,7 @@ Namespace DataLayer.Interfaces
                                        .Impuestos.Add(Impuesto_Objeto)
                                     End If
                                  End If
+                                 .IvaRetenido = 0
                                  If Not xmlCfd.Impuestos Is Nothing AndAlso Not xmlCfd.Impuestos.Retenciones Is Nothing AndAlso xmlCfd.Impuestos.Retenciones.Count > 0 Then
                                     Dim xmlImpuesto As cfdv3_2.ComprobanteImpuestosRetencion = xmlCfd.Impuestos.Retenciones(0)
                                     If Not xmlImpuesto Is Nothing Then
@@ -325,8 +330,8 @@ Namespace DataLayer.Interfaces
                                  .Receptor.Rfc = xmlCfd.Receptor.rfc
                                  .Receptor.RazonSocial = xmlCfd.Receptor.nombre
                                  .Receptor.DomicilioFical.Calle = xmlCfd.Receptor.Domicilio.calle
-                                 ' Leading zeros are lost here: "01234" becomes "1234".
-                                 .Receptor.DomicilioFical.CodigoPostal = CStr(Val(xmlCfd.Receptor.Domicilio.codigoPostal))
+                                 ' Leading zeros are kept here: "01234" stays "01234".
+                                 .Receptor.DomicilioFical.CodigoPostal = CStr(xmlCfd.Receptor.Domicilio.codigoPostal)
                                  .Receptor.DomicilioFical.Colonia = xmlCfd.Receptor.Domicilio.colonia
                                  .Receptor.DomicilioFical.Estado = xmlCfd.Receptor.Domicilio.estado
                                  .Receptor.DomicilioFical.Localidad = xmlCfd.Receptor.Domicilio.localidad
@@ -363,6 +368,7 @@ Namespace DataLayer.Interfaces
                                  If System.IO.Directory.Exists(NewDirectory) = False Then
                                     System.IO.Directory.CreateDirectory(NewDirectory)
                                  End If
+                                 Insert(NewDocument)
                                  Dim DestFileName As String = System.IO.Path.Combine(NewDirectory, xmlFileInfo.Name)
                                  ' The existing copy is deleted first because File.Move cannot
                                  ' overwrite in .NET Framework.
@@ -370,7 +376,6 @@ Namespace DataLayer.Interfaces
                                     System.IO.File.Delete(DestFileName)
                                  End If
                                  System.IO.File.Move(xmlFileName, String.Format("{0}{1}", mod_path_(NewDirectory), xmlFileInfo.Name))
-                                 Insert(NewDocument)
                               End With
                            End If
                         Catch ex As Exception
