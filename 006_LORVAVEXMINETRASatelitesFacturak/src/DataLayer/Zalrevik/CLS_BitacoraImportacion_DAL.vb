@@ -132,10 +132,10 @@ Public Class CLS_BitacoraImportacion_DAL
             ' This query filters on the FechaInicio and FechaFin columns, not FechaCreacion. It
             ' needs @FechaInicio and @FechaFin parameters and opens no connection.
             Sql.AppendFormat("FROM <Bitacora> WHERE {0} > 0 ", "NUM_DOC")
-            ' DateAdd/DateDiff cut each parameter to midnight of its day. A @FechaFin of 15:30
-            ' becomes 00:00 that day, so a row whose FechaFin is 09:00 that same day is left out.
+            ' DateAdd/DateDiff cut @FechaInicio to midnight of its day and move @FechaFin to
+            ' midnight of the next day, so a row whose FechaFin falls on that last day is included.
             Sql.AppendFormat("And {0} >= DateAdd(dd, DateDiff(dd, 0, @FechaInicio ),0) ", "FechaInicio")
-            Sql.AppendFormat("And {0} <= DateAdd(dd, DateDiff(dd, 0, @FechaFin ),0) ", "FechaFin")
+            Sql.AppendFormat("And {0} < DateAdd(dd, DateDiff(dd, 0, @FechaFin ),1) ", "FechaFin")
             Return Sql.ToString
         Catch ex As Exception
             Throw New Exception($"GetEntityObject :{ex.Message}")
@@ -169,7 +169,7 @@ Public Class CLS_BitacoraImportacion_DAL
         Try
             If Not row Is Nothing Then
                 ' A null NUM_DOC becomes 0, null dates become the default Date, and null strings
-                ' become empty. FechaCreacion, FechaTerminacion and Mensaje are not read, so they
+                ' become empty. FechaCreacion and FechaTerminacion are not read, so they
                 ' keep their defaults. A row without one of the read columns throws, and the error
                 ' is rethrown with a "getEntityObject:" prefix.
                 Return New CLS_BitacoraImportacion_Info With {
@@ -179,6 +179,7 @@ Public Class CLS_BitacoraImportacion_DAL
                     .FechaFin = CType(IIf(row("FechaFin") Is DBNull.Value, Nothing, row("FechaFin")), Date),
                     .Archivo = CType(IIf(row("Archivo") Is DBNull.Value, String.Empty, row("Archivo")), String),
                     .RFCEmpresa = CType(IIf(row("RFCEmpresa") Is DBNull.Value, String.Empty, row("RFCEmpresa")), String),
+                    .Mensaje = CType(IIf(row("Mensaje") Is DBNull.Value, String.Empty, row("Mensaje")), String),
                     .Status = CType(IIf(row("Status") Is DBNull.Value, String.Empty, row("Status")), String)}
             Else
                 Return Nothing
