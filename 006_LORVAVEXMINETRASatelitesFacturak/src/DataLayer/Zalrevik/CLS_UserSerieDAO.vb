@@ -90,7 +90,7 @@ Namespace DataLayer.Zalrevik
                         lstFields.Add(New CLS_FieldValues("AsignadoAUsuario", .Usuario))
                         lstFields.Add(New CLS_FieldValues("Serie", .Serie))
                         Dim Res As Integer
-                        Res = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(m_BookNamePrefix, lstFields, Nothing, UserSerieInfo.Id)
+                        Res = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(m_BookNamePrefix, lstFields, Nothing, UserSerieInfo.Id, Me.ConnectionString)
 
                         Return Res
                     End With
