@@ -88,6 +88,7 @@ Namespace DataLayer.Zalrevik.Multiempresa
                     Dim HeaderFields As New List(Of CLS_FieldValues)
                     With BitacoraMultiempresa
                         HeaderFields.Add(New CLS_FieldValues("FechaEjecucion", .FechaEjecucion, ModEnums.FieldType.DatetimeValue))
+                        HeaderFields.Add(New CLS_FieldValues("FechaTerminacion", .FechaTerminacion, ModEnums.FieldType.DatetimeValue))
                         HeaderFields.Add(New CLS_FieldValues("FechaInicio", .FechaInicio, ModEnums.FieldType.DatetimeValue))
                         HeaderFields.Add(New CLS_FieldValues("FechaFin", .FechaFin, ModEnums.FieldType.DatetimeValue))
                         HeaderFields.Add(New CLS_FieldValues("RFC", .RFC, ModEnums.FieldType.StringValue))
