@@ -170,6 +170,7 @@ Public Class CLS_ExternalTable_Info
         Dim streamWriter As System.IO.StreamWriter = Nothing
         Dim xmlString As String
         Dim configItem As CLS_ExternalTable_InfoServerConfig
+        Dim encrypted As Boolean = False
         Try
             If ServerConfig IsNot Nothing Then
                 For Each configItem In ServerConfig
@@ -182,14 +183,19 @@ Public Class CLS_ExternalTable_Info
                     End If
                 Next
             End If
+            encrypted = True
             xmlString = Serialize(encoding)
             ' False overwrites any existing file rather than appending.
             streamWriter = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
             streamWriter.WriteLine(xmlString)
             streamWriter.Close()
+        Finally
+            If (streamWriter IsNot Nothing) Then
+                streamWriter.Dispose()
+            End If
             ' Restoring relies on Decrypt exactly reversing Encrypt; otherwise the object is left
             ' changed after a save.
-            If ServerConfig IsNot Nothing Then
+            If encrypted AndAlso ServerConfig IsNot Nothing Then
                 For Each decryptedItem As CLS_ExternalTable_InfoServerConfig In ServerConfig
                     If decryptedItem IsNot Nothing Then
                         decryptedItem.Server = CLS_Encryption.Decrypt(decryptedItem.Server)
@@ -199,10 +205,6 @@ Public Class CLS_ExternalTable_Info
                         decryptedItem.TableName = CLS_Encryption.Decrypt(decryptedItem.TableName)
                     End If
                 Next
-            End If
-        Finally
-            If (streamWriter IsNot Nothing) Then
-                streamWriter.Dispose()
             End If
         End Try
     End Sub
