@@ -108,7 +108,7 @@ Namespace EntityObjects
                 ' Stored group names are trimmed before the comparison, which is case-sensitive. A
                 ' group with a Nothing GroupName makes Trim throw, and that is reported as the
                 ' wrapped exception.
-                Return (ProjectsGroupsList.Find(Function(x) x.GroupName.Trim = GroupName.ToString) IsNot Nothing)
+                Return (ProjectsGroupsList.Find(Function(x) x.GroupName.Trim = GroupName.Trim) IsNot Nothing)
 
 
             Catch ex As Exception
