@@ -48,8 +48,8 @@ Namespace EntityObjects.cfdv3_3
 
             Dim streamReader As System.IO.StreamReader = Nothing
             Dim memoryStream As System.IO.MemoryStream = Nothing
-            ' The text is read back with a StreamReader, which decodes as UTF-8 unless a byte
-            ' order mark names another encoding.
+            ' The text is read back with a StreamReader, which decodes with the same encoding unless
+            ' a byte order mark names another encoding.
             Dim returnValue As String
 
             Try
@@ -72,7 +72,7 @@ Namespace EntityObjects.cfdv3_3
                 memoryStream.Seek(0, System.IO.SeekOrigin.Begin)
 
                 ' Create a StreamReader
-                streamReader = New System.IO.StreamReader(memoryStream)
+                streamReader = New System.IO.StreamReader(memoryStream, encoding)
 
                 ' Get the data from the Stream Reader
                 returnValue = streamReader.ReadToEnd()
@@ -213,7 +213,7 @@ Namespace EntityObjects.cfdv3_3
             Try
                 Dim xmlString As String = Serialize(encoding)
                 ' False overwrites an existing file instead of appending to it.
-                streamWriter = New System.IO.StreamWriter(fileName, False, Text.Encoding.UTF8)
+                streamWriter = New System.IO.StreamWriter(fileName, False, encoding)
                 ' WriteLine leaves a line break after the XML.
                 streamWriter.WriteLine(xmlString)
                 ' Close flushes the text. The Dispose in Finally then matters only if the write
