@@ -196,7 +196,9 @@ Public Class CLS_CFDIPaisBAL
         If ds IsNot Nothing AndAlso ds.Tables.Count > 0 AndAlso ds.Tables(0) IsNot Nothing AndAlso ds.Tables(0).Rows.Count > 0 Then
             Dim Dt As DataTable = ds.Tables(0)
             Call m_CFDIPaisDAL.VerifyData(Dt)
+            Return True
         End If
+        Return False
     End Function
 
     ''' <summary>
