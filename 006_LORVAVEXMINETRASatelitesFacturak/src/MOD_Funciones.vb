@@ -553,7 +553,7 @@ Public Module MOD_Funciones
                 Else
                     ' The book itself is created by the template overload, which repeats the name
                     ' check.
-                    Dim BookId As Integer = CreateBook(BookName, Description, IsForModule, objTemplate, False, SystemConnectionString)
+                    Dim BookId As Integer = CreateBook(BookName, Description, IsForModule, objTemplate, Interno, ConnectionString)
                     Return BookId
                 End If
             End If
@@ -908,8 +908,9 @@ Public Module MOD_Funciones
                                         _Row.Item(_Column.ColumnName) = False
 
                                     Else
-                                        _Column.DataType = Type.GetType("System.String")
-                                        _Row.Item(_Column.ColumnName) = "."
+                                        If _Column.DataType.IsValueType Then
+                                            _Row.Item(_Column.ColumnName) = Activator.CreateInstance(_Column.DataType)
+                                        End If
 
                                     End If
 
@@ -976,7 +977,7 @@ Public Module MOD_Funciones
 
             ' The first call, with nothing cached, returns from inside this block, so the Zalrevik
             ' block below is reached only on a later call once gSinfConnectionString is set. On
-            ' that later call the function returns Nothing, not the SINF string.
+            ' that later call the function returns the cached SINF string.
             If String.IsNullOrEmpty(gSinfConnectionString) Then
 
                 If Not gGeneralConfig.IdSINFProject = Nothing Then
@@ -1050,9 +1051,9 @@ Public Module MOD_Funciones
                         If Not ProjInfoGuar Is Nothing Then
 
                             gZalrevikConnectionString = objProject.GetConnectionStringsObject(ProjInfoGuar).SystemConnectionString
-                            ' Only the Zalrevik cache is filled; the caller gets Nothing on this
-                            ' path.
-                            Return Nothing
+                            ' Only the Zalrevik cache is filled; the caller gets the cached SINF
+                            ' string on this path.
+                            Return gSinfConnectionString
 
                         Else
                             Throw New Exception(String.Format("No fue posible obtener la información del proyecto con id [{0}].", gGeneralConfig.IdZalrevikProject))
@@ -1067,6 +1068,8 @@ Public Module MOD_Funciones
                 gZalrevikConnectionString = SystemConnectionString
 
             End If
+
+            Return gSinfConnectionString
 
         Else
             Throw New Exception("No fue posible obtener la configuración general de Facturak.")
