@@ -549,19 +549,19 @@ Public Class CLS_EDICartaPorte_BAL
                     .Version = 0
 
                     If InternacionalTransp Then
-                        .S_EntradaMerc = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.SIN_DEFINIR OrElse CCartaPorte.EntradaSalidaMercancia <> eEntradaSalidaMercancia.SIN_DEFINIR, Nothing, [Enum].Parse(GetType(EDICartaPorteS_EntradaMerc), "Entrada"))
-                        .S_EntradaMercSpecified = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.SIN_DEFINIR, True, False)
+                        .S_EntradaMerc = If(CCartaPorte.EntradaSalidaMercancia <> eEntradaSalidaMercancia.ENTRADA, Nothing, [Enum].Parse(GetType(EDICartaPorteS_EntradaMerc), "Entrada"))
+                        .S_EntradaMercSpecified = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, True, False)
                         .S_PaisDestino = [Enum].Parse(GetType(Cat_Pais), UbDestino.Domicilio.Pais)
                         .S_PaisDestinoSpecified = If(UbDestino.Domicilio.Pais IsNot Nothing, True, False)
                         .S_PaisOrigen = [Enum].Parse(GetType(Cat_Pais), UbOrigen.Domicilio.Pais)
                         .S_PaisOrigenSpecified = If(UbOrigen.Domicilio.Pais IsNot Nothing, True, False)
-                        .S_SalidaMerc = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.SIN_DEFINIR OrElse CCartaPorte.EntradaSalidaMercancia <> eEntradaSalidaMercancia.ENTRADA, Nothing, [Enum].Parse(GetType(EDICartaPorteS_EntradaMerc), "Salida"))
-                        .S_SalidaMercSpecified = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, True, False)
+                        .S_SalidaMerc = If(CCartaPorte.EntradaSalidaMercancia <> eEntradaSalidaMercancia.SALIDA, Nothing, [Enum].Parse(GetType(EDICartaPorteS_SalidaMerc), "Salida"))
+                        .S_SalidaMercSpecified = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA, True, False)
                         ' "Sí" and "No" are parsed as member names, so accent and case must
                         ' match the enum exactly.
                         .S_TranspInternac = [Enum].Parse(GetType(EDICartaPorteS_TranspInternac), "Sí")
-                        .S_ViaEntrada = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.SIN_DEFINIR, CCartaPorte.ViaEntradaSalida, Nothing)
-                        .S_ViaSalida = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, CCartaPorte.ViaEntradaSalida, Nothing)
+                        .S_ViaEntrada = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, CCartaPorte.ViaEntradaSalida, Nothing)
+                        .S_ViaSalida = If(CCartaPorte.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA, CCartaPorte.ViaEntradaSalida, Nothing)
                     Else
                         .S_TranspInternac = [Enum].Parse(GetType(EDICartaPorteS_TranspInternac), "No")
                     End If
@@ -657,6 +657,10 @@ Public Class CLS_EDICartaPorte_BAL
                 Dim dimLargo, dimAlto, dimAncho As Decimal
 
                 For Each Mercancia As CLS_CartaPorteMercancia_Info In CCartaPorte.Mercancias
+                    unidadDimension = ""
+                    dimLargo = 0
+                    dimAlto = 0
+                    dimAncho = 0
                     If Not String.IsNullOrEmpty(Mercancia.Dimensiones) AndAlso Mercancia.Dimensiones.Length > 5 Then
                         ' Dimensiones is read as length/height/width followed by the unit,
                         ' split on "/". Example: "30/40/50cm" gives length 30, height 40,
@@ -735,6 +739,7 @@ Public Class CLS_EDICartaPorte_BAL
                     ' match the pick-up of 10, as the total check on import requires.
                     Dim cantTotal As Decimal = Mercancia.Cantidad
                     For Each UbiOrigen In SortedUbicOrigen
+                        SUbicacion = New EDICartaPorteRutaMercanciaMercanciaUbicacion
                         With SUbicacion
                             .CantiadAEntregar = Decimal.Zero
                             .CantiadAEntregarSpecified = False
@@ -881,8 +886,8 @@ Public Class CLS_EDICartaPorte_BAL
                     .S_Eslora = Tmaritimo.Eslora
                     .S_EsloraSpecified = If(String.IsNullOrEmpty(Tmaritimo.Eslora), False, True)
                     .S_LineaNaviera = Tmaritimo.LineaNaviera
-                    .S_Manga = Tmaritimo.LineaNaviera
-                    .S_MangaSpecified = If(String.IsNullOrEmpty(Tmaritimo.LineaNaviera), False, True)
+                    .S_Manga = Tmaritimo.Manga
+                    .S_MangaSpecified = If(String.IsNullOrEmpty(Tmaritimo.Manga), False, True)
                     .S_Matricula = Tmaritimo.Matricula
                     .S_NacionalidadEmbarc = [Enum].Parse(GetType(Cat_Pais), Tmaritimo.NacionalidadEmbarcacion)
                     .S_NombreAgenteNaviero = Tmaritimo.NombreAgenteNaviero
@@ -893,7 +898,7 @@ Public Class CLS_EDICartaPorte_BAL
                     .S_NumeroOMI = Tmaritimo.NumeroOMI
                     .S_NumPermisoSCT = Tmaritimo.NumPermisoSCT
                     .S_NumViaje = Tmaritimo.NumViaje
-                    .S_ParteTransporte = If(CCartaPorte.FiguraTransporte.Propietarios IsNot Nothing And CCartaPorte.FiguraTransporte.Propietarios(0).PartesTransporte IsNot Nothing, CCartaPorte.FiguraTransporte.Propietarios(0).PartesTransporte(0).ParteTransporte, Nothing)
+                    .S_ParteTransporte = If(CCartaPorte.FiguraTransporte.Propietarios IsNot Nothing AndAlso CCartaPorte.FiguraTransporte.Propietarios(0).PartesTransporte IsNot Nothing, CCartaPorte.FiguraTransporte.Propietarios(0).PartesTransporte(0).ParteTransporte, Nothing)
                     .S_PermSCT = Tmaritimo.PermisoSCT
                     ' An empty TipoCarga defaults to MERCANCIA_GENERAL.
                     .S_TipoCarga = If(Not String.IsNullOrEmpty(Tmaritimo.TipoCarga), [Enum].Parse(GetType(Cat_ClaveTipoCarga), Tmaritimo.TipoCarga), Cat_ClaveTipoCarga.MERCANCIA_GENERAL)
@@ -1024,10 +1029,11 @@ Public Class CLS_EDICartaPorte_BAL
             If Figura.Operadores IsNot Nothing Then
                 Dim FigurasEDIOperador As New EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                 For Each x In Figura.Operadores
+                    FigurasEDIOperador = New EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                     With FigurasEDIOperador
                         .S_NombreFigura = x.Nombre
                         .S_NumRegIdTribFigura = x.NumRegIdTrib
-                        .S_ResidenciaFiscalFiguraSpecified = False
+                        .S_ResidenciaFiscalFiguraSpecified = x.Extranjero
                         .S_RFCFigura = x.RFC
                         .S_TipoFigura = 1
                         .S_NumLicencia = x.NumLicencia
@@ -1048,10 +1054,11 @@ Public Class CLS_EDICartaPorte_BAL
             If Figura.Propietarios IsNot Nothing Then
                 Dim FigurasEDIPropietario As New EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                 For Each x In Figura.Propietarios
+                    FigurasEDIPropietario = New EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                     With FigurasEDIPropietario
                         .S_NombreFigura = x.Nombre
                         .S_NumRegIdTribFigura = x.NumRegIdTrib
-                        .S_ResidenciaFiscalFiguraSpecified = False
+                        .S_ResidenciaFiscalFiguraSpecified = x.Extranjero
                         .S_RFCFigura = x.RFC
                         .S_TipoFigura = 2
                         If x.Extranjero Then .S_ResidenciaFiscalFigura = x.ResidenciaFiscal
@@ -1067,10 +1074,11 @@ Public Class CLS_EDICartaPorte_BAL
             If Figura.Arrendatarios IsNot Nothing Then
                 Dim FigurasEDIArrendatarios As New EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                 For Each x In Figura.Arrendatarios
+                    FigurasEDIArrendatarios = New EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                     With FigurasEDIArrendatarios
                         .S_NombreFigura = x.Nombre
                         .S_NumRegIdTribFigura = x.NumRegIdTrib
-                        .S_ResidenciaFiscalFiguraSpecified = False
+                        .S_ResidenciaFiscalFiguraSpecified = x.Extranjero
                         .S_RFCFigura = x.RFC
                         .S_TipoFigura = 3
 
@@ -1088,10 +1096,11 @@ Public Class CLS_EDICartaPorte_BAL
             If Figura.Notificados IsNot Nothing Then
                 Dim FigurasEDINotificados As New EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                 For Each x In Figura.Notificados
+                    FigurasEDINotificados = New EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                     With FigurasEDINotificados
                         .S_NombreFigura = x.Nombre
                         .S_NumRegIdTribFigura = x.NumRegIdTrib
-                        .S_ResidenciaFiscalFiguraSpecified = False
+                        .S_ResidenciaFiscalFiguraSpecified = x.Extranjero
                         .S_RFCFigura = x.RFC
                         .S_TipoFigura = 4
                         If x.Extranjero Then .S_ResidenciaFiscalFigura = x.ResidenciaFiscal
@@ -1325,7 +1334,7 @@ Public Class CLS_EDICartaPorte_BAL
             If EDICartaPorte.Ruta.Mercancias IsNot Nothing Then
                 Dim PesoBrutoT As Decimal = Decimal.Zero
                 Dim PesoNetoT As Decimal = Decimal.Zero
-                Dim TransInternacionalBool As Boolean = If(Not String.IsNullOrEmpty(EDICartaPorte.S_TranspInternac) AndAlso EDICartaPorte.S_TranspInternac = EDICartaPorteS_TranspInternac.No, 1, 0)
+                Dim TransInternacionalBool As Boolean = If(Not String.IsNullOrEmpty(EDICartaPorte.S_TranspInternac) AndAlso EDICartaPorte.S_TranspInternac = EDICartaPorteS_TranspInternac.No, 0, 1)
 
                 Dim PaisOrigenDestino As String = Nothing
                 If TransInternacionalBool Then
@@ -1399,6 +1408,7 @@ Public Class CLS_EDICartaPorte_BAL
                     For Each mercUbic As EDICartaPorteRutaMercanciaMercanciaUbicacion In EDIMercancia.MercanciaUbicacion
                         If mercUbic.SeriesLotes IsNot Nothing Then
                             For Each pedimento As EDICartaPorteRutaMercanciaMercanciaUbicacionSeriesLotes In mercUbic.SeriesLotes
+                                PedimentoM = New CLS_CartaPortePedimento_Info.CLS_Pedimento_Info
                                 With PedimentoM
                                     .Pedimento = pedimento.S_Pedimento
                                 End With
@@ -1468,6 +1478,7 @@ Public Class CLS_EDICartaPorte_BAL
                     ' The list was handed to Mercancia by reference, so a new one is started
                     ' for the next merchandise.
                     CtoDetalleMerc = New List(Of CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info)
+                    ColPedimentos = New List(Of CLS_CartaPortePedimento_Info.CLS_Pedimento_Info)
 
                     ColMercancia.Add(Mercancia)
 
@@ -1556,7 +1567,7 @@ Public Class CLS_EDICartaPorte_BAL
         Try
             Dim EDICartaPorte As EDICartaPorteCore.EDICartaPorte = EDICartaPorteCore.Funciones.FuncionesEDICP.Deserialize(EDICPXML)
             If Not EDICartaPorte Is Nothing Then
-                Dim EDICP As String = EDICPXML.ToString()
+                Dim EDICP As String = EDICPXML.InnerXml
                 With EntityEDICartaPorte
                     .Version = EDICartaPorte.Version
                     .IdentificadorUUID = EDICartaPorte.IdentificadorUUID
@@ -1574,7 +1585,7 @@ Public Class CLS_EDICartaPorte_BAL
                     .S_NumRegIdTrib = EDICartaPorte.S_NumRegIdTrib
                     ' An empty residence or destination country becomes an empty string.
                     .S_ResidenciaFiscal = If(Not String.IsNullOrEmpty(EDICartaPorte.S_ResidenciaFiscal), [Enum].Parse(GetType(Cat_Pais), EDICartaPorte.S_ResidenciaFiscal), "")
-                    .S_TranspInternacional = If(Not String.IsNullOrEmpty(EDICartaPorte.S_TranspInternac) AndAlso EDICartaPorte.S_TranspInternac = EDICartaPorteS_TranspInternac.No, True, False)
+                    .S_TranspInternacional = If(Not String.IsNullOrEmpty(EDICartaPorte.S_TranspInternac) AndAlso EDICartaPorte.S_TranspInternac = EDICartaPorteS_TranspInternac.No, False, True)
                     .S_EntradaMercancia = EDICartaPorte.S_EntradaMerc
                     .S_SalidaMercancia = EDICartaPorte.S_SalidaMerc
                     .S_ViaEntrada = EDICartaPorte.S_ViaEntrada
@@ -1808,14 +1819,14 @@ Public Class CLS_EDICartaPorte_BAL
                                 ' name; Enum.Parse on export accepts that form too.
                                 .NacionalidadEmbarcacion = CStr(UnidadVehic.TransporteMaritimo.S_NacionalidadEmbarc)
                                 .NombreAgenteNaviero = UnidadVehic.TransporteMaritimo.S_NombreAgenteNaviero
-                                .NombreAseguradora = UnidadVehic.Seguros.S_AseguraCarga
+                                .NombreAseguradora = UnidadVehic.Seguros?.S_AseguraCarga
                                 .NombreEmbarcacion = UnidadVehic.TransporteMaritimo.S_NombreEmbarc
                                 .NumAutorizacionNaviero = UnidadVehic.TransporteMaritimo.S_NumAutorizacionNaviero
                                 .NumConocimientoEmbarque = UnidadVehic.TransporteMaritimo.S_NumConocEmbarc
                                 .NumeroCertificadoITC = UnidadVehic.TransporteMaritimo.S_NumCertITC
                                 .NumeroOMI = UnidadVehic.TransporteMaritimo.S_NumeroOMI
                                 .NumPermisoSCT = UnidadVehic.TransporteMaritimo.S_NumPermisoSCT
-                                .NumPolizaSeguro = UnidadVehic.Seguros.S_PolizaCarga
+                                .NumPolizaSeguro = UnidadVehic.Seguros?.S_PolizaCarga
                                 .NumViaje = UnidadVehic.TransporteMaritimo.S_NumViaje
                                 .PermisoSCT = UnidadVehic.TransporteMaritimo.S_PermSCT
                                 .TipoCarga = CStr(UnidadVehic.TransporteMaritimo.S_TipoCarga)
