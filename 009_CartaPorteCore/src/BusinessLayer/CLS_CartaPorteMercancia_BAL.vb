@@ -542,7 +542,7 @@ Namespace BusinessLayer
 					.SectionType = "E"c,
 					.FieldType = "NUMERO",
 					.TabIndex = oFields.Count * 4,
-					.Letter = "L",
+					.Letter = "N",
 					.FieldName = "ComprobanteId",
 					.Coord_X = 5,
 					.Coord_Y = 5 + (oFields.Count * 21),
