@@ -170,9 +170,10 @@ Namespace BusinessLayer
                     ' walks this table.
                     headerTable_Versiones = Br.HeaderTable
 
-                    ' DescargarVersiones reports its own failures as an ERROR progress event and
-                    ' does not throw, so the commit below still runs. The comparison then works
-                    ' from whatever versions file is cached locally, if there is one.
+                    ' DescargarVersiones reports its own failures as an ERROR progress event. It
+                    ' throws only when saving the version rows fails, so the rollback below runs;
+                    ' otherwise the commit below still runs. The comparison then works from
+                    ' whatever versions file is cached locally, if there is one.
                     DescargarVersiones(CallBack, CT)
 
                     ' The versions book is committed before any catalog is imported. Each catalog
@@ -236,13 +237,14 @@ Namespace BusinessLayer
                                 ' import, and each pass of the loop overwrites it.
                                 version_excel = version_excel_row("VERSION").ToString
 
-                                ' Versions are compared as strings, character by character. The
+                                ' Versions are compared by EsVersionMayor: dotted numbers part by
+                                ' part, anything else as strings. The
                                 ' stored value is trimmed and upper-cased; the spreadsheet value
                                 ' is not. A catalog is reimported when GetBookDataTable returns
                                 ' Nothing or no rows, or when the published version sorts after
                                 ' the stored one. For example, "2.0" against a stored "1.9"
                                 ' triggers an import, while equal values do not.
-                                If catDatatable Is Nothing OrElse catDatatable.Rows.Count <= 0 OrElse (version_excel > version_sistema) Then
+                                If catDatatable Is Nothing OrElse catDatatable.Rows.Count <= 0 OrElse EsVersionMayor(version_excel, version_sistema) Then
 
                                     ' A name present in both lists but not handled here is skipped
                                     ' with no progress event. A catalog added to the versions file
@@ -418,7 +420,7 @@ Namespace BusinessLayer
         End Sub
 
         ''' <summary>
-        ''' Downloads one freight catalog spreadsheet, or reuses the cached copy, and replaces the
+        ''' Downloads one freight catalog spreadsheet and replaces the
         ''' table content. When Actualizar_campo_version is set, it also records version_excel for
         ''' the catalog. Errors are reported as an ERROR progress event and never thrown.
         ''' </summary>
@@ -442,14 +444,12 @@ Namespace BusinessLayer
 
                 Dim filePath As String = System.IO.Path.Combine(folder_catalogos, $"{catalog_name}.xls")
 
-                Dim webRequest As New WebClient
+                Using webRequest As New WebClient
 
-                ' A file already in the cache folder is reused as is and never downloaded again. A
-                ' newer published file is fetched only after the cached copy is deleted. The
-                ' versions file follows the same rule.
-                If Not File.Exists(filePath) Then
+                    ' Downloaded on every import, as the versions file is, so a newer published
+                    ' catalog replaces the cached copy.
                     webRequest.DownloadFile($"https://www.catalogs.example/Downloads/CartaPorte/Catalogos20/{catalog_name}.xls", filePath)
-                End If
+                End Using
 
                 ' Confirms that the download actually produced a file before it is opened.
                 If Not File.Exists(filePath) Then
@@ -609,11 +609,12 @@ Namespace BusinessLayer
         ''' Downloads the versions spreadsheet and adds rows for catalogs not registered yet, on the
         ''' caller's transaction; the caller commits. Existing rows are left untouched, and their
         ''' version is raised by DescargarCatalogo after a successful import. Errors are reported,
-        ''' not thrown.
+        ''' and thrown only when saving the rows fails.
         ''' </summary>
         Private Sub DescargarVersiones(CallBack As CLS_BackgroundCallBack, Transaccion As CLS_SqlCommandWithTransaction)
 
             Dim catalog_name As String = "c_CartaPorteCatalogosVersiones"
+            Dim guardando_versiones As Boolean = False
 
             Try
 
@@ -634,9 +635,8 @@ Namespace BusinessLayer
 
                 Dim webRequest As New WebClient
 
-                If Not File.Exists(filePath) Then
-                    webRequest.DownloadFile($"https://www.catalogs.example/Downloads/CartaPorte/Catalogos20/{catalog_name}.xls", filePath)
-                End If
+                ' Downloaded on every run so newly published versions are detected.
+                webRequest.DownloadFile($"https://www.catalogs.example/Downloads/CartaPorte/Catalogos20/{catalog_name}.xls", filePath)
 
                 If Not File.Exists(filePath) Then
                     Throw New Exception($"No existe el archivo: {filePath}")
@@ -722,6 +722,7 @@ Namespace BusinessLayer
 
                                 Next
 
+                                guardando_versiones = True
                                 br.Update(Transaccion)
 
                                 Console.WriteLine("OK")
@@ -751,6 +752,7 @@ Namespace BusinessLayer
                                     .Catalogo = catalog_name,
                                     .Estatus = eStatusStepType.ERROR
                                     }})
+                If guardando_versiones Then Throw
             End Try
 
         End Sub
@@ -782,6 +784,25 @@ Namespace BusinessLayer
                 Throw New Exception($"ReadEcxel: {ex.Message}")
             End Try
 
+        End Function
+
+        ''' <summary>
+        ''' True when the published version is newer than the stored one. Dotted numeric versions
+        ''' are compared part by part; any other value is compared as a string.
+        ''' </summary>
+        Private Shared Function EsVersionMayor(publicada As String, sistema As String) As Boolean
+            Dim partes_publicada As String() = publicada.Trim.Split("."c)
+            Dim partes_sistema As String() = sistema.Trim.Split("."c)
+            For i As Integer = 0 To Math.Max(partes_publicada.Length, partes_sistema.Length) - 1
+                Dim numero_publicada As Long = 0
+                Dim numero_sistema As Long = 0
+                If (i < partes_publicada.Length AndAlso Not Long.TryParse(partes_publicada(i), numero_publicada)) OrElse
+                   (i < partes_sistema.Length AndAlso Not Long.TryParse(partes_sistema(i), numero_sistema)) Then
+                    Return publicada > sistema
+                End If
+                If numero_publicada <> numero_sistema Then Return numero_publicada > numero_sistema
+            Next
+            Return False
         End Function
 
         ''' <summary>
