@@ -264,15 +264,17 @@ Namespace BusinessLayer
                     SerieInfo = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
                     OperacionInfo = OperacionDAL.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
 
-                    If ComprobanteInfo.isCancelledSAT Then
-                        OperacionInfo.IsCancelled = True
-                        OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
-                        OperacionInfo.IsCancelledonSAT = True
-                        OperacionInfo.CancelledOnSAT = Now
-                    Else
-                        OperacionInfo.IsCancelledonSAT = False
+                    If OperacionInfo IsNot Nothing Then
+                        If ComprobanteInfo.isCancelledSAT Then
+                            OperacionInfo.IsCancelled = True
+                            OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
+                            OperacionInfo.IsCancelledonSAT = True
+                            OperacionInfo.CancelledOnSAT = Now
+                        Else
+                            OperacionInfo.IsCancelledonSAT = False
+                        End If
+                        m_ComprobanteCartaPorte_DAL.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
                     End If
-                    m_ComprobanteCartaPorte_DAL.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
                     Return Res
                 End If
                 Throw New Exception("No se encontró la factura que intenta cancelar.")
@@ -752,9 +754,11 @@ Namespace BusinessLayer
                                 End If
                             End If
                             Dim OperacionInfo As CLS_OperacionInfo = OperacionDAL.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
-                            OperacionInfo.IsCancelled = True
-                            OperacionInfo.CancelledOn = Now
-                            OperacionDAL.UpdateStatusCancelado(OperacionInfo)
+                            If OperacionInfo IsNot Nothing Then
+                                OperacionInfo.IsCancelled = True
+                                OperacionInfo.CancelledOn = Now
+                                OperacionDAL.UpdateStatusCancelado(OperacionInfo)
+                            End If
 
                             m_ComprobanteDAO = New CLS_ComprobanteDAO With {.ConnectionString = ConnectionString}
 
@@ -781,9 +785,11 @@ Namespace BusinessLayer
                             End If
 
                             If ComprobanteInfo.isCancelledSAT Then
-                                OperacionInfo.IsCancelledonSAT = ComprobanteInfo.isCancelledSAT
-                                OperacionInfo.CancelledOnSAT = ComprobanteInfo.CancelledOnSAT
-                                OperacionDAL.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                                If OperacionInfo IsNot Nothing Then
+                                    OperacionInfo.IsCancelledonSAT = ComprobanteInfo.isCancelledSAT
+                                    OperacionInfo.CancelledOnSAT = ComprobanteInfo.CancelledOnSAT
+                                    OperacionDAL.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                                End If
                                 m_ComprobanteDAO.UpdateStatusCanceladoOnSATCFDI(ComprobanteInfo)
                                 Dim oInvoiceControlBAL As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces.CLS_InvoiceControlBAL = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces.CLS_InvoiceControlBAL
                                 If oInvoiceControlBAL.Delete(ComprobanteInfo.FolioSeries, ComprobanteInfo.FolioNumber, ComprobanteInfo.EmisorRFC) Then
@@ -1047,10 +1053,12 @@ Namespace BusinessLayer
                     If Not String.IsNullOrWhiteSpace(CfdiStatusInfo.AcuseXml) Then
                         ComprobanteInfo.AcuseCancelado = CfdiStatusInfo.AcuseXml
                     End If
-                    CfdiStatusInfo.CodigoEstatus = ResulCfdiStatus.CodigoEstatus
-                    CfdiStatusInfo.EsCancelable = ResulCfdiStatus.EsCancelable
-                    CfdiStatusInfo.Estatus = ResulCfdiStatus.Estado
-                    CfdiStatusInfo.EstatusCancelacion = ResulCfdiStatus.EstatusCancelacion
+                    If ResulCfdiStatus IsNot Nothing Then
+                        CfdiStatusInfo.CodigoEstatus = ResulCfdiStatus.CodigoEstatus
+                        CfdiStatusInfo.EsCancelable = ResulCfdiStatus.EsCancelable
+                        CfdiStatusInfo.Estatus = ResulCfdiStatus.Estado
+                        CfdiStatusInfo.EstatusCancelacion = ResulCfdiStatus.EstatusCancelacion
+                    End If
                 End If
                 Dim IsCancelable As Boolean = True
                 If ResulCfdiStatus IsNot Nothing Then
@@ -1218,6 +1226,7 @@ Namespace BusinessLayer
                                                                       Format(Now, "yyyyMMddHHmmss")})
                                 If Not ComprobanteInfo Is Nothing Then
                                     If ComprobanteInfo.isCancelledSAT AndAlso ComprobanteInfo.AcuseCancelado.ToString.Trim <> "" Then
+                                        File.WriteAllText(String.Format("{0}.xml", AcuseFileName), ComprobanteInfo.AcuseCancelado)
                                         ReportArr.Add(String.Format("{0}.xml", AcuseFileName))
                                     End If
                                 Else
@@ -1276,22 +1285,27 @@ Namespace BusinessLayer
                                     If rBAL.IsCrystalReport(MailTemplateInfo.SendIdReport) Then
                                         Dim rptPath = rBAL.GetRPTFilePath(Environment.CurrentDirectory, MailTemplateInfo.SendIdReport)
                                         If Not rptPath Is Nothing AndAlso rptPath.Trim <> "" Then
-                                            Dim Rptf As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-                                            EdoCtaFileName = String.Concat(TempDirectory, String.Format("EdoCuenta_{0}.pdf", ComprobanteInfo.NumeroControl.ToString.Trim))
+                                            Dim Rptf As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
+                                            EdoCtaFileName = Path.Combine(TempDirectory, String.Format("EdoCuenta_{0}.pdf", ComprobanteInfo.NumeroControl.ToString.Trim))
 
-                                            Rptf = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL.LoadRPT(rptPath, ht)
-                                            Dim DiskOpts As New CrystalDecisions.Shared.DiskFileDestinationOptions With {
-                                                .DiskFileName = EdoCtaFileName
-                                            }
-                                            Rptf.ExportOptions.ExportDestinationType = CrystalDecisions.[Shared].ExportDestinationType.DiskFile
-                                            Rptf.ExportOptions.ExportFormatType = CrystalDecisions.[Shared].ExportFormatType.WordForWindows
-                                            Rptf.ExportOptions.ExportFormatOptions = New CrystalDecisions.[Shared].PdfRtfWordFormatOptions
-                                            Rptf.ExportOptions.ExportFormatType = CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat
-                                            Rptf.ExportOptions.DestinationOptions = DiskOpts
-                                            Rptf.Export()
-                                            Rptf.Close()
-                                            Rptf.Dispose()
-                                            DiskOpts = Nothing
+                                            Try
+                                                Rptf = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL.LoadRPT(rptPath, ht)
+                                                Dim DiskOpts As New CrystalDecisions.Shared.DiskFileDestinationOptions With {
+                                                    .DiskFileName = EdoCtaFileName
+                                                }
+                                                Rptf.ExportOptions.ExportDestinationType = CrystalDecisions.[Shared].ExportDestinationType.DiskFile
+                                                Rptf.ExportOptions.ExportFormatType = CrystalDecisions.[Shared].ExportFormatType.WordForWindows
+                                                Rptf.ExportOptions.ExportFormatOptions = New CrystalDecisions.[Shared].PdfRtfWordFormatOptions
+                                                Rptf.ExportOptions.ExportFormatType = CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat
+                                                Rptf.ExportOptions.DestinationOptions = DiskOpts
+                                                Rptf.Export()
+                                                DiskOpts = Nothing
+                                            Finally
+                                                If Rptf IsNot Nothing Then
+                                                    Rptf.Close()
+                                                    Rptf.Dispose()
+                                                End If
+                                            End Try
                                         End If
                                     End If
                                 End If
@@ -1315,7 +1329,7 @@ Namespace BusinessLayer
                             End If
                             Dim _To As New List(Of String)
                             Dim _CC As New List(Of String)
-                            If recipientGroup.Count > 1 Then
+                            If recipientGroup.Count > 0 Then
                                 _To.Add(recipientGroup(0))
                                 For index As Integer = 1 To recipientGroup.Count - 1
                                     _CC.Add(recipientGroup(index))
@@ -1436,6 +1450,7 @@ Namespace BusinessLayer
                 End If
                 Throw ex
             Finally
+                m_CanceloDocumento = False
                 If Not Rpt Is Nothing Then
                     Rpt.Close()
                     Rpt.Dispose()
