@@ -475,8 +475,8 @@ Public Class CLS_EDICartaPorte_BAL
                     .Version = 0
 
                     If IsTranspInter Then
-                        .S_EntradaMerc = If(DataSet.EntradaSalidaMercancia <> 0 AndAlso DataSet.EntradaSalidaMercancia = 0, CInt([Enum].Parse(GetType(EDICartaPorteS_EntradaMerc), "Entrada")), 0)
-                        .S_EntradaMercSpecified = DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.SIN_DEFINIR
+                        .S_EntradaMerc = If(DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, CInt([Enum].Parse(GetType(EDICartaPorteS_EntradaMerc), "Entrada")), 0)
+                        .S_EntradaMercSpecified = DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA
                         ' Enum.Parse throws on Nothing or on a name that is not a Cat_Pais member.
                         ' An international record therefore needs a valid country on both
                         ' addresses.
@@ -484,8 +484,8 @@ Public Class CLS_EDICartaPorte_BAL
                         .S_PaisDestinoSpecified = Origen.Domicilio.Pais Is Nothing = False
                         .S_PaisOrigen = CInt([Enum].Parse(GetType(Cat_Pais), Destino.Domicilio.Pais))
                         .S_PaisOrigenSpecified = Destino.Domicilio.Pais Is Nothing = False
-                        .S_SalidaMerc = If(DataSet.EntradaSalidaMercancia <> 0 AndAlso DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, CInt([Enum].Parse(GetType(EDICartaPorteS_EntradaMerc), "Salida")), 0)
-                        .S_SalidaMercSpecified = DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA
+                        .S_SalidaMerc = If(DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA, CInt([Enum].Parse(GetType(EDICartaPorteS_EntradaMerc), "Salida")), 0)
+                        .S_SalidaMercSpecified = DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA
                         ' The enum member is looked up by its name "Sí", accent included.
                         .S_TranspInternac = CInt([Enum].Parse(GetType(EDICartaPorteS_TranspInternac), "Sí"))
                         .S_ViaEntrada = If(DataSet.EntradaSalidaMercancia = 0, DataSet.ViaEntradaSalida, Nothing)
@@ -528,7 +528,7 @@ Public Class CLS_EDICartaPorte_BAL
                         .Longitud = 0.0
                         .LongitudSpecified = False
                         .S_FechaHoraLlegada = If(ubic.TipoUbicacion = eTipoUbicacion.DESTINO, ubic.FechaHora, Nothing)
-                        .S_FechaHoraSalida = If(ubic.TipoUbicacion = eTipoUbicacion.ORIGEN, Destino.FechaHora, Nothing)
+                        .S_FechaHoraSalida = If(ubic.TipoUbicacion = eTipoUbicacion.ORIGEN, ubic.FechaHora, Nothing)
                         ' The two-letter prefix carries the location type through the XML.
                         ' DeleteXmlAttributes and the import both read it back: by Contains, and
                         ' by dropping the first two characters of an 8-character ID. A location
@@ -558,7 +558,7 @@ Public Class CLS_EDICartaPorte_BAL
                         End If
 
                     End With
-                    Dim aDomic As CLS_Domicilio_Info = Destino.Domicilio
+                    Dim aDomic As CLS_Domicilio_Info = ubic.Domicilio
                     EDICPUbicacionParada.DatoContacto = New Domicilio()
                     EDICPUbicacionParada.DatoContacto = DatosDomicilio(Nothing,
                                                                         Nothing,
@@ -590,13 +590,15 @@ Public Class CLS_EDICartaPorte_BAL
                 Dim Largo, Alto, Ancho As Decimal
 
                 For Each mercancia In DataSet.Mercancias
+                    Um = ""
+                    Largo = 0 : Alto = 0 : Ancho = 0
                     ' Dimensiones is read as three parts separated by "/": length, height, then a
                     ' part holding the width digits and the unit letters. Example: "10/20/30cm"
                     ' gives Largo 10, Alto 20, Ancho 30 and Um "cm". Strings of 5 characters or
                     ' fewer are not parsed, so the shortest accepted form is like "1/2/3c". A
                     ' non-numeric length or height makes CDec throw.
                     If Not String.IsNullOrEmpty(mercancia.Dimensiones) AndAlso mercancia.Dimensiones.Length > 5 Then
-                        Um = Regex.Replace(mercancia.Dimensiones.Split("/"c).ElementAtOrDefault(2), "[^a-zA]", "")
+                        Um = Regex.Replace(mercancia.Dimensiones.Split("/"c).ElementAtOrDefault(2), "[^a-zA-Z]", "")
                         Largo = CDec(mercancia.Dimensiones.Split("/"c).ElementAtOrDefault(0))
                         Alto = CDec(mercancia.Dimensiones.Split("/"c).ElementAtOrDefault(1))
                         Ancho = CDec(Regex.Replace(mercancia.Dimensiones.Split("/"c).ElementAtOrDefault(2), "[^0-9]", ""))
@@ -662,6 +664,7 @@ Public Class CLS_EDICartaPorte_BAL
                     ' followed by one delivery entry per destination. Secuencia ties each entry to
                     ' the stop numbering built with the locations.
                     For Each Item In ListOrigenes
+                        EDICPMercanciaUbicacion = New EDICartaPorteRutaMercanciaMercanciaUbicacion()
                         With EDICPMercanciaUbicacion
                             .CantiadAEntregar = Decimal.Zero
                             .CantiadAEntregarSpecified = False
@@ -716,8 +719,8 @@ Public Class CLS_EDICartaPorte_BAL
                     ' current item, exists before its location entries are attached.
                     EDICP.Ruta.Mercancias = ListEDICPRutaMercancia.ToArray
                     EDICP.Ruta.Mercancias(NumE).MercanciaUbicacion = ListEDICPMercanciaUbicacion.ToArray
-                    If EDICPMercanciaUbicacionSeriesLotes.SerieLote IsNot Nothing And EDICPMercanciaUbicacionSeriesLotes.S_Pedimento IsNot Nothing Then
-                        EDICP.Ruta.Mercancias(NumE).MercanciaUbicacion(NumE).SeriesLotes = ListSeriesLotes.ToArray
+                    If EDICPMercanciaUbicacionSeriesLotes.S_Pedimento IsNot Nothing AndAlso ListEDICPMercanciaUbicacion.Count > 0 Then
+                        EDICP.Ruta.Mercancias(NumE).MercanciaUbicacion(0).SeriesLotes = {EDICPMercanciaUbicacionSeriesLotes}
                     End If
                     NumE = NumE + 1
                 Next
@@ -959,6 +962,7 @@ Public Class CLS_EDICartaPorte_BAL
                         .S_NumLicencia = Operador.NumLicencia
                         If Operador.Extranjero = True Then
                             .S_ResidenciaFiscalFigura = Operador.ResidenciaFiscal
+                            .S_ResidenciaFiscalFiguraSpecified = True
                         End If
                     End With
                     Dim OpeDomic As CLS_Domicilio_Info = Operador.Domicilio
@@ -984,6 +988,7 @@ Public Class CLS_EDICartaPorte_BAL
 
                         If Propietario.Extranjero = True Then
                             .S_ResidenciaFiscalFigura = Propietario.ResidenciaFiscal
+                            .S_ResidenciaFiscalFiguraSpecified = True
                         End If
                     End With
 
@@ -1007,6 +1012,7 @@ Public Class CLS_EDICartaPorte_BAL
                         .S_TipoFigura = "3"
                         If Arrendatario.Extranjero = True Then
                             .S_ResidenciaFiscalFigura = Arrendatario.ResidenciaFiscal
+                            .S_ResidenciaFiscalFiguraSpecified = True
                         End If
                     End With
 
@@ -1029,6 +1035,7 @@ Public Class CLS_EDICartaPorte_BAL
                         .S_TipoFigura = "4"
                         If Notificado.Extranjero = True Then
                             .S_ResidenciaFiscalFigura = Notificado.ResidenciaFiscal
+                            .S_ResidenciaFiscalFiguraSpecified = True
                         End If
                     End With
 
@@ -1051,9 +1058,9 @@ Public Class CLS_EDICartaPorte_BAL
 #Region "Funciones Importar"
     Public Function CreateCCPByEDIXMLFile(EDICPXMLPath As String) As CLS_ComplementoCartaPorte_Info
         Try
-            Dim EDICPXML As XDocument = XDocument.Parse(EDICPXMLPath, LoadOptions.PreserveWhitespace)
-
             Dim EDICPXML2 As String = File.ReadAllText(EDICPXMLPath)
+
+            Dim EDICPXML As XDocument = XDocument.Parse(EDICPXML2, LoadOptions.PreserveWhitespace)
 
             Return CreateCCPByEDIXMLFile(applyXMLFormat(EDICPXML))
         Catch ex As Exception
@@ -1184,7 +1191,7 @@ Public Class CLS_EDICartaPorte_BAL
                     ' SetDataEntityEDICartaPorte.
                     If EDICP.S_TranspInternac = 0 Then
                         PaisDestino = If(EDICP.S_PaisDestinoSpecified, EDICP.S_PaisDestino.ToString(), "")
-                        PaisOrigen = If(EDICP.S_PaisOrigenSpecified, EDICP.S_PaisDestino.ToString(), "")
+                        PaisOrigen = If(EDICP.S_PaisOrigenSpecified, EDICP.S_PaisOrigen.ToString(), "")
                         ' The destination country wins and the origin country is the fallback; an
                         ' empty string means neither was given.
                         PaisDestinoOrigen = If(String.IsNullOrEmpty(PaisDestino) = False, PaisDestino, If(String.IsNullOrEmpty(PaisOrigen) = False, PaisOrigen, ""))
@@ -1250,6 +1257,7 @@ Public Class CLS_EDICartaPorte_BAL
 
                         'Crear Carta Porte Pedimentos
                         Dim Pedimento As New CLS_CartaPortePedimento_Info.CLS_Pedimento_Info
+                        CartaPorteMercPedimento = New List(Of CLS_CartaPortePedimento_Info.CLS_Pedimento_Info)
                         CartaPorteMercancia = New CLS_CartaPorteMercancia_Info
 
                         'crear detalle de Mercancia
@@ -1270,6 +1278,7 @@ Public Class CLS_EDICartaPorte_BAL
                         For Each MercanciaUbicacion As EDICartaPorteRutaMercanciaMercanciaUbicacion In MercanciaXML.MercanciaUbicacion
                             If MercanciaUbicacion.SeriesLotes IsNot Nothing Then
                                 For Each SerieLote As EDICartaPorteRutaMercanciaMercanciaUbicacionSeriesLotes In MercanciaUbicacion.SeriesLotes
+                                    Pedimento = New CLS_CartaPortePedimento_Info.CLS_Pedimento_Info
                                     With Pedimento
                                         .Pedimento = SerieLote.S_Pedimento
                                     End With
