@@ -87,8 +87,8 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
                             Next
                         End If
 
-                        cartaporte_info.Mercancias.Add(mercancia_info)
                     End If
+                    cartaporte_info.Mercancias.Add(mercancia_info)
                 End If
             Next
         End If
@@ -153,8 +153,8 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
                                 Next
                             End If
 
-                            cartaporte_info.Transporte.TransporteFerroviario.Carros.Add(carro_info)
                         End If
+                        cartaporte_info.Transporte.TransporteFerroviario.Carros.Add(carro_info)
                     End If
                 Next
             End If
@@ -180,9 +180,11 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
                 ' the result list, so filling the list afterwards still shows through that
                 ' reference. Lessees follow the same pattern.
                 propietario_info.PartesTransporte = New List(Of CLS_TipoFigura_Info.CLS_ParteTransporte_Info)()
-                For Each parte_transporte As DataRow In ds.Tables("PropietariosParteTransporte").Select($"NUM_DOC = {propietario_info.Id}")
-                    propietario_info.PartesTransporte.Add(propietarios_bal.GetEntityDetails(parte_transporte))
-                Next
+                If ds.Tables.Contains("PropietariosParteTransporte") Then
+                    For Each parte_transporte As DataRow In ds.Tables("PropietariosParteTransporte").Select($"NUM_DOC = {propietario_info.Id}")
+                        propietario_info.PartesTransporte.Add(propietarios_bal.GetEntityDetails(parte_transporte))
+                    Next
+                End If
             Next
         End If
         ' Arrendatarios
@@ -193,9 +195,11 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
                 Dim arrendatario_info = arrendatarios_bal.GetEntityHeader(dr)
                 cartaporte_info.FiguraTransporte.Arrendatarios.Add(arrendatario_info)
                 arrendatario_info.PartesTransporte = New List(Of CLS_TipoFigura_Info.CLS_ParteTransporte_Info)()
-                For Each parte_transporte As DataRow In ds.Tables("ArrendatariosParteTransporte").Select($"NUM_DOC = {arrendatario_info.Id}")
-                    arrendatario_info.PartesTransporte.Add(arrendatarios_bal.GetEntityDetails(parte_transporte))
-                Next
+                If ds.Tables.Contains("ArrendatariosParteTransporte") Then
+                    For Each parte_transporte As DataRow In ds.Tables("ArrendatariosParteTransporte").Select($"NUM_DOC = {arrendatario_info.Id}")
+                        arrendatario_info.PartesTransporte.Add(arrendatarios_bal.GetEntityDetails(parte_transporte))
+                    Next
+                End If
             Next
         End If
         ' Notificados.
@@ -234,6 +238,7 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
             operacion_info.Id = operacion_bal.Save(operacion_info)
             SaveCartaPorte(operacion_booid, operacion_info.Id, cartaporte_info)
             SqlHelper.CHKConnections.CloseWithCommit()
+            Return operacion_info.Id
         Catch ex As Exception
             ' On any failure both the operation and the waybill writes are rolled back. The
             ' exception is rethrown with a "Save: " prefix and the original kept as the inner
@@ -455,7 +460,7 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
         Catch ex As Exception
             ' The message is prefixed with "SaveCartaPorte: ", so a failure reached through Save
             ' reads "Save: SaveCartaPorte: ..." followed by the original message.
-            Throw New Exception(String.Format("SaveCartaPorte: {0}", ex.Message))
+            Throw New Exception(String.Format("SaveCartaPorte: {0}", ex.Message), ex)
         End Try
     End Function
 
