@@ -647,7 +647,7 @@ Namespace BusinessLayer
          p.Add(o)
          o = New CLS_Field_Info(eCartaPorteSeccion.TRANSPORTE_AEREO, "MatriculaAeronave", eTipoObligacion.OBLIGATORIO)
          o.Description = "Matrícula Aeronave"
-         o.Pattern = "([A-Z]|[0-9]|-|){5,10}"
+         o.Pattern = "([A-Z]|[0-9]|-){5,10}"
          o.TipoTransporte.Add(eTipoTransporte.TRANSPORTE_AEREO)
          p.Add(o)
          o = New CLS_Field_Info(eCartaPorteSeccion.TRANSPORTE_AEREO, "NombreAseg", eTipoObligacion.OPCIONAL)
