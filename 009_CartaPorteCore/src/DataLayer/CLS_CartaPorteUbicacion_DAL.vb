@@ -126,10 +126,19 @@ Namespace DataLayer
                     If Not IsDBNull(Row.Item("ComprobanteId")) Then .ComprobanteId = CType(Row.Item("ComprobanteId"), Integer)
                 End With
 
-                ' An address is attached only when its country is non-blank. Otherwise every
-                ' address column read above is dropped, and a later save of this entity writes
-                ' empty strings to all ten address columns.
-                If (Not String.IsNullOrWhiteSpace(Domicilio.Pais)) Then
+                ' An address is attached only when at least one of its fields is non-blank.
+                ' Otherwise a later save of this entity writes empty strings to all ten address
+                ' columns.
+                If (Not String.IsNullOrWhiteSpace(Domicilio.Pais)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.Calle)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.NumeroExterior)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.NumeroInterior)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.Colonia)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.Localidad)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.Referencia)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.Municipio)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.Estado)) OrElse
+                    (Not String.IsNullOrWhiteSpace(Domicilio.CodigoPostal)) Then
                     EntityObject.Domicilio = Domicilio
                 End If
 
