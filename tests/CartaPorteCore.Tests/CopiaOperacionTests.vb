@@ -7,7 +7,8 @@ Imports LORVAVEX.PROCNASA.DataAccess
 
 ''' <summary>
 ''' A new pre-invoice from the operation of an issued voucher: the procedure CLS_ComprobanteCartaPorte_BAL creates
-''' (usp_CopyOperation), run as CopyAndCreateOperationFromCartaPorte runs it, against the SQL Server stand-in.
+''' (usp_CopyOperation), run as CopyAndCreateOperationFromCartaPorte runs it, against the SQL Server stand-in; and the
+''' voucher with its operation as sending it to Facturak reads them (CLS_InterfaseFacturak_DAL).
 ''' </summary>
 Public Class CopiaOperacionTests
     <Fact>
@@ -47,6 +48,36 @@ Public Class CopiaOperacionTests
         Assert.Equal({"Flete", "Maniobra"}, renglones.Select(Function(r) CStr(r("Descripcion"))))
         Assert.Equal({2.0, 1.0}, renglones.Select(Function(r) CDbl(r("Cantidad"))))
         Assert.Equal(2, Rows("select * from " & maestra.GetDetailTableName("eFact_SA01") & " where NUM_DOC = @Id", cs, id).Count)
+    End Sub
+
+    <Fact>
+    Public Sub GetInvoiceFromCartaPorte_ReadsEveryDetailRowOfTheVouchersOperation()
+        Dim name As String = "CartaPorte_" & Guid.NewGuid().ToString("N")
+        Using cn As New SqlConnection(Server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        Dim cs = Server & name
+        LORVAVEX.PROCNASA.GLOBAL.CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        Dim operacion As New CLS_Template_Field_Collection From {
+            New CLS_Template_Fields With {.FieldName = "RFC", .FieldType = "TEXTO", .SectionType = "E"c},
+            New CLS_Template_Fields With {.FieldName = "Descripcion", .FieldType = "TEXTO", .SectionType = "D"c}}
+        Dim operacionBookId = New CLS_Book(cs).CreateBook(New CLS_BookStructure("Facturak", New CLS_BookInfo With {.Name = "eFact_SA01", .Description = "Operaciones"}, "Operaciones",
+                                                                              New CLS_Template With {.Description = "eFact_SA01", .Fields = operacion}))
+        Dim renglon = Function(d As String) New List(Of CLS_FieldValues) From {New CLS_FieldValues("Descripcion", d, ModEnums.FieldType.Texto)}
+        Dim operacionId = Functions.InsertinBook("eFact_SA01", New List(Of CLS_FieldValues) From {New CLS_FieldValues("RFC", "AAA010101AAA", ModEnums.FieldType.Texto)},
+            New List(Of List(Of CLS_FieldValues)) From {renglon("Flete"), renglon("Maniobra")}, cs)
+        Dim comprobante As New CLS_Template_Field_Collection From {
+            New CLS_Template_Fields With {.FieldName = "OperationBookId", .FieldType = "NUMERO", .SectionType = "E"c},
+            New CLS_Template_Fields With {.FieldName = "OperationId", .FieldType = "NUMERO", .SectionType = "E"c}}
+        Dim comprobanteBookId = New CLS_Book(cs).CreateBook(New CLS_BookStructure("CartaPorte", New CLS_BookInfo With {.Name = "CP_Cfds202405", .Description = "Comprobantes"}, "Comprobantes",
+                                                                                New CLS_Template With {.Description = "CP_Cfds202405", .Fields = comprobante}))
+        Dim comprobanteId = Functions.InsertinBook("CP_Cfds202405", New List(Of CLS_FieldValues) From {New CLS_FieldValues("OperationBookId", CStr(operacionBookId), ModEnums.FieldType.Numero),
+            New CLS_FieldValues("OperationId", CStr(operacionId), ModEnums.FieldType.Numero)}, Nothing, cs)
+
+        Dim ds = New CartaPorteCore.DataLayer.CLS_InterfaseFacturak_DAL().GetInvoiceFromCartaPorte(comprobanteBookId, comprobanteId)
+
+        Assert.Equal({"Flete", "Maniobra"}, ds.Tables(2).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Descripcion"))).OrderBy(Function(d) d))
     End Sub
 
     Private Shared Function Rows(sql As String, cs As String, id As Integer) As List(Of DataRow)

@@ -54,8 +54,8 @@ Public Class CLS_InterfaseFacturak_DAL
             Dim dtOper As DataTable = SqlHelper.ExecuteDatatable(assql.ToString, ConnectionString)
 
             assql = New Text.StringBuilder()
-            ' Because of top 1, only one detail row of the operation is read.
-            assql.AppendFormat("select top 1 * from {0} where NUM_DOC = {1}", operation_bookname_det, operation_id)
+            ' Every detail row of the operation is read.
+            assql.AppendFormat("select * from {0} where NUM_DOC = {1}", operation_bookname_det, operation_id)
             Dim dtOperDet As DataTable = SqlHelper.ExecuteDatatable(assql.ToString, ConnectionString)
 
             Dim bbook As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book()
