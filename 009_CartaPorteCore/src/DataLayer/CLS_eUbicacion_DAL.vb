@@ -132,10 +132,14 @@ Namespace DataLayer
 
                 End With
 
-                ' The address is attached only when Pais has a value. A row with street or postal
-                ' code but a blank Pais comes back with Domicilio left Nothing. Saving that object
+                ' The address is attached when any address column has a value. A row with every
+                ' address column blank comes back with Domicilio left Nothing. Saving that object
                 ' again writes empty strings to every address column.
-                If Not String.IsNullOrWhiteSpace(Domicilio.Pais) Then
+                If Not String.IsNullOrWhiteSpace(Domicilio.Pais) OrElse Not String.IsNullOrWhiteSpace(Domicilio.Calle) OrElse
+                    Not String.IsNullOrWhiteSpace(Domicilio.NumeroExterior) OrElse Not String.IsNullOrWhiteSpace(Domicilio.NumeroInterior) OrElse
+                    Not String.IsNullOrWhiteSpace(Domicilio.Colonia) OrElse Not String.IsNullOrWhiteSpace(Domicilio.Localidad) OrElse
+                    Not String.IsNullOrWhiteSpace(Domicilio.Referencia) OrElse Not String.IsNullOrWhiteSpace(Domicilio.Municipio) OrElse
+                    Not String.IsNullOrWhiteSpace(Domicilio.Estado) OrElse Not String.IsNullOrWhiteSpace(Domicilio.CodigoPostal) Then
                     EntityObject.Domicilio = Domicilio
                 End If
 
