@@ -115,7 +115,25 @@ Public Class CLS_ComplementoCartaPorte_Info
         Public Property Notificados As List(Of CLS_CartaPorteNotificado_Info)
 #End Region
         Public Function Clone() As Object Implements ICloneable.Clone
-            Return Me.MemberwiseClone()
+            Dim l_Instance As CLS_FiguraTransporte_Info = CType(Me.MemberwiseClone(), CLS_FiguraTransporte_Info)
+
+            If Not l_Instance.Operadores Is Nothing Then
+                l_Instance.Operadores = New List(Of CLS_CartaPorteOperador_Info)(l_Instance.Operadores)
+            End If
+
+            If Not l_Instance.Propietarios Is Nothing Then
+                l_Instance.Propietarios = New List(Of CLS_CartaPortePropietario_Info)(l_Instance.Propietarios)
+            End If
+
+            If Not l_Instance.Arrendatarios Is Nothing Then
+                l_Instance.Arrendatarios = New List(Of CLS_CartaPorteArrendatario_Info)(l_Instance.Arrendatarios)
+            End If
+
+            If Not l_Instance.Notificados Is Nothing Then
+                l_Instance.Notificados = New List(Of CLS_CartaPorteNotificado_Info)(l_Instance.Notificados)
+            End If
+
+            Return l_Instance
         End Function
     End Class
 
