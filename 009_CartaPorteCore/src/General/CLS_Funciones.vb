@@ -30,9 +30,9 @@ Public Class CLS_Funciones
 
                 Else
 
-                    ' If no help exists and FieldsList is Nothing, nothing is saved. HelpId then
+                    ' If no help exists and FieldsList or the help book is Nothing, nothing is saved. HelpId then
                     ' stays 0, and that 0 is written to the template fields below.
-                    If FieldsList IsNot Nothing Then
+                    If FieldsList IsNot Nothing AndAlso O_HelpBooking IsNot Nothing Then
 
                         ' Only the first six entries are used, one per Field/Header slot, and any
                         ' further entries are ignored. Each header repeats its field name, so
@@ -269,10 +269,12 @@ Public Class CLS_Funciones
                 Dim _bindingField As CLS_Template_Fields = GetTemplateField(CStr(_bookInfo.TemplateId), BindingFieldName, "E")
                 Dim _processDocumentsBAL As New CLS_BindingBAL()
 
-                _field.BindingTable = _processDocumentsBAL.GetBindingTableId(BindingBookName, _bindingField.FieldName, _bindingField.Description)
-                _field.BindingField = _bindingField.FieldName
-                _field.isKeyField = IsKeyField
-                _field.Save()
+                If _bindingField IsNot Nothing Then
+                    _field.BindingTable = _processDocumentsBAL.GetBindingTableId(BindingBookName, _bindingField.FieldName, _bindingField.Description)
+                    _field.BindingField = _bindingField.FieldName
+                    _field.isKeyField = IsKeyField
+                    _field.Save()
+                End If
 
             End If
 
@@ -283,16 +285,19 @@ Public Class CLS_Funciones
 
                 Dim _processDocumentsBAL As New CLS_BindingBAL()
 
+                Dim _sourceBindingField As CLS_Template_Fields = GetTemplateField(CStr(_booking.GetBook(BindingBookName).TemplateId), BindingFieldName, "E")
+
                 For Each dr As DataRow In _dt.Rows
 
-                    Dim _bindingField As CLS_Template_Fields = GetTemplateField(CStr(dr("CVE_DOC")), BindingFieldName, "E")
+                    Dim _bindingField As CLS_Template_Fields = _sourceBindingField
+                    Dim _childField As CLS_Template_Fields = GetTemplateField(CStr(dr("CVE_DOC")), FieldName, SectionType)
 
-                    If _bindingField IsNot Nothing Then
+                    If _bindingField IsNot Nothing AndAlso _childField IsNot Nothing Then
 
-                        _field.BindingTable = _processDocumentsBAL.GetBindingTableId(BindingBookName, _bindingField.FieldName, _bindingField.Description)
-                        _field.BindingField = _bindingField.FieldName
-                        _field.isKeyField = IsKeyField
-                        _field.Save()
+                        _childField.BindingTable = _processDocumentsBAL.GetBindingTableId(BindingBookName, _bindingField.FieldName, _bindingField.Description)
+                        _childField.BindingField = _bindingField.FieldName
+                        _childField.isKeyField = IsKeyField
+                        _childField.Save()
 
                     End If
 
@@ -692,7 +697,7 @@ Public Class CLS_Funciones
         Dim _memoryStream As New IO.MemoryStream
         ' The image is always encoded as PNG, whatever its source format.
         bmp.Save(_memoryStream, System.Drawing.Imaging.ImageFormat.Png)
-        Dim bmpBytes As Byte() = _memoryStream.GetBuffer
+        Dim bmpBytes As Byte() = _memoryStream.ToArray()
         ' The bitmap passed in is disposed here, so the caller must not draw, save or dispose it
         ' again after this call.
         bmp.Dispose()
