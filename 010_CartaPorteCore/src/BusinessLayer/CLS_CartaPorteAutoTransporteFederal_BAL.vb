@@ -155,7 +155,7 @@ Namespace BusinessLayer
             TemplateFields.Letter = "F"
             TemplateFields.FieldName = "PesoBrutoVehicular"
             TemplateFields.Coord_X = 13
-            TemplateFields.Coord_Y = 131
+            TemplateFields.Coord_Y = 47
             TemplateFields.Width = 112
             TemplateFields.isMandatory = True
             ' The rule is stored as the text ">0". This is the only field in the template with a
