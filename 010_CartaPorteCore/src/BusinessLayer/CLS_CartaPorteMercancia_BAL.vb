@@ -774,7 +774,7 @@ Namespace BusinessLayer
             fld.SectionType = "E"c
             fld.FieldType = "NUMERO"
             fld.TabIndex = flds.Count * 4
-            fld.Letter = "L"
+            fld.Letter = "O"
             fld.FieldName = "ComprobanteId"
             fld.Coord_X = 5
             fld.Coord_Y = 5 + (flds.Count * 21)
