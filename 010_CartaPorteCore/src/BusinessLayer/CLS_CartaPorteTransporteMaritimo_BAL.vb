@@ -413,7 +413,7 @@ Public Class CLS_CartaPorteTransporteMaritimo_BAL
             .TabIndex = FieldsCollection.Count * 4
             .FieldName = "Puntal"
             .Coord_X = 580
-            .Coord_Y = 5
+            .Coord_Y = 89
             .Width = 112
         End With
         FieldsCollection.Add(Field)
@@ -427,7 +427,7 @@ Public Class CLS_CartaPorteTransporteMaritimo_BAL
             .TabIndex = FieldsCollection.Count * 4
             .FieldName = "PermisoTempNavegacion"
             .Coord_X = 580
-            .Coord_Y = 5
+            .Coord_Y = 164
             .Width = 112
         End With
         FieldsCollection.Add(Field)
