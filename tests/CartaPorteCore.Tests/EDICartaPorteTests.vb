@@ -58,4 +58,18 @@ Public Class EDICartaPorteTests
         Assert.Equal("ABC123", unidad.AutotransporteFederal.S_PlacaVM)
         Assert.Equal({"CCC010101CCC", "DDD010101DDD"}, unidad.TipoFigura.Select(Function(f) f.S_RFCFigura))
     End Sub
+
+    <Fact>
+    Public Sub CreateEDICCPByCCartaPorte_WritesEachOperatorWithItsOwnData()
+        NewCartaPorteDatabase()
+        Dim bal As New CLS_EDICartaPorte_BAL
+        Dim dosOperadores = Xml.Replace("<TipoFigura S_TipoFigura=""02""", "<TipoFigura S_TipoFigura=""01"" S_RFCFigura=""EEE010101EEE"" S_NombreFigura=""Pedro"" S_NumLicencia=""LIC-2"" /><TipoFigura S_TipoFigura=""02""")
+
+        Dim registro As CLS_EDICartaPorte_Info = bal.InsertCCartaPorteByEDI(XDocument.Parse(dosOperadores), New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo())
+        Dim exportado As EDICartaPorte = FuncionesEDICP.Deserialize(XDocument.Parse(FuncionesEDICP.Serialize(bal.CreateEDICCPByCCartaPorte(CInt(registro.CartaPorteId)))))
+        Dim figuras = exportado.Ruta.TramoUnidadVehiculo(0).UnidadesVehiculos(0).TipoFigura
+        Assert.Equal({"CCC010101CCC", "EEE010101EEE", "DDD010101DDD"}, figuras.Select(Function(f) f.S_RFCFigura))
+        Assert.Equal({"Juan", "Pedro", "Dueño SA"}, figuras.Select(Function(f) f.S_NombreFigura))
+        Assert.Equal({"LIC-1", "LIC-2"}, figuras.Take(2).Select(Function(f) f.S_NumLicencia))
+    End Sub
 End Class

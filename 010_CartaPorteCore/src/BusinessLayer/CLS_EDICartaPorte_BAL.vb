@@ -548,7 +548,7 @@ Namespace BusinessLayer
 
                         If esTranspInternacional Then
                             .S_EntradaMerc = If(((oComplemento.EntradaSalidaMercancia <> 0) AndAlso ((oComplemento.EntradaSalidaMercancia = 0))), System.Enum.Parse(GetType(EDICartaPorteS_EntradaMerc), "Entrada"), 0)
-                            .S_EntradaMercSpecified = oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.SIN_DEFINIR
+                            .S_EntradaMercSpecified = oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA
                             ' Both countries must be set to Cat_Pais names for international
                             ' waybills, because Enum.Parse throws on Nothing before the Specified
                             ' flag is checked.
@@ -556,13 +556,13 @@ Namespace BusinessLayer
                             .S_PaisDestinoSpecified = If(destino.Domicilio.Pais IsNot Nothing, True, False)
                             .S_PaisOrigen = System.Enum.Parse(GetType(Cat_Pais), origen.Domicilio.Pais)
                             .S_PaisOrigenSpecified = If(origen.Domicilio.Pais IsNot Nothing, True, False)
-                            .S_SalidaMerc = If(((oComplemento.EntradaSalidaMercancia <> 0) AndAlso ((oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA))), System.Enum.Parse(GetType(EDICartaPorteS_EntradaMerc), "Salida"), 0)
-                            .S_SalidaMercSpecified = oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA
+                            .S_SalidaMerc = If(((oComplemento.EntradaSalidaMercancia <> 0) AndAlso ((oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA))), System.Enum.Parse(GetType(EDICartaPorteS_EntradaMerc), "Salida"), 0)
+                            .S_SalidaMercSpecified = oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA
                             ' The enum members are named "Sí" and "No", with the accent, so the
                             ' literal must match exactly.
                             .S_TranspInternac = System.Enum.Parse(GetType(EDICartaPorteS_TranspInternac), "Sí")
-                            .S_ViaEntrada = If(((oComplemento.EntradaSalidaMercancia) = 0), oComplemento.ViaEntradaSalida, Nothing)
-                            .S_ViaSalida = If(oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, oComplemento.ViaEntradaSalida, Nothing)
+                            .S_ViaEntrada = If(oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, oComplemento.ViaEntradaSalida, Nothing)
+                            .S_ViaSalida = If(oComplemento.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA, oComplemento.ViaEntradaSalida, Nothing)
                         Else
                             .S_TranspInternac = System.Enum.Parse(GetType(EDICartaPorteS_TranspInternac), "No")
                         End If
@@ -660,9 +660,9 @@ Namespace BusinessLayer
                                 If oCCartaPorteMercancia.Dimensiones.Length > 5 Then
                                     ' Dimensiones is read as "largo/alto/anchoUNIT" and needs more
                                     ' than 5 characters. For "30/20/10cm", largo is 30, alto is
-                                    ' 20, ancho is 10 and the unit is "cm". Only lowercase letters
-                                    ' and capital A survive in the unit.
-                                    sUnidadMedida = System.Text.RegularExpressions.Regex.Replace(oCCartaPorteMercancia.Dimensiones.Split("/").ElementAtOrDefault(2), "[^a-zA]", "")
+                                    ' 20, ancho is 10 and the unit is "cm". Only letters survive
+                                    ' in the unit.
+                                    sUnidadMedida = System.Text.RegularExpressions.Regex.Replace(oCCartaPorteMercancia.Dimensiones.Split("/").ElementAtOrDefault(2), "[^a-zA-Z]", "")
 
                                     dLargo = CDec(oCCartaPorteMercancia.Dimensiones.Split("/").ElementAtOrDefault(0))
                                     dAlto = CDec(oCCartaPorteMercancia.Dimensiones.Split("/").ElementAtOrDefault(1))
@@ -734,6 +734,7 @@ Namespace BusinessLayer
                             ' followed by one delivery entry per destination.
                             For Each item As KeyValuePair(Of String, String) In listEDIorigenSec
 
+                                ocpEDImercanciaUbic = New EDICartaPorte30.EDICartaPorteRutaMercanciaMercanciaUbicacion
                                 ocpEDImercanciaUbic.CantiadAEntregar = 0
                                 ocpEDImercanciaUbic.CantiadAEntregarSpecified = False
                                 ocpEDImercanciaUbic.CantidadARecoger = oCCartaPorteMercancia.Cantidad
@@ -795,8 +796,8 @@ Namespace BusinessLayer
                             ' be attached by index.
                             ocpEDI.Ruta.Mercancias = ListaEDImercancias.ToArray()
                             ocpEDI.Ruta.Mercancias(i).MercanciaUbicacion = oEDImercUbic.ToArray()
-                            If ocpEDIRutaMercanciaUbicaSerieLote.SerieLote IsNot Nothing And ocpEDIRutaMercanciaUbicaSerieLote.S_Pedimento IsNot Nothing Then
-                                ocpEDI.Ruta.Mercancias(i).MercanciaUbicacion(i).SeriesLotes = ListEDImercanciaLotes.ToArray()
+                            If ocpEDIRutaMercanciaUbicaSerieLote.S_Pedimento IsNot Nothing AndAlso oEDImercUbic.Count > 0 Then
+                                ocpEDI.Ruta.Mercancias(i).MercanciaUbicacion(0).SeriesLotes = New EDICartaPorte30.EDICartaPorteRutaMercanciaMercanciaUbicacionSeriesLotes() {ocpEDIRutaMercanciaUbicaSerieLote}
                             End If
 
                             i = i + 1
@@ -913,7 +914,7 @@ Namespace BusinessLayer
                         .S_NumeroOMI = oCCPTranspoMaritimo.NumeroOMI
                         .S_NumPermisoSCT = oCCPTranspoMaritimo.NumPermisoSCT
                         .S_NumViaje = oCCPTranspoMaritimo.NumViaje
-                        .S_ParteTransporte = If(oComplemento.FiguraTransporte.Propietarios IsNot Nothing And oComplemento.FiguraTransporte.Propietarios(0).PartesTransporte IsNot Nothing, oComplemento.FiguraTransporte.Propietarios(0).PartesTransporte(0).ParteTransporte, Nothing)
+                        .S_ParteTransporte = If(oComplemento.FiguraTransporte.Propietarios IsNot Nothing AndAlso oComplemento.FiguraTransporte.Propietarios(0).PartesTransporte IsNot Nothing, oComplemento.FiguraTransporte.Propietarios(0).PartesTransporte(0).ParteTransporte, Nothing)
                         .S_PermSCT = oCCPTranspoMaritimo.PermisoSCT
                         ' An empty TipoCarga is sent as Cat_ClaveTipoCarga 0.
                         .S_TipoCarga = If(Not String.IsNullOrEmpty(oCCPTranspoMaritimo.TipoCarga), System.Enum.Parse(GetType(Cat_ClaveTipoCarga), oCCPTranspoMaritimo.TipoCarga), 0)
@@ -1040,9 +1041,9 @@ Namespace BusinessLayer
 
                 ''OPERADORES''
                 If Figura.Operadores IsNot Nothing Then
-                    iguraTransp = New EDICartaPorte30.EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
 
                     For Each oCCPOperador In Figura.Operadores
+                        iguraTransp = New EDICartaPorte30.EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                         With iguraTransp
                             .S_NombreFigura = oCCPOperador.Nombre
                             .S_NumRegIdTribFigura = oCCPOperador.NumRegIdTrib
@@ -1051,9 +1052,9 @@ Namespace BusinessLayer
                             ' Only operators carry a licence number.
                             .S_TipoFigura = 1
                             .S_NumLicencia = oCCPOperador.NumLicencia
-                            ' Residence is written only for foreign figures. A blank residence
-                            ' gives Cat_Pais 0.
+                            ' Residence is written only for foreign figures that have one.
                             If oCCPOperador.Extranjero Then
+                                .S_ResidenciaFiscalFiguraSpecified = Not String.IsNullOrEmpty(oCCPOperador.ResidenciaFiscal)
                                 .S_ResidenciaFiscalFigura = If(String.IsNullOrEmpty(oCCPOperador.ResidenciaFiscal), 0, [Enum].Parse(GetType(Cat_Pais), oCCPOperador.ResidenciaFiscal))
                             End If
                         End With
@@ -1069,8 +1070,8 @@ Namespace BusinessLayer
 
                 ''PROPIETARIOS''
                 If Figura.Propietarios IsNot Nothing Then
-                    iguraTransp = New EDICartaPorte30.EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                     For Each oCCPPropietario In Figura.Propietarios
+                        iguraTransp = New EDICartaPorte30.EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                         With iguraTransp
                             .S_NombreFigura = oCCPPropietario.Nombre
                             .S_NumRegIdTribFigura = oCCPPropietario.NumRegIdTrib
@@ -1078,6 +1079,7 @@ Namespace BusinessLayer
                             .S_RFCFigura = oCCPPropietario.RFC
                             .S_TipoFigura = 2
                             If oCCPPropietario.Extranjero Then
+                                .S_ResidenciaFiscalFiguraSpecified = Not String.IsNullOrEmpty(oCCPPropietario.ResidenciaFiscal)
                                 .S_ResidenciaFiscalFigura = If(String.IsNullOrEmpty(oCCPPropietario.ResidenciaFiscal), 0, [Enum].Parse(GetType(Cat_Pais), oCCPPropietario.ResidenciaFiscal))
                             End If
 
@@ -1093,8 +1095,8 @@ Namespace BusinessLayer
 
                 ''ARRENDATARIOS''
                 If Figura.Arrendatarios IsNot Nothing Then
-                    iguraTransp = New EDICartaPorte30.EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                     For Each oCCPArrendatarios In Figura.Arrendatarios
+                        iguraTransp = New EDICartaPorte30.EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                         With iguraTransp
                             .S_NombreFigura = oCCPArrendatarios.Nombre
                             .S_NumRegIdTribFigura = oCCPArrendatarios.NumRegIdTrib
@@ -1102,6 +1104,7 @@ Namespace BusinessLayer
                             .S_RFCFigura = oCCPArrendatarios.RFC
                             .S_TipoFigura = 3
                             If oCCPArrendatarios.Extranjero Then
+                                .S_ResidenciaFiscalFiguraSpecified = Not String.IsNullOrEmpty(oCCPArrendatarios.ResidenciaFiscal)
                                 .S_ResidenciaFiscalFigura = If(String.IsNullOrEmpty(oCCPArrendatarios.ResidenciaFiscal), 0, [Enum].Parse(GetType(Cat_Pais), oCCPArrendatarios.ResidenciaFiscal))
                             End If
                         End With
@@ -1115,8 +1118,8 @@ Namespace BusinessLayer
 
                 'NOTIFICADOS''
                 If Figura.Notificados IsNot Nothing Then
-                    iguraTransp = New EDICartaPorte30.EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                     For Each oCCPNotificados In Figura.Notificados
+                        iguraTransp = New EDICartaPorte30.EDICartaPorteRutaTramoUnidadVehiculoUnidadVehiculoTipoFigura
                         With iguraTransp
                             .S_NombreFigura = oCCPNotificados.Nombre
                             .S_NumRegIdTribFigura = oCCPNotificados.NumRegIdTrib
@@ -1124,6 +1127,7 @@ Namespace BusinessLayer
                             .S_RFCFigura = oCCPNotificados.RFC
                             .S_TipoFigura = 4
                             If oCCPNotificados.Extranjero Then
+                                .S_ResidenciaFiscalFiguraSpecified = Not String.IsNullOrEmpty(oCCPNotificados.ResidenciaFiscal)
                                 .S_ResidenciaFiscalFigura = If(String.IsNullOrEmpty(oCCPNotificados.ResidenciaFiscal), 0, [Enum].Parse(GetType(Cat_Pais), oCCPNotificados.ResidenciaFiscal))
                             End If
                         End With
@@ -1477,6 +1481,7 @@ Namespace BusinessLayer
                         ' A new list is started after assignment so each goods item keeps only its
                         ' own transported quantities.
                         ListCCPmerUbic = New List(Of CartaPorteCore.EntityObjects.CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info)
+                        ListCCPPedimentos = New List(Of CartaPorteCore.EntityObjects.CLS_CartaPortePedimento_Info.CLS_Pedimento_Info)
                         ListaCCPMercancias.Add(CCPMercancia)
                     Next
                     ' Goods are attached only after every item passed the quantity check.
@@ -2176,6 +2181,8 @@ Namespace BusinessLayer
                 Return ds
             Catch ex As Exception
                 NewRow("ResultMessage") = ex.Message
+                NewRow("IsImport") = "0"
+                ds.Rows.Add(NewRow)
                 Return ds
             End Try
 
