@@ -248,6 +248,8 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
 
             SqlHelper.CHKConnections.CloseWithCommit()
 
+            Return operacion_info.Id
+
         Catch ex As Exception
             ' The original exception is kept as InnerException, with its message prefixed by
             ' "Save: ".
