@@ -765,7 +765,7 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
 
         Campo = New EntityObjects.CLS_Field_Info(General.CLS_Enumeradores.eCartaPorteSeccion.TRANSPORTE_AEREO, "MatriculaAeronave", General.CLS_Enumeradores.eTipoObligacion.OBLIGATORIO)
         Campo.Description = "Matrícula Aeronave"
-        Campo.Pattern = "([A-Z]|[0-9]|-|){5,10}"
+        Campo.Pattern = "([A-Z]|[0-9]|-){5,10}"
         Campo.TipoTransporte.Add(General.CLS_Enumeradores.eTipoTransporte.TRANSPORTE_AEREO)
         CamposCartaPorte.Add(Campo)
 
