@@ -488,18 +488,18 @@ End Class
  System.Xml.Serialization.XmlType(AnonymousType:=True, [Namespace]:="http://www.sat.gob.mx/CartaPorte")>
 Public Class CartaPorteFiguraTransporte
 
-    Private operadoresField()() As CartaPorteFiguraTransporteOperadoresOperador
+    Private operadoresField() As CartaPorteFiguraTransporteOperadoresOperador
     Private propietarioField() As CartaPorteFiguraTransportePropietario
     Private arrendatarioField() As CartaPorteFiguraTransporteArrendatario
     Private notificadoField() As CartaPorteFiguraTransporteNotificado
     Private cveTransporteField As String
 
     <System.Xml.Serialization.XmlArrayItem("Operador", GetType(CartaPorteFiguraTransporteOperadoresOperador), IsNullable:=False)>
-    Public Property Operadores() As CartaPorteFiguraTransporteOperadoresOperador()()
+    Public Property Operadores() As CartaPorteFiguraTransporteOperadoresOperador()
         Get
             Return Me.operadoresField
         End Get
-        Set(value As CartaPorteFiguraTransporteOperadoresOperador()())
+        Set(value As CartaPorteFiguraTransporteOperadoresOperador())
             Me.operadoresField = value
         End Set
     End Property
