@@ -55,6 +55,23 @@ Public Class LibrosCartaPorteTests
         Assert.Equal("Juan Pérez López", bal.GetEntityHeader(Rows(cs, bal.BookName).Rows(0)).Nombre)
     End Sub
 
+    ''' <summary>A stop whose stored address has no country: read back and saved again, it keeps its address.</summary>
+    <Fact>
+    Public Sub Ubicacion_KeepsItsAddressWithoutCountryWhenSavedAgain()
+        Dim cs = NewCartaPorteDatabase()
+        Dim bal As New CLS_CartaPorteUbicacion_BAL
+        Dim id As Integer = bal.Save(New CLS_CartaPorteUbicacion_Info With {.IDUbicacion = "000001", .RFC = "AAA010101AAA", .Nombre = "Origen SA",
+            .Domicilio = New CLS_Domicilio_Info With {.Calle = "Reforma", .CodigoPostal = "06600", .Estado = "CMX"}})
+
+        Dim leido = bal.GetEntityObject(id)
+        leido.Nombre = "Origen SA de CV"
+        bal.Save(leido)
+        Dim guardado = bal.GetEntityHeader(Rows(cs, bal.BookName).Rows.Cast(Of DataRow).Single())
+        Assert.Equal("Origen SA de CV", guardado.Nombre)
+        Assert.Equal("Reforma", guardado.Domicilio?.Calle)
+        Assert.Equal("06600", guardado.Domicilio?.CodigoPostal)
+    End Sub
+
     ''' <summary>An entity book with detail rows: the identification guides of a good.</summary>
     <Fact>
     Public Sub GuiasIdentificacion_KeepTheirDetailRows()

@@ -145,10 +145,9 @@ Namespace DataLayer
                     If Not IsDBNull(Row("Extranjero")) Then .Extranjero = CBool(Row("Extranjero"))
                     If Not IsDBNull(Row("ComprobanteId")) Then .ComprobanteId = CInt(Row("ComprobanteId"))
 
-                    ' The address is attached only when Pais has text. Address columns read from a
-                    ' row with a blank Pais are dropped, and a later save of that object writes
-                    ' them back as empty strings.
-                    If Not String.IsNullOrWhiteSpace(domicilio.Pais) Then .Domicilio = domicilio
+                    ' The address is attached when any of its columns has text. A row whose
+                    ' address columns are all blank leaves Domicilio as Nothing.
+                    If Array.Exists(New String() {domicilio.Calle, domicilio.NumeroExterior, domicilio.NumeroInterior, domicilio.Colonia, domicilio.Localidad, domicilio.Referencia, domicilio.Municipio, domicilio.Estado, domicilio.Pais, domicilio.CodigoPostal}, Function(s) Not String.IsNullOrWhiteSpace(s)) Then .Domicilio = domicilio
                 End With
                 Return entityObject
             Catch ex As Exception
