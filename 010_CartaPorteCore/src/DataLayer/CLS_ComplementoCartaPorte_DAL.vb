@@ -190,6 +190,8 @@ Namespace DataLayer
           MyFieldValues.Add(New CLS_FieldValues("CargoPorTasacion", .CargoPorTasacion, ModEnums.FieldType._Entero))
           MyFieldValues.Add(New CLS_FieldValues("TipoTransporte", CInt(.TipoTransporte), ModEnums.FieldType._Entero))
           MyFieldValues.Add(New CLS_FieldValues("IdCCP", .IdCCP, ModEnums.FieldType.Cadena))
+          MyFieldValues.Add(New CLS_FieldValues("RegistroISTMO", .RegistroISTMO, ModEnums.FieldType.Si_No))
+          MyFieldValues.Add(New CLS_FieldValues("LogisticaInversaRecoleccionDevolucion", .LogisticaInversaRecoleccionDevolucion, ModEnums.FieldType.Si_No))
           MyFieldValues.Add(New CLS_FieldValues("ComprobanteId", .ComprobanteId, ModEnums.FieldType._Entero))
         End With
 
