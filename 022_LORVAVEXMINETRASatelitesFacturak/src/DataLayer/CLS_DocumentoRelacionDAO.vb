@@ -303,7 +303,7 @@ Namespace DataLayer
                 Dim TableName As String
                 Dim SQL As String
 
-                Dim Monto As Double
+                Dim Monto As Decimal
                 With New CLS_MAESTRA
                     .ConnectionString = ConnectionString
                     Dim Filtro As String = "and IsGenerated = 1"
@@ -314,12 +314,12 @@ Namespace DataLayer
                         Monto = 0
                         Dim Documentos = GetDocumentosRelacionTableAnticipos(Doc.ComprobanteBookId, Doc.ComprobanteId, Filtro)
                         For Each Relacion As DataRow In Documentos.Rows
-                            Monto += Relacion.Item("Monto")
+                            Monto += CDec(Relacion.Item("Monto"))
                         Next
 
                         TableName = .GetHeaderTableName(Convert.ToInt32(Doc.ComprobanteBookId))
 
-                        SQL = String.Format("Update {0} set {1} = {2} where num_doc = {3}", TableName, "EstatusRelacion", If(Doc.Total = Monto, 1, 0), Doc.ComprobanteId.ToString)
+                        SQL = String.Format("Update {0} set {1} = {2} where num_doc = {3}", TableName, "EstatusRelacion", If(CDec(Doc.Total) = Monto, 1, 0), Doc.ComprobanteId.ToString)
                         SqlHelper.ExecuteNonQuery(SQL, ConnectionString, 99)
                     Next
                 End With
