@@ -92,7 +92,7 @@ Public Class CLS_GeneralConfigDAO
                     fields.Add(New CLS_FieldValues("SerieNCAnticipo", .SerieNCAnticipo, ModEnums.FieldType.eChar))
                     fields.Add(New CLS_FieldValues("AppendTaxAlways", .AppendTaxAlways, ModEnums.FieldType.eBoolean))
                     fields.Add(New CLS_FieldValues("GenericPDF", IIf(.GenericPDF, 1, 0), ModEnums.FieldType.eInteger))
-                    fields.Add(New CLS_FieldValues("SeriePAGDefault", .SeriePAGDefault, ModEnums.FieldType.eInteger))
+                    fields.Add(New CLS_FieldValues("SeriePAGDefault", .SeriePAGDefault, ModEnums.FieldType.eChar))
                     fields.Add(New CLS_FieldValues("TipoPagoClientes", .TipoPagoClientes, ModEnums.FieldType.eInteger))
                     fields.Add(New CLS_FieldValues("CorreosPago", .CorreosPago, ModEnums.FieldType.eChar))
                     fields.Add(New CLS_FieldValues("PSECFDIconsultas", .PSECFDIconsultas, ModEnums.FieldType.eInteger))
