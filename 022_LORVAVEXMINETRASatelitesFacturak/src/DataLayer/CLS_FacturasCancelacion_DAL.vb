@@ -453,10 +453,11 @@ Public Class CLS_FacturasCancelacion_DAL
                 aliasRFC = $"{IIf(tipoComprobante = 0, "RFCEmisor", "RFCReceptor")}='{If(compaInfo.Rfc, String.Empty).Replace("'", "''")}'"
                 Dim sEstatus As Integer = 6
                 ' Both bounds go through dateadd(dd, datediff(dd, 0, x), 0), which truncates them
-                ' to midnight. For dInicio on day 1 and dFinal on day 5, the range is day 1
-                ' 00:00:00 through day 5 00:00:00. The times in the format strings are dropped.
+                ' to midnight; the end bound is the midnight after dFinal. For dInicio on day 1
+                ' and dFinal on day 5, the range is day 1 00:00:00 up to, not including, day 6
+                ' 00:00:00. The times in the format strings are dropped.
                 ' Rows with status 6 are excluded.
-                Dim sSQL As String = String.Format("Select * from {0} where NUM_DOC>0 AND EstatusCancelacion <> {5} AND {1} AND {2} BETWEEN dateadd(dd, datediff(dd, 0, '{3}'), 0) and dateadd(dd, datediff(dd, 0, '{4}'), 0)", Me.HeaderTableName, aliasRFC, "FechaSolicitud", dInicio.ToString("yyyy-MM-dd 00:00:01"), dFinal.ToString("yyyy-MM-dd 23:59:59"), sEstatus)
+                Dim sSQL As String = String.Format("Select * from {0} where NUM_DOC>0 AND EstatusCancelacion <> {5} AND {1} AND {2} >= dateadd(dd, datediff(dd, 0, '{3}'), 0) and {2} < dateadd(dd, datediff(dd, 0, '{4}') + 1, 0)", Me.HeaderTableName, aliasRFC, "FechaSolicitud", dInicio.ToString("yyyy-MM-dd 00:00:01"), dFinal.ToString("yyyy-MM-dd 23:59:59"), sEstatus)
 
                 ' The generated SQL text is written to a file under the process's current
                 ' directory before each query runs.
@@ -502,10 +503,10 @@ Public Class CLS_FacturasCancelacion_DAL
                 Dim compaInfo As CLS_CompaniaInfo = compaBAL.GetCompaniaInfo()
                 aliasRFC = $"{IIf(tipoComprobante = 0, "RFCEmisor", "RFCReceptor")}='{If(compaInfo.Rfc, String.Empty).Replace("'", "''")}'"
 
-                ' The same midnight truncation applies to both bounds, here against FechaEmision
+                ' The same day bounds as above apply (whole final day), here against FechaEmision
                 ' with no status filter. The raw table is returned without mapping to entities and
                 ' without detail rows.
-                sSQL = String.Format("Select * from {0} where NUM_DOC>0 AND {1} AND {2} BETWEEN dateadd(dd, datediff(dd, 0, '{3}'), 0) and dateadd(dd, datediff(dd, 0, '{4}'), 0)", Me.HeaderTableName, aliasRFC, "FechaEmision", dInicio.ToString("yyyy-MM-dd 00:00:01"), dFinal.ToString("yyyy-MM-dd 23:59:59"))
+                sSQL = String.Format("Select * from {0} where NUM_DOC>0 AND {1} AND {2} >= dateadd(dd, datediff(dd, 0, '{3}'), 0) and {2} < dateadd(dd, datediff(dd, 0, '{4}') + 1, 0)", Me.HeaderTableName, aliasRFC, "FechaEmision", dInicio.ToString("yyyy-MM-dd 00:00:01"), dFinal.ToString("yyyy-MM-dd 23:59:59"))
 
                 Return SqlHelper.ExecuteDatatable(sSQL, Me.ConnectionString)
 
@@ -541,7 +542,7 @@ Public Class CLS_FacturasCancelacion_DAL
             If (Clasificaciones IsNot Nothing AndAlso Clasificaciones.Count > 0) Then
                 Dim sClasificaciones As String = String.Empty
                 For Each clas As String In Clasificaciones
-                    If (Not String.IsNullOrWhiteSpace(sClasificaciones)) Then
+                    If (Not String.IsNullOrWhiteSpace(sClasificaciones)) AndAlso (Not String.IsNullOrWhiteSpace(clas)) Then
                         sClasificaciones += ","
                     End If
                     If (Not String.IsNullOrWhiteSpace(clas)) Then
