@@ -509,6 +509,9 @@ Namespace Data
                     Next
 
                     SqlCampos = GetCamposOrigenInsertUpdate(ID_Conf)
+                    Dim Maestra As New CLS_gMaestraInfo.FieldNames
+                    Dim DetUuid As CLS_gConf_ImportVirtualDETInfo = GetEntityObjectDET(ID_Conf, Maestra.uuid)
+                    Dim CampoUuid As String = If(DetUuid Is Nothing, "UUID", Corchetes(DetUuid.Origin_Field))
 
                     'Actualiza Maestra'
                     SQLscript = "DECLARE @primeraAct int" & vbCrLf
@@ -551,7 +554,7 @@ Namespace Data
 
                     ' NOT IN returns no rows at all if the subquery yields any NULL UUID. The
                     ' alias V must match the prefix used by GetCamposOrigenInsertUpdate2.
-                    SQLscript &= String.Format("    SELECT {0} FROM #IMP_V_GM V where V.UUID not in  (select UUID from {1})", GetCamposOrigenInsertUpdate2(ID_Conf), TablaDestino) & vbCrLf
+                    SQLscript &= String.Format("    SELECT {0} FROM #IMP_V_GM V where V.[{2}] not in  (select UUID from {1})", GetCamposOrigenInsertUpdate2(ID_Conf), TablaDestino, CampoUuid) & vbCrLf
                     ' @@RowCount must be read right after the INSERT. Any statement in between
                     ' would reset it.
                     SQLscript &= "    SET @Actualizados = @@RowCount" & vbCrLf
@@ -570,7 +573,7 @@ Namespace Data
                     SQLscript &= ""
                     SQLscript &= "END ELSE BEGIN" & vbCrLf
                     SQLscript &= String.Format("    INSERT {0} ({1})  ", TablaDestino, GetCamposDetino(ID_Conf)) & vbCrLf
-                    SQLscript &= String.Format("    SELECT {0} FROM #IMP_V_GM V where V.UUID not in  (select UUID from dbENC{1})", GetCamposOrigenInsertUpdate2(ID_Conf), BookidDestino) & vbCrLf
+                    SQLscript &= String.Format("    SELECT {0} FROM #IMP_V_GM V where V.[{2}] not in  (select UUID from dbENC{1})", GetCamposOrigenInsertUpdate2(ID_Conf), BookidDestino, CampoUuid) & vbCrLf
                     SQLscript &= "    SET @Actualizados = @@RowCount" & vbCrLf
                     SQLscript &= String.Format("    UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' ", TablaDestino, BookidDestino, Replace(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
                     ' In this branch FOL_ACT is set to the inserted count. Example: 40 rows
@@ -694,7 +697,6 @@ Namespace Data
                             Reg.Item("Destination_Field").ToString() = Maestra.MontoPago Or
                             Reg.Item("Destination_Field").ToString() = Maestra.PolizaGenerada Or
                             Reg.Item("Destination_Field").ToString() = Maestra.IdPDF Or
-                            Reg.Item("Destination_Field").ToString() = Maestra.Año Or
                             Reg.Item("Destination_Field").ToString() = Maestra.IsValid Or
                             Reg.Item("Destination_Field").ToString() = Maestra.CanceladoContabilizado Or
                             Reg.Item("Destination_Field").ToString() = Maestra.Sucursal Then
@@ -708,7 +710,6 @@ Namespace Data
                             Reg.Item("Destination_Field").ToString() = Maestra.Serie Or
                             Reg.Item("Destination_Field").ToString() = Maestra.uuid Or
                             Reg.Item("Destination_Field").ToString() = Maestra.XML Or
-                            Reg.Item("Destination_Field").ToString() = Maestra.Mes Or
                             Reg.Item("Destination_Field").ToString() = Maestra.Moneda Or
                             Reg.Item("Destination_Field").ToString() = Maestra.Informacion Or
                             Reg.Item("Destination_Field").ToString() = Maestra.ClaveNomina Or
@@ -1053,9 +1054,8 @@ Namespace Data
                         ' There is no WHERE, so every row of the observations table gets NUM_DOC,
                         ' CVE_BLOQ and USUARIO set.
                         SQLErrores += String.Format("UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}'", TablaObservaciones, Dbmgm, Replace(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
-                        ' FOL_ACT for the observations book is set to this run's logged count, not
-                        ' incremented.
-                        SQLErrores += String.Format("UPDATE dbCONF_BLOQ SET FOL_ACT =  @SegActualizados WHERE CVE_BLOQ = {0}", Dbmgm) & vbCrLf
+                        ' FOL_ACT for the observations book grows by this run's logged count.
+                        SQLErrores += String.Format("UPDATE dbCONF_BLOQ SET FOL_ACT = (FOL_ACT + @SegActualizados) WHERE CVE_BLOQ = {0}", Dbmgm) & vbCrLf
                     End If
                 Next
 
