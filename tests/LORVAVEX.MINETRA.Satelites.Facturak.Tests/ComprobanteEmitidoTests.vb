@@ -246,4 +246,26 @@ Public Class ComprobanteEmitidoTests
         Dim list = New CLS_ComprobanteBAL().GetComprobantesTable(day, day, CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas)
         Assert.Contains(invoice.UUID, list.Rows.Cast(Of DataRow)().Select(Function(r) Convert.ToString(r("UUID"))))
     End Sub
+
+    ' Three advances applied to a stamped invoice of 1508 (240.35, 1084.06 and 183.59, related to it as the related-documents
+    ' screen xFEC590010 saves them for the credit note) add up to its total: once the note is stamped, SetEstatusRelacion (as
+    ' xFEC500110 then calls it) marks the invoice fully related.
+    <Fact>
+    Public Sub SetEstatusRelacion_AdvancesAddingUpToTheTotal_MarkTheInvoiceRelated()
+        Dim cs As String = Nothing
+        Dim invoice = NewInvoice(cs)
+        Dim note As New CLS_ComprobanteInfo With {.OperationBookId = invoice.OperationBookId, .OperationId = invoice.OperationId + 1}
+        Dim relations As New CLS_DocumentoRelacionBAL With {.ConnectionString = cs}
+        For Each monto In {240.35, 1084.06, 183.59}
+            relations.Save(New CLS_DocumentoRelacionInfo With {.ComprobanteBookId = invoice.ComprobanteBookId, .ComprobanteId = invoice.Id,
+                .FechaTimbrado = invoice.FechaTimbrado, .FolioNumber = invoice.FolioNumber, .FolioSeries = invoice.FolioSeries, .InvoiceDate = invoice.InvoiceDate,
+                .IVA = invoice.Iva, .Moneda = invoice.Moneda, .Paridad = invoice.Paridad, .ReceptorName = invoice.ReceptorName, .ReceptorRFC = invoice.ReceptorRfc,
+                .SubTotal = invoice.SubTotal, .Total = invoice.Total, .UUID = invoice.UUID, .TipoRelacion = "07", .Monto = monto,
+                .OperationBookId = note.OperationBookId, .OperationId = note.OperationId})
+        Next
+
+        relations.SetEstatusRelacion(note, True)
+
+        Assert.True(Reload(invoice).EstatusRelacion)
+    End Sub
 End Class
