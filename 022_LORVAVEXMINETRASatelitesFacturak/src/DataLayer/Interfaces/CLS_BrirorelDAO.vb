@@ -84,6 +84,7 @@ Public Class CLS_BrirorelDAO
                                                 End If
                                             End If
 
+                                            .IvaRetenido = 0
                                             If mComprobante.Impuestos IsNot Nothing AndAlso mComprobante.Impuestos.Retenciones IsNot Nothing AndAlso mComprobante.Impuestos.Retenciones.Count > 0 Then
                                                 ' Only the first withholding is read.
                                                 Dim mCFD_Retenciones As cfdv3_2.ComprobanteImpuestosRetencion = mComprobante.Impuestos.Retenciones(0)
@@ -93,10 +94,9 @@ Public Class CLS_BrirorelDAO
                                             End If
 
                                             .Subtotal = CDec(Val(mComprobante.subTotal))
-                                            ' Example: total 1160.00 with 106.67 withheld gives
-                                            ' 1053.33. Without a withholding, IvaRetenido keeps
-                                            ' whatever value the operation already had.
-                                            .TotalImporte = mComprobante.total - .IvaRetenido
+                                            ' The document total already excludes withholdings,
+                                            ' so it is taken as is.
+                                            .TotalImporte = mComprobante.total
                                             .esEditable = False
                                             Dim mTipoComprobante As New CLS_TipoComprobanteBAL
                                             ' Any unrecognized type is treated as ingreso.
@@ -125,6 +125,7 @@ Public Class CLS_BrirorelDAO
                                             .Receptor.Rfc = mComprobante.Receptor.rfc
                                             .Receptor.RazonSocial = mComprobante.Receptor.nombre
 
+                                            If mComprobante.Receptor.Domicilio IsNot Nothing Then
                                             .Receptor.DomicilioFical.Calle = mComprobante.Receptor.Domicilio.calle
 
                                             ' Val keeps only the leading digits, so leading zeros
@@ -136,6 +137,7 @@ Public Class CLS_BrirorelDAO
                                             .Receptor.DomicilioFical.Municipio = mComprobante.Receptor.Domicilio.municipio
                                             .Receptor.DomicilioFical.noExterior = mComprobante.Receptor.Domicilio.noExterior
                                             .Receptor.DomicilioFical.Pais = mComprobante.Receptor.Domicilio.pais
+                                            End If
 
                                             .ExpedidoEn = .Sucursal
                                             .FacturakFileNameTXT = mFileInfo.Name
@@ -162,17 +164,17 @@ Public Class CLS_BrirorelDAO
                                             mOutputDirectory = String.Format("{0}{1}\{2}", Funciones.mod_path_(gSystemConfig.InputDirectory), Format(Now, "_yyyyMM"), "")
                                             If Not Directory.Exists(mOutputDirectory) Then Directory.CreateDirectory(mOutputDirectory)
                                             Dim mOutputFullFileName As String = Path.Combine(mOutputDirectory, mFileInfo.Name)
-                                            If File.Exists(mOutputFullFileName) Then File.Delete(mOutputFullFileName)
-                                            ' The file is moved before Insert, so a failing Insert
-                                            ' leaves it in the archive. The error handler then
-                                            ' gets the original path.
-                                            File.Move(mFile, String.Format("{0}{1}", Funciones.mod_path_(mOutputDirectory), mFileInfo.Name))
-
                                             ' Stores the archived full path, replacing the bare
                                             ' name set above.
                                             .FacturakFileNameTXT = String.Format("{0}{1}", Funciones.mod_path_(mOutputDirectory), mFileInfo.Name)
 
+                                            ' Insert runs before the move, so a failing Insert
+                                            ' leaves the file in the input folder for the error
+                                            ' handler.
                                             Insert(mOperacion)
+
+                                            If File.Exists(mOutputFullFileName) Then File.Delete(mOutputFullFileName)
+                                            File.Move(mFile, String.Format("{0}{1}", Funciones.mod_path_(mOutputDirectory), mFileInfo.Name))
 
                                         End With
                                     End If
