@@ -245,7 +245,7 @@ Partial Public Class CLS_ConcentradorDAO
             Campos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Pedimento", IIf(IsDBNull(row("Pedimento")), "", row("Pedimento"))))
             Campos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("FhaPedimento", IIf(IsDBNull(row("FhaPedimento")), "", row("FhaPedimento"))))
             Campos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("Aduana", IIf(IsDBNull(row("Aduana")), "", row("Aduana"))))
-            Campos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("IsPaid", IIf(IsDBNull(row("IsPaid")), 1, 0), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NumericFieldType))
+            Campos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("IsPaid", If(IsDBNull(row("IsPaid")), 0, If(CBool(row("IsPaid")), 1, 0)), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.NumericFieldType))
 
             Campos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("UUID", IIf(IsDBNull(row("UUID")), "", row("UUID"))))
             Campos.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("FechaTimbrado", IIf(IsDBNull(row("FechaTimbrado")), "", row("FechaTimbrado")), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DateFieldType))
@@ -412,7 +412,7 @@ Partial Public Class CLS_ConcentradorDAO
       .Pedimento = IIf(IsDBNull(row("Pedimento")), "", row("Pedimento"))
       .FechaPedimento = IIf(IsDBNull(row("FhaPedimento")), "", row("FhaPedimento"))
       .Aduana = IIf(IsDBNull(row("Aduana")), "", row("Aduana"))
-      .IsPaid = IIf(IsDBNull(row("IsPaid")), 1, 0)
+      .IsPaid = If(IsDBNull(row("IsPaid")), 0, If(CBool(row("IsPaid")), 1, 0))
       .UUID = IIf(IsDBNull(row("UUID")), "", row("UUID"))
 
       ' A null stamping date becomes the sentinel 1900-01-01 here, while InsertToHub sends "" for
