@@ -205,7 +205,7 @@ Namespace DataLayer.Interfaces
                                                         ' The first customer row with a matching code wins.
                                                         ' If none matches, Receptor keeps whatever values it
                                                         ' already had.
-                                                        If (rowCliente.Item("cCodigoc01").ToString.Trim() = Lcl_cCodigoC.ToString.Trim()) Then
+                                                        If (rowCliente.Item("cIdClien01").ToString.Trim() = Lcl_cCodigoC.ToString.Trim()) Then
                                                             .Receptor.Rfc = rowCliente.Item("cRFC").ToString.Trim
                                                             .Receptor.RazonSocial = rowCliente.Item("cRazonSo01").ToString.Trim
                                                             Exit For
