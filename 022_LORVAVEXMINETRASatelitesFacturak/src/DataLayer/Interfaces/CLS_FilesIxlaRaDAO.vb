@@ -62,8 +62,8 @@ Namespace DataLayer.Interfaces
                         ' The .CPO and .USD companions are found by swapping the .dig extension in
                         ' the same path. The detail file is required and the complement is
                         ' optional.
-                        Dim CPOFileName As String = Replace(fi.FullName, fi.Extension, ".CPO")
-                        Dim USDFileName As String = Replace(fi.FullName, fi.Extension, ".USD")
+                        Dim CPOFileName As String = Path.ChangeExtension(fi.FullName, ".CPO")
+                        Dim USDFileName As String = Path.ChangeExtension(fi.FullName, ".USD")
                         '
                         If File.Exists(FullFileName) AndAlso File.Exists(CPOFileName) Then
                             Dim fd As StreamReader
@@ -73,6 +73,7 @@ Namespace DataLayer.Interfaces
                             ' All three files are read as UTF-7, and text fields are stored
                             ' exactly as decoded here.
                             fe = New StreamReader(CPOFileName, System.Text.Encoding.UTF7)
+                            Try
                             '
                             If fd Is Nothing Then Continue For
                             '
@@ -518,7 +519,9 @@ Namespace DataLayer.Interfaces
                             Dim SqlTran As New StringBuilder
                             ' Header and details go to the server as one script inside one
                             ' transaction. It runs on the global system connection string, not on
-                            ' this instance's SQLConnectionString.
+                            ' this instance's SQLConnectionString. With xact_abort on, any failing
+                            ' statement rolls back the whole transaction and raises the error.
+                            SqlTran.AppendLine("set xact_abort on;")
                             SqlTran.AppendLine("begin tran;")
                             SqlTran.Append(SqlEncabezado.ToString())
                             SqlTran.AppendLine("if @@error = 0")
@@ -551,18 +554,22 @@ Namespace DataLayer.Interfaces
 
                                 'anexamos
                                 File.Move(FullFileName, String.Format("{0}{1}", Funciones.mod_path_(CurrentOutputDirectory), fi.Name))
-                                ' Any failure while moving is swallowed by the empty handler
-                                ' below. The invoice stays in the database, and if its files
-                                ' remain in the input folder the duplicate check keeps a later
-                                ' pass from inserting it again.
+                                ' A failure while moving is reported by the handler below. The
+                                ' invoice stays in the database, and if its files remain in the
+                                ' input folder the duplicate check keeps a later pass from
+                                ' inserting it again.
                                 File.Move(CPOFileName, String.Format("{0}{1}", Funciones.mod_path_(CurrentOutputDirectory), Replace(fi.Name, fi.Extension, ".CPO")))
                                 ' The .USD file is optional, so it is moved only when present.
                                 If File.Exists(USDFileName) Then File.Move(USDFileName, String.Format("{0}{1}", Funciones.mod_path_(CurrentOutputDirectory), Replace(fi.Name, fi.Extension, ".USD")))
 
                             Catch ex As Exception
-
+                                SetNewMensaje(String.Format("Error al mover los archivos: {0}", ex.Message))
                             End Try
 
+                            Finally
+                                fd.Close()
+                                fe.Close()
+                            End Try
                         Else
                             ' A .dig file without its .CPO is reported and left in the input
                             ' folder, and the loop goes on with the next file.
@@ -633,7 +640,7 @@ Namespace DataLayer.Interfaces
                             .NumeroSerie = Funciones.sqlEscape(CStr(CurrentRow(1)).Trim)
                             .Marca = Funciones.sqlEscape(CStr(CurrentRow(2)).Trim)
                             .Tipo = Funciones.sqlEscape(CStr(CurrentRow(3)).Trim)
-                            .NumeroMotor = IIf(Funciones.sqlEscape(CStr(CurrentRow(4)).Trim).Length <= 17, Funciones.sqlEscape(CStr(CurrentRow(4)).Trim), Funciones.sqlEscape(CStr(CurrentRow(4)).Trim).Substring(1, 17))
+                            .NumeroMotor = If(Funciones.sqlEscape(CStr(CurrentRow(4)).Trim).Length <= 17, Funciones.sqlEscape(CStr(CurrentRow(4)).Trim), Funciones.sqlEscape(CStr(CurrentRow(4)).Trim).Substring(0, 17))
                             .ClaveVehicular = Funciones.sqlEscape(CStr(CurrentRow(5)).Trim)
                             .Modelo = Funciones.sqlEscape(CStr(CurrentRow(6)).Trim)
                             ' The NIV is not supplied by the file and is stored empty.
@@ -658,8 +665,9 @@ Namespace DataLayer.Interfaces
 
 
             Catch ex As Exception
-                ' Failures here are not reported. The caller ignores the result and goes on to
+                ' Failures here are reported. The caller ignores the result and goes on to
                 ' archive the files.
+                SetNewMensaje(String.Format("Error en complemento de autos usados: {0}", ex.Message))
                 Return 0
             End Try
         End Function
