@@ -80,13 +80,13 @@ Namespace DataLayer.Interfaces
                         If Not IsDBNull(dr("Serie")) Then .Serie = dr("Serie")
                         ' Only the value 1 turns this flag on. Any other value turns it off. The
                         ' same rule applies to FacturaMasDeUnaRazon below.
-                        If dr("PreFactPorUser") = 1 Then
+                        If Not IsDBNull(dr("PreFactPorUser")) AndAlso dr("PreFactPorUser") = 1 Then
                             .PreFactPorUser = True
                         Else
                             .PreFactPorUser = False
                         End If
                         If Not IsDBNull(dr("TipoInterfaz")) Then .TipoInterfaz = dr("TipoInterfaz")
-                        If dr("FacturaMasDeUnaRazon") = 1 Then
+                        If Not IsDBNull(dr("FacturaMasDeUnaRazon")) AndAlso dr("FacturaMasDeUnaRazon") = 1 Then
                             .FacturaMasDeUnaRazonSocial = True
                         Else
                             .FacturaMasDeUnaRazonSocial = False
