@@ -70,9 +70,7 @@ Namespace DataLayer.Interfaces
                                 End If
 
                                 ' Fields not assigned in this block keep the values of a record
-                                ' returned by GetGenericSQLOperation. For example, a stored
-                                ' IvaRetenido stays in place when this file has no retention, and
-                                ' it is then subtracted from the total.
+                                ' returned by GetGenericSQLOperation.
                                 With newTupla
                                     'Fecha de la ultima modificacion
                                     .FechaFactura = Now
@@ -117,6 +115,7 @@ Namespace DataLayer.Interfaces
                                         End If
                                     End If
                                     'Retenciones
+                                    .IvaRetenido = 0
                                     If comprobante.Impuestos IsNot Nothing AndAlso comprobante.Impuestos.Retenciones IsNot Nothing AndAlso comprobante.Impuestos.Retenciones.Count > 0 Then
                                         ' Only the first retention is read.
                                         Dim retencion As cfdv2_2.ComprobanteImpuestosRetencion = comprobante.Impuestos.Retenciones(0)
@@ -129,7 +128,7 @@ Namespace DataLayer.Interfaces
                                     'Descuento
                                     .DescuentoImporte = Val(comprobante.descuento)
                                     'Total
-                                    .TotalImporte = comprobante.total - .IvaRetenido
+                                    .TotalImporte = comprobante.total
                                     'Es editable
                                     .esEditable = False
                                     'Tipo de comprobante 
@@ -166,6 +165,7 @@ Namespace DataLayer.Interfaces
                                     'Receptor
                                     .Receptor.Rfc = comprobante.Receptor.rfc
                                     .Receptor.RazonSocial = comprobante.Receptor.nombre
+                                    If comprobante.Receptor.Domicilio IsNot Nothing Then
                                     .Receptor.DomicilioFical.Calle = comprobante.Receptor.Domicilio.calle
                                     ' Val keeps only the leading number, so "01234" becomes 1234
                                     ' and a code starting with letters becomes 0.
@@ -177,6 +177,7 @@ Namespace DataLayer.Interfaces
                                     .Receptor.DomicilioFical.noExterior = comprobante.Receptor.Domicilio.noExterior
                                     .Receptor.DomicilioFical.noInterior = comprobante.Receptor.Domicilio.noInterior
                                     .Receptor.DomicilioFical.Pais = comprobante.Receptor.Domicilio.pais
+                                    End If
                                     Dim oClientBO As New eBOOK.BusinessLayer.DefaultBooks.Client
 
                                     Dim client As List(Of eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo)
@@ -231,6 +232,12 @@ Namespace DataLayer.Interfaces
                                         IO.Directory.CreateDirectory(baseDirectory)
                                     End If
 
+                                    ' Insert runs before the move, so an Insert failure leaves the
+                                    ' file in the input folder for the error handler. Insert is
+                                    ' called both for a new record and for one returned by
+                                    ' GetGenericSQLOperation.
+                                    Insert(newTupla)
+
                                     'si el archivo de destino existe, eliminarlo 
                                     Dim fileMove As String = IO.Path.Combine(baseDirectory, fInfo.Name)
 
@@ -242,14 +249,7 @@ Namespace DataLayer.Interfaces
                                     End If
 
 
-                                    ' The file is moved before Insert runs. If Insert throws, the
-                                    ' file is already in the serie folder when the error handler
-                                    ' runs.
                                     IO.File.Move(sFile, String.Format("{0}{1}", Funciones.mod_path_(baseDirectory), fInfo.Name))
-
-                                    ' Insert is called both for a new record and for one returned
-                                    ' by GetGenericSQLOperation.
-                                    Insert(newTupla)
 
                                 End With
                             End If
@@ -390,6 +390,7 @@ Namespace DataLayer.Interfaces
                                         End If
                                     End If
                                     'Retenciones
+                                    .IvaRetenido = 0
                                     If comprobante.Impuestos IsNot Nothing AndAlso comprobante.Impuestos.Retenciones IsNot Nothing AndAlso comprobante.Impuestos.Retenciones.Count > 0 Then
                                         Dim retencion As cfdv3_2.ComprobanteImpuestosRetencion = comprobante.Impuestos.Retenciones(0)
                                         If retencion IsNot Nothing Then
@@ -399,7 +400,7 @@ Namespace DataLayer.Interfaces
                                     'Subtotal
                                     .Subtotal = Val(comprobante.subTotal)
                                     'Total
-                                    .TotalImporte = comprobante.total - .IvaRetenido
+                                    .TotalImporte = comprobante.total
                                     'Es editable
                                     .esEditable = False
                                     'Tipo de comprobante 
@@ -433,6 +434,7 @@ Namespace DataLayer.Interfaces
                                     'Receptor
                                     .Receptor.Rfc = comprobante.Receptor.rfc
                                     .Receptor.RazonSocial = comprobante.Receptor.nombre
+                                    If comprobante.Receptor.Domicilio IsNot Nothing Then
                                     .Receptor.DomicilioFical.Calle = comprobante.Receptor.Domicilio.calle
                                     ' Val drops leading zeros, so "01234" is stored as 1234.
                                     .Receptor.DomicilioFical.CodigoPostal = Val(comprobante.Receptor.Domicilio.codigoPostal)
@@ -442,6 +444,7 @@ Namespace DataLayer.Interfaces
                                     .Receptor.DomicilioFical.Municipio = comprobante.Receptor.Domicilio.municipio
                                     .Receptor.DomicilioFical.noExterior = comprobante.Receptor.Domicilio.noExterior
                                     .Receptor.DomicilioFical.Pais = comprobante.Receptor.Domicilio.pais
+                                    End If
 
                                     'Expedido en
                                     .ExpedidoEn = .Sucursal
@@ -477,6 +480,10 @@ Namespace DataLayer.Interfaces
                                         IO.Directory.CreateDirectory(baseDirectory)
                                     End If
 
+                                    ' Insert runs before the move, so an Insert failure leaves the
+                                    ' file in the input folder for the error handler.
+                                    Insert(newTupla)
+
                                     'si el archivo de destino existe, eliminarlo 
                                     Dim fileMove As String = IO.Path.Combine(baseDirectory, fInfo.Name)
 
@@ -487,11 +494,7 @@ Namespace DataLayer.Interfaces
                                     End If
 
 
-                                    ' Moved before Insert, so an Insert failure finds the file
-                                    ' already out of the input folder.
                                     IO.File.Move(sFile, String.Format("{0}{1}", Funciones.mod_path_(baseDirectory), fInfo.Name))
-
-                                    Insert(newTupla)
 
                                 End With
                             End If
@@ -624,6 +627,7 @@ Namespace DataLayer.Interfaces
                                         End If
                                     End If
                                     'Retenciones
+                                    .IvaRetenido = 0
                                     If comprobante.Impuestos(0).Retenciones.Count > 0 Then
                                         Dim retencion As XMLPelriVia.ComprobanteImpuestosRetencionesRetencion = comprobante.Impuestos(0).Retenciones(0)
                                         If retencion IsNot Nothing Then
@@ -633,7 +637,7 @@ Namespace DataLayer.Interfaces
                                     'Subtotal
                                     .Subtotal = Val(comprobante.subTotal)
                                     'Total
-                                    .TotalImporte = comprobante.Total - .IvaRetenido
+                                    .TotalImporte = comprobante.Total
                                     'Tipo de comprobante 
                                     Dim oTipoComprobante As New CLS_TipoComprobanteBAL
                                     ' This layout's type is decided by serie alone. "A", in any
@@ -711,6 +715,10 @@ Namespace DataLayer.Interfaces
                                         IO.Directory.CreateDirectory(baseDirectory)
                                     End If
 
+                                    ' Insert runs before the move, so an Insert failure leaves the
+                                    ' file in the input folder for the error handler.
+                                    Insert(newTupla)
+
                                     'si el archivo de destino existe, eliminarlo 
                                     Dim fileMove As String = IO.Path.Combine(baseDirectory, fInfo.Name)
 
@@ -721,11 +729,7 @@ Namespace DataLayer.Interfaces
                                     End If
 
 
-                                    ' The move happens before Insert, so an Insert failure finds
-                                    ' the file already in the serie folder.
                                     IO.File.Move(sFile, String.Format("{0}{1}", Funciones.mod_path_(baseDirectory), fInfo.Name))
-
-                                    Insert(newTupla)
 
                                 End With
                             End If
