@@ -204,10 +204,11 @@ Public Class CLS_TacticaDAO
         Try
             VerifyTacticaConnectionString()
 
-            ' The resume point is the highest NoDeControl among 'F' rows only. isnull yields 0 on
-            ' an empty table, so the first run takes every invoice. Every 'F' row must hold an
+            ' The resume point is the highest NoDeControl among 'F', 'CR' and 'CA' rows, the types
+            ' QueryEncabezado yields, as they share one ID sequence. isnull yields 0 on an empty
+            ' table, so the first run takes every invoice. Every such row must hold an
             ' integer-convertible NoDeControl, or this query fails and the whole import throws.
-            Dim sSql As String = "Select isnull(max(convert(int, NoDeControl)),0) from FacturaEncabezado where TipoDocumento = 'F';"
+            Dim sSql As String = "Select isnull(max(convert(int, NoDeControl)),0) from FacturaEncabezado where TipoDocumento in ('F','CR','CA');"
             Dim LastFolio = SqlHelper.ExecuteScalar(sSql, Me.InterfaseConnString)
 
             sSql = Me.QueryEncabezado(CInt(LastFolio))
@@ -217,6 +218,7 @@ Public Class CLS_TacticaDAO
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
 
                 For Each dr As DataRow In dt.Rows
+                    Dim LastID As Integer = 0
                     Try
                         Dim OSql As New StringBuilder
 
@@ -271,7 +273,7 @@ Public Class CLS_TacticaDAO
                             .AppendLine("SELECT @@identity as Id;")
                         End With
 
-                        Dim LastID As Integer = CInt(SqlHelper.ExecuteScalar(OSql.ToString(), Me.InterfaseConnString))
+                        LastID = CInt(SqlHelper.ExecuteScalar(OSql.ToString(), Me.InterfaseConnString))
 
                         'Detalle...
                         sSql = Me.QueryDetalle(dr.Item("RECID").ToString())
@@ -301,10 +303,13 @@ Public Class CLS_TacticaDAO
                         End If
 
                     Catch ex As Exception
-                        ' A failing invoice is only reported, and the loop goes on. A header
-                        ' inserted before the failure stays without its lines. Once a higher ID is
+                        ' A failing invoice is reported, and the loop goes on. A header inserted
+                        ' before the failure is deleted with any of its lines. Once a higher ID is
                         ' stored, later runs start above the failed one.
                         SetNewMensaje($"Error en importación: {ex.Message}")
+                        If LastID > 0 Then
+                            SqlHelper.ExecuteScalar(String.Format("DELETE FROM [FacturaDetalle] WHERE [IDEncabezado] = {0}; DELETE FROM [FacturaEncabezado] WHERE [Id] = {0};", LastID), Me.InterfaseConnString)
+                        End If
                     End Try
                 Next
             End If
