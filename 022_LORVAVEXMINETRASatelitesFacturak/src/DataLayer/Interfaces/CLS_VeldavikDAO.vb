@@ -27,8 +27,8 @@ Public Class CLS_VeldavikDAO
 #Region "Methods"
 
     ''' <summary>
-    ''' Exceptions outside the per-file handlers are swallowed. A missing configuration or an empty
-    ''' InputDirectory makes the method return without doing anything.
+    ''' Exceptions outside the per-file handlers are mailed and reported as a message. A missing
+    ''' configuration or an empty InputDirectory makes the method return without doing anything.
     ''' </summary>
     Public Sub ImportDocuments()
 
@@ -42,9 +42,8 @@ Public Class CLS_VeldavikDAO
                 If Not String.IsNullOrEmpty(gSystemConfig.InputDirectory) Then
 
                     Dim Path As String = String.Empty
-                    ' Folio and ArchivoTemp are declared outside the file loop, so they keep their
-                    ' values between files. A file that fails before its COMPROBANTE line is filed
-                    ' under the previous file's folio, or under an empty one.
+                    ' Folio is cleared at the start of each file, so a file that fails before its
+                    ' COMPROBANTE line is filed under an empty folio.
                     Dim Folio As Object = String.Empty
                     Dim ArchivoTemp As Object = String.Empty
                     ' On Windows a three-letter pattern such as *.txt also matches longer
@@ -54,6 +53,7 @@ Public Class CLS_VeldavikDAO
                         For Each sFile In aFiles
                             Dim fInfo As New FileInfo(sFile)
                             Dim sR As StreamReader = Nothing
+                            Folio = String.Empty
                             ' The companion XML shares the text file's base name; for example,
                             ' in\A001.txt maps to in\A001.xml. Replace changes every occurrence of
                             ' the extension text in the whole path, not only the end.
@@ -334,9 +334,13 @@ Public Class CLS_VeldavikDAO
                                 If File.Exists(String.Format("{0}{1}", mod_path_(gSystemConfig.InputDirectory), NombreXML)) Then Path = mod_path_(gSystemConfig.InputDirectory)
                                 If File.Exists(String.Format("{0}{1}", mod_path_(pathError), NombreXML)) Then File.Delete(String.Format("{0}{1}", mod_path_(pathError), NombreXML))
                                 ' An exception thrown inside this handler is not caught per file.
-                                ' It leaves the loop and is swallowed by the outer handler, so the
+                                ' It leaves the loop and is reported by the outer handler, so the
                                 ' remaining files wait for the next run.
                                 File.Move(Path & NombreXML, String.Format("{0}{1}", mod_path_(pathError), NombreXML))
+                                ' An XML still in the input folder is moved from there, one already
+                                ' archived next to the text file from the archive folder.
+                                Dim ArchivadoXML As String = System.IO.Path.Combine(Path, System.IO.Path.GetFileName(ArchivoXML))
+                                If Not File.Exists(ArchivoXML) AndAlso File.Exists(ArchivadoXML) Then ArchivoXML = ArchivadoXML
                                 If File.Exists(ArchivoXML) Then
                                     Dim ArchivoError As String = System.IO.Path.Combine(pathError, System.IO.Path.GetFileName(ArchivoXML))
                                     If File.Exists(ArchivoError) Then File.Delete(ArchivoError)
@@ -560,6 +564,10 @@ Public Class CLS_VeldavikDAO
             End If
         Catch ex As Exception
 
+            Dim MensajeEjecucion As String = "ErrorImportacion:" & ex.Message
+            CoreException.CoreException_EnviarCorreoError(MensajeEjecucion, "")
+            SetNewMensaje(MensajeEjecucion)
+
         End Try
 
     End Sub
@@ -635,10 +643,10 @@ Public Class CLS_VeldavikDAO
                         x = x.Replace(",", "")
                     End If
 
-                    ' Val returns a number for any text, reading leading digits and stopping at
-                    ' the first other character. So "12abc" gives 12, and "" or "abc" gives 0
-                    ' rather than an error.
-                    If IsNumeric(Val(x)) Then
+                    ' Only empty text or a well-formed number is read, by Val with the period as
+                    ' decimal mark. So "" gives 0, and "12abc" or "abc" is an error.
+                    Dim decParsed As Decimal
+                    If String.IsNullOrWhiteSpace(x) OrElse Decimal.TryParse(x, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, decParsed) Then
                         Return Val(x.ToString.Trim)
                     Else
                         Throw New Exception(String.Format("El valor especificado en la posición [{0}] no es numérica.", Position))
