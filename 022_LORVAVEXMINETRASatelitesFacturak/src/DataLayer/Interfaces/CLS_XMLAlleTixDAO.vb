@@ -123,7 +123,7 @@ Partial Public Class CLS_XMLAlleTixDAO
                                                                 If Not IsDBNull(TempHeaderTable.Rows(0)("Paridad")) Then
                                                                     .Paridad = TempHeaderTable.Rows(0)("Paridad")
                                                                 End If
-                                                                .Subtotal = Val(dtEncabezado.Rows(0)("SubTotal"))
+                                                                .Subtotal = Val(dtEncabezado.Rows(0)("SubTotal").ToString.Replace(",", ""))
                                                                 .TasaIva = dtEncabezado.Rows(0)("IVAPCT")
                                                                 .TotalImporte = dtEncabezado.Rows(0)("Total")
                                                                 .TotalIva = dtEncabezado.Rows(0)("Iva")
@@ -153,6 +153,7 @@ Partial Public Class CLS_XMLAlleTixDAO
                                                                 .Receptor.DomicilioFical.noExterior = dtDomicilio.Rows(0)("noExterior").ToString.Trim
                                                                 .Receptor.DomicilioFical.Pais = dtDomicilio.Rows(0)("pais").ToString.Trim
 
+                                                                .Impuestos.Clear()
                                                                 Dim oImpuesto As New CLS_ImpuestoInfo
                                                                 oImpuesto.Importe = dtEncabezado.Rows(0)("Iva")
                                                                 oImpuesto.Tasa = dtEncabezado.Rows(0)("IVAPCT")
@@ -319,15 +320,17 @@ Partial Public Class CLS_XMLAlleTixDAO
                                                             ' "1,234.50" would give 1, while "1234.50" gives
                                                             ' 1234.5. Text that is not a number gives 0.
                                                             .ExtraNumerico1 = Decimal.Parse(Val(CStr(dtEncabezado.Rows(0)("Exento").ToString.Replace(",", ""))))
-                                                            ' Subtotal, TotalIva and ISHImporte start at zero
-                                                            ' because the detail loop and the sum below add into
-                                                            ' them. A returned existing operation would
-                                                            ' otherwise keep its earlier totals.
+                                                            ' Subtotal, TotalIva, ISHImporte and the tip total
+                                                            ' ExtraNumerico2 start at zero because the detail
+                                                            ' loop and the sum below add into them. A returned
+                                                            ' existing operation would otherwise keep its
+                                                            ' earlier totals.
                                                             .Subtotal = 0
                                                             .TasaIva = dtEncabezado.Rows(0)("IVAPCT")
                                                             .TotalImporte = 0
                                                             .TotalIva = 0
                                                             .ISHImporte = 0
+                                                            .ExtraNumerico2 = 0
                                                             .TotalImporte = .TotalImporte - .ExtraNumerico1
                                                             Dim TipoCBAL As New CLS_TipoComprobanteBAL
                                                             .TipoComprobante = TipoCBAL.GetTipoComprobanteByClave("F")
@@ -363,6 +366,7 @@ Partial Public Class CLS_XMLAlleTixDAO
                                                             .Receptor.DomicilioFical.Pais = IIf(.Receptor.DomicilioFical.Pais <> String.Empty, .Receptor.DomicilioFical.Pais, "Mexico")
                                                             .Receptor.Email = dtDomicilio.Rows(0)("MailHuesped").ToString.Trim
 
+                                                            .Impuestos.Clear()
                                                             Dim oImpuesto As New CLS_ImpuestoInfo
                                                             oImpuesto.Importe = dtEncabezado.Rows(0)("Iva")
                                                             oImpuesto.Tasa = dtEncabezado.Rows(0)("IVAPCT")
@@ -615,14 +619,12 @@ Partial Public Class CLS_XMLAlleTixDAO
 
             '//Impuestos Hospedaje y Estatal
             '//0113 - 0115 = Impuestos Estatal y Federal
-            If InStr("0111,0113,0115,030,700", DetalleInfo.Codigo.Trim) > 0 OrElse _
+            If InStr(",0111,0113,0115,030,700,", "," & DetalleInfo.Codigo.Trim & ",") > 0 OrElse _
                 DetalleInfo.Observaciones6.Trim = "10" Then
                 ' Lodging and state or federal tax codes, and any line in group "10", are taken as
                 ' net. IVA is added on top and the lodging tax accrues on the operation. With
                 ' Importe 1,000, TasaIva 16 and ISHPorciento 3, IvaImporte is 160 and ISHImporte
-                ' grows by 30. The code test searches the joined list as text, so a partial code
-                ' such as "011" also matches. So does an empty code, since InStr returns 1 for an
-                ' empty search string.
+                ' grows by 30. The code must equal one of the listed codes.
                 DetalleInfo.Importe = DetalleInfo.Importe
                 DetalleInfo.IvaPorciento = SqlOperationInfo.TasaIva
                 DetalleInfo.IvaImporte = DetalleInfo.Importe * (DetalleInfo.IvaPorciento / 100)
@@ -630,10 +632,9 @@ Partial Public Class CLS_XMLAlleTixDAO
                 Return False
             End If
 
-            ' This is also a text search, so any code found inside "6004" takes this branch. The
-            ' amount is taken as net, and the line is marked for proration like the default
-            ' branch.
-            If InStr("6004", DetalleInfo.Codigo.Trim) > 0 Then
+            ' Only the code "6004" takes this branch. The amount is taken as net, and the line is
+            ' marked for proration like the default branch.
+            If DetalleInfo.Codigo.Trim = "6004" Then
                 DetalleInfo.Importe = DetalleInfo.Importe
                 DetalleInfo.IvaPorciento = SqlOperationInfo.TasaIva
                 DetalleInfo.IvaImporte = DetalleInfo.Importe * (DetalleInfo.IvaPorciento / 100)
