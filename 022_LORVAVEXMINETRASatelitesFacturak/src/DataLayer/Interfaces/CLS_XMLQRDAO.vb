@@ -70,6 +70,7 @@ Public Class CLS_XMLQRDAO
                         Dim productRow As DataRow
                         For Each fileName In files
                             Dim fi As FileInfo = New FileInfo(fileName)
+                            ErrorDirectory = LORVAVEX.PROCNASA.Funciones.mod_path_(gSystemConfig.InputDirectory)
                             Try
 
                                 If String.Compare(fi.Extension, ".xml", True) = 0 Then
@@ -173,6 +174,7 @@ Public Class CLS_XMLQRDAO
                                                         ' Clears lines a reused operation may still carry,
                                                         ' so a re-import does not duplicate them.
                                                         .Detalle.Clear()
+                                                        .ISHImporte = 0
                                                         If mDataset.Tables.Contains("positive_charge") _
                                                             AndAlso mDataset.Tables("positive_charge").Rows.Count > 0 Then
 
@@ -210,9 +212,9 @@ Public Class CLS_XMLQRDAO
                                                         ' Archive folder is the input folder, then "_yyyyMM"
                                                         ' of the current month, then the series, so each
                                                         ' month and series gets its own subfolder.
-                                                        ' ErrorDirectory is declared outside the loop: in
-                                                        ' the catch it holds the last path built here, or ""
-                                                        ' if none was built yet.
+                                                        ' ErrorDirectory starts as the input folder for each
+                                                        ' file: in the catch it holds the folder that holds
+                                                        ' this file.
                                                         If Not Directory.Exists(ErrorDirectory) Then
                                                             Directory.CreateDirectory(ErrorDirectory)
                                                         End If
