@@ -51,6 +51,7 @@ Namespace DataLayer.Interfaces
                         If Archivos IsNot Nothing AndAlso Archivos.Length > 0 Then
                             For Each ArchivoODBC In Archivos
                                 Dim fInputFile As New FileInfo(ArchivoODBC)
+                                DirectorioErr = ""
                                 Dim SRFileDIG As StreamReader = Nothing
                                 Dim SRFileTXT As StreamReader = Nothing
 
