@@ -128,9 +128,9 @@ Public Class CLS_BitacoraImportacion_DAL
             ' DateAdd(dd, DateDiff(dd, 0, x), 0) drops the time part, so 14:30 on the start day
             ' becomes 00:00 of that day.
             sql.AppendFormat("And {0} >= DateAdd(dd, DateDiff(dd, 0, @FechaInicio ),0) ", "FechaInicio")
-            ' The end bound is also midnight, so a run whose FechaFin is 09:00 on the end day is
-            ' excluded.
-            sql.AppendFormat("And {0} <= DateAdd(dd, DateDiff(dd, 0, @FechaFin ),0) ", "FechaFin")
+            ' The end bound is midnight of the next day, so a run whose FechaFin is 09:00 on the
+            ' end day is included.
+            sql.AppendFormat("And {0} < DateAdd(dd, DateDiff(dd, 0, @FechaFin ),1) ", "FechaFin")
 
             Return sql.ToString()
         Catch ex As Exception
@@ -171,6 +171,7 @@ Public Class CLS_BitacoraImportacion_DAL
                     .FechaFin = CDate(IIf(row("FechaFin") IsNot DBNull.Value, row("FechaFin"), Nothing))
                     .Archivo = CStr(IIf(row("Archivo") IsNot DBNull.Value, row("Archivo"), String.Empty))
                     .RFCEmpresa = CStr(IIf(row("RFCEmpresa") IsNot DBNull.Value, row("RFCEmpresa"), String.Empty))
+                    .Mensaje = CStr(IIf(row("Mensaje") IsNot DBNull.Value, row("Mensaje"), String.Empty))
                     .Status = CStr(IIf(row("Status") IsNot DBNull.Value, row("Status"), String.Empty))
                 End With
                 Return BitacoraImportacion
