@@ -98,7 +98,7 @@ Public Class CLS_UserSerieDAO
                     fldlst.Add(New CLS_FieldValues("AsignadoAUsuario", .Usuario, ModEnums.FieldType.dtCHAR))
                     fldlst.Add(New CLS_FieldValues("Serie", .Serie, ModEnums.FieldType.dtCHAR))
 
-                    Return Functions.UpdateinBook(m_BookNamePrefix, fldlst, Nothing, UserSerieInfo.Id)
+                    Return Functions.UpdateinBook(m_BookNamePrefix, fldlst, Nothing, UserSerieInfo.Id, ConnectionString)
                 End With
             Else
                 Throw New System.Exception("No recibí los parámetros necesarios para ejecutar esta funcion.")
