@@ -123,7 +123,7 @@ Public Class CLS_UserSerieDAO
                     m_fvalues.Add(New CLS_FieldValues("AsignadoAUsuario", .Usuario, ModEnums.FieldType.Normal))
                     m_fvalues.Add(New CLS_FieldValues("Serie", .Serie, ModEnums.FieldType.Normal))
 
-                    Return UpdateinBook(m_BookNamePrefix, m_fvalues, Nothing, UserSerieInfo.Id)
+                    Return UpdateinBook(m_BookNamePrefix, m_fvalues, Nothing, UserSerieInfo.Id, ConnectionString)
 
                 End With
             Else
