@@ -84,6 +84,7 @@ Public Class CLS_BitacoraMultimepresa_DAL
 
                 With BitacoraMultiempresa
                     FieldsEnc.Add(New CLS_FieldValues("FechaEjecucion", CStr(.FechaEjecucion), MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATE_))
+                    FieldsEnc.Add(New CLS_FieldValues("FechaTerminacion", CStr(.FechaTerminacion), MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATE_))
                     FieldsEnc.Add(New CLS_FieldValues("FechaInicio", CStr(.FechaInicio), MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATE_))
                     FieldsEnc.Add(New CLS_FieldValues("FechaFin", CStr(.FechaFin), MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.DATE_))
                     FieldsEnc.Add(New CLS_FieldValues("RFC", .RFC, MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.STRING_))
