@@ -167,11 +167,12 @@ Public Class CLS_ExternalTable_Info
 
     ''' <summary>
     ''' Order matters. The five connection fields are encrypted in place, serialized and written,
-    ''' then decrypted back so this instance keeps plain values in memory. Restoring them depends on
-    ''' Decrypt undoing Encrypt.
+    ''' then decrypted back, also when the write fails, so this instance keeps plain values in
+    ''' memory. Restoring them depends on Decrypt undoing Encrypt.
     ''' </summary>
     Public Overridable Sub SaveToFile(ByVal fileName As String, ByVal encoding As Encoding)
         Dim writer As StreamWriter = Nothing
+        Dim encrypted As Boolean = False
         Try
             If Not Me.ServerConfig Is Nothing Then
                 Dim item As CLS_ExternalTable_InfoServerConfig
@@ -189,6 +190,7 @@ Public Class CLS_ExternalTable_Info
                     End If
                 Next
             End If
+            encrypted = True
 
             Dim xmlString As String = Serialize(encoding)
             ' Overwrites any existing file because append is False. The file is always written as
@@ -198,8 +200,12 @@ Public Class CLS_ExternalTable_Info
             writer.WriteLine(xmlString)
             writer.Close()
 
+        Finally
+            If Not (writer Is Nothing) Then
+                writer.Dispose()
+            End If
             'Restauramos los valores(queremos que en memoria se usen desencriptados)
-            If Not Me.ServerConfig Is Nothing Then
+            If encrypted AndAlso Not Me.ServerConfig Is Nothing Then
                 Dim item As CLS_ExternalTable_InfoServerConfig
                 For Each item In Me.ServerConfig
                     If ((Not item Is Nothing)) Then
@@ -212,10 +218,6 @@ Public Class CLS_ExternalTable_Info
                         End With
                     End If
                 Next
-            End If
-        Finally
-            If Not (writer Is Nothing) Then
-                writer.Dispose()
             End If
         End Try
     End Sub
