@@ -204,6 +204,7 @@ Public Class CLS_CFDIPaisBAL
             Dim dt As DataTable = ds.Tables(0)
 
             m_CFDIPaisDAL.VerifyData(dt)
+            Return True
 
         End If
 
