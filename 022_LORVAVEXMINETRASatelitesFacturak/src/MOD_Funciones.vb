@@ -291,7 +291,7 @@ Public Module MOD_Funciones
                 oTemplate.Id = TemplateId
                 If TemplateId < 0 Then Throw New Exception("Ocurrió un problema por lo cual no se pudo crear la plantilla.")
                 Return CreateBook(BookName, Description, IsForModule, _
-                                  oTemplate, False, LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                                  oTemplate, Interno, ConnectionString)
 
             Else
                 Throw New Exception("Ya existe un book con ese nombre.")
@@ -519,8 +519,9 @@ Public Module MOD_Funciones
                                     ElseIf dc.DataType Is Type.GetType("System.Boolean") Then
                                         dw.Item(dc.ColumnName) = False
                                     Else
-                                        dc.DataType = Type.GetType("System.String")
-                                        dw.Item(dc.ColumnName) = "."
+                                        If dc.DataType.IsValueType Then
+                                            dw.Item(dc.ColumnName) = Activator.CreateInstance(dc.DataType)
+                                        End If
                                     End If
                                 End If
                             Next
@@ -659,7 +660,7 @@ Public Module MOD_Funciones
             Throw New Exception("No fue posible obtener la configuración general de Facturak.")
         End If
 
-        Return SinfConnectionString
+        Return gSinfConnectionString
 
     End Function
 
