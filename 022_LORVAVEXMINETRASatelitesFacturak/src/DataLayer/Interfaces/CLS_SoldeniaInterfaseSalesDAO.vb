@@ -41,6 +41,7 @@ Partial Public Class CLS_SoldeniaInterfaseSalesDAO
                             ' Reset for each file so the catch closes only the reader opened for
                             ' the current file.
                             HeaderFileStream = Nothing
+                            TextDocument = Nothing
                             Try
                                 ' Solo se procesan TXT de Soldenia
                                 If String.Compare(FileInfo.Extension, ".txt", True) = 0 Then
@@ -162,7 +163,9 @@ Partial Public Class CLS_SoldeniaInterfaseSalesDAO
                                             ' throws, the catch runs with the file already in the
                                             ' archive folder.
                                             File.Move(HeaderFileName, bakFileTo)
-                                            Insert(TextDocument)
+                                            If TextDocument IsNot Nothing Then
+                                                Insert(TextDocument)
+                                            End If
                                         End If
                                     Else
                                         ' Reached only when the file disappears between listing
@@ -232,7 +235,12 @@ Partial Public Class CLS_SoldeniaInterfaseSalesDAO
         ' Registros del encabezado
         While Not HeaderFileStream.EndOfStream AndAlso currentEntity <> "concepto"
             line = HeaderFileStream.ReadLine()
-            If line.Substring(1, 1) <> "[" And line.Substring(line.Length - 1, 1) <> "]" Then
+            ' Blank lines are skipped. A line is a section line when it starts with "[" or ends
+            ' with "]".
+            If line.Trim().Length = 0 Then
+                Continue While
+            End If
+            If Not line.StartsWith("[") AndAlso Not line.EndsWith("]") Then
                 ' Leyendo el registro de datos
                 item = line.Split(";")
                 ' For example, line "serie;A" under "[CFD]" gives key "cfd.SERIE" with value "A".
@@ -253,7 +261,7 @@ Partial Public Class CLS_SoldeniaInterfaseSalesDAO
         While Not HeaderFileStream.EndOfStream
             ' On entry, line still holds the section line that ended the header loop, so the first
             ' pass creates the first detail item.
-            If line.Substring(1, 1) <> "[" And line.Substring(line.Length - 1, 1) <> "]" Then
+            If Not line.StartsWith("[") AndAlso Not line.EndsWith("]") Then
                 ' Leyendo el registro de datos
                 item = line.Split(";")
                 ' Field names match in any case, and unknown fields are ignored.
@@ -289,9 +297,11 @@ Partial Public Class CLS_SoldeniaInterfaseSalesDAO
         End While
 
         ' The loop exits before handling the last line read, so that line's second field becomes
-        ' Importe of the last detail item. With no detail item this throws and the file fails.
+        ' Importe of the last detail item. With no detail item this is skipped.
         item = line.Split(";")
-        detailModel.Importe = GetDecimalValue(item, 1)
+        If detailModel IsNot Nothing Then
+            detailModel.Importe = GetDecimalValue(item, 1)
+        End If
 
     End Function
 
