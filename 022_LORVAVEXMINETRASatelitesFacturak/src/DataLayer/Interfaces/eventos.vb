@@ -51,14 +51,13 @@ Namespace DataLayer.Interfaces
 
                         Dim fInfo As New IO.FileInfo(sFile)
                         Dim path As String = sFile
-                        Dim comprobante As cfdv2_2.Comprobante
+                        Dim comprobante As cfdv2_2.Comprobante = Nothing
                         Dim xmlErrorString As String = ""
-                        Dim xmlString As String = CLS_Xml.GetXMLString(path, xmlErrorString)
-                        ' Deserialize runs outside the per-file Try. Any exception here skips the
-                        ' per-file handler and ends the whole run through the outer Catch, so this
-                        ' file and the remaining ones stay in the input folder.
-                        comprobante = cfdv2_2.Comprobante.Deserialize(xmlString)
+                        ' Reading and deserializing run inside the per-file Try, so a failure here
+                        ' goes to the per-file handler and the loop goes on with the next file.
                         Try
+                            Dim xmlString As String = CLS_Xml.GetXMLString(path, xmlErrorString)
+                            comprobante = cfdv2_2.Comprobante.Deserialize(xmlString)
                             If comprobante IsNot Nothing Then
                                 Dim folio As String = comprobante.folio 'este es el numerico (decremental)'
                                 Dim serie As String = IIf(comprobante.serie Is Nothing, "", comprobante.serie) 'esta es la que se puede usar para el filenamePDF
@@ -70,7 +69,8 @@ Namespace DataLayer.Interfaces
                                 End If
 
                                 ' Fields not assigned in this block keep the values of a record
-                                ' returned by GetGenericSQLOperation.
+                                ' returned by GetGenericSQLOperation. Its taxes and IvaRetenido
+                                ' are cleared first, so only this file's ones are stored.
                                 With newTupla
                                     'Fecha de la ultima modificacion
                                     .FechaFactura = Now
@@ -99,6 +99,7 @@ Namespace DataLayer.Interfaces
                                     'Numero de cuenta
                                     .NumCtaPago = comprobante.NumCtaPago
                                     'Impuestos
+                                    .Impuestos.Clear()
                                     If comprobante.Impuestos IsNot Nothing AndAlso comprobante.Impuestos.Traslados IsNot Nothing AndAlso comprobante.Impuestos.Traslados.Count > 0 Then
                                         Dim impuesto As cfdv2_2.ComprobanteImpuestosTraslado = comprobante.Impuestos.Traslados(0)
                                         If impuesto IsNot Nothing Then
@@ -167,9 +168,9 @@ Namespace DataLayer.Interfaces
                                     .Receptor.RazonSocial = comprobante.Receptor.nombre
                                     If comprobante.Receptor.Domicilio IsNot Nothing Then
                                     .Receptor.DomicilioFical.Calle = comprobante.Receptor.Domicilio.calle
-                                    ' Val keeps only the leading number, so "01234" becomes 1234
-                                    ' and a code starting with letters becomes 0.
-                                    .Receptor.DomicilioFical.CodigoPostal = Val(comprobante.Receptor.Domicilio.codigoPostal)
+                                    ' The postal code is stored as read, so "01234" keeps its
+                                    ' leading zero.
+                                    .Receptor.DomicilioFical.CodigoPostal = CStr(comprobante.Receptor.Domicilio.codigoPostal)
                                     .Receptor.DomicilioFical.Colonia = comprobante.Receptor.Domicilio.colonia
                                     .Receptor.DomicilioFical.Estado = comprobante.Receptor.Domicilio.estado
                                     .Receptor.DomicilioFical.Localidad = comprobante.Receptor.Domicilio.localidad
@@ -268,8 +269,7 @@ Namespace DataLayer.Interfaces
 
             Catch ex As Exception
                 ' Only the message is rethrown, prefixed with the class and method name.
-                ' Configuration errors, folder listing errors and any reading or deserializing
-                ' failure end here.
+                ' Configuration errors and folder listing errors end here.
                 Dim msg As String = String.Format("CLS_XmlCfdV22.ImportDocuments: {0}", ex.Message)
                 Throw New Exception(msg)
             End Try
@@ -325,13 +325,13 @@ Namespace DataLayer.Interfaces
 
                         Dim fInfo As New IO.FileInfo(sFile)
                         Dim path As String = sFile
-                        Dim comprobante As cfdv3_2.Comprobante
+                        Dim comprobante As cfdv3_2.Comprobante = Nothing
                         Dim xmlErrorString As String = ""
-                        Dim xmlString As String = CLS_Xml.GetXMLString(path, xmlErrorString)
-                        ' As in CLS_XmlCfdV22, this call is outside the per-file Try, so a failure
-                        ' here ends the whole run.
-                        comprobante = cfdv3_2.Comprobante.Deserialize(xmlString)
+                        ' As in CLS_XmlCfdV22, reading and deserializing run inside the per-file
+                        ' Try, so a failure here is handled per file.
                         Try
+                            Dim xmlString As String = CLS_Xml.GetXMLString(path, xmlErrorString)
+                            comprobante = cfdv3_2.Comprobante.Deserialize(xmlString)
                             If comprobante IsNot Nothing Then
                                 Dim folio As String = comprobante.folio 'este es el numerico (decremental)'
                                 ' Unlike CLS_XmlCfdV22, serie is neither defaulted nor trimmed.
@@ -375,6 +375,7 @@ Namespace DataLayer.Interfaces
                                     'Numero de cuenta
                                     .NumCtaPago = comprobante.NumCtaPago
                                     'Impuestos
+                                    .Impuestos.Clear()
                                     If comprobante.Impuestos IsNot Nothing AndAlso comprobante.Impuestos.Traslados IsNot Nothing AndAlso comprobante.Impuestos.Traslados.Count > 0 Then
                                         Dim impuesto As cfdv3_2.ComprobanteImpuestosTraslado = comprobante.Impuestos.Traslados(0)
                                         If impuesto IsNot Nothing Then
@@ -436,8 +437,8 @@ Namespace DataLayer.Interfaces
                                     .Receptor.RazonSocial = comprobante.Receptor.nombre
                                     If comprobante.Receptor.Domicilio IsNot Nothing Then
                                     .Receptor.DomicilioFical.Calle = comprobante.Receptor.Domicilio.calle
-                                    ' Val drops leading zeros, so "01234" is stored as 1234.
-                                    .Receptor.DomicilioFical.CodigoPostal = Val(comprobante.Receptor.Domicilio.codigoPostal)
+                                    ' Leading zeros are kept, so "01234" is stored as "01234".
+                                    .Receptor.DomicilioFical.CodigoPostal = CStr(comprobante.Receptor.Domicilio.codigoPostal)
                                     .Receptor.DomicilioFical.Colonia = comprobante.Receptor.Domicilio.colonia
                                     .Receptor.DomicilioFical.Estado = comprobante.Receptor.Domicilio.estado
                                     .Receptor.DomicilioFical.Localidad = comprobante.Receptor.Domicilio.localidad
@@ -563,13 +564,13 @@ Namespace DataLayer.Interfaces
 
                         Dim fInfo As New IO.FileInfo(sFile)
                         Dim path As String = sFile
-                        Dim comprobante As XMLPelriVia.Comprobante
+                        Dim comprobante As XMLPelriVia.Comprobante = Nothing
                         Dim xmlErrorString As String = ""
-                        Dim xmlString As String = CLS_Xml.GetXMLString(path, xmlErrorString)
-                        ' Outside the per-file Try, so a failure here ends the whole run through
-                        ' the outer Catch.
-                        comprobante = XMLPelriVia.Comprobante.Deserialize(xmlString)
+                        ' Inside the per-file Try, so a failure here goes to the per-file handler
+                        ' and the loop goes on.
                         Try
+                            Dim xmlString As String = CLS_Xml.GetXMLString(path, xmlErrorString)
+                            comprobante = XMLPelriVia.Comprobante.Deserialize(xmlString)
                             If comprobante IsNot Nothing Then
                                 Dim folio As String = comprobante.folio 'este es el numerico (decremental)'
                                 Dim serie As String = comprobante.serie 'esta es la que se puede usar para el filenamePDF
@@ -664,7 +665,7 @@ Namespace DataLayer.Interfaces
                                     .Receptor.Rfc = comprobante.Receptor(0).rfc
                                     .Receptor.RazonSocial = comprobante.Receptor(0).nombre
                                     .Receptor.DomicilioFical.Calle = comprobante.Receptor(0).Domicilio(0).calle
-                                    .Receptor.DomicilioFical.CodigoPostal = Val(comprobante.Receptor(0).Domicilio(0).codigoPostal)
+                                    .Receptor.DomicilioFical.CodigoPostal = comprobante.Receptor(0).Domicilio(0).codigoPostal
                                     .Receptor.DomicilioFical.Colonia = comprobante.Receptor(0).Domicilio(0).colonia
                                     .Receptor.DomicilioFical.Estado = comprobante.Receptor(0).Domicilio(0).estado
                                     ' This layout supplies no locality or exterior number, so
