@@ -312,17 +312,19 @@ Namespace BusinessLayer
                     Serie = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
                     OperacionInfo = OperacionBAL.GetOperacionByComprobante(Serie, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
 
-                    If ComprobanteInfo.isCancelledSAT Then
-                        OperacionInfo.IsCancelled = True
-                        OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
-                        OperacionInfo.IsCancelledonSAT = True
-                        ' The operation takes the local time as its SAT cancellation time, while
-                        ' CancelledOn comes from the comprobante.
-                        OperacionInfo.CancelledOnSAT = Now
-                    Else
-                        OperacionInfo.IsCancelledonSAT = False
+                    If OperacionInfo IsNot Nothing Then
+                        If ComprobanteInfo.isCancelledSAT Then
+                            OperacionInfo.IsCancelled = True
+                            OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
+                            OperacionInfo.IsCancelledonSAT = True
+                            ' The operation takes the local time as its SAT cancellation time, while
+                            ' CancelledOn comes from the comprobante.
+                            OperacionInfo.CancelledOnSAT = Now
+                        Else
+                            OperacionInfo.IsCancelledonSAT = False
+                        End If
+                        m_ComprobanteCartaPorte_DAL.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
                     End If
-                    m_ComprobanteCartaPorte_DAL.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
 
                     Return employeeId
                 Else
@@ -855,9 +857,11 @@ Namespace BusinessLayer
                                 Dim Op As CLS_OperacionInfo = OperacionBAL.GetOperacionByComprobante(Serie, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
                                 ' The operation is marked cancelled before the comprobante. Both
                                 ' take the local clock as cancellation time.
-                                Op.IsCancelled = True
-                                Op.CancelledOn = Now
-                                OperacionBAL.UpdateStatusCancelado(Op)
+                                If Op IsNot Nothing Then
+                                    Op.IsCancelled = True
+                                    Op.CancelledOn = Now
+                                    OperacionBAL.UpdateStatusCancelado(Op)
+                                End If
 
                                 m_ComprobanteDAO = New CLS_ComprobanteDAO With {.ConnectionString = Me.ConnectionString}
                                 ComprobanteInfo.IsCancelled = True
@@ -1196,10 +1200,12 @@ Namespace BusinessLayer
                         ComprobanteInfo.AcuseCancelado = Status.AcuseXml
                     End If
 
-                    Status.CodigoEstatus = CfdiStatusInfo.CodigoEstatus
-                    Status.EsCancelable = CfdiStatusInfo.EsCancelable
-                    Status.Estatus = CfdiStatusInfo.Estado
-                    Status.EstatusCancelacion = CfdiStatusInfo.EstatusCancelacion
+                    If CfdiStatusInfo IsNot Nothing Then
+                        Status.CodigoEstatus = CfdiStatusInfo.CodigoEstatus
+                        Status.EsCancelable = CfdiStatusInfo.EsCancelable
+                        Status.Estatus = CfdiStatusInfo.Estado
+                        Status.EstatusCancelacion = CfdiStatusInfo.EstatusCancelacion
+                    End If
                 End If
 
                 ' Cancelable starts as True, so a missing status result never blocks the
@@ -1380,6 +1386,7 @@ Namespace BusinessLayer
                                 If ComprobanteInfo IsNot Nothing Then
 
                                     If ComprobanteInfo.isCancelledSAT AndAlso ComprobanteInfo.AcuseCancelado.ToString().Trim() <> "" Then
+                                        CLS_ComprobanteBAL.SaveAcuseCancelacionToFile(ComprobanteInfo, fileNameAcuse)
                                         attachmentList.Add(String.Format("{0}{1}", fileNameAcuse, ".xml"))
                                     End If
                                 Else
@@ -1453,27 +1460,32 @@ Namespace BusinessLayer
                                     If ReportBal.IsCrystalReport(MailTemplateInfo.SendIdReport) Then
                                         Dim EdoCuentaReportPath As String = ReportBal.GetRPTFilePath(System.Environment.CurrentDirectory, MailTemplateInfo.SendIdReport)
                                         If EdoCuentaReportPath IsNot Nothing AndAlso EdoCuentaReportPath.Trim() <> "" Then
-                                            Dim objetoReporte As New ReportDocument
-                                            fileName2 = String.Concat(Me.TempDirectory, String.Format("EdoCuenta_{0}.pdf", ComprobanteInfo.NumeroControl.ToString.Trim))
+                                            fileName2 = System.IO.Path.Combine(Me.TempDirectory, String.Format("EdoCuenta_{0}.pdf", ComprobanteInfo.NumeroControl.ToString.Trim))
 
-                                            Dim rpt2 As ReportDocument = CLS_ReportBAL.LoadRPT(EdoCuentaReportPath, MemoryVariables)
-                                            DA = New DiskFileDestinationOptions
-                                            ' Seteando la ruta donde se va a generar el PDF
-                                            '=====================================================
-                                            DA.DiskFileName = fileName2
-                                            ' Seteando la forma en la que se va a generar el archivo
-                                            '=====================================================
-                                            rpt2.ExportOptions.ExportDestinationType = ExportDestinationType.DiskFile
-                                            rpt2.ExportOptions.ExportFormatType = ExportFormatType.WordForWindows
-                                            rpt2.ExportOptions.ExportFormatOptions = New PdfRtfWordFormatOptions
-                                            rpt2.ExportOptions.ExportFormatType = ExportFormatType.PortableDocFormat
-                                            ' Seteando los parametros al reporte principal
-                                            '=====================================================
-                                            rpt2.ExportOptions.DestinationOptions = DA
-                                            rpt2.Export()
-                                            rpt2.Close()
-                                            rpt2.Dispose()
-                                            DA = Nothing
+                                            Dim rpt2 As ReportDocument = Nothing
+                                            Try
+                                                rpt2 = CLS_ReportBAL.LoadRPT(EdoCuentaReportPath, MemoryVariables)
+                                                DA = New DiskFileDestinationOptions
+                                                ' Seteando la ruta donde se va a generar el PDF
+                                                '=====================================================
+                                                DA.DiskFileName = fileName2
+                                                ' Seteando la forma en la que se va a generar el archivo
+                                                '=====================================================
+                                                rpt2.ExportOptions.ExportDestinationType = ExportDestinationType.DiskFile
+                                                rpt2.ExportOptions.ExportFormatType = ExportFormatType.WordForWindows
+                                                rpt2.ExportOptions.ExportFormatOptions = New PdfRtfWordFormatOptions
+                                                rpt2.ExportOptions.ExportFormatType = ExportFormatType.PortableDocFormat
+                                                ' Seteando los parametros al reporte principal
+                                                '=====================================================
+                                                rpt2.ExportOptions.DestinationOptions = DA
+                                                rpt2.Export()
+                                                DA = Nothing
+                                            Finally
+                                                If rpt2 IsNot Nothing Then
+                                                    rpt2.Close()
+                                                    rpt2.Dispose()
+                                                End If
+                                            End Try
                                         End If
                                     End If
                                 End If
@@ -1667,6 +1679,7 @@ Namespace BusinessLayer
                 End If
                 Throw ex
             Finally
+                m_CanceloDocumento = False
                 If rpt IsNot Nothing Then
                     rpt.Close()
                     rpt.Dispose()
