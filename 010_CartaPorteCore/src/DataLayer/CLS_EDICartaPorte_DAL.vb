@@ -185,6 +185,7 @@ Public Class CLS_EDICartaPorte_DAL
                 ' indexer throws. A DBNull value leaves the property at its default.
                 If Not IsDBNull(Row("NUM_DOC")) Then .Id = CInt(Row("NUM_DOC"))
                 If Not IsDBNull(Row("CartaPorteID")) Then .CartaPorteId = CStr(Row("CartaPorteID"))
+                If Not IsDBNull(Row("Version")) Then .Version = CStr(Row("Version"))
                 If Not IsDBNull(Row("IdentificadorUUID")) Then .IdentificadorUUID = CStr(Row("IdentificadorUUID"))
                 If Not IsDBNull(Row("S_NumeroGuiaIdentificacion")) Then .S_NumeroGuiaIdentificacion = CStr(Row("S_NumeroGuiaIdentificacion"))
                 If Not IsDBNull(Row("S_DescripcionGuiaIdentificacion")) Then .S_DescripcionGuiaIdentificacion = CStr(Row("S_DescripcionGuiaIdentificacion"))
