@@ -145,10 +145,9 @@ Namespace DataLayer
                     If Not IsDBNull(Row!CodigoPostal) Then _Domicilio.CodigoPostal = Row!CodigoPostal
                 End With
 
-                ' The address is attached only when Pais has text. A row with address data but a
-                ' blank Pais loads with Domicilio = Nothing. Saving that object writes empty
-                ' strings to every address column.
-                If Not String.IsNullOrWhiteSpace(_Domicilio.Pais) Then EntityObject.Domicilio = _Domicilio
+                ' The address is attached when any of its columns has text. A row whose address
+                ' columns are all blank loads with Domicilio = Nothing.
+                If Array.Exists(New String() {_Domicilio.Calle, _Domicilio.NumeroExterior, _Domicilio.NumeroInterior, _Domicilio.Colonia, _Domicilio.Localidad, _Domicilio.Referencia, _Domicilio.Municipio, _Domicilio.Estado, _Domicilio.Pais, _Domicilio.CodigoPostal}, Function(s) Not String.IsNullOrWhiteSpace(s)) Then EntityObject.Domicilio = _Domicilio
 
                 Return EntityObject
 
