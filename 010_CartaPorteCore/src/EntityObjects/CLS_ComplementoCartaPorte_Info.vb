@@ -175,7 +175,22 @@ Public Class CLS_ComplementoCartaPorte_Info
         Public Property Notificados As List(Of CLS_CartaPorteNotificado_Info)
 
         Public Function Clone() As Object Implements ICloneable.Clone
-            Return MemberwiseClone()
+            Dim FiguraTransporte As CLS_FiguraTransporte_Info = MemberwiseClone()
+
+            If FiguraTransporte.Operadores IsNot Nothing Then
+                FiguraTransporte.Operadores = New List(Of CLS_CartaPorteOperador_Info)(FiguraTransporte.Operadores)
+            End If
+            If FiguraTransporte.Propietarios IsNot Nothing Then
+                FiguraTransporte.Propietarios = New List(Of CLS_CartaPortePropietario_Info)(FiguraTransporte.Propietarios)
+            End If
+            If FiguraTransporte.Arrendatarios IsNot Nothing Then
+                FiguraTransporte.Arrendatarios = New List(Of CLS_CartaPorteArrendatario_Info)(FiguraTransporte.Arrendatarios)
+            End If
+            If FiguraTransporte.Notificados IsNot Nothing Then
+                FiguraTransporte.Notificados = New List(Of CLS_CartaPorteNotificado_Info)(FiguraTransporte.Notificados)
+            End If
+
+            Return FiguraTransporte
         End Function
     End Class
 
