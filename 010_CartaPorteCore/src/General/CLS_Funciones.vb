@@ -42,9 +42,9 @@ Public Class CLS_Funciones
                 If listTabInfo IsNot Nothing AndAlso listTabInfo.Count > 0 Then
                     HelpId = listTabInfo(0).Id
                 Else
-                    ' With FieldsList Nothing no help is created and HelpId stays 0, so the
-                    ' bindings below set the field's help to 0.
-                    If FieldsList IsNot Nothing Then
+                    ' With FieldsList or the help book Nothing no help is created and HelpId stays 0,
+                    ' so the bindings below set the field's help to 0.
+                    If FieldsList IsNot Nothing AndAlso bkBindingHeaders IsNot Nothing Then
                         ' Only the first six entries are used, each as both field and header;
                         ' later entries are ignored. Every entry is cast to String.
                         For iField As Integer = 0 To FieldsList.Count - 1
@@ -267,22 +267,25 @@ Public Class CLS_Funciones
                 Dim bindingTable As New CLS_BindingBAL
                 ' The binding table is resolved from the source book name plus the source field's
                 ' name and description.
-                bindingfield.BindingTable = bindingTable.GetBindingTableId(BindingBookName, bindingfield_origin.FieldName, bindingfield_origin.Description)
-                bindingfield.BindingField = bindingfield_origin.FieldName
-                bindingfield.isKeyField = IsKeyField
-                bindingfield.Save()
+                If bindingfield_origin IsNot Nothing Then
+                    bindingfield.BindingTable = bindingTable.GetBindingTableId(BindingBookName, bindingfield_origin.FieldName, bindingfield_origin.Description)
+                    bindingfield.BindingField = bindingfield_origin.FieldName
+                    bindingfield.isKeyField = IsKeyField
+                    bindingfield.Save()
+                End If
             End If
 
             Dim dtDocs As DataTable = SqlHelper.ExecuteDatatable(String.Format("select CVE_DOC from dbCONF_DOC where PLANTILLAPADRE = {0}", templateId), CONFIG.SystemConnectionString)
             If dtDocs IsNot Nothing AndAlso dtDocs.Rows.Count > 0 Then
                 Dim bindingTable As New CLS_BindingBAL
+                Dim bindingfield_source As CLS_Template_Fields = GetTemplateField(CStr(bookControl.GetBook(BindingBookName).TemplateId), BindingFieldName, "E")
                 For Each drDoc As DataRow In dtDocs.Rows
-                    Dim docField As CLS_Template_Fields = GetTemplateField(CType(drDoc("CVE_DOC"), String), BindingFieldName, "E")
-                    If docField IsNot Nothing Then
-                        bindingfield.BindingTable = bindingTable.GetBindingTableId(BindingBookName, docField.FieldName, docField.Description)
-                        bindingfield.BindingField = docField.FieldName
-                        bindingfield.isKeyField = IsKeyField
-                        bindingfield.Save()
+                    Dim docField As CLS_Template_Fields = GetTemplateField(CType(drDoc("CVE_DOC"), String), FieldName, SectionType)
+                    If docField IsNot Nothing AndAlso bindingfield_source IsNot Nothing Then
+                        docField.BindingTable = bindingTable.GetBindingTableId(BindingBookName, bindingfield_source.FieldName, bindingfield_source.Description)
+                        docField.BindingField = bindingfield_source.FieldName
+                        docField.isKeyField = IsKeyField
+                        docField.Save()
                     End If
                 Next
             End If
@@ -592,7 +595,7 @@ Public Class CLS_Funciones
     Public Shared Function BmpToBytes(ByVal bmp As Bitmap) As Byte()
         Dim memoryStream As New MemoryStream()
         bmp.Save(memoryStream, ImageFormat.Png)
-        Dim bytes As Byte() = memoryStream.GetBuffer()
+        Dim bytes As Byte() = memoryStream.ToArray()
         ' The bitmap is disposed here, so the caller must not use it after this call.
         bmp.Dispose()
         memoryStream.Close()
