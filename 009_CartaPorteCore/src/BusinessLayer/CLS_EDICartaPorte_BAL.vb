@@ -488,8 +488,8 @@ Public Class CLS_EDICartaPorte_BAL
                         .S_SalidaMercSpecified = DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA
                         ' The enum member is looked up by its name "Sí", accent included.
                         .S_TranspInternac = CInt([Enum].Parse(GetType(EDICartaPorteS_TranspInternac), "Sí"))
-                        .S_ViaEntrada = If(DataSet.EntradaSalidaMercancia = 0, DataSet.ViaEntradaSalida, Nothing)
-                        .S_ViaSalida = If(DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, DataSet.ViaEntradaSalida, Nothing)
+                        .S_ViaEntrada = If(DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.ENTRADA, DataSet.ViaEntradaSalida, Nothing)
+                        .S_ViaSalida = If(DataSet.EntradaSalidaMercancia = eEntradaSalidaMercancia.SALIDA, DataSet.ViaEntradaSalida, Nothing)
                     Else
                         .S_TranspInternac = CInt([Enum].Parse(GetType(EDICartaPorteS_TranspInternac), "No"))
                     End If
