@@ -186,11 +186,14 @@ Public Class CLS_Catalogos_BAL
                     Throw New Exception($"No se encontró el book para el catálogo: {"c_CartaPorteCatalogosVersiones"}")
                 End If
                 versions_table = bookDS.HeaderTable
-                ' DescargarVersiones reports its own errors instead of rethrowing them. The commit
-                ' below therefore runs even when the versions import stopped part way, for example
-                ' after the truncate but before the insert.
-                DescargarVersiones(CallBack, Transaction)
-                Transaction.CommitTransaction()
+                ' DescargarVersiones reports its own errors instead of rethrowing them. When the
+                ' versions import stopped after the truncate it returns False, and the transaction
+                ' is rolled back instead of committed, so the stored versions stay as they were.
+                If DescargarVersiones(CallBack, Transaction) Then
+                    Transaction.CommitTransaction()
+                Else
+                    Transaction.RollBackTransaction()
+                End If
             Catch ex As Exception
                 ' Reached only when opening the versions book or committing fails.
                 Transaction.RollBackTransaction()
@@ -411,10 +414,12 @@ Public Class CLS_Catalogos_BAL
     End Sub
     ''' <summary>
     ''' Imports c_CartaPorteCatalogosVersiones through the caller's transaction. It never commits or
-    ''' rolls back, and reports errors instead of rethrowing, so the caller decides what is kept.
+    ''' rolls back, and reports errors instead of rethrowing. It returns False when an error came
+    ''' after the truncate, so the caller rolls back instead of committing.
     ''' </summary>
-    Private Sub DescargarVersiones(ByVal CallBack As Lorvavex.PROCNASA.BackgroundTask.CLS_BackgroundCallBack, Transaccion As Lorvavex.PROCNASA.DataAccess.CLS_SqlCommandWithTransaction)
+    Private Function DescargarVersiones(ByVal CallBack As Lorvavex.PROCNASA.BackgroundTask.CLS_BackgroundCallBack, Transaccion As Lorvavex.PROCNASA.DataAccess.CLS_SqlCommandWithTransaction) As Boolean
         Dim catalog_name As String = "c_CartaPorteCatalogosVersiones"
+        Dim truncado As Boolean = False
         Try
             System.Console.Write($"Descargando catálogo {catalog_name}... ")
             CallBack.FireEvent(New Lorvavex.PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "PROGRESS", .Obj = New CLS_Catalogos_BAL.DescargaCatalogoResult With {
@@ -469,6 +474,7 @@ Public Class CLS_Catalogos_BAL
                 ' failure.
                 Dim lstrSQLTruncate As String = $"TRUNCATE TABLE {nombreDato}; UPDATE DBCONF_BLOQ SET FOL_ACT = 1 WHERE DES_BLOQ = '{catalog_name}'"
                 Transaccion.ExecuteNonQuery(lstrSQLTruncate)
+                truncado = True
                 Dim bookDS As New Lorvavex.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookDataset(catalog_name, "", Transaccion)
 
                 ' An empty sheet inserts nothing but still reports COMPLETED, and the truncate
@@ -525,15 +531,18 @@ Public Class CLS_Catalogos_BAL
             End Try
         Catch ex As Exception
             ' Errors end here and are reported as PROGRESS with ERROR status. They are not
-            ' rethrown, so DescargarCatalogosCP continues and commits.
+            ' rethrown, so DescargarCatalogosCP continues; it commits only when the error came
+            ' before the truncate.
             System.Console.WriteLine($"Error: {ex.Message}")
             CallBack.FireEvent(New Lorvavex.PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo With {.StepCustom = "PROGRESS", .Obj = New CLS_Catalogos_BAL.DescargaCatalogoResult With {
                                            .Mensaje = $"Error: {ex.Message}",
                                            .Catalogo = catalog_name,
                                            .Estatus = CartaPorteCore.General.CLS_Enumeradores.eStatusStepType.ERROR
                 }})
+            Return Not truncado
         End Try
-    End Sub
+        Return True
+    End Function
     ''' <summary>
     ''' Reads the first worksheet of a file already downloaded, without downloading again. Returns
     ''' Nothing when the file is not there.
