@@ -38,7 +38,7 @@ Public Class CLS_InvoiceControlDAO
             Dim sqlScript As String = My.Resources.CreateInvoiceControlTable
 
             PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(sqlScript, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
-
+            Return True
         Catch ex As Exception
             Dim Msj As String = String.Format("CLS_InvoiceControlDAO.CreateInvoiceControlTable: {0}", ex.Message)
             Console.WriteLine(Msj)
@@ -58,9 +58,7 @@ Public Class CLS_InvoiceControlDAO
         Try
             Dim sqlScript As New StringBuilder
 
-            ' The duplicate check matches Serie and Folio only, not RFCEmisor. A pair already
-            ' present under another issuer therefore blocks the insert and returns False.
-            Dim strSql As String = String.Format("select * from dbInvoiceControl where serie = '{0}' and folio = '{1}'", PROCNASA.Funciones.sqlEscape(serie), PROCNASA.Funciones.sqlEscape(folio))
+            Dim strSql As String = String.Format("select * from dbInvoiceControl where serie = '{0}' and folio = '{1}' and RFCEmisor = '{2}'", PROCNASA.Funciones.sqlEscape(serie), PROCNASA.Funciones.sqlEscape(folio), PROCNASA.Funciones.sqlEscape(rfcEmisor))
             Dim dt As DataTable = Nothing
             ' The check runs on ConnectionString with a 90-second timeout, not through
             ' Transaction. Only the insert itself joins the transaction.
@@ -89,7 +87,7 @@ Public Class CLS_InvoiceControlDAO
         Try
             Dim sqlScript As New StringBuilder
 
-            Dim strSql As String = String.Format("select * from dbInvoiceControl where serie = '{0}' and folio = '{1}'", PROCNASA.Funciones.sqlEscape(serie), PROCNASA.Funciones.sqlEscape(folio))
+            Dim strSql As String = String.Format("select * from dbInvoiceControl where serie = '{0}' and folio = '{1}' and RFCEmisor = '{2}'", PROCNASA.Funciones.sqlEscape(serie), PROCNASA.Funciones.sqlEscape(folio), PROCNASA.Funciones.sqlEscape(rfcEmisor))
             Dim dt As DataTable = Nothing
             dt = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(strSql, ConnectionString, 90)
             If dt Is Nothing OrElse dt.Rows.Count <= 0 Then
