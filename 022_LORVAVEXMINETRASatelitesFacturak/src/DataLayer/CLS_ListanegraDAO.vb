@@ -119,8 +119,11 @@ Namespace DataLayer
             Dim strSql As String = "UPDATE " & HeaderTableName & " SET NUM_DOC = CVE_ENC " _
                               & "UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " & HeaderTableName & ") WHERE CVE_BLOQ = " & CVE_BLOQ
             Dim command As New SqlCommand(strSql, conn)
-            command.ExecuteNonQuery()
-            conn.Close()
+            Try
+                command.ExecuteNonQuery()
+            Finally
+                conn.Close()
+            End Try
         End Sub
         Public Sub TruncateLista()
             '* Encabezado de la lista negra
@@ -132,8 +135,11 @@ Namespace DataLayer
             conn.Open()
             ' Empties the table for every list type at once and leaves FOL_ACT unchanged.
             Dim command As New SqlCommand("Truncate table " + HeaderTableName, conn)
-            command.ExecuteNonQuery()
-            conn.Close()
+            Try
+                command.ExecuteNonQuery()
+            Finally
+                conn.Close()
+            End Try
         End Sub
     End Class
 End Namespace
