@@ -24,8 +24,9 @@ Namespace DataLayer
         Public Const SPComprobanteQRCode As String = "usp_RPT_GetComprobanteQRCode"
 
         ''' <summary>
-        ''' Deletes the rows of one invoice and then lowers the book's folio counter by one in the
-        ''' same batch. Any exception is swallowed, so the caller gets 0 instead of 1.
+        ''' Deletes the rows of one invoice and, in the same batch, lowers the book's folio counter by
+        ''' one when the deleted rows held the latest folio. An exception is logged, and the caller
+        ''' gets 0 instead of 1.
         ''' </summary>
         Public Function DeleteQRCode(ByVal ComprobanteInfo As CLS_ComprobanteInfo) As Integer
             Try
@@ -35,16 +36,17 @@ Namespace DataLayer
 
                 Dim Sql As New StringBuilder
                 With Sql
+                    .AppendLine(String.Format("declare @Num_doc int; select @Num_doc = max(num_doc) from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", HeaderTableName, ComprobanteInfo.Id, ComprobanteInfo.ComprobanteBookId))
                     .AppendLine(String.Format("Delete from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", HeaderTableName, ComprobanteInfo.Id, ComprobanteInfo.ComprobanteBookId))
-                    ' The counter goes down by exactly one, however many rows the delete removed,
-                    ' including none.
-                    .AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' ")
+                    ' The counter goes down by one only when a deleted row held the latest folio.
+                    .AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' and Fol_Act = @Num_doc + 1 ")
                 End With
 
                 SqlHelper.ExecuteNonQuery(Sql.ToString(), ConnectionString)
 
                 Return 1
             Catch ex As Exception
+                Console.WriteLine(String.Format("CLS_QRCodeDAO.DeleteQRCode: {0}", ex.Message))
             End Try
         End Function
 
@@ -60,14 +62,16 @@ Namespace DataLayer
 
                 Dim Sql As New StringBuilder
                 With Sql
+                    .AppendLine(String.Format("declare @Num_doc int; select @Num_doc = max(num_doc) from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", HeaderTableName, Id, BookId))
                     .AppendLine(String.Format("Delete from {0} where ComprobanteId = {1} and comprobanteBookId = {2} ;", HeaderTableName, Id, BookId))
-                    .AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' ")
+                    .AppendLine("Update dbconf_bloq set Fol_Act = (Fol_Act - 1) where des_bloq = 'eFact_QRCode' and Fol_Act = @Num_doc + 1 ")
                 End With
 
                 SqlHelper.ExecuteNonQuery(Sql.ToString(), ConnectionString)
 
                 Return 1
             Catch ex As Exception
+                Console.WriteLine(String.Format("CLS_QRCodeDAO.DeleteQRCode: {0}", ex.Message))
             End Try
         End Function
 
@@ -87,7 +91,7 @@ Namespace DataLayer
 
                 Dim BookMgr As New CLS_MAESTRA() With {.ConnectionString = ConnectionString}
                 Dim HeaderTableName As String = BookMgr.GetHeaderTableName(BookName)
-                If (String.IsNullOrEmpty(HeaderTableName)) Then Throw New Exception(String.Format("No fue posible encontrar la tabla de encabezado del book {0}", HeaderTableName))
+                If (String.IsNullOrEmpty(HeaderTableName)) Then Throw New Exception(String.Format("No fue posible encontrar la tabla de encabezado del book {0}", BookName))
 
                 ' Used when no global user or initials are set.
                 Dim Usuario As String = "LORVAVEX"
@@ -111,7 +115,7 @@ Namespace DataLayer
                         .AppendLine("declare @Cve_bloq int;")
                         .AppendLine("begin tran")
                         ' Only the active ('A') counter row of this book is read.
-                        .AppendLine(String.Format("select @NextFolio = fol_act, @Cve_bloq = cve_bloq from dbconf_bloq where des_bloq = '{0}' and estatus = 'A';", BookName))
+                        .AppendLine(String.Format("select @NextFolio = fol_act, @Cve_bloq = cve_bloq from dbconf_bloq with (updlock) where des_bloq = '{0}' and estatus = 'A';", BookName))
                         .AppendLine("if @@error > 0 rollback tran;")
                         ' The table name comes from the book lookup and cannot be a parameter. All
                         ' the values are bound as parameters.
@@ -174,7 +178,7 @@ Namespace DataLayer
             Try
                 Dim BookMgr As New CLS_MAESTRA() With {.ConnectionString = ConnectionString}
                 Dim HeaderTableName As String = BookMgr.GetHeaderTableName(BookName)
-                If (String.IsNullOrEmpty(HeaderTableName)) Then Throw New Exception(String.Format("No fue posible encontrar la tabla de encabezado del book {0}", HeaderTableName))
+                If (String.IsNullOrEmpty(HeaderTableName)) Then Throw New Exception(String.Format("No fue posible encontrar la tabla de encabezado del book {0}", BookName))
 
                 cnn = New SqlConnection(ConnectionString)
                 cnn.Open()
@@ -183,19 +187,21 @@ Namespace DataLayer
                 With cmd
                     .Connection = cnn
                     .CommandType = CommandType.Text
-                    ' FHA_CAMBIO is written as month-first text, so the server must read dates in
-                    ' that order. The key columns are set to the same values they are matched on,
+                    ' FHA_CAMBIO is passed as a date parameter, so the server's date order does not
+                    ' matter. The key columns are set to the same values they are matched on,
                     ' so in effect only the image and date change.
-                    .CommandText = String.Format("UPDATE {0} SET FHA_CAMBIO = '{1}', ComprobanteBookId = @ComprobanteBookId, ComprobanteId = @ComprobanteId, Direction = @Direction, QRCode = @QRCode WHERE ComprobanteId = @ComprobanteId and ComprobanteBookId = @ComprobanteBookId and Direction = @Direction; select num_doc from {0} WHERE ComprobanteId = @ComprobanteId and ComprobanteBookId = @ComprobanteBookId and Direction = @Direction", HeaderTableName, Format(Now, "MM/dd/yyyy HH:mm:ss"))
+                    .CommandText = String.Format("UPDATE {0} SET FHA_CAMBIO = @FHA_CAMBIO, ComprobanteBookId = @ComprobanteBookId, ComprobanteId = @ComprobanteId, Direction = @Direction, QRCode = @QRCode WHERE ComprobanteId = @ComprobanteId and ComprobanteBookId = @ComprobanteBookId and Direction = @Direction; select num_doc from {0} WHERE ComprobanteId = @ComprobanteId and ComprobanteBookId = @ComprobanteBookId and Direction = @Direction", HeaderTableName)
                     .Parameters.Add(New SqlParameter("@ComprobanteBookId", SqlDbType.Float, 50, "ComprobanteBookId"))
                     .Parameters.Add(New SqlParameter("@ComprobanteId", SqlDbType.Float, 50, "ComprobanteId"))
                     .Parameters.Add(New SqlParameter("@Direction", SqlDbType.Float, 50, "Direction"))
                     .Parameters.Add(New SqlParameter("@QRCode", SqlDbType.VarBinary, Integer.MaxValue, "QRCode"))
+                    .Parameters.Add(New SqlParameter("@FHA_CAMBIO", SqlDbType.DateTime))
 
                     .Parameters("@ComprobanteBookId").Value = QRCodeInfo.ComprobanteBookId
                     .Parameters("@ComprobanteId").Value = QRCodeInfo.ComprobanteId
                     .Parameters("@Direction").Value = QRCodeInfo.Direction
                     .Parameters("@QRCode").Value = QRCodeInfo.QRCode
+                    .Parameters("@FHA_CAMBIO").Value = Now
 
                     Return CInt(.ExecuteScalar())
                 End With
