@@ -35,15 +35,15 @@ Public Class CLS_ReflectionDAO
     ''' Returns the resource text, or Nothing when no resource has that name.
     ''' </summary>
     Public Shared Function LoadEmbeddedScript(ByVal ScriptName As String) As String
-        Dim SRReader As StreamReader
         Dim Sql As String = Nothing
 
         Try
             Dim Stream As Stream = Assembly.GetExecutingAssembly().GetManifestResourceStream(String.Format("LORVAVEX.MINETRA.Satelites.Facturak.{0}", ScriptName))
 
             If Not Stream Is Nothing Then
-                SRReader = New StreamReader(Stream)
-                Sql = SRReader.ReadToEnd()
+                Using SRReader As New StreamReader(Stream)
+                    Sql = SRReader.ReadToEnd()
+                End Using
             End If
         Catch ex As Exception
             ' The log prefix names another method.
