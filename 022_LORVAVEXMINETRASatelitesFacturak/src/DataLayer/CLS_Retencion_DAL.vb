@@ -19,8 +19,7 @@ Namespace DataLayer
     Public Class CLS_Retencion_DAL
         Inherits CLS_BaseDataObject
         ''' <summary>
-        ''' Book holding the captured receipts. It is also used directly as the table name in the
-        ''' report SQL.
+        ''' Book holding the captured receipts.
         ''' </summary>
         Public Const BookName As String = "Retencion_Captura"
         Public Const rptFctrkRetencion As String = "rptFctrkRetencion"
@@ -154,6 +153,7 @@ Namespace DataLayer
             Dim bookID As Integer = BookBL.GetId(BookName)
             Dim MaestraDAL As New CLS_MAESTRA With {.ConnectionString = conString}
             Dim head As String = MaestraDAL.GetHeaderTableName("eFact_CompanyInfo")
+            Dim retenciontable As String = MaestraDAL.GetHeaderTableName(BookName)
             Dim strSQL As New StringBuilder
 
             strSQL.AppendLine("--CREAR TABLA TEMPORAL CON EL RESULTADO DEL CÓDIGO QR")
@@ -172,19 +172,19 @@ Namespace DataLayer
             strSQL.AppendLine(" MONTOTOTAL AS [TOTAL], MONTOTOTALRETEN AS [TOTAL_RETENIDO], SELLO AS [SELLO_DE_CFDI], SELLOSAT AS ")
             strSQL.AppendLine("[SELLO_DE_SAT], ")
             strSQL.AppendLine(" FECHATIMB AS [FECHA_TIMBRADO], RFC  AS [RFC], RAZONSOCIAL AS [RAZON_SOCIAL], NUMCERT AS [NO_SERIECFDI], ")
-            ' With default null concatenation, a null in any address part makes ADRESS null. Only
-            ' NOEXTERIOR is defaulted, to 'SN'.
-            strSQL.AppendLine(" ('CALLE ' + CALLE + ' NO. EXTERIOR ' + ISNULL(NOEXTERIOR,'SN') + ' COLONIA ' + COLONIA + ' MUNICIPIO ")
-            strSQL.AppendLine("' + MUNICIPIO + ' ESTADO ' +")
-            strSQL.AppendLine(" ESTADO + ' ' + PAIS + ' CP. ' + CODIGOPOSTAL) AS [ADRESS], ")
+            ' NOEXTERIOR is defaulted to 'SN'; any other null address part counts as an empty
+            ' string, so ADRESS is never null.
+            strSQL.AppendLine(" ('CALLE ' + ISNULL(CALLE,'') + ' NO. EXTERIOR ' + ISNULL(NOEXTERIOR,'SN') + ' COLONIA ' + ISNULL(COLONIA,'') + ' MUNICIPIO ")
+            strSQL.AppendLine("' + ISNULL(MUNICIPIO,'') + ' ESTADO ' +")
+            strSQL.AppendLine(" ISNULL(ESTADO,'') + ' ' + ISNULL(PAIS,'') + ' CP. ' + ISNULL(CODIGOPOSTAL,'')) AS [ADRESS], ")
             strSQL.AppendLine("RAZNSOCIALRECEP AS [RS_RECEPTOR], ")
             strSQL.AppendLine(" QR ")
-            strSQL.AppendLine(String.Format("FROM {0} ", BookName))
+            strSQL.AppendLine(String.Format("FROM {0} ", retenciontable))
             ' Only the company header row with num_doc 1 is joined.
             strSQL.AppendLine(String.Format("JOIN {0} ON {0}.NUM_DOC = 1 ", head))
             strSQL.AppendLine("JOIN #RESULTADOS ON COMPROBANTEID = @DOC ")
             ' Receipts that have not been generated return no rows.
-            strSQL.AppendLine(String.Format("WHERE ISGENERATED=1 AND {0}.NUM_DOC = @DOC", BookName))
+            strSQL.AppendLine(String.Format("WHERE ISGENERATED=1 AND {0}.NUM_DOC = @DOC", retenciontable))
             strSQL.AppendLine("")
             strSQL.AppendLine("--BORRAR TABLA TEMPORAL ")
             ' Dropped at the end so the batch can run again on the same connection without CREATE
