@@ -28,12 +28,11 @@ Public Class CLS_SATTipoPercepcionDAL
 
         If TablaTipoPercepcion IsNot Nothing Then
             If TablaTipoPercepcion.Rows.Count > 0 Then
-                ' Runs as its own call before the inserts, so every stored row is removed and the
-                ' catalogue is rebuilt only from this table.
+                ' Runs in the same transaction as the inserts, so every stored row is replaced by
+                ' this table, and a failure restores the previous rows.
+                SQL.AppendLine("set xact_abort on")
+                SQL.AppendLine("begin transaction")
                 SQL.AppendLine($"truncate table {m_BookName}")
-                DataAccess.SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
-                ' A fresh builder keeps the truncate from running again with the insert batch.
-                SQL = New StringBuilder
                 For Each row As DataRow In TablaTipoPercepcion.Rows
                     SQL.AppendLine($"if not exists(select num_doc from {m_BookName} where Clave = '{SqlText(row(0))}') ")
                     SQL.AppendLine($"insert into {m_BookName}(Usuario, Clave, Descripcion, AgrupadorSAT)")
@@ -47,6 +46,7 @@ Public Class CLS_SATTipoPercepcionDAL
                 SQL.AppendLine($"select @NextFolio = Max(num_doc) from {m_BookName} ")
                 ' The next folio is the highest num_doc plus one. For example, 30 stores 31.
                 SQL.AppendLine($"update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{m_BookName}'")
+                SQL.AppendLine("commit transaction")
 
             End If
 
