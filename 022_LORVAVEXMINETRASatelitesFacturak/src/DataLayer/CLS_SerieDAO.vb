@@ -276,8 +276,10 @@ Namespace DataLayer
             Dim Builder As New Text.StringBuilder
             Builder.AppendFormat("declare @FolioNumber bigint {0}", vbCrLf)
             Builder.AppendFormat("declare @FolioActual bigint {0}", vbCrLf)
+            Builder.AppendFormat("set xact_abort on {0}", vbCrLf)
+            Builder.AppendFormat("begin tran {0}", vbCrLf)
             Builder.AppendFormat("set @FolioNumber = {1} {0}", vbCrLf, CLng(FolioNumber))
-            Builder.AppendFormat("set @FolioActual = (Select NextFolio from {1} where IsNull(Series,'') = '{2}' AND NUM_DOC > 0) {0}", vbCrLf, TableEnc, SerieText)
+            Builder.AppendFormat("set @FolioActual = (Select NextFolio from {1} with (updlock, holdlock) where IsNull(Series,'') = '{2}' AND NUM_DOC > 0) {0}", vbCrLf, TableEnc, SerieText)
             Builder.AppendFormat("If exists (select num_doc from {1} where IsNull(Series,'') = '{2}' AND NUM_DOC > 0) {0}", vbCrLf, TableEnc, SerieText)
             Builder.AppendFormat("If @FolioNumber > 0 {0}", vbCrLf)
             Builder.AppendFormat("Begin {0}", vbCrLf)
@@ -292,6 +294,7 @@ Namespace DataLayer
             Builder.AppendFormat("Update {1} set NextFolio = NextFolio + 1 where IsNull(Series,'') = '{2}' {0}", vbCrLf, TableEnc, SerieText)
             Builder.AppendFormat("Select @FolioActual As [Folio] {0}", vbCrLf)
             Builder.AppendFormat("End {0}", vbCrLf)
+            Builder.AppendFormat("commit tran {0}", vbCrLf)
             Dim FolioNextNumber As Long = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteScalar(Builder.ToString, ConnectionString)
             Return FolioNextNumber
         End Function
