@@ -106,6 +106,7 @@ Namespace DataLayer.Complementos
                 Dim adaptador As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
                 adaptador.ConnectionString = ConnectionString
                 m_HeaderTableName = adaptador.GetHeaderTableName(m_BookName)
+                If String.IsNullOrEmpty(m_HeaderTableName) Then Return returnValue
 
                 ' The table name comes from the book map and is placed directly in the SQL text.
                 ' The integer id needs no quoting. Rows with num_doc of 0 or less are never
