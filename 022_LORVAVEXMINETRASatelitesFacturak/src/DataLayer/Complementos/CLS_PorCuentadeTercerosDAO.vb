@@ -143,6 +143,7 @@ Namespace DataLayer.Complementos
                 Dim m_DAO As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
                 Dim l_Info As New List(Of CLS_PorCuentadeTercerosInfo)
                 TableName = m_DAO.GetHeaderTableName(m_BookName)
+                If String.IsNullOrEmpty(TableName) Then Return Nothing
                 ' The query is built by formatting Integer arguments, so only numeric text enters
                 ' the WHERE clause. The NUM_DOC>0 condition skips rows whose NUM_DOC is zero or
                 ' negative.
