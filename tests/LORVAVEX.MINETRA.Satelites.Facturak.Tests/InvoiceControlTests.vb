@@ -20,7 +20,7 @@ Public Class InvoiceControlTests
 
     ''' <summary>
     ''' Invoice control (the guard of the automatic XML/PDF sending): the table comes from the lib's
-    ''' install script, a serie/folio is registered once, and marking it processed sticks.
+    ''' install script, a serie/folio is registered once per issuer, and marking it processed sticks.
     ''' </summary>
     <Fact>
     Public Sub RegistersAnInvoiceOnceAndMarksItProcessed()
@@ -29,11 +29,12 @@ Public Class InvoiceControlTests
         Dim control As New CLS_InvoiceControlBAL
 
         Assert.True(control.Insert("A", "100", "AAA010101AAA"))
-        Assert.False(control.Insert("A", "100", "BBB010101BBB"))
+        Assert.False(control.Insert("A", "100", "AAA010101AAA"))
+        Assert.True(control.Insert("A", "100", "BBB010101BBB"))
         control.SetAsProcessed("A", "100", "AAA010101AAA")
 
-        Dim rows As DataTable = DataAccess.SqlHelper.ExecuteDatatable("select RFCEmisor, IsProcessed from dbInvoiceControl", [GLOBAL].CONFIG.SystemConnectionString)
-        Assert.Equal(1, rows.Rows.Count)
+        Dim rows As DataTable = DataAccess.SqlHelper.ExecuteDatatable("select RFCEmisor, IsProcessed from dbInvoiceControl order by RFCEmisor", [GLOBAL].CONFIG.SystemConnectionString)
+        Assert.Equal(2, rows.Rows.Count)
         Assert.Equal("AAA010101AAA", rows.Rows(0)("RFCEmisor").ToString())
         Assert.True(Convert.ToBoolean(rows.Rows(0)("IsProcessed")))
     End Sub
