@@ -268,4 +268,20 @@ Public Class ComprobanteEmitidoTests
 
         Assert.True(Reload(invoice).EstatusRelacion)
     End Sub
+
+    ' Mailing an invoice (PrintAndSendByMail) drops its QR code through CLS_QRCodeBAL.DeleteQRCode; when that QR code is
+    ' not the book's latest, the next QR code saved still takes a number of its own.
+    <Fact>
+    Public Sub DeleteQRCode_OfAnOlderInvoice_KeepsTheNextQRCodeNumberFree()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim qr As New CLS_QRCodeBAL With {.ConnectionString = cs}
+        Dim direction = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas
+        qr.Save(New CLS_QRCodeInfo With {.ComprobanteId = 1, .ComprobanteBookId = 12, .Direction = direction, .QRCode = {1}})
+        Dim latest As Integer = qr.Save(New CLS_QRCodeInfo With {.ComprobanteId = 2, .ComprobanteBookId = 12, .Direction = direction, .QRCode = {2}})
+
+        qr.DeleteQRCode(New CLS_ComprobanteInfo With {.Id = 1, .ComprobanteBookId = 12})
+
+        Dim [next] As Integer = qr.Save(New CLS_QRCodeInfo With {.ComprobanteId = 3, .ComprobanteBookId = 12, .Direction = direction, .QRCode = {3}})
+        Assert.Equal(latest + 1, [next])
+    End Sub
 End Class
