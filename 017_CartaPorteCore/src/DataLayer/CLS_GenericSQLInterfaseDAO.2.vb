@@ -79,10 +79,10 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                                     Dim NewMercan As New CLS_Mercancia With {
                                     .NoIdentificacion = row.Item("NoIdentificacion").ToString.Trim,
                                     .FraccionArancelaria = row.Item("FraccionArancelaria").ToString.Trim,
-                                    .CantidadAduana = IIf(row.Item("CantidadAduana").ToString.Trim <> "", Convert.ToDecimal((row.Item("CantidadAduana").ToString.Trim)), 0),
+                                    .CantidadAduana = If(row.Item("CantidadAduana").ToString.Trim <> "", Convert.ToDecimal((row.Item("CantidadAduana").ToString.Trim)), 0D),
                                     .UnidadAduana = row.Item("UnidadAduana").ToString.Trim,
-                                    .ValorUnitarioAduana = IIf(row.Item("ValorUnitarioAduana").ToString.Trim <> "", Convert.ToDecimal(row.Item("ValorUnitarioAduana").ToString.Trim), 0),
-                                    .ValorDolares = IIf(row.Item("ValorDolares").ToString.Trim <> "", Convert.ToDecimal(row.Item("ValorDolares").ToString.Trim), 0),
+                                    .ValorUnitarioAduana = If(row.Item("ValorUnitarioAduana").ToString.Trim <> "", Convert.ToDecimal(row.Item("ValorUnitarioAduana").ToString.Trim), 0D),
+                                    .ValorDolares = If(row.Item("ValorDolares").ToString.Trim <> "", Convert.ToDecimal(row.Item("ValorDolares").ToString.Trim), 0D),
                                     .DescripcionesEspecificas = New List(Of CLS_DescripcionEspecifica)()
                                     }
                                     NewMercan.DescripcionesEspecificas.Add(DescripEspecifica)
@@ -106,8 +106,8 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                                 ' assigned.
                                 If dt.Rows(0).Item("Subdivision").ToString.Trim <> "" Then .Subdivision = Convert.ToInt32(dt.Rows(0).Item("Subdivision").ToString.Trim)
                                 .Observaciones = dt.Rows(0).Item("Observaciones").ToString.Trim
-                                .TipoCambioUSD = IIf(dt.Rows(0).Item("TipoCambioUSD").ToString.Trim <> "", Convert.ToDecimal(dt.Rows(0).Item("TipoCambioUSD").ToString.Trim), 0)
-                                .TotalUSD = IIf(dt.Rows(0).Item("TotalUSD").ToString.Trim <> "", Convert.ToDecimal(dt.Rows(0).Item("TotalUSD").ToString.Trim), 0)
+                                .TipoCambioUSD = If(dt.Rows(0).Item("TipoCambioUSD").ToString.Trim <> "", Convert.ToDecimal(dt.Rows(0).Item("TipoCambioUSD").ToString.Trim), 0D)
+                                .TotalUSD = If(dt.Rows(0).Item("TotalUSD").ToString.Trim <> "", Convert.ToDecimal(dt.Rows(0).Item("TotalUSD").ToString.Trim), 0D)
 
                                 .Emisor.Curp = dt.Rows(0).Item("EmisorCurp").ToString.Trim
 
@@ -193,7 +193,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
         ' The deepest level under the prefix comes first, and top 1 keeps only that row.
         sqlQuery.AppendLine(String.Format("order by nivelsum desc"))
         Dim dt As DataTable = SqlHelper.ExecuteDatatable(sqlQuery.ToString(), Me.ConnectionString)
-        If Not dt Is Nothing And dt.Rows.Count > 0 Then
+        If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
             Return dt.Rows(0).Item("cvectacontable")
         Else
             Return Nothing
@@ -210,7 +210,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
         ' The lookup goes through FacturakConnectionString, not Me.ConnectionString, so
         ' ecuentacontable is read from that connection.
         Dim dt As DataTable = SqlHelper.ExecuteDatatable(sqlQuery.ToString(), FacturakConnectionString)
-        If Not dt Is Nothing And dt.Rows.Count > 0 Then
+        If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
             Return dt.Rows(0).Item("cvectacontable")
         Else
             Return Nothing
