@@ -172,10 +172,11 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
 						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(ConceptoCCE.ValorUnitarioAduana)))
 						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(ConceptoCCE.ValorDolares)))
 
-						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(ConceptoCCE.DescripcionesEspecificas(0).Marca)))
-						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(ConceptoCCE.DescripcionesEspecificas(0).Modelo)))
-						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(ConceptoCCE.DescripcionesEspecificas(0).SubModelo)))
-						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(ConceptoCCE.DescripcionesEspecificas(0).NumeroSerie)))
+						Dim hasDesc As Boolean = ConceptoCCE.DescripcionesEspecificas IsNot Nothing AndAlso ConceptoCCE.DescripcionesEspecificas.Count > 0
+						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(If(hasDesc, ConceptoCCE.DescripcionesEspecificas(0).Marca, Nothing))))
+						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(If(hasDesc, ConceptoCCE.DescripcionesEspecificas(0).Modelo, Nothing))))
+						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(If(hasDesc, ConceptoCCE.DescripcionesEspecificas(0).SubModelo, Nothing))))
+						MySqlBuilder.Append(String.Format(",'{0}'", SqlTextValue(If(hasDesc, ConceptoCCE.DescripcionesEspecificas(0).NumeroSerie, Nothing))))
 
 						MySqlBuilder.Append(",@IdEncabezado")
 						MySqlBuilder.Append(")")
