@@ -19,6 +19,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     Throw New Exception("La factura que se intenta insertar no contiene detalles.")
                 End If
                 Dim sbCommand As New StringBuilder
+                sbCommand.AppendLine("set xact_abort on;")
                 sbCommand.AppendLine("begin tran;")
 
                 sbCommand.AppendLine(GetInsertHeaderScript(SQLOperationInfo))
@@ -134,6 +135,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     Else
                         sbCommand.AppendLine(String.Format(",{0} = '{1}'", "FacturakFhaHoraCFD", Format(.FacturakFhaHoraCFD, "MM/dd/yyyy HH:mm:ss")))
                     End If
+                    FillEncabezadoSchema()
                     If Not m_EncabezadoSchema Is Nothing AndAlso m_EncabezadoSchema.Columns.Contains("FacturakError") Then
                         sbCommand.AppendLine(String.Format(",{0} = '{1}'", "FacturakError", IIf(.IsError, 1, 0)))
                     End If
@@ -173,6 +175,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     Else
                         sbCommand.AppendLine(String.Format(",{0} = '{1}'", "FacturakFhaHoraCFD", Format(.FacturakFhaHoraCFD, "MM/dd/yyyy HH:mm:ss")))
                     End If
+                    FillEncabezadoSchema()
                     If Not m_EncabezadoSchema Is Nothing AndAlso m_EncabezadoSchema.Columns.Contains("FacturakError") Then
                         sbCommand.AppendLine(String.Format(",{0} = '{1}'", "FacturakError", IIf(.IsError, 1, 0)))
                     End If
