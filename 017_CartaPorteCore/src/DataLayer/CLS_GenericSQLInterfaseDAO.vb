@@ -196,6 +196,7 @@ Namespace DataLayer
                         End If
 
                         Dim oLogic As New CLS_SerieBAL
+                        If Not String.IsNullOrWhiteSpace(ConnString) Then oLogic.ConnectionString = ConnString
                         Dim oSerieInfo As CLS_SerieInfo = oLogic.GetSeriesBySerie(Serie)
                         If Not oSerieInfo Is Nothing Then
                             'Obtengo con el Libro al que pertenece el Documento de PAGO la clave unica del mismo
@@ -245,8 +246,8 @@ Namespace DataLayer
         End Function
 
         ''' <summary>
-        ''' Returns "" for an empty NoControl and for any error, including no matching row, because
-        ''' Rows(0) then throws and the exception is swallowed.
+        ''' Returns "" for an empty NoControl and when no row matches. Other failures, such as a
+        ''' connection error, are rethrown with only their message.
         ''' </summary>
         Public Function GetFoliobyNoControl(BookId As String, NoControl As String, ConnString As String) As String
             Dim nRes As String = ""
@@ -257,10 +258,14 @@ Namespace DataLayer
                     ' Falls back to ConnectionString, not FacturakConnectionString as the other
                     ' lookups do.
                     Dim dtfact As DataTable = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(strSQL.ToString, IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, ConnectionString))
-                    nRes = dtfact.Rows(0).Item("FolioNumber").ToString.Trim
+                    If Not dtfact Is Nothing AndAlso dtfact.Rows.Count > 0 Then
+                        nRes = dtfact.Rows(0).Item("FolioNumber").ToString.Trim
+                    End If
                 End If
             Catch ex As Exception
-
+                Dim sError As String = String.Format("CLS_GenericSQLInterfaseDAO.GetFoliobyNoControl: {0}", ex.Message)
+                Console.WriteLine(sError)
+                Throw New Exception(sError)
             End Try
 
             Return nRes
