@@ -98,7 +98,7 @@ Namespace DataLayer
                             Dim oSucursalBAL As New CLS_SucursalBAL : oSucursalBAL.ConnectionString = FacturakConnectionString
                             ' An empty connection string falls back to this class's
                             ' ConnectionString.
-                            If oSucursalBAL.ConnectionString Is Nothing Then oSucursalBAL.ConnectionString = ConnectionString
+                            If String.IsNullOrEmpty(oSucursalBAL.ConnectionString) Then oSucursalBAL.ConnectionString = ConnectionString
                             Dim oSucursalInfo = oSucursalBAL.GetSucursal(branchWarehouseCode)
                             If oSucursalInfo Is Nothing Then
                                 Throw New Exception(String.Format("No fue posible encontrar la sucursal [{0}].", branchWarehouseCode))
@@ -271,7 +271,6 @@ Namespace DataLayer
                             .IvaRetenido = .IvaRetenido * .Paridad
                             .IsrRetenido = .IsrRetenido * .Paridad
                             .IepsImporte = .IepsImporte * .Paridad
-                            .IepsPorciento = .IepsPorciento * .Paridad
                             .TotalIva = .TotalIva * .Paridad
                             .TotalImporte = .TotalImporte * .Paridad
                             .ISHImporte = .ISHImporte * .Paridad
@@ -350,10 +349,9 @@ Namespace DataLayer
                         .CuentaPago = Row.Item("CuentaPago").ToString.Trim
 
                         .RFC = Row.Item("RFC").ToString.Trim
-                        ' Without a FechaPago value, the current time is kept in the current
-                        ' culture's default format. Only a stored date is turned into the
-                        ' "yyyy-MM-ddTHH:mm:ss" form.
-                        .FechaPago = CStr(DateTime.Now)
+                        ' Without a FechaPago value, the current time is used. Both the current
+                        ' time and a stored date are turned into the "yyyy-MM-ddTHH:mm:ss" form.
+                        .FechaPago = DateTime.Now.ToString("yyyy-MM-ddTHH:mm:ss")
                         If Not IsDBNull(Row.Item("FechaPago")) Then
                             .FechaPago = Row.Item("FechaPago").ToString.Trim
                             ' The text is parsed with the current culture, so a day/month order
@@ -370,12 +368,12 @@ Namespace DataLayer
 
                         .MonedaP = Row.Item("MonedaP").ToString.Trim
 
-                        ' Both currency branches read TipoCambioP. A null or empty rate becomes
-                        ' "", which makes Convert.ToDecimal throw and aborts the whole row.
+                        ' For a currency other than MXN, a null or empty rate becomes "", which
+                        ' makes Convert.ToDecimal throw and aborts the whole row.
                         If .MonedaP.ToString <> "MXN" Then
                             .TipoCambioP = CStr(Convert.ToDecimal(Row.Item("TipoCambioP").ToString.Trim))
                         ElseIf .MonedaP.ToString = "MXN" Then
-                            If String.IsNullOrEmpty(.MonedaP.ToString) Then
+                            If String.IsNullOrEmpty(Row.Item("TipoCambioP").ToString.Trim) Then
                                 .TipoCambioP = CStr(1)
                             Else
                                 .TipoCambioP = CStr(Convert.ToDecimal(Row.Item("TipoCambioP").ToString.Trim))
