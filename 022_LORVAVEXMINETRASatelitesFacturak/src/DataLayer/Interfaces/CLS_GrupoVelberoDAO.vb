@@ -29,6 +29,7 @@ Public Class CLS_GrupoVelberoDAO
                     If Not sRutas Is Nothing AndAlso sRutas.Length > 0 Then
                         For Each sRuta In sRutas
                             Dim File As New FileInfo(sRuta)
+                            sRutaDestinoExcel = mod_path_(gSystemConfig.InputDirectory)
                             ' This try covers one file only. A bad file is reported, mailed and
                             ' moved to the error folder, and the loop goes on with the next file.
                             Try
