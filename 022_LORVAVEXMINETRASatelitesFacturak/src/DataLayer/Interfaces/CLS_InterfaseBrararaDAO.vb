@@ -271,10 +271,10 @@ Namespace DataLayer.Interfaces
                     ' FolioRecibo '125' with LastFolio 120 is selected, and null or empty folios
                     ' count as 0.
                     Builder.AppendLine($"where CveEmpresa = {m_InterfaseConfigurationInfo.IdEmpresa} and iif([FolioRecibo] is not null and FolioRecibo <> '', CLng(FolioRecibo), 0) > {m_InterfaseConfigurationInfo.LastFolio}")
-                    ' The ordering is on the FolioRecibo column as stored. ImportDocuments saves
+                    ' The ordering is on the numeric folio. ImportDocuments saves
                     ' each row's folio in turn, so after the loop LastFolio holds the last row
                     ' processed.
-                    Builder.AppendLine("order by FolioRecibo")
+                    Builder.AppendLine("order by iif([FolioRecibo] is not null and FolioRecibo <> '', CLng(FolioRecibo), 0)")
 
                 Case CLS_InterfaseBrararaInfo.eBrararaMode.Brarara2
                     ' Brarara2 takes the receiver from Clientes instead of the contract tables, and
@@ -285,7 +285,7 @@ Namespace DataLayer.Interfaces
                     Builder.AppendLine("From Recibos")
                     Builder.AppendLine("inner join Clientes on Recibos.CveCliente = Clientes.CveCliente")
                     Builder.AppendLine($"where CveEmpresa = {m_InterfaseConfigurationInfo.IdEmpresa} and iif([FolioRecibo] is not null and FolioRecibo <> '', CLng(FolioRecibo), 0) > {m_InterfaseConfigurationInfo.LastFolio}")
-                    Builder.AppendLine("order by FolioRecibo")
+                    Builder.AppendLine("order by iif([FolioRecibo] is not null and FolioRecibo <> '', CLng(FolioRecibo), 0)")
 
             End Select
 
