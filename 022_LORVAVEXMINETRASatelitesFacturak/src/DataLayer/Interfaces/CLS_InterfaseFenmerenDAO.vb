@@ -66,6 +66,7 @@ Namespace DataLayer.Interfaces
                             ' goes on to the next.
                             For Each _file As String In Archivos
                                 Dim fileinfo As New IO.FileInfo(_file)
+                                DirectorioCompresion = ""
                                 Dim FacturakDigFile As StreamReader = Nothing
                                 Dim FacturakDetFile As StreamReader = Nothing
                                 Dim FacturakCEFile As StreamReader = Nothing
@@ -447,9 +448,9 @@ Namespace DataLayer.Interfaces
                                                                         End If
 
                                                                         .Observaciones = SplitLine(10).Trim()
-                                                                        .TipoCambioUSD = IIf(Not String.IsNullOrEmpty(SplitLine(11).Trim()), Convert.ToDecimal(SplitLine(11).Trim()), 0)
+                                                                        .TipoCambioUSD = If(Not String.IsNullOrEmpty(SplitLine(11).Trim()), Convert.ToDecimal(SplitLine(11).Trim()), 0D)
 
-                                                                        .TotalUSD = IIf(Not String.IsNullOrEmpty(SplitLine(12).Trim()), Convert.ToDecimal(SplitLine(12).Trim()), 0)
+                                                                        .TotalUSD = If(Not String.IsNullOrEmpty(SplitLine(12).Trim()), Convert.ToDecimal(SplitLine(12).Trim()), 0D)
 
                                                                         .Emisor = New Facturak.EntityObjects.Complementos.CLS_Emisor()
                                                                         .Emisor.Curp = SplitLine(13).Trim()
@@ -480,12 +481,10 @@ Namespace DataLayer.Interfaces
 
                                                                         ' Goods start at field 32 in blocks of 12. The first
                                                                         ' block reads fields 32, 33, 37, 40 and 41, and the
-                                                                        ' next block begins at 44. The loop only checks that
-                                                                        ' a block's first field exists, so every block must
-                                                                        ' reach its serial number at mcont + 9 or the file
-                                                                        ' fails.
+                                                                        ' next block begins at 44. A block is read only when
+                                                                        ' it reaches its serial number at mcont + 9.
                                                                         Dim mcont As Integer = 32
-                                                                        While SplitLine.Count >= (mcont + 1)
+                                                                        While SplitLine.Count >= (mcont + 10)
                                                                             'Mercancias en bucle
                                                                             Dim mercancia As New Facturak.Entity.CLS_Mercancia
                                                                             mercancia.NoIdentificacion = SplitLine(mcont).Trim()
@@ -636,10 +635,9 @@ Namespace DataLayer.Interfaces
 
                                     ex = New CoreException(ex.Message, ErrorMessage)
 
-                                    ' DirectorioCompresion is declared outside the loop and is set
-                                    ' only when a file reaches the archive step. For a file that
-                                    ' fails earlier, it still holds the previous file's folder, or
-                                    ' "" for the first file.
+                                    ' DirectorioCompresion is cleared for each file and set only
+                                    ' when the file reaches the archive step. For a file that fails
+                                    ' earlier, it is "".
                                     CoreException.CoreException_MoverArchivosImportacion_AError(fileinfo.Name, DirectorioCompresion)
 
                                     CoreException.CoreException_EnviarCorreoError("ErrorImportacion:" & fileinfo.Name, "")
