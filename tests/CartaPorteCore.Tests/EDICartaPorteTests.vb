@@ -72,4 +72,15 @@ Public Class EDICartaPorteTests
         Assert.Equal({"Juan", "Pedro", "Dueño SA"}, figuras.Select(Function(f) f.S_NombreFigura))
         Assert.Equal({"LIC-1", "LIC-2"}, figuras.Take(2).Select(Function(f) f.S_NumLicencia))
     End Sub
+
+    <Fact>
+    Public Sub CreateCCPByEDIXMLFile_KeepsEachLotsPedimento()
+        NewCartaPorteDatabase()
+        Dim bal As New CLS_EDICartaPorte_BAL
+        Dim dosLotes = Xml.Replace("<MercanciaUbicacion Secuencia=""1"" CantidadARecoger=""2"" />",
+            "<MercanciaUbicacion Secuencia=""1"" CantidadARecoger=""2""><SeriesLotes SerieLote=""L1"" S_Pedimento=""24  47  3807  4000001"" /><SeriesLotes SerieLote=""L2"" S_Pedimento=""24  47  3807  4000002"" /></MercanciaUbicacion>")
+
+        Dim complemento = bal.CreateCCPByEDIXMLFile(XDocument.Parse(dosLotes))
+        Assert.Equal({"24  47  3807  4000001", "24  47  3807  4000002"}, complemento.Mercancias(0).Pedimentos.Select(Function(p) p.Pedimento))
+    End Sub
 End Class

@@ -601,9 +601,7 @@ Namespace BusinessLayer
                             ' removed by DeleteXmlAttributes, and on import the missing departure
                             ' sends FechaHora to the arrival time.
                             .S_FechaHoraLlegada = If(oCCartaPorteUbicacion.TipoUbicacion = eTipoUbicacion.DESTINO, oCCartaPorteUbicacion.FechaHora, New Date())
-                            ' Every origin stop takes the departure time of the first origin
-                            ' found, not its own FechaHora.
-                            .S_FechaHoraSalida = If(oCCartaPorteUbicacion.TipoUbicacion = eTipoUbicacion.ORIGEN, origen.FechaHora, New Date())
+                            .S_FechaHoraSalida = If(oCCartaPorteUbicacion.TipoUbicacion = eTipoUbicacion.ORIGEN, oCCartaPorteUbicacion.FechaHora, New Date())
                             ' The "OR" or "DE" prefix is the contract the reader depends on.
                             ' DeleteXmlAttributes, the import type detection and the ID stripping
                             ' all test for it. Any type other than ORIGEN gets "DE", so "OR" &
@@ -1387,6 +1385,7 @@ Namespace BusinessLayer
 
                             If mercanUbicac.SeriesLotes IsNot Nothing Then
                                 For Each serieLote In mercanUbicac.SeriesLotes
+                                    CCPMercanciaPedimento = New CartaPorteCore.EntityObjects.CLS_CartaPortePedimento_Info.CLS_Pedimento_Info
                                     CCPMercanciaPedimento.Pedimento = serieLote.S_Pedimento
                                     ListCCPPedimentos.Add(CCPMercanciaPedimento)
                                 Next
