@@ -265,7 +265,6 @@ Public Class CLS_Catalogos_BAL
                 IO.Directory.CreateDirectory(strBaseFolder)
             End If
             Dim excel_local_path As String = IO.Path.Combine(strBaseFolder, $"{catalog_name}.xls")
-            Dim myWebClient As New System.Net.WebClient
 
             ' Removes the previous copy so that the file imported is the one just downloaded.
             If IO.File.Exists(excel_local_path) Then
@@ -281,7 +280,9 @@ Public Class CLS_Catalogos_BAL
             If Not IO.File.Exists(excel_local_path) Then
                 ' WebClient.DownloadFile throws on a network or HTTP failure. That is reported as
                 ' this catalog's error before anything in the database is touched.
-                myWebClient.DownloadFile($"https://www.catalogos.example/Downloads/CartaPorte/Catalogos30/{catalog_name}.xls", excel_local_path)
+                Using myWebClient As New System.Net.WebClient
+                    myWebClient.DownloadFile($"https://www.catalogos.example/Downloads/CartaPorte/Catalogos30/{catalog_name}.xls", excel_local_path)
+                End Using
             End If
 
             If Not IO.File.Exists(excel_local_path) Then
@@ -432,7 +433,6 @@ Public Class CLS_Catalogos_BAL
                 IO.Directory.CreateDirectory(strBaseFolder)
             End If
             Dim excel_local_path As String = IO.Path.Combine(strBaseFolder, $"{catalog_name}.xls")
-            Dim myWebClient As New System.Net.WebClient
             ' As in DescargarCatalogo, a failed delete leaves the old file, which is then imported
             ' without downloading.
             If IO.File.Exists(excel_local_path) Then
@@ -444,7 +444,9 @@ Public Class CLS_Catalogos_BAL
             End If
 
             If Not IO.File.Exists(excel_local_path) Then
-                myWebClient.DownloadFile($"https://www.catalogos.example/Downloads/CartaPorte/Catalogos30/{catalog_name}.xls", excel_local_path)
+                Using myWebClient As New System.Net.WebClient
+                    myWebClient.DownloadFile($"https://www.catalogos.example/Downloads/CartaPorte/Catalogos30/{catalog_name}.xls", excel_local_path)
+                End Using
             End If
 
             If Not IO.File.Exists(excel_local_path) Then
