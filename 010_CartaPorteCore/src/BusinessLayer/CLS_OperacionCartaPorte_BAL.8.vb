@@ -434,9 +434,7 @@ Partial Public Class CLS_OperacionCartaPorte_BAL
             End If
             Return cartaporte_info.Id
         Catch ex As Exception
-            ' Only the message is carried over. The original exception is not chained here, so its
-            ' stack is not in this exception.
-            Throw New Exception(String.Format("SaveCartaPorte: {0}", ex.Message))
+            Throw New Exception(String.Format("SaveCartaPorte: {0}", ex.Message), ex)
         End Try
     End Function
 
