@@ -71,10 +71,9 @@ Namespace DataLayer
                                 Dim mFileName As String = ""
 
                                 Dim mEDICartaPorteBAL As New CLS_EDICartaPorte_BAL
-                                ' Replace changes every case-sensitive occurrence of the extension
-                                ' text in the full path. The sibling names assume the extension
-                                ' appears only at the end, for example "a.dig" becomes "a.xml".
-                                Dim mFullFileName As String = Replace(mFileInfo.FullName, mFileInfo.Extension, ".xml", , , vbBinaryCompare)
+                                ' Sibling files differ only in the extension, for example "a.dig"
+                                ' becomes "a.xml".
+                                Dim mFullFileName As String = Path.ChangeExtension(mFileInfo.FullName, ".xml")
 
                                 ' This call sits outside the per-file Try. An exception here goes
                                 ' to the outer Catch and ends the whole run, and the remaining
@@ -93,8 +92,8 @@ Namespace DataLayer
                                         ' extension is checked exactly here.
                                         If String.Compare(mFileInfo.Extension, ".dig", True) = 0 Then
                                             Dim mFullFileNameDIG As String = mFileInfo.FullName
-                                            Dim mFullFileNamePAG As String = Replace(mFileInfo.FullName, mFileInfo.Extension, ".cpo", , , vbBinaryCompare)
-                                            Dim mFullFileNameCOM As String = Replace(mFileInfo.FullName, mFileInfo.Extension, ".com", , , vbBinaryCompare)
+                                            Dim mFullFileNamePAG As String = Path.ChangeExtension(mFileInfo.FullName, ".cpo")
+                                            Dim mFullFileNameCOM As String = Path.ChangeExtension(mFileInfo.FullName, ".com")
 
                                             mFileName = mFullFileNameDIG
 
