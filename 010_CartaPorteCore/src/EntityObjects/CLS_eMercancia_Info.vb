@@ -80,7 +80,7 @@ Namespace EntityObjects
         End Class
 
         Public Function Clone() As Object Implements ICloneable.Clone
-            Dim obj = CType(Me.MemberwiseClone, CLS_CartaPorteMercancia_Info)
+            Dim obj = CType(Me.MemberwiseClone, CLS_eMercancia_Info)
             ' Without this step the copy and the original would share one weight detail object. A
             ' missing detail stays Nothing.
             If obj.DetalleMercancia IsNot Nothing Then
