@@ -153,6 +153,7 @@ Public Class CLS_Addenda
             Dim ClienteAddenda As CLS_AddendaInfo = SelectAddenda(ReceptorRfc, ComprobanteInfo.OperationType, 0)
             If ClienteAddenda IsNot Nothing Then
                 VerifyAddendaInfo(ComprobanteInfo, ClienteAddenda)
+                Return True
             Else
                 'Si el cliente NO tiene configuraciones de addendas, muestro un mensaje y no hago nada.
                 MessageBox.Show("Este cliente no tiene ninguna configuración de Addenda.", _
