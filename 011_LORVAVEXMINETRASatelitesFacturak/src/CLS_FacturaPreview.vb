@@ -129,6 +129,7 @@ Public Class CLS_FacturaPreview
                         Using m As StreamWriter = New StreamWriter(New MemoryStream())
                             m.Write(Report)
                             m.Flush()
+                            m.BaseStream.Position = 0
                             Dim xtraReport1 As DevExpress.XtraReports.UI.XtraReport = DevExpress.XtraReports.UI.XtraReport.FromStream(m.BaseStream, True)
                             CType(xtraReport1.Watermark, DevExpress.XtraPrinting.Drawing.PageWatermark).Text = CStr(IIf(ComprobanteInfo.IsCancelled, "CANCELADO", ""))
                             xtraReport1.XmlDataPath = xmlPDFPath
@@ -250,8 +251,9 @@ Public Class CLS_FacturaPreview
 #End Region
 
     Public Shared Sub ShowPreFacturas()
-        Dim FEC500010 As New xFEC500010
-        FEC500010.ShowDialog()
+        Using FEC500010 As New xFEC500010
+            FEC500010.ShowDialog()
+        End Using
     End Sub
 
 #Region "Funciones Privadas"
@@ -324,6 +326,7 @@ Public Class CLS_FacturaPreview
                         Dim ReportName As String
 
                         Dim myComrpobanteFacturaPDF As New CrystalDecisions.CrystalReports.Engine.ReportDocument()
+                        Try
                         Dim myDiskFileDestinationOptions As CrystalDecisions.Shared.DiskFileDestinationOptions
 
                         Dim dsReporte As DataSet = Nothing
@@ -373,6 +376,10 @@ Public Class CLS_FacturaPreview
 
 
                         myDiskFileDestinationOptions = Nothing
+                        Finally
+                            myComrpobanteFacturaPDF.Close()
+                            myComrpobanteFacturaPDF.Dispose()
+                        End Try
                         If Comprobante Then
                             filename = fileFieldBAL.GetFileName(ComprobanteInfo.ComprobanteBookId, "E", ComprobanteInfo.Id, "PDFFile")
                         Else
