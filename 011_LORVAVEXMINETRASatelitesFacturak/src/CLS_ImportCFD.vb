@@ -165,7 +165,7 @@ Public Class CLS_ImportCFD
                                                     ' has no PDF. The supplier email still goes out with
                                                     ' whatever attachments did succeed.
                                                     Try
-                                                        Dim _tmp = ImportCFDBAL.GetXmlData(_mainRow("CFDXMLString").ToString)
+                                                        Dim _tmp = ImportCFDBAL.GetXmlData(_row("CFDXMLString").ToString)
 
                                                         Dim _ReportBAL As New CLS_ReportBAL()
                                                         Dim _BusinessObject As CLS_ReportInfo = _ReportBAL.GetReport("GetResultFileValidation")
@@ -264,7 +264,7 @@ Public Class CLS_ImportCFD
                             ' attachments, and no verification status is recorded.
                             Dim _BillToEmail As String = _mainRow("EmisorEmail").ToString.Trim
 
-                            If Not String.IsNullOrEmpty(_BillToEmail) Then
+                            If Not String.IsNullOrEmpty(_BillToEmail) AndAlso _EmailTemplate IsNot Nothing AndAlso _EmailTemplate.Id > 0 Then
 
                                 Dim _Emails As String() = Split(_BillToEmail, ";")
                                 Dim _SenderList As New List(Of String)
@@ -278,7 +278,7 @@ Public Class CLS_ImportCFD
                                     Dim _Supplier As New EndUserSupplier
                                     Dim _contactUser As New CLS_ContactUserInfo
 
-                                    If Not IsDBNull(_mainRow("EmisorClave")) Then
+                                    If Not String.IsNullOrEmpty(_mainRow("EmisorClave").ToString.Trim) Then
                                         _contactUser = _Supplier.GetContactInfoByClaveSupplier(CType(_mainRow("EmisorClave").ToString.Trim, Integer))
                                     Else
                                         _contactUser = Nothing
@@ -438,7 +438,7 @@ Public Class CLS_ImportCFD
                                                 ' outside the Try and even when AttachResultFile is
                                                 ' off. A parse failure here reaches the outer Catch
                                                 ' and stops the run.
-                                                _tmp = ImportCFDBAL.GetXmlData(_mainRow("CFDXMLString").ToString)
+                                                _tmp = ImportCFDBAL.GetXmlData(_row("CFDXMLString").ToString)
 
                                                 If gInterfaseBetaConfig Is Nothing Then
                                                     gInterfaseBetaConfig = New CLS_InterfaseBetaConfigBAL().LoadConfiguration()
@@ -520,7 +520,7 @@ Public Class CLS_ImportCFD
                         Else
                             Dim _BillToEmail As String = _mainRow("EmisorEmail").ToString.Trim
 
-                            If Not String.IsNullOrEmpty(_BillToEmail) Then
+                            If Not String.IsNullOrEmpty(_BillToEmail) AndAlso _EmailTemplate IsNot Nothing AndAlso _EmailTemplate.Id > 0 Then
 
                                 Dim _Emails As String() = Split(_BillToEmail, ";")
                                 Dim _SenderList As New List(Of String)
@@ -534,7 +534,7 @@ Public Class CLS_ImportCFD
                                     Dim _Supplier As New EndUserSupplier
                                     Dim _contactUser As New CLS_ContactUserInfo
 
-                                    If Not IsDBNull(_mainRow("EmisorClave")) Then
+                                    If Not String.IsNullOrEmpty(_mainRow("EmisorClave").ToString.Trim) Then
                                         _contactUser = _Supplier.GetContactInfoByClaveSupplier(CType(_mainRow("EmisorClave").ToString.Trim, Integer))
                                     Else
                                         _contactUser = Nothing
