@@ -72,6 +72,7 @@ Public Class CLS_Interface2Zalrevik
 
             For Each uuid In uuidLst
                 ComprobanteInfo = New CLS_ComprobanteInfo()
+                bitacoraEntity = New CLS_BitacoraInfo()
                 ' A new connection per UUID means a rollback only undoes the work for that
                 ' UUID. UUIDs committed earlier stay saved.
                 Connection = New CLS_SqlCommandWithTransaction(ConnectionString)
@@ -453,6 +454,7 @@ Public Class CLS_Interface2Zalrevik
                     For i = 0 To lstDocsRelacionado.Count - 1
                         bitacoraEntity = New CLS_BitacoraInfo()
                         ' Each related document gets its own connection and transaction.
+                        connection.Dispose()
                         connection = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
                         Dim id As Integer = lstDocsRelacionado(i).OperacionId
 
@@ -542,6 +544,8 @@ Public Class CLS_Interface2Zalrevik
 
             End If
             bitacoraEntity.Message = ex.Message
+            bitacoraBAL.Save(bitacoraEntity)
+            Throw
 
         Finally
             If connection IsNot Nothing Then
@@ -584,6 +588,7 @@ Public Class CLS_Interface2Zalrevik
             Dim gMaestraEntity As Entity.CLS_gMaestraInfo
 
             bitacoraEntity = New CLS_BitacoraInfo()
+            connection.Dispose()
             connection = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
 
             ' An empty UUID does nothing and the method returns 0.
@@ -657,6 +662,7 @@ Public Class CLS_Interface2Zalrevik
 
             End If
             bitacoraEntity.Message = ex.Message
+            bitacoraBAL.Save(bitacoraEntity)
 
         Finally
             If connection IsNot Nothing Then
@@ -691,6 +697,7 @@ Public Class CLS_Interface2Zalrevik
 
             For Each uuid In uuidLst
                 ComprobanteInfo = New CLS_ComprobanteInfo()
+                bitacoraEntity = New CLS_BitacoraInfo()
                 Connection = New CLS_SqlCommandWithTransaction(ConnectionString)
                 Try
                     ComprobanteInfo = GetComprobanteInfo(Origen, uuid)
