@@ -23,7 +23,7 @@ Public Class CLS_InvoicesRetencion
         If MessageBox.Show("¿Desea exportar los PDFs seleccionados?.",
                            "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             Dim folderBrow As New FolderBrowserDialog
-            folderBrow.ShowDialog()
+            If folderBrow.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim path As String = folderBrow.SelectedPath
             Dim idRets() As Integer
 
@@ -66,7 +66,7 @@ Public Class CLS_InvoicesRetencion
         If MessageBox.Show("¿Desea exportar los XMLs seleccionados?.",
                            "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             Dim folderBrow As New FolderBrowserDialog
-            folderBrow.ShowDialog()
+            If folderBrow.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim path As String = folderBrow.SelectedPath
             Dim idRets() As Integer
 
@@ -183,15 +183,15 @@ Public Class CLS_InvoicesRetencion
         End If
         Dim bal = New CLS_RetencionesBAL()
         Dim ret As RetencionesEntity = bal.GetRetencion(idRet)
-        If MessageBox.Show(String.Format("¿Desea Cancelar la Factura, Serie: " + ret.Retenciones.Serie + " Folio: " + ret.Retenciones.FolioInt + " ?", idRet), "Seleccione una opción", MessageBoxButtons.YesNo,
+        If MessageBox.Show(String.Format("¿Desea Cancelar la Factura, Serie: " & ret.Retenciones.Serie & " Folio: " & ret.Retenciones.FolioInt & " ?", idRet), "Seleccione una opción", MessageBoxButtons.YesNo,
                            MessageBoxIcon.Question) = DialogResult.Yes Then
             ' Both flags are plain Booleans, so the non-short-circuit And gives the same
             ' result as AndAlso.
             If ret.Retenciones.IsCancelled = True And ret.Retenciones.IsCancelledSAT = True Then
-                MessageBox.Show("El Comprobante CFDI de Retenciones, Serie: " + ret.Retenciones.Serie + " Folio: " + ret.Retenciones.FolioInt + " ya está Cancelado correctamente en el sistema y también en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("El Comprobante CFDI de Retenciones, Serie: " & ret.Retenciones.Serie & " Folio: " & ret.Retenciones.FolioInt & " ya está Cancelado correctamente en el sistema y también en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             ElseIf ret.Retenciones.IsCancelled = True And ret.Retenciones.IsCancelledSAT = False Then
-                MessageBox.Show("El Comprobante CFDI de Retenciones, Serie: " + ret.Retenciones.Serie + " Folio: " + ret.Retenciones.FolioInt + " está Cancelado en el sistema; ahora se enviará al PAC para que su registro en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("El Comprobante CFDI de Retenciones, Serie: " & ret.Retenciones.Serie & " Folio: " & ret.Retenciones.FolioInt & " está Cancelado en el sistema; ahora se enviará al PAC para que su registro en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         End If
     End Sub
