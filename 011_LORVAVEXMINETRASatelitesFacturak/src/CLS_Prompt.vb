@@ -70,6 +70,7 @@ Public Class CLS_Prompt
         ' The text is written back on both OK and Cancel, so callers must check the returned
         ' result.
         value = textBox.Text
+        form.Dispose()
         Return result
     End Function
 End Class
