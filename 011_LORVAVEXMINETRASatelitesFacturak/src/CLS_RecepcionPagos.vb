@@ -109,6 +109,8 @@ Public Class CLS_RecepcionPagos
                         Dim Itemdoc As New CLS_DoctoRelacionado
                         Dim docRelacionados As New List(Of CLS_DoctoRelacionado)
                         Dim saldo1 As Double = 0
+                        contparcialidades = 0
+                        imppagado = 0
 
                         ' Me. selects the class field. The unqualified RecepcionPagoBAL used
                         ' later in this method is the local instance declared above.
@@ -680,6 +682,9 @@ Public Class CLS_RecepcionPagos
                 End If
             End Using
         Catch ex As Exception
+            If OmitirSplash = False AndAlso SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             ' Shown as information, and the function then returns False.
             MessageBox.Show((String.Format("GenerarPago: {0}", ex.Message)), "", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
         End Try
@@ -848,6 +853,9 @@ Public Class CLS_RecepcionPagos
                 End If
             End Using
         Catch ex As Exception
+            If SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             MessageBox.Show((String.Format("GenerarPago_Aldevia: {0}", ex.Message)))
         End Try
     End Function
@@ -1115,6 +1123,9 @@ Public Class CLS_RecepcionPagos
                 End If
             End Using
         Catch ex As Exception
+            If OmitirSplash = False AndAlso SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             MessageBox.Show((String.Format("GenerarPagoGSM_copiaFrm: {0}", ex.Message)), "", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
         End Try
     End Function
@@ -1208,6 +1219,7 @@ Public Class CLS_RecepcionPagos
                     For Each item As CLS_OperacionInfo In OperacionList
 
                         Dim Itemdoc As New CLS_DoctoRelacionado
+                        propinaInsoluta = 0
                         Dim contparcialidades As Integer = 0
                         Dim saldo As Double = 0
                         Dim montoPagadoMo As Double = 0
@@ -1427,6 +1439,9 @@ Public Class CLS_RecepcionPagos
             End Using
 
         Catch ex As Exception
+            If SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             MessageBox.Show((String.Format("GenerarPago: {0}", ex.Message)), "", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
         End Try
     End Function
@@ -1475,6 +1490,7 @@ Public Class CLS_RecepcionPagos
                     For Each item As CLS_OperacionInfo In OperacionList
 
                         Dim Itemdoc As New CLS_DoctoRelacionado
+                        propinaInsoluta = 0
                         Dim contparcialidades As Integer = 0
                         Dim saldo As Double = 0
                         Dim montoPagadoMo As Double = 0
@@ -1711,6 +1727,9 @@ Public Class CLS_RecepcionPagos
             End Using
 
         Catch ex As Exception
+            If SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             MessageBox.Show((String.Format("GenerarPago: {0}", ex.Message)), "", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
         End Try
     End Function
@@ -2002,10 +2021,10 @@ Public Class CLS_RecepcionPagos
                             ' is not built here, because the copy loop below adds that
                             ' document with its stored amounts.
                             If PagoSeleccionado IsNot Nothing Then
-                                Dim NuevaFactura As Boolean = False
+                                Dim NuevaFactura As Boolean = True
                                 ' NuevaFactura ends True only when no document of the selected
                                 ' payment has this UUID. An empty Documentos list leaves it
-                                ' False.
+                                ' True.
                                 For Each docrel As CLS_DoctoRelacionado In PagoSeleccionado.Documentos
                                     If docrel.IdDocumento <> OperacionItem.UUID Then
                                         NuevaFactura = True
@@ -2218,6 +2237,9 @@ Public Class CLS_RecepcionPagos
 
             End Using
         Catch ex As Exception
+            If SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             MessageBox.Show((String.Format("GenerarPago: {0}", ex.Message)), "", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
         End Try
         ' Reached after an error, or when no invoice list was given, so the result is Nothing.
