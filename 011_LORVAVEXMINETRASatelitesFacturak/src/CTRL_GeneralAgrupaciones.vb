@@ -114,10 +114,10 @@ Public Class CTRL_GeneralAgrupaciones
                 ' Negatives get a leading minus instead of parentheses, and values under 1 lose
                 ' the leading zero, so -0.5 shows as "-$.50" under en-US.
                 e.DisplayText = FormatCurrency(e.Value, 2, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.UseDefault)
+            End If
 
-                If e.DataField.Caption = "Registros" Then
-                    e.DisplayText = String.Format("{0:D}", e.Value)
-                End If
+            If e.DataField.Caption = "Registros" Then
+                e.DisplayText = String.Format("{0:D}", e.Value)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.StackTrace, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
