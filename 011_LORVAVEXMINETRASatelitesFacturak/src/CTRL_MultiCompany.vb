@@ -302,6 +302,7 @@ Public Class CTRL_MultiCompany
             ' Code and RFC are stored trimmed.
             ConfigInfo.ProjectsConfigList.Add(New CLS_MultiCompanyConfigInfo.ProjectConfigInfo() With
                 {.Code = CodeTextEdit.Text.Trim, .RFC = RFCTextEdit.Text.Trim, .ProjectId = CInt(IdProjectLookUpEdit.Text.Trim)})
+            ProjectsGridControl.RefreshDataSource()
             DisableControls()
         Catch ex As Exception
             MessageBox.Show(String.Format("OkSimpleButton_Click: {0}", ex.Message),
