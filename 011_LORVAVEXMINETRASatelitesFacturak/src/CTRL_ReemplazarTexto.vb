@@ -8,6 +8,7 @@ Imports LORVAVEX.MINETRA.CoreFoundation.eBOOK
 
 Imports LORVAVEX.MINETRA.WinForms
 Imports DevExpress.XtraEditors
+Imports System.Text.RegularExpressions
 
 Public Class CTRL_ReemplazarTexto
     Public itSaveInfo As Boolean = False
@@ -37,15 +38,19 @@ Public Class CTRL_ReemplazarTexto
                     Dim currenText As String = String.Empty
                     Dim newText As String = String.Empty
 
-                    ' The whole description is upper-cased, so matching ignores case and every
-                    ' saved description ends up fully upper case, while the replacement keeps the
-                    ' case it was typed in. Only the first detail row changes, and an empty detail
-                    ' table throws here, which stops the loop with earlier saves already kept.
-                    currenText = lDM.dtDet.Rows(0)("DescripcionLarga").ToString.ToUpper
-                    If currenText.Contains(Me.Search4TextEdit.Text.ToUpper()) Then
-                        newText = currenText.Replace(Me.Search4TextEdit.Text.ToUpper, Me.Change2TextEdit.Text)
-
-                        lDM.dtDet.Rows(0)("DescripcionLarga") = newText
+                    ' Matching ignores case; the rest of each description keeps its casing, while
+                    ' the replacement keeps the case it was typed in. Every detail row is checked.
+                    Dim changed As Boolean = False
+                    Dim pattern As String = Regex.Escape(Me.Search4TextEdit.Text)
+                    For Each row As System.Data.DataRow In lDM.dtDet.Rows
+                        currenText = row("DescripcionLarga").ToString
+                        If Regex.IsMatch(currenText, pattern, RegexOptions.IgnoreCase) Then
+                            newText = Regex.Replace(currenText, pattern, Function(m As Match) Me.Change2TextEdit.Text, RegexOptions.IgnoreCase)
+                            row("DescripcionLarga") = newText
+                            changed = True
+                        End If
+                    Next
+                    If changed Then
                         ' Saves only documents whose description contained the search text.
                         lDM.Save()
                     End If
@@ -58,10 +63,10 @@ Public Class CTRL_ReemplazarTexto
             End If
 
 
-            Me.Cursor = Cursors.Default
         Catch ex As Exception
             MessageBox.Show(ex.Message & vbCrLf & ex.StackTrace)
         Finally
+            Me.Cursor = Cursors.Default
             If Me.SplashScreenManager1.IsSplashFormVisible Then
                 Me.SplashScreenManager1.CloseWaitForm()
             End If
