@@ -32,8 +32,8 @@ Partial Public Class AgregarSerie_Folios
 
     Private Sub AgregarSerie_Folios_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
-            Call InitData()
             If SerieInfo Is Nothing Then SerieInfo = New CLS_SerieInfo
+            Call InitData()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
@@ -53,7 +53,11 @@ Partial Public Class AgregarSerie_Folios
     Private Sub FileButtonEdit_EditValueChanged(sender As Object, e As EventArgs) Handles FileButtonEdit.EditValueChanged
         ' This fires on every edit, including each typed character and the path set after the
         ' dialog closes.
-        ValidateFile(FileButtonEdit.Text)
+        Try
+            ValidateFile(FileButtonEdit.Text)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
     End Sub
 
     Private Sub TipoOperacionLookUpEdit_EditValueChanged(sender As Object, e As EventArgs) Handles TipoOperacionLookUpEdit.EditValueChanged
