@@ -150,6 +150,7 @@ Public Class xFolios
 
     Private Function GetTipoDocumentoDescription(TipoOperacion As Integer) As String
         Try
+            If dtTIPOS Is Nothing Then Return ""
             ' The filter is built from an Integer, so the value needs no quoting.
             Dim rows() As DataRow = dtTIPOS.Select("num_doc=" & TipoOperacion.ToString)
             If rows IsNot Nothing AndAlso rows.Length > 0 Then
