@@ -35,7 +35,7 @@ Public Class Form1
             If String.IsNullOrEmpty(filePfx) = False Then
                 Dim certificadoPem As String
 
-                certificadoPem = CLS_FileAccess.ReadTextFile(filePfx)
+                certificadoPem = Convert.ToBase64String(System.IO.File.ReadAllBytes(filePfx))
 
                 Dim certificadoBAL As CLS_CertificadoBAL = New CLS_CertificadoBAL
                 Dim certificadoActivo As CLS_CertificadoInfo
