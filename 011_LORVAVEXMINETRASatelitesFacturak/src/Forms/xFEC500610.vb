@@ -80,7 +80,7 @@ Public Class xFEC500610
                     For i As Integer = 0 To CheckMarchSelection.SelectedCount - 1
                         Dim drCredit = CType(CheckMarchSelection.GetSelectedRow(i), DataRowView).Row
 
-                        Dim interesMes As Decimal = CDec(drCredit("Interes"))
+                        Dim interesMes As Decimal = If(IsDBNull(drCredit("Interes")), 0D, CDec(drCredit("Interes")))
                         Dim idCliente As Integer = CInt(drCredit("cliente"))
                         Dim tasaIva As Decimal = CDec(drCredit("IVAIntereses"))
 
@@ -169,7 +169,7 @@ Public Class xFEC500610
 
                     CheckMarchSelection.ClearSelection()
 
-                    ConsultarBarButtonItem.PerformClick()
+                    LoadData()
                 Else
                     MessageBox.Show("Debe seleccionar los creditos de los cuales desea generar su prefactura para intereses.")
                 End If
