@@ -339,7 +339,7 @@ Public Class xFEC840010
                 XtraProgressControl1.Visible = False
                 ' The check marks are cleared on every exit path, including a declined
                 ' confirmation, a cancelled selector and an error.
-                Me.CheckMarkGridSelection.ClearSelection()
+                If Me.CheckMarkGridSelection IsNot Nothing Then Me.CheckMarkGridSelection.ClearSelection()
                 Me.SetProgramMessage("")
                 Me.bEnableEvents = True
                 Me.Cursor = Cursors.Default
@@ -432,6 +432,7 @@ Public Class xFEC840010
                     Me.ChangeDescriptionBarButtonItem.Caption = "Terminar"
 
                     'Instanciamos el control 
+                    If Me.RepositoryItemPopupContainerEdit3.PopupControl IsNot Nothing Then Me.RepositoryItemPopupContainerEdit3.PopupControl.Dispose()
                     Dim NewControlPOPUP As New PopupContainerControl()
 
                     Me.CTRL_FactFija = New CTRL_FacFija()
@@ -615,7 +616,7 @@ Public Class xFEC840010
             ' its current rows. Both bounds are inclusive.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
                 BookDataset = New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eFact_FacturasFijas",
-                           String.Format("SiguienteFecha >= cast('{0}' as datetime) and SiguienteFecha <= cast('{1}' as datetime)", InitialDate, FinalDate))
+                           String.Format("SiguienteFecha >= cast('{0}' as datetime) and SiguienteFecha < dateadd(day, 1, cast('{1}' as datetime))", InitialDate, FinalDate))
                 PrefacturasGridControl.DataSource = BookDataset.HeaderTable
                 PrefacturasGridControl.RefreshDataSource()
                 FacturasFijasBandedGridView.BestFitColumns()
@@ -672,6 +673,7 @@ Public Class xFEC840010
                         NewFactFija.dtDet.Rows(0)("Descripcion") = Me.BarEditItem1.EditValue
                         NewFactFija.Save()
                     Next
+                    Me.SplashScreenManager1.CloseWaitForm()
                 End If
                 ' Runs whether or not the user confirmed, leaving description mode.
                 CancelChanges()
