@@ -564,9 +564,9 @@ Public Class xFEC840011
             Case "0" 'Mensual
                 If Not IsDBNull(Row("SiguienteFecha")) AndAlso IsDate(Row("SiguienteFecha")) Then
                     Dim fecha As Date = Row("SiguienteFecha")
-                    ' Both parts must hold. With today in March, a next date in May of this year
-                    ' is blocked, while a next date in March is allowed.
-                    If fecha.Year >= Now.Year AndAlso fecha.Month > Now.Month Then
+                    ' A later year, or a later month of this year, blocks. With today in March, a
+                    ' next date in May of this year is blocked, while a next date in March is allowed.
+                    If fecha.Year > Now.Year OrElse (fecha.Year = Now.Year AndAlso fecha.Month > Now.Month) Then
                         MessageBox.Show(String.Format("La siguiente fecha para aplicar el documento {0} es hasta el siguiente mes.", Row("num_doc")))
                         Return False
                     End If
