@@ -185,6 +185,7 @@ Partial Public Class xFEC840111
             If Not String.IsNullOrWhiteSpace(CStr(BarEditItem1.EditValue)) Then
                 If MessageBox.Show("Confirma que desea modificar las descripciones de los registros seleccionados?", "Informacion", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     SplashScreenManager1.ShowWaitForm()
+                    Try
                     SplashScreenManager1.SetWaitFormCaption("Esperando conexion")
                     SplashScreenManager1.SetWaitFormDescription("Cambiando descripciones...")
 
@@ -204,6 +205,9 @@ Partial Public Class xFEC840111
                         ' the earlier ones changed.
                         BookDoc.Save()
                     Next
+                    Finally
+                        SplashScreenManager1.CloseWaitForm()
+                    End Try
                 End If
                 ' Runs whether or not the user confirmed, so the edit controls are always reset.
                 CancelChanges()
