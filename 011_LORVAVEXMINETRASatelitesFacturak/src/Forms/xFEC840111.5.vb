@@ -20,6 +20,9 @@ Namespace Forms
 Partial Class xFEC840111
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
+    ' NUM_DOC of the row SendEmail is currently exporting; Nothing outside SendEmail.
+    Private m_PrefacturaNumDoc As Integer? = Nothing
+
 
 #Region "Email"
 
@@ -115,7 +118,9 @@ Partial Class xFEC840111
                     ' GetPrefacturaPDF can return without writing a file (no series, a template
                     ' mismatch, or no report data), so the File.Exists check below is how that is
                     ' detected.
+                    m_PrefacturaNumDoc = m_intNumDoc
                     GetPrefacturaPDF(strExporTempFileName)
+                    m_PrefacturaNumDoc = Nothing
                     If (File.Exists(strExporTempFileName)) Then
                         m_DataFiles(m_DataFiles.Length - 1) = strExporTempFileName
                     Else
@@ -194,6 +199,7 @@ Partial Class xFEC840111
             ' address editor) also unchecks every row, and rows not yet sent must be checked
             ' again. It also restores bEnableEvents, which EmailClienteBarButtonItem_ItemClick
             ' cleared before calling.
+            m_PrefacturaNumDoc = Nothing
             CheckMarkGridSelection.ClearSelection()
             SetProgramMessage("")
             Me.Cursor = Cursors.Default
@@ -342,6 +348,9 @@ Partial Class xFEC840111
 
                 Next
 
+                m_Preguntas += "</table></div>"
+                m_Preguntas += "</td> </tr>"
+
             End If
 
             Return m_Preguntas
@@ -380,7 +389,8 @@ Partial Class xFEC840111
     End Function
 
     ''' <summary>
-    ''' Asks staff for a serie, then exports the focused row's pre-invoice to fileName as PDF. A
+    ''' Asks staff for a serie, then exports the pre-invoice of the row being sent (or the focused
+    ''' row when none is being sent) to fileName as PDF. A
     ''' null or empty series list, the mismatch message or missing report data all end without
     ''' writing the file.
     ''' </summary>
@@ -394,7 +404,7 @@ Partial Class xFEC840111
 
             If lstSeries IsNot Nothing Then
                 If lstSeries.Count > 0 Then
-                    Dim serieId As Integer
+                    Dim serieId As Integer = 1
 
                     Using lookUpSerie As New PROCNASA.Forms.Generic.xFrmSimpleLookUpSelector
                         lookUpSerie.Text = "Serie"
@@ -417,7 +427,7 @@ Partial Class xFEC840111
 
                     End Using
 
-                    Dim m_SerieInfo As Satelites.Facturak.EntityObjects.CLS_SerieInfo = m_SerieBal.GetSerie(1)
+                    Dim m_SerieInfo As Satelites.Facturak.EntityObjects.CLS_SerieInfo = m_SerieBal.GetSerie(serieId)
 
                     Dim m_BookBal As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book
                     Dim m_BookInfo As CoreFoundation.eBook.EntityObjects.CLS_BookInfo = m_BookBal.GetBook(m_SerieInfo.BookId)
@@ -432,9 +442,9 @@ Partial Class xFEC840111
 
                     Dim m_HeaderTableName As [String] = m_BookInfoFactura.HeaderTableName
                     Dim m_BookId As Int32 = m_BookInfoFactura.Id
-                    ' A blank NUM_DOC becomes 0. IIf evaluates both branches, so the cell value is
-                    ' read twice either way.
-                    Dim intNum_Doc As Integer = IIf(FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString().Trim() = "", 0, FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString().Trim())
+                    ' The row being sent is used when SendEmail sets it; otherwise a blank focused
+                    ' NUM_DOC becomes 0. IIf evaluates both branches, so the cell value is read twice.
+                    Dim intNum_Doc As Integer = If(m_PrefacturaNumDoc.HasValue, m_PrefacturaNumDoc.Value, IIf(FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString().Trim() = "", 0, FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString().Trim()))
 
                     m_SerieInfo.BookId = m_BookId
 
@@ -471,7 +481,7 @@ Partial Class xFEC840111
                             System.IO.Directory.CreateDirectory(gSystemConfig.TempDirectory)
                         End If
 
-                        Dim m_ReportDocument As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                        Using m_ReportDocument As New CrystalDecisions.CrystalReports.Engine.ReportDocument
                         SetProgramMessage("Cargando el archivo RPT...")
                         m_ReportDocument.Load(strRPTFullFileName)
                         SetProgramMessage("Estableciendo el origen de datos...")
@@ -493,6 +503,7 @@ Partial Class xFEC840111
                             .ExportOptions.DestinationOptions = m_CurrentDiskFileDestinationOptions
                             .Export()
                         End With
+                        End Using
                     Else
                         MessageBox.Show("No fue posible obtener el origen de datos del reporte para generar el PDF.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
