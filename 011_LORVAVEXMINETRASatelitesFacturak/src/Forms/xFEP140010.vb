@@ -15,11 +15,11 @@ Public Class xFEP140010
                 bEnableEvents = False
 
                 Try
-                    SetProgramMessage($"Espere un momento por favor", $"Cargando las facturas previas a {FechaCorte:dd/MM/yyyy}...")
-
                     ' An unset Date is 01/01/0001, so any cut-off before 1901 falls back to
                     ' yesterday, keeping the current time of day.
                     If FechaCorte < #1/1/1901# Then FechaCorte = Now().AddDays(-1)
+
+                    SetProgramMessage($"Espere un momento por favor", $"Cargando las facturas previas a {FechaCorte:dd/MM/yyyy}...")
                     Dim oComp As New CLS_ComprobanteBAL
                     GridControl1.DataSource = oComp.GetComprobantesHastaLaFecha(FechaCorte)
 
