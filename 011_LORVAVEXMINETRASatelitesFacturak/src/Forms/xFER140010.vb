@@ -61,10 +61,13 @@ Public Class xFER140010
             AgrupationCheckedListBoxControl.DisplayMember = "Descripcion"
             If _CLS_GeneralConfigInfo IsNot Nothing AndAlso Not String.IsNullOrEmpty(_CLS_GeneralConfigInfo.ImportInputDirectory.Trim()) Then
                 If Directory.Exists(_CLS_GeneralConfigInfo.ImportInputDirectory.Trim()) Then
-                    Dim ListSubDirectories As String() = Directory.GetDirectories(_CLS_GeneralConfigInfo.ImportInputDirectory, "AGRUPACION_*")
+                    Dim ListSubDirectories As String() = Directory.GetDirectories(_CLS_GeneralConfigInfo.ImportInputDirectory.Trim(), "AGRUPACION_*")
                     ListAgrupation = New List(Of CLS_Agrupaciones_Info)
                     For Each SubDirectory As String In ListSubDirectories
-                        ListAgrupation.Add(GetDirectoryGroupId(SubDirectory))
+                        Dim _CLS_Agrupaciones_Info As CLS_Agrupaciones_Info = GetDirectoryGroupId(SubDirectory)
+                        If _CLS_Agrupaciones_Info IsNot Nothing Then
+                            ListAgrupation.Add(_CLS_Agrupaciones_Info)
+                        End If
                     Next
                     AgrupationCheckedListBoxControl.DataSource = ListAgrupation
                 Else
