@@ -21,6 +21,7 @@ Public Class ModGlobal
             Dim proyName = ParentForm.Name.ToLower
             Dim strFileName As String = String.Format("{0}\v{1}.xml", gSystemConfig.TempDirectory, proyName)
             gv.SaveLayoutToXml(strFileName)
+            Result = True
 
         Catch ex As Exception
             MessageBox.Show(String.Format("SaveDevexpressLayout: {0}", ex.Message))
