@@ -140,6 +140,8 @@ Public Class frmRegistro_SAT_Facturak
             MessageBox.Show(String.Format("[Ecodex] #{0}: {1}", ex.Code, ex.Message), "Cliente UniTest")
         Catch ex As Exception
             MessageBox.Show("btnRegistro_Click: " + ex.Message)
+        Finally
+            CloseClient(oEcodexTestClient)
         End Try
 
     End Sub
@@ -188,6 +190,8 @@ Public Class frmRegistro_SAT_Facturak
             MessageBox.Show(String.Format("[Ecodex] #{0}: {1}", ex.Code, ex.Message), "Cliente UniTest")
         Catch ex As Exception
             MessageBox.Show("btnRegistro_Click: " + ex.Message)
+        Finally
+            CloseClient(oEcodexRealClient)
         End Try
 
     End Sub
@@ -214,6 +218,8 @@ Public Class frmRegistro_SAT_Facturak
             System.Diagnostics.Process.Start(oUrl)
         Catch ex As Exception
             MessageBox.Show("RegisterCertificateOnTestMode: " + ex.Message)
+        Finally
+            CloseClient(oEcodexTestClient)
         End Try
 
     End Sub
@@ -236,6 +242,8 @@ Public Class frmRegistro_SAT_Facturak
             System.Diagnostics.Process.Start(oUrl)
         Catch ex As Exception
             MessageBox.Show("RegisterCertificateOnProductiveMode: " + ex.Message)
+        Finally
+            CloseClient(oEcodexRealClient)
         End Try
 
     End Sub
@@ -250,6 +258,18 @@ Public Class frmRegistro_SAT_Facturak
         Dim EncodedData As String = System.Convert.ToBase64String(toEncodeAsBytes)
         Return EncodedData
     End Function
+
+    Private Sub CloseClient(ByVal oClient As ICommunicationObject)
+        If oClient.State = CommunicationState.Faulted Then
+            oClient.Abort()
+        Else
+            Try
+                oClient.Close()
+            Catch
+                oClient.Abort()
+            End Try
+        End If
+    End Sub
 #End Region
 
 End Class
