@@ -640,6 +640,7 @@ Public Class xCUS010010
                 ImportCFDBAL.LoadFilesFromDirectory(gGeneralConfig.ImportInputDirectory)
             End If
 
+            XtraProgressControl1.DataBindings.Clear()
             XtraProgressControl1.DataBindings.Add("MaxValue", ImportCFDBAL.ProgressTable, "Maximum")
             XtraProgressControl1.DataBindings.Add("MinValue", ImportCFDBAL.ProgressTable, "Minimum")
             XtraProgressControl1.DataBindings.Add("Value", ImportCFDBAL.ProgressTable, "Value")
@@ -654,7 +655,7 @@ Public Class xCUS010010
 
             Me.Cursor = Cursors.Default
 
-            XtraProgressControl1.Dispose()
+            XtraProgressControl1.Visible = False
         End Try
     End Sub
 
@@ -731,9 +732,8 @@ Public Class xCUS010010
                             Else
                                 dsValidatedDocument = FacturakSRV.ValidateSATRequirementsDetallado(ImportDirectionComboBoxEdit.SelectedIndex, ProcessedPathButtonEdit.Text, ComboBoxEditStatus.SelectedIndex, dtDocs)
                             End If
-                            ' The result is written back to every row with the same FileName,
-                            ' without regard to the folder.
-                            RefreshdtCFDIn(dsValidatedDocument, CType(drDocs("FileName"), String))
+                            ' The result is written back to this grid row only.
+                            RefreshdtCFDIn(dsValidatedDocument, New DataRow() {drDoc})
 
                             Dim PDF As String = ""
                             If gGeneralConfig.IsPDFRequired Then
@@ -871,7 +871,7 @@ Public Class xCUS010010
                 ' still reach the SAT check and the license step below.
                 If ImportCFDBAL.IsValidForImport_MultiRFC(ImportCFDBAL.LoadComprobante(CFDFileName, VersionX), drDoc, NumDoc) Then
                     If Not File.Exists(CFDFileName) Then
-                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(CFDFileName, New System.Text.UTF8Encoding().GetBytes(CFDFileName))
+                        LORVAVEX.EVRERA.BusinessLayer.CLS_FileAccess.WriteFile(CFDFileName, New System.Text.UTF8Encoding().GetBytes(drDoc.Item("CFDXMLString").ToString))
                     End If
                     If ImportCFDBAL.ImportCFD_MultiRFC(CFDFileName, VersionX, drDoc) Then
                         ' The Catch below records the same status code with False and the error
@@ -1005,6 +1005,12 @@ Public Class xCUS010010
             ' Quotes are doubled for the filter syntax. Example: O'B.xml becomes 'O''B.xml'. A
             ' Nothing name matches an empty file name.
             Dim drCFDIn() As DataRow = dtCFDIn.Select(String.Format("Filename = '{0}'", If(FileName, "").Replace("'", "''")))
+            RefreshdtCFDIn(dtCFDInRows, drCFDIn)
+        End If
+    End Sub
+
+    Private Sub RefreshdtCFDIn(ByVal dtCFDInRows As DataTable, ByVal drCFDIn() As DataRow)
+        If dtCFDInRows IsNot Nothing Then
             For Each drDoc As DataRow In drCFDIn
                 drDoc("CFDStruct") = dtCFDInRows.Rows(0)("CFDStruct")
                 drDoc("OriginalString") = dtCFDInRows.Rows(0)("OriginalString")
