@@ -21,7 +21,7 @@ Imports LORVAVEX.EVRERA.DataAccess
 ''' <summary>
 ''' Payment receipt form. DtComplementos holds one row per payment complement, and DtDocRelacionados
 ''' holds its related documents, linked by the ID column. PagoList and PagoInfoExtra hold the
-''' generated payments, one per complement, by position.
+''' generated payments in creation order, and PagoComplementoIds holds each one's complement ID.
 ''' </summary>
 Public Class xFEC1130010
 
@@ -40,6 +40,7 @@ Public Class xFEC1130010
     Private RecepcionPagosBAL As New CLS_RecepcionPagosBAL
     Dim PagoList As New List(Of CLS_Pago)
     Dim PagoInfoExtra As New List(Of String)
+    Dim PagoComplementoIds As New List(Of Integer)
     Dim Extra As String = String.Empty
     Dim Contador As Integer = 0
     Dim ds As New DataSet("Comp")
@@ -59,9 +60,9 @@ Public Class xFEC1130010
             CargarTablaDocRel()
 
             YearSpinEdit.Value = Now.Year
-            ' MonthName follows the current culture. Only Spanish names, or "february", map back
-            ' to a number in GetMesNumber.
-            MonthComboBoxEdit.Text = MonthName(Now.Month)
+            ' The month name is taken from a Spanish culture, because only Spanish names, or
+            ' "february", map back to a number in GetMesNumber.
+            MonthComboBoxEdit.Text = Global.System.Globalization.CultureInfo.GetCultureInfo("es-MX").DateTimeFormat.GetMonthName(Now.Month)
 
             TempGridCheckMarksSelection = New GridCheckMarksSelection(GridViewFacturas)
             TempGridCheckMarksSelectionComplemento = New GridCheckMarksSelection(GridViewComplementos)
@@ -326,8 +327,8 @@ Public Class xFEC1130010
                             pagoSeleccioando = New CLS_Pago
 
                             If TempGridCheckMarksSelectionComplemento.SelectedCount > 0 Then
-                                ' Complement IDs start at 1 (see InsertarComplemento), so
-                                ' ComplementoId - 1 is its PagoList index.
+                                ' PagoComplementoIds gives the PagoList index of this complement's
+                                ' payment.
                                 ComplementoId = CInt(TryCast(TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), DataRowView)("ID"))
                             Else
                                 MessageBox.Show("Solo se puede seleccionar un Nodo de complemento ala Vez", "Complementos", MessageBoxButtons.OK)
@@ -335,13 +336,12 @@ Public Class xFEC1130010
                             End If
 
                             If PagoList.Count > 0 Then
-                                ' PagoList position i belongs to the complement with ID i + 1.
-                                ' Example: with two payments, complement 2 reads PagoList(1) and
-                                ' merges into it, while complement 3 gets Nothing and a new
+                                ' A complement that already has a payment reads it and merges
+                                ' into it, while one without a payment gets Nothing and a new
                                 ' payment is appended.
-                                If Not PagoList.Count < ComplementoId Then
+                                If PagoComplementoIds.Contains(ComplementoId) Then
 
-                                    pagoSeleccioando = PagoList(ComplementoId - 1)
+                                    pagoSeleccioando = PagoList(PagoComplementoIds.IndexOf(ComplementoId))
                                 Else
                                     pagoSeleccioando = Nothing
                                 End If
@@ -360,16 +360,15 @@ Public Class xFEC1130010
                                 'contra los que estaban agrupados 
                                 If pagoSeleccioando IsNot Nothing Then
                                     If pagoSeleccionadoNEW IsNot Nothing Then
-                                        ActualizaCompDocRel(pagoSeleccioando, pagoSeleccionadoNEW, ComplementoId - 1)
+                                        ActualizaCompDocRel(pagoSeleccioando, pagoSeleccionadoNEW, PagoComplementoIds.IndexOf(ComplementoId))
                                     End If
                                 Else
                                     If pagoSeleccionadoNEW IsNot Nothing Then
-                                        ' The new payment is appended, so it lands at
-                                        ' ComplementoId - 1 only when every lower complement
-                                        ' already has a payment. PagoInfoExtra is kept parallel to
-                                        ' PagoList.
+                                        ' The new payment is appended. PagoInfoExtra and
+                                        ' PagoComplementoIds are kept parallel to PagoList.
                                         PagoList.Add(pagoSeleccionadoNEW)
                                         PagoInfoExtra.Add(Extra)
+                                        PagoComplementoIds.Add(ComplementoId)
                                         setDoctoRel(pagoSeleccionadoNEW, ComplementoId)
                                         ActualizaComplementos(pagoSeleccionadoNEW)
                                         TempGridCheckMarksSelection.ClearSelection()
@@ -406,10 +405,11 @@ Public Class xFEC1130010
         If DtComplementos.Rows.Count > 0 Then
             If DtDocRelacionados.Rows.Count > 0 Then
                 If Not SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.ShowWaitForm()
-                ' PagoInfoExtra holds comma-separated text for the last complement worked on. Part
-                ' 0 fills ResidenciaFiscal and part 1 fills NumRegIdTrib, so the text must contain
-                ' at least one comma.
-                Dim randomPago = PagoInfoExtra(ComplementoId - 1).Split(",")
+                ' PagoInfoExtra holds comma-separated text for the last complement worked on, or
+                ' the first payment's when that complement was deleted. Part 0 fills
+                ' ResidenciaFiscal and part 1 fills NumRegIdTrib, so the text must contain at least
+                ' one comma.
+                Dim randomPago = PagoInfoExtra(Math.Max(PagoComplementoIds.IndexOf(ComplementoId), 0)).Split(",")
 
                 If String.IsNullOrEmpty(OperacionList(0).ResidenciaFiscal) Then OperacionList(0).ResidenciaFiscal = If(randomPago(0) IsNot Nothing, randomPago(0), String.Empty)
                 If String.IsNullOrEmpty(OperacionList(0).NumRegIdTrib) Then OperacionList(0).NumRegIdTrib = If(randomPago(1) IsNot Nothing, randomPago(1), String.Empty)
@@ -438,8 +438,10 @@ Public Class xFEC1130010
 
                 Dim oBal As New CLS_OperacionBAL
 
-                OperacionPago.Id = Comprobante.OperationId
-                OperacionPago.BookId = Comprobante.OperationBookId
+                If Comprobante IsNot Nothing Then
+                    OperacionPago.Id = Comprobante.OperationId
+                    OperacionPago.BookId = Comprobante.OperationBookId
+                End If
                 oBal.Save(OperacionPago)
 
                 If Comprobante IsNot Nothing Then
@@ -489,13 +491,17 @@ Public Class xFEC1130010
 
                 For row As Integer = 0 To GridViewComplementos.DataRowCount - 1
                     If GridViewComplementos.GetRowCellValue(row, "ID") = IDSelect Then
-                        ' The grid row index is used as the DtComplementos and PagoList index, so
-                        ' grid order must match table order for the right complement and payment
-                        ' to be removed.
+                        ' The grid row index is used as the DtComplementos index, so grid order
+                        ' must match table order for the right complement to be removed.
                         DtComplementos.Rows.RemoveAt(row)
                         TotalRowDocRel = DtDocRelacionados.Rows.Count - 1
 
-                        If PagoList.Count > row Then PagoList.RemoveAt(row)
+                        If PagoComplementoIds.Contains(IDSelect) Then
+                            Dim PosPagoBorrado As Integer = PagoComplementoIds.IndexOf(IDSelect)
+                            PagoList.RemoveAt(PosPagoBorrado)
+                            PagoInfoExtra.RemoveAt(PosPagoBorrado)
+                            PagoComplementoIds.RemoveAt(PosPagoBorrado)
+                        End If
                         For Each dr As DataRow In DtDocRelacionados.Rows
 
                             If dr("ID") = IDSelect Then
@@ -541,15 +547,14 @@ Public Class xFEC1130010
                     ' parcialidad 1, ImpSaldoAnt 500, insoluto 350.
                     For Each item As CLS_DoctoRelacionado In DocRelacionadoList
 
-                        ' After RemoveAt(row) above, PagoList(PosActual) holds the payment that
-                        ' followed the deleted one. PosPago then moves one step for each later
-                        ' matching row. This assumes those rows appear in table order, one per
-                        ' following complement.
+                        ' For each later matching row, PosPago is looked up from the row's
+                        ' complement ID in PagoComplementoIds.
                         PosPago = PosActual
 
                         For Each dr As DataRow In DtDocRelacionados.Rows
 
                             If dr("ID") > IDSelect AndAlso dr("IdDocumento") = item.IdDocumento Then
+                                PosPago = PagoComplementoIds.IndexOf(CInt(dr("ID")))
 
                                 dr("NumParcialidad") -= 1
                                 dr("ImpSaldoAnt") = CDbl(dr("ImpSaldoAnt")) + CDbl(item.ImpPagado)
@@ -581,6 +586,8 @@ Public Class xFEC1130010
                 DtComplementos.Rows.Clear()
                 DtDocRelacionados.Rows.Clear()
                 PagoList.Clear()
+                PagoInfoExtra.Clear()
+                PagoComplementoIds.Clear()
                 TempGridCheckMarksSelection.ClearSelection()
                 TempGridCheckMarksSelectionComplemento.ClearSelection()
             Else
@@ -995,8 +1002,8 @@ Public Class xFEC1130010
             PagoList(IDSelect).Documentos = Pago.Documentos
             PagoInfoExtra(IDSelect) = Extra
 
-            ' IDSelect is the PagoList index, so adding 1 turns it back into the complement ID.
-            setDoctoRel(Pago, IDSelect + 1)
+            ' IDSelect is the PagoList index, so PagoComplementoIds gives back the complement ID.
+            setDoctoRel(Pago, PagoComplementoIds(IDSelect))
             ActualizaComplementos(Pago)
             TempGridCheckMarksSelection.ClearSelection()
             TempGridCheckMarksSelectionComplemento.ClearSelection()
