@@ -341,6 +341,7 @@ Partial Public Class xFEC1130011
             SplashScreenManager1.ShowWaitForm()
         End If
 
+        Try
         ' PagoInfoExtra(0) is expected as "residence,tax id". Without a comma it becomes ",", so
         ' Split always yields at least two elements and arrExtras(1) can be indexed. For example,
         ' "A,B" gives ResidenciaFiscal "A" and NumRegIdTrib "B".
@@ -372,6 +373,10 @@ Partial Public Class xFEC1130011
             Next
         End If
 
+
+        If Me.OperacionList.Count = 0 Then
+            Throw New Exception("No se encontraron operaciones para los documentos relacionados.")
+        End If
 
         ' Only the first operation supplies receptor data for the payment receipt. Values it
         ' already has are kept.
@@ -419,6 +424,10 @@ Partial Public Class xFEC1130011
                                                                           Nothing,
                                                                           Nothing)
 
+        If ComprobanteInfo Is Nothing Then
+            Throw New Exception("No fue posible timbrar el pago.")
+        End If
+
         ' The accounting entry is generated only for setting 0. Otherwise cxcFolioPoliza keeps
         ' whatever value it already holds.
         If MOD_General.gGeneralConfig.idCxCProcesoDeContabilizacion = 0 Then
@@ -456,6 +465,13 @@ Partial Public Class xFEC1130011
 
         ' Closes only after stamping and saving have completed.
         Me.Close()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Timbrar Pago", MessageBoxButtons.OK)
+        Finally
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
+        End Try
     End Sub
 
     Private Sub SimpleButtonVistaPrevia_Click(sender As System.Object, e As System.EventArgs) Handles SimpleButtonVistaPrevia.Click
