@@ -25,12 +25,13 @@ Partial Public Class xFEC1130011
             If DialogResult.OK = MessageBox.Show(msg, "Complementos", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) Then
                 For IR As Integer = 0 To GridViewComplementos.DataRowCount - 1
                     If GridViewComplementos.GetRowCellValue(IR, "ID") = IdComplemento Then
-                        DtComplementos.Rows.RemoveAt(IR)
+                        Dim dsIdx As Integer = GridViewComplementos.GetDataSourceRowIndex(IR)
+                        DtComplementos.Rows.RemoveAt(dsIdx)
                         child = DtDocRelacionados.Rows.Count - 1
                         ' PagoList may be shorter than the grid, so it is trimmed only when it has
                         ' an entry at this position.
-                        If PagoList.Count > IR Then
-                            PagoList.RemoveAt(IR)
+                        If PagoList.Count > dsIdx Then
+                            PagoList.RemoveAt(dsIdx)
                         End If
 
                         ' Matching rows are only collected here and removed in the next loop,
@@ -72,6 +73,7 @@ Partial Public Class xFEC1130011
                     Dim insertaNeteo As Boolean = False
                     Dim idx As Integer = 0
                     For Each complemento As Complementos.CLS_DoctoRelacionado In docRelList
+                        registroDevueltoNoPagado = False
                         For Each operacion In DeletedOperacionList
                             If operacion.UUID = complemento.IdDocumento Then
                                 ' The paid amount goes back onto the operation's balance. For USD
@@ -148,6 +150,7 @@ Partial Public Class xFEC1130011
                     End If
                 Else
                     For Each complemento As Complementos.CLS_DoctoRelacionado In docRelList
+                        registroDevueltoNoPagado = False
                         For Each operacion In DeletedOperacionList
                             If operacion.UUID = complemento.IdDocumento Then
                                 operacion.TotalImporte = operacion.TotalImporte + If(operacion.Moneda = "USD", CDbl(complemento.ImpPagado) * Convert.ToDouble(operacion.Paridad), complemento.ImpPagado)
@@ -171,7 +174,7 @@ Partial Public Class xFEC1130011
                         For Each ope In OperacionList
                             DeletedOperacionList.Remove(ope)
                             For Each option1 In Auto_OperacionList
-                                If option1.UUID = ope.UUID Then
+                                If option1.UUID = ope.UUID AndAlso option1 IsNot ope Then
                                     option1.TotalImporte = Convert.ToDouble(option1.TotalImporte) + Convert.ToDouble(ope.TotalImporte)
                                 End If
                             Next
