@@ -35,12 +35,11 @@ Partial Public Class xFEC1130011
             f.SplashScreenManager1 = SplashScreenManager1
             f.ProgramMessageBarStaticItem = ProgramMessageBarStaticItem
 
-            ComplementoId = CType(GridViewComplementos.GetRowCellValue(Index, "ID").ToString, Integer)
-
             If Index >= 0 Then
+                ComplementoId = CType(GridViewComplementos.GetRowCellValue(Index, "ID").ToString, Integer)
 
                 If (PagoList.Count > 0) Then
-                    If PagoList.Count >= Index Then
+                    If PagoList.Count > Index Then
                         pagoInf = PagoList(Index)
                     Else
                         pagoInf = Nothing
@@ -52,7 +51,7 @@ Partial Public Class xFEC1130011
                 ' The deleted list is checked first and at most one operation is taken, matched on
                 ' the first document's IdDocumento.
                 For Each _operacion As CLS_OperacionInfo In Me.DeletedOperacionList
-                    If pagoInf.Documentos(0).IdDocumento = _operacion.UUID Then
+                    If pagoInf IsNot Nothing AndAlso pagoInf.Documentos(0).IdDocumento = _operacion.UUID Then
                         Auto_OperacionInfoList.Add(_operacion)
                         Exit For
                     End If
@@ -62,7 +61,7 @@ Partial Public Class xFEC1130011
                 ' matched.
                 If Auto_OperacionInfoList Is Nothing Or Auto_OperacionInfoList.Count = 0 Then
                     For Each _operacion As CLS_OperacionInfo In Me.Auto_OperacionList
-                        If pagoInf.Documentos(0).IdDocumento = _operacion.UUID Then
+                        If pagoInf IsNot Nothing AndAlso pagoInf.Documentos(0).IdDocumento = _operacion.UUID Then
                             Auto_OperacionInfoList.Add(_operacion)
                             Exit For
                         End If
@@ -191,7 +190,7 @@ Partial Public Class xFEC1130011
                             Dim ImportePagado As Integer = 0
                             Dim ImporteDiferencia As Double = 0
 
-                            For aux As Integer = 0 To PagoOperacionList.Count - 1
+                            For aux As Integer = 0 To pagoInfAux.Documentos.Count - 1
 
                                 If aux = 3 Then
                                     aux = 3
@@ -302,7 +301,7 @@ Partial Public Class xFEC1130011
                                     If pagoDoc.IdDocumento = pagoDoc2.UUID Then
                                         ' The removed document's paid amount is returned to the
                                         ' invoice's pending balance.
-                                        pagoDoc2.TotalImporte += CDbl(pagoDoc.ImpPagado)
+                                        pagoDoc2.TotalImporte += If(pagoDoc2.Moneda = "USD", CDbl(pagoDoc.ImpPagado) * CType(pagoDoc2.Paridad, Double), CDbl(pagoDoc.ImpPagado))
                                         PagoOperacionList.Add(pagoDoc2)
                                         If pagoDoc2.TotalImporte > Decimal.Zero Then
                                             ' Removal from DeletedOperacionList is deferred to a
@@ -315,8 +314,8 @@ Partial Public Class xFEC1130011
                                 Next
 
                                 For Each pagoDoc2 In Me.Auto_OperacionList
-                                    If pagoDoc.IdDocumento = pagoDoc2.UUID Then
-                                        pagoDoc2.TotalImporte += CDbl(pagoDoc.ImpPagado)
+                                    If pagoDoc.IdDocumento = pagoDoc2.UUID AndAlso Not OperacionInfoList.Contains(pagoDoc2) Then
+                                        pagoDoc2.TotalImporte += If(pagoDoc2.Moneda = "USD", CDbl(pagoDoc.ImpPagado) * CType(pagoDoc2.Paridad, Double), CDbl(pagoDoc.ImpPagado))
                                         PagoOperacionList.Add(pagoDoc2)
                                     End If
                                 Next
