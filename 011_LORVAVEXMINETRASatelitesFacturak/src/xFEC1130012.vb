@@ -180,7 +180,7 @@ Public Class xFEC1130012
             ' stay in the same order.
             If rw >= 0 Then
                 If PagoList.Count > 0 Then
-                    If PagoList.Count >= rw Then
+                    If PagoList.Count > rw Then
                         PagoOriginal = (PagoList.Item(rw))
                     Else
                         PagoOriginal = Nothing
@@ -426,7 +426,7 @@ Public Class xFEC1130012
                             For Each i As CLS_DoctoRelacionado In DocumentsToDelete
                                 For Each j As CLS_OperacionInfo In DeletedOperacionList
                                     If i.IdDocumento = j.UUID Then
-                                        j.TotalImporte += i.ImpPagado
+                                        j.TotalImporte += If(j.Moneda = "USD", i.ImpPagado * j.Paridad, CDbl(i.ImpPagado))
                                         NewOper.Add(j)
                                         If j.TotalImporte > 0 Then
                                             Auto_OperacionList.Add(j)
@@ -435,8 +435,8 @@ Public Class xFEC1130012
                                     End If
                                 Next
                                 For Each j As CLS_OperacionInfo In Auto_OperacionList
-                                    If i.IdDocumento = j.UUID Then
-                                        j.TotalImporte += i.ImpPagado
+                                    If i.IdDocumento = j.UUID AndAlso Not PagoNuevoLista.Contains(j) Then
+                                        j.TotalImporte += If(j.Moneda = "USD", i.ImpPagado * j.Paridad, CDbl(i.ImpPagado))
                                         NewOper.Add(j)
                                     End If
                                 Next
@@ -585,6 +585,7 @@ Salir:
                         ' When no operations were passed in, they are rebuilt from every related
                         ' document in PagoList, one operation per document.
                         If OperacionList Is Nothing OrElse OperacionList.Count <= 0 Then
+                            If OperacionList Is Nothing Then OperacionList = New List(Of CLS_OperacionInfo)
                             For Each a As CLS_Pago In PagoList
                                 For Each b As CLS_DoctoRelacionado In a.Documentos
                                     Dim OperacionInfo As New CLS_OperacionInfo
@@ -644,6 +645,7 @@ Salir:
                         ' receipt and is saved, and finally every payment is linked to that
                         ' receipt.
                         Dim ComprobantePago As CLS_ComprobanteInfo = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago(PagoList), Nothing, Nothing)
+                        If ComprobantePago Is Nothing Then Throw New Exception("No fue posible timbrar el pago.")
                         If gGeneralConfig.idCxCProcesoDeContabilizacion = 0 Then
                             SplashScreenManager1.SetWaitFormDescription("Generar la póliza contable...")
                             OperacionPago.cxcFolioPoliza = RecepcionPagosBAL.GenerarPolizaPagoMulti(PagoList, False, IdClienteAux, Nothing, Date.MinValue)
