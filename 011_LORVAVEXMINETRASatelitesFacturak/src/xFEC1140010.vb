@@ -90,17 +90,17 @@ Public Class xFEC1140010
                 Dim result = MessageBox.Show("Desea Timbrar los PrePagos Seleccionados?", "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
 
                 If result = 6 Then
+                    XtraProgressControl1.Visible = True
+                    XtraProgressControl1.BringToFront()
+
+                    XtraProgressControl1.Reset()
+                    Me.XtraProgressControl1.MaxValue = TempGridCheckMarksSelection.SelectedCount
+
                     ' Each row has its own Try, so a failed row shows its message and the loop
                     ' goes on with the next one. Work already saved for that row is kept.
                     For iSelectedCount As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
 
                         Try
-                            XtraProgressControl1.Visible = True
-                            XtraProgressControl1.BringToFront()
-
-                            XtraProgressControl1.Reset()
-                            Me.XtraProgressControl1.MaxValue = TempGridCheckMarksSelection.SelectedCount
-
                             Dim PrepagoRow As New CLS_OperacionBAL
                             Dim OperacionDAO As New CLS_OperacionDAO
                             Dim OperacionPrepago As New CLS_OperacionInfo
@@ -197,9 +197,9 @@ Public Class xFEC1140010
                                     Email &= If(Not String.IsNullOrEmpty(EmailPrepago), EmailPrepago, String.Empty)
                                     ' With receiver A and default D the result is "A;D". With no
                                     ' receiver it is "D", and with no default it is "A". If the
-                                    ' receiver equals the default, or both are empty, the result
-                                    ' is empty.
-                                    Email = If(String.Compare(Email, gSystemConfig.DefaultMail) = 0, String.Empty, $"{Email}{If(Not String.IsNullOrEmpty(gSystemConfig.DefaultMail), If(Not String.IsNullOrEmpty(Email), $";{gSystemConfig.DefaultMail}", gSystemConfig.DefaultMail), String.Empty)}")
+                                    ' receiver equals the default, the result is that address
+                                    ' once; if both are empty, the result is empty.
+                                    Email = If(String.Compare(Email, gSystemConfig.DefaultMail) = 0, Email, $"{Email}{If(Not String.IsNullOrEmpty(gSystemConfig.DefaultMail), If(Not String.IsNullOrEmpty(Email), $";{gSystemConfig.DefaultMail}", gSystemConfig.DefaultMail), String.Empty)}")
 
                                     Rp.EnvioCorreoPago(ListaCdfiComplemento(0).Id, Email, True, False, False, "", "")
 
@@ -283,6 +283,7 @@ Public Class xFEC1140010
                     Dim SerieBO As New CLS_SerieBAL
                     Dim SerieInfo As CLS_SerieInfo = SerieBO.GetSeriesBySerie(Serie)
                     OperacionPrepago = CdfiOperacionBO.GetOperacionByComprobante(SerieInfo, SerieInfo.BookId, CInt(IdPrepagoComplemento))
+                    ComplementoPago = ReceptorPagoBO.GetComplementoByPrepago(SerieInfo.BookId, CInt(IdPrepagoComplemento))(0)
                     ComplementoPago.FechaPago = Convert.ToDateTime(ComplementoPago.FechaPago).ToString("yyyy-MM-ddTHH:mm:ss")
 
                     Dim ListaComplemento As New List(Of CLS_Pago)
@@ -290,8 +291,8 @@ Public Class xFEC1140010
 
                     Using NuevoPago As New xFEC1120010
 
-                        ' These two values are declared outside the document loop. A document with
-                        ' no matching UUID keeps the values found for the previous document.
+                        ' These two values are declared outside the document loop and reset for
+                        ' each document, so a document with no matching UUID uses 0.
                         Dim numParcialidadAux As Integer = 0
                         Dim impPagadoAux As Double = 0
                         Dim ListadoDoctosRelacionadosPagoAux As New System.Collections.Generic.List(Of CLS_DoctoRelacionado)
@@ -306,6 +307,8 @@ Public Class xFEC1140010
                             NuevoPago.Pago.MonedaP = ComplementoPago.MonedaP
 
                             For Each Documento As CLS_DoctoRelacionado In ComplementoPago.Documentos
+                                numParcialidadAux = 0
+                                impPagadoAux = 0
                                 Dim InfoDoctoRel As New CLS_DoctoRelacionado
                                 Dim listaDoctosRel As New List(Of CLS_DoctoRelacionado)
                                 Dim impPagadoDR As Double = 0
@@ -410,7 +413,7 @@ Public Class xFEC1140010
                                 Dim listComplementosAux As New List(Of CLS_Pago)
                                 listComplementosAux.Add(NuevoPago.Pago)
 
-                                ListaComplemento(0).Id = ReceptorPagoBO.Save(ListaComplemento)
+                                listComplementosAux(0).Id = ReceptorPagoBO.Save(listComplementosAux)
                             End If
 
                         End If
