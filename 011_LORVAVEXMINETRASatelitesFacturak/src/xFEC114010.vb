@@ -533,6 +533,7 @@ Public Class xFEC114010
                 Me.ProgressPanel3.Description = String.Format("Procesando registro {0} de {1}", i.ToString(), sum_registros.ToString())
                 Windows.Forms.Application.DoEvents()
                 i += 1
+                If Not String.IsNullOrEmpty(cdr("CveCtaContable").ToString()) Then Continue For
                 Dim CuentaTemp As New eBook.EntityObjects.DefaultBooks.CLS_CuentaContableInfo()
                 ' TempCveCtaContable must hold a key; the products page refuses to advance while
                 ' any row lacks one.
@@ -764,6 +765,7 @@ Public Class xFEC114010
                 sender.Text = dr("CveCtaContable").ToString().Trim()
                 sender.Tag = dr("CveCtaContable")
             End If
+            Me.SetProgramMessage("")
         Catch ex As Exception
             MessageBox.Show(String.Format("Cuentas_Help: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.SetProgramMessage("")
