@@ -397,7 +397,9 @@ Public Class xFEC1160010
                         End If
 
                         'Importar Proveedores
-                        ImportSuppliers(dtSuppliers, Nothing, Nothing)
+                        If Not ImportSuppliers(dtSuppliers, Nothing, Nothing) Then
+                            Throw New Exception($"No se encuentra vinculado el campo RFC en el archivo de Excel: {CurrentExcel}")
+                        End If
 
                         Try
                             LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.AppendToLogFile($"ValidaNET.{MyBase.Name}({Me.Text}): {NameOf(AutomaticImport)}: {$"Archivo procesado correctamente: {CurrentExcel}"}")
@@ -640,8 +642,8 @@ Public Class xFEC1160010
                 If Not IsAutomatic Then
                     MessageBox.Show("No se encuentra vinculado el campo RFC, este campo es requerido. Verifique el vínculo de este campo y que su archivo de Excel contenga esta columna.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
-                ' This returns False without throwing. AutomaticImport only reacts to exceptions,
-                ' so it files such a workbook as processed.
+                ' This returns False without throwing. AutomaticImport treats False as a failed
+                ' file and moves the workbook to the error folder.
                 Return False
             End If
 
@@ -684,9 +686,8 @@ Public Class xFEC1160010
                     End If
 
                     ' This rewrites the shared GLOBAL.CONFIG connection strings for this company
-                    ' code. BalSuppliers is created after it, once per code. When it returns
-                    ' False, the rows for the code keep their previous message and add nothing to
-                    ' progress.
+                    ' code. BalSuppliers is created after it, once per code. When the switch
+                    ' fails it throws, and the Catch below marks every row for the code.
                     If ChangeConfig99ConnectionByCode(CurrentCode) Then
                         ' Quotes are doubled for the DataTable filter literal, and isnull makes
                         ' null codes compare as an empty string.
@@ -841,7 +842,11 @@ Public Class xFEC1160010
             Throw New Exception($"La configuración de proyecto no contiene un Id de proyecto válido [{PjConfig.ProjectId}]")
         End If
 
-        Return ChangeConfig99Connection(PjConfig.ProjectId)
+        If Not ChangeConfig99Connection(PjConfig.ProjectId) Then
+            Throw New Exception($"No se pudo cambiar la conexión al proyecto [{PjConfig.ProjectId}]")
+        End If
+
+        Return True
     End Function
 #End Region
 End Class
