@@ -243,7 +243,7 @@ Public Class xFEC1170010
         ConfigInfo.PdfSearchTextInImages = Me.SearchInImagesCheckEdit.Checked
         'Importación de proveedores
         ConfigInfo.InputDirectory = InputButtonEdit.Text
-        ConfigInfo.CodeField = CStr(CodeFieldComboBoxEdit.SelectedItem)
+        ConfigInfo.CodeField = CodeFieldComboBoxEdit.Text
         ConfigInfo.FirstRow = CInt(FirstRowTextEdit.EditValue)
     End Sub
 
