@@ -79,9 +79,10 @@ Public Class xFEC240012
 
     Private Sub AgregarBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles AgregarBarButtonItem.ItemClick
         Try
-            Dim frmSerie = New xFEC240112
-            frmSerie.Text = "Alta de Serie"
-            frmSerie.ShowDialog(Me)
+            Using frmSerie = New xFEC240112
+                frmSerie.Text = "Alta de Serie"
+                frmSerie.ShowDialog(Me)
+            End Using
             ' Reloads whatever the dialog result was, so a newly added series shows up in the
             ' list.
             Call InitData()
