@@ -75,8 +75,8 @@ Public Class xFEC240110
             wpEnvio.AllowBack = False
             ' The last folio must be strictly greater than the first, so a range like 100 to 100
             ' is rejected.
-            If m_SerieInfo.ApprovalNumber.ToString IsNot Nothing And _
-                m_SerieInfo.ApprovalYear.ToString IsNot Nothing And _
+            If m_SerieInfo.ApprovalNumber > 0 And _
+                m_SerieInfo.ApprovalYear > 0 And _
                 m_SerieInfo.FirstFolio.ToString IsNot Nothing And _
                 m_SerieInfo.LastFolio.ToString IsNot Nothing And _
                 m_SerieInfo.LastFolio > m_SerieInfo.FirstFolio Then
@@ -158,31 +158,34 @@ Public Class xFEC240110
             m_SerieInfo = New CLS_SerieInfo
         Catch ex As Exception
             MessageBox.Show(ex.Message & "")
+            WizardControl1.Enabled = False
         End Try
 
 
     End Sub
 
     ''' <summary>
-    ''' Returns 0 when neither page's fields are filled or the call throws.
+    ''' Returns 0 when the chosen page's fields are not filled or the call throws.
     ''' </summary>
     Private Function SendMailRequest(ByVal SerieInfo As CLS_SerieInfo) As Integer
         Try
-            If txtNoAprobacion1.EditValue IsNot Nothing And _
+            If RadioGroup1.SelectedIndex = 0 And _
+                txtNoAprobacion1.EditValue IsNot Nothing And _
                 txtAnio1.EditValue IsNot Nothing And _
                 txtFolioInicio1.EditValue IsNot Nothing And _
                 txtFolioFin1.EditValue IsNot Nothing Then
                 SendMailRequest = m_SerieBAL.SendFoliosRequest(SerieInfo)
             End If
 
-            If txtNoAprobacion2.EditValue IsNot Nothing And _
+            If RadioGroup1.SelectedIndex <> 0 And _
+                txtNoAprobacion2.EditValue IsNot Nothing And _
                 txtAnio2.EditValue IsNot Nothing And _
                 txtFolioInicial2.EditValue IsNot Nothing And _
                 txtFolioFinal2.EditValue IsNot Nothing Then
                 SendMailRequest = m_SerieBAL.SendFoliosRequest(SerieInfo)
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message & "")
         End Try
     End Function
 
