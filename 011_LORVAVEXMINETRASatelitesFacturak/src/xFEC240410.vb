@@ -74,10 +74,10 @@ Public Class xFEC240410
                 Return False
             End If
 
-            ' Equal folios are rejected too, so the range always holds at least two folios. A
+            ' Equal folios are accepted, so a range may hold a single folio. A
             ' non-numeric or out-of-range value makes Convert.ToInt32 throw, and that error ends
             ' up in the catch below.
-            If Convert.ToInt32(TextEditFolioInicial.Text.Trim) >= Convert.ToInt32(TextEditFolioFinal.Text.Trim) Then
+            If Convert.ToInt32(TextEditFolioInicial.Text.Trim) > Convert.ToInt32(TextEditFolioFinal.Text.Trim) Then
                 MessageBox.Show("El folio inicial no puede ser mayor al folio final.")
                 TextEditFolioInicial.Focus()
                 Return False
