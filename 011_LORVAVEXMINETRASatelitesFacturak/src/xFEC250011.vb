@@ -105,10 +105,10 @@ Public Class xFEC250011
         Dim frm As New xFEC250012
         ' With no parent the list opens as a modal dialog; otherwise it opens as a child of the
         ' parent.
-        If Me.Parent Is Nothing Then
+        If Me.MdiParent Is Nothing Then
             frm.ShowDialog()
         Else
-            frm.MdiParent = Me.Parent
+            frm.MdiParent = Me.MdiParent
             frm.Show()
         End If
     End Sub
