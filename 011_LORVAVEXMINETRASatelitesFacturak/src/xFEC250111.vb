@@ -105,9 +105,9 @@ Public Class xFEC250111
     Private Sub BarLargeButtonItemCampos_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarLargeButtonItemCampos.ItemClick
         Dim frmCampos = New xFEC250012()
 
-        ' Opens as a non-modal MDI child when this form has a parent, otherwise as a modal dialog.
-        If (Me.Parent IsNot Nothing) Then
-            frmCampos.MdiParent = Me.Parent
+        ' Opens as a non-modal MDI child when this form is an MDI child, otherwise as a modal dialog.
+        If (Me.MdiParent IsNot Nothing) Then
+            frmCampos.MdiParent = Me.MdiParent
             frmCampos.Show()
         Else
             frmCampos.ShowDialog()
