@@ -64,6 +64,7 @@ Public Class xFEC260010
         xForm.IsDownload = True
 
         xForm.ShowDialog()
+        xForm.Dispose()
 
         ' Totals and grid are reloaded once the modal dialog closes, whatever its result.
         InitData()
@@ -79,6 +80,7 @@ Public Class xFEC260010
         xForm.IsDownload = False
 
         xForm.ShowDialog()
+        xForm.Dispose()
 
         ' Same reload after numbers are returned.
         InitData()
