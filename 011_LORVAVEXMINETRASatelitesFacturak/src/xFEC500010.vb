@@ -22,6 +22,7 @@ Public Class xFEC500010
 #Region "Propiedades"
 
     Dim bEnableEvents As Boolean = True
+    Private bGeneratingCfd As Boolean = False
     Private TempGridCheckMarksSelection As GridCheckMarksSelection
     Dim dtOperationTable As DataTable
     Private FacturakPermissions As CLS_PERMISOS
@@ -99,12 +100,15 @@ Public Class xFEC500010
     End Sub
 
     Private Sub bbtnCFD_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnCFD.ItemClick
+        If bGeneratingCfd Then Exit Sub
+        bGeneratingCfd = True
         Try
             If Not TempGridCheckMarksSelection Is Nothing AndAlso TempGridCheckMarksSelection.SelectedCount > 0 Then
 
 
                 Dim CfdAdapter As New CLS_OperacionBAL
                 Dim cfdResult As Integer
+                Dim failedCount As Integer = 0
                 Dim numdoc As Integer
                 Dim serie As String
                 Dim cSerie As CLS_SerieInfo
@@ -159,6 +163,8 @@ Public Class xFEC500010
                             ' Only a positive result marks the row as generated. Rows with any
                             ' other result keep their flag and stay in the grid after the reload.
                             TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("IsGenerated") = 1
+                        Else
+                            failedCount += 1
                         End If
                         XtraProgressControl1.PerformStep()
                         Application.DoEvents()
@@ -170,8 +176,12 @@ Public Class xFEC500010
                     ' Generated rows drop out through the row filter without a new query, and the
                     ' folio warnings are not repeated.
                     LoadGridDataSource()
-                    ' This message appears once the loop ends, whatever each cfdResult was.
-                    MessageBox.Show("CFDs generados correctamente", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    ' This message appears once the loop ends and reports whether any cfdResult failed.
+                    If failedCount > 0 Then
+                        MessageBox.Show(String.Format("No se generaron {0} CFDs.", failedCount), "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Else
+                        MessageBox.Show("CFDs generados correctamente", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End If
 
                 End If
             Else
@@ -183,6 +193,7 @@ Public Class xFEC500010
             MessageBox.Show(ex.Message)
 
         Finally
+            bGeneratingCfd = False
             XtraProgressControl1.Visible = False
             TempGridCheckMarksSelection.ClearSelection()
         End Try
@@ -344,6 +355,7 @@ Public Class xFEC500010
             'Llenamos las operaciones disponibles
             With cmbOperacionType.Properties.Items
                 .BeginUpdate()
+                .Clear()
                 For Each _item As CLS_TipoComprobanteInfo In TipoComprobanteList
                     .Add(_item.Descripcion)
                 Next
