@@ -126,10 +126,10 @@ Public Class xFEC500012
 #Region "Specific events"
     Private Sub EditarButton_Click(sender As System.Object, e As System.EventArgs) Handles SimpleButton1.Click
         Try
-            ' The focused row handle is used directly as the dtDet index, which holds only while
-            ' the grid is unsorted and unfiltered. With no focused row the handle is negative, and
-            ' the catch below reports the error.
-            Dim rowIndex As Integer = GridView1.FocusedRowHandle
+            ' The focused row handle is converted to its data source index, so sorting or filtering
+            ' the grid does not change which dtDet row is edited. With no focused row the index is
+            ' negative, and the catch below reports the error.
+            Dim rowIndex As Integer = GridView1.GetDataSourceRowIndex(GridView1.FocusedRowHandle)
             Dim editForm As New xFEC500013
             editForm.MemoEditDescripcionLarga.Text = bookDocument.dtDet.Rows(rowIndex)("DescripcionLarga").ToString().Trim()
             editForm.ShowDialog()
@@ -148,7 +148,7 @@ Public Class xFEC500012
 #Region "Private Methods"
 
     ''' <summary>
-    ''' Exceptions are shown here and not rethrown, so Save and Preview go on after this returns.
+    ''' Exceptions are shown here and rethrown, so Save and Preview stop when saving fails.
     ''' </summary>
     Private Sub grabaValores()
         Try
@@ -163,6 +163,7 @@ Public Class xFEC500012
             bookDocument.Save()
         Catch ex As Exception
             MessageBox.Show(String.Format("grabaValores: {0}", ex.Message))
+            Throw
         End Try
 
     End Sub
