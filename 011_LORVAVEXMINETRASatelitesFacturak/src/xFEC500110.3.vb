@@ -40,12 +40,13 @@ Partial Public Class xFEC500110
                     Dim resultDialog As DialogResult
                     ' With the date dialog enabled, its result decides whether anything runs;
                     ' otherwise the current time is used without asking.
-                    If configurationInfo.MostrarFhaGenerarCFD Then
+                    If configurationInfo IsNot Nothing AndAlso configurationInfo.MostrarFhaGenerarCFD Then
 
                         selectedDate = DateTime.Now
-                        Dim fhaGenerarCFD As New xFEC520010()
-                        resultDialog = fhaGenerarCFD.ShowDialog(Me)
-                        selectedDate = fhaGenerarCFD.SelectedDate
+                        Using fhaGenerarCFD As New xFEC520010()
+                            resultDialog = fhaGenerarCFD.ShowDialog(Me)
+                            selectedDate = fhaGenerarCFD.SelectedDate
+                        End Using
                     Else
                         resultDialog = DialogResult.OK
                         selectedDate = DateTime.Now
@@ -64,9 +65,9 @@ Partial Public Class xFEC500110
                     Dim dtProductoSinCta As DataTable
                     Dim sProductoSinCta As String = ""
 
-                    ' This flag is shared by all rows of the run and is never set back to True.
-                    ' Once a product without an account or a retried tax-limit error clears it,
-                    ' every later row skips generation and the final summary is not shown.
+                    ' This flag is set back to True at the start of each row. A product without
+                    ' an account clears it, so that row skips generation; the final summary
+                    ' follows the value left by the last row.
                     Dim isAddFolioComprobante As Boolean = True
                     Dim ErrorFechas As Boolean = False
                     If resultDialog = DialogResult.OK Then
@@ -83,6 +84,8 @@ Partial Public Class xFEC500110
                         ' lacking detail lines never reach PerformStep, so the bar can end below
                         ' MaxValue.
                         For x As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
+                            isAddFolioComprobante = True
+                            sProductoSinCta = ""
 
                             ' The grid row must carry num_doc and serie. A DBNull or a missing
                             ' column throws and ends the batch through the outer handler.
@@ -134,8 +137,7 @@ Partial Public Class xFEC500110
 
                                 OperationInfo.Receptor.RegimenFiscalReceptor = clienteInfo.RegimenFiscalReceptor
 
-                                ' Rows without detail lines fall to the Else at the end and show
-                                ' the product-account message instead of being generated.
+                                ' Rows without detail lines are not generated.
                                 If OperationInfo.Detalle.Count > 0 Then
 
                                     Dim ContabilizaAutomaticaFiltrar = configurationInfo.CxCContabilizaAutomatica
@@ -176,8 +178,8 @@ Partial Public Class xFEC500110
                                                 ' Single quotes are doubled to escape the
                                                 ' DataTable.Select literal, e.g. key O'Neil becomes
                                                 ' Clave='O''Neil'. Any match clears
-                                                ' isAddFolioComprobante, so this row and all later
-                                                ' ones are not generated. sProductoSinCta keeps only
+                                                ' isAddFolioComprobante, so this row is not
+                                                ' generated. sProductoSinCta keeps only
                                                 ' the last matching key.
                                                 Dim drSinCta() As DataRow = dtProductoSinCta.[Select]("Clave='" + OperationInfo.Detalle(j).Identificacion.ToString().Replace("'", "''") + "'")
                                                 If Not IsNothing(drSinCta) AndAlso drSinCta.Length > 0 Then
@@ -340,10 +342,9 @@ Partial Public Class xFEC500110
                                                 manager.m_ErrorLimites = True
                                                 CfdInfoBasic = manager.CreateCfdWithLorvavexLibrary2(OperationInfo, Addenda)
 
-                                                ' Clearing the flag stops generation for the rest of
-                                                ' the selection and suppresses the summary, even
-                                                ' though this row's CFD was produced.
-                                                isAddFolioComprobante = False
+                                                ' The limit flag is cleared once this row's CFD
+                                                ' was produced.
+                                                manager.m_ErrorLimites = False
                                             Else
                                                 ' Other errors leave CfdInfoBasic as Nothing, so
                                                 ' this row is skipped while the loop continues and
@@ -448,7 +449,7 @@ Partial Public Class xFEC500110
                                                         Dim ContaBALNota As New Procesos.CLS_ContabilizaBAL
                                                         Dim BookIdNota As Integer = NotaInfo.Serie.BookId
                                                         Dim NumEncNota As Integer = CInt(NotaInfo.FolioNumber)
-                                                        Dim bkInfoNota As CLS_Book_Document = ContaBALNota.ObtenInfoFACTURA(SerieInfo.Serie, CStr(NumEncNota))
+                                                        Dim bkInfoNota As CLS_Book_Document = ContaBALNota.ObtenInfoFACTURA(NotaInfo.Serie.Serie, CStr(NumEncNota))
                                                         mensaje = ContaBALNota.ContabilizaNotaDeCredito("N", bkInfoNota)
                                                         MessageBox.Show("CxC Contabilización Nota de Crédito del anticipo: " + mensaje, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
@@ -481,14 +482,14 @@ Partial Public Class xFEC500110
                                             End If
 
                                         End If
+                                    Else
+                                        MessageBox.Show("El Producto " + sProductoSinCta + vbNewLine + " no tiene Configurado una CveCtaContable. Pre-Factura: " _
+                                                        + serie + CStr(operationId), "Productos", MessageBoxButtons.OK)
                                     End If
 
                                     XtraProgressControl1.PerformStep()
                                     Application.DoEvents()
 
-                                Else
-                                    MessageBox.Show("El Producto " + sProductoSinCta + vbNewLine + " no tiene Configurado una CveCtaContable. Pre-Factura: " _
-                                                    + serie + CStr(operationId), "Productos", MessageBoxButtons.OK)
                                 End If
 
                             End If
