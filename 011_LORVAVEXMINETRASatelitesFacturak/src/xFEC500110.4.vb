@@ -329,10 +329,11 @@ Partial Public Class xFEC500110
 				' The dialog opens only when the series has a book. With BookId of zero or less
 				' nothing happens, and the ticks and grid stay as they are.
 				If serieInfo.BookId > 0 Then
-					Dim dialog As New xFEC590010
-					dialog.SerieInfo = serieInfo
-					dialog.OperationId = _operationId
-					dialog.ShowDialog()
+					Using dialog As New xFEC590010
+						dialog.SerieInfo = serieInfo
+						dialog.OperationId = _operationId
+						dialog.ShowDialog()
+					End Using
 					' Ticks are cleared and the grid is reloaded so it shows whatever the dialog
 					' changed.
 					Me.TempGridCheckMarksSelection.ClearSelection()
@@ -340,7 +341,7 @@ Partial Public Class xFEC500110
 				End If
 			End If
 		Catch ex As Exception
-
+			System.Windows.Forms.MessageBox.Show((ex.Message), "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
 		End Try
 	End Sub
 
@@ -381,7 +382,10 @@ Partial Public Class xFEC500110
 				End If
 			End If
 		Catch ex As Exception
-
+			Me.XtraProgressControl1.Visible = False
+			System.Windows.Forms.MessageBox.Show((ex.Message), "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+			Me.TempGridCheckMarksSelection.ClearSelection()
+			Call Me.InitData()
 		End Try
 
 	End Sub
@@ -420,22 +424,24 @@ Partial Public Class xFEC500110
 					' opens xFEC590111; any other opens xFEC590110. Both receive the same series
 					' and operation id.
 					If LORVAVEX.PROCNASA.GLOBAL.CONFIG.LicenseSerial = "OHX8-8051-9DW9-0000" OrElse LORVAVEX.PROCNASA.GLOBAL.CONFIG.LicenseSerial = "OHX8-8051-9DW9-0001" OrElse LORVAVEX.PROCNASA.GLOBAL.CONFIG.LicenseSerial = "OHX8-8051-9DW9-0002" OrElse LORVAVEX.PROCNASA.GLOBAL.CONFIG.LicenseSerial = "OHX8-8051-9DW9-0003" Then
-						Dim dialog As New xFEC590111
-						dialog.SerieInfo = serieInfo
-						dialog.OperationId = _operationId
-						dialog.ShowDialog()
+						Using dialog As New xFEC590111
+							dialog.SerieInfo = serieInfo
+							dialog.OperationId = _operationId
+							dialog.ShowDialog()
+						End Using
 					Else
-						Dim dialog As New xFEC590110
-						dialog.SerieInfo = serieInfo
-						dialog.OperationId = _operationId
-						dialog.ShowDialog()
+						Using dialog As New xFEC590110
+							dialog.SerieInfo = serieInfo
+							dialog.OperationId = _operationId
+							dialog.ShowDialog()
+						End Using
 					End If
 					Me.TempGridCheckMarksSelection.ClearSelection()
 					Call Me.InitData()
 				End If
 			End If
 		Catch ex As Exception
-
+			System.Windows.Forms.MessageBox.Show((ex.Message), "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
 		End Try
 	End Sub
 
@@ -469,16 +475,17 @@ Partial Public Class xFEC500110
 					Exit Sub
 				End If
 				If serieInfo.BookId > 0 Then
-					Dim dialog As New xFEC590010
-					dialog.SerieInfo = serieInfo
-					dialog.OperationId = _operationId
-					dialog.ShowDialog()
+					Using dialog As New xFEC590010
+						dialog.SerieInfo = serieInfo
+						dialog.OperationId = _operationId
+						dialog.ShowDialog()
+					End Using
 					Me.TempGridCheckMarksSelection.ClearSelection()
 					Call Me.InitData()
 				End If
 			End If
 		Catch ex As Exception
-
+			System.Windows.Forms.MessageBox.Show((ex.Message), "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
 		End Try
 	End Sub
 
