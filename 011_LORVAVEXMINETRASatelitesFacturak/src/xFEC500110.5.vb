@@ -121,8 +121,8 @@ Partial Public Class xFEC500110
                 Dim arrFields As String() = FieldOperation.Split("|")
                 For i As Integer = 0 To arrFields.Count - 1
                     Dim NewColumn As New GridColumn
-                    ' An entry without "&" throws on arrField(1). The empty Catch then ends the
-                    ' loop quietly, and the columns added before that entry stay in place.
+                    ' An entry without "&" throws on arrField(1). The Catch then reports it and
+                    ' ends the loop, and the columns added before that entry stay in place.
                     Dim arrField As String() = arrFields(i).Split("&")
                     ' Each "|" entry has the form "expression&alias". For example,
                     ' "a.Total&Total|a.Iva&IVA" appends "a.Total as Total,a.Iva as IVA". Campos is
@@ -142,7 +142,7 @@ Partial Public Class xFEC500110
                 Next
             End If
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("VerifyExtraColumnsOfOperation: {0}", ex.Message))
         End Try
     End Sub
 
@@ -172,6 +172,7 @@ Partial Public Class xFEC500110
         ' The wait form stays up for the whole catalogue build. Each step below updates its
         ' description before a long fill starts.
         SplashScreenManager.ShowForm(Me, GetType(WaitForm1), True, True, False)
+        Try
 
         SplashScreenManager.Default.SetWaitFormDescription("Creando Books para Complemento Comercio Exterior")
 
@@ -231,7 +232,9 @@ Partial Public Class xFEC500110
 
         oCLS_ComercioExteriorBAL.ChangeHelpMoneda()
 
-        SplashScreenManager.CloseForm()
+        Finally
+            SplashScreenManager.CloseForm()
+        End Try
     End Sub
 
     Private Sub GenerarFacturaFija(ComprobanteInfo As CLS_ComprobanteInfo, m_OperacionInfo As CLS_OperacionInfo)
@@ -325,9 +328,9 @@ Partial Public Class xFEC500110
             bEnableEvents = False
             Cursor = Cursors.WaitCursor
             Try
-                ' The prompt names the focused row, while the scheduling call below works on the
-                ' check-marked rows.
-                Dim result As DialogResult = MessageBox.Show(String.Format("¿Confirma que desea agendar la factura [{0}{1}]", GridView1.GetFocusedRowCellValue(SerieGridColumn), GridView1.GetFocusedRowCellValue(IdGridColumn)), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
+                ' The prompt gives the number of check-marked rows, which are the ones the
+                ' scheduling call below works on.
+                Dim result As DialogResult = MessageBox.Show(String.Format("¿Confirma que desea agendar {0} factura(s) seleccionada(s)?", TempGridCheckMarksSelection.SelectedCount), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                 If result = DialogResult.Yes Then
                     SetProgramMessage("Calendarizando factura seleccionada...")
                     InvoiceFunctions.SendPreFacToFacturasFijas(TempGridCheckMarksSelection)
