@@ -120,7 +120,7 @@ Partial Public Class xFEC500210
     Private Sub bbtnEditar_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnEditar.ItemClick
         ' The relative path resolves against the process's current directory, not the executable's
         ' folder. Without that file, editing always goes through EdicionPrefactura.
-        If System.IO.File.Exists("InterfaseGarberex.exe") Then
+        If System.IO.File.Exists("InterfaseGarberex.exe") AndAlso Me.TempGridCheckMarksSelection.SelectedCount > 0 Then
             ' Only the first checked row is used. A DBNull UsuarioXML counts as empty.
             Dim UsuarioXML As String = IIf(IsDBNull(CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("UsuarioXML")), "",
                                        CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("UsuarioXML"))
