@@ -42,6 +42,7 @@ Partial Public Class xFEC500210
                 frmFhaGenerar = New xFEC520010
                 res = frmFhaGenerar.ShowDialog(Me)
                 varFhaGenerar = frmFhaGenerar.SelectedDate
+                frmFhaGenerar.Dispose()
             Else
                 res = DialogResult.OK
                 varFhaGenerar = Date.Now
@@ -180,7 +181,7 @@ Partial Public Class xFEC500210
                                         OperacionInfoNc.InvoiceDate = varFhaGenerar
                                         OperacionInfoNc.TipoComprobante = TipoComprobanteInfo
                                         cComprobanteInfoNc = OperacionBAL1.CreateCfdWithLorvavexLibrary2(OperacionInfoNc)
-                                        Dim ComprobanteBAL As New CLS_ComprobanteBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(1))}
+                                        Dim ComprobanteBAL As New CLS_ComprobanteBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(0))}
                                         ComprobanteBAL.PrintAndSendByMail(cComprobanteInfoNc, True, True)
                                     End If
 
@@ -404,14 +405,14 @@ Partial Public Class xFEC500210
                     ' read above.
                     BookInfo = BookBAL.GetBook(SerieInfo.BookId)
                     vSql = String.Format("select nocontrol from {0} where extranumerico7 = {1}", BookInfo.HeaderTableName, iDocNum)
-                    ' If no header row is linked, the result is Nothing and the detail branch
+                    ' If no header row is linked, the result is empty and the detail branch
                     ' runs.
-                    Dim vResp As String = SqlHelper.ExecuteScalar(vSql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 300)
+                    Dim vResp As String = Convert.ToString(SqlHelper.ExecuteScalar(vSql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString, 300))
                     ' A control number starting with "X" loses its first character in both
                     ' nocontrol and nodeorden, so "X123" becomes "123". Otherwise
                     ' extranumericodet10 is turned to text, trimmed and loses its first two
                     ' characters: 5123 becomes "23".
-                    If Not IsNothing(vResp) AndAlso vResp.Substring(0, 1) = "X" Then
+                    If Not IsNothing(vResp) AndAlso vResp.StartsWith("X") Then
                         vSql = String.Format("update {0} set nocontrol = substring(rtrim(ltrim(nocontrol)),2,50) , nodeorden = substring(rtrim(ltrim(nodeorden)),2,50) where extranumerico7 = {1}", BookInfo.HeaderTableName, iDocNum)
                     Else
                         vSql = String.Format("update {0} set extranumericodet10 = substring(rtrim(ltrim(str(extranumericodet10))),3,50) where extranumericodet7 = {1} ", BookInfo.DetailTableName, iDocNum)
