@@ -84,6 +84,7 @@ Partial Public Class xFEC500210
                         Dim SumatoriasSubTotalDescuento As Double = 0
                         ' Only the two total checks below can clear this flag.
                         Dim OperacionExitosa As Boolean = True
+                        Try
                         While Not sr.EndOfStream
                             Dim strArchivoInicial As String = ""
                             strArchivoInicial = sr.ReadLine
@@ -133,10 +134,12 @@ Partial Public Class xFEC500210
                             End If
 
                         End While
+                        Finally
                         ' The reader must be closed before File.Move, because an open handle would
                         ' make the move fail.
                         sr.Close()
                         sr.Dispose()
+                        End Try
                         'Validamos sumatorias
                         SumatoriasIVA -= Math.Abs(SumatoriasDescuento)
                         Sumatorias -= Math.Abs(SumatoriasSubTotalDescuento)
@@ -310,8 +313,8 @@ Partial Public Class xFEC500210
         Dim Form As New xFEC510010
         ' A hosted form opens the screen non-modally and a standalone one opens it modally. Either
         ' way the series filter is passed on.
-        If Me.Parent IsNot Nothing Then
-            Form.MdiParent = DirectCast(Me.Parent, Form)
+        If Me.MdiParent IsNot Nothing Then
+            Form.MdiParent = Me.MdiParent
             Form.ViewSeries = Me.ViewSeries
             Form.Show()
         Else
@@ -457,9 +460,9 @@ Partial Public Class xFEC500210
             For Each fileXMLNavision In Files
                 Dim infoxml = New FileInfo(fileXMLNavision)
                 Dim XMLnavisionBAL As New CLS_GalbedexOnQBAL
-                XMLnavisionBAL.ImportXML(infoxml, RenvovikOnQConfigInfo)
+                Dim Importado As Boolean = XMLnavisionBAL.ImportXML(infoxml, RenvovikOnQConfigInfo)
                 ' Here only files for which the import reports success are counted.
-                If XMLnavisionBAL.ImportXML(infoxml, RenvovikOnQConfigInfo) Then
+                If Importado Then
                     Cont += 1
                 End If
             Next
@@ -527,8 +530,9 @@ Partial Public Class xFEC500210
     ''' </summary>
     Private Function GetCSVFileData(ByVal FullCSVFileName As Object) As DataTable
         Dim Resultado As DataTable = Nothing
+        Dim Lector As StreamReader = Nothing
         Try
-            Dim Lector As StreamReader = File.OpenText(CStr(FullCSVFileName))
+            Lector = File.OpenText(CStr(FullCSVFileName))
             Dim Linea As String = ""
             Linea = Lector.ReadLine()
             Dim Valores() As String = Linea.Split(","c)
@@ -555,6 +559,8 @@ Partial Public Class xFEC500210
             Resultado = Tabla
         Catch Ex As Exception
             MessageBox.Show("GetCSVFileData : " & Ex.Message)
+        Finally
+            If Lector IsNot Nothing Then Lector.Close()
         End Try
         Return Resultado
     End Function
@@ -630,8 +636,8 @@ Partial Public Class xFEC500210
 
     Private Sub BarLargeButtonItem2_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarLargeButtonItem2.ItemClick
         Dim Form As New xFEC540011
-        If Me.Parent IsNot Nothing Then
-            Form.MdiParent = DirectCast(Me.Parent, Form)
+        If Me.MdiParent IsNot Nothing Then
+            Form.MdiParent = Me.MdiParent
             Form.ViewSeries = Me.ViewSeries
             Form.Show()
         Else
