@@ -22,6 +22,7 @@ Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.PROCNASA.Entidades.Data
 Imports LORVAVEX.PROCNASA.Data
 Imports System.Linq
+Imports System.Collections.Generic
 Imports DevExpress.XtraEditors.Repository
 Imports LORVAVEX.MINETRA.WinForms.Common
 
@@ -77,15 +78,15 @@ Partial Public Class xFEC500210
             TipoComprobanteBAL = New CLS_TipoComprobanteBAL
             SerieInfo = SerieBAL.GetSeriesBySerie(Serie)
             xFE500215 = New xFEC500215
-            ' CInt throws if num_doc is not numeric. The Catch below keeps the exception without
-            ' showing any message.
+            ' CInt throws if num_doc is not numeric. The Catch below shows the exception
+            ' message.
             xFE500215.OperationInfo = OperationBAL.GetOperacion(SerieInfo, CInt(NumeroControl))
             xFE500215.OperationInfo.Serie = SerieInfo
 
             ' Inside an MDI parent the split form opens non-modally, so InitData below runs at
             ' once, not after the split is done. Without a parent, ShowDialog waits.
-            If Parent IsNot Nothing Then
-                xFE500215.MdiParent = Parent
+            If MdiParent IsNot Nothing Then
+                xFE500215.MdiParent = MdiParent
                 xFE500215.Show()
             Else
                 xFE500215.ShowDialog()
@@ -97,6 +98,7 @@ Partial Public Class xFEC500210
         Catch ex As Exception
             Dim E1 As Exception
             E1 = ex
+            MessageBox.Show(String.Format("Dividir Factura: {0}", ex.Message))
         End Try
     End Sub
 
@@ -119,6 +121,7 @@ Partial Public Class xFEC500210
         Dim res As Integer
         Dim z As Integer
         Dim FechaGrupo As Date
+        Dim Fuentes As New List(Of CLS_OperacionInfo)
 
         Try
             If TempGridCheckMarksSelection.SelectedCount = 0 Then
@@ -181,8 +184,8 @@ Partial Public Class xFEC500210
                     OperationInfoGroup.FormaPago = OperationInfo.FormaPago
                     OperationInfoGroup.MetodoPago = OperationInfo.MetodoPago
                     OperationInfoGroup.Moneda = OperationInfo.Moneda
-                    ' Paridad is forced to 1 even though Moneda is copied from the first source.
-                    OperationInfoGroup.Paridad = 1
+                    ' Paridad is copied from the first source along with Moneda.
+                    OperationInfoGroup.Paridad = OperationInfo.Paridad
                     OperationInfoGroup.Receptor = OperationInfo.Receptor
                     OperationInfoGroup.TasaIva = OperationInfo.TasaIva
                     OperationInfoGroup.ISHPorciento = OperationInfo.ISHPorciento
@@ -248,17 +251,17 @@ Partial Public Class xFEC500210
                 OperationInfoGroup.ExtraNumerico1 += OperationInfo.ExtraNumerico1
                 OperationInfoGroup.ExtraNumerico3 += OperationInfo.ExtraNumerico3
                 OperationInfoGroup.Subtotal += OperationInfo.Subtotal
+                OperationInfoGroup.IvaRetenido += OperationInfo.IvaRetenido
 
-                ' Each source pre-invoice is deleted as soon as its detail and totals are copied,
-                ' while the group is saved only after the loop. An exception partway through
-                ' leaves the sources read so far deleted, with no group saved.
-                OperationBAL.Delete(OperationInfo.BookId, OperationInfo.Id)
+                ' Each source pre-invoice is kept here and deleted only after the group is
+                ' saved, so an exception partway through leaves the sources in place.
+                Fuentes.Add(OperationInfo)
                 XtraProgressControl1.PerformStep()
                 Application.DoEvents()
             Next
-            ' The total is only Subtotal + TotalIva + ISHImporte, e.g. 1000 + 160 + 30 = 1190.
-            ' IvaRetenido is not used in this sum.
-            OperationInfoGroup.TotalImporte = OperationInfoGroup.Subtotal + OperationInfoGroup.TotalIva + OperationInfoGroup.ISHImporte
+            ' The total is Subtotal + TotalIva + ISHImporte - IvaRetenido, e.g.
+            ' 1000 + 160 + 30 - 100 = 1090.
+            OperationInfoGroup.TotalImporte = OperationInfoGroup.Subtotal + OperationInfoGroup.TotalIva + OperationInfoGroup.ISHImporte - OperationInfoGroup.IvaRetenido
             OperacionEBAL = New CLS_OperacionBAL
             OperacionEBAL.ConnectionString = CONFIG.SystemConnectionString
             SerieBAL = New CLS_SerieBAL
@@ -267,12 +270,16 @@ Partial Public Class xFEC500210
             ' the same for every row.
             SerieInfo = SerieBAL.GetSeriesBySerie(Serie)
             res = OperacionEBAL.Save(SerieInfo, OperationInfoGroup)
+            For Each Fuente As CLS_OperacionInfo In Fuentes
+                OperationBAL.Delete(Fuente.BookId, Fuente.Id)
+            Next
 
             If GridView1.RowCount > 0 Then TempGridCheckMarksSelection.ClearSelection()
             InitData()
             XtraProgressControl1.Visible = False
 
         Catch ex As Exception
+            XtraProgressControl1.Visible = False
             MessageBox.Show(String.Format("Agrupar Factura: {0}", ex.Message))
         End Try
     End Sub
@@ -410,8 +417,8 @@ Partial Public Class xFEC500210
                     Dim dataExtraColumn As New DevExpress.XtraGrid.Columns.GridColumn
                     Dim CampoExtra() As String
 
-                    ' An entry without "&" makes CampoExtra(1) throw. The empty Catch ends the
-                    ' loop silently, and columns added before it stay in the grid.
+                    ' An entry without "&" makes CampoExtra(1) throw. The Catch ends the loop
+                    ' with a message, and columns added before it stay in the grid.
                     CampoExtra = CamposExtra(x).Split("&"c)
                     ' FieldsOperation holds "expr&alias" pairs split by "|", so "a&B|c&D" appends
                     ' "a as B,c as D". Campos is never reset here, so a second call appends the
@@ -435,7 +442,7 @@ Partial Public Class xFEC500210
 
             End If
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("Campos Extra: {0}", ex.Message))
         End Try
     End Sub
 
@@ -502,7 +509,7 @@ Partial Public Class xFEC500210
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("Relacionar Documentos: {0}", ex.Message))
         End Try
     End Sub
 End Class
