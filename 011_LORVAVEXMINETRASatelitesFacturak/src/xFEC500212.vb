@@ -43,7 +43,7 @@ Public Class xFEC500212
     End Sub
 
     ''' <summary>
-    ''' Any exception is swallowed, so on failure no row is added and the form stays open.
+    ''' On any exception its message is shown, no row is added and the form stays open.
     ''' </summary>
     Private Sub SimpleButtonGuardar_Click(sender As Object, e As EventArgs) Handles SimpleButtonGuardar.Click
         Try
@@ -67,6 +67,7 @@ Public Class xFEC500212
             datatable.Rows.Add(row)
             Me.Close()
         Catch ex As Exception
+            MessageBox.Show(ex.Message, FormName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
         End Try
     End Sub
