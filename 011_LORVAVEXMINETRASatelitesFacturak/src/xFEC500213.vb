@@ -223,10 +223,10 @@ Public Class xFEC500213
 
                 ' Imprimir only reaches GeneraNotaCredito, while the invoice itself is always sent
                 ' with both flags True. The print question is asked even when the date dialog was
-                ' cancelled. It needs RenvovikOnQConfigInfo, which is loaded only when
-                ' ImportProcessPrefacturas is 2.
+                ' cancelled. Without RenvovikOnQConfigInfo, which is loaded only when
+                ' ImportProcessPrefacturas is 2, it stays False.
                 Dim Imprimir As Boolean = False
-                Select Case RenvovikOnQConfigInfo.ImprimirFactura
+                Select Case If(RenvovikOnQConfigInfo Is Nothing, EntityObjects.Interfaces.CLS_GalbedexOnQInfo.eImprimirFactura.NuncaImprimir, RenvovikOnQConfigInfo.ImprimirFactura)
                     Case EntityObjects.Interfaces.CLS_GalbedexOnQInfo.eImprimirFactura.SiemprePreguntar
                         If MsgBox("Favor de confirmar la impresión de la factura.", MsgBoxStyle.YesNo, "Facturak") = MsgBoxResult.Yes Then
                             Imprimir = True
@@ -255,7 +255,7 @@ Public Class xFEC500213
 
                     ' The connection list is read only in multi-company mode, and the other branch
                     ' never touches it.
-                    If RenvovikOnQConfigInfo.FacturaMasDeUnaRazonSocial Then
+                    If Not RenvovikOnQConfigInfo Is Nothing AndAlso RenvovikOnQConfigInfo.FacturaMasDeUnaRazonSocial Then
                         DatabaseConnectionInfoList = oDatabaseConnectionBal.FindBy _
                         (New CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo _
                         With {.ProgramName = "Facturak", .ProgramSectionName = "OnQ"})
@@ -291,7 +291,7 @@ Public Class xFEC500213
                             Not String.IsNullOrEmpty(OperacionInfo.Receptor.DomicilioFical.Estado) Then
 
 
-                            If RenvovikOnQConfigInfo.FacturaMasDeUnaRazonSocial = False Then
+                            If RenvovikOnQConfigInfo Is Nothing OrElse RenvovikOnQConfigInfo.FacturaMasDeUnaRazonSocial = False Then
                                 Dim ComprobanteInfo As New CLS_ComprobanteInfo
 
                                 Dim AddendaInfo As CLS_AddendaInfo = CLS_Addenda.SelectAddenda(OperacionInfo.Receptor.Rfc, CInt(OperacionInfo.TipoComprobante.TipoOperacion), OperacionInfo.NumeroOrden)
@@ -316,13 +316,13 @@ Public Class xFEC500213
                                     MessageBox.Show("CFDs generados correctamente", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
                             Else
-                                ' Both serie lookups and the first CFD use connection 0, and the
-                                ' second CFD is saved through connection 1. A second operation
-                                ' found with only one configured connection throws at Item(1).
+                                ' The first serie lookup and CFD use connection 0, and the second
+                                ' serie lookup and CFD use connection 1. With only one configured
+                                ' connection, the second lookup throws at Item(1).
                                 If Not DatabaseConnectionInfoList Is Nothing AndAlso DatabaseConnectionInfoList.Count > 0 Then
                                     Dim SerieBal2 As New BusinessLayer.CLS_SerieBAL() With {.ConnectionString = oDatabaseConnectionBal.GetConnectionString(DatabaseConnectionInfoList.Item(0))}
                                     oBookInfo = SerieBal2.GetSeriesBySerie(OperacionInfo.FolioSerie)
-                                    SerieBal2 = New BusinessLayer.CLS_SerieBAL() With {.ConnectionString = oDatabaseConnectionBal.GetConnectionString(DatabaseConnectionInfoList.Item(0))}
+                                    SerieBal2 = New BusinessLayer.CLS_SerieBAL() With {.ConnectionString = oDatabaseConnectionBal.GetConnectionString(DatabaseConnectionInfoList.Item(1))}
                                     oBookInfo2 = SerieBal2.GetSeriesBySerie(OperacionInfo.FolioSerie)
 
                                     Dim oOpPrincipalBAL As New CLS_OperacionBAL() With {.ConnectionString = oDatabaseConnectionBal.GetConnectionString(DatabaseConnectionInfoList.Item(0))}
@@ -342,7 +342,7 @@ Public Class xFEC500213
                                     End If
 
                                     '//Facturar en la BD de FG
-                                    oOpPrincipalBAL = New CLS_OperacionBAL() With {.ConnectionString = oDatabaseConnectionBal.GetConnectionString(DatabaseConnectionInfoList.Item(0))}
+                                    oOpPrincipalBAL = New CLS_OperacionBAL() With {.ConnectionString = oDatabaseConnectionBal.GetConnectionString(DatabaseConnectionInfoList.Item(1))}
                                     Dim oOpPrincipal2Info As CLS_OperacionInfo = oOpPrincipalBAL.GetOperacionByNumeroControl(oBookInfo2, OperacionInfo)
                                     If Not oOpPrincipal2Info Is Nothing AndAlso oOpPrincipal2Info.Id > 0 Then
                                         oOpPrincipal2Info.InvoiceDate = FechaFacturacion
@@ -574,14 +574,14 @@ Public Class xFEC500213
                     ' This reads nocontrol from the source row still linked through
                     ' extranumerico7. A leading "X" on that value decides which field gets its
                     ' prefix removed.
-                    rResulstado = PROCNASA.DataAccess.SqlHelper.ExecuteScalar(sqlString, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString, 300)
+                    rResulstado = Convert.ToString(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(sqlString, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString, 300))
 
                     ' SQL SUBSTRING is 1-based, so start 2 drops the first character: "X123"
                     ' becomes "123" in both nocontrol and nodeorden. Otherwise extranumericodet10
                     ' is turned into text with STR, trimmed, and loses its first two characters,
-                    ' so "12345" becomes "345". An empty nocontrol throws in Substring, and the
-                    ' outer handler then ends the loop.
-                    If Not IsNothing(rResulstado) AndAlso rResulstado.Substring(0, 1) = "X" Then
+                    ' so "12345" becomes "345". An empty or null nocontrol takes this second
+                    ' branch.
+                    If Not IsNothing(rResulstado) AndAlso rResulstado <> "" AndAlso rResulstado.Substring(0, 1) = "X" Then
                         sqlString = String.Format("update {0} set nocontrol = substring(rtrim(ltrim(nocontrol)),2,50) , nodeorden = substring(rtrim(ltrim(nodeorden)),2,50) where extranumerico7 = {1}", bookInfo.HeaderTableName, NumDoc)
                     Else
                         sqlString = String.Format("update {0} set extranumericodet10 = substring(rtrim(ltrim(str(extranumericodet10))),3,50) where extranumericodet7 = {1} ", bookInfo.DetailTableName, NumDoc)
@@ -1010,6 +1010,7 @@ Public Class xFEC500213
 
             With cmbOperacionType.Properties.Items
                 .BeginUpdate()
+                .Clear()
                 For Each item As CLS_TipoComprobanteInfo In TipoComprobanteInfoList
                     .Add(item.Descripcion)
                 Next
@@ -1060,9 +1061,13 @@ Public Class xFEC500213
             Application.DoEvents()
             Dim dv As New Data.DataView(dtOperationTable)
             ' Only rows not yet generated (IsGenerated not 1, or null) in the ticket serie from
-            ' the OnQ configuration are kept. This needs RenvovikOnQConfigInfo, which Load sets
-            ' only when ImportProcessPrefacturas is 2.
-            dv.RowFilter = String.Format("(isGenerated<>1 or isGenerated is null) and Serie = '{0}'", RenvovikOnQConfigInfo.SerieBoletos)
+            ' the OnQ configuration are kept. Without RenvovikOnQConfigInfo, which Load sets
+            ' only when ImportProcessPrefacturas is 2, the serie condition is left out.
+            If RenvovikOnQConfigInfo Is Nothing Then
+                dv.RowFilter = "(isGenerated<>1 or isGenerated is null)"
+            Else
+                dv.RowFilter = String.Format("(isGenerated<>1 or isGenerated is null) and Serie = '{0}'", RenvovikOnQConfigInfo.SerieBoletos)
+            End If
 
             GridControl1.DataSource = dv
             Application.DoEvents()
@@ -1135,7 +1140,7 @@ Public Class xFEC500213
         ' ViewSeries gets the serie in single quotes, such as 'MTYP'. A form with a parent opens
         ' the list as a non-modal MDI child, otherwise it opens modal.
         If Not Me.Parent Is Nothing Then
-            iForm.MdiParent = Me.Parent
+            iForm.MdiParent = Me.MdiParent
             iForm.ViewSeries = String.Format("'{0}'", RenvovikOnQConfigInfo.SerieBoletos)
             iForm.Show()
         Else
@@ -1147,7 +1152,7 @@ Public Class xFEC500213
         Dim iForm As New xFEC510010
         ' This follows the same quoting and modal rule as the issued-invoice list.
         If Not Me.Parent Is Nothing Then
-            iForm.MdiParent = Me.Parent
+            iForm.MdiParent = Me.MdiParent
             iForm.ViewSeries = String.Format("'{0}'", RenvovikOnQConfigInfo.SerieBoletos)
             iForm.Show()
         Else
