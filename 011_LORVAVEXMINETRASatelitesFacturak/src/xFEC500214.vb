@@ -102,7 +102,7 @@ Public Class xFEC500214
 
             ' The pre-tax price is split evenly over the comma-separated entries: 100 over 4
             ' tickets gives 25 each.
-            Dim precioestacionamiento As Double = preuni / veces.Count
+            Dim precioestacionamiento As Double = preuni / Array.FindAll(veces, Function(v) v.Trim <> "").Length
 
             Dim i As Integer
             Dim fecha As Date = Now
@@ -140,9 +140,9 @@ Public Class xFEC500214
 
 
         operationInfo.NumeroControl = operationInfo.NumeroOrden
-        operationInfo.Subtotal = operationDetailInfo.Importe
+        operationInfo.Subtotal = operationInfo.Detalle.Sum(Function(d) d.Importe)
         operationInfo.TotalIva = operationInfo.Subtotal * (RenvovikOnQConfigInfo.IVA / 100)
-        operationInfo.TotalImporte = operationInfo.Subtotal + operationInfo.IvaRetenido
+        operationInfo.TotalImporte = operationInfo.Subtotal + operationInfo.TotalIva
 
 
         ' The id returned by Save is stored on the operation before the review form receives it.
