@@ -85,7 +85,7 @@ Public Class xFEC500214_33
             Dim val As Double
             ' The subtotal is split evenly and not rounded: 100.00 over 3 tickets gives 33.333...
             ' each.
-            val = Subtotal / boletos.Count
+            val = Subtotal / boletos.Count(Function(b) b.Trim() <> "")
             Dim fecha As DateTime = Now
             ' Grouped invoices get an order number built from the time to the second, followed by
             ' the series.
@@ -99,8 +99,8 @@ Public Class xFEC500214_33
                     DET.Descripcion = boletos(j) & " - ESTACIONAMIENTO"
                     DET.ValorUnitario = val
                     DET.Importe = DET.ValorUnitario
-                    DET.IvaPorciento = 16
-                    DET.IvaImporte = val * 0.16
+                    DET.IvaPorciento = RenvovikOnQConfigInfo.IVA
+                    DET.IvaImporte = val * (RenvovikOnQConfigInfo.IVA / 100)
                     OPE.TotalIva += DET.IvaImporte
                     OPE.Subtotal += DET.Importe
                     ' The billed-ticket check above reads this field, so every grouped ticket must
@@ -126,8 +126,8 @@ Public Class xFEC500214_33
             DET.Descripcion = "ESTACIONAMIENTO"
             DET.ValorUnitario = Subtotal
             DET.Importe = DET.ValorUnitario
-            DET.IvaPorciento = 16
-            DET.IvaImporte = DET.Importe * 0.16
+            DET.IvaPorciento = RenvovikOnQConfigInfo.IVA
+            DET.IvaImporte = DET.Importe * (RenvovikOnQConfigInfo.IVA / 100)
             OPE.TotalIva += DET.IvaImporte
             OPE.Subtotal += DET.Importe
             DET.ClaveProdServ = "78111807"
