@@ -52,7 +52,6 @@ Public Class xFEC500215
         ' A numeric number has no letter, so labelling starts at "A". Otherwise its first
         ' character is the start letter.
         letra = IIf(IsNumeric(ConsumoLabelControl.Text), "A", ConsumoLabelControl.Text.Substring(0, 1))
-        ConsumoLabelControl.Text = IIf(IsNumeric(ConsumoLabelControl.Text), ConsumoLabelControl.Text.Substring(1), ConsumoLabelControl.Text)
         ' Asc("Z") is 90, so this caps the number of parts at the letters left from the start
         ' letter through Z. With "A" that is 26; with "C" it is 24. Labels therefore never pass Z.
         DirectCast(TotFacturasBarEditItem.Edit, DevExpress.XtraEditors.Repository.RepositoryItemSpinEdit).MaxValue = CInt(91 - (Asc(letra)))
