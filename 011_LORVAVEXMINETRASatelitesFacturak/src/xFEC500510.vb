@@ -271,9 +271,14 @@ Public Class xFEC500510
     Private Sub InitData()
         Try
             ' Must run before the DAO is built, because the DAO takes the connection string it
-            ' resolves. It shows its own errors and does not rethrow, so InitData continues after
-            ' a failed check.
+            ' resolves. It shows its own errors and does not rethrow. After a failed check the
+            ' string is empty, and InitData stops with the selection controls disabled.
             VerifyInterfaseConnection()
+            If String.IsNullOrEmpty(Me.GenericSQLConnectionString) = True Then
+                btnAceptar.Enabled = False
+                txtDocumento.Enabled = False
+                Exit Sub
+            End If
 
             Me.m_InterfaseDAO = New CLS_GenericSQLInterfaseDAO(Me.GenericSQLConnectionString)
             LoadAndRefreshDocumentsTable()
@@ -292,9 +297,9 @@ Public Class xFEC500510
             Me.MetodoPagoComboBox.DataSource = dtMetodoPago
             Me.MetodoPagoComboBox.DisplayMember = "Descripcion"
 
-            ' Forced off after binding. Setting the method DataSource selects its first row, and
-            ' the index-changed handler may already have enabled this field.
-            CuentaPagoTextEdit.Enabled = False
+            ' Synced with the selected method after binding. Setting the method DataSource selects
+            ' its first row, and later loads may not change the index.
+            MetodoPagoComboBox_SelectedIndexChanged(MetodoPagoComboBox, EventArgs.Empty)
             CuentaPagoTextEdit.Text = ""
         Catch ex As Exception
             MessageBox.Show(ex.Message)
@@ -341,6 +346,7 @@ Public Class xFEC500510
                 SqlHelper.VerifyDatabaseConnection(Me.GenericSQLConnectionString)
             End If
         Catch ex As Exception
+            Me.GenericSQLConnectionString = ""
             MessageBox.Show(ex.Message)
         End Try
     End Sub
