@@ -136,7 +136,7 @@ Public Class xFEC501011
             End If
             Dim SucInfoLis As List(Of CLS_SurcursalInfo)
             SucInfoLis = SucursalBAL.GetSucursales
-            If Not IsNothing(SucInfoLis) Then
+            If Not IsNothing(SucInfoLis) AndAlso SucInfoLis.Count > 0 Then
                 ' Setting the text raises EditValueChanged, which loads SucursalInfo and the
                 ' branch name. An edited document replaces this with its own branch in
                 ' CargarOperacionSerie.
@@ -190,12 +190,14 @@ Public Class xFEC501011
                         MessageBox.Show("Documento guardado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else
                         MessageBox.Show("No fue posible guardar el documento", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        bSuccesful = False
                     End If
                 Else
                     bSuccesful = False
                 End If
             Catch ex As Exception
                 MessageBox.Show(String.Format("GuardarDocumentoBarButtonItem_ItemClick: {0}", ex.Message))
+                bSuccesful = False
             Finally
                 If Not ProgressBarEditItem Is Nothing Then
                     ProgressBarEditItem.EditValue = RepositoryItemProgressBar1.Maximum
@@ -210,8 +212,8 @@ Public Class xFEC501011
                 Me.Cursor = Cursors.Default
                 bEnableEvents = True
                 Dim bSuccess As Boolean
-                ' Only OnlyOneDocument mode closes the form with OK. Only a failed validation
-                ' clears bSuccesful, so any other outcome still closes it.
+                ' Only OnlyOneDocument mode closes the form with OK. A failed validation, a failed
+                ' save or an error clears bSuccesful, so only a stored document closes it.
                 bSuccess = If(Me.m_OneDocument, bSuccesful, False)
                 If bSuccess Then
                     Me.DialogResult = Windows.Forms.DialogResult.OK
@@ -439,9 +441,9 @@ Public Class xFEC501011
 
     Private Sub ProcesarImporte()
         Dim IvaISH As Double = 0
-        ' Text converts implicitly to Double. Non-numeric text throws, and the calling handler
-        ' shows the message.
-        Importe = ImporteTextEdit.Text
+        ' Empty text counts as 0. Other text converts to Double; non-numeric text throws, and the
+        ' calling handler shows the message.
+        Importe = If(String.IsNullOrEmpty(ImporteTextEdit.Text.Trim), 0, CDbl(ImporteTextEdit.Text))
         Subtotal = Importe
         IVA = 0
         ISH = 0
@@ -661,10 +663,12 @@ Public Class xFEC501011
                             SucInfoLis = SucursalBAL.GetSucursales
 
                             If Not SucInfoLis Is Nothing Then
-                                ' The branch object and name come from the first entry of
-                                ' GetSucursales.
-                                SucursalInfo = SucInfoLis(0)
-                                Me.SucNombreTextEdit.Text = SucInfoLis(0).Nombre
+                                ' A branch already loaded with this RFC is kept; otherwise the
+                                ' branch object and name come from the first entry of GetSucursales.
+                                If SucursalInfo Is Nothing OrElse Trim(SucursalInfo.Rfc) <> CType(sender.Text, System.Object).Trim Then
+                                    SucursalInfo = SucInfoLis(0)
+                                End If
+                                Me.SucNombreTextEdit.Text = SucursalInfo.Nombre
 
                             End If
                         Else
