@@ -228,6 +228,7 @@ Public Class xFEC510010
                         Else
                             ' The address from the grid replaces the stored one for this send.
                             ComprobanteInfo.Email = Email
+                            iSent = 0
 
                             Dim TipoComprobanteBAL As New CLS_TipoComprobanteBAL
                             Dim TipoComprobanteInfo As CLS_TipoComprobanteInfo
