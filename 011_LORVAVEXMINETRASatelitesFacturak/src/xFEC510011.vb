@@ -22,9 +22,9 @@ Public Class xFEC510011
             End If
         End If
         BarEditItemAnio.EditValue = Now.Year
-        ' MonthName follows the current culture, so outside a Spanish culture GetMesNumber returns
-        ' 0 for this value.
-        BarEditItemMes.EditValue = MonthName(Now.Month)
+        ' The month name is taken from a Spanish culture so that GetMesNumber matches it under any
+        ' regional setting.
+        BarEditItemMes.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
         Me.WindowState = FormWindowState.Maximized
     End Sub
 
