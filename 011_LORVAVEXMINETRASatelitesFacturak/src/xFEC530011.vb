@@ -49,7 +49,7 @@ Public Class xFEC530011
         Try
             With GridView1
                 ' These fields are read again by SaveReportClicked, so a save stores the layout
-                ' under the Id of the row most recently opened.
+                ' under the Id of the row its designer was opened for.
                 _TipoId = CInt(.GetRowCellValue(.FocusedRowHandle, "NUM_DOC"))
                 _TypeRpt = .GetRowCellValue(.FocusedRowHandle, "ReportType").ToString()
 
@@ -131,6 +131,12 @@ Public Class xFEC530011
         End Try
     End Sub
 
+    Private Sub SaveFromDesigner(designer As xFERV00010, tipoId As Integer)
+        FrmRptDesign = designer
+        _TipoId = tipoId
+        SaveReportClicked(designer, EventArgs.Empty)
+    End Sub
+
     Private Sub SetReportTemplateWithDevExpress(TipoInfo As CLS_TipoComprobanteInfo)
         Const fileXtraReport As String = "facturaPDF.xml"
         Try
@@ -161,6 +167,8 @@ Public Class xFEC530011
                 End If
 
                 FrmRptDesign = New xFERV00010()
+                Dim designer As xFERV00010 = FrmRptDesign
+                Dim tipoId As Integer = _TipoId
 
                 Dim reportStr As String
                 ' Get the current value of the "Report" cell. 
@@ -174,6 +182,7 @@ Public Class xFEC530011
                     Using writer As New StreamWriter(New MemoryStream)
                         writer.Write(reportStr)
                         writer.Flush()
+                        writer.BaseStream.Position = 0
                         ' The report must be built inside the Using block, because leaving it
                         ' closes the writer and its underlying stream.
                         report = XtraReport.FromStream(writer.BaseStream, True)
@@ -181,15 +190,15 @@ Public Class xFEC530011
                     report.XmlDataPath = _FilePathTemp
                     FrmRptDesign.XrDesignPanel1.OpenReport(report)
                     FrmRptDesign.Show()
-                    ' Each open creates a new designer, and this handler acts on whatever
-                    ' FrmRptDesign holds when Save is clicked.
-                    AddHandler FrmRptDesign.SaveReportClick, AddressOf SaveReportClicked
+                    ' Each open creates a new designer, and this handler saves that designer
+                    ' under the Id of the row it was opened for.
+                    AddHandler FrmRptDesign.SaveReportClick, Sub() SaveFromDesigner(designer, tipoId)
                 Else
                     report = New XtraReportFactura()
                     report.XmlDataPath = _FilePathTemp
                     FrmRptDesign.XrDesignPanel1.OpenReport(report)
                     FrmRptDesign.Show()
-                    AddHandler FrmRptDesign.SaveReportClick, AddressOf SaveReportClicked
+                    AddHandler FrmRptDesign.SaveReportClick, Sub() SaveFromDesigner(designer, tipoId)
                 End If
             End With
         Catch e As Exception
