@@ -42,9 +42,9 @@ Public Class xFEC530120
             ' Blocks a second click while the upload runs. Finally always restores it.
             bEnableEvents = False
             Me.Cursor = Cursors.WaitCursor
-            Dim svcSatelite As New BusinessLayer.CLS_FacturakServiceProxy
-            svcSatelite.ActiveService = svcSatelite.FacturakServiceActive()
             Try
+                Dim svcSatelite As New BusinessLayer.CLS_FacturakServiceProxy
+                svcSatelite.ActiveService = svcSatelite.FacturakServiceActive()
                 If FormIsValid() Then
 
                     Dim xSerial As String
@@ -110,7 +110,9 @@ Public Class xFEC530120
                         End If
                     Next
                     msg = String.Empty
-                    If j = 0 Then
+                    If i = 0 AndAlso j = 0 Then
+                        msg = "No se seleccionaron plantillas de impresión para enviar."
+                    ElseIf j = 0 Then
                         msg = "Plantillas de impresión enviadas correctamente."
                     Else
 
