@@ -54,19 +54,28 @@ Public Class xFEC530130
             oFacturakServiceProxy.ActiveService = oFacturakServiceProxy.FacturakServiceActive()
             Dim oReportInfo As CLS_ReportInfo = New CLS_ReportInfo()
             Dim oBook As CLS_Book = New CLS_Book()
+            Dim bAllInstalled As Boolean = True
+            Dim bAnyInstalled As Boolean = False
             For i = 0 To TempGridCheckMarksSelection.SelectedCount - 1
                 Dim iRequestId = TempGridCheckMarksSelection.GetSelectedRow(i)("idRequest")
+                Dim iInstalled As Integer = -1
                 oReportInfo = oFacturakServiceProxy.GetReportInfo(CInt(iRequestId))
                 Dim idOperation = TempGridCheckMarksSelection.GetSelectedRow(i)("idOperation")
                 ' Type 1 and 2 match the Operación and Regla de Impresión rows of the type lookup.
                 ' Rows with any other type are skipped.
                 If TempGridCheckMarksSelection.GetSelectedRow(i)("type") = 1 Then
-                    UploadFileOperation(oReportInfo, "eFact", CInt(idOperation))
+                    iInstalled = UploadFileOperation(oReportInfo, "eFact", CInt(idOperation))
                 ElseIf TempGridCheckMarksSelection.GetSelectedRow(i)("type") = 2 Then
-                    UploadFileOperation(oReportInfo, "PrintTemplate", CInt(idOperation))
+                    iInstalled = UploadFileOperation(oReportInfo, "PrintTemplate", CInt(idOperation))
                 End If
+                If iInstalled = 0 Then bAllInstalled = False
+                If iInstalled = 1 Then bAnyInstalled = True
             Next
-            MessageBox.Show("Plantilla(s) instalada(s) correctamente.", "Información")
+            If bAllInstalled Then MessageBox.Show("Plantilla(s) instalada(s) correctamente.", "Información")
+            If bAnyInstalled Then
+                DialogResult = Windows.Forms.DialogResult.OK
+                Me.Close()
+            End If
         Catch ex As Exception
             MessageBox.Show("InstallBarButtonItem_ItemClick: " & ex.Message)
         End Try
@@ -136,7 +145,7 @@ Public Class xFEC530130
     End Function
 
     ''' <summary>
-    ''' No path assigns the return value, so the result is always 0.
+    ''' Returns 1 after a successful save, otherwise 0.
     ''' </summary>
     Private Function UploadFileOperation(ByVal reportInfo As CLS_ReportInfo, ByVal type As String, ByVal idOperation As Integer) As Integer
         Try
@@ -182,9 +191,8 @@ Public Class xFEC530130
                 End If
 
                 MessageBox.Show("Archivo de Crystal Reports publicado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                ' After a successful save the form closes with OK.
-                DialogResult = Windows.Forms.DialogResult.OK
-                Me.Close()
+                ' After a successful save the result is 1 and the caller closes the form with OK.
+                Return 1
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
             End Try
