@@ -97,6 +97,7 @@ Partial Class xFEC540011
                         ' empty Saldo is read as 0.
                         If CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString <> CType(IIf(Not CType(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo"), VariantType) = VariantType.Empty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString, 0), Decimal) Then
                             Dim resultado As DataTable = (New BusinessLayer.Complementos.CLS_RecepcionPagosBAL).GetComprobantesByUUID(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString)
+                            Dim pagosPorCancelar As New List(Of String)
 
                             For Each rPago As DataRow In resultado.Rows
                                 If Not resultado Is Nothing AndAlso resultado.Rows.Count > 0 AndAlso rPago("IsCancelled").ToString.Trim <> "True" Then
@@ -105,9 +106,7 @@ Partial Class xFEC540011
                                     ' the whole cancellation.
                                     If String.IsNullOrEmpty(rPago("PUUID")) Then
                                         If MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                                            Dim pago As New CLS_InvoicesPagos
-                                            esCancelacionPagoConFactura = True
-                                            pago.CancelarPago(rPago("idPago").ToString, False)
+                                            pagosPorCancelar.Add(rPago("idPago").ToString)
                                         Else
                                             Exit Sub
                                         End If
@@ -116,6 +115,11 @@ Partial Class xFEC540011
                                         Exit Sub
                                     End If
                                 End If
+                            Next
+                            For Each idPago As String In pagosPorCancelar
+                                Dim pago As New CLS_InvoicesPagos
+                                esCancelacionPagoConFactura = True
+                                pago.CancelarPago(idPago, False)
                             Next
                         End If
                     End If
@@ -411,6 +415,7 @@ Partial Class xFEC540011
                             If rComprobanteEmitido("FolioSeries").ToString = rSerie("Series").ToString Then
                                 NewComprobantesData.Add(rComprobanteEmitido)
                                 esPagoDeSerieBoolean = True
+                                Exit For
                             Else
                                 esPagoDeSerieBoolean = False
                             End If
