@@ -155,13 +155,14 @@ Partial Public Class xFEC540011
                 OperacionInfo = OperacionBAL.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
 
                 Dim AddendaInfo As CLS_AddendaInfo = CLS_Addenda.SelectAddenda(OperacionInfo.Receptor.Rfc, CStr(CInt(OperacionInfo.TipoComprobante.TipoOperacion)), OperacionInfo.NumeroOrden)
+                If AddendaInfo Is Nothing Then Exit Sub
 
                 Dim AddendaBAL As New CLS_AddendaBAL
                 Dim dt As New DataTable
                 dt = AddendaBAL.GetAddendaDocumentIdTable(AddendaInfo.AddendaBookId, OperacionInfo.Id, OperacionInfo.BookId)
             End If
         Catch ex As Exception
-
+            MessageBox.Show($"BarButtonItemBRIDATO_ItemClick: {ex.Message}")
         End Try
 
     End Sub
@@ -171,8 +172,8 @@ Partial Public Class xFEC540011
         Me.bEnableEvents = False
         Me.Cursor = Cursors.WaitCursor
         Try
-            ' The prompt names the focused row, while the schedule call works on the checked rows.
-            If MessageBox.Show($"¿Confirma que desea agendar la factura [{Me.InvoicesGridView.GetFocusedRowCellValue(Me.GridColumnSerie)}{Me.InvoicesGridView.GetFocusedRowCellValue(Me.GridColumnFolio)}]", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
+            ' The prompt states how many checked rows the schedule call will work on.
+            If MessageBox.Show($"¿Confirma que desea agendar las [{Me.TempGridCheckMarksSelection.SelectedCount}] facturas seleccionadas?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 Me.SetProgramMessage("Calendarizando factura seleccionada...")
                 Me.InvoiceFunctions.SendInvoiceToFacturasFijas(TempGridCheckMarksSelection, Me.XtraProgressControl1)
                 ' Reached only when scheduling did not throw.
