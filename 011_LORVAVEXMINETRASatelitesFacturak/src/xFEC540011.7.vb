@@ -171,6 +171,7 @@ Partial Public Class xFEC540011
                 MessageBox.Show($"CancelacionesPendientesBarButtonItem_ItemClick: {ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Finally
                 If WaitFormSplashScreenManager.IsSplashFormVisible Then WaitFormSplashScreenManager.CloseWaitForm()
+                WaitFormSplashScreenManager.Dispose()
                 SetProgramMessage(String.Empty)
                 Cursor = Cursors.Default
                 bEnableEvents = True
