@@ -111,6 +111,7 @@ Partial Public Class xFEC540011
                     Comprobante = oComprobanteBAL.GetComprobante(Comprobante)
 
                     LastInvoiceDate = Comprobante.InvoiceDate
+                    Dim ComprobanteOriginal As CLS_ComprobanteInfo = Comprobante
 
                     ' The series is found from the grid's series text. Its OperationType drives
                     ' the income check and its BookId.
@@ -285,7 +286,7 @@ Partial Public Class xFEC540011
                                             ' this handler.
                                             If gGeneralConfig.idCxCProcesoDeContabilizacion = 0 Then
                                                 If (String.IsNullOrEmpty(ClienteInfo.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or
-                                                (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso FiltrasPolizas) Then
+                                                (String.IsNullOrEmpty(ClienteInfo.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso FiltrasPolizas) Then
 
                                                     MessageBox.Show("El Cliente " + ClienteInfo.RFC + " no Tiene una CveCtaContable. Prefactura: " + FolioSeries + CStr(OpId), "Clientes", MessageBoxButtons.OK)
                                                     Continue For
@@ -340,7 +341,7 @@ Partial Public Class xFEC540011
                                                     If OperacionInfo.Moneda = "MXN" Then
                                                         ' No tiene configurada la cuenta contable en cliente
                                                         If (String.IsNullOrEmpty(ClienteInfo.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or
-                                                    (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso FiltrasPolizas) Then
+                                                    (String.IsNullOrEmpty(ClienteInfo.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso FiltrasPolizas) Then
                                                             MessageBox.Show("El Cliente " + ClienteInfo.RFC + " no Tiene una CveCtaContable. Prefactura: " + FolioSeries + CStr(OpId), "Clientes", MessageBoxButtons.OK)
                                                             Continue For
                                                         End If
@@ -532,7 +533,7 @@ Partial Public Class xFEC540011
                                                 End If
 
                                                 'Generando CFDI Relacionado por Anticipo
-                                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso AndAlso OperacionInfo.TipoRelacionCFDIRelacionado = "07" Then
+                                                If New CLS_TipoComprobanteBAL().GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso AndAlso OperacionInfo.TipoRelacionCFDIRelacionado = "07" AndAlso Comprobante IsNot Nothing Then
                                                     ' Relation type "07" on the copied operation
                                                     ' triggers the advance credit note, which is stamped
                                                     ' and posted separately from the invoice.
@@ -626,8 +627,10 @@ Partial Public Class xFEC540011
 
                         End If
 
-                        Comprobante.OpearationIdRefacturado = OpId
-                        oComprobanteBAL.Save(Comprobante)
+                        If Comprobante IsNot Nothing Then
+                            ComprobanteOriginal.OpearationIdRefacturado = OpId
+                            oComprobanteBAL.Save(ComprobanteOriginal)
+                        End If
 
 
                     End If
