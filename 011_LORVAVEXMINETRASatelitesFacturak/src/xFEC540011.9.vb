@@ -219,7 +219,13 @@ Partial Public Class xFEC540011
                     Dim Resp As String = String.Empty
                     Try
                         BAL.InvoiceFunctions = InvoiceFunctions
-                        ComprobanteInfo.Email = TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Email").ToString()
+                        For r As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
+                            Dim Fila As DataRowView = TryCast(TempGridCheckMarksSelection.GetSelectedRow(r), DataRowView)
+                            If Fila IsNot Nothing AndAlso String.Equals(Fila("UUID").ToString().Trim(), ComprobanteInfo.UUID.ToString().Trim(), StringComparison.OrdinalIgnoreCase) Then
+                                ComprobanteInfo.Email = Fila("Email").ToString()
+                                Exit For
+                            End If
+                        Next
                         Resp = BAL.EnviarAcuse(ComprobanteInfo)
                     Catch ex As Exception
                         Resp = ex.Message
@@ -247,6 +253,9 @@ Partial Public Class xFEC540011
             End If
 
         Catch ex As Exception
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             Throw New Exception(String.Format("ContablilizarCancelacion: {0}", ex.Message))
         End Try
     End Sub
@@ -384,8 +393,8 @@ Partial Public Class xFEC540011
                                 Campos &= String.Format("{0}{1}", IIf(Campos = "", "", ","), TheOpeAlias)
                                 CamposSimples &= String.Format("{0}FE_Operation.{1}", IIf(Campos = "", "", ","), TheOpeAlias)
                             End If
-                            GridColumnInvoice.FieldName = TheOpeCapt
-                            GridColumnInvoice.Caption = TheOpeCapt
+                            GridColumnInvoice.FieldName = If(TheOpeCapt = "", TheOpeAlias, TheOpeCapt)
+                            GridColumnInvoice.Caption = If(TheOpeCapt = "", TheOpeAlias, TheOpeCapt)
                             GridColumnInvoice.SummaryItem.DisplayFormat = "{0:c2}"
                             GridColumnInvoice.DisplayFormat.FormatString = "{0:c2}"
                             GridColumnInvoice.DisplayFormat.FormatType = DevExpress.Utils.FormatType.Custom
@@ -395,6 +404,7 @@ Partial Public Class xFEC540011
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("VerifyExtraColumnsOfOperation: {0}", ex.Message))
         End Try
     End Sub
 
@@ -490,7 +500,7 @@ Partial Public Class xFEC540011
                         gmaestrainfo.Informacion = "Documento Valido."
                         gmaestrabal.Save(gmaestrainfo, Nothing, Nothing, strConnection)
 
-                        Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", gmaestrainfo.Serie, gmaestrainfo.Folio), "", 0, "Cancelada OK", gmaestrainfo.Origen, "")
+                        Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", gmaestrainfo.Serie, gmaestrainfo.Folio), "", 0, "Válido", gmaestrainfo.Origen, "")
                         CanceladoEnZalrevik = False
                     End If
 
