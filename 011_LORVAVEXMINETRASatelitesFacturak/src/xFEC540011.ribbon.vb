@@ -273,8 +273,8 @@ Partial Public Class xFEC540011
                         End If
                         ' oPago starts as Nothing. The receipt folio is included only when it
                         ' is no longer Nothing after generation.
-                        Dim cadena As String = IIf(Not oPago Is Nothing, $" y el comprobante [{oPago.FolioSerie}-{oPago.FolioNumber}]", "")
-                        MessageBox.Show($"Pago generado correctamente con la poliza [{oPago.cxcFolioPoliza}]{cadena}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Dim cadena As String = If(Not oPago Is Nothing, $" y el comprobante [{oPago.FolioSerie}-{oPago.FolioNumber}]", "")
+                        MessageBox.Show($"Pago generado correctamente con la poliza [{oPago?.cxcFolioPoliza}]{cadena}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
             Catch ex As Exception
@@ -435,8 +435,8 @@ Partial Public Class xFEC540011
                         If SplashScreenManager1.IsSplashFormVisible Then
                             SplashScreenManager1.CloseWaitForm()
                         End If
-                        Dim cadena As String = IIf(Not oPago Is Nothing, $" y el comprobante [{oPago.FolioSerie}-{oPago.FolioNumber}]", "")
-                        MessageBox.Show($"Pago generado correctamente con la poliza [{oPago.cxcFolioPoliza}]{cadena}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Dim cadena As String = If(Not oPago Is Nothing, $" y el comprobante [{oPago.FolioSerie}-{oPago.FolioNumber}]", "")
+                        MessageBox.Show($"Pago generado correctamente con la poliza [{oPago?.cxcFolioPoliza}]{cadena}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
             Catch ex As Exception
