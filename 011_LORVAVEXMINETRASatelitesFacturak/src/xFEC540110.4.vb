@@ -161,7 +161,7 @@ Partial Public Class xFEC540110
                     ' be cancelled together with the invoice. Any stamped payment blocks the
                     ' cancellation.
                     If Not dtPagos Is Nothing AndAlso dtPagos.Rows.Count > 0 AndAlso Not dtPagos.Rows().Item(0)("IsCancelled").ToString.Trim = "True" Then
-                        If String.IsNullOrEmpty(dtPagos.Rows(0)("PUUID")) Then
+                        If String.IsNullOrEmpty(dtPagos.Rows(0)("PUUID").ToString()) Then
                             If MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
                                 Dim oInvoicesPagos As New CLS_InvoicesPagos
                                 bCancelaPago = True
