@@ -204,13 +204,14 @@ Partial Public Class xFEC540110
 
                 Dim AddendaInfo As CLS_AddendaInfo
                 AddendaInfo = CLS_Addenda.SelectAddenda(OperationInfo.Receptor.Rfc, OperationInfo.TipoComprobante.TipoOperacion, OperationInfo.NumeroOrden)
+                If AddendaInfo Is Nothing Then Exit Sub
                 Dim AddendaBAL As New BusinessLayer.CLS_AddendaBAL
                 Dim dt As New DataTable
 
                 dt = AddendaBAL.GetAddendaDocumentIdTable(AddendaInfo.AddendaBookId, OperationInfo.Id, OperationInfo.BookId)
             End If
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("BarButtonItemBRIDATO_ItemClick: {0}", ex.Message))
         End Try
     End Sub
 #End Region
@@ -320,6 +321,7 @@ Partial Public Class xFEC540110
             Else
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
                     For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
+                        Try
                         ComprobanteId = CType(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("UUID").ToString
 
                         ComprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL
@@ -406,12 +408,16 @@ Partial Public Class xFEC540110
 
                             End If
                         End If
+                        Catch exItem As Exception
+                            ErroresCount = ErroresCount + 1
+                        End Try
                     Next
 
                     Dim texto As String = "El proceso de valicación ha finalizado, se encontraron: " + vbNewLine
                     texto = texto + CanceladosSATCount.ToString + " comprobantes cancelados en SAT." + vbNewLine
                     texto = texto + CanceladosSistemaCount.ToString + " comprobantes cancelados en el Sistema." + vbNewLine
                     texto = texto + NoEncontradosCount.ToString + " comprobantes NO encontrados en el SAT." + vbNewLine
+                    texto = texto + ErroresCount.ToString + " comprobantes con error al validar." + vbNewLine
 
                     MessageBox.Show(texto, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
