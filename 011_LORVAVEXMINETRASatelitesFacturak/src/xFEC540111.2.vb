@@ -48,7 +48,7 @@ Partial Public Class xFEC540111
             VerifyExtraColumnsAndModulesConfiguration()
             VerifyExtraColumnsOfOperation()
             SetCxcColumns()
-            YearSpinEdit.Value = 2019
+            YearSpinEdit.Value = Date.Today.Year
             MonthComboBoxEdit.Text = ""
             ' This runs after the column setup calls above, so every column present at this point
             ' gets substring matching in the auto-filter row instead of the default condition.
