@@ -132,6 +132,7 @@ Partial Public Class xFEC540111
                             If mDRWComprobante("FolioSeries").ToString() = mDRWSerieBO("Series").ToString() Then
                                 LstDRWComprobantes.Add(mDRWComprobante)
                                 mBoolEstaEnLista = True
+                                Exit For
                             Else
                                 mBoolEstaEnLista = False
                             End If
@@ -193,6 +194,7 @@ Partial Public Class xFEC540111
                 End If
 
             Catch ex As Exception
+                MessageBox.Show($"SearchSimpleButton_Click: {ex.Message}")
             Finally
                 ' The checked rows are cleared after every search, even a failed one, so an action
                 ' never runs on rows from an earlier result.
