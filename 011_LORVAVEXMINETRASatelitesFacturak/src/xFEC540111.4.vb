@@ -91,7 +91,7 @@ Partial Public Class xFEC540111
                                 Campos &= String.Format("{0}{1}", IIf(Campos = "", "", ","), ArrFieldOperationColumn)
                                 CamposSimples &= String.Format("{0}FE_Operation.{1}", IIf(Campos = "", "", ","), ArrFieldOperationColumn)
                             End If
-                            newColumn.FieldName = ArrFieldOperationColumnAlias
+                            newColumn.FieldName = If(String.IsNullOrEmpty(ArrFieldOperationColumnAlias), ArrFieldOperationColumn, ArrFieldOperationColumnAlias)
                             newColumn.Caption = ArrFieldOperationColumnAlias
                             ' Extra columns are shown as currency with two decimals, in both cells
                             ' and summaries.
@@ -104,6 +104,7 @@ Partial Public Class xFEC540111
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("VerifyExtraColumnsOfOperation: {0}", ex.Message))
         End Try
     End Sub
     Private Sub SetCxcColumns()
@@ -143,6 +144,10 @@ Partial Public Class xFEC540111
                 If MasterProjectInfo Is Nothing Then
                     MasterProjectInfo = ChkNETServicio.GetProject(gGeneralConfig.IdZalrevikProject)
                 End If
+                If MasterProjectInfo Is Nothing Then
+                    MessageBox.Show("No fue posible obtener el proyecto de Zalrevik.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Function
+                End If
                 EbookSinfConnectionString = SqlHelper.BuildSQLConnectionString(MasterProjectInfo.EbookServer, MasterProjectInfo.EbookUser, MasterProjectInfo.EbookPassword, MasterProjectInfo.EbookDatabase)
             End If
             Dim Interface2Zalrevik As New CLS_IoXMLBAL.CLS_Interface2ZalrevikCore
@@ -166,7 +171,7 @@ Partial Public Class xFEC540111
                         GMaestra.Cancelado = False
                         GMaestra.Informacion = "Documento Valido."
                         GMaestraBal.Save(GMaestra, Nothing, Nothing, EbookSinfConnectionString)
-                        CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", GMaestra.Serie, GMaestra.Folio), "", 0, "Cancelada OK", GMaestra.Origen, "")
+                        CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", GMaestra.Serie, GMaestra.Folio), "", 0, "Válido", GMaestra.Origen, "")
                         CanceladoEnZalrevik = False
                     End If
                 Else
@@ -294,8 +299,8 @@ Partial Public Class xFEC540111
                     SplashScreenManager1.CloseWaitForm()
                 End If
 
-                Dim TxtmComprobante As String = IIf(Not cxcFolioPoliza Is Nothing, String.Format(" y el comprobante [{0}-{1}]", cxcFolioPoliza.FolioSerie, cxcFolioPoliza.FolioNumber), "")
-                MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", cxcFolioPoliza.cxcFolioPoliza, TxtmComprobante), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Dim TxtmComprobante As String = If(Not cxcFolioPoliza Is Nothing, String.Format(" y el comprobante [{0}-{1}]", cxcFolioPoliza.FolioSerie, cxcFolioPoliza.FolioNumber), "")
+                MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", If(cxcFolioPoliza Is Nothing, "", cxcFolioPoliza.cxcFolioPoliza), TxtmComprobante), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
             MessageBox.Show("ProcesoPagosAldevia_ItemClick: " & ex.Message)
@@ -355,7 +360,7 @@ Partial Public Class xFEC540111
                 CargaPxP = True
             End If
         Catch ex As Exception
-
+            MessageBox.Show("FactPendxPagarBarButtonItem_ItemClick: " & ex.Message)
         Finally
             MyBase.SetProgramMessage("")
             bEnableEvents = True
@@ -457,7 +462,7 @@ Partial Public Class xFEC540111
 
             End If
         Catch ex As Exception
-
+            MessageBox.Show("GeneraPolizasBarButtonItem_ItemClick: " & ex.Message)
         Finally
             ' This runs on every path, including cancel and error, so the check marks never carry
             ' over to the next run.
