@@ -129,10 +129,12 @@ Partial Public Class xFEC540111
                 ' Rows of the table being enumerated cannot be removed inside this loop. They
                 ' are collected in removerRows and removed after the payment lookup.
                 For Each eRowC As DataRow In eListaComprobantes.Rows
+                    eliminado = False
                     For Each ePagoRow As DataRow In seriesPAG.Rows
                         If (eRowC("FolioSeries").ToString = ePagoRow("Series").ToString) Then
                             removerRows.Add(eRowC)
                             eliminado = True
+                            Exit For
                         Else
                             eliminado = False
                         End If
@@ -211,6 +213,7 @@ Partial Public Class xFEC540111
                 InvoicesGridControl.DataSource = capitania.Tables("Compr")
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         Finally
             ' Clearing the check marks keeps the previous load's selection from applying to
             ' the newly bound rows.
@@ -225,7 +228,7 @@ Partial Public Class xFEC540111
     End Sub
 
     ''' <summary>
-    ''' With a month selected, only that month is loaded. Otherwise months 1 through 6 are
+    ''' With a month selected, only that month is loaded. Otherwise months 1 through 12 are
     ''' queried and merged. On an exception, the rows gathered so far are returned instead of an
     ''' error.
     ''' </summary>
@@ -247,7 +250,7 @@ Partial Public Class xFEC540111
                     End If
                 End If
             Else
-                For iMes As Integer = 1 To 6
+                For iMes As Integer = 1 To 12
                     ' The first month that returns data becomes the base table, and later
                     ' months are merged into its schema.
                     If (eListaComprobantes IsNot Nothing AndAlso eListaComprobantes.Rows.Count = 0) Then
@@ -387,8 +390,8 @@ Partial Public Class xFEC540111
                     If SplashScreenManager1.IsSplashFormVisible Then
                         SplashScreenManager1.CloseWaitForm()
                     End If
-                    Dim txtpagofact As String = IIf(CompPago IsNot Nothing, $" y el comprobante [{CompPago.FolioSerie}-{CompPago.FolioNumber}]", "")
-                    MessageBox.Show($"Pago generado correctamente con la poliza [{CompPago.cxcFolioPoliza}]{txtpagofact}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Dim txtpagofact As String = If(CompPago IsNot Nothing, $" y el comprobante [{CompPago.FolioSerie}-{CompPago.FolioNumber}]", "")
+                    MessageBox.Show($"Pago generado correctamente con la poliza [{CompPago?.cxcFolioPoliza}]{txtpagofact}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
                 End If
             End If
