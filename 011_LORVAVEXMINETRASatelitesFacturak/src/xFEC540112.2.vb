@@ -60,7 +60,7 @@ Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
                     VerifyExtraColumnsOfOperation()
                     SetCxcColumns()
 
-                    YearSpinEdit.Value = 2019
+                    YearSpinEdit.Value = Year(Now)
                     Dim info As System.Globalization.DateTimeFormatInfo = New System.Globalization.CultureInfo("es-ES", False).DateTimeFormat
                     ' The month name comes from the Spanish culture and is title-cased, so the
                     ' current month in January becomes "Enero".
@@ -191,10 +191,8 @@ Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
             Try
                 ' Exporta y abre la vista actual a un archivo Excel, sin ningún parámetro
                 If InvoicesGridView.RowCount > 0 Then
-                    If TempGridCheckMarksSelection.SelectedCount > 0 Then
-                        SetProgramMessage("Intentando exportar la vista actual a Excel...")
-                        Common.Classes.CLS_Excel.ExportAndOpenExcelFile(InvoicesGridControl)
-                    End If
+                    SetProgramMessage("Intentando exportar la vista actual a Excel...")
+                    Common.Classes.CLS_Excel.ExportAndOpenExcelFile(InvoicesGridControl)
                 End If
             Catch ex As Exception
                 MessageBox.Show(String.Format("bbtnExportarExcel_ItemClick: {0}", ex.Message))
