@@ -134,6 +134,7 @@ Partial Public Class xFEC540112
                             If dr("FolioSeries").ToString = row("Series").ToString Then
                                 ListFacturasKSeries.Add(dr)
                                 fuePago = True
+                                Exit For
                             Else
                                 fuePago = False
                             End If
@@ -202,7 +203,7 @@ Partial Public Class xFEC540112
                     InvoicesGridControl.DataSource = MultiDataSet.Tables("Compr")
                 End If
             Catch ex As Exception
-
+                MessageBox.Show(String.Format("SearchSimpleButton_Click: {0}", ex.Message))
             Finally
                 ' Check marks are cleared on every search so later actions never work on a
                 ' selection made before the reload.
