@@ -26,9 +26,9 @@ Partial Public Class xFEC540112
         Handles CancelaBajaBarButtonItem.ItemClick
         ' Protección contra ejecución concurrente
         If bEnableEvents = False Then Return
-        ' Only when this is True does Finally dispose the splash manager, clear the status message
-        ' and reload the grid. It is set only after a successful cancel with a loaded
-        ' configuration.
+        ' Only when this is True does Finally clear the status message and reload the grid. The
+        ' splash manager is disposed on every path. It is set only after a successful cancel with
+        ' a loaded configuration.
         Dim bDispose As Boolean = False
         ' Events stay off until the Finally block turns them back on, on every path including the
         ' early Returns, so a second click is ignored while this one runs.
@@ -283,12 +283,15 @@ Partial Public Class xFEC540112
                 If SplashScreenManager1.IsSplashFormVisible Then
                     SplashScreenManager1.CloseWaitForm()
                 End If
-                If Not SplashScreenManager1 Is Nothing Then
-                    SplashScreenManager1.Dispose()
-                End If
                 SetProgramMessage(String.Empty)
                 ' Reloads the grid so the cancelled invoice and its new columns are shown.
                 SearchSimpleButton.PerformClick()
+            End If
+            If Not SplashScreenManager1 Is Nothing Then
+                If SplashScreenManager1.IsSplashFormVisible Then
+                    SplashScreenManager1.CloseWaitForm()
+                End If
+                SplashScreenManager1.Dispose()
             End If
 
             bEnableEvents = True
@@ -410,6 +413,8 @@ Partial Public Class xFEC540112
 
                         If ambosCamposMatrix.Length > 1 Then
                             campoOrigen = ambosCamposMatrix(1).Trim
+                        Else
+                            campoOrigen = campoAliaz
                         End If
 
                         If Not String.IsNullOrEmpty(campoAliaz) Then
