@@ -88,8 +88,8 @@ Partial Public Class xFEC540112
                     If SplashScreenManager1.IsSplashFormVisible Then
                         SplashScreenManager1.CloseWaitForm()
                     End If
-                    Dim msgComprobante As String = IIf(industryInfo IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", industryInfo.FolioSerie, industryInfo.FolioNumber), "")
-                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", industryInfo.cxcFolioPoliza, msgComprobante), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Dim msgComprobante As String = If(industryInfo IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", industryInfo.FolioSerie, industryInfo.FolioNumber), "")
+                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", If(industryInfo IsNot Nothing, industryInfo.cxcFolioPoliza, ""), msgComprobante), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
 
             End If
@@ -267,6 +267,7 @@ Partial Public Class xFEC540112
 
             End If
         Catch ex As Exception
+            MessageBox.Show("GeneraPolizasBarButtonItem_ItemClick: " & ex.Message)
         Finally
             ' Runs on every exit, including cancel and error, so any check-mark selection is
             ' always cleared.
@@ -363,7 +364,7 @@ Partial Public Class xFEC540112
                             If Not String.IsNullOrWhiteSpace(dbSinf) Then
                                 comprobantes = ObtenComprobantesAnio(anio, dbSinf, "C")
                             Else
-                                comprobantes = ObtenComprobantesAnio(anio, "", "N")
+                                comprobantes = ObtenComprobantesAnio(anio, "", "C")
                             End If
                         End If
                     Else
@@ -412,6 +413,7 @@ Partial Public Class xFEC540112
                             If rrow.Item("FolioSeries").ToString() = rrowser.Item("Series").ToString() Then
                                 rowsToDelete.Add(rrow)
                                 isUUIDExists = True
+                                Exit For
                             Else
                                 isUUIDExists = False
                             End If
@@ -494,6 +496,7 @@ Partial Public Class xFEC540112
                 End If
 
             Catch ex As Exception
+                MessageBox.Show("CargaFacturasPorAnio: " & ex.Message)
             Finally
                 TempGridCheckMarksSelection.ClearSelection()
                 SetProgramMessage("")
