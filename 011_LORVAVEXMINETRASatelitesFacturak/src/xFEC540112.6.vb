@@ -77,9 +77,9 @@ Partial Public Class xFEC540112
             End If
             Return dt
         Catch ex As Exception
-            ' Any exception returns the rows gathered so far, or an empty table, and no error is
-            ' shown.
-            Return dt
+            ' Any exception is passed on to the caller, so a partial table is never returned as
+            ' complete.
+            Throw
         End Try
     End Function
 
@@ -215,8 +215,8 @@ Partial Public Class xFEC540112
                     If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
 
                     ' -- Carga el comprobante generado con el pago
-                    Dim msg As String = IIf(nuevaOperacion IsNot Nothing, $" y el comprobante [{nuevaOperacion.FolioSerie}-{nuevaOperacion.FolioNumber}]", "")
-                    MessageBox.Show($"Pago generado correctamente con la poliza [{nuevaOperacion.cxcFolioPoliza}]{msg}.",
+                    Dim msg As String = If(nuevaOperacion IsNot Nothing, $" y el comprobante [{nuevaOperacion.FolioSerie}-{nuevaOperacion.FolioNumber}]", "")
+                    MessageBox.Show($"Pago generado correctamente con la poliza [{nuevaOperacion?.cxcFolioPoliza}]{msg}.",
                                     "Información",
                                     MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
