@@ -38,6 +38,8 @@ Public Class xFEC550010
         Me.InitData()
         Me.SetCFDVersionColumns()
         TempGridCheckMarksSelection = New MINETRA.WinForms.Common.GridCheckMarksSelection(Me.GridView1)
+        ' The view and copy handlers depend on this instance.
+        InvoiceFunctions = New CLS_Invoices
         Me.GridView1.ShowFindPanel()
         ' Columns are found by FieldName. Renaming "isCancelled" or "IsCancelledSAT" in the
         ' designer makes the lookup return Nothing.
@@ -47,8 +49,6 @@ Public Class xFEC550010
         ' This runs after the column setup above, so a saved layout takes precedence over the
         ' column visibility set by SetCFDVersionColumns.
         RestoreDevexpressLayout(Me, Me.GridView1)
-        ' The view and copy handlers depend on this instance.
-        InvoiceFunctions = New CLS_Invoices
     End Sub
 
     Private Sub bbtnVistaPrevia_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnVistaPrevia.ItemClick
