@@ -36,10 +36,7 @@ Public Class xFEC560010
 
     Private Sub bbtnGenerarArchivo_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnGenerarArchivo.ItemClick
         Try
-            ' Year and month come from the editors at click time, not from the last query that
-            ' filled the grid.
-            m_anio = CInt(benumAnio.EditValue)
-            m_mes = GetMesNumber(becmbMes.EditValue.ToString())
+            ' Year and month are those of the last query that filled the grid.
             Dim strPath As String
             Dim dtComprobantes As DataTable
             ' DataSource stays Nothing until Consultar has loaded a month, so no file can be built
@@ -106,6 +103,7 @@ Public Class xFEC560010
 
             m_anio = CInt(benumAnio.EditValue)
             m_mes = GetMesNumber(becmbMes.EditValue.ToString())
+            GridControl1.DataSource = Nothing
 
             Text = String.Format("Reporte mensual SAT [{0}]", becmbMes.EditValue.ToString)
 
