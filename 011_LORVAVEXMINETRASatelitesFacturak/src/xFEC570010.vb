@@ -220,15 +220,15 @@ Public Class xFEC570010
                 ComprobanteInfo.ComprobanteBookId = ComprobanteBookId
                 ComprobanteInfo = ComprobanteBAL.GetComprobante(ComprobanteInfo)
                 If MOD_General.gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And ComprobanteInfo.Version = "3.3" Then
-                    If CDec(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty, TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0)) Then
+                    If CDec(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not IsDBNull(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")), TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0)) Then
                         Dim PaymentsTable As DataTable = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Complementos.CLS_RecepcionPagosBAL().GetComprobantesByUUID(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
                         For Each PaymentRow As DataRow In PaymentsTable.Rows
                             If PaymentsTable IsNot Nothing AndAlso PaymentsTable.Rows.Count > 0 AndAlso PaymentRow("IsCancelled").ToString().Trim() <> "True" Then
-                                If String.IsNullOrEmpty(CStr(PaymentRow("PUUID"))) Then
+                                If String.IsNullOrEmpty(PaymentRow("PUUID").ToString()) Then
                                     If MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                                         Dim InvoicesPagos As New CLS_InvoicesPagos()
                                         CancelPayment = True
-                                        InvoicesPagos.CancelarPago(PaymentsTable.Rows(0)("idPago").ToString(), False)
+                                        InvoicesPagos.CancelarPago(PaymentRow("idPago").ToString(), False)
                                     Else
                                         Return
                                     End If
@@ -750,7 +750,7 @@ Public Class xFEC570010
                 Comprobantes = ComprobanteBAL.GetComprobantesEmitidosCliente(_RFC, SinfDatabase)
             Else
                 CallBack.FireEvent(New CLS_BackgroundResponseInfo() With {.StepCustom = "SHOWSPLASH", .MssgGral = "Por favor espere...", .MssgDet = "Obteniendo comprobantes"})
-                Comprobantes = ComprobanteBAL.GetComprobantesEmitidosTable(RFCClientTextEdit.Text.Trim())
+                Comprobantes = ComprobanteBAL.GetComprobantesEmitidosTable(_RFC)
             End If
             CallBack.FireEvent(New CLS_BackgroundResponseInfo() With {.StepCustom = "SHOWSPLASH", .MssgGral = "Por favor espere...", .MssgDet = "Cargando la información de los pagos..."})
             Dim IsPayment As Boolean = False
@@ -777,6 +777,7 @@ Public Class xFEC570010
                         If ComprobanteRow("FolioSeries").ToString() = SerieRow("Series").ToString() Then
                             PaymentRows.Add(ComprobanteRow)
                             IsPayment = True
+                            Exit For
                         Else
                             IsPayment = False
                         End If
