@@ -152,8 +152,8 @@ Public Class xFEC590010
 
         Dim SelectedSerie As String = ""
         Dim FirtsIteration As Boolean = True
-        ' This local hides the SerieInfo property for the whole method, so every SerieInfo below,
-        ' including the one passed at the end, is this local and not the form's series.
+        ' This local hides the SerieInfo property for the whole method, so every SerieInfo below
+        ' not written as Me.SerieInfo is this local and not the form's series.
         Dim SerieInfo As CLS_SerieInfo = Nothing
         Dim ComprobanteBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL
         Dim ComprobanteInfo As CLS_ComprobanteInfo
@@ -161,12 +161,16 @@ Public Class xFEC590010
         Dim IsValid As Boolean = True
         Dim DetalleInfo As New CLS_OperacionDetalleInfo
         Dim FolioSiguiente As Integer = 0
+        Dim MontosOriginales As New List(Of Double)
 
         Try
             ' Moving focus to other editors ends any cell edit in the grid, so ValidatingEditor
             ' runs and the edited Monto reaches dr before it is read.
             TipoRelacionLookUpEdit.Focus()
             SerieTextEdit.Focus()
+            For Each dOriginal As CLS_DocumentoRelacionInfo In dr
+                MontosOriginales.Add(dOriginal.Monto)
+            Next
 
             If dr.Count = 0 Then
                 MessageBox.Show("Para guardar es necesario relacionar un documento.", "Información", MessageBoxButtons.OK)
@@ -236,12 +240,6 @@ Public Class xFEC590010
                             If ComprobanteInfo.Total > TotalMayor Then
                                 OperacionInfo.FormaPago = OperacionAdd.FormaPago
                             End If
-
-                            If MonedaLookUpEdit.Text <> "MXN" Then
-                                dref.Monto = dref.Monto * CDbl(TipoCambioTextEdit.Text)
-                            End If
-
-                            ValidateTotalNotasCredito(ComprobanteInfo, dref)
 
                             For Each ope As CLS_OperacionDetalleInfo In OperacionAdd.Detalle
                                 OperacionInfo.Detalle.Add(ope)
@@ -380,6 +378,7 @@ Public Class xFEC590010
                     OperacionInfo.TotalImporte = 0
                     OperacionInfo.DescuentoImporte = 0
                     OperacionInfo.IvaRetenido = 0
+                    OperacionInfo.IsrRetenido = 0
                     OperacionInfo.IepsImporte = 0
 
                     For Each Det As CLS_OperacionDetalleInfo In OperacionInfo.Detalle
@@ -394,7 +393,7 @@ Public Class xFEC590010
             Else
                 ' An existing pre-invoice keeps its id. Only its series, relation data and rate
                 ' are updated.
-                OperacionInfo = OperacionBAL.GetOperacion(SerieInfo, OperationId)
+                OperacionInfo = OperacionBAL.GetOperacion(Me.SerieInfo, OperationId)
                 OperacionInfo.Serie = (New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL).GetSeriesBySerie(SerieLabelControl_1.Text)
                 IdPrefactura = OperationId
             End If
@@ -464,6 +463,9 @@ Public Class xFEC590010
             ' dr has rows.
             If ex.Message.Contains("ValidateTotalNotasCredito") Then
                 IsValid = False
+                For iMonto As Integer = 0 To Math.Min(dr.Count, MontosOriginales.Count) - 1
+                    dr(iMonto).Monto = MontosOriginales(iMonto)
+                Next
             End If
             MessageBox.Show(String.Format("Problemas al guardar Relacion: {0}", ex.Message), "Relación de documentos", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
