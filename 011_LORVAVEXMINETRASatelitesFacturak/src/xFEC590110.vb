@@ -77,7 +77,11 @@ Public Class xFEC590110
         Tabla = _CLS_TipoRelacionBAL.GetTiposRelacionesTable(columns, String.Format("{0} in ('{1}')", CLS_TipoRelacionInfo.Columns.Code.ToString, Convert.ToString(TipoRelacionLookUpEdit.EditValue).Replace("'", "''")))
 
         ' Only the first returned row's note is shown.
-        MemoEdit1.Text = Tabla.Rows(0)(CLS_TipoRelacionInfo.Columns.Note.ToString)
+        If Tabla IsNot Nothing AndAlso Tabla.Rows.Count > 0 Then
+            MemoEdit1.Text = Tabla.Rows(0)(CLS_TipoRelacionInfo.Columns.Note.ToString)
+        Else
+            MemoEdit1.Text = ""
+        End If
     End Sub
 
     Private Sub AgregarBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles GuardarBarButtonItem.ItemClick
@@ -244,6 +248,7 @@ Public Class xFEC590110
             ' Any exception skips this Return, and the function returns False.
             Return True
         Catch ex As Exception
+            MessageBox.Show(String.Format("Problemas al cargar anticipos: {0}.", ex.Message), "Informacion", MessageBoxButtons.OK)
         End Try
     End Function
 
@@ -261,7 +266,7 @@ Public Class xFEC590110
         ' For a click on the Mark column of a row that is not selected, its Monto is taken off the
         ' total and zeroed. An empty total label counts as 0.
         If (e.Column.Caption = "Mark" And Not TempGridCheckMarksSelection.IsRowSelected(e.RowHandle)) Then
-            Dim iRestar As Double = CDbl(GridView1.GetFocusedRowCellValue(Me.Monto))
+            Dim iRestar As Double = CDbl(GridView1.GetRowCellValue(e.RowHandle, Me.Monto))
             Dim iTotal As Double = Convert.ToDouble(IIf(Me.TotalLabelControl.Text = "", 0, Me.TotalLabelControl.Text)) - iRestar
             Me.TotalLabelControl.Text = iTotal.ToString
 
