@@ -225,7 +225,7 @@ Public Class xFEC590111
                 If IsDBNull(row("Monto")) Then row("Monto") = 0
                 ' The gap between GranTotal and Total is added to a positive balance. Example:
                 ' Total 1000, GranTotal 1100 and Saldo 500 give Saldo 600.
-                If (CDec(row("GranTotal"))) > 0 AndAlso CDec(row("Saldo")) > 0 Then
+                If Not IsDBNull(row("GranTotal")) AndAlso (CDec(row("GranTotal"))) > 0 AndAlso CDec(row("Saldo")) > 0 Then
                     Dim difGranTotal As Decimal = CDec(row("GranTotal")) - CDec(row("Total"))
                     row("Saldo") = CDec(row("Saldo")) + difGranTotal
                 End If
