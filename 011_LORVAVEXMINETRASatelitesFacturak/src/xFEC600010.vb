@@ -85,11 +85,12 @@ Public Class xFEC600010
                     ' In this mode the external tool runs from the application folder and the form
                     ' waits until it exits. No selected rows are passed to it.
                     If Me.IsReciboNet = True Then
-                        Dim myProcess As Process = New Process()
+                        Using myProcess As Process = New Process()
                         myProcess.StartInfo.FileName = Path.Combine(Application.StartupPath, "ReciboNET.exe")
                         myProcess.StartInfo.WorkingDirectory = Environment.CurrentDirectory
                         myProcess.Start()
                         myProcess.WaitForExit()
+                        End Using
                     Else
                         Dim MotivoCancelacion As String
                         Dim Uuid As String
