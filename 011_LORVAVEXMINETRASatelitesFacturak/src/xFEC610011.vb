@@ -326,7 +326,7 @@ Public Class xFEC610011
                         ' A row whose IsValid is still DBNull throws on this conversion, and the
                         ' outer Catch ends the loop.
                         IsValid = TryCast(ComprobantesGridCheckMarkSelection.GetSelectedRow(P), DataRowView)("IsValid")
-                        Mensaje = TryCast(ComprobantesGridCheckMarkSelection.GetSelectedRow(P), DataRowView)("IsValid").ToString.Trim
+                        Mensaje = TryCast(ComprobantesGridCheckMarkSelection.GetSelectedRow(P), DataRowView)("Mensaje").ToString.Trim
 
                         Try
                             If IsValid = True Then
@@ -369,6 +369,7 @@ Public Class xFEC610011
             SelectFilesGridControl.DataSource = dtCFDin
             ValidatedFilesGridControl.DataSource = dtCFDin
             ComprobantesGridControl.DataSource = dtInvoices
+            If ComprobantesGridCheckMarkSelection Is Nothing Then ComprobantesGridCheckMarkSelection = New GridCheckMarksSelection(ComprobantesGridView)
 
             Dim items As String() = [Enum].GetNames(GetType(CLS_ComprobanteInfo.eCFDDirection))
             Dim item As String
