@@ -220,7 +220,7 @@ Public Class xFEC610013
                     SetProgramMessage("Intentando la importación de facturas...")
                     ImportCFDBAL.ImportCFDs()
                     SetProgramMessage("Enviando resultados a los proveedores...")
-                    SendResponseToSuppliers(False)
+                    If CFDDirection = CLS_ComprobanteInfo.eCFDDirection.Recibido Then SendResponseToSuppliers(False)
                     SetProgramMessage("Enviando resultados al Administrador...")
                     SendReportToAdministrator(False)
                     ' The save handler ignores clicks while bEnableEvents is False, so the
@@ -593,6 +593,7 @@ Public Class xFEC610013
             End If
             ' The progress control follows the Maximum, Minimum and Value columns of
             ' ProgressTable, which the business layer updates while it works.
+            XtraProgressControl1.DataBindings.Clear()
             XtraProgressControl1.DataBindings.Add("MaxValue", ImportCFDBAL.ProgressTable, "Maximum")
             XtraProgressControl1.DataBindings.Add("MinValue", ImportCFDBAL.ProgressTable, "Minimum")
             XtraProgressControl1.DataBindings.Add("Value", ImportCFDBAL.ProgressTable, "Value")
@@ -602,7 +603,6 @@ Public Class xFEC610013
             SetProgramMessage("")
             bEnableEvents = True
             Me.Cursor = Cursors.Default
-            XtraProgressControl1.Dispose()
         End Try
     End Sub
 
@@ -623,6 +623,7 @@ Public Class xFEC610013
             _FacturakServiceProxy.ActiveService = _FacturakServiceProxy.FacturakServiceActive
             XtraImportCFDGrid1.ValidateFilesGridView.MoveFirst()
             SplashScreenManager1.ShowWaitForm()
+            Try
             Dim IsLast As Boolean = False
             Dim FileRowIndex As Integer = 1
             While Not IsLast
@@ -687,7 +688,9 @@ Public Class xFEC610013
                 XtraImportCFDGrid1.ValidateFilesGridView.MoveNext()
                 FileRowIndex += 1
             End While
+            Finally
             SplashScreenManager1.CloseWaitForm()
+            End Try
         End If
     End Sub
 
