@@ -118,6 +118,9 @@ Public Class CLS_ComplementoCartaPorte_Info
         If Complemento.Mercancias IsNot Nothing Then
             Complemento.Mercancias = Complemento.Mercancias.Select(Function(x) x.Clone()).Cast(Of CLS_CartaPorteMercancia_Info)().ToList()
         End If
+        If Complemento.RegimenesAduaneros IsNot Nothing Then
+            Complemento.RegimenesAduaneros = New List(Of CLS_CartaPorteRegimenAduaneroCCP_Info)(Complemento.RegimenesAduaneros)
+        End If
 
         ' Clone returns Object, so this assignment relies on implicit narrowing and compiles only
         ' with Option Strict Off.
