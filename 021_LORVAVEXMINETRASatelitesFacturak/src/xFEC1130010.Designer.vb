@@ -40,7 +40,7 @@ Partial Class xFEC1130010
         Dim ToolTipTitleItem7 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
         Dim ToolTipItem4 As DevExpress.Utils.ToolTipItem = New DevExpress.Utils.ToolTipItem()
         Dim ToolTipTitleItem8 As DevExpress.Utils.ToolTipTitleItem = New DevExpress.Utils.ToolTipTitleItem()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(xFEC1130011))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(xFEC1130010))
         Me.GridViewDocRel = New DevExpress.XtraGrid.Views.Grid.GridView()
         Me.SelectDocRelGridColumn = New DevExpress.XtraGrid.Columns.GridColumn()
         Me.RepositoryItemCheckEdit2 = New DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit()
@@ -761,8 +761,8 @@ Partial Class xFEC1130010
         Me.RepositoryItemCheckEdit1.AutoHeight = False
         Me.RepositoryItemCheckEdit1.CheckStyle = DevExpress.XtraEditors.Controls.CheckStyles.UserDefined
         Me.RepositoryItemCheckEdit1.Name = "RepositoryItemCheckEdit1"
-        Me.RepositoryItemCheckEdit1.PictureChecked = My.Resources.Resources.Check
-        Me.RepositoryItemCheckEdit1.PictureUnchecked = My.Resources.Resources.Deleted
+        Me.RepositoryItemCheckEdit1.PictureChecked = My.Resources.Resources.Deleted
+        Me.RepositoryItemCheckEdit1.PictureUnchecked = My.Resources.Resources.Check
         '
         'GridColumnBookId
         '
