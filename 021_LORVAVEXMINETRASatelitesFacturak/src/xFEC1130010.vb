@@ -33,9 +33,9 @@ Public Class xFEC1130010
     Private RecepcionPagosBAL As New CLS_RecepcionPagosBAL
 
     ''' <summary>
-    ''' PagoList and PagoInfoExtra grow together, so the same index refers to the same complement's
-    ''' payment in both. The code reads a complement's entry at position ID - 1, e.g. complement 3
-    ''' at index 2.
+    ''' PagoList, PagoInfoExtra and PagoComplementoIds grow together, so the same index refers to
+    ''' the same complement's payment in all three. A complement's entry is found by looking up its
+    ''' ID in PagoComplementoIds.
     ''' </summary>
     Private PagoList As New List(Of CLS_Pago)
     ''' <summary>
@@ -43,6 +43,7 @@ Public Class xFEC1130010
     ''' and part 1 as NumRegIdTrib.
     ''' </summary>
     Private PagoInfoExtra As New List(Of String)
+    Private PagoComplementoIds As New List(Of Integer)
     Dim Extra As String = String.Empty
     ''' <summary>
     ''' Stays 0 until setDoctoRel first adds both tables and the relation to ds. A DataTable can
@@ -74,7 +75,7 @@ Public Class xFEC1130010
             YearSpinEdit.Value = Now.Year
             ' GetMesNumber maps this text back to a number and returns 0 for any name it doesn't
             ' list, which the search then rejects.
-            MonthComboBoxEdit.Text = MonthName(Now.Month)
+            MonthComboBoxEdit.Text = Global.System.Globalization.CultureInfo.GetCultureInfo("es-MX").DateTimeFormat.GetMonthName(Now.Month)
 
 #End Region
             TempGridCheckMarksSelection = New WinForms.Common.GridCheckMarksSelection(GridViewFacturas)
@@ -298,8 +299,8 @@ Public Class xFEC1130010
                             Dim objPago As New CLS_Pago
 
                             If Me.TempGridCheckMarksSelectionComplemento.SelectedCount > 0 Then
-                                ' IDs come from InsertarComplemento and start at 1, so this ID
-                                ' minus 1 is the complement's position in PagoList.
+                                ' PagoComplementoIds gives this complement's position in
+                                ' PagoList.
                                 Me.ComplementoId = CType(Me.TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), System.Data.DataRowView)("ID")
 
                             Else
@@ -310,8 +311,8 @@ Public Class xFEC1130010
                                 ' When no payment exists yet at that position, objPago stays
                                 ' Nothing and GenerarPagoMulti builds a new payment. Otherwise the
                                 ' existing payment is extended.
-                                If PagoList.Count >= ComplementoId Then
-                                    objPago = PagoList(ComplementoId - 1)
+                                If PagoComplementoIds.Contains(ComplementoId) Then
+                                    objPago = PagoList(PagoComplementoIds.IndexOf(ComplementoId))
                                 Else
                                     objPago = Nothing
                                 End If
@@ -331,19 +332,18 @@ Public Class xFEC1130010
 
                                 If objPago IsNot Nothing Then
                                     If PagoCreado IsNot Nothing Then
-                                        ' Merges into the existing payment at position
-                                        ' ComplementoId - 1, e.g. complement 2 → PagoList(1).
-                                        Call ActualizaCompDocRel(objPago, PagoCreado, ComplementoId - 1)
+                                        ' Merges into the complement's existing payment.
+                                        Call ActualizaCompDocRel(objPago, PagoCreado, PagoComplementoIds.IndexOf(ComplementoId))
 
                                     End If
 
                                 Else
                                     If PagoCreado IsNot Nothing Then
-                                        ' Appending keeps PagoList and PagoInfoExtra aligned with
-                                        ' the complement IDs as long as complements are filled in
-                                        ' ID order.
+                                        ' Appending keeps PagoList, PagoInfoExtra and
+                                        ' PagoComplementoIds aligned.
                                         PagoList.Add(PagoCreado)
                                         PagoInfoExtra.Add(Extra)
+                                        PagoComplementoIds.Add(ComplementoId)
                                         setDoctoRel(PagoCreado, ComplementoId)
                                         ' Must run before the selections are cleared, because it
                                         ' finds the target row through the checked complement.
@@ -397,8 +397,9 @@ Public Class xFEC1130010
                     SplashScreenManager1.ShowWaitForm()
                 End If
                 ' The stored string must have at least two comma-separated parts, or indexing
-                ' temp(1) throws.
-                Dim temp = PagoInfoExtra(ComplementoId - 1).Split(","c)
+                ' temp(1) throws. The first payment's entry is used when the last imported
+                ' complement was deleted.
+                Dim temp = PagoInfoExtra(Math.Max(PagoComplementoIds.IndexOf(ComplementoId), 0)).Split(","c)
                 ' Receiver data comes only from the first operation, so all payments are stamped
                 ' for that one receiver.
                 If String.IsNullOrEmpty(OperacionList(0).ResidenciaFiscal) Then
@@ -428,8 +429,10 @@ Public Class xFEC1130010
                 'Se guarda la Cabecera del CFD
                 Dim classOperacion As New BusinessLayer.CLS_OperacionBAL
                 ' The operation header is saved with the ids of the operation created by stamping.
-                OperacionPago.Id = _objCFD.OperationId
-                OperacionPago.BookId = _objCFD.OperationBookId
+                If Not _objCFD Is Nothing Then
+                    OperacionPago.Id = _objCFD.OperationId
+                    OperacionPago.BookId = _objCFD.OperationBookId
+                End If
                 classOperacion.Save(OperacionPago)
 
                 'Se actuliza el id del comprobante en el cfdi
@@ -486,17 +489,19 @@ Public Class xFEC1130010
             ComplementoId = CType(Me.TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), System.Data.DataRowView).Row("ID").ToString
             Mensaje = String.Format("¿Desea eliminar el [{0}] ?", CType(Me.TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), System.Data.DataRowView).Row("Complemento").ToString)
             If DialogResult.OK = MessageBox.Show(Mensaje, "Complementos", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) Then
-                ' The grid row index j is also used as the row index in DtComplementos and
-                ' PagoList. This relies on the grid showing rows in table order.
+                ' The grid row index j is also used as the row index in DtComplementos. This
+                ' relies on the grid showing rows in table order.
                 For j As Integer = 0 To Me.GridViewComplementos.DataRowCount - 1
 
                     If Me.GridViewComplementos.GetRowCellValue(j, "ID") = ComplementoId Then
                         Me.DtComplementos.Rows.RemoveAt(j)
                         Dim totalRow As Integer = DtDocRelacionados.Rows.Count - 1
-                        ' A complement can exist before any payment was generated for it, so
-                        ' PagoList may be shorter than the table.
-                        If PagoList.Count > j Then
-                            PagoList.RemoveAt(j)
+                        ' A complement can exist before any payment was generated for it.
+                        If PagoComplementoIds.Contains(ComplementoId) Then
+                            Dim posPagoBorrado As Integer = PagoComplementoIds.IndexOf(ComplementoId)
+                            PagoList.RemoveAt(posPagoBorrado)
+                            PagoInfoExtra.RemoveAt(posPagoBorrado)
+                            PagoComplementoIds.RemoveAt(posPagoBorrado)
                         End If
 
                         ' Rows are collected and removed after the loop, because removing while
@@ -534,8 +539,7 @@ Public Class xFEC1130010
             If bol AndAlso Not PagoList Is Nothing AndAlso PagoList.Count > 0 Then
                 Dim posArray As Integer = 0
                 For Each dr As CLS_DoctoRelacionado In listadoDoc
-                    ' After RemoveAt, position PagoId holds the payment that followed the deleted
-                    ' one. Each matching row advances to the next payment.
+                    ' Each matching row finds its payment through PagoComplementoIds.
                     posArray = PagoId
                     For Each dt As DataRow In DtDocRelacionados.Rows
 
@@ -546,6 +550,7 @@ Public Class xFEC1130010
                         ' 1000, unpaid 800.
                         If dt.Item("ID") > ComplementoId Then
                             If dt.Item("IdDocumento") = dr.IdDocumento Then
+                                posArray = PagoComplementoIds.IndexOf(CInt(dt.Item("ID")))
 
                                 dt.Item("NumParcialidad") = dt.Item("NumParcialidad") - 1
                                 dt.Item("ImpSaldoAnt") = CDbl(dt.Item("ImpSaldoAnt")) + CDbl(dr.ImpPagado)
@@ -576,6 +581,8 @@ Public Class xFEC1130010
             Me.DtComplementos.Rows.Clear()
             Me.DtDocRelacionados.Rows.Clear()
             Me.PagoList.Clear()
+            Me.PagoInfoExtra.Clear()
+            Me.PagoComplementoIds.Clear()
             Me.TempGridCheckMarksSelection.ClearSelection()
             Me.TempGridCheckMarksSelectionComplemento.ClearSelection()
         Else
@@ -996,8 +1003,8 @@ Public Class xFEC1130010
             ' The related invoices are replaced by the new payment's list rather than appended.
             Me.PagoList(IDSelect).Documentos = Pago.Documentos
             Me.PagoInfoExtra(IDSelect) = Extra
-            ' IDSelect is a list position, so adding 1 gives the complement ID back.
-            Call setDoctoRel(Pago, IDSelect + 1)
+            ' IDSelect is a list position, so PagoComplementoIds gives the complement ID back.
+            Call setDoctoRel(Pago, PagoComplementoIds(IDSelect))
             Call ActualizaComplementos(Pago)
             TempGridCheckMarksSelection.ClearSelection()
             TempGridCheckMarksSelectionComplemento.ClearSelection()
