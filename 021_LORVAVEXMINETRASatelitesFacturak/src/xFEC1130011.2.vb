@@ -360,6 +360,9 @@ Partial Public Class xFEC1130011
             Next eachitem
           End If
 
+          If OperacionList.Count = 0 Then
+            Throw New Exception("No se encontraron operaciones para los documentos relacionados.")
+          End If
 
           ' Only the first operation is filled in, because it alone is used to build the payment
           ' operation.
@@ -421,6 +424,10 @@ Partial Public Class xFEC1130011
             Throw tim_ex
           End Try
 
+          If CLS_ComprobanteInfo Is Nothing Then
+            Throw New Exception("No fue posible timbrar el pago.")
+          End If
+
           SplashScreenManager1.SetWaitFormDescription("Guardando el pago...")
 
           ' Only the first payment carries the operation ID before saving.
@@ -470,6 +477,9 @@ Partial Public Class xFEC1130011
 
 
     Catch ex As Exception
+      If SplashScreenManager1.IsSplashFormVisible = True Then
+        SplashScreenManager1.CloseWaitForm()
+      End If
       MessageBox.Show(String.Format("GurdarBarButtonItem_ItemClick: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Try
   End Sub
