@@ -33,12 +33,13 @@ Partial Public Class xFEC1130011
 
                     For index As Integer = 0 To GridViewComplementos.DataRowCount - 1
                         If GridViewComplementos.GetRowCellValue(index, "ID") = dupIdValue Then
-                            DtComplementos.Rows.RemoveAt(index)
+                            Dim dsIdx As Integer = GridViewComplementos.GetDataSourceRowIndex(index)
+                            DtComplementos.Rows.RemoveAt(dsIdx)
 
-                            ' PagoList holds one payment per grid row, in the same order. It is
+                            ' PagoList holds one payment per table row, in the same order. It is
                             ' trimmed only when it has an entry at this position.
-                            If PagoList.Count > index Then
-                                PagoList.RemoveAt(index)
+                            If PagoList.Count > dsIdx Then
+                                PagoList.RemoveAt(dsIdx)
                             End If
 
                             '-- prepara para eliminar documentos relacionados asociados --
@@ -81,6 +82,7 @@ Partial Public Class xFEC1130011
                     If PagoList IsNot Nothing AndAlso PagoList.Count > 0 Then
                         Dim index = 0
                         For Each RowData As Complementos.CLS_DoctoRelacionado In RowList
+                            entro = False
                             ' Invoices whose balance had been used up sit in DeletedOperacionList.
                             ' Giving back the payment restores their balance, so they return to
                             ' Auto_OperacionList. They leave DeletedOperacionList only after the
@@ -154,6 +156,7 @@ Partial Public Class xFEC1130011
                         End If
                     Else
                         For Each RowData As Complementos.CLS_DoctoRelacionado In RowList
+                            entro = False
                             For Each Docto As CLS_OperacionInfo In DeletedOperacionList
                                 If Docto.UUID = RowData.IdDocumento Then
                                     Docto.TotalImporte += If(Docto.Moneda = "USD", CDbl(RowData.ImpPagado) * Convert.ToDouble(Docto.Paridad), RowData.ImpPagado)
@@ -174,7 +177,7 @@ Partial Public Class xFEC1130011
                             For Each deleteItem As CLS_OperacionInfo In listRemoverPagos
                                 DeletedOperacionList.Remove(deleteItem)
                                 For Each Docto As CLS_OperacionInfo In Auto_OperacionList
-                                    If Docto.UUID = deleteItem.UUID Then
+                                    If Docto.UUID = deleteItem.UUID AndAlso Docto IsNot deleteItem Then
                                         Docto.TotalImporte = Convert.ToDouble(Docto.TotalImporte) + Convert.ToDouble(deleteItem.TotalImporte)
                                     End If
                                 Next
