@@ -20,12 +20,11 @@ Partial Public Class xFEC1130011
             Dim CLSrecepcionPagos As New CLS_RecepcionPagos With {.SplashScreenManager1 = SplashScreenManager1,
                 .ProgramMessageBarStaticItem = ProgramMessageBarStaticItem}
 
-            ComplementoId = CInt(GridViewComplementos.GetRowCellValue(FocusedRow, "ID").ToString)
-
             If FocusedRow >= 0 Then
+                ComplementoId = CInt(GridViewComplementos.GetRowCellValue(FocusedRow, "ID").ToString)
 
                 If PagoList.Count > 0 Then
-                    If PagoList.Count >= FocusedRow Then
+                    If PagoList.Count > FocusedRow Then
                         PagoEdit = PagoList.Item(FocusedRow)
                     Else
                         PagoEdit = Nothing
@@ -38,14 +37,14 @@ Partial Public Class xFEC1130011
                 For Each item In DeletedOperacionList
                     ' Only the first related document of the payment is used to pick the
                     ' operation. Settled operations are searched first, then open ones.
-                    If PagoEdit.Documentos(0).IdDocumento = item.UUID Then
+                    If PagoEdit IsNot Nothing AndAlso PagoEdit.Documentos(0).IdDocumento = item.UUID Then
                         DeletedOperacionInfo.Add(item)
                         Exit For
                     End If
                 Next
                 If DeletedOperacionInfo Is Nothing Or DeletedOperacionInfo.Count = 0 Then
                     For Each item In Auto_OperacionList
-                        If PagoEdit.Documentos(0).IdDocumento = item.UUID Then
+                        If PagoEdit IsNot Nothing AndAlso PagoEdit.Documentos(0).IdDocumento = item.UUID Then
                             DeletedOperacionInfo.Add(item)
                             Exit For
                         End If
@@ -170,7 +169,7 @@ Partial Public Class xFEC1130011
                         Next
 
                         Dim IdComp As Integer = 0
-                        For iter As Integer = 0 To PagoEditOp.Count - 1
+                        For iter As Integer = 0 To NewPagoImp.Documentos.Count - 1
                             Dim Difference As Double
                             Cobranza = FocusedRow
                             IdComp = 0
@@ -255,7 +254,7 @@ Partial Public Class xFEC1130011
                         For Each Doc As Complementos.CLS_DoctoRelacionado In AddDoctRel
                             For Each item In DeletedOperacionList
                                 If Doc.IdDocumento = item.UUID Then
-                                    item.TotalImporte += CDbl(Doc.ImpPagado)
+                                    item.TotalImporte += If(item.Moneda = "USD", CDbl(Doc.ImpPagado) * CDbl(item.Paridad), CDbl(Doc.ImpPagado))
                                     PagoEditOp.Add(item)
                                     If item.TotalImporte > 0 Then
                                         Auto_OperacionList.Add(item)
@@ -264,8 +263,8 @@ Partial Public Class xFEC1130011
                                 End If
                             Next
                             For Each item In Auto_OperacionList
-                                If Doc.IdDocumento = item.UUID Then
-                                    item.TotalImporte += CDbl(Doc.ImpPagado)
+                                If Doc.IdDocumento = item.UUID AndAlso Not AddOperations.Contains(item) Then
+                                    item.TotalImporte += If(item.Moneda = "USD", CDbl(Doc.ImpPagado) * CDbl(item.Paridad), CDbl(Doc.ImpPagado))
                                     PagoEditOp.Add(item)
                                 End If
                             Next
