@@ -32,7 +32,7 @@ Partial Public Class xFEC1130012
         ComplementoId = CInt(GridViewComplementos.GetRowCellValue(col, "ID").ToString)
         If col >= 0 Then
           If PagoList.Count > 0 Then
-            If PagoList.Count >= col Then
+            If PagoList.Count > col Then
               pagInfo = PagoList(col)
             Else
               pagInfo = Nothing
@@ -261,7 +261,7 @@ Partial Public Class xFEC1130012
                   If doc.IdDocumento = deletedOp.UUID Then
                     ' The removed amount goes back to the invoice balance. An invoice whose
                     ' balance turns positive rejoins the open list.
-                    deletedOp.TotalImporte += CDbl(doc.ImpPagado)
+                    deletedOp.TotalImporte += If(deletedOp.Moneda = "USD", CDbl(doc.ImpPagado) * CDbl(deletedOp.Paridad), CDbl(doc.ImpPagado))
                     OperaListDelete.Add(deletedOp)
                     If deletedOp.TotalImporte > 0 Then
                       Auto_OperacionList.Add(deletedOp)
@@ -271,8 +271,8 @@ Partial Public Class xFEC1130012
                 Next
                 For Each autoOp As CLS_OperacionInfo In Auto_OperacionList
 
-                  If doc.IdDocumento = autoOp.UUID Then
-                    autoOp.TotalImporte += CDbl(doc.ImpPagado)
+                  If doc.IdDocumento = autoOp.UUID AndAlso Not AutoListReconsulta.Contains(autoOp) Then
+                    autoOp.TotalImporte += If(autoOp.Moneda = "USD", CDbl(doc.ImpPagado) * CDbl(autoOp.Paridad), CDbl(doc.ImpPagado))
                     OperaListDelete.Add(autoOp)
                   End If
 

@@ -88,6 +88,7 @@ Partial Public Class xFEC1130012
                                                 ' from every related document's UUID. Documents
                                                 ' whose operation is not found are skipped.
                                                 If DirectCast(OperacionList, List(Of CLS_OperacionInfo)) Is Nothing OrElse DirectCast(OperacionList, List(Of CLS_OperacionInfo)).Count <= 0 Then
+                                                    If OperacionList Is Nothing Then OperacionList = New List(Of CLS_OperacionInfo)
                                                     For Each Pago As CLS_Pago In PagoList
                                                         For Each Doc As CLS_DoctoRelacionado In Pago.Documentos
                                                             Dim Operacion As New CLS_OperacionInfo
@@ -162,6 +163,7 @@ Partial Public Class xFEC1130012
                                                     Cfdi = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago40(PagoList), Nothing, Nothing)
                                                 End If
 
+                                                If Cfdi Is Nothing Then Throw New Exception("No fue posible timbrar el pago.")
                                                 Dim objOperacionBAL As New BusinessLayer.CLS_OperacionBAL
                                                 ' The stamped receipt's operation ids must be copied
                                                 ' before Save so the saved operation points at that
