@@ -29,8 +29,8 @@ Partial Public Class xFEC1130012
         recepcion.SplashScreenManager1 = SplashScreenManager1
         recepcion.ProgramMessageBarStaticItem = ProgramMessageBarStaticItem
 
-        ComplementoId = CInt(GridViewComplementos.GetRowCellValue(col, "ID").ToString)
         If col >= 0 Then
+          ComplementoId = CInt(GridViewComplementos.GetRowCellValue(col, "ID").ToString)
           If PagoList.Count > 0 Then
             If PagoList.Count > col Then
               pagInfo = PagoList(col)
@@ -47,14 +47,14 @@ Partial Public Class xFEC1130012
           ' The invoice is matched on the first related document only, looking among the
           ' zero-balance invoices before the open ones.
           For Each entrada As CLS_OperacionInfo In DeletedOperacionList
-            If pagInfo.Documentos(0).IdDocumento = entrada.UUID Then
+            If pagInfo IsNot Nothing AndAlso pagInfo.Documentos(0).IdDocumento = entrada.UUID Then
               FacturaList.Add(entrada)
               Exit For
             End If
           Next
           If FacturaList Is Nothing Or FacturaList.Count = 0 Then
             For Each ent As CLS_OperacionInfo In Auto_OperacionList
-              If pagInfo.Documentos(0).IdDocumento = ent.UUID Then
+              If pagInfo IsNot Nothing AndAlso pagInfo.Documentos(0).IdDocumento = ent.UUID Then
                 FacturaList.Add(ent)
                 Exit For
               End If
@@ -173,7 +173,7 @@ Partial Public Class xFEC1130012
 
               Dim importe As Double
               Dim contador As Integer = 0
-              For ctr = 0 To OperaListDelete.Count - 1
+              For ctr = 0 To pagAux.Documentos.Count - 1
                 If ctr = 3 Then
                   ctr = 3
                 End If
