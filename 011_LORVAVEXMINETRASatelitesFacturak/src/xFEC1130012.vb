@@ -175,10 +175,10 @@ Public Class xFEC1130012
             Dim Genpag As New CLS_RecepcionPagos
             Genpag.SplashScreenManager1 = SplashScreenManager1
             Genpag.ProgramMessageBarStaticItem = ProgramMessageBarStaticItem
-            ComplementoId = GridViewComplementos.GetRowCellValue(rw, "ID").ToString
             ' The grid row handle doubles as the PagoList index, so grid rows and PagoList must
             ' stay in the same order.
             If rw >= 0 Then
+                ComplementoId = GridViewComplementos.GetRowCellValue(rw, "ID").ToString
                 If PagoList.Count > 0 Then
                     If PagoList.Count > rw Then
                         PagoOriginal = (PagoList.Item(rw))
@@ -193,14 +193,14 @@ Public Class xFEC1130012
                 ' Settled invoices are searched first, then open ones. Only the payment's first
                 ' document selects the operation.
                 For Each i As CLS_OperacionInfo In DeletedOperacionList
-                    If PagoOriginal.Documentos.Item(0).IdDocumento = i.UUID Then
+                    If PagoOriginal IsNot Nothing AndAlso PagoOriginal.Documentos.Item(0).IdDocumento = i.UUID Then
                         Operacion.Add(i)
                         Exit For
                     End If
                 Next
                 If Operacion Is Nothing Or Operacion.Count = 0 Then
                     For Each i As CLS_OperacionInfo In Auto_OperacionList
-                        If PagoOriginal.Documentos.Item(0).IdDocumento = i.UUID Then
+                        If PagoOriginal IsNot Nothing AndAlso PagoOriginal.Documentos.Item(0).IdDocumento = i.UUID Then
                             Operacion.Add(i)
                             Exit For
                         End If
@@ -324,7 +324,7 @@ Public Class xFEC1130012
                             Dim Saldo As Boolean = False
                             Dim IdAnterior As Integer = 0
 
-                            For i As Integer = 0 To Operacion2.Count - 1
+                            For i As Integer = 0 To PagoNuevo.Documentos.Count - 1
                                 Contador = rw
                                 IdAnterior = 0
                                 ' This loop relies on DtDocRelacionados rows being in ascending ID
