@@ -71,12 +71,12 @@ Public Class xFEC1140010
         Try
             If TempGridCheckMarksSelection.SelectedCount > 0 Then
                 If MessageBox.Show("Desea Timbrar los PrePagos Seleccionados?", "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
+                    XtraProgressControl1.Visible = True
+                    XtraProgressControl1.BringToFront()
+                    XtraProgressControl1.Reset()
+                    XtraProgressControl1.MaxValue = TempGridCheckMarksSelection.SelectedCount
                     For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
                         Try
-                            XtraProgressControl1.Visible = True
-                            XtraProgressControl1.BringToFront()
-                            XtraProgressControl1.Reset()
-                            XtraProgressControl1.MaxValue = TempGridCheckMarksSelection.SelectedCount
                             Dim odal As New CLS_OperacionBAL
                             Dim dal As New CLS_OperacionDAO
                             Dim OperInfo As New CLS_OperacionInfo
@@ -164,9 +164,9 @@ Public Class xFEC1140010
                                     strCorreo &= If(Not String.IsNullOrEmpty(ArchivoXML), ArchivoXML, String.Empty)
                                     ' Recipient list. With receptor A and DefaultMail B the result
                                     ' is "A;B"; with only one of them set, it is that one alone.
-                                    ' If A equals B (case-sensitive) or both are empty, the list
-                                    ' is empty.
-                                    strCorreo = If(String.Compare(strCorreo, gSystemConfig.DefaultMail) <> 0, String.Format("{0}{1}", strCorreo, If(Not String.IsNullOrEmpty(gSystemConfig.DefaultMail), If(Not String.IsNullOrEmpty(strCorreo), String.Format(";{0}", gSystemConfig.DefaultMail), gSystemConfig.DefaultMail), String.Empty)), String.Empty)
+                                    ' If A equals B (case-sensitive) it is that address once; if
+                                    ' both are empty, the list is empty.
+                                    strCorreo = If(String.Compare(strCorreo, gSystemConfig.DefaultMail) <> 0, String.Format("{0}{1}", strCorreo, If(Not String.IsNullOrEmpty(gSystemConfig.DefaultMail), If(Not String.IsNullOrEmpty(strCorreo), String.Format(";{0}", gSystemConfig.DefaultMail), gSystemConfig.DefaultMail), String.Empty)), strCorreo)
                                     ocls.EnvioCorreoPago(PagoLst(0).Id, strCorreo, True, False, False, "", "")
                                 Catch ex As Exception
                                 End Try
@@ -238,6 +238,7 @@ Public Class xFEC1140010
                     Dim CLS_SerieInfo As CLS_SerieInfo = (New CLS_SerieBAL).GetSeriesBySerie(SE)
 
                     OperInfo = odal.GetOperacionByComprobante(CLS_SerieInfo, CLS_SerieInfo.BookId, CInt(Id))
+                    PagoInfo = odalpago.GetComplementoByPrepago(CLS_SerieInfo.BookId, CInt(Id))(0)
 
                     PagoInfo.FechaPago = Convert.ToDateTime(PagoInfo.FechaPago).ToString("yyyy-MM-ddTHH:mm:ss")
                     Dim listPago As New List(Of EntityObjects.Complementos.CLS_Pago)
@@ -257,6 +258,7 @@ Public Class xFEC1140010
                         If PagoInfo.Documentos.Count > 0 Then
                             frm.Pago.MonedaP = PagoInfo.MonedaP
                             For Each DR As CLS_DoctoRelacionado In PagoInfo.Documentos
+                                numeroParcialidad = 0
 
                                 Dim DoctoRelacionadoInfo As New CLS_DoctoRelacionado
                                 Dim listDR = New List(Of CLS_DoctoRelacionado)
@@ -353,7 +355,7 @@ Public Class xFEC1140010
                             If frm.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                                 Dim lstPago As New List(Of EntityObjects.Complementos.CLS_Pago)
                                 lstPago.Add(frm.Pago)
-                                listPago(0).Id = odalpago.Save(listPago)
+                                lstPago(0).Id = odalpago.Save(lstPago)
                             End If
                         End If
                     End Using
