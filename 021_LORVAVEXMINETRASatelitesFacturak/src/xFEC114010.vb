@@ -555,6 +555,7 @@ Public Class xFEC114010
                 ProgressPanel3.Description = String.Format("Procesando registro {0} de {1}", Current.ToString, Count.ToString)
                 Application.DoEvents()
                 Current += 1
+                If Not String.IsNullOrEmpty(ProductoDr("CveCtaContable").ToString) Then Continue For
                 Dim CuentaInfo As New DefaultBooksEntityObjects.CLS_CuentaContableInfo
                 ' The Temp column holds the mayor account picked on the products page. The
                 ' validation on that page makes sure no row reaches this point without one.
@@ -812,6 +813,7 @@ Public Class xFEC114010
                 sender.Text = DataRow("CveCtaContable").ToString.Trim
                 sender.Tag = DataRow("CveCtaContable")
             End If
+            SetProgramMessage("")
         Catch ex As Exception
             MessageBox.Show(String.Format("Cuentas_Help: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             SetProgramMessage("")
