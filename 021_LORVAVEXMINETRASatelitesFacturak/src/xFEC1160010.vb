@@ -355,9 +355,11 @@ Public Class xFEC1160010
                             Throw New Exception(String.Format("No se cargó correctamente el archivo de Excel: {0}", filepath))
                         End If
 
-                        ' The Boolean result is not checked. A False return (RFC not bound) still
-                        ' moves the file to Procesados.
-                        ImportSuppliers(dtSuppliers)
+                        ' A False return (RFC not bound) throws, so the Catch below moves the
+                        ' file to Errores.
+                        If Not ImportSuppliers(dtSuppliers) Then
+                            Throw New Exception(String.Format("No se encuentra vinculado el campo RFC en el archivo de Excel: {0}", filepath))
+                        End If
 
                         Try
                             PROCNASA.BusinessLayer.CLS_EventLog.AppendToLogFile(String.Format("ValidaNET.{0}({1}): AutomaticImport: {2}", Me.Name, Me.Text, String.Format("Archivo procesado correctamente: {0}", filepath)))
@@ -600,9 +602,8 @@ Public Class xFEC1160010
                         e.Cancel = True : Exit For
                     End If
 
-                    ' A False result skips this company's rows without writing a message or
-                    ' advancing the progress. An exception from the lookup goes to the Catch
-                    ' below, which marks every row of the company as an error.
+                    ' A failed switch throws, and the Catch below marks every row of the
+                    ' company as an error.
                     If Not ChangeConfig99ConnectionByCode(code) Then
                         Continue For
                     End If
@@ -679,8 +680,7 @@ Public Class xFEC1160010
                     Next
                 End Try
             Next
-            ' This forces 100 at the end, since rows of companies skipped above never advanced the
-            ' count.
+            ' This forces 100 at the end, also when the run was cancelled partway.
             If Worker IsNot Nothing Then Worker.ReportProgress(100)
             Return True
         Catch ex As Exception
@@ -736,7 +736,11 @@ Public Class xFEC1160010
             Throw New Exception(String.Format("La configuración de proyecto no contiene un Id de proyecto válido [{0}]", ProjectConfig.ProjectId))
         End If
 
-        Return ChangeConfig99Connection(ProjectConfig.ProjectId)
+        If Not ChangeConfig99Connection(ProjectConfig.ProjectId) Then
+            Throw New Exception(String.Format("No se pudo cambiar la conexión al proyecto [{0}]", ProjectConfig.ProjectId))
+        End If
+
+        Return True
     End Function
 
     Private Function ResetSupplierBookInfo() As Boolean
