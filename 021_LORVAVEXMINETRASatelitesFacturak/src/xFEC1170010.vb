@@ -266,7 +266,7 @@ Public Class xFEC1170010
         ConfigInfo.AdjustMessajes = AdjustMessagesCheckEdit.Checked
         ConfigInfo.PdfSearchTextInImages = SearchInImagesCheckEdit.Checked
         ConfigInfo.InputDirectory = InputButtonEdit.Text
-        ConfigInfo.CodeField = CodeFieldComboBoxEdit.SelectedItem
+        ConfigInfo.CodeField = CodeFieldComboBoxEdit.Text
         ' This reads the value already set to 0 by FormIsValid when the text was invalid.
         ConfigInfo.FirstRow = FirstRowTextEdit.EditValue
     End Sub
