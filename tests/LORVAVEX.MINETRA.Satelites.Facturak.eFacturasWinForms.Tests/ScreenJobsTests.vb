@@ -3,6 +3,7 @@ Imports System.Reflection
 Imports DevExpress.XtraBars
 Imports DevExpress.XtraEditors
 Imports LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms
+Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Clientes.ValroNor
 
 ' Small capture screens, run through their own buttons: what they hand back.
 Public Class ScreenJobsTests
@@ -95,5 +96,31 @@ Public Class ScreenJobsTests
         Assert.Equal("12", row("ValorDolares"))
         Assert.Equal(DBNull.Value, row("CantidadAduana"))
         Assert.Equal("01012101", row("FraccionArancelaria"))
+    End Sub
+
+    ' xFEC1170010 (supplier import settings, opened from the menu with no field list): Guardar keeps the stored company key
+    ' field, which the empty combo shows only as text.
+    <Fact>
+    Public Sub SupplierImportSettings_SaveKeepsTheKeyField()
+        Dim before = Environment.CurrentDirectory
+        Environment.CurrentDirectory = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "efw_xfec1170010")).FullName
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            CLS_TorlaTia_Info.SaveConfig(New CLS_TorlaTia_Info.GeneralConfig With {.CodeField = "Empresa"})
+            Using screen As New xFEC1170010()
+                screen.Show()
+                Application.DoEvents()
+                Control(Of BarButtonItem)(screen, "GuardarBarButtonItem").PerformClick()
+            End Using
+            Assert.Equal("Empresa", CLS_TorlaTia_Info.LoadConfig().CodeField)
+        Finally
+            RemoveHandler Application.Idle, closer
+            Environment.CurrentDirectory = before
+        End Try
     End Sub
 End Class
