@@ -152,9 +152,10 @@ Partial Public Class xFEC500210
 
         ' The relative path is resolved against the process's current directory, not the
         ' executable's folder.
-        If (IO.File.Exists("InterfaseHilton.exe")) Then
+        If (IO.File.Exists("InterfaseHilton.exe")) AndAlso TempGridCheckMarksSelection.SelectedCount > 0 Then
 
-            ' At least one row must be checked; only the first checked row decides the edit path.
+            ' Only the first checked row decides the edit path. With no row checked,
+            ' EdicionPrefactura below tells the user so.
             ' A DBNull or empty UsuarioXML counts as a new user.
             Dim usuarioNuevo As Boolean = (CStr(IIf(IsDBNull(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UsuarioXML")), "", TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UsuarioXML"))) = "")
 
