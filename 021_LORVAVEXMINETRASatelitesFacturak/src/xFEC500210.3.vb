@@ -49,6 +49,7 @@ Partial Public Class xFEC500210
                 Dim FechaGenDialog As New xFEC520010
                 result = FechaGenDialog.ShowDialog(Me)
                 fecha_emision = FechaGenDialog.SelectedDate
+                FechaGenDialog.Dispose()
             Else
                 result = Windows.Forms.DialogResult.OK
                 fecha_emision = DateTime.Now
@@ -199,9 +200,7 @@ Partial Public Class xFEC500210
                                     ' The IC document is built without addenda.
                                     oComprobanteICInfo = OperacionBALAdd.CreateCfdWithLorvavexLibrary2(OperacionInfoIC)
 
-                                    ' This step uses the second configured connection, so this
-                                    ' path needs at least two connection entries.
-                                    Dim bCfdComprobanteBAL As New CLS_ComprobanteBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(1))}
+                                    Dim bCfdComprobanteBAL As New CLS_ComprobanteBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(0))}
                                     bCfdComprobanteBAL.PrintAndSendByMail(oComprobanteICInfo, True, True)
                                 End If
 
@@ -419,9 +418,9 @@ Partial Public Class xFEC500210
                     iBook = cBook.GetBook(SerieInfo.BookId)
 
                     sSql = String.Format("select nocontrol from {0} where extranumerico7 = {1}", iBook.HeaderTableName, intNumDoc)
-                    Dim strNoControl As String = SqlHelper.ExecuteScalar(sSql, CONFIG.SystemConnectionString, 300)
+                    Dim strNoControl As String = Convert.ToString(SqlHelper.ExecuteScalar(sSql, CONFIG.SystemConnectionString, 300))
 
-                    If Not IsNothing(strNoControl) AndAlso strNoControl.Substring(0, 1) = "X" Then
+                    If Not IsNothing(strNoControl) AndAlso strNoControl.StartsWith("X") Then
                         ' A leading "X" on nocontrol is dropped from both nocontrol and nodeorden
                         ' by taking from position 2 on, e.g. "X4521" becomes "4521".
                         sSql = String.Format("update {0} set nocontrol = substring(rtrim(ltrim(nocontrol)),2,50) , nodeorden = substring(rtrim(ltrim(nodeorden)),2,50) where extranumerico7 = {1}", iBook.HeaderTableName, intNumDoc)
