@@ -71,6 +71,7 @@ Partial Public Class xFEC500210
                             Dim TotalIvaImporteDescuento As Double = 0.0
 
                             Dim CalcularImportes As Boolean = True
+                            Try
                             Do While objReader.EndOfStream = False
                                 Renglon = ""
                                 Renglon = objReader.ReadLine
@@ -116,11 +117,12 @@ Partial Public Class xFEC500210
                                     End If
                                 End If
                             Loop
-
+                            Finally
                             ' The reader must be closed before the file is moved, because an open
                             ' handle blocks File.Move.
                             objReader.Close()
                             objReader.Dispose()
+                            End Try
 
                             'Validaciones
 
@@ -321,10 +323,10 @@ Partial Public Class xFEC500210
 
     Private Sub BarLargeButtonItemPendientes_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarLargeButtonItemPendientes.ItemClick
         Dim OperacionesForm As New xFEC510010
-        ' Inside a parent the screen opens non-modal as an MDI child. Without one it opens as a
-        ' modal dialog.
-        If Not Me.Parent Is Nothing Then
-            OperacionesForm.MdiParent = Me.Parent
+        ' Inside an MDI parent the screen opens non-modal as an MDI child. Without one it opens
+        ' as a modal dialog.
+        If Not Me.MdiParent Is Nothing Then
+            OperacionesForm.MdiParent = Me.MdiParent
             OperacionesForm.ViewSeries = ViewSeries
             OperacionesForm.Show()   'Make non-modal
         Else
@@ -465,7 +467,6 @@ Partial Public Class xFEC500210
                 For Each NombreArchivo As String In files
                     Dim FileInfoNavision As New System.IO.FileInfo(NombreArchivo)
                     Dim ItemXML As New CLS_GalbedexOnQBAL()
-                    ItemXML.ImportXML(FileInfoNavision, RenvovikOnQConfigInfo)
                     If ItemXML.ImportXML(FileInfoNavision, RenvovikOnQConfigInfo) Then
                         FacturasImportadas += 1
                     End If
@@ -544,9 +545,9 @@ Partial Public Class xFEC500210
 
         Dim CsvFileDataTable As DataTable = Nothing
 
-        Try
+        Dim csvReader As System.IO.StreamReader = Nothing
 
-            Dim csvReader As System.IO.StreamReader
+        Try
 
             csvReader = System.IO.File.OpenText(FullCSVFileName)
 
@@ -595,6 +596,8 @@ Partial Public Class xFEC500210
         Catch ex As Exception
             ' On any error the message is shown and Nothing is returned.
             MessageBox.Show("GetCSVFileData : " & ex.Message())
+        Finally
+            If csvReader IsNot Nothing Then csvReader.Close()
         End Try
         Return CsvFileDataTable
 
@@ -662,8 +665,8 @@ Partial Public Class xFEC500210
     Private Sub BarLargeButtonItem2_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarLargeButtonItem2.ItemClick
 
         Dim FacturarVentasForm As New xFEC540011
-        If Not Me.Parent Is Nothing Then
-            FacturarVentasForm.MdiParent = Me.Parent
+        If Not Me.MdiParent Is Nothing Then
+            FacturarVentasForm.MdiParent = Me.MdiParent
             FacturarVentasForm.ViewSeries = ViewSeries
             FacturarVentasForm.Show()   'Make non-modal
         Else
