@@ -728,8 +728,8 @@ Partial Public Class xFEC500210
             Dividir.OperationInfo.Serie = oSerieInfo
 
 
-            If Not Me.Parent Is Nothing Then
-                Dividir.MdiParent = Me.Parent
+            If Not Me.MdiParent Is Nothing Then
+                Dividir.MdiParent = Me.MdiParent
                 Dividir.Show()   'Make non-modal
             Else
                 Dividir.ShowDialog()
@@ -746,7 +746,7 @@ Partial Public Class xFEC500210
 
 
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("Dividir Factura: {0}", ex.Message))
         End Try
     End Sub
 End Class
