@@ -49,6 +49,7 @@ Partial Public Class xFEC500210
             Application.DoEvents()
 
             Dim NewOperationInfo As New CLS_OperacionInfo
+            Dim Fuentes As New List(Of CLS_OperacionInfo)
             Dim BookBAL As New eBOOK.BusinessLayer.CLS_Book
             Dim Sucursal As New CLS_SurcursalInfo
             Dim SucursalDAO As New CLS_SucursalDAO()
@@ -82,9 +83,9 @@ Partial Public Class xFEC500210
                     NewOperationInfo.FormaPago = OperationInfo.FormaPago
                     NewOperationInfo.MetodoPago = OperationInfo.MetodoPago
                     NewOperationInfo.Moneda = OperationInfo.Moneda
-                    ' The exchange rate is set to 1 whatever the rate of the first pre-invoice
-                    ' was.
-                    NewOperationInfo.Paridad = 1
+                    ' The exchange rate is copied from the first pre-invoice along with its
+                    ' currency.
+                    NewOperationInfo.Paridad = OperationInfo.Paridad
                     NewOperationInfo.Receptor = OperationInfo.Receptor
                     NewOperationInfo.TasaIva = OperationInfo.TasaIva
                     NewOperationInfo.ISHPorciento = OperationInfo.ISHPorciento
@@ -150,15 +151,18 @@ Partial Public Class xFEC500210
                 NewOperationInfo.ExtraNumerico1 += OperationInfo.ExtraNumerico1
                 NewOperationInfo.ExtraNumerico3 += OperationInfo.ExtraNumerico3
                 NewOperationInfo.Subtotal += OperationInfo.Subtotal
-                OperacionBAL.Delete(OperationInfo.BookId, OperationInfo.Id)
+                NewOperationInfo.IvaRetenido += OperationInfo.IvaRetenido
+                ' The source pre-invoice is deleted only after the group is saved, so an error
+                ' partway leaves the sources in place.
+                Fuentes.Add(OperationInfo)
 
                 XtraProgressControl1.PerformStep()
                 Application.DoEvents()
             Next
-            ' Only these three sums make up the total, so IvaRetenido and the ExtraNumerico sums
-            ' stay out of it. Subtotals 100 and 200, IVA 16 and 32 and ISH 3 and 6 give 300 + 48 +
-            ' 9 = 357.
-            NewOperationInfo.TotalImporte = NewOperationInfo.Subtotal + NewOperationInfo.TotalIva + NewOperationInfo.ISHImporte
+            ' The total is Subtotal + TotalIva + ISHImporte - IvaRetenido; the ExtraNumerico sums
+            ' stay out of it. Subtotals 100 and 200, IVA 16 and 32, ISH 3 and 6 and retained VAT
+            ' 10 and 20 give 300 + 48 + 9 - 30 = 327.
+            NewOperationInfo.TotalImporte = NewOperationInfo.Subtotal + NewOperationInfo.TotalIva + NewOperationInfo.ISHImporte - NewOperationInfo.IvaRetenido
             Dim OperacionBAL2 As New CLS_OperacionBAL
             OperacionBAL2.ConnectionString = LORVAVEX.PROCNASA.[GLOBAL].CONFIG.SystemConnectionString
             Dim SerieBAL2 As New CLS_SerieBAL
@@ -166,6 +170,9 @@ Partial Public Class xFEC500210
             SerieInfo2 = SerieBAL2.GetSeriesBySerie(serie)
 
             OperacionBAL2.Save(SerieInfo2, NewOperationInfo)
+            For Each Fuente As CLS_OperacionInfo In Fuentes
+                OperacionBAL2.Delete(Fuente.BookId, Fuente.Id)
+            Next
 
             ' The selection is cleared only while the grid still has rows, and InitData then
             ' reloads the list without the deleted originals.
@@ -174,6 +181,7 @@ Partial Public Class xFEC500210
 
             XtraProgressControl1.Visible = False
         Catch ex As Exception
+            XtraProgressControl1.Visible = False
             MessageBox.Show(String.Format("Agrupar Factura: {0}", ex.Message))
         End Try
     End Sub
@@ -286,7 +294,8 @@ Partial Public Class xFEC500210
                     ' FieldsOperation holds "expression&alias" pairs separated by "|". For
                     ' example, "a.x&Total|a.y&Pago" builds Campos as "a.x as Total,a.y as Pago"
                     ' and adds the columns Total and Pago. A pair without "&" makes field(1)
-                    ' throw, the empty Catch ends the loop, and the columns added before it stay.
+                    ' throw, the Catch ends the loop with a message, and the columns added before
+                    ' it stay.
                     Campos += String.Format("{0}{1} as {2}", IIf(Campos = "", "", ","), field(0), field(1))
                     newColumn.FieldName = field(1)
                     newColumn.Caption = field(1)
@@ -298,7 +307,7 @@ Partial Public Class xFEC500210
                 Next
             End If
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("Campos Extra: {0}", ex.Message))
         End Try
     End Sub
 
@@ -349,6 +358,7 @@ Partial Public Class xFEC500210
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("Relacionar Documentos: {0}", ex.Message))
         End Try
     End Sub
 End Class
