@@ -190,6 +190,7 @@ Public Class xFEC510010
                             ' The grid's Email value replaces the address loaded with the
                             ' document, so edits made in the grid are what gets used for sending.
                             ComprobanteInfo.Email = EMail
+                            SendStatus = 0
 
                             Dim TipoDeComprobante = New CLS_TipoComprobanteBAL().GetTipoComprobante(ComprobanteInfo.OperationType)
                             If Not TipoDeComprobante Is Nothing AndAlso TipoDeComprobante.Descripcion = "RECIBOS DE NOMINA" OrElse Not ComprobanteInfo Is Nothing AndAlso ComprobanteInfo.OperationType = TipoOperacion.Nomina Then
