@@ -40,9 +40,9 @@ Public Class xFEC510011
         End If
         ' The current year must fall inside the spin editor's 2008 to 2050 range.
         BarEditItemAnio.EditValue = Now.Year
-        ' MonthName gives the month name in the current culture. GetMesNumber only knows the names
-        ' it lists and returns 0 for any other, so this value must match one of them.
-        BarEditItemMes.EditValue = MonthName(Now.Month)
+        ' The month name is taken from a Spanish culture so that GetMesNumber, which knows only
+        ' Spanish names, matches it under any regional setting.
+        BarEditItemMes.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
         Me.WindowState = FormWindowState.Maximized
     End Sub
 
