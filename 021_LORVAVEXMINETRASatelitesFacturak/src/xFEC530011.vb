@@ -43,8 +43,8 @@ Public Class xFEC530011
         Try
 
             With GridView1
-                ' _TipoId is kept in a field because SaveReportClicked reads it later to know
-                ' which type to save.
+                ' _TipoId is kept in a field; each designer's save handler restores the value of
+                ' the row it was opened for before SaveReportClicked reads it.
                 _TipoId = CInt(.GetRowCellValue(.FocusedRowHandle, "NUM_DOC"))
                 _TypeRpt = .GetRowCellValue(.FocusedRowHandle, "ReportType").ToString()
             End With
@@ -119,6 +119,12 @@ Public Class xFEC530011
         End Try
     End Sub
 
+    Private Sub SaveFromDesigner(designer As xFERV00010, tipoId As Integer)
+        FrmRptDesign = designer
+        _TipoId = tipoId
+        SaveReportClicked(designer, EventArgs.Empty)
+    End Sub
+
 #End Region
 
     Private Sub SetReportTemplateWithDevExpress(ByVal TipoInfo As CLS_TipoComprobanteInfo)
@@ -148,6 +154,8 @@ Public Class xFEC530011
                 End If
 
                 FrmRptDesign = New xFERV00010
+                Dim designer As xFERV00010 = FrmRptDesign
+                Dim tipoId As Integer = _TipoId
                 ' DataSource is cast back to DataView here, so InitData must keep binding a
                 ' DataView and its table must have a "Report" column.
                 Dim Column As DataColumn = CType(GridControl1.DataSource, DataView).Table.Columns("Report")
@@ -160,6 +168,7 @@ Public Class xFEC530011
                         ' Flush pushes the buffered text into the MemoryStream before XtraReport
                         ' reads from it.
                         m.Flush()
+                        m.BaseStream.Position = 0
                         myReport = XtraReport.FromStream(m.BaseStream, True)
                     End Using
                     myReport.XmlDataPath = TargetDir
@@ -167,14 +176,15 @@ Public Class xFEC530011
                     FrmRptDesign.Show()
 
 
-                    ' The save handler is attached to this designer instance only.
-                    AddHandler FrmRptDesign.SaveReportClick, AddressOf SaveReportClicked
+                    ' The save handler is attached to this designer instance only, and saves it
+                    ' under the row it was opened for.
+                    AddHandler FrmRptDesign.SaveReportClick, Sub() SaveFromDesigner(designer, tipoId)
                 Else
                     Dim XtraReportFactura As New XtraReportFactura
                     XtraReportFactura.XmlDataPath = TargetDir
                     FrmRptDesign.XrDesignPanel1.OpenReport(XtraReportFactura)
                     FrmRptDesign.Show()
-                    AddHandler FrmRptDesign.SaveReportClick, AddressOf SaveReportClicked
+                    AddHandler FrmRptDesign.SaveReportClick, Sub() SaveFromDesigner(designer, tipoId)
                 End If
 
             End With
