@@ -37,9 +37,9 @@ Public Class xFEC530120
         If bEnableEvents Then
             bEnableEvents = False
             Me.Cursor = Cursors.WaitCursor
-            Dim facturak As New BusinessLayer.CLS_FacturakServiceProxy()
-            facturak.ActiveService = facturak.FacturakServiceActive
             Try
+                Dim facturak As New BusinessLayer.CLS_FacturakServiceProxy()
+                facturak.ActiveService = facturak.FacturakServiceActive
                 If FormIsValid() Then
                     Dim clave As String
                     Dim nombre As String
@@ -102,7 +102,9 @@ Public Class xFEC530120
 
                     ' Example: 3 selected with 1 sent before gives "Plantillas enviadas
                     ' correctamente: 2; sin embargo 1 ya fueron enviadas con anterioridad."
-                    If totOld = 0 Then
+                    If totNew = 0 AndAlso totOld = 0 Then
+                        mensaje = "No se seleccionaron plantillas de impresión para enviar."
+                    ElseIf totOld = 0 Then
                         mensaje = "Plantillas de impresión enviadas correctamente."
                     ElseIf totNew = 0 Then
                         mensaje = "Todas las plantillas seleccionadas ya fueron enviadas con anterioridad."
