@@ -80,9 +80,12 @@ Public Class xFEC530130
                 Dim reportInfo As New FacturakService.CLS_ReportInfo
                 Dim books As New CLS_Book
                 Dim idRequest
+                Dim allInstalled As Boolean = True
+                Dim anyInstalled As Boolean = False
                 ' With no rows checked, SelectionIsValid returns True, this loop does nothing and
                 ' the success message still shows.
                 For i As Integer = 0 To Me.TempGridCheckMarksSelection.SelectedCount - 1
+                    Dim installed As Integer = -1
                     idRequest = Me.TempGridCheckMarksSelection.GetSelectedRow(i)("idRequest")
                     ' The file name and RPT data to install come from the service, keyed by
                     ' idRequest and not by the grid row.
@@ -94,14 +97,21 @@ Public Class xFEC530130
                         ' The key "eFact" or "PrintTemplate" is used both to look up the
                         ' attachment and to choose which layout record UploadFileOperation
                         ' updates, so it must match exactly.
-                        UploadFileOperation(reportInfo, "eFact", idOperation)
+                        installed = UploadFileOperation(reportInfo, "eFact", idOperation)
                     ElseIf Me.TempGridCheckMarksSelection.GetSelectedRow(i)("type") = 2 Then 'TIPO REGLA DE IMPRESION - INSTALAR REGLA DE IMPRESION
-                        UploadFileOperation(reportInfo, "PrintTemplate", idOperation)
+                        installed = UploadFileOperation(reportInfo, "PrintTemplate", idOperation)
                     End If
+                    If installed = 0 Then allInstalled = False
+                    If installed = 1 Then anyInstalled = True
                 Next
-                ' UploadFileOperation handles its own errors and its result is never checked, so
-                ' this message shows even when a row was cancelled, too large or failed.
-                MessageBox.Show("Plantilla(s) instalada(s) correctamente.", "Información")
+                ' UploadFileOperation shows its own errors and returns 0 for a row that was
+                ' cancelled, too large or failed; then this message is not shown.
+                If allInstalled Then MessageBox.Show("Plantilla(s) instalada(s) correctamente.", "Información")
+                ' Once every row is done, the form closes with OK if any template was installed.
+                If anyInstalled Then
+                    Me.DialogResult = Windows.Forms.DialogResult.OK
+                    Me.Close()
+                End If
             End If
         Catch ex As Exception
             MessageBox.Show(String.Format("InstallBarButtonItem_ItemClick: {0}", ex.Message))
@@ -207,10 +217,10 @@ Public Class xFEC530130
     ''' <summary>
     ''' Funcion que validad y subir el archivo a la operacion. (Crystal Reports)
     ''' </summary>
-    ''' <returns>Retorna cero (0) si el archivo ha sido validado correctamente.</returns>
+    ''' <returns>Retorna uno (1) si el archivo se publicó correctamente; si no, cero (0).</returns>
     Private Function UploadFileOperation(ByVal reportInfo As FacturakService.CLS_ReportInfo, ByVal type As String, idOperation As Integer) As Integer
 
-        ' There is no Return statement, so every path returns the default 0.
+        ' Only a successful save returns 1; every other path returns the default 0.
         Try
 
             Dim objFuleAttachBAL As New CLS_FileAttach
@@ -259,10 +269,8 @@ Public Class xFEC530130
                         templateBAL.SaveReportLayout(template, template.Report)
                     End If
                     MessageBox.Show("Archivo de Crystal Reports publicado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                    ' Each successful publish sets DialogResult and closes the form, even when
-                    ' more rows are still selected.
-                    Me.DialogResult = Windows.Forms.DialogResult.OK
-                    Me.Close()
+                    ' The caller closes the form with OK after the last selected row.
+                    Return 1
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
                 End Try
