@@ -47,6 +47,8 @@ Public Class xFEC550010
         Me.InitData()
         SetCFDVersionColumns()
         Me.TempGridCheckMarksSelection = New GridCheckMarksSelection(Me.GridView1)
+        ' The button handlers call through this instance.
+        Me.InvoiceFunctions = New CLS_Invoices()
         Me.GridView1.ShowFindPanel()
         CreateImageColumn()
         LookUpEditControls()
@@ -54,8 +56,6 @@ Public Class xFEC550010
         ' This runs after columns are hidden and editors are assigned, so a saved layout file is
         ' applied last.
         RestoreDevexpressLayout(Me, Me.GridView1)
-        ' The button handlers call through this instance.
-        Me.InvoiceFunctions = New CLS_Invoices()
     End Sub
 
     Private Sub bbtnVistaPrevia_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnVistaPrevia.ItemClick
