@@ -37,10 +37,7 @@ Public Class xFEC560010
 
         Try
 
-            ' The period is read again from the selectors, so the file uses the current year and
-            ' month, not necessarily the ones the grid was queried with.
-            m_anio = CType(benumAnio.EditValue, Integer)
-            m_mes = GetMesNumber(becmbMes.EditValue.ToString())
+            ' Year and month are those of the last query that filled the grid.
 
             ' DataSource is only set by Consultar, so the file cannot be generated before a query
             ' has run.
@@ -108,6 +105,7 @@ Public Class xFEC560010
 
             m_anio = CType(benumAnio.EditValue, Integer)
             m_mes = GetMesNumber(becmbMes.EditValue.ToString())
+            GridControl1.DataSource = Nothing
 
             Me.Text = String.Format("Reporte mensual SAT [{0}]", becmbMes.EditValue.ToString())
 
