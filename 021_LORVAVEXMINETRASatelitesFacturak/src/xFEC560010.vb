@@ -25,9 +25,9 @@ Public Class xFEC560010
         CreateImageColumn()
 
         benumAnio.EditValue = Now.Year
-        ' GetMesNumber matches only Spanish names, so this depends on MonthName returning Spanish
-        ' under the current culture.
-        becmbMes.EditValue = MonthName(Now.Month)
+        ' The month name is taken from a Spanish culture so that GetMesNumber, which knows only
+        ' Spanish names, matches it under any regional setting.
+        becmbMes.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
 
         InvoiceFunctions = New CLS_Invoices()
 
