@@ -27,10 +27,9 @@ Public Class xFEC560010
         FormNameBarStaticItem.Caption = Name
         CreateImageColumn()
         benumAnio.EditValue = Now.Year
-        ' GetMesNumber matches only the Spanish month names listed in the combo. MonthName follows
-        ' the current culture, so the default month is recognised only when the culture is
-        ' Spanish.
-        becmbMes.EditValue = MonthName(Now.Month)
+        ' The month name is taken from a Spanish culture so that GetMesNumber, which knows only
+        ' Spanish names, matches it under any regional setting.
+        becmbMes.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
         InvoiceFunctions = New CLS_Invoices()
     End Sub
 
