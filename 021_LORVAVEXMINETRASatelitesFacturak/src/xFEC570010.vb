@@ -299,10 +299,10 @@ Public Class xFEC570010
             ' version are both 3.3 or both 4.0. Any other pairing goes straight to cancellation.
             If (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And _ComprobanteInfo.Version = "3.3") OrElse (gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 And _ComprobanteInfo.Version = "4.0") Then
                 ' Total and Saldo differing means part of the invoice has been paid, so its
-                ' payments are checked before cancelling. A Saldo equal to vbEmpty (zero) is taken
-                ' as 0. Example: Total 1,160.00 with Saldo 1,160.00 goes straight to cancellation,
-                ' while Saldo 400.00 leads to the payment check.
-                If CDec(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("Total").ToString()) <> CDec(IIf(Not CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("Saldo") = vbEmpty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("Saldo").ToString(), 0)) Then
+                ' payments are checked before cancelling. A null Saldo is taken as 0. Example:
+                ' Total 1,160.00 with Saldo 1,160.00 goes straight to cancellation, while Saldo
+                ' 400.00 leads to the payment check.
+                If CDec(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("Total").ToString()) <> CDec(IIf(Not IsDBNull(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("Saldo")), CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("Saldo").ToString(), 0)) Then
 
                     Dim dt = New Complementos.CLS_RecepcionPagosBAL().GetComprobantesByUUID(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("UUID").ToString())
                     For Each row As DataRow In dt.Rows
@@ -312,12 +312,12 @@ Public Class xFEC570010
                             ' A payment without PUUID has not been stamped and may be cancelled
                             ' together with the invoice. A stamped payment blocks the whole
                             ' cancellation.
-                            If String.IsNullOrEmpty(CStr(row.Item("PUUID"))) Then
+                            If String.IsNullOrEmpty(row.Item("PUUID").ToString()) Then
                                 Dim dialogResult = MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                                 If dialogResult = DialogResult.Yes Then
                                     Dim getRecepcion As New CLS_InvoicesPagos
                                     _ExistePago = True
-                                    getRecepcion.CancelarPago(dt.Rows(0).Item("idPago").ToString(), False)
+                                    getRecepcion.CancelarPago(row.Item("idPago").ToString(), False)
                                     Continue For
                                 Else
                                     ' Answering No leaves the invoice as it is. A payment already
@@ -1083,7 +1083,7 @@ Public Class xFEC570010
 
             Else
                 CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "SHOWSPLASH", .MssgGral = "Por favor espere...", .MssgDet = "Obteniendo comprobantes"})
-                _DatosComprobante = _ComprobanteBal.GetComprobantesEmitidosTable(RFCClientTextEdit.Text.Trim())
+                _DatosComprobante = _ComprobanteBal.GetComprobantesEmitidosTable(_RFC)
             End If
 
             CallBack.FireEvent(New CLS_BackgroundResponseInfo With {.StepCustom = "SHOWSPLASH", .MssgGral = "Por favor espere...", .MssgDet = "Cargando la información de los pagos..."})
@@ -1124,6 +1124,7 @@ Public Class xFEC570010
                         If row("FolioSeries").ToString() = serie("Series").ToString() Then
                             _ListaRowPagos.Add(row)
                             hasStatusAplicado = True
+                            Exit For
                         Else
                             hasStatusAplicado = False
                         End If
