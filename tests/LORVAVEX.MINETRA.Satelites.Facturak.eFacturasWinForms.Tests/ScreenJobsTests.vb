@@ -123,4 +123,22 @@ Public Class ScreenJobsTests
             Environment.CurrentDirectory = before
         End Try
     End Sub
+
+    ' xFEC510011 (invoices not sent to the concentrator) under an English regional setting: the preset month is one its
+    ' search knows, this month, not month 0.
+    <Fact>
+    Public Sub NotSentInvoices_PresetMonthIsKnownUnderAnyCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            Using screen As New xFEC510011()
+                screen.Show()
+                Dim month = Control(Of BarEditItem)(screen, "BarEditItemMes").EditValue.ToString()
+                Dim number = screen.GetType().GetMethod("GetMesNumber", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, {month})
+                Assert.Equal(Now.Month, CInt(number))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
