@@ -161,9 +161,9 @@ Public Class CTRL_GeneralAgrupaciones
                 ' Two decimals with a minus sign rather than parentheses, so -1234.5 shows as a
                 ' negative amount with two decimals in the current culture's currency format.
                 e.DisplayText = FormatCurrency(e.Value, 2, TriState.False, TriState.False, TriState.UseDefault)
-                If e.DataField.Caption = "Registros" Then
-                    e.DisplayText = String.Format("{0:D}", e.Value)
-                End If
+            End If
+            If e.DataField.Caption = "Registros" Then
+                e.DisplayText = String.Format("{0:D}", e.Value)
             End If
 
         Catch ex As Exception
