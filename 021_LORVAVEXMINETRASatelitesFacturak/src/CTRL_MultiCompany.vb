@@ -296,6 +296,7 @@ Public Class CTRL_MultiCompany
             'Agregue los datos a la lista
             ConfigInfo.ProjectsConfigList.Add(New CLS_MultiCompanyConfigInfo.ProjectConfigInfo() With {
                 .Code = CodeTextEdit.Text.Trim(), .RFC = RFCTextEdit.Text.Trim(), .ProjectId = IdProjectLookUpEdit.Text.Trim()})
+            ProjectsGridControl.RefreshDataSource()
 
             'Deshabilitamos los controles
             DisableControls()
