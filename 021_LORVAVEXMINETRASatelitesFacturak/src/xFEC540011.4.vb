@@ -103,6 +103,7 @@ Partial Public Class xFEC540011
                     Dim totalCFDI As Decimal = TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()
                     If totalCFDI <> saldoCFDI Then
                         Dim dtrecepcionpagos As DataTable = (New Complementos.CLS_RecepcionPagosBAL()).GetComprobantesByUUID(TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
+                        Dim pagosPorCancelar As New List(Of String)
                         ' Cancelled payments are skipped. An unstamped payment (blank PUUID) can
                         ' be cancelled together with the invoice if the user agrees. Any stamped
                         ' payment stops the whole cancellation.
@@ -113,11 +114,7 @@ Partial Public Class xFEC540011
                                         If String.IsNullOrEmpty(drNew("PUUID")) Then
                                             Dim result As DialogResult = MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                                             If (result = Windows.Forms.DialogResult.Yes) Then
-                                                Dim pago As New CLS_InvoicesPagos
-                                                ' bPagoCancel is passed to InvoiceFunctions.Cancel
-                                                ' so it knows a payment was cancelled here.
-                                                bPagoCancel = True
-                                                pago.CancelarPago(dtrecepcionpagos.Rows(0)("idPago").ToString(), False)
+                                                pagosPorCancelar.Add(drNew("idPago").ToString())
                                                 Continue For
                                             Else
                                                 ' Declining leaves without cancelling. Finally still
@@ -131,6 +128,13 @@ Partial Public Class xFEC540011
                                     End If
                                 End If
                             End If
+                        Next
+                        For Each idPago As String In pagosPorCancelar
+                            Dim pago As New CLS_InvoicesPagos
+                            ' bPagoCancel is passed to InvoiceFunctions.Cancel
+                            ' so it knows a payment was cancelled here.
+                            bPagoCancel = True
+                            pago.CancelarPago(idPago, False)
                         Next
                     End If
                 End If
@@ -414,13 +418,13 @@ Partial Public Class xFEC540011
                                 End If
                             End If
                         End If
-                        ' A row whose series matches a payment series is queued for removal.
-                        ' isRevertir keeps the result of the last series compared, and it decides
-                        ' whether the row's UUID joins the payment query.
+                        ' A row whose series matches a payment series is queued for removal,
+                        ' and its UUID stays out of the payment query.
                         For Each RowPAG As DataRow In seriesPAG.Rows
                             If row("FolioSeries").ToString() = RowPAG("Series").ToString() Then
                                 ListaRevertir.Add(row)
                                 isRevertir = True
+                                Exit For
                             Else
                                 isRevertir = False
                             End If
