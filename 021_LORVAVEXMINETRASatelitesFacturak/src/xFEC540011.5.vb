@@ -201,8 +201,7 @@ Partial Public Class xFEC540011
     ''' </remarks>
     Private Sub BarButtonItemBRIDATO_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarButtonItemBRIDATO.ItemClick, BarButtonItemHEB.ItemClick
         Try
-            ' Reads only the first checked row; any further selection is ignored and any error is
-            ' swallowed without a message.
+            ' Reads only the first checked row; any further selection is ignored.
             If (Me.TempGridCheckMarksSelection.SelectedCount > 0) Then
 
                 Dim NumDoc As Integer = CInt(TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), System.Data.DataRowView)("num_doc"))
@@ -227,6 +226,7 @@ Partial Public Class xFEC540011
                 Operacionlineinfo = Operacionbal.GetOperacionByComprobante(Serieinfo, Comprobante.OperationBookId, Comprobante.OperationId)
 
                 Dim AddendaInfo As CLS_AddendaInfo = CLS_Addenda.SelectAddenda(Operacionlineinfo.Receptor.Rfc, CStr(CInt(Operacionlineinfo.TipoComprobante.TipoOperacion)), Operacionlineinfo.NumeroOrden)
+                If AddendaInfo Is Nothing Then Exit Sub
 
                 Dim bal As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_AddendaBAL
 
@@ -236,7 +236,7 @@ Partial Public Class xFEC540011
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("BarButtonItemBRIDATO_ItemClick: {0}", ex.Message))
         End Try
     End Sub
 
@@ -249,9 +249,8 @@ Partial Public Class xFEC540011
 
             Try
 
-                ' The prompt names the serie and folio of the focused row, while the call below
-                ' receives the whole checked-row selection.
-                If MessageBox.Show(String.Format("¿Confirma que desea agendar la factura [{0}{1}]", Me.InvoicesGridView.GetFocusedRowCellValue(Me.GridColumnSerie), Me.InvoicesGridView.GetFocusedRowCellValue(Me.GridColumnFolio)), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
+                ' The prompt states how many checked rows the call below will work on.
+                If MessageBox.Show(String.Format("¿Confirma que desea agendar las [{0}] facturas seleccionadas?", Me.TempGridCheckMarksSelection.SelectedCount), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
                     SetProgramMessage("Calendarizando factura seleccionada...")
 
                     ' The confirmation message appears only when the call returns True; a False
