@@ -187,6 +187,7 @@ Partial Public Class xFEC540011
                 Windows.Forms.MessageBox.Show($"CancelacionesPendientesBarButtonItem_ItemClick: {ex.Message}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
                 If SplashManagerWaitForm.IsSplashFormVisible Then SplashManagerWaitForm.CloseWaitForm()
+                SplashManagerWaitForm.Dispose()
                 SetProgramMessage(String.Empty)
                 Cursor = Cursors.Default
                 bEnableEvents = True
