@@ -133,6 +133,7 @@ Dim i As Integer
 				clsComprobante = bllComprobante.GetComprobante(clsComprobante)
 
 				invoiceDate = clsComprobante.InvoiceDate
+				Dim clsComprobanteOriginal As CLS_ComprobanteInfo = clsComprobante
 
 				Dim clsSerieBal As New BusinessLayer.CLS_SerieBAL
 				Dim clsSerie As CLS_SerieInfo = clsSerieBal.GetSeriesBySerie(folio)
@@ -290,7 +291,7 @@ Dim i As Integer
 
 								If gGeneralConfig.idCxCProcesoDeContabilizacion = 0 Then
 									If (String.IsNullOrEmpty(cls_Cliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or
-									   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso bcontabilizaAutomaticamente) Then
+									   (String.IsNullOrEmpty(cls_Cliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso bcontabilizaAutomaticamente) Then
 										MessageBox.Show("El Cliente " & cls_Cliente.RFC & " no Tiene una CveCtaContable. Prefactura: " & folio & refacID, "Clientes", MessageBoxButtons.OK)
 										Continue For
 									End If
@@ -329,7 +330,7 @@ Dim i As Integer
 									'Consideraremos para este punto validar la cuenta del cliente solamente si viene el documento en MXN
 									If clsOperation.Moneda = "MXN" Then
 										If (String.IsNullOrEmpty(cls_Cliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Or
-										   (gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso bcontabilizaAutomaticamente) Then
+										   (String.IsNullOrEmpty(cls_Cliente.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso bcontabilizaAutomaticamente) Then
 											MessageBox.Show("El Cliente " & cls_Cliente.RFC & " no Tiene una CveCtaContable. Prefactura: " & folio & refacID, "Clientes", MessageBoxButtons.OK)
 											Continue For
 										End If
@@ -508,7 +509,7 @@ Dim i As Integer
 									'************************************************************
 									'*** Inicio de Proceso de Notas de Crédito del anticipo
 									'************************************************************
-									If New CLS_TipoComprobanteBAL().GetTipoComprobante(clsSerie.OperationType).TipoCfd = Facturak.TypeCFD.Ingreso AndAlso clsOperation.TipoRelacionCFDIRelacionado = "07" Then
+									If New CLS_TipoComprobanteBAL().GetTipoComprobante(clsSerie.OperationType).TipoCfd = Facturak.TypeCFD.Ingreso AndAlso clsOperation.TipoRelacionCFDIRelacionado = "07" AndAlso clsComprobante IsNot Nothing Then
 										Dim facturac_bll As New CLS_DocumentoRelacionBAL
 										Dim infoNotaCredito As New CLS_OperacionInfo
 										facturac_bll.SetEstatusRelacion(clsComprobante, True)
@@ -591,9 +592,11 @@ labelEndProcess:
 										MessageBoxIcon.Information)
 					End If
 
-					clsComprobante.OpearationIdRefacturado = refacID
+					If clsComprobante IsNot Nothing Then
+						clsComprobanteOriginal.OpearationIdRefacturado = refacID
 
-					bllComprobante.Save(clsComprobante, Date.MinValue)
+						bllComprobante.Save(clsComprobanteOriginal, Date.MinValue)
+					End If
 				Else
 					Continue For
 				End If
