@@ -388,7 +388,7 @@ Partial Public Class xFEC540011
                 Next
             End If
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("VerifyExtraColumnsOfOperation: {0}", ex.Message))
         End Try
     End Sub
 
