@@ -73,7 +73,7 @@ Partial Public Class xFEC540011
                             vZalrevikInfo.Cancelado = False
                             vZalrevikInfo.Informacion = "Documento Valido."
                             vZalrevikBAL.Save(vZalrevikInfo, Nothing, Nothing, vConnectionString)
-                            Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", vZalrevikInfo.Serie, vZalrevikInfo.Folio), "", 0, "Cancelada OK", vZalrevikInfo.Origen, "")
+                            Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", vZalrevikInfo.Serie, vZalrevikInfo.Folio), "", 0, "Válido", vZalrevikInfo.Origen, "")
                             Me.CanceladoEnZalrevik = False
                         End If
 
