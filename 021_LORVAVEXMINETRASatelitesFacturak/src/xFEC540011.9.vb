@@ -561,9 +561,9 @@ Partial Public Class xFEC540011
                             Me.SplashScreenManager1.CloseWaitForm()
                         End If
 
-                        Dim vFolioCFDI As String = IIf(FolioPoliza IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", FolioPoliza.FolioSerie, FolioPoliza.FolioNumber), "")
+                        Dim vFolioCFDI As String = If(FolioPoliza IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", FolioPoliza.FolioSerie, FolioPoliza.FolioNumber), "")
 
-                        MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", FolioPoliza.cxcFolioPoliza, vFolioCFDI), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", FolioPoliza?.cxcFolioPoliza, vFolioCFDI), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
             Catch ex As Exception
