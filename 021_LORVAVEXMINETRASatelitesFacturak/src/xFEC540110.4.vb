@@ -420,6 +420,7 @@ Partial Public Class xFEC540110
 
                 '// Traemos el objeto de la addenda
                 AddendaInfoObj = CLS_Addenda.SelectAddenda(OperacionInfoObj.Receptor.Rfc, OperacionInfoObj.TipoComprobante.TipoOperacion, OperacionInfoObj.NumeroOrden)
+                If AddendaInfoObj Is Nothing Then Exit Sub
 
                 '// Traemos el objeto Addenda
 
@@ -430,7 +431,7 @@ Partial Public Class xFEC540110
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("BarButtonItemBRIDATO_ItemClick: {0}", ex.Message))
         End Try
     End Sub
 
@@ -520,6 +521,7 @@ Partial Public Class xFEC540110
         Dim ControlContador As Integer = 0
         Dim ControlCanceladosSistema As Integer = 0
         Dim ControlNoEncontrados As Integer = 0
+        Dim ControlErrores As Integer = 0
 
         Try
             ' An empty selection returns before any query, and the refresh below still runs
@@ -531,6 +533,7 @@ Partial Public Class xFEC540110
 
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
                     For x As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
+                        Try
                         Dim UUID As String = CType(TempGridCheckMarksSelection.GetSelectedRow(x), DataRowView)("UUID").ToString
                         Dim ComprobanteBal As New Facturak.BusinessLayer.CLS_ComprobanteBAL
                         Dim ComprobanteInfoObj As New CLS_ComprobanteInfo
@@ -558,8 +561,8 @@ Partial Public Class xFEC540110
                                 dataSet = New DataSet()
                                 ' The first row of the first table holds the attributes of the XML
                                 ' root element, so "total" is read from there. CDec throws when
-                                ' the value cannot be parsed, and the outer Catch then ends the
-                                ' whole loop.
+                                ' the value cannot be parsed, and the invoice is counted as an
+                                ' error.
                                 XmlDocument.LoadXml(ComprobanteInfoObj.CFDXML)
                                 Dim XmlNodeReader As XmlNodeReader
                                 XmlNodeReader = New XmlNodeReader(XmlDocument)
@@ -623,11 +626,14 @@ Partial Public Class xFEC540110
 
                             End If
                         End If
+                        Catch exItem As Exception
+                            ControlErrores = ControlErrores + 1
+                        End Try
                     Next
                     ' ControlContador counts SAT cancellations found in this run,
                     ' ControlCanceladosSistema counts prior local cancellations, and
                     ' ControlNoEncontrados counts replies other than VIGENTE or CANCELADO.
-                    MessageBox.Show("El proceso de valicación ha finalizado, se encontraron: " & vbCrLf & ControlContador.ToString & " comprobantes cancelados en SAT." & vbCrLf & ControlCanceladosSistema.ToString & " comprobantes cancelados en el Sistema." & vbCrLf & ControlNoEncontrados.ToString & " comprobantes NO encontrados en el SAT." & vbCrLf, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show("El proceso de valicación ha finalizado, se encontraron: " & vbCrLf & ControlContador.ToString & " comprobantes cancelados en SAT." & vbCrLf & ControlCanceladosSistema.ToString & " comprobantes cancelados en el Sistema." & vbCrLf & ControlNoEncontrados.ToString & " comprobantes NO encontrados en el SAT." & vbCrLf & ControlErrores.ToString & " comprobantes con error al validar." & vbCrLf, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             End If
 
