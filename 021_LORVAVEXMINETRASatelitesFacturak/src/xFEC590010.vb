@@ -159,9 +159,13 @@ Public Class xFEC590010
         Dim Permite As Boolean = True
         Dim detalleconceptoInfo As New CLS_OperacionDetalleInfo
         Dim cont As Integer = 0
+        Dim MontosOriginales As New List(Of Double)
         Try
             TipoRelacionLookUpEdit.Focus()
             SerieTextEdit.Focus()
+            For Each dOriginal As CLS_DocumentoRelacionInfo In dr
+                MontosOriginales.Add(dOriginal.Monto)
+            Next
             If dr.Count = 0 Then
                 MessageBox.Show("Para guardar es necesario relacionar un documento.",
                                 "Información", MessageBoxButtons.OK)
@@ -244,10 +248,6 @@ Public Class xFEC590010
                             OperacionInfo_ = OperacionBAL.GetOperacion(serieDocInfo, ComprobanteInfo.OperationId)
                             If ComprobanteInfo.Total > ImporteFactura Then
                                 OperacionInfo.FormaPago = OperacionInfo_.FormaPago
-                            End If
-
-                            If MonedaLookUpEdit.Text <> "MXN" Then
-                                documentor.Monto = documentor.Monto * TipoCambioTextEdit.Text
                             End If
 
                             ValidateTotalNotasCredito(ComprobanteInfo, documentor)
@@ -374,6 +374,7 @@ Public Class xFEC590010
                     OperacionInfo.TotalImporte = 0
                     OperacionInfo.DescuentoImporte = 0
                     OperacionInfo.IvaRetenido = 0
+                    OperacionInfo.IsrRetenido = 0
                     OperacionInfo.IepsImporte = 0
                     For Each item In OperacionInfo.Detalle
                         OperacionInfo.Subtotal += item.Importe
@@ -451,6 +452,9 @@ Public Class xFEC590010
         Catch ex As Exception
             If ex.Message.Contains("ValidateTotalNotasCredito") Then
                 Permite = False
+                For iMonto As Integer = 0 To Math.Min(dr.Count, MontosOriginales.Count) - 1
+                    dr(iMonto).Monto = MontosOriginales(iMonto)
+                Next
             End If
             MessageBox.Show(String.Format("Problemas al guardar Relacion: {0}",
                                       ex.Message), "Relación de documentos",
