@@ -81,8 +81,12 @@ Public Class xFEC590110
         ' Single quotes are doubled because the code is embedded in the filter text.
         selectedTable = oTipoRelacionBAL.GetTiposRelacionesTable(selectedFields, String.Format("{0} in ('{1}')", "Code", Convert.ToString(TipoRelacionLookUpEdit.EditValue).Replace("'", "''")))
 
-        ' The selected code is expected to return a row; an empty table throws here.
-        MemoEdit1.Text = selectedTable.Rows(0).Item("Note")
+        ' A cleared lookup or a code without a note row leaves the note empty.
+        If selectedTable IsNot Nothing AndAlso selectedTable.Rows.Count > 0 Then
+            MemoEdit1.Text = selectedTable.Rows(0).Item("Note")
+        Else
+            MemoEdit1.Text = ""
+        End If
     End Sub
 
     ''' <summary>
@@ -243,7 +247,7 @@ Public Class xFEC590110
             Application.DoEvents()
             InitData = True
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("Problemas al cargar anticipos: {0}.", ex.Message), "Informacion", MessageBoxButtons.OK)
         End Try
 
     End Function
@@ -261,7 +265,7 @@ Public Class xFEC590110
         ' Clicking the Mark cell of an unticked row subtracts its Monto from the total and resets
         ' the cell to 0.
         If e.Column.Caption = "Mark" And Not TempGridCheckMarksSelection.IsRowSelected(e.RowHandle) Then
-            Dim MontoRow As Double = GridView1.GetFocusedRowCellValue(Monto)
+            Dim MontoRow As Double = GridView1.GetRowCellValue(e.RowHandle, Monto)
             Dim Total As Double = Convert.ToDouble(IIf(TotalLabelControl.Text = "", 0, TotalLabelControl.Text)) - MontoRow
             TotalLabelControl.Text = Total.ToString
             GridView1.SetRowCellValue(e.RowHandle, "Monto", 0)
