@@ -357,7 +357,7 @@ Public Class xFEC590111
                 ' The difference between GranTotal and Total is added to the balance. For example,
                 ' Total 1000, GranTotal 1100 and Saldo 500 give 600. This applies only when both
                 ' GranTotal and Saldo are above zero.
-                If Convert.ToDecimal(row("GranTotal")) > 0 AndAlso Convert.ToDecimal(row("Saldo")) > 0 Then
+                If Not IsDBNull(row("GranTotal")) AndAlso Convert.ToDecimal(row("GranTotal")) > 0 AndAlso Convert.ToDecimal(row("Saldo")) > 0 Then
 
                     Dim diferenciaSaldo As Decimal = Convert.ToDecimal(row("GranTotal")) - Convert.ToDecimal(row("Total"))
                     row("Saldo") = Convert.ToDecimal(row("Saldo")) + diferenciaSaldo
