@@ -72,7 +72,7 @@ Public Class xFEC600010
                     ' No selection, reason or UUID is passed to it, and the UI thread blocks until
                     ' it exits.
                     If IsReciboNet Then
-                        Dim myprocess As New Process()
+                        Using myprocess As New Process()
                         With myprocess
                             .StartInfo.FileName = Path.Combine(Application.StartupPath, "ReciboNET.exe")
                             ' The working directory is the process's current directory, which can
@@ -81,6 +81,7 @@ Public Class xFEC600010
                             .Start()
                             .WaitForExit()
                         End With
+                        End Using
                     Else
                         Dim MotivoCancelacion As String
                         Dim UUID As String
