@@ -328,6 +328,7 @@ Public Class xFEC610011
             Me.SelectFilesGridControl.DataSource = Me.dtCFDin
             Me.ValidatedFilesGridControl.DataSource = Me.dtCFDin
             Me.ComprobantesGridControl.DataSource = Me.dtInvoices
+            If ComprobantesGridCheckMarkSelection Is Nothing Then ComprobantesGridCheckMarkSelection = New GridCheckMarksSelection(ComprobantesGridView)
             ' Combo items follow the enum name order, which is what makes SelectedIndex =
             ' CFDDirection line up.
             For Each DirectionName As String In System.Enum.GetNames(GetType(CLS_ComprobanteInfo.eCFDDirection))
