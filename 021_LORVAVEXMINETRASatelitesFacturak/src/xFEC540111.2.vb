@@ -52,7 +52,7 @@ Partial Public Class xFEC540111
                     VerifyExtraColumnsOfOperation()
                     SetCxcColumns()
 
-                    Me.YearSpinEdit.Value = 2019
+                    Me.YearSpinEdit.Value = Date.Today.Year
 
                     Me.MonthComboBoxEdit.Text = ""
 
