@@ -138,6 +138,7 @@ Partial Public Class xFEC540111
                             If Row("FolioSeries").ToString() = RowSerie("Series").ToString() Then
                                 filas.Add(Row)
                                 AdjustPayments = True
+                                Exit For
                             Else
                                 AdjustPayments = False
                             End If
@@ -199,7 +200,7 @@ Partial Public Class xFEC540111
                 End If
 
             Catch ex As Exception
-
+                MessageBox.Show($"SearchSimpleButton_Click: {ex.Message}")
             Finally
                 ' Check marks are cleared after every reload, including failed ones, so exports
                 ' and payments never act on rows marked in a previously loaded month.
