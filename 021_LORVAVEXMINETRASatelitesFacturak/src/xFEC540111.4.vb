@@ -90,9 +90,9 @@ Partial Public Class xFEC540111
                                 CamposSimples &= String.Format("{0}FE_Operation.{1}", IIf(Campos = "", "", ","), Field)
                             End If
 
-                            ' The extra column binds to the alias and shows currency with two
-                            ' decimals in both cells and summary.
-                            NewColumn.FieldName = ColumnName
+                            ' The extra column binds to the alias, or to the field when there is none,
+                            ' and shows currency with two decimals in both cells and summary.
+                            NewColumn.FieldName = If(String.IsNullOrEmpty(ColumnName), Field, ColumnName)
                             NewColumn.Caption = ColumnName
                             NewColumn.SummaryItem.DisplayFormat = "{0:c2}"
                             NewColumn.DisplayFormat.FormatString = "{0:c2}"
@@ -103,6 +103,7 @@ Partial Public Class xFEC540111
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("VerifyExtraColumnsOfOperation: {0}", ex.Message))
         End Try
     End Sub
 
@@ -144,6 +145,10 @@ Partial Public Class xFEC540111
                     ProxyLicense.LicenseServiceActive()
                     PryInfo = New CLS_Project().GetProjectFromSys(gGeneralConfig.IdZalrevikProject)
                     If PryInfo Is Nothing Then PryInfo = ProxyLicense.GetProject(gGeneralConfig.IdZalrevikProject)
+                    If PryInfo Is Nothing Then
+                        MessageBox.Show("No fue posible obtener el proyecto de Zalrevik.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Function
+                    End If
 
                     ConnectionString = SqlHelper.BuildSQLConnectionString(PryInfo.EbookServer, PryInfo.EbookUser, PryInfo.EbookPassword, PryInfo.EbookDatabase)
                 End If
@@ -168,7 +173,7 @@ Partial Public Class xFEC540111
                             TempDoc.Cancelado = False
                             TempDoc.Informacion = "Documento Valido."
                             BAl.Save(TempDoc, Nothing, Nothing, ConnectionString)
-                            CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", TempDoc.Serie, TempDoc.Folio), "", 0, "Cancelada OK", TempDoc.Origen, "")
+                            CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", TempDoc.Serie, TempDoc.Folio), "", 0, "Válido", TempDoc.Origen, "")
                             CanceladoEnZalrevik = False
                         End If
                     Else
@@ -292,8 +297,8 @@ Partial Public Class xFEC540111
                         bEnableEvents = True
                         SearchSimpleButton.PerformClick()
                         If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
-                        Dim StrCfd As String = CType(IIf(PolzaPagoInfo IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", PolzaPagoInfo.FolioSerie, PolzaPagoInfo.FolioNumber), ""), String)
-                        MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", PolzaPagoInfo.cxcFolioPoliza, StrCfd), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Dim StrCfd As String = If(PolzaPagoInfo IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", PolzaPagoInfo.FolioSerie, PolzaPagoInfo.FolioNumber), "")
+                        MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", If(PolzaPagoInfo Is Nothing, "", PolzaPagoInfo.cxcFolioPoliza), StrCfd), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
             Catch ex As Exception
@@ -358,7 +363,7 @@ Partial Public Class xFEC540111
                 CargaPxP = True
             End If
         Catch ex As Exception
-
+            MessageBox.Show("FactPendxPagarBarButtonItem_ItemClick: " & ex.Message)
         Finally
             SetProgramMessage("")
             bEnableEvents = True
@@ -443,6 +448,7 @@ Partial Public Class xFEC540111
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show("GeneraPolizasBarButtonItem_ItemClick: " & ex.Message)
         Finally
             ' The check-mark selection is cleared on every exit, including cancel and errors.
             TempGridCheckMarksSelection.ClearSelection()
