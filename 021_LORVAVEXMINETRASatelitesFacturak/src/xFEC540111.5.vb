@@ -91,8 +91,8 @@ Partial Public Class xFEC540111
 
                 ' An empty Campos loads documents without operation data ("N"). Otherwise they
                 ' load with operations ("C"). Campos must be set beforehand, because Trim on
-                ' Nothing throws and the empty Catch then ends the load with the grid left as it
-                ' was.
+                ' Nothing throws and the Catch then shows the error and ends the load with the grid
+                ' left as it was.
                 If String.IsNullOrEmpty(Campos.Trim) Then
 
                     ' The CFDI path prefers the project's own database, then the Sinf database
@@ -167,6 +167,7 @@ Partial Public Class xFEC540111
 
                                 subTable.Add(compRow)
                                 subNotFound = True
+                                Exit For
 
                             Else
                                 subNotFound = False
@@ -263,9 +264,10 @@ Partial Public Class xFEC540111
                 End If
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message)
             Finally
-                ' Finally runs on every exit, including the early year check and exceptions
-                ' swallowed by the empty Catch. In those cases the grid keeps its previous data.
+                ' Finally runs on every exit, including the early year check and exceptions,
+                ' which are shown. In those cases the grid keeps its previous data.
                 Me.TempGridCheckMarksSelection.ClearSelection()
                 SetProgramMessage("")
                 If Me.SplashScreenManager1.IsSplashFormVisible Then Me.SplashScreenManager1.CloseWaitForm()
@@ -277,7 +279,7 @@ Partial Public Class xFEC540111
     End Sub
 
     ''' <summary>
-    ''' Returns the issued documents for one selected month, or for months 1 through 6 when no month
+    ''' Returns the issued documents for one selected month, or for months 1 through 12 when no month
     ''' is selected. The first month that returns rows becomes the result and later months are
     ''' merged into it. For example, month 1 with 0 rows, month 2 with 10 and month 3 with 5 give 15
     ''' rows. On an exception, whatever was gathered so far is returned.
@@ -287,7 +289,7 @@ Partial Public Class xFEC540111
         Try
             Dim objInvoiceBal As New BusinessLayer.CLS_ComprobanteBAL
             Dim iniMont As Integer = 1
-            Dim finMont As Integer = 6
+            Dim finMont As Integer = 12
 
             ' Index 0 of the month combo means the whole year, so the selected index is used
             ' directly as the month number. For example, index 3 is month 3.
@@ -480,8 +482,8 @@ Partial Public Class xFEC540111
                         Me.SearchSimpleButton.PerformClick()
 
                         If Me.SplashScreenManager1.IsSplashFormVisible Then Me.SplashScreenManager1.CloseWaitForm()
-                        Dim _messsagePoliza As String = IIf(_operacion IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", _operacion.FolioSerie, _operacion.FolioNumber), "")
-                        MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", _operacion.cxcFolioPoliza, _messsagePoliza), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Dim _messsagePoliza As String = If(_operacion IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", _operacion.FolioSerie, _operacion.FolioNumber), "")
+                        MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", _operacion?.cxcFolioPoliza, _messsagePoliza), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
             Catch ex As Exception
