@@ -127,10 +127,10 @@ Partial Public Class xFEC540111
                                 'consolidando comprobantes con poliza
                                 compInvoicesTable = ObtenComprobantesAnio(anio, MinetraDatabase, "C") 'Con poliza
                             Else
-                                compInvoicesTable = ObtenComprobantesAnio(anio, "", "N")
+                                compInvoicesTable = ObtenComprobantesAnio(anio, "", "C")
                             End If
                         Else
-                            compInvoicesTable = ObtenComprobantesAnio(anio, "", "N")
+                            compInvoicesTable = ObtenComprobantesAnio(anio, "", "C")
                         End If
                     Else
                         compInvoicesTable = objInvoiceBal.GetComprobantesEmitidosWithOperationTable(anio, mes, Campos)
