@@ -57,7 +57,7 @@ Partial Public Class xFEC540112
             VerifyExtraColumnsOfOperation()
             SetCxcColumns()
 
-            YearSpinEdit.Value = 2019
+            YearSpinEdit.Value = Year(Now)
 
 
             ' Month names always come from Spanish, whatever the user's culture. They are
@@ -174,9 +174,9 @@ Partial Public Class xFEC540112
         bEnableEvents = False
         Cursor = Cursors.WaitCursor
         Try
-            ' Nothing happens, and no message is shown, when the grid is empty or no row is
-            ' checked. The whole grid control is what gets exported.
-            If InvoicesGridView.RowCount > 0 AndAlso TempGridCheckMarksSelection.SelectedCount > 0 Then
+            ' Nothing happens, and no message is shown, when the grid is empty. The whole grid
+            ' control is what gets exported, so no row needs to be checked.
+            If InvoicesGridView.RowCount > 0 Then
                 SetProgramMessage("Intentando exportar la vista actual a Excel...")
                 LORVAVEX.MINETRA.WinForms.Common.Classes.CLS_Excel.ExportAndOpenExcelFile(InvoicesGridControl)
             End If
