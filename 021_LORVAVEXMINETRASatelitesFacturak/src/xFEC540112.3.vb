@@ -134,6 +134,7 @@ Partial Public Class xFEC540112
                             If drCompr("FolioSeries").ToString = drSerie("Series").ToString Then
                                 dtRowAEliminar.Add(drCompr)
                                 VieneDeBandeja = True
+                                Exit For
                             Else
                                 VieneDeBandeja = False
                             End If
@@ -197,6 +198,7 @@ Partial Public Class xFEC540112
                 End If
 
             Catch ex As Exception
+                MessageBox.Show(String.Format("SearchSimpleButton_Click: {0}", ex.Message))
             Finally
 
                 ' The check marks are cleared after every load so selections made on the
