@@ -166,12 +166,10 @@ Partial Public Class xFEC540112
             Finally
                 If canDoAction Then
                     If splash.IsSplashFormVisible Then splash.CloseWaitForm()
-                    If splash IsNot Nothing Then
-                        splash.Dispose()
-                    End If
                     SetProgramMessage(String.Empty)
                     SearchSimpleButton.PerformClick()
                 End If
+                splash.Dispose()
                 bEnableEvents = True
                 Me.Cursor = Cursors.Default
             End Try
@@ -267,7 +265,7 @@ Partial Public Class xFEC540112
                                 Campos &= $"{IIf(Campos = "", "", ",")}{MyselCampo}"
                                 CamposSimples &= $"{IIf(Campos = "", "", ",")}FE_Operation.{MyselCampo}"
                             End If
-                            gc.FieldName = MyselCampoAlias
+                            gc.FieldName = If(String.IsNullOrEmpty(MyselCampoAlias), MyselCampo, MyselCampoAlias)
                             gc.Caption = MyselCampoAlias
                             gc.SummaryItem.DisplayFormat = "{0:c2}"
                             gc.DisplayFormat.FormatString = "{0:c2}"
