@@ -278,6 +278,7 @@ Partial Public Class xFEC540112
             End If
 
         Catch ex As Exception
+            MessageBox.Show(String.Format("VerifyExtraColumnsOfOperation: {0}", ex.Message))
         End Try
     End Sub
 
@@ -314,6 +315,10 @@ Partial Public Class xFEC540112
                 If projectInfo Is Nothing Then
                     projectInfo = licenceServiceProxy.GetProject(gGeneralConfig.IdZalrevikProject)
                 End If
+                If projectInfo Is Nothing Then
+                    MessageBox.Show("No fue posible obtener el proyecto de Zalrevik.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Exit Function
+                End If
                 provider = LORVAVEX.EVRERA.DataAccess.SqlHelper.BuildSQLConnectionString(projectInfo.EbookServer, projectInfo.EbookUser, projectInfo.EbookPassword, projectInfo.EbookDatabase)
             End If
 
@@ -339,7 +344,7 @@ Partial Public Class xFEC540112
                             gMaestraInfo.Cancelado = False
                             gMaestraInfo.Informacion = "Documento Valido."
                             gMaestraBAL.Save(gMaestraInfo, Nothing, Nothing, provider)
-                            CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Cancelada OK", gMaestraInfo.Origen, "")
+                            CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", gMaestraInfo.Serie, gMaestraInfo.Folio), "", 0, "Válido", gMaestraInfo.Origen, "")
                             CanceladoEnZalrevik = False
                         End If
                     Else
