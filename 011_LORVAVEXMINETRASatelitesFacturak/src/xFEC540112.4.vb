@@ -390,7 +390,7 @@ Partial Public Class xFEC540112
     ''' </summary>
     Private Sub VerifyExtraColumnsOfOperation()
         ' FieldsOperation holds entries split by "|", each "alias&source". Starting from an empty
-        ' Campos, "A&B|C" makes Campos "A as B,C". Errors are swallowed, and columns added before
+        ' Campos, "A&B|C" makes Campos "A as B,C". Errors are shown, and columns added before
         ' the error remain.
         Try
             FieldOperation = gGeneralConfig.FieldsOperation
@@ -453,7 +453,7 @@ Partial Public Class xFEC540112
                 Next
             End If
         Catch ex As Exception
-
+            MessageBox.Show(String.Format("VerifyExtraColumnsOfOperation: {0}", ex.Message))
         End Try
     End Sub
 
@@ -511,6 +511,10 @@ Partial Public Class xFEC540112
                     If Proyecto Is Nothing Then
                         Proyecto = BAL_License.GetProject(gGeneralConfig.IdZalrevikProject)
                     End If
+                    If Proyecto Is Nothing Then
+                        MessageBox.Show("No fue posible obtener el proyecto de Zalrevik.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        Exit Function
+                    End If
 
                     connexionString = LORVAVEX.PROCNASA.DataAccess.SqlHelper.BuildSQLConnectionString(Proyecto.EbookServer, Proyecto.EbookUser, Proyecto.EbookPassword, Proyecto.EbookDatabase)
                 End If
@@ -540,7 +544,7 @@ Partial Public Class xFEC540112
                             mygMaestraInfo.Cancelado = False
                             mygMaestraInfo.Informacion = "Documento Valido."
                             CLS_gMaestraBAL.Save(mygMaestraInfo, Nothing, Nothing, connexionString)
-                            Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", mygMaestraInfo.Serie, mygMaestraInfo.Folio), "", 0, "Cancelada OK", mygMaestraInfo.Origen, "")
+                            Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", mygMaestraInfo.Serie, mygMaestraInfo.Folio), "", 0, "Válido", mygMaestraInfo.Origen, "")
                             CanceladoEnZalrevik = False
                         End If
 
