@@ -99,8 +99,8 @@ Partial Public Class xFEC540112
                     SearchSimpleButton.PerformClick()
 
                     If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
-                    Dim complemento As String = IIf(xPoliza IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", xPoliza.FolioSerie, xPoliza.FolioNumber), "")
-                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", xPoliza.cxcFolioPoliza, complemento), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Dim complemento As String = If(xPoliza IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", xPoliza.FolioSerie, xPoliza.FolioNumber), "")
+                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", If(xPoliza IsNot Nothing, xPoliza.cxcFolioPoliza, ""), complemento), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             End If
 
@@ -264,7 +264,7 @@ Partial Public Class xFEC540112
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show("GeneraPolizasBarButtonItem_ItemClick: " & ex.Message)
         Finally
             ' Check marks are cleared on every exit path, including after a failure.
             TempGridCheckMarksSelection.ClearSelection()
@@ -345,7 +345,7 @@ Partial Public Class xFEC540112
                     ElseIf Not String.IsNullOrWhiteSpace(xEbookDatabase) Then
                         dt = ObtenComprobantesAnio(anio, xEbookDatabase, "C")
                     Else
-                        dt = ObtenComprobantesAnio(anio, "", "N")
+                        dt = ObtenComprobantesAnio(anio, "", "C")
                     End If
                 Else
                     dt = CLBAL.GetComprobantesEmitidosWithOperationTable(anio, bVigenciaAnual, Campos)
@@ -382,6 +382,7 @@ Partial Public Class xFEC540112
                         If row("FolioSeries").ToString = rowSerie("Series").ToString Then
                             dtSerie.Add(row)
                             txR = True
+                            Exit For
                         Else
                             txR = False
                         End If
@@ -443,7 +444,7 @@ Partial Public Class xFEC540112
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show("CargaFacturasPorAnio: " & ex.Message)
         Finally
             TempGridCheckMarksSelection.ClearSelection()
             SetProgramMessage("")
