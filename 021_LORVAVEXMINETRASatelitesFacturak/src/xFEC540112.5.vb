@@ -502,11 +502,11 @@ Partial Public Class xFEC540112
                 Next
             End If
 
-            ' On any failure, whatever rows were gathered so far are returned rather than an
-            ' error.
             Return Dt
         Catch ex As Exception
-            Return Dt
+            ' Any failure is passed on to the caller, so a partial table is never returned as
+            ' complete.
+            Throw
         End Try
     End Function
     Private Function ProcesoPagosGSMfrm() As Boolean

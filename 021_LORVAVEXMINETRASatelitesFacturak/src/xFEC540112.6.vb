@@ -116,8 +116,8 @@ Partial Public Class xFEC540112
                     ' behind it.
                     If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
                     ' The receipt part of the message is added only when lPolizaInfo was set.
-                    Dim lsPoliza As String = IIf(Not lPolizaInfo Is Nothing, String.Format(" y el comprobante [{0}-{1}]", lPolizaInfo.FolioSerie, lPolizaInfo.FolioNumber), "")
-                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", lPolizaInfo.cxcFolioPoliza, lsPoliza), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Dim lsPoliza As String = If(Not lPolizaInfo Is Nothing, String.Format(" y el comprobante [{0}-{1}]", lPolizaInfo.FolioSerie, lPolizaInfo.FolioNumber), "")
+                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", lPolizaInfo?.cxcFolioPoliza, lsPoliza), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
