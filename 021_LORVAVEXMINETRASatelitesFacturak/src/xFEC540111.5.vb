@@ -282,7 +282,7 @@ Partial Public Class xFEC540111
     ''' Returns the issued documents for one selected month, or for months 1 through 12 when no month
     ''' is selected. The first month that returns rows becomes the result and later months are
     ''' merged into it. For example, month 1 with 0 rows, month 2 with 10 and month 3 with 5 give 15
-    ''' rows. On an exception, whatever was gathered so far is returned.
+    ''' rows. An exception is passed on to the caller.
     ''' </summary>
     Public Function ObtenComprobantesAnio(anio As Integer, Ebookdatabase As String, Tipo As String) As DataTable
         Dim pagosNOCompTable As New DataTable
@@ -355,7 +355,9 @@ Partial Public Class xFEC540111
             Return pagosNOCompTable
 
         Catch ex As Exception
-            Return pagosNOCompTable
+            ' Any failure is passed on to the caller, so a partial table is never returned as
+            ' complete.
+            Throw
         End Try
     End Function
 
