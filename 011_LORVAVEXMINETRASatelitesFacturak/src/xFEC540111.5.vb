@@ -229,8 +229,7 @@ Partial Public Class xFEC540111
 
     ''' <summary>
     ''' With a month selected, only that month is loaded. Otherwise months 1 through 12 are
-    ''' queried and merged. On an exception, the rows gathered so far are returned instead of an
-    ''' error.
+    ''' queried and merged. An exception is passed on to the caller.
     ''' </summary>
     Public Function ObtenComprobantesAnio(anio As Integer, Ebookdatabase As String, Tipo As String) As DataTable
         Dim eListaComprobantes As New DataTable
@@ -267,7 +266,7 @@ Partial Public Class xFEC540111
             End If
             Return eListaComprobantes
         Catch ex As Exception
-            Return eListaComprobantes
+            Throw
         End Try
     End Function
 
