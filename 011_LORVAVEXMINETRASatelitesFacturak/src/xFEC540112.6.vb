@@ -12,7 +12,7 @@ Partial Public Class xFEC540112
 #Region "Comprobantes"
     ''' <summary>
     ''' Returns the issued invoices of one year, either for the month chosen in MonthComboBoxEdit
-    ''' or, when none is chosen, for months 1 to 6 merged into one table.
+    ''' or, when none is chosen, for months 1 to 12 merged into one table.
     ''' </summary>
     Public Function ObtenComprobantesAnio(anio As Integer, Ebookdatabase As String, Tipo As String) As DataTable
         Dim dt As New DataTable
@@ -20,7 +20,7 @@ Partial Public Class xFEC540112
         Try
             Dim dbComprobante As New CLS_ComprobanteBAL()
             ' The combo index is used directly as the month number, so the item at index n must be
-            ' month n; index 0 or -1 takes the six-month path.
+            ' month n; index 0 or -1 takes the whole-year path.
             If MonthComboBoxEdit.SelectedIndex > 0 Then
                 Dim mes As Integer = MonthComboBoxEdit.SelectedIndex
                 If Not dt Is Nothing AndAlso dt.Rows.Count = 0 Then
@@ -48,7 +48,7 @@ Partial Public Class xFEC540112
                 End If
             Else
                 Dim mes As Integer = 1
-                While mes <= 06
+                While mes <= 12
                     If Not dt Is Nothing AndAlso dt.Rows.Count = 0 Then
                         ' The first month that returns rows replaces dt, so its schema is the one
                         ' later months are merged into. An empty month leaves dt empty, so the
