@@ -480,10 +480,10 @@ Partial Public Class xFEC540112
                     If DtTemp IsNot Nothing AndAlso DtTemp.Rows.Count > 0 Then Dt.Merge(DtTemp)
                 End If
             Else
-                ' With no month selected, months 1 through 6 are queried in turn. The first
+                ' With no month selected, months 1 through 12 are queried in turn. The first
                 ' non-empty result replaces the table, and each later one is merged into it, so
                 ' the schemas must be compatible.
-                For indx = 1 To 6
+                For indx = 1 To 12
                     If Dt IsNot Nothing AndAlso Dt.Rows.Count = 0 Then
                         If Tipo = "N" Then
                             Dt = If(Not String.IsNullOrWhiteSpace(Ebookdatabase), CLBAL.GetComprobantesEmitidosTable33(anio, indx, Ebookdatabase), CLBAL.GetComprobantesEmitidosTable(anio, indx))
