@@ -625,8 +625,8 @@ Partial Class xFEC540111
         'SaldoGridColumn
         '
         Me.SaldoGridColumn.Caption = "Saldo"
-        Me.SaldoGridColumn.DisplayFormat.FormatString = "d"
-        Me.SaldoGridColumn.DisplayFormat.FormatType = DevExpress.Utils.FormatType.Custom
+        Me.SaldoGridColumn.DisplayFormat.FormatString = "{0:c2}"
+        Me.SaldoGridColumn.DisplayFormat.FormatType = DevExpress.Utils.FormatType.Numeric
         Me.SaldoGridColumn.FieldName = "Saldo"
         Me.SaldoGridColumn.Name = "SaldoGridColumn"
         Me.SaldoGridColumn.OptionsColumn.AllowEdit = False
