@@ -136,6 +136,7 @@ Partial Class xFEC610013
         '
         'ClientPanel
         '
+        Me.ClientPanel.Controls.Add(Me.LayoutControl1)
         Me.ClientPanel.Location = New System.Drawing.Point(0, 131)
         Me.ClientPanel.Size = New System.Drawing.Size(845, 417)
         '
