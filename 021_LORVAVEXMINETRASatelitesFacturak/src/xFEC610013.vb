@@ -192,7 +192,7 @@ Public Class xFEC610013
             bEnableEvents = False : Cursor = Cursors.WaitCursor
             Try
                 ' The whole chain runs only when the table has rows: validate, import, notify
-                ' suppliers, notify the administrator, then save.
+                ' suppliers (received invoices only), notify the administrator, then save.
                 If Not ImportCFDBAL Is Nothing AndAlso Not ImportCFDBAL.ImportCFDXMLTable Is Nothing AndAlso ImportCFDBAL.ImportCFDXMLTable.Rows.Count > 0 Then
                     'Valida el proceso
                     SetProgramMessage("Validando los requerimientos del SAT...")
@@ -202,7 +202,7 @@ Public Class xFEC610013
                     ImportCFDBAL.ImportCFDs()
                     'Envia los resultados
                     SetProgramMessage("Enviando resultados a los proveedores...")
-                    Call SendResponseToSuppliers(False)
+                    If CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas Then Call SendResponseToSuppliers(False)
                     SetProgramMessage("Enviando resultados al Administrador...")
                     Call SendReportToAdministrator(False)
                     ' SaveAndFinish's handler skips its body while bEnableEvents is False, so the
@@ -578,12 +578,13 @@ Public Class xFEC610013
             If Directory.Exists(gGeneralConfig.ImportInputDirectory) Then
                 Call ImportCFDBAL.LoadFilesFromDirectory(gGeneralConfig.ImportInputDirectory)
             End If
+            XtraProgressControl1.DataBindings.Clear()
             XtraProgressControl1.DataBindings.Add("MaxValue", ImportCFDBAL.ProgressTable, "Maximum")
             XtraProgressControl1.DataBindings.Add("MinValue", ImportCFDBAL.ProgressTable, "Minimum")
             XtraProgressControl1.DataBindings.Add("Value", ImportCFDBAL.ProgressTable, "Value")
         Catch ex As Exception
             MessageBox.Show(String.Format("xFEC610012.InitData: {0}", ex.Message))
-        Finally : SetProgramMessage("") : bEnableEvents = True : Cursor = Cursors.Default : XtraProgressControl1.Dispose()
+        Finally : SetProgramMessage("") : bEnableEvents = True : Cursor = Cursors.Default
         End Try
     End Sub
     Public Sub Validate()
@@ -603,6 +604,7 @@ Public Class xFEC610013
                 FacturakServiceProxy.ActiveService = FacturakServiceProxy.FacturakServiceActive()
                 XtraImportCFDGrid1.ValidateFilesGridView.MoveFirst()
                 SplashScreenManager1.ShowWaitForm()
+                Try
                 Dim blnLastRow As Boolean = False, i As Integer = 1
                 While blnLastRow = False
                     Dim SelectedRow As DataRow
@@ -671,7 +673,9 @@ Public Class xFEC610013
                     XtraImportCFDGrid1.ValidateFilesGridView.MoveNext()
                     i += 1
                 End While
+                Finally
                 SplashScreenManager1.CloseWaitForm()
+                End Try
             End If
         End If
     End Sub
