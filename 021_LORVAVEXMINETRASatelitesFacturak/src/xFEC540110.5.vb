@@ -429,7 +429,7 @@ Partial Public Class xFEC540110
                         oEntity_gMaestra.Cancelado = False
                         oEntity_gMaestra.Informacion = "Documento Valido."
                         gMaestraBAL.Save(oEntity_gMaestra, Nothing, Nothing, ZalrevikSinfConnectionString)
-                        Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", oEntity_gMaestra.Serie, oEntity_gMaestra.Folio), "", 0, "Cancelada OK", oEntity_gMaestra.Origen, "")
+                        Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", oEntity_gMaestra.Serie, oEntity_gMaestra.Folio), "", 0, "Válido", oEntity_gMaestra.Origen, "")
                         Me.CanceladoEnZalrevik = False
                     End If
                 Else
