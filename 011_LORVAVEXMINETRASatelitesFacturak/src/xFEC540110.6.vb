@@ -213,7 +213,7 @@ Partial Public Class xFEC540110
               mae.Cancelado = False
               mae.Informacion = "Documento Valido."
               gmaestraBAL.Save(mae, , , zalrevikConnectionString)
-              Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", mae.Serie, mae.Folio), "", 0, "Cancelada OK", mae.Origen, "")
+              Business.CLS_BitacoraBAL.PushBitacora("Envío a Zalrevik", String.Format("{0}{1}.xml", mae.Serie, mae.Folio), "", 0, "Válido", mae.Origen, "")
               CanceladoEnZalrevik = False
             End If
           Else
