@@ -18,11 +18,11 @@ Public Class AgregarSerie_Folios
     Private Sub AgregarSerie_Folios_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
 
-            InitData()
-
             If SerieInfo Is Nothing Then
                 SerieInfo = New CLS_SerieInfo()
             End If
+
+            InitData()
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -47,7 +47,11 @@ Public Class AgregarSerie_Folios
     Private Sub FileButtonEdit_EditValueChanged(sender As Object, e As EventArgs) Handles FileButtonEdit.EditValueChanged
         ' Runs on every change of the text, including typing, and not just after a pick from the
         ' dialog.
-        ValidateFile(FileButtonEdit.Text)
+        Try
+            ValidateFile(FileButtonEdit.Text)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End Try
     End Sub
 
     Private Sub TipoOperacionLookUpEdit_EditValueChanged(sender As Object, e As EventArgs) Handles TipoOperacionLookUpEdit.EditValueChanged
