@@ -170,6 +170,7 @@ Public Class xFolios
     Private Function GetTipoDocumentoDescription(ByVal TipoOperacion As Integer) As String
         Dim tx As String = Nothing
         Try
+            If dtTIPOS Is Nothing Then Return ""
             ' The filter is built from an Integer, so it needs no quoting. Returns "" when no type
             ' matches, or Nothing if the lookup throws.
             Dim drArray As DataRow() = dtTIPOS.Select("num_doc=" + TipoOperacion.ToString)
