@@ -32,7 +32,7 @@ Public Class Form1
 			End If
 			Dim PFXFilename As String = OpenFileDialog1.FileName
 			If Not String.IsNullOrEmpty(PFXFilename) Then
-				Dim filecontent AS string = LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.ReadTextFile(PFXFilename)
+				Dim filecontent AS string = Convert.ToBase64String(System.IO.File.ReadAllBytes(PFXFilename))
 				Dim CertificadoBAL AS CLS_CertificadoBAL = New CLS_CertificadoBAL()
 				' The active certificate is chosen by the current local date and time, not by the
 				' file's contents.
