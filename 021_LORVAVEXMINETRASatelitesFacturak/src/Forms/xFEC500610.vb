@@ -73,10 +73,8 @@ Public Class xFEC500610
                         ' underlying DataRow is taken from it.
                         Dim drw As DataRow = CType(CheckMarchSelection.GetSelectedRow(indrw), DataRowView).Row
 
-                        ' A DBNull Interes cannot convert to Decimal. The exception happens
-                        ' outside the per-loan Try, so it reaches the outer handler and ends the
-                        ' whole batch.
-                        Dim interes As Decimal = drw("Interes")
+                        ' A credit with no daily-balance rows has a DBNull Interes, taken as 0.
+                        Dim interes As Decimal = If(IsDBNull(drw("Interes")), 0D, CDec(drw("Interes")))
                         Dim numcliente As Integer = drw("cliente")
                         Dim ivaintereses As Decimal = drw("IVAIntereses")
                         Dim clientes As List(Of CLS_ClienteInfo) = (New CLS_ClienteBAL).FindBy(New CLS_ClienteInfo With {.Id = numcliente})
@@ -144,7 +142,7 @@ Public Class xFEC500610
                     End If
                     MessageBox.Show(msg, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     CheckMarchSelection.ClearSelection()
-                    ConsultarBarButtonItem.PerformClick()
+                    LoadData()
                 Else
                     MessageBox.Show("Debe seleccionar los creditos de los cuales desea generar su prefactura para intereses.")
                 End If
