@@ -385,7 +385,7 @@ Public Class xFEC840010
                 Me.XtraProgressControl1.Visible = False
                 ' The selection is cleared on every exit path, including a cancelled series dialog
                 ' or an error.
-                CheckMarkGridSelection.ClearSelection()
+                If CheckMarkGridSelection IsNot Nothing Then CheckMarkGridSelection.ClearSelection()
                 Me.SetProgramMessage("")
                 bEnableEvents = True
                 Me.Cursor = Cursors.Default
@@ -485,6 +485,7 @@ Public Class xFEC840010
                 ChangeDescriptionBarButtonItem.Caption = "Terminar"
 
                 'Creamos lo que será el popup de la descipcion
+                If RepositoryItemPopupContainerEdit3.PopupControl IsNot Nothing Then RepositoryItemPopupContainerEdit3.PopupControl.Dispose()
                 Dim Popupcontainer As DevExpress.XtraEditors.PopupContainerControl = New DevExpress.XtraEditors.PopupContainerControl()
                 CTRL_FactFija = New CTRL_FacFija
                 CTRL_FactFija.Dock = DockStyle.Fill
@@ -492,7 +493,7 @@ Public Class xFEC840010
                 Popupcontainer.Controls.Add(Me.CTRL_FactFija)
                 RepositoryItemPopupContainerEdit3.PopupControl = Popupcontainer
                 ' Each start creates a new control and attaches handlers to it. The previous
-                ' control is replaced as the popup content.
+                ' control, disposed above, is replaced as the popup content.
                 AddHandler Me.CTRL_FactFija.Acept, AddressOf AceptChanges
                 AddHandler Me.CTRL_FactFija.Cancel, AddressOf CancelChanges
 
@@ -697,7 +698,7 @@ Public Class xFEC840010
                 findate = findate.Replace("'", "''")
                 ' Both ends of the range are inclusive. A new dataset replaces the old one, so
                 ' unsaved grid edits are dropped.
-                Me.BookDataset = New CLS_BookDataset("eFact_FacturasFijas", $"SiguienteFecha >= cast('{inidate}' as datetime) and SiguienteFecha <= cast('{findate}' as datetime)")
+                Me.BookDataset = New CLS_BookDataset("eFact_FacturasFijas", $"SiguienteFecha >= cast('{inidate}' as datetime) and SiguienteFecha < dateadd(day, 1, cast('{findate}' as datetime))")
                 Me.PrefacturasGridControl.DataSource = Me.BookDataset.HeaderTable
                 Me.PrefacturasGridControl.RefreshDataSource()
                 Me.FacturasFijasBandedGridView.BestFitColumns()
@@ -756,6 +757,7 @@ Public Class xFEC840010
                         ' earlier ones saved.
                         source_doc.Save()
                     Next
+                    Me.SplashScreenManager1.CloseWaitForm()
                 End If
                 ' Resets the ribbon and re-enables the grid whether the user answered yes or no.
                 Me.CancelChanges()
