@@ -205,7 +205,7 @@ Partial Class xFEC840111
         Me.FacturasFijasBandedGridView.CustomizationFormBounds = New System.Drawing.Rectangle(907, 461, 266, 208)
         Me.FacturasFijasBandedGridView.GridControl = Me.PrefacturasGridControl
         Me.FacturasFijasBandedGridView.GroupPanelText = "Arrastre una columna aqui para agrupar en base a esa columna"
-        Me.FacturasFijasBandedGridView.GroupSummary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "TOT_Importe", Me.SubtotalGridColumn, "{0:c2}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "IvaCalculado", Me.IVAGridColumn, "{0:c2}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "TotalAPagar", Me.TotalGridColumn, "{0:c2}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "RazonSocial", Me.RazonSocialGridColumn, "Registros {0}")})
+        Me.FacturasFijasBandedGridView.GroupSummary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "TOT_Importe", Me.SubtotalGridColumn, "{0:c2}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "IvaCalculado", Me.IVAGridColumn, "{0:c2}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Sum, "TotalAPagar", Me.TotalGridColumn, "{0:c2}"), New DevExpress.XtraGrid.GridGroupSummaryItem(DevExpress.Data.SummaryItemType.Count, "RazonSocial", Me.RazonSocialGridColumn, "Registros {0}")})
         Me.FacturasFijasBandedGridView.Name = "FacturasFijasBandedGridView"
         Me.FacturasFijasBandedGridView.OptionsView.ShowFooter = True
         '
