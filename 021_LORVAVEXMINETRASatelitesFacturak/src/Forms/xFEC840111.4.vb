@@ -183,6 +183,7 @@ Namespace Forms
                 If Not String.IsNullOrWhiteSpace(BarEditItem1.EditValue) Then
                     If MessageBox.Show("Confirma que desea modificar las descripciones de los registros seleccionados?", "Informacion", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                         SplashScreenManager1.ShowWaitForm()
+                        Try
                         SplashScreenManager1.SetWaitFormCaption("Esperando conexion")
                         SplashScreenManager1.SetWaitFormDescription("Cambiando descripciones...")
 
@@ -204,6 +205,9 @@ Namespace Forms
                             cBookDocument.dtDet.Rows(0).Item("Descripcion") = BarEditItem1.EditValue
                             cBookDocument.Save()
                         Next
+                        Finally
+                            SplashScreenManager1.CloseWaitForm()
+                        End Try
                     End If
                     ' Runs whether or not the user confirmed, as long as the text was not blank.
                     CancelChanges()
