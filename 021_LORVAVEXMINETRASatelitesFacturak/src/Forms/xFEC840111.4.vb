@@ -32,11 +32,10 @@ Namespace Forms
                         Dim tmpFecha As Date
                         If Not IsDBNull(Row("SiguienteFecha")) AndAlso IsDate(Row("SiguienteFecha")) Then
                             tmpFecha = CType(Row("SiguienteFecha"), Date)
-                            ' The month check needs the year to be the same or later and the month
-                            ' to be strictly later than today's. For example, today in March 2024
-                            ' with SiguienteFecha in April 2024 is rejected, but SiguienteFecha in
-                            ' January 2025 passes because January is not after March.
-                            If tmpFecha.Year >= Now.Year AndAlso tmpFecha.Month > Now.Month Then
+                            ' A later year, or a later month of this year, is rejected. For example,
+                            ' today in March 2024, SiguienteFecha in April 2024 or January 2025 is
+                            ' rejected.
+                            If tmpFecha.Year > Now.Year OrElse (tmpFecha.Year = Now.Year AndAlso tmpFecha.Month > Now.Month) Then
                                 MessageBox.Show(String.Format("La siguiente fecha para aplicar el documento {0} es hasta el siguiente mes.", Row("num_doc")))
                                 Return False
                             End If
@@ -85,7 +84,7 @@ Namespace Forms
                         'Revisa si la siguiente fecha de aplicacion ya expiro
                         If Not IsDBNull(Row("SiguienteFecha")) AndAlso IsDate(Row("SiguienteFecha")) Then
                             tmpFecha = CType(Row("SiguienteFecha"), Date)
-                            If tmpFecha.Year >= Now.Year AndAlso tmpFecha.Month > Now.Month Then
+                            If tmpFecha.Year > Now.Year OrElse (tmpFecha.Year = Now.Year AndAlso tmpFecha.Month > Now.Month) Then
                                 MessageBox.Show(String.Format("La siguiente fecha para aplicar el documento {0} en en tres meses.", Row("num_doc")))
                                 Return False
                             End If
@@ -105,7 +104,7 @@ Namespace Forms
                         'Revisa si la siguiente fecha de aplicacion ya expiro
                         If Not IsDBNull(Row("SiguienteFecha")) AndAlso IsDate(Row("SiguienteFecha")) Then
                             tmpFecha = CType(Row("SiguienteFecha"), Date)
-                            If tmpFecha.Year >= Now.Year AndAlso tmpFecha.Month > Now.Month Then
+                            If tmpFecha.Year > Now.Year OrElse (tmpFecha.Year = Now.Year AndAlso tmpFecha.Month > Now.Month) Then
                                 MessageBox.Show(String.Format("La siguiente fecha para aplicar el documento {0} en en seis meses.", Row("num_doc")))
                                 Return False
                             End If
