@@ -141,10 +141,10 @@ Namespace Forms
                     ' which is not changed here.
                     Dim TableName As String = (New CLS_Book()).GetBook("eFact_FacturasFijas").HeaderTableName
 
-                    ' Both bounds are inclusive. The cast gives midnight, so a SiguienteFecha with
-                    ' a time after midnight on the final day falls outside the range. Single
-                    ' quotes are doubled so each value stays inside its SQL string literal.
-                    BookDataset.HeaderTable = BAL.GetFacturasFijas(String.Format("{0}.SiguienteFecha >= cast('{1}' as datetime) and {0}.SiguienteFecha <= cast('{2}' as datetime)", TableName, InitialDate.Replace("'", "''"), FinalDate.Replace("'", "''")))
+                    ' Both bounds are inclusive days: anything before the day after the final
+                    ' date is in range. Single quotes are doubled so each value stays inside its
+                    ' SQL string literal.
+                    BookDataset.HeaderTable = BAL.GetFacturasFijas(String.Format("{0}.SiguienteFecha >= cast('{1}' as datetime) and {0}.SiguienteFecha < dateadd(day, 1, cast('{2}' as datetime))", TableName, InitialDate.Replace("'", "''"), FinalDate.Replace("'", "''")))
                     PrefacturasGridControl.DataSource = BookDataset.HeaderTable
                     PrefacturasGridControl.RefreshDataSource()
                     FacturasFijasBandedGridView.BestFitColumns()
