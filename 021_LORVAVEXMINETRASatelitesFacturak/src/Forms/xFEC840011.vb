@@ -706,11 +706,10 @@ Public Class xFEC840011
             FechaFinal = GetDate(FechaFinal)
 
             ' Both dates are required; with only one set, the grid keeps its current data. Both
-            ' bounds are inclusive, but they carry no time, so a SiguienteFecha after midnight on
-            ' the final day falls outside the range.
+            ' bounds are inclusive days: anything before the day after the final date is in range.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
                 ' Replacing BookDataset drops any grid edits that Save has not yet written.
-                BookDataset = New CLS_BookDataset("eFact_FacturasFijas", String.Format("SiguienteFecha >= cast('{0}' as datetime) and SiguienteFecha <= cast('{1}' as datetime)", FechaInicial, FechaFinal))
+                BookDataset = New CLS_BookDataset("eFact_FacturasFijas", String.Format("SiguienteFecha >= cast('{0}' as datetime) and SiguienteFecha < dateadd(day, 1, cast('{1}' as datetime))", FechaInicial, FechaFinal))
                 PrefacturasGridControl.DataSource = BookDataset.HeaderTable
                 PrefacturasGridControl.RefreshDataSource()
                 FacturasFijasBandedGridView.BestFitColumns()
