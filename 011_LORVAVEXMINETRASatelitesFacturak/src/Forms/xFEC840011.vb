@@ -610,7 +610,7 @@ Public Class xFEC840011
             ' The filter applies only when both dates are set. Until then the grid keeps its
             ' previous rows. Both bounds are inclusive.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
-                BookDataset = New CLS_BookDataset("eFact_FacturasFijas", $"SiguienteFecha >= cast('{currentdate}' as datetime) and SiguienteFecha <= cast('{finaldate}' as datetime)")
+                BookDataset = New CLS_BookDataset("eFact_FacturasFijas", $"SiguienteFecha >= cast('{currentdate}' as datetime) and SiguienteFecha < dateadd(day, 1, cast('{finaldate}' as datetime))")
                 PrefacturasGridControl.DataSource = BookDataset.HeaderTable
                 PrefacturasGridControl.RefreshDataSource()
                 FacturasFijasBandedGridView.BestFitColumns()
