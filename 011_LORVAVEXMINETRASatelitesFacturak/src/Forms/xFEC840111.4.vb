@@ -138,10 +138,9 @@ Partial Public Class xFEC840111
                 ' with the real table.
                 Dim bInfo As CLS_BookInfo = book.GetBook("eFact_FacturasFijas")
                 Dim sTable As String = bInfo.HeaderTableName
-                ' Both bounds are inclusive, but a bare date casts to midnight, so a
-                ' SiguienteFecha with a time later on the final day falls outside the range.
-                ' Single quotes are doubled so each value stays one SQL literal.
-                BookDataset.HeaderTable = bll.GetFacturasFijas($"{sTable}.SiguienteFecha >= cast('{dtIni.Replace("'", "''")}' as datetime) and {sTable}.SiguienteFecha <= cast('{dtFin.Replace("'", "''")}' as datetime)")
+                ' Both bounds are inclusive days: anything before the day after the final date
+                ' is in range. Single quotes are doubled so each value stays one SQL literal.
+                BookDataset.HeaderTable = bll.GetFacturasFijas($"{sTable}.SiguienteFecha >= cast('{dtIni.Replace("'", "''")}' as datetime) and {sTable}.SiguienteFecha < dateadd(day, 1, cast('{dtFin.Replace("'", "''")}' as datetime))")
                 PrefacturasGridControl.DataSource = BookDataset.HeaderTable
                 PrefacturasGridControl.RefreshDataSource()
                 FacturasFijasBandedGridView.BestFitColumns()
