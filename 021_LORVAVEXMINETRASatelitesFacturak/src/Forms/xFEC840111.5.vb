@@ -86,7 +86,7 @@ Partial Public Class xFEC840111
                     ' series template differs, or there is no report data. The File.Exists check
                     ' below is the only sign of success. It also shows a series prompt once for
                     ' every selected row.
-                    GetPrefacturaPDF(preFacturaPDFFile)
+                    GetPrefacturaPDF(preFacturaPDFFile, OperacionId)
                     If Not File.Exists(preFacturaPDFFile) Then
                         If MessageBox.Show("No se pudo generar el PDF de la pre-factura. ¿Desea continuar?, si continua no se agregara la pre-factura al correo.", "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.No Then
                             ' Exit Sub abandons every remaining selected row, not just this one.
@@ -289,6 +289,8 @@ Partial Public Class xFEC840111
                         stringBuilder &= "</tr>"
                     End If
                 Next
+                stringBuilder &= "</table></div>"
+                stringBuilder &= "</td> </tr>"
             End If
             Return stringBuilder
         Catch ex As Exception
@@ -323,7 +325,7 @@ Partial Public Class xFEC840111
 
     End Function
 
-    Private Sub GetPrefacturaPDF(ByVal fileName As Object)
+    Private Sub GetPrefacturaPDF(ByVal fileName As Object, ByVal OperacionId As Integer)
         Try
             Dim _CLS_OperacionBAL As New CLS_OperacionBAL
             Dim _CLS_TipoComprobanteBAL As New CLS_TipoComprobanteBAL
@@ -333,7 +335,7 @@ Partial Public Class xFEC840111
             Dim Series As List(Of CLS_SerieInfo) = _CLS_SerieBAL.GetSeries()
 
             If Series IsNot Nothing AndAlso Series.Count > 0 Then
-                Dim SerieId As Integer
+                Dim SerieId As Integer = 1
                 Using serieForm As New xFrmSimpleLookUpSelector
                     serieForm.Text = "Serie"
                     serieForm.InstructionsLabelControl.Text = "Seleccione una serie, para la pre-factura."
@@ -351,7 +353,7 @@ Partial Public Class xFEC840111
                     End If
                 End Using
 
-                Dim _serie As CLS_SerieInfo = _CLS_SerieBAL.GetSerie(1)
+                Dim _serie As CLS_SerieInfo = _CLS_SerieBAL.GetSerie(SerieId)
 
                 Dim _bookbal As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book()
                 Dim _book As CoreFoundation.eBOOK.EntityObjects.CLS_BookInfo = _bookbal.GetBook(_serie.BookId)
@@ -366,7 +368,6 @@ Partial Public Class xFEC840111
 
                 Dim _headerTableName As String = _bookFijas.HeaderTableName
                 Dim _bookId As Integer = _bookFijas.Id
-                Dim OperacionId As Integer = IIf(FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString().Trim() = "", 0, FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString().Trim())
                 _serie.BookId = _bookId
                 Dim _tipoComprobante As CLS_TipoComprobanteInfo = _CLS_TipoComprobanteBAL.GetTipoComprobante(_serie.OperationType)
 
@@ -383,7 +384,6 @@ Partial Public Class xFEC840111
 
                 If _dataSet IsNot Nothing AndAlso _dataSet.Tables.Count > 0 Then
                     'reportes
-                    Dim _CryDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument
                     Dim _DiskOpt As CrystalDecisions.Shared.DiskFileDestinationOptions
 
                     Dim _Templatefile As String
@@ -400,7 +400,7 @@ Partial Public Class xFEC840111
                         IO.Directory.CreateDirectory(gSystemConfig.TempDirectory)
                     End If
 
-                    _CryDoc = New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                    Using _CryDoc As New CrystalDecisions.CrystalReports.Engine.ReportDocument
                     SetProgramMessage("Cargando el archivo RPT...")
                     _CryDoc.Load(_Templatefile)
                     SetProgramMessage("Estableciendo el origen de datos...")
@@ -419,6 +419,7 @@ Partial Public Class xFEC840111
                         ' for and attaches.
                         .Export()
                     End With
+                    End Using
 
                 Else
                     ' No file is written on this path, so the caller's existence check decides
