@@ -14,11 +14,11 @@ Public Class xFEP140010
             If bEnableEvents = True Then
                 bEnableEvents = False
                 Try
-                    SetProgramMessage("Espere un momento por favor", String.Format("Cargando las facturas previas a {0}...", FechaCorte.ToString("dd/MM/yyyy")))
-
                     ' Any date before 1901, including an unset DateTime, falls back to this moment
                     ' yesterday, time of day included.
                     If FechaCorte < #01/01/1901# Then FechaCorte = Now.AddDays(-1)
+
+                    SetProgramMessage("Espere un momento por favor", String.Format("Cargando las facturas previas a {0}...", FechaCorte.ToString("dd/MM/yyyy")))
 
                     Dim oObjeto As New CLS_ComprobanteBAL
                     Me.GridControl1.DataSource = oObjeto.GetComprobantesHastaLaFecha(FechaCorte)
