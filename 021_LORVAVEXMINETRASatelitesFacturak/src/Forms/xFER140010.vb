@@ -69,10 +69,11 @@ Public Class xFER140010
                 If (Directory.Exists(oConfigInfo.ImportInputDirectory.Trim())) Then
 
                     ' Only subfolders whose names start with AGRUPACION_ are taken as groupings.
-                    Dim ListDirectories As String() = Directory.GetDirectories(oConfigInfo.ImportInputDirectory, "AGRUPACION_*")
+                    Dim ListDirectories As String() = Directory.GetDirectories(oConfigInfo.ImportInputDirectory.Trim(), "AGRUPACION_*")
                     ListAgrupation = New List(Of CLS_Agrupaciones_Info)
                     For Each Item As String In ListDirectories
-                        ListAgrupation.Add(GetDirectoryGroupId(Item))
+                        Dim oCLS_Agrupaciones_Info As CLS_Agrupaciones_Info = GetDirectoryGroupId(Item)
+                        If oCLS_Agrupaciones_Info IsNot Nothing Then ListAgrupation.Add(oCLS_Agrupaciones_Info)
                     Next
                     ' The grouping list is bound directly, so list position i in ListAgrupation is
                     ' also checkbox index i.
