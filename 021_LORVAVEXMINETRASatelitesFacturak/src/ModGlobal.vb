@@ -28,6 +28,7 @@ Public Class ModGlobal
             ' TempDirectory\vxfev100010.xml. RestoreDevexpressLayout must build the same path.
             Dim tmpPathFileName As String = $"{gSystemConfig.TempDirectory}\v{ParentForm.Name.ToLower}.xml"
             gv.SaveLayoutToXml(tmpPathFileName)
+            Return True
         Catch ex As Exception
             MessageBox.Show($"SaveDevexpressLayout: {ex.Message}")
         End Try
