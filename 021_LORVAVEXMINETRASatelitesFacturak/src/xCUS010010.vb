@@ -677,6 +677,7 @@ Public Class xCUS010010
                 ImportCFDBAL.LoadFilesFromDirectory(gGeneralConfig.ImportInputDirectory)
             End If
 
+            XtraProgressControl1.DataBindings.Clear()
             XtraProgressControl1.DataBindings.Add("MaxValue", ImportCFDBAL.ProgressTable, "Maximum")
             XtraProgressControl1.DataBindings.Add("MinValue", ImportCFDBAL.ProgressTable, "Minimum")
             XtraProgressControl1.DataBindings.Add("Value", ImportCFDBAL.ProgressTable, "Value")
@@ -687,7 +688,7 @@ Public Class xCUS010010
             ' Events are re-enabled here, before a calling handler's own Finally block runs.
             bEnableEvents = True
             MyBase.Cursor = Cursors.Default
-            XtraProgressControl1.Dispose()
+            XtraProgressControl1.Visible = False
         End Try
     End Sub
 
@@ -782,10 +783,8 @@ Public Class xCUS010010
                             End If
 
                             ' The service returns a one-row table, and its first row is copied
-                            ' into every dtCFDIn row whose FileName matches. Matching uses the
-                            ' file name alone, not the full path, so same-named files from
-                            ' different folders all receive this result.
-                            RefreshdtCFDIn(TempDataTable, CType(TempRow("FileName"), String))
+                            ' into this grid row only.
+                            RefreshdtCFDIn(TempDataTable, New DataRow() {dr})
 
 
                             Dim FileName As String = ""
@@ -950,7 +949,7 @@ Public Class xCUS010010
                     With dr
                         If Not System.IO.File.Exists(sFileName) Then
                             Dim encodig = New UTF8Encoding()
-                            CLS_FileAccess.WriteFile(sFileName, encodig.GetBytes(sFileName))
+                            CLS_FileAccess.WriteFile(sFileName, encodig.GetBytes(dr("CFDXMLString").ToString))
                         End If
 
                         importRESULT = ImportCFDBAL.ImportCFD_MultiRFC(sFileName, sVersion, dr)
@@ -1133,7 +1132,12 @@ Public Class xCUS010010
         If Not dtCFDInRows Is Nothing Then
             ' Single quotes are doubled for the Select filter. For example, O'Neil.xml becomes
             ' 'O''Neil.xml'.
-            Dim Rows() As DataRow = dtCFDIn.Select(String.Format("Filename = '{0}'", Replace(FileName, "'", "''")))
+            RefreshdtCFDIn(dtCFDInRows, dtCFDIn.Select(String.Format("Filename = '{0}'", Replace(FileName, "'", "''"))))
+        End If
+    End Sub
+
+    Private Sub RefreshdtCFDIn(ByVal dtCFDInRows As DataTable, ByVal Rows() As DataRow)
+        If Not dtCFDInRows Is Nothing Then
             For Each dr As DataRow In Rows
                 ' Only row 0 of the source table is used. CFDXMLString, CFDFileName and FileName
                 ' in the target rows are left as they were.
