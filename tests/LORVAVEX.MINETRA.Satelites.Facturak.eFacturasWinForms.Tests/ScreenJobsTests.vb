@@ -141,4 +141,31 @@ Public Class ScreenJobsTests
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ' xFEC840111 (fixed pre-invoices, Aplicar): a monthly template is due in its next date's month, not while that date is
+    ' in a later year, whatever its month (a message says so).
+    <Fact>
+    Public Sub FixedInvoiceMonthlyTemplate_NotDueInALaterYear()
+        Dim templates As New DataTable()
+        templates.Columns.Add("num_doc")
+        templates.Columns.Add("Periodicidad")
+        templates.Columns.Add("SiguienteFecha", GetType(Date))
+        templates.Columns.Add("UltimaEjecucion", GetType(Date))
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired Then boxes.Add(f.Text) : f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.Forms.xFEC840111()
+                Assert.True(screen.ValidateDocument(templates.Rows.Add("1", "0", Now.Date, DBNull.Value)))
+                Assert.False(screen.ValidateDocument(templates.Rows.Add("2", "0", Now.Date.AddYears(1), DBNull.Value)))
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Assert.Single(boxes)
+    End Sub
 End Class
