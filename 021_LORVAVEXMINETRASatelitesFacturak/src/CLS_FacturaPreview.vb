@@ -190,6 +190,7 @@ Public Class CLS_FacturaPreview
                             ' StreamWriter buffers its output, so without Flush the stream may not
                             ' yet hold the whole layout when FromStream reads it.
                             writer.Flush()
+                            writer.BaseStream.Position = 0
                             Dim rptBase As XtraReport = XtraReport.FromStream(writer.BaseStream, True)
                             ' The watermark reads "CANCELADO" only for cancelled comprobantes and
                             ' is empty otherwise.
@@ -358,8 +359,9 @@ Public Class CLS_FacturaPreview
     ''' own message instead.
     ''' </summary>
     Public Shared Sub ShowPreFacturas()
-        Dim frmPreFacturas As New xFEC500010()
-        frmPreFacturas.ShowDialog()
+        Using frmPreFacturas As New xFEC500010()
+            frmPreFacturas.ShowDialog()
+        End Using
     End Sub
 
 
@@ -475,6 +477,7 @@ Public Class CLS_FacturaPreview
                     Dim RptCRXPath As String, aver As New CLS_ClientConfiguration
                     aver.GetConfig()
                     Dim rptCRX As New ReportDocument
+                    Try
                     Dim ds2 As DataSet = Nothing
                     Dim dRP As DiskFileDestinationOptions
                     Dim SerieInfo As CLS_SerieInfo
@@ -529,6 +532,10 @@ Public Class CLS_FacturaPreview
                     ComprobanteInfo.PDFFile = String.Format("{0}.pdf", sFileFla)
                     Data.SetStatusEnvio(ComprobanteInfo)
                     dRP = Nothing
+                    Finally
+                        rptCRX.Close()
+                        rptCRX.Dispose()
+                    End Try
 
                     ' Inside this block Comprobante is always True, so the Else branch never runs.
                     ' The name is read again so that a PDF uploaded just above is found and opened
