@@ -49,12 +49,13 @@ Partial Public Class xFEC500110
                 ' When the config asks for the date, the dialog result decides whether
                 ' anything runs. SelectedDate is read even on Cancel, but it is only used
                 ' after OK.
-                If oGeneral.MostrarFhaGenerarCFD = True Then
+                If oGeneral IsNot Nothing AndAlso oGeneral.MostrarFhaGenerarCFD = True Then
                     dtmInvoiceDate = Date.Now
-                    Dim sd As New xFEC520010
+                    Using sd As New xFEC520010
 
-                    oResultado = sd.ShowDialog(Me)
-                    dtmInvoiceDate = sd.SelectedDate
+                        oResultado = sd.ShowDialog(Me)
+                        dtmInvoiceDate = sd.SelectedDate
+                    End Using
                 Else
                     oResultado = System.Windows.Forms.DialogResult.OK
                     dtmInvoiceDate = Date.Now
@@ -79,6 +80,7 @@ Partial Public Class xFEC500110
                     Call cargaVariableGlobales()
 
                     For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
+                        SeGenero = True
                         ' Each selected row identifies its pre-invoice by the "serie" and
                         ' "num_doc" columns.
                         intDocNumber = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("num_doc")
@@ -349,7 +351,7 @@ Partial Public Class xFEC500110
                                             ' the same BAL instance, and its result is the one
                                             ' used for posting and printing.
                                             oCfdInfo = oOperacionBAL.CreateCfdWithLorvavexLibrary2(oOperacionInfo, oAddenda)
-                                            SeGenero = False
+                                            oOperacionBAL.m_ErrorLimites = False
                                         ElseIf ex.Message.Contains("no puede timbrarse debido a que ya existe un UUID para ese folio.") Then
                                             ' A folio that already has a UUID gets its existing
                                             ' voucher imported instead of being stamped again.
@@ -360,7 +362,7 @@ Partial Public Class xFEC500110
                                         Else
                                             ' On any other error oCfdInfo stays Nothing: the row
                                             ' is not marked, posted or printed, and, as in the
-                                            ' branches above, no success message follows.
+                                            ' import branch above, SeGenero is cleared.
                                             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             SeGenero = False
                                         End If
@@ -493,7 +495,7 @@ Partial Public Class xFEC500110
                                                     Dim idBook As Integer = oNotaInfo.Serie.BookId
 
                                                     Dim strFolio As Integer = oNotaInfo.FolioNumber
-                                                    Dim strSerieFactura As String = oSerieInfo.Serie
+                                                    Dim strSerieFactura As String = oNotaInfo.Serie.Serie
 
                                                     Dim oDocInfo As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = oCxCBAL.ObtenInfoFACTURA(strSerieFactura, strFolio)
 
@@ -529,8 +531,6 @@ Partial Public Class xFEC500110
                                 XtraProgressControl1.PerformStep()
 
                                 Application.DoEvents()
-                            Else
-                                MessageBox.Show("El Producto " & strProducto & vbNewLine & " no tiene Configurado una CveCtaContable. Pre-Factura: " & strSerie & intDocNumber, "Productos", MessageBoxButtons.OK)
                             End If
 
                         End If
