@@ -329,10 +329,11 @@ Partial Public Class xFEC500110
                         ' When the serie's BookId is 0 or less, nothing opens and no message is
                         ' shown.
                         If serieinfo.BookId > 0 Then
-                            Dim frm As New xFEC590010
-                            frm.SerieInfo = serieinfo
-                            frm.OperationId = id
-                            frm.ShowDialog()
+                            Using frm As New xFEC590010
+                                frm.SerieInfo = serieinfo
+                                frm.OperationId = id
+                                frm.ShowDialog()
+                            End Using
                             'Limpiar los check marks
                             TempGridCheckMarksSelection.ClearSelection()
                             ' This runs only after the modal dialog closes, so the marks are
@@ -343,6 +344,7 @@ Partial Public Class xFEC500110
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -388,6 +390,10 @@ Partial Public Class xFEC500110
                 End If
             End If
         Catch ex As Exception
+            XtraProgressControl1.Visible = False
+            MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            TempGridCheckMarksSelection.ClearSelection()
+            InitData()
         End Try
     End Sub
 
@@ -428,17 +434,19 @@ Partial Public Class xFEC500110
                             ' OperationId, so a change to what one editor needs must be mirrored
                             ' in the other.
                             If CONFIG.LicenseSerial = "XXXX-XXXX-XXXX-0000" OrElse CONFIG.LicenseSerial = "XXXX-XXXX-XXXX-0001" OrElse CONFIG.LicenseSerial = "XXXX-XXXX-XXXX-0002" OrElse CONFIG.LicenseSerial = "XXXX-XXXX-XXXX-0003" Then
-                                Dim frm As New xFEC590111
-                                frm.SerieInfo = serieinfo
-                                frm.OperationId = id
+                                Using frm As New xFEC590111
+                                    frm.SerieInfo = serieinfo
+                                    frm.OperationId = id
 
-                                frm.ShowDialog()
+                                    frm.ShowDialog()
+                                End Using
                             Else
-                                Dim frm As New xFEC590110
-                                frm.SerieInfo = serieinfo
-                                frm.OperationId = id
+                                Using frm As New xFEC590110
+                                    frm.SerieInfo = serieinfo
+                                    frm.OperationId = id
 
-                                frm.ShowDialog()
+                                    frm.ShowDialog()
+                                End Using
                             End If
                             'Limpiar los check marks
                             TempGridCheckMarksSelection.ClearSelection()
@@ -448,6 +456,7 @@ Partial Public Class xFEC500110
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
@@ -483,10 +492,11 @@ Partial Public Class xFEC500110
                         If serieinfo.BookId > 0 Then
                             ' Credit notes open the same xFEC590010 editor as related documents,
                             ' with the same SerieInfo and OperationId.
-                            Dim frm As New xFEC590010
-                            frm.SerieInfo = serieinfo
-                            frm.OperationId = id
-                            frm.ShowDialog()
+                            Using frm As New xFEC590010
+                                frm.SerieInfo = serieinfo
+                                frm.OperationId = id
+                                frm.ShowDialog()
+                            End Using
                             'Limpiar los check marks
                             TempGridCheckMarksSelection.ClearSelection()
                             ' Runs after the modal dialog closes; the marks are cleared first and
@@ -497,6 +507,7 @@ Partial Public Class xFEC500110
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
