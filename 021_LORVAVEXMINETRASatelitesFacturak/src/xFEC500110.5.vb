@@ -121,8 +121,8 @@ Partial Public Class xFEC500110
                 Dim _Fields As String() = FieldOperation.Split("|")
                 For counter As Integer = 0 To _Fields.Count - 1
                     Dim columnGrid As New GridColumn
-                    ' An entry without "&" makes field(1) throw. The empty Catch then drops that
-                    ' entry and every entry after it. Columns added before it stay in the grid.
+                    ' An entry without "&" makes field(1) throw. The Catch then reports it and drops
+                    ' that entry and every entry after it. Columns added before it stay in the grid.
                     Dim field As String() = _Fields(counter).Split("&")
                     ' FieldsOperation holds "expression&alias" pairs separated by "|". Each pair
                     ' becomes "expression as alias", and the pairs are joined with commas. For
@@ -138,7 +138,7 @@ Partial Public Class xFEC500110
                 Next
             End If
         Catch ex As Exception
-
+            MessageBox.Show($"VerifyExtraColumnsOfOperation: {ex.Message}")
         End Try
     End Sub
 
@@ -169,6 +169,7 @@ Partial Public Class xFEC500110
         Dim filtro As String() = {"eFact_CompanyInfo", "eFact_Sucursales"}
 
         SplashScreenManager.ShowForm(Me, GetType(WaitForm1), True, True, False)
+        Try
         SplashScreenManager.Default.SetWaitFormDescription("Creando Books para Complemento Comercio Exterior")
         bookCfgStructure.Add(objCCE.GetBookStructure(_bookParent))
         bookCfgStructure.Add(objMercancia.GetBookStructure(_bookParent))
@@ -202,7 +203,9 @@ Partial Public Class xFEC500110
 
         objCCE.ChangeHelpMoneda()
 
-        SplashScreenManager.CloseForm()
+        Finally
+            SplashScreenManager.CloseForm()
+        End Try
     End Sub
 
 
@@ -293,9 +296,9 @@ Partial Public Class xFEC500110
         bEnableEvents = False
         Cursor = Cursors.WaitCursor
         Try
-            ' The confirmation names the focused row, while SendPreFacToFacturasFijas receives the
-            ' check-mark selection. The two can differ.
-            If MessageBox.Show($"¿Confirma que desea agendar la factura [{GridView1.GetFocusedRowCellValue(SerieGridColumn)}{GridView1.GetFocusedRowCellValue(IdGridColumn)}]", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+            ' The confirmation gives the number of check-marked rows, which are the ones
+            ' SendPreFacToFacturasFijas receives.
+            If MessageBox.Show($"¿Confirma que desea agendar {TempGridCheckMarksSelection.SelectedCount} factura(s) seleccionada(s)?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                 SetProgramMessage("Calendarizando factura seleccionada...")
                 Dim result As Boolean = InvoiceFunctions.SendPreFacToFacturasFijas(TempGridCheckMarksSelection)
                 If result Then
