@@ -422,9 +422,9 @@ Partial Public Class xFEC500110
 
                 xFormUI.Num_Doc = intNumDoc
                 xFormUI.SaveNote()
-                xFormUI = Nothing
 
             End If
+            xFormUI.Dispose()
 
             ' The data is reloaded whether the note dialog was accepted or cancelled.
             InitData()
