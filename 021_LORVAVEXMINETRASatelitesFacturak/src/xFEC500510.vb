@@ -338,6 +338,11 @@ Public Class xFEC500510
 
             'Obtenemos las conexiones de SQL
             Call VerifyInterfaseConnection()
+            If String.IsNullOrEmpty(GenericSQLConnectionString) Then
+                btnAceptar.Enabled = False
+                txtDocumento.Enabled = False
+                Exit Sub
+            End If
 
             'Creamos el objeto DAO de las interfases
             m_InterfaseDAO = New CLS_GenericSQLInterfaseDAO(GenericSQLConnectionString)
@@ -356,10 +361,10 @@ Public Class xFEC500510
             MetodoPagoComboBox.DataSource = dtMetodoPago
             MetodoPagoComboBox.DisplayMember = "Descripcion"
 
-            ' Setting MetodoPagoComboBox.DataSource above can raise SelectedIndexChanged and
-            ' enable the account box for a non-cash first item. It is disabled and emptied again
-            ' here, so it starts off until a method is chosen.
-            CuentaPagoTextEdit.Enabled = False
+            ' Setting MetodoPagoComboBox.DataSource above selects its first item, and a later
+            ' load with that same method does not change the index. The account box is synced
+            ' with the selected method here and emptied.
+            MetodoPagoComboBox_SelectedIndexChanged(MetodoPagoComboBox, EventArgs.Empty)
             CuentaPagoTextEdit.Text = ""
 
         Catch ex As Exception
@@ -409,7 +414,7 @@ Public Class xFEC500510
     Private Sub VerifyInterfaseConnection()
         Try
             ' The connection is resolved only once; an empty string means not yet resolved. Errors
-            ' are shown and not rethrown, so InitData goes on with whatever string was obtained.
+            ' are shown and not rethrown; the string is then emptied, and InitData stops.
             If String.IsNullOrEmpty(GenericSQLConnectionString) Then
                 Dim ConnectionLogic As New CLS_DatabaseConnection
                 GenericSQLConn = ConnectionLogic.GetEntityObject(ProgramName, SectionName)
@@ -417,6 +422,7 @@ Public Class xFEC500510
                 SqlHelper.VerifyDatabaseConnection(GenericSQLConnectionString)
             End If
         Catch ex As Exception
+            GenericSQLConnectionString = ""
             MessageBox.Show(ex.Message)
         End Try
     End Sub
