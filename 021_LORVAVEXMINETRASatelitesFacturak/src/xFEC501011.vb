@@ -175,12 +175,11 @@ Public Class xFEC501011
                 OperacionDetalleInfo.Cantidad = 1
             End If
 
-            ' Only Nothing is checked here, so the list must hold at least one branch. Setting the
-            ' RFC text fires EditValueChanged, which loads SucursalInfo through
-            ' CargarLlenarCampos.
+            ' An empty list leaves the branch unset. Setting the RFC text fires EditValueChanged,
+            ' which loads SucursalInfo through CargarLlenarCampos.
             Dim listSucursales As List(Of CLS_SurcursalInfo) = SucursalBAL.GetSucursales
 
-            If Not IsNothing(listSucursales) Then
+            If Not IsNothing(listSucursales) AndAlso listSucursales.Count > 0 Then
                 SucRFCButtonEdit.Text = listSucursales(0).Rfc
             End If
 
@@ -232,14 +231,16 @@ Public Class xFEC501011
                         MessageBox.Show("Documento guardado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else
                         MessageBox.Show("No fue posible guardar el documento", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        bDocSaved = False
                     End If
                 Else
-                    ' Only a validation failure clears this flag. A save that returns zero or
-                    ' throws still leaves it True, which closes the form in single-document mode.
+                    ' A failed validation, a save that returns zero or an error clears this flag,
+                    ' so only a stored document closes the form in single-document mode.
                     bDocSaved = False
                 End If
             Catch ex As Exception
                 MessageBox.Show(String.Format("GuardarDocumentoBarButtonItem_ItemClick: {0}", ex.Message))
+                bDocSaved = False
             Finally
                 If ProgressBarEditItem IsNot Nothing Then ProgressBarEditItem.EditValue = RepositoryItemProgressBar1.Maximum
                 If ProgressBarEditItem IsNot Nothing Then ProgressBarEditItem.Visibility = DevExpress.XtraBars.BarItemVisibility.Never
@@ -501,9 +502,9 @@ Public Class xFEC501011
     Private Sub ProcesarImporte()
         Dim sumaFactorIvaIsh As Double = 0
 
-        ' Empty or non-numeric text makes CDbl throw. Every caller catches this and shows it as a
-        ' warning.
-        Importe = CDbl(ImporteTextEdit.Text)
+        ' Empty text counts as 0. Non-numeric text makes CDbl throw. Every caller catches this and
+        ' shows it as a warning.
+        Importe = If(String.IsNullOrEmpty(ImporteTextEdit.Text.Trim), 0, CDbl(ImporteTextEdit.Text))
         Subtotal = Importe
         IVA = 0
         ISH = 0
@@ -780,10 +781,12 @@ Public Class xFEC501011
                                 Exit Select
                             End If
 
-                            ' The first branch in the list is used. The RFC text is only checked
-                            ' for being empty.
-                            SucursalInfo = listSucursales(0)
-                            SucNombreTextEdit.Text = listSucursales(0).Nombre
+                            ' A branch already loaded with this RFC is kept; otherwise the first
+                            ' branch in the list is used.
+                            If SucursalInfo Is Nothing OrElse Trim(SucursalInfo.Rfc) <> sender.Text.trim Then
+                                SucursalInfo = listSucursales(0)
+                            End If
+                            SucNombreTextEdit.Text = SucursalInfo.Nombre
                         Else
                             SucNombreTextEdit.Text = String.Empty
                         End If
