@@ -300,6 +300,48 @@ Public Class HostJobTests
         Assert.Equal({"Error:CreateCfdWithLORVAVEXLibrary2: No existen CERTIFICADOS disponibles para generar CFD. Favor de revisar sus certificados."}, boxes)
     End Sub
 
+    ' xFEC500110's issue action on two ticked pre-invoices whose CFDI can't be made: each one is tried and shows its error.
+    <Fact>
+    Public Sub IssueAction_TriesEveryTickedPreInvoice()
+        Dim folder = NewFolder(1)
+        Dim cs = Server & Path.GetFileName(folder)
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        Dim setup As New AssemblyStructures.CLS_eFacturacion()
+        Call New DefaultBooks.Client().Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ClientInfo With {.Rfc = "XAXX010101000", .RazonSocial = "Cliente", .RegimenFiscalReceptor = "616"})
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("eFact_CompanyInfo", New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("rfc", "AAA010101AAA"), New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("razonSocial", "Empresa")}, Nothing, cs)
+        For i = 1 To 2
+            Dim op As New CLS_OperacionInfo With {.Moneda = "MXN", .MetodoPago = "PPD", .SubTotal = 100D, .TotalImporte = 100D}
+            op.Receptor.Rfc = "XAXX010101000"
+            op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Producto", .Cantidad = 1D, .Unidades = "Pieza", .ValorUnitario = 100D, .Importe = 100D})
+            Call New CLS_OperacionBAL With {.ConnectionString = cs}.Save(New CLS_SerieBAL().GetSeriesBySerie("A"), op)
+        Next
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired AndAlso Not TypeOf f Is xFEC500110 Then
+                                                 boxes.Add(f.Text)
+                                                 f.Close()
+                                             End If
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC500110
+                screen.Show()
+                Application.DoEvents()
+                Dim ticks = CType(Member(screen, "TempGridCheckMarksSelection"), LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection)
+                ticks.SelectRow(0, True)
+                ticks.SelectRow(1, True)
+                CType(Member(screen, "bbtnCFD"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+            LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
+        End Try
+        Assert.Equal({"Error", "Error"}, boxes)
+    End Sub
+
     ' AAK (general configuration, xFEC670011, loaded when it is first activated): Guardar stores what is ticked and typed, the
     ' flags and the CFDI's decimals.
     <Fact>
