@@ -88,10 +88,9 @@ Public Class xFEP170010
                         End If
                     End If
                     Me.YearSpinEdit.Value = Now.Year
-                    ' MonthName follows the current culture, while GetMesNumber knows only Spanish
-                    ' names (plus "february"), so under another culture the month can resolve to 0
-                    ' and the click stops with a warning.
-                    MonthComboBoxEdit.Text = MonthName(Now.Month)
+                    ' The month name is taken from a Spanish culture so that GetMesNumber, which
+                    ' knows only Spanish names, matches it under any regional setting.
+                    MonthComboBoxEdit.Text = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
 
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)
