@@ -24,9 +24,9 @@ Public Class xFEP110010
                     CreateImageColumn()
 
                     YearRepositoryItemSpinEdit.EditValue = Now.Year
-                    ' MonthName follows the current culture. GetMesNumber only recognises the
-                    ' Spanish names plus "february", so other names reach the search as month 0.
-                    MonthRepositoryItemComboBox.EditValue = MonthName(Now.Month)
+                    ' The month name is taken from a Spanish culture so that GetMesNumber, which
+                    ' knows only Spanish names, matches it under any regional setting.
+                    MonthRepositoryItemComboBox.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
 
                 Catch ex As Exception
                     CLS_EventLog.WriteToEventLog(String.Format("xFEP110010_Activated: {0}", ex.Message), My.Resources.AssemblyName, EventLogEntryType.Error, "Application")
