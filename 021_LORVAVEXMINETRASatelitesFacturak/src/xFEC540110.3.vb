@@ -54,7 +54,7 @@ Partial Public Class xFEC540110
                     Me.SetCxcColumns()
 
                     YearSpinEdit.Value = Now.Year
-                    MonthComboBoxEdit.Text = MonthName(Now().Month)
+                    MonthComboBoxEdit.Text = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
 
                     ' Every column's auto-filter row matches by substring instead of the default
                     ' condition.
