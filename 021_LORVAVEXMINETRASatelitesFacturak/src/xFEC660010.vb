@@ -40,11 +40,10 @@ Public Class xFEC660010
                     CheckMarkSelection = New GridCheckMarksSelection(GridView1)
                     CreateImageColumn()
 
-                    ' MonthName follows the current culture, so on an English-language machine the
-                    ' combo holds "March" rather than "Marzo". GetMesNumber accepts both
-                    ' languages, so the search still works there.
+                    ' The month name is taken from a Spanish culture so that GetMesNumber, which
+                    ' knows only Spanish and English names, matches it under any regional setting.
                     YearBarEditItem.EditValue = Now.Year
-                    MonthBarEditItem.EditValue = MonthName(Now.Month, False)
+                    MonthBarEditItem.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
 
 
                 Catch ex As Exception
