@@ -25,10 +25,9 @@ Public Class xFEP110010
                 Try
                     CreateImageColumn()
                     YearRepositoryItemSpinEdit.EditValue = Now.Year
-                    ' MonthName uses the current culture, while GetMesNumber only recognizes
-                    ' Spanish names. Under a non-Spanish culture this preselected month maps to 0,
-                    ' and the search then shows the month warning.
-                    MonthRepositoryItemComboBox.EditValue = MonthName(Now.Month)
+                    ' The month name is taken from a Spanish culture so that GetMesNumber, which
+                    ' only recognizes Spanish names, matches it under any regional setting.
+                    MonthRepositoryItemComboBox.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
                 Catch ex As Exception
                     Dim msgToEventViewer As String = String.Format("xFEP110010_Activated: {0}", ex.Message)
                     CLS_EventLog.WriteToEventLog(msgToEventViewer, My.Resources.AssemblyName, EventLogEntryType.Error, "Application")
