@@ -87,10 +87,10 @@ Partial Public Class xFEC540110
                     'Verifica si ya se actualizaron las tablas con el Update 5.1.10
                     Call SetCxcColumns()
 
-                    ' These set the default period to the current year and month. MonthName uses
-                    ' the current culture, so the text must match the combo's month items.
+                    ' These set the default period to the current year and month. The month name
+                    ' is taken from a Spanish culture so that it matches the combo's month items.
                     Me.YearSpinEdit.Value = Now.Year
-                    Me.MonthComboBoxEdit.Text = MonthName(Now.Month)
+                    Me.MonthComboBoxEdit.Text = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
 
                     Dim Index As Int32
 
