@@ -45,9 +45,9 @@ Public Class xFEC660010
 
 
                     YearBarEditItem.EditValue = Now.Year
-                    ' MonthName follows the current culture, while GetMesNumber only recognises
-                    ' the Spanish names listed in the combo.
-                    MonthBarEditItem.EditValue = MonthName(Now.Month())
+                    ' The month name is taken from a Spanish culture so that GetMesNumber, which
+                    ' only recognises the Spanish names listed in the combo, matches it.
+                    MonthBarEditItem.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
 
                 Catch ex As Exception
                     Dim msgerror As String = $"xFEC660010_Activated: {ex.Message}"
