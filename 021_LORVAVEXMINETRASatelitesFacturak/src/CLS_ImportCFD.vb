@@ -153,7 +153,7 @@ Public Class CLS_ImportCFD
                             End If
                         Else
                             Dim Email As String = ImportCFDXMLRow("EmisorEmail").ToString().Trim()
-                            If (Not (System.String.IsNullOrEmpty(Email))) Then
+                            If (Not (System.String.IsNullOrEmpty(Email)) AndAlso EmailTemplate IsNot Nothing AndAlso EmailTemplate.Id > 0) Then
                                 Dim Emails As String() = Split(Email, ";", , CompareMethod.Binary)
                                 Dim ListEmails As List(Of String) = New List(Of String)
                                 If ((Emails Is Nothing) = False AndAlso Emails.Length > 0) Then
@@ -162,7 +162,7 @@ Public Class CLS_ImportCFD
                                     Next
                                     Dim EndUserSupplier As eBOOK.BusinessLayer.DefaultBooks.EndUserSupplier = New eBOOK.BusinessLayer.DefaultBooks.EndUserSupplier
                                     Dim ContactUserInfo As eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo = New eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo
-                                    If (IsDBNull(ImportCFDXMLRow("EmisorClave")) = False) Then
+                                    If (Not String.IsNullOrEmpty(ImportCFDXMLRow("EmisorClave").ToString().Trim())) Then
                                         ContactUserInfo = EndUserSupplier.GetContactInfoByClaveSupplier(ImportCFDXMLRow("EmisorClave").ToString().Trim())
                                     Else
                                         ContactUserInfo = Nothing
@@ -330,7 +330,7 @@ Public Class CLS_ImportCFD
                             End If
                         Else
                             Dim Email As String = ImportCFDXMLRow("EmisorEmail").ToString().Trim()
-                            If (Not (System.String.IsNullOrEmpty(Email))) Then
+                            If (Not (System.String.IsNullOrEmpty(Email)) AndAlso EmailTemplate IsNot Nothing AndAlso EmailTemplate.Id > 0) Then
                                 Dim Emails As String() = Split(Email, ";", , CompareMethod.Binary)
                                 Dim ListEmails As List(Of String) = New List(Of String)
                                 If ((Emails Is Nothing) = False AndAlso Emails.Length > 0) Then
@@ -339,7 +339,7 @@ Public Class CLS_ImportCFD
                                     Next
                                     Dim EndUserSupplier As eBOOK.BusinessLayer.DefaultBooks.EndUserSupplier = New eBOOK.BusinessLayer.DefaultBooks.EndUserSupplier
                                     Dim ContactUserInfo As eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo = New eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo
-                                    If (IsDBNull(ImportCFDXMLRow("EmisorClave")) = False) Then
+                                    If (Not String.IsNullOrEmpty(ImportCFDXMLRow("EmisorClave").ToString().Trim())) Then
                                         ContactUserInfo = EndUserSupplier.GetContactInfoByClaveSupplier(ImportCFDXMLRow("EmisorClave").ToString().Trim())
                                     Else
                                         ContactUserInfo = Nothing
