@@ -85,6 +85,7 @@ Public Class CLS_Interface2Zalrevik
             For Each strUUID As String In arrayUUIDs
                 'limpiar objetos
                 ComprobanteInfo = New CLS_ComprobanteInfo()
+                BitacoraInfo = New CLS_BitacoraInfo()
                 'Crear commando de sql server
                 DataParams = New CLS_SqlCommandWithTransaction(ConnectionString)
                 Try
@@ -415,6 +416,7 @@ Public Class CLS_Interface2Zalrevik
                     For i = 0 To doctosrelList.Count - 1
                         BitacoraInfo = New CLS_BitacoraInfo()
                         ' Each related document gets its own transaction.
+                        DataParams.Dispose()
                         DataParams = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
                         DRepoInfo = RecepcionPagosBAL.GetXMLByOperacionID(doctosrelList(i).OperacionId)
                         ' A related document without XML ends the call at once, so later
@@ -488,6 +490,8 @@ Public Class CLS_Interface2Zalrevik
                 BitacoraInfo.XML = "0"
             End If
             BitacoraInfo.Message = ex.Message
+            BitacoraBAL.Save(BitacoraInfo)
+            Throw
         Finally
             If Not DataParams Is Nothing Then DataParams.Dispose()
         End Try
@@ -519,6 +523,7 @@ Public Class CLS_Interface2Zalrevik
             Dim gMaestraBAL As New CLS_gMaestraBAL
             Dim gMaestraInfo As CLS_gMaestraInfo
             BitacoraInfo = New CLS_BitacoraInfo()
+            DataParams.Dispose()
             DataParams = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
             ' An empty UUID does nothing and writes no log.
             If Not String.IsNullOrEmpty(UUID) Then
@@ -574,6 +579,7 @@ Public Class CLS_Interface2Zalrevik
                 BitacoraInfo.XML = "0"
             End If
             BitacoraInfo.Message = ex.Message
+            BitacoraBAL.Save(BitacoraInfo)
         Finally
             If Not DataParams Is Nothing Then DataParams.Dispose()
         End Try
@@ -600,6 +606,7 @@ Public Class CLS_Interface2Zalrevik
             For Each strUUID As String In arrayUUIDs
                 'limpiar objetos
                 ComprobanteInfo = New CLS_ComprobanteInfo()
+                BitacoraInfo = New CLS_BitacoraInfo()
                 'Crear commando de sql server
                 DataParams = New CLS_SqlCommandWithTransaction(ConnectionString)
                 Try
