@@ -56,8 +56,6 @@ Public Class CLS_RecepcionPagos
                     .RibbonPageGroupHerramientas.Visible = True 'Aqui se hizo visible el boton de herramientas 
                     .LayoutControlItemrelacionado.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always
                     .LayoutControlItemUUIDRel.Visibility = DevExpress.XtraLayout.Utils.LayoutVisibility.Always
-                    ' bandera and pago are declared outside the loop, so a row with no
-                    ' matching document keeps the values found for an earlier row.
                     Dim bandera As Integer = 0
                     Dim pago As Double = 0
                     Dim RecepcionPagosBal As New CLS_RecepcionPagosBAL
@@ -79,6 +77,8 @@ Public Class CLS_RecepcionPagos
                             Dim Docto As New CLS_DoctoRelacionado
                             Dim DocumentosRelacionados As New List(Of CLS_DoctoRelacionado)
                             Dim CantidadDEpagoo As Double = 0
+                            bandera = 0
+                            pago = 0
 
                             ' Collects earlier documents of the same UUID to reuse their
                             ' installment number and paid amount.
@@ -672,6 +672,7 @@ Public Class CLS_RecepcionPagos
 
 
         Catch ex As Exception
+            If Not OmitirSplash AndAlso SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             ' Errors are shown as information and the method returns False. Steps already
             ' finished, such as the stamp or the save, are not undone.
             MessageBox.Show(String.Format("GenerarPago: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -839,6 +840,7 @@ Public Class CLS_RecepcionPagos
                 End If
             End Using
         Catch ex As Exception
+            If SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             MessageBox.Show(String.Format("GenerarPago_Aldevia: {0}", ex.Message))
         End Try
         Return Flag
@@ -1079,6 +1081,7 @@ Public Class CLS_RecepcionPagos
                 End If
             End Using
         Catch ex As Exception
+            If Not OmitirSplash AndAlso SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             MessageBox.Show(String.Format("GenerarPagoGSM_copiaFrm: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Return Flag
@@ -1162,8 +1165,6 @@ Public Class CLS_RecepcionPagos
             Using xFEC1120110 As New xFEC1120110
                 Dim RecepcionPagosBal As New CLS_RecepcionPagosBAL
 
-                ' PropinaSum is declared outside the loop, so a row with no earlier documents
-                ' keeps the value found for an earlier row.
                 Dim PropinaSum As Double = 0
                 If OperacionList.Count > 0 Then
                     If OperacionList.Contains(Nothing) Then
@@ -1180,6 +1181,7 @@ Public Class CLS_RecepcionPagos
                     For Each row As CLS_OperacionInfo In OperacionList
                         'Buscando todos los documentos relacionados con el UUID
                         Dim Docto As New CLS_DoctoRelacionado
+                        PropinaSum = 0
                         Dim parcialidades As Integer = 0
                         Dim CantidadDEpago As Double = 0
                         Dim cantidadDeppago As Double = 0
@@ -1419,6 +1421,7 @@ Public Class CLS_RecepcionPagos
 
 
         Catch ex As Exception
+            If SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             MessageBox.Show(String.Format("GenerarPago: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Return Flag
@@ -1447,7 +1450,6 @@ Public Class CLS_RecepcionPagos
             Using xFEC112110 As New xFEC1120110
                 Dim RecepcionPagosBal As New CLS_RecepcionPagosBAL
 
-                ' PropinaSum carries over between rows the same way as in GenerarPagoOASIS.
                 Dim PropinaSum = 0.0
                 If OperacionList.Count > 0 Then
                     If OperacionList.Contains(Nothing) Then
@@ -1467,6 +1469,7 @@ Public Class CLS_RecepcionPagos
                     For Each row As CLS_OperacionInfo In OperacionList
                         'Buscando todos los documentos relacionados con el UUID
                         Dim Docto As New CLS_DoctoRelacionado
+                        PropinaSum = 0
                         Dim parcialidades As Integer = 0
                         Dim CantidadDEpago As Double = 0
                         Dim cantidadDeppago As Double = 0
@@ -1737,6 +1740,7 @@ Public Class CLS_RecepcionPagos
 
 
         Catch ex As Exception
+            If SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             MessageBox.Show(String.Format("GenerarPago: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Return Flag
@@ -2013,13 +2017,13 @@ Public Class CLS_RecepcionPagos
 
                                 decimales = xFec.Decimales(row.Moneda)
 
-                                ' A row is added only when PagoSeleccionado has at least one
-                                ' document and none of them has this row's UUID. For example,
-                                ' with documents A and B in the selected payment, row A is
-                                ' skipped and row C is added. If the selected payment has no
-                                ' documents, no row is added here.
+                                ' A row is added only when none of PagoSeleccionado's
+                                ' documents has this row's UUID. For example, with documents
+                                ' A and B in the selected payment, row A is skipped and row C
+                                ' is added. If the selected payment has no documents, every
+                                ' row is added here.
                                 If Not PagoSeleccionado Is Nothing Then
-                                    Dim exist As Boolean = False
+                                    Dim exist As Boolean = True
                                     For Each d As CLS_DoctoRelacionado In PagoSeleccionado.Documentos
                                         If d.IdDocumento <> row.UUID Then
                                             exist = True
@@ -2256,6 +2260,7 @@ Public Class CLS_RecepcionPagos
                 End With
             End Using
         Catch ex As Exception
+            If SplashScreenManager1 IsNot Nothing AndAlso SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             MessageBox.Show(String.Format("GenerarPago: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
         Return Nothing
