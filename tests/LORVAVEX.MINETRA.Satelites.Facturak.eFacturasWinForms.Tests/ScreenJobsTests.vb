@@ -168,4 +168,22 @@ Public Class ScreenJobsTests
         End Try
         Assert.Single(boxes)
     End Sub
+
+    ' CLS_ImportCFD (the import screens' replies to suppliers) with the reply template removed: a file without RFC is passed
+    ' over and the next supplier's invoice is still marked as not answered.
+    <Fact>
+    Public Sub SupplierReplies_NoTemplate_GoOnPastAFileWithoutRfc()
+        Using cn As New SqlClient.SqlConnection(Server & NewFacturakDatabase()), cmd As New SqlClient.SqlCommand("DELETE FROM dbEmailTemplate WHERE Name = 'ResultSupplierEmail'", cn)
+            cn.Open() : cmd.ExecuteNonQuery()
+        End Using
+        Dim table As New DataTable()
+        For Each name In {"EmisorRFC", "EmisorRazonSocial", "Serie", "Folio", "CFDXMLString", "EmisorEmail", "EmisorClave", "FileName", "Complemento", "UUID", "ResultMessage"}
+            table.Columns.Add(name)
+        Next
+        table.Columns.Add("IsResultSent", GetType(Boolean))
+        table.Rows.Add("", "", "", "", "<x/>", "prov@example.com", "", "roto.xml")
+        Dim supplier = table.Rows.Add("AAA010101AAA", "Proveedor", "A", "1", "<cfdi/>", "prov@example.com", "", "a.xml")
+        Assert.Equal(0, New CLS_ImportCFD().SendResultsToSuppliers(table))
+        Assert.Equal(False, supplier("IsResultSent"))
+    End Sub
 End Class
