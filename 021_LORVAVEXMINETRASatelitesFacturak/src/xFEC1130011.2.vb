@@ -43,6 +43,7 @@ Partial Public Class xFEC1130011
         ' The initial payment becomes complement 1, and its extra text goes in at the same index.
         PagoList.Add(InitialPag)
         PagoInfoExtra.Add(Extra)
+        PagoComplementoIds.Add(1)
         setDoctoRel(InitialPag, 1)
         ActualizaComplementos(InitialPag)
         GridControlComplementos.RefreshDataSource()
@@ -228,8 +229,8 @@ Partial Public Class xFEC1130011
         If PagoList.Count > 0 Then
           ' If the complement already has a payment, it is regenerated in place. Otherwise PagoACT
           ' stays Nothing and a new payment is appended.
-          If PagoList.Count >= ComplementoId Then
-            PagoACT = PagoList(ComplementoId - 1)
+          If PagoComplementoIds.Contains(ComplementoId) Then
+            PagoACT = PagoList(PagoComplementoIds.IndexOf(ComplementoId))
           Else
             PagoACT = Nothing
           End If
@@ -251,7 +252,7 @@ Partial Public Class xFEC1130011
 
             If Pago IsNot Nothing Then
 
-              ActualizaCompDocRel(PagoACT, Pago, IndexRow, ComplementoId)
+              ActualizaCompDocRel(PagoACT, Pago, PagoComplementoIds.IndexOf(ComplementoId), ComplementoId)
 
 
             End If
@@ -261,6 +262,7 @@ Partial Public Class xFEC1130011
 
               PagoList.Add(Pago)
               PagoInfoExtra.Add(Extra)
+              PagoComplementoIds.Add(ComplementoId)
               setDoctoRel(Pago, ComplementoId)
               ActualizaComplementos(Pago)
               Auto_OperacionList = ActualizaOperacionList(Auto_OperacionList, PagoList)
