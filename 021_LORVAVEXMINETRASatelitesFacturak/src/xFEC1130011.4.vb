@@ -36,10 +36,13 @@ Partial Public Class xFEC1130011
                             Dim dsIdx As Integer = GridViewComplementos.GetDataSourceRowIndex(index)
                             DtComplementos.Rows.RemoveAt(dsIdx)
 
-                            ' PagoList holds one payment per table row, in the same order. It is
-                            ' trimmed only when it has an entry at this position.
-                            If PagoList.Count > dsIdx Then
-                                PagoList.RemoveAt(dsIdx)
+                            ' The complement's payment, if it has one, is found through
+                            ' PagoComplementoIds and removed from the three parallel lists.
+                            If PagoComplementoIds.Contains(dupIdValue) Then
+                                Dim posPagoBorrado As Integer = PagoComplementoIds.IndexOf(dupIdValue)
+                                PagoList.RemoveAt(posPagoBorrado)
+                                PagoInfoExtra.RemoveAt(posPagoBorrado)
+                                PagoComplementoIds.RemoveAt(posPagoBorrado)
                             End If
 
                             '-- prepara para eliminar documentos relacionados asociados --
@@ -109,9 +112,7 @@ Partial Public Class xFEC1130011
                             End If
                             index = 0
                             Dim directorIterador As Integer = 0
-                            ' index counts the ID groups seen so far, which gives each row's
-                            ' position in PagoList. Rows must be grouped by ID, in the same order
-                            ' as PagoList.
+                            ' Each matching row finds its payment through PagoComplementoIds.
                             For Each row As DataRow In DtDocRelacionados.Rows
                                 If directorIterador > 0 AndAlso directorIterador <> CInt(row("ID")) Then
                                     index += 1
@@ -128,6 +129,7 @@ Partial Public Class xFEC1130011
                                 ' example, ImpPagado 100 turns NumParcialidad 3, ImpSaldoAnt 400,
                                 ' ImpSaldoInsoluto 300 into 2, 500, 400.
                                 If row("ID") > dupIdValue AndAlso row("IdDocumento") = RowData.IdDocumento Then
+                                    index = PagoComplementoIds.IndexOf(CInt(row("ID")))
                                     row("NumParcialidad") -= 1
                                     row("ImpSaldoAnt") = CDbl(row("ImpSaldoAnt")) + CDbl(RowData.ImpPagado)
                                     row("ImpSaldoInsoluto") = CDbl(row("ImpSaldoInsoluto")) + CDbl(RowData.ImpPagado)
