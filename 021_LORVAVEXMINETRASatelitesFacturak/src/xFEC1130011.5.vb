@@ -24,8 +24,8 @@ Partial Public Class xFEC1130011
                 ComplementoId = CInt(GridViewComplementos.GetRowCellValue(FocusedRow, "ID").ToString)
 
                 If PagoList.Count > 0 Then
-                    If PagoList.Count > FocusedRow Then
-                        PagoEdit = PagoList.Item(FocusedRow)
+                    If PagoComplementoIds.Contains(ComplementoId) Then
+                        PagoEdit = PagoList.Item(PagoComplementoIds.IndexOf(ComplementoId))
                     Else
                         PagoEdit = Nothing
                     End If
@@ -176,9 +176,8 @@ Partial Public Class xFEC1130011
 
                             ' The rows must be ordered by ID so that the edited complement's row
                             ' sets Difference before any later complement's row is reached.
-                            ' Cobranza follows the PagoList index by advancing once per new ID
-                            ' after the edited one. This assumes PagoList is in the same order as
-                            ' the grid.
+                            ' Cobranza is the row's payment in PagoList, found through
+                            ' PagoComplementoIds.
                             For Each Row As DataRow In Me.DtDocRelacionados.Rows
                                 If IdComp > 0 Then
                                     If IdComp <> CInt(Row("ID")) Then
@@ -186,6 +185,7 @@ Partial Public Class xFEC1130011
                                         IdComp = Row("ID")
                                     End If
                                 End If
+                                Cobranza = PagoComplementoIds.IndexOf(CInt(Row("ID")))
 
                                 ' Later complements for the same invoice shift both balances by
                                 ' the freed amount. For example, paid 500 -> 300 gives Difference
@@ -226,7 +226,7 @@ Partial Public Class xFEC1130011
                                 End If
                             Next
                         Next
-                        ActualizaCompDocRel(PagoEdit, NewPagoImp, FocusedRow, Me.ComplementoId)
+                        ActualizaCompDocRel(PagoEdit, NewPagoImp, PagoComplementoIds.IndexOf(Me.ComplementoId), Me.ComplementoId)
 
                     Else
 
@@ -285,6 +285,7 @@ Partial Public Class xFEC1130011
                             Dim Difference As Double = 0
 
                             For Each Row As DataRow In Me.DtDocRelacionados.Rows
+                                Cobranza = PagoComplementoIds.IndexOf(CInt(Row("ID")))
                                 ' Later complements for a removed invoice lose one partial-payment
                                 ' number and have their balances shifted. This relies on the
                                 ' edited complement's row having already set Difference.
@@ -293,13 +294,11 @@ Partial Public Class xFEC1130011
                                     Row("ImpSaldoAnt") = CDbl(Row("ImpSaldoAnt")) + Difference
                                     Row("ImpSaldoInsoluto") += Difference
 
-                                    ' PagoList is indexed by ID - 1, so complement IDs must be
-                                    ' 1-based positions in PagoList.
-                                    For i As Integer = 0 To PagoList(Row("ID") - 1).Documentos.Count - 1
-                                        If PagoList(Row("ID") - 1).Documentos(i).IdDocumento = Doc.IdDocumento Then
-                                            PagoList(Row("ID") - 1).Documentos(i).NumParcialidad = CInt(Row("NumParcialidad"))
-                                            PagoList(Row("ID") - 1).Documentos(i).ImpSaldoAnt = CDbl(Row("ImpSaldoAnt"))
-                                            PagoList(Row("ID") - 1).Documentos(i).ImpSaldoInsoluto = CDbl(Row("ImpSaldoInsoluto"))
+                                    For i As Integer = 0 To PagoList(Cobranza).Documentos.Count - 1
+                                        If PagoList(Cobranza).Documentos(i).IdDocumento = Doc.IdDocumento Then
+                                            PagoList(Cobranza).Documentos(i).NumParcialidad = CInt(Row("NumParcialidad"))
+                                            PagoList(Cobranza).Documentos(i).ImpSaldoAnt = CDbl(Row("ImpSaldoAnt"))
+                                            PagoList(Cobranza).Documentos(i).ImpSaldoInsoluto = CDbl(Row("ImpSaldoInsoluto"))
                                             Exit For
                                         End If
                                     Next
@@ -312,10 +311,10 @@ Partial Public Class xFEC1130011
 
                                     RowsToDelete.Add(Row)
 
-                                    For i As Integer = 0 To PagoList(Me.ID - 1).Documentos.Count - 1
-                                        If PagoList(Me.ID - 1).Documentos(i).IdDocumento = Doc.IdDocumento Then
-                                            PagoList(Me.ID - 1).Monto -= Difference
-                                            IDocumentosDelete.Add(PagoList(Me.ID - 1).Documentos(i))
+                                    For i As Integer = 0 To PagoList(Cobranza).Documentos.Count - 1
+                                        If PagoList(Cobranza).Documentos(i).IdDocumento = Doc.IdDocumento Then
+                                            PagoList(Cobranza).Monto -= Difference
+                                            IDocumentosDelete.Add(PagoList(Cobranza).Documentos(i))
                                             Exit For
                                         End If
                                     Next
@@ -331,7 +330,7 @@ Partial Public Class xFEC1130011
                             DtDocRelacionados.Rows.Remove(ItemRow)
                         Next
 
-                        ActualizaCompDocRel(PagoEdit, NewPagoImp, FocusedRow, Me.ComplementoId)
+                        ActualizaCompDocRel(PagoEdit, NewPagoImp, PagoComplementoIds.IndexOf(Me.ComplementoId), Me.ComplementoId)
 
                     End If
 
