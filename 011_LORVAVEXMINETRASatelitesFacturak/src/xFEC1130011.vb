@@ -128,6 +128,7 @@ Partial Public Class xFEC1130011
     Dim SucursalesInfo As New List(Of CLS_SurcursalInfo)
 
     Public PagoInfoExtra As New List(Of String)
+    Dim PagoComplementoIds As New List(Of Integer)
 
     Dim Extra As String = String.Empty
     Dim Contador As Integer = 0
