@@ -42,11 +42,11 @@ Partial Public Class xFEC1130011
             InsertarComplemento()
 
 
-            ' InitialPag becomes payment 1 in the list. Its extra info is added at the same index,
-            ' so PagoList and PagoInfoExtra stay parallel and PagoList(ComplementoId - 1) finds
-            ' it.
+            ' InitialPag becomes payment 1 in the list. Its extra info and complement ID are added
+            ' at the same index, so the three lists stay parallel.
             PagoList.Add(InitialPag)
             PagoInfoExtra.Add(Extra)
+            PagoComplementoIds.Add(1)
             setDoctoRel(InitialPag, 1)
             ActualizaComplementos(InitialPag)
             GridControlComplementos.RefreshDataSource()
@@ -211,8 +211,7 @@ Partial Public Class xFEC1130011
 
                 ' In auto mode the new complement's ID is the grid row count, so rows are taken to
                 ' be numbered 1..n with the newest last. By hand it is read from the last row's
-                ' "ID" cell. With three rows, for example, ComplementoId is 3 and the payment slot
-                ' is PagoList(2).
+                ' "ID" cell.
                 If Auto Then
                     ID = GridViewComplementos.DataRowCount
                     ComplementoId = ID
@@ -221,12 +220,12 @@ Partial Public Class xFEC1130011
                     ComplementoId = CInt((GridViewComplementos.GetRowCellValue(rowsGrid - 1, "ID")).ToString())
                     ID = CInt((GridViewComplementos.GetRowCellValue(rowsGrid - 1, "ID")).ToString())
                 End If
-                ' If PagoList already has an entry for ComplementoId, that payment is passed on to
+                ' If PagoComplementoIds already has ComplementoId, that payment is passed on to
                 ' be regenerated and then updated through ActualizaCompDocRel. Otherwise pago is
                 ' Nothing and the result is appended as a new payment.
                 If PagoList.Count > 0 Then
-                    If PagoList.Count >= ComplementoId Then
-                        pago = PagoList(ComplementoId - 1)
+                    If PagoComplementoIds.Contains(ComplementoId) Then
+                        pago = PagoList(PagoComplementoIds.IndexOf(ComplementoId))
                     Else
                         pago = Nothing
                     End If
@@ -262,14 +261,15 @@ Partial Public Class xFEC1130011
 
                         If pago IsNot Nothing Then
                             If PagoCFDPago IsNot Nothing Then
-                                ActualizaCompDocRel(pago, PagoCFDPago, CInt(rowsGrid), CInt(ComplementoId))
+                                ActualizaCompDocRel(pago, PagoCFDPago, PagoComplementoIds.IndexOf(ComplementoId), CInt(ComplementoId))
                             End If
                         Else
                             If PagoCFDPago IsNot Nothing Then
-                                ' Added at the same index in both lists, keeping PagoList and
-                                ' PagoInfoExtra parallel.
+                                ' Added at the same index in the three lists, keeping them
+                                ' parallel.
                                 PagoList.Add(PagoCFDPago) '<-Se agrega el pago para generar las pólizas.
                                 PagoInfoExtra.Add(Extra)
+                                PagoComplementoIds.Add(ComplementoId)
                                 setDoctoRel(PagoCFDPago, CStr(ComplementoId))
                                 ActualizaComplementos(PagoCFDPago)
                                 Auto_OperacionList = ActualizaOperacionList(Auto_OperacionList, PagoList) '<-Necesario para el uso del sistema mediante AutoFacturar.
