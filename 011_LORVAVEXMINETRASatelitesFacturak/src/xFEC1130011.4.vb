@@ -28,10 +28,13 @@ Partial Public Class xFEC1130011
                         Dim dsIdx As Integer = GridViewComplementos.GetDataSourceRowIndex(IR)
                         DtComplementos.Rows.RemoveAt(dsIdx)
                         child = DtDocRelacionados.Rows.Count - 1
-                        ' PagoList may be shorter than the grid, so it is trimmed only when it has
-                        ' an entry at this position.
-                        If PagoList.Count > dsIdx Then
-                            PagoList.RemoveAt(dsIdx)
+                        ' A complement may have no payment yet. Its payment, if any, is found
+                        ' through PagoComplementoIds and removed from the three parallel lists.
+                        If PagoComplementoIds.Contains(IdComplemento) Then
+                            Dim posPagoBorrado As Integer = PagoComplementoIds.IndexOf(IdComplemento)
+                            PagoList.RemoveAt(posPagoBorrado)
+                            PagoInfoExtra.RemoveAt(posPagoBorrado)
+                            PagoComplementoIds.RemoveAt(posPagoBorrado)
                         End If
 
                         ' Matching rows are only collected here and removed in the next loop,
@@ -97,9 +100,8 @@ Partial Public Class xFEC1130011
                             Next
                         End If
 
-                        ' idx is the PagoList position of the current row's complement. It goes up
-                        ' by one each time the ID changes, so rows must stay grouped by ID in the
-                        ' same order as PagoList.
+                        ' idx is the PagoList position of the current row's complement, found
+                        ' through PagoComplementoIds.
                         idx = 0
                         Dim child2 As Integer = 0
                         For Each row As DataRow In DtDocRelacionados.Rows
@@ -121,6 +123,7 @@ Partial Public Class xFEC1130011
                             ' payment is deleted.
                             If row.Item("ID") > IdComplemento Then
                                 If row.Item("IdDocumento") = complemento.IdDocumento Then
+                                    idx = PagoComplementoIds.IndexOf(CInt(row("ID")))
                                     row("NumParcialidad") = row("NumParcialidad") - 1
                                     row("ImpSaldoAnt") = CType(row("ImpSaldoAnt"), Double) + CType(complemento.ImpPagado, Double)
                                     row("ImpSaldoInsoluto") = CType(row("ImpSaldoInsoluto"), Double) + CType(complemento.ImpPagado, Double)
