@@ -39,8 +39,8 @@ Partial Public Class xFEC1130011
                 ComplementoId = CType(GridViewComplementos.GetRowCellValue(Index, "ID").ToString, Integer)
 
                 If (PagoList.Count > 0) Then
-                    If PagoList.Count > Index Then
-                        pagoInf = PagoList(Index)
+                    If PagoComplementoIds.Contains(ComplementoId) Then
+                        pagoInf = PagoList(PagoComplementoIds.IndexOf(ComplementoId))
                     Else
                         pagoInf = Nothing
                     End If
@@ -204,9 +204,8 @@ Partial Public Class xFEC1130011
                                 ' applied to the later rows that follow it.
                                 For Each RowD As DataRow In Me.DtDocRelacionados.Rows
 
-                                    ' After the edited payment's row, each new ID moves ID2 to the
-                                    ' next PagoList position. For example, with Index 2 and edited
-                                    ' ID 5, the rows of ID 6 are mirrored into PagoList(3).
+                                    ' ID2 is the row's PagoList position, found through
+                                    ' PagoComplementoIds.
                                     If ImportePagado > 0 Then
 
                                         If ImportePagado <> CType(RowD("ID"), Integer) Then
@@ -214,6 +213,7 @@ Partial Public Class xFEC1130011
                                             ImportePagado = CType(RowD("ID"), Integer)
                                         End If
                                     End If
+                                    ID2 = PagoComplementoIds.IndexOf(CInt(RowD("ID")))
 
                                     ' Later payments of the same invoice carry the difference
                                     ' forward into both their previous balance and their unpaid
@@ -269,7 +269,7 @@ Partial Public Class xFEC1130011
 
                             Next
 
-                            ActualizaCompDocRel(pagoInf, pagoInfAux, Index, Me.ComplementoId)
+                            ActualizaCompDocRel(pagoInf, pagoInfAux, PagoComplementoIds.IndexOf(Me.ComplementoId), Me.ComplementoId)
                         Else
                             'Cuantos documentos fueron borrados?
 
@@ -339,6 +339,7 @@ Partial Public Class xFEC1130011
                                 ' ID order.
                                 Dim ImporteDiferencia2 As Double = 0
                                 For Each RowD As DataRow In Me.DtDocRelacionados.Rows
+                                    ID2 = PagoComplementoIds.IndexOf(CInt(RowD("ID")))
                                     ' Later payments of the removed invoice lose one instalment
                                     ' number and regain the removed amount in both balances. For
                                     ' example, with 500 removed and a previous balance of 1000,
@@ -348,13 +349,11 @@ Partial Public Class xFEC1130011
                                         RowD("ImpSaldoAnt") = CType(RowD("ImpSaldoAnt"), Double) + ImporteDiferencia2
                                         RowD("ImpSaldoInsoluto") += CType(ImporteDiferencia2, Double)
 
-                                        ' PagoList position is taken as ID minus 1. For example,
-                                        ' the row with ID 4 updates PagoList(3).
-                                        For aux3 As Integer = 0 To PagoList(RowD("ID") - 1).Documentos.Count - 1
-                                            If PagoList(RowD("ID") - 1).Documentos(aux3).IdDocumento = pagoDoc3.IdDocumento Then
-                                                PagoList(RowD("ID") - 1).Documentos(aux3).NumParcialidad = CType(RowD("NumParcialidad"), Integer)
-                                                PagoList(RowD("ID") - 1).Documentos(aux3).ImpSaldoAnt = CType(RowD("ImpSaldoAnt"), Double)
-                                                PagoList(RowD("ID") - 1).Documentos(aux3).ImpSaldoInsoluto = CType(RowD("ImpSaldoInsoluto"), Double)
+                                        For aux3 As Integer = 0 To PagoList(ID2).Documentos.Count - 1
+                                            If PagoList(ID2).Documentos(aux3).IdDocumento = pagoDoc3.IdDocumento Then
+                                                PagoList(ID2).Documentos(aux3).NumParcialidad = CType(RowD("NumParcialidad"), Integer)
+                                                PagoList(ID2).Documentos(aux3).ImpSaldoAnt = CType(RowD("ImpSaldoAnt"), Double)
+                                                PagoList(ID2).Documentos(aux3).ImpSaldoInsoluto = CType(RowD("ImpSaldoInsoluto"), Double)
                                                 Exit For
                                             End If
                                         Next
@@ -364,12 +363,12 @@ Partial Public Class xFEC1130011
                                         ImporteDiferencia2 = CType(RowD("ImpPagado"), Double)
                                         DocRelToRemove.Add(RowD)
 
-                                        For aux3 As Integer = 0 To PagoList(Me.ID - 1).Documentos.Count - 1
-                                            If PagoList(Me.ID - 1).Documentos(aux3).IdDocumento = pagoDoc3.IdDocumento Then
+                                        For aux3 As Integer = 0 To PagoList(ID2).Documentos.Count - 1
+                                            If PagoList(ID2).Documentos(aux3).IdDocumento = pagoDoc3.IdDocumento Then
                                                 ' The payment's total is reduced by the amount of
                                                 ' the removed document.
-                                                PagoList(Me.ID - 1).Monto -= ImporteDiferencia2
-                                                DocRelToRemove2.Add(PagoList(Me.ID - 1).Documentos(aux3))
+                                                PagoList(ID2).Monto -= ImporteDiferencia2
+                                                DocRelToRemove2.Add(PagoList(ID2).Documentos(aux3))
 
                                                 Exit For
                                             End If
@@ -386,7 +385,7 @@ Partial Public Class xFEC1130011
                                 Me.DtDocRelacionados.Rows.Remove(rowDr)
                             Next
 
-                            ActualizaCompDocRel(pagoInf, pagoInfAux, Index, Me.ComplementoId)
+                            ActualizaCompDocRel(pagoInf, pagoInfAux, PagoComplementoIds.IndexOf(Me.ComplementoId), Me.ComplementoId)
 
                         End If
 
