@@ -25,14 +25,17 @@ Partial Public Class xFEC1130011
             If DialogResult.OK = MessageBox.Show(Mensajes, "Complementos", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) Then
                 For iComp As Integer = 0 To GridViewComplementos.DataRowCount - 1
                     If GridViewComplementos.GetRowCellValue(iComp, "ID") = selectedID Then
-                        ' The grid row index is also used as the index into DtComplementos and
-                        ' PagoList, so all three must keep the same row order.
+                        ' The grid row index is also used as the index into DtComplementos, so
+                        ' both must keep the same row order.
                         DtComplementos.Rows.RemoveAt(iComp)
                         Dim variable As Object = DtDocRelacionados.Rows.Count - 1
-                        ' PagoList can be shorter than the grid; in that case the table row is
-                        ' removed and PagoList is left unchanged.
-                        If PagoList.Count > iComp Then
-                            PagoList.RemoveAt(iComp)
+                        ' A complement may have no payment yet. Its payment, if any, is found
+                        ' through PagoComplementoIds and removed from the three parallel lists.
+                        If PagoComplementoIds.Contains(selectedID) Then
+                            Dim posPagoBorrado As Integer = PagoComplementoIds.IndexOf(selectedID)
+                            PagoList.RemoveAt(posPagoBorrado)
+                            PagoInfoExtra.RemoveAt(posPagoBorrado)
+                            PagoComplementoIds.RemoveAt(posPagoBorrado)
                         End If
 
                         ' Matching rows are collected first and removed after the loop, because
@@ -57,8 +60,6 @@ Partial Public Class xFEC1130011
                         Next
                         Pago = True
                         TempGridCheckMarksSelectionComplemento.ClearSelection()
-                        ' After RemoveAt, the payment that followed the deleted one now sits at
-                        ' iComp, so the renumbering walk in PagoList starts from this index.
                         selectedIndex = iComp
 
                     End If
@@ -69,8 +70,6 @@ Partial Public Class xFEC1130011
                 If Not PagoList Is Nothing AndAlso PagoList.Count > 0 Then
                     Dim newcounter As Integer = 0
                     For Each objDr As CLS_DoctoRelacionado In NewFilteredObjects
-                        ' Reset for every removed document, so each one walks PagoList from the
-                        ' deleted payment's position.
                         newcounter = selectedIndex
                         For Each DRs As DataRow In DtDocRelacionados.Rows
                             ' Each later payment on the same invoice gets its installment number
@@ -82,10 +81,9 @@ Partial Public Class xFEC1130011
                                 DRs("NumParcialidad") = DRs("NumParcialidad") - 1
                                 DRs("ImpSaldoAnt") = CDbl(DRs("ImpSaldoAnt")) + CDbl(objDr.ImpPagado)
                                 DRs("ImpSaldoInsoluto") = CDbl(DRs("ImpSaldoInsoluto")) + CDbl(objDr.ImpPagado)
+                                newcounter = PagoComplementoIds.IndexOf(CInt(DRs("ID")))
 
-                                ' Each matching later row is taken to belong to the next PagoList
-                                ' entry, so the rows must be in the same order as PagoList.
-                                ' newcounter moves forward one entry per matching row.
+                                ' The row's payment is found through PagoComplementoIds.
                                 For index As Integer = 0 To PagoList(newcounter).Documentos.Count - 1
                                     If PagoList(newcounter).Documentos(index).IdDocumento = objDr.IdDocumento Then
                                         PagoList(newcounter).Documentos(index).NumParcialidad = CStr(CInt(DRs("NumParcialidad")))
@@ -114,6 +112,8 @@ Partial Public Class xFEC1130011
             DtDocRelacionados.Rows.Clear()
 
             PagoList.Clear()
+            PagoInfoExtra.Clear()
+            PagoComplementoIds.Clear()
 
             TempGridCheckMarksSelection.ClearSelection()
             TempGridCheckMarksSelectionComplemento.ClearSelection()
