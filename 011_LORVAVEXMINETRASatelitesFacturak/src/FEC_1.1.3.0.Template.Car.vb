@@ -32,16 +32,19 @@ Partial Public Class xFEC1130011
             IDComplemento = CInt(DirectCast(TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), DataRowView).Row("ID").ToString)
             Msg = String.Format("¿Desea eliminar el [{0}] ?", DirectCast(TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), DataRowView).Row("Complemento").ToString)
             If Windows.Forms.DialogResult.OK = MessageBox.Show(Msg, "Complementos", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) Then
-                ' Index serves as the grid row, the DtComplementos position and the PagoList
-                ' position, so all three must keep the same order.
+                ' Index serves as the grid row and the DtComplementos position, so both must
+                ' keep the same order.
                 For Index As Integer = 0 To GridViewComplementos.DataRowCount - 1
                     If (GridViewComplementos.GetRowCellValue(Index, "ID") = IDComplemento) Then
                         DtComplementos.Rows.RemoveAt(Index)
                         Limit = (DtDocRelacionados.Rows.Count - 1)
-                        ' Guards RemoveAt when PagoList holds fewer entries than the grid has
-                        ' rows.
-                        If PagoList.Count > Index Then
-                            PagoList.RemoveAt(Index)
+                        ' A complement may have no payment yet. Its payment, if any, is found
+                        ' through PagoComplementoIds and removed from the three parallel lists.
+                        If PagoComplementoIds.Contains(IDComplemento) Then
+                            Dim PosPagoBorrado As Integer = PagoComplementoIds.IndexOf(IDComplemento)
+                            PagoList.RemoveAt(PosPagoBorrado)
+                            PagoInfoExtra.RemoveAt(PosPagoBorrado)
+                            PagoComplementoIds.RemoveAt(PosPagoBorrado)
                         End If
                         ' Matching rows are collected here and removed after the loop, because
                         ' removing from Rows while enumerating it breaks the For Each.
@@ -66,8 +69,6 @@ Partial Public Class xFEC1130011
                         Next
                         IsComplementoDeleted = True
                         TempGridCheckMarksSelectionComplemento.ClearSelection()
-                        ' After RemoveAt, the receipt that followed the deleted one sits at
-                        ' this index in PagoList, so the renumbering starts here.
                         Detail2 = Index
                     End If
                 Next
@@ -84,11 +85,8 @@ Partial Public Class xFEC1130011
                         ' with ImpSaldoAnt 700 and ImpSaldoInsoluto 400. That row becomes
                         ' installment 2 with 1000 and 700.
                         For Each DoctoEliminado As CLS_DoctoRelacionado In DoctosToDelete
-                            ' Contador2 restarts at the deleted receipt's position for every
-                            ' removed document. It advances once per matching later row. This
-                            ' assumes later rows for the same invoice appear in
-                            ' DtDocRelacionados in the same order as their receipts in
-                            ' PagoList.
+                            ' Contador2 is each matching later row's receipt in PagoList,
+                            ' found through PagoComplementoIds.
                             Contador2 = CInt(Detail2)
                             For Each DoctoR As DataRow In DtDocRelacionados.Rows
                                 If DoctoR("ID") > IDComplemento Then
@@ -96,6 +94,7 @@ Partial Public Class xFEC1130011
                                         DoctoR("NumParcialidad") = DoctoR("NumParcialidad") - 1
                                         DoctoR("ImpSaldoAnt") = CDbl(DoctoR("ImpSaldoAnt")) + CDbl(DoctoEliminado.ImpPagado)
                                         DoctoR("ImpSaldoInsoluto") = CDbl(DoctoR("ImpSaldoInsoluto")) + CDbl(DoctoEliminado.ImpPagado)
+                                        Contador2 = PagoComplementoIds.IndexOf(CInt(DoctoR("ID")))
                                         ' Copies the recalculated row values into the matching
                                         ' document of the corresponding pago. Only the first
                                         ' document with that IdDocumento is updated.
@@ -123,6 +122,8 @@ Partial Public Class xFEC1130011
                 DtComplementos.Rows.Clear()
                 DtDocRelacionados.Rows.Clear()
                 Me.PagoList.Clear()
+                Me.PagoInfoExtra.Clear()
+                Me.PagoComplementoIds.Clear()
                 ' The invoice selection is cleared as well, since no receipts remain to refer
                 ' to it.
                 TempGridCheckMarksSelection.ClearSelection()
