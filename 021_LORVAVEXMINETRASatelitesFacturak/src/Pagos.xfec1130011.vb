@@ -25,9 +25,9 @@ Partial Public Class xFEC1130011
             If DialogResult.OK = MessageBox.Show(Mensajes, "Complementos", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) Then
                 For iComp As Integer = 0 To GridViewComplementos.DataRowCount - 1
                     If GridViewComplementos.GetRowCellValue(iComp, "ID") = selectedID Then
-                        ' The grid row index is also used as the index into DtComplementos, so
-                        ' both must keep the same row order.
-                        DtComplementos.Rows.RemoveAt(iComp)
+                        ' The grid row index is turned into its DtComplementos index, so a sorted
+                        ' grid removes the right row.
+                        DtComplementos.Rows.RemoveAt(GridViewComplementos.GetDataSourceRowIndex(iComp))
                         Dim variable As Object = DtDocRelacionados.Rows.Count - 1
                         ' A complement may have no payment yet. Its payment, if any, is found
                         ' through PagoComplementoIds and removed from the three parallel lists.
