@@ -32,11 +32,11 @@ Partial Public Class xFEC1130011
             IDComplemento = CInt(DirectCast(TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), DataRowView).Row("ID").ToString)
             Msg = String.Format("¿Desea eliminar el [{0}] ?", DirectCast(TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), DataRowView).Row("Complemento").ToString)
             If Windows.Forms.DialogResult.OK = MessageBox.Show(Msg, "Complementos", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) Then
-                ' Index serves as the grid row and the DtComplementos position, so both must
-                ' keep the same order.
+                ' Index is the grid row; its DtComplementos position is looked up, so a sorted
+                ' grid removes the right row.
                 For Index As Integer = 0 To GridViewComplementos.DataRowCount - 1
                     If (GridViewComplementos.GetRowCellValue(Index, "ID") = IDComplemento) Then
-                        DtComplementos.Rows.RemoveAt(Index)
+                        DtComplementos.Rows.RemoveAt(GridViewComplementos.GetDataSourceRowIndex(Index))
                         Limit = (DtDocRelacionados.Rows.Count - 1)
                         ' A complement may have no payment yet. Its payment, if any, is found
                         ' through PagoComplementoIds and removed from the three parallel lists.
