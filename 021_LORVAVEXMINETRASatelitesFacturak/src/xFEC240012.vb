@@ -90,9 +90,10 @@ Public Class xFEC240012
     End Function
     Private Sub AgregarBarButtonItem_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles AgregarBarButtonItem.ItemClick
         Try
-            Dim f As New xFEC240112
-            f.Text = "Alta de Serie"
-            f.ShowDialog(Me)
+            Using f As New xFEC240112
+                f.Text = "Alta de Serie"
+                f.ShowDialog(Me)
+            End Using
             ' Reloads whatever the dialog result, so a series added in xFEC240112 appears. A new
             ' DataSet and table replace the grid's data source.
             InitData()
