@@ -85,7 +85,7 @@ Public Class xFEC240110
                 wpEnvio.AllowBack = False
                 ' Only a range whose last folio is strictly greater than its first is sent. For
                 ' example, 1 to 50 is sent, but 1 to 1 or 50 to 1 returns to the operation page.
-                If Not m_SerieInfo.ApprovalNumber.ToString Is Nothing And Not m_SerieInfo.ApprovalYear.ToString Is Nothing And Not m_SerieInfo.FirstFolio.ToString Is Nothing And Not m_SerieInfo.LastFolio.ToString Is Nothing And m_SerieInfo.LastFolio > m_SerieInfo.FirstFolio Then
+                If m_SerieInfo.ApprovalNumber > 0 And m_SerieInfo.ApprovalYear > 0 And Not m_SerieInfo.FirstFolio.ToString Is Nothing And Not m_SerieInfo.LastFolio.ToString Is Nothing And m_SerieInfo.LastFolio > m_SerieInfo.FirstFolio Then
                     Dim response As Integer = SendMailRequest(m_SerieInfo)
                     wpEnvio.AllowNext = True
                     wpEnvio.AllowBack = True
@@ -179,22 +179,23 @@ Public Class xFEC240110
             m_SerieInfo = New CLS_SerieInfo
         Catch ex As Exception
             MessageBox.Show(ex.Message & "")
+            WizardControl1.Enabled = False
         End Try
     End Sub
     ''' <summary>
-    ''' Returns 0 when neither set of editors is filled or the call throws, because the function
-    ''' value is never assigned on those paths.
+    ''' Returns 0 when the chosen set of editors is not filled or the call throws, because the
+    ''' function value is never assigned on those paths.
     ''' </summary>
     Private Function SendMailRequest(SerieInfo As LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo) As Integer
         Try
-            If txtNoAprobacion1.EditValue IsNot Nothing And txtAnio1.EditValue IsNot Nothing And txtFolioInicio1.EditValue IsNot Nothing And txtFolioFin1.EditValue IsNot Nothing Then
+            If RadioGroup1.SelectedIndex = 0 And txtNoAprobacion1.EditValue IsNot Nothing And txtAnio1.EditValue IsNot Nothing And txtFolioInicio1.EditValue IsNot Nothing And txtFolioFin1.EditValue IsNot Nothing Then
                 SendMailRequest = m_SerieBAL.SendFoliosRequest(SerieInfo)
             End If
-            If txtNoAprobacion2.EditValue IsNot Nothing And txtAnio2.EditValue IsNot Nothing And txtFolioInicial2.EditValue IsNot Nothing And txtFolioFinal2.EditValue IsNot Nothing Then
+            If RadioGroup1.SelectedIndex <> 0 And txtNoAprobacion2.EditValue IsNot Nothing And txtAnio2.EditValue IsNot Nothing And txtFolioInicial2.EditValue IsNot Nothing And txtFolioFinal2.EditValue IsNot Nothing Then
                 SendMailRequest = m_SerieBAL.SendFoliosRequest(SerieInfo)
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message & "")
         End Try
     End Function
 #End Region
