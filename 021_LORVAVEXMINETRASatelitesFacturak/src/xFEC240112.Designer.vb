@@ -171,7 +171,7 @@ Partial Class xFEC240112
         Me.FolioSigSpinEdit.MenuManager = Me.RibbonControl
         Me.FolioSigSpinEdit.Name = "FolioSigSpinEdit"
         Me.FolioSigSpinEdit.Properties.Buttons.AddRange(New DevExpress.XtraEditors.Controls.EditorButton() {New DevExpress.XtraEditors.Controls.EditorButton()})
-        Me.FolioSigSpinEdit.Properties.MaxValue = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.FolioSigSpinEdit.Properties.MaxValue = Decimal.MaxValue
         Me.FolioSigSpinEdit.Properties.MinValue = New Decimal(New Integer() {1, 0, 0, 0})
         Me.FolioSigSpinEdit.Size = New System.Drawing.Size(319, 20)
         Me.FolioSigSpinEdit.StyleController = Me.LayoutControl1
