@@ -44,7 +44,7 @@ Public Class xFEC240410
 
     ''' <summary>
     ''' Checks run in this order and stop at the first failure, focusing that field. Both folios are
-    ''' confirmed non-empty before they are compared, and the first folio must be strictly below the
+    ''' confirmed non-empty before they are compared, and the first folio must not be above the
     ''' last. If an exception is thrown, the result stays False.
     ''' </summary>
     Private Function FormIsValid() As Boolean
@@ -70,7 +70,7 @@ Public Class xFEC240410
                 MessageBox.Show("Falta el folio final.")
                 TextEditFolioFinal.Focus()
                 result = False
-            ElseIf (Convert.ToInt32(TextEditFolioInicial.Text.Trim()) >= Convert.ToInt32(TextEditFolioFinal.Text.Trim())) Then
+            ElseIf (Convert.ToInt32(TextEditFolioInicial.Text.Trim()) > Convert.ToInt32(TextEditFolioFinal.Text.Trim())) Then
                 MessageBox.Show("El folio inicial no puede ser mayor al folio final.")
                 TextEditFolioInicial.Focus()
                 result = False
