@@ -106,9 +106,9 @@ Public Class xFEC250011
 
     Private Sub BarLargeButtonItemCampos_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarLargeButtonItemCampos.ItemClick
         Dim xyz As New xFEC250012()
-        ' With a parent the field list opens beside this form; otherwise it is modal.
-        If Me.Parent IsNot Nothing Then
-            xyz.MdiParent = CType(Me.Parent, Form)
+        ' With an MDI parent the field list opens beside this form; otherwise it is modal.
+        If Me.MdiParent IsNot Nothing Then
+            xyz.MdiParent = Me.MdiParent
             xyz.Show()
         Else
             xyz.ShowDialog()
