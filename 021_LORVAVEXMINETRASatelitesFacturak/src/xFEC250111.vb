@@ -161,11 +161,11 @@ Public Class xFEC250111
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub BarLargeButtonItemCampos_ItemClick(sender As System.Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarLargeButtonItemCampos.ItemClick
-        ' Inside a parent the field list opens as a non-modal MDI child; without one it opens as a
-        ' modal dialog.
+        ' As an MDI child this form opens the field list as a non-modal MDI child; otherwise it
+        ' opens as a modal dialog.
         Dim formTpl As New xFEC250012
-        If (Not Me.Parent Is Nothing) Then
-            formTpl.MdiParent = CType(Me.Parent, Form)
+        If (Not Me.MdiParent Is Nothing) Then
+            formTpl.MdiParent = Me.MdiParent
             formTpl.Show()
         Else
             formTpl.ShowDialog()
