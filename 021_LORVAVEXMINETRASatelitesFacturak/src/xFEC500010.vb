@@ -11,6 +11,7 @@ Imports DevExpress.XtraGrid.Selection
 Public Class xFEC500010
 
     Dim bEnableEvents As Boolean = True
+    Private bGeneratingCfd As Boolean = False
 
     Private TempGridCheckMarksSelection As GridCheckMarksSelection
     Private dtOperationTable As DataTable
@@ -69,6 +70,8 @@ Public Class xFEC500010
     End Sub
 
     Private Sub bbtnCFD_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnCFD.ItemClick
+        If bGeneratingCfd Then Exit Sub
+        bGeneratingCfd = True
         Try
             If Not Me.TempGridCheckMarksSelection Is Nothing AndAlso Me.TempGridCheckMarksSelection.SelectedCount > 0 Then
                 Dim iDocId As Integer
@@ -76,6 +79,7 @@ Public Class xFEC500010
                 Dim TempOperation As CLS_OperacionInfo
                 Dim TempOperationType As CLS_TipoComprobanteInfo
                 Dim TempOperationDate As Date
+                Dim failedCount As Integer = 0
 
                 Dim BALOperacion As New BusinessLayer.CLS_OperacionBAL
                 Dim BALSerie As New BusinessLayer.CLS_SerieBAL
@@ -121,6 +125,8 @@ Public Class xFEC500010
                             ' Only a positive result marks the row as generated. Failed documents
                             ' keep IsGenerated unset and stay listed after LoadGridDataSource.
                             CType(Me.TempGridCheckMarksSelection.GetSelectedRow(I), System.Data.DataRowView)("IsGenerated") = 1
+                        Else
+                            failedCount += 1
                         End If
 
                         XtraProgressControl1.PerformStep()
@@ -130,7 +136,11 @@ Public Class xFEC500010
                     Me.TempGridCheckMarksSelection.ClearSelection()
                     LoadGridDataSource()
 
-                    MessageBox.Show("CFDs generados correctamente", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    If failedCount > 0 Then
+                        MessageBox.Show(String.Format("No se generaron {0} CFDs.", failedCount), "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Else
+                        MessageBox.Show("CFDs generados correctamente", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End If
                 End If
             Else
                 MessageBox.Show("Debe seleccionar al menos un documento para generar.")
@@ -138,6 +148,7 @@ Public Class xFEC500010
         Catch ex As Exception
             MessageBox.Show(ex.Message & "")
         Finally
+            bGeneratingCfd = False
             XtraProgressControl1.Visible = False
             ' Clearing again here means the checks are dropped even when a document throws
             ' mid-batch.
@@ -276,6 +287,7 @@ Public Class xFEC500010
             TempOperationsTypesList = New CLS_TipoComprobanteBAL().GetTiposComprobante()
             With cmbOperacionType.Properties.Items
                 .BeginUpdate()
+                .Clear()
                 For Each Item As CLS_TipoComprobanteInfo In TempOperationsTypesList
                     .Add(Item.Descripcion)
                 Next
