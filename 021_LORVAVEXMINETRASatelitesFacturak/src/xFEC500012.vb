@@ -155,6 +155,7 @@ Public Class xFEC500012
 
         Catch ex As Exception
             MessageBox.Show(String.Format("grabaValores: {0}", ex.Message))
+            Throw
         End Try
     End Sub
 
