@@ -19,8 +19,9 @@ Partial Class xFEC500013
     'No lo modifique con el editor de código.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(xFEC500013))
-        Me.BarManager1 = New DevExpress.XtraBars.BarManager()
+        Me.BarManager1 = New DevExpress.XtraBars.BarManager(Me.components)
         Me.Bar2 = New DevExpress.XtraBars.Bar()
         Me.bbtnGuardar = New DevExpress.XtraBars.BarButtonItem()
         Me.Bar3 = New DevExpress.XtraBars.Bar()
@@ -28,9 +29,9 @@ Partial Class xFEC500013
         Me.barDockControlBottom = New DevExpress.XtraBars.BarDockControl()
         Me.barDockControlLeft = New DevExpress.XtraBars.BarDockControl()
         Me.barDockControlRight = New DevExpress.XtraBars.BarDockControl()
-        Me.SmallImage = New DevExpress.Utils.ImageCollection()
+        Me.SmallImage = New DevExpress.Utils.ImageCollection(Me.components)
         Me.MemoEditDescripcionLarga = New DevExpress.XtraEditors.MemoEdit()
-        Me.DefaultLookAndFeel1 = New DevExpress.LookAndFeel.DefaultLookAndFeel()
+        Me.DefaultLookAndFeel1 = New DevExpress.LookAndFeel.DefaultLookAndFeel(Me.components)
         CType(Me.BarManager1, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.SmallImage, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.MemoEditDescripcionLarga.Properties, System.ComponentModel.ISupportInitialize).BeginInit()
