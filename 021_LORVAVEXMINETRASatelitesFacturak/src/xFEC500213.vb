@@ -258,8 +258,8 @@ Public Class xFEC500213
 
             Dim bImprimirFactura As Boolean = False
             ' 0 always prints and 2 never prints. 1 asks once per click, before the date dialog
-            ' result is checked. Any other value leaves the flag False.
-            Select Case RenvovikOnQConfigInfo.ImprimirFactura
+            ' result is checked. Any other value, or no OnQ configuration, leaves the flag False.
+            Select Case If(RenvovikOnQConfigInfo Is Nothing, 2, RenvovikOnQConfigInfo.ImprimirFactura)
                 Case 0
                     bImprimirFactura = True
                 Case 1
@@ -284,9 +284,9 @@ Public Class xFEC500213
                 Dim ListoadConnections As New CLS_DatabaseConnection
                 Dim LisConnections As List(Of CLS_DatabaseConnectionInfo) = Nothing
 
-                ' In multi-company mode, connection 0 is used for the lookups. LisConnections(1)
-                ' is also read at the second comprobante, so that branch needs two entries.
-                If RenvovikOnQConfigInfo.FacturaMasDeUnaRazonSocial Then
+                ' In multi-company mode, connection 0 serves the first company and LisConnections(1)
+                ' the second, so that branch needs two entries.
+                If RenvovikOnQConfigInfo IsNot Nothing AndAlso RenvovikOnQConfigInfo.FacturaMasDeUnaRazonSocial Then
                     'Nueva version 4.0.0.4
                     LisConnections = ListoadConnections.FindBy(New CLS_DatabaseConnectionInfo With {.ProgramName = "Facturak", .ProgramSectionName = "OnQ"})
                 End If
@@ -315,7 +315,7 @@ Public Class xFEC500213
                         'Verificar si no son puntos o premios
                         If Not String.IsNullOrEmpty(operationInfo.Receptor.Rfc) AndAlso Not String.IsNullOrEmpty(operationInfo.Receptor.RazonSocial) AndAlso Not String.IsNullOrEmpty(operationInfo.Receptor.DomicilioFical.Municipio) AndAlso Not String.IsNullOrEmpty(operationInfo.Receptor.DomicilioFical.Estado) Then
 
-                            If RenvovikOnQConfigInfo.FacturaMasDeUnaRazonSocial = False Then
+                            If RenvovikOnQConfigInfo Is Nothing OrElse RenvovikOnQConfigInfo.FacturaMasDeUnaRazonSocial = False Then
 
                                 Dim comprobante As New CLS_ComprobanteInfo
                                 Dim oAddenda As CLS_AddendaInfo = CLS_Addenda.SelectAddenda(operationInfo.Receptor.Rfc, CInt(operationInfo.TipoComprobante.TipoOperacion), operationInfo.NumeroOrden)
@@ -334,7 +334,7 @@ Public Class xFEC500213
                             ElseIf LisConnections IsNot Nothing AndAlso LisConnections.Count > 0 Then
                                 'process no single series
                                 oSerieUnica = New Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = ListoadConnections.GetConnectionString(LisConnections(0))}.GetSeriesBySerie(operationInfo.FolioSerie)
-                                oSerieContinua = New Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = ListoadConnections.GetConnectionString(LisConnections(0))}.GetSeriesBySerie(operationInfo.FolioSerie)
+                                oSerieContinua = New Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = ListoadConnections.GetConnectionString(LisConnections(1))}.GetSeriesBySerie(operationInfo.FolioSerie)
                                 Dim oOperationBAL1 As New CLS_OperacionBAL With {.ConnectionString = ListoadConnections.GetConnectionString(LisConnections(0))}
 
                                 ' The operation is matched by control number in the other
@@ -350,7 +350,7 @@ Public Class xFEC500213
                                 End If
 
                                 'Process series con numero de control
-                                oOperationBAL1 = New CLS_OperacionBAL With {.ConnectionString = ListoadConnections.GetConnectionString(LisConnections(0))}
+                                oOperationBAL1 = New CLS_OperacionBAL With {.ConnectionString = ListoadConnections.GetConnectionString(LisConnections(1))}
                                 Dim oOperationContinua As CLS_OperacionInfo = oOperationBAL1.GetOperacionByNumeroControl(oSerieContinua, operationInfo)
                                 If oOperationContinua IsNot Nothing AndAlso oOperationContinua.Id > 0 Then
                                     oOperationContinua.InvoiceDate = DateResult
@@ -556,12 +556,12 @@ Public Class xFEC500213
                     ' The header row linked through extranumerico7 supplies the nocontrol that is
                     ' restored below.
                     strSQL = String.Format("select nocontrol from {0} where extranumerico7 = {1}", oBookInfo.HeaderTableName, num_doc)
-                    serie_name = CStr(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(strSQL, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString, 300))
+                    serie_name = Convert.ToString(PROCNASA.DataAccess.SqlHelper.ExecuteScalar(strSQL, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString, 300))
                     ' A leading "X" on nocontrol marks a prefixed header, so one character is
                     ' dropped from nocontrol and nodeorden ("X123" becomes "123"). Otherwise the
                     ' detail value loses its first two digits (99123 becomes 123). SQL substring
                     ' is 1-based, so a start of 2 drops one character and a start of 3 drops two.
-                    If Not IsNothing(serie_name) AndAlso serie_name.Substring(0, 1) = "X" Then
+                    If Not IsNothing(serie_name) AndAlso serie_name <> "" AndAlso serie_name.Substring(0, 1) = "X" Then
                         strSQL = String.Format("update {0} set nocontrol = substring(rtrim(ltrim(nocontrol)),2,50) , nodeorden = substring(rtrim(ltrim(nodeorden)),2,50) where extranumerico7 = {1}", oBookInfo.HeaderTableName, num_doc)
                     Else
                         strSQL = String.Format("update {0} set extranumericodet10 = substring(rtrim(ltrim(str(extranumericodet10))),3,50) where extranumericodet7 = {1} ", oBookInfo.DetailTableName, num_doc)
@@ -818,8 +818,13 @@ Public Class xFEC500213
             Application.DoEvents()
             Dim oDataView1 As New DataView(dtOperationTable)
             ' The grid shows only rows that are not generated (null or not equal to 1) and whose
-            ' Serie equals SerieBoletos, so rows of other series never appear here.
-            oDataView1.RowFilter = String.Format("(isGenerated<>1 or isGenerated is null) and Serie = '{0}'", RenvovikOnQConfigInfo.SerieBoletos)
+            ' Serie equals SerieBoletos, so rows of other series never appear here. Without the OnQ
+            ' configuration the serie condition is left out.
+            If RenvovikOnQConfigInfo Is Nothing Then
+                oDataView1.RowFilter = "(isGenerated<>1 or isGenerated is null)"
+            Else
+                oDataView1.RowFilter = String.Format("(isGenerated<>1 or isGenerated is null) and Serie = '{0}'", RenvovikOnQConfigInfo.SerieBoletos)
+            End If
 
             GridControl1.DataSource = oDataView1
             Application.DoEvents()
@@ -1064,7 +1069,7 @@ Public Class xFEC500213
     Private Sub BarLargeButtonItem2_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarLargeButtonItem2.ItemClick
         Dim dlg As New xFEC540011
         If Not Me.Parent Is Nothing Then
-            dlg.MdiParent = DirectCast(Me.Parent, Form)
+            dlg.MdiParent = Me.MdiParent
             dlg.ViewSeries = String.Format("'{0}'", RenvovikOnQConfigInfo.SerieBoletos)
             dlg.Show()
         Else
@@ -1076,7 +1081,7 @@ Public Class xFEC500213
     Private Sub BarLargeButtonItemPendientes_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarLargeButtonItemPendientes.ItemClick
         Dim dlg As New xFEC510010
         If Not Me.Parent Is Nothing Then
-            dlg.MdiParent = DirectCast(Me.Parent, Form)
+            dlg.MdiParent = Me.MdiParent
             dlg.ViewSeries = String.Format("'{0}'", RenvovikOnQConfigInfo.SerieBoletos)
             dlg.Show()
         Else
