@@ -60,7 +60,6 @@ Public Class xFEC500215
         ' The first character becomes the starting letter, unless the text is numeric, in which
         ' case the letter is "A".
         letra = CType(IIf(IsNumeric(ConsumoLabelControl.Text), "A", ConsumoLabelControl.Text.Substring(0, 1)), String)
-        ConsumoLabelControl.Text = CType(IIf(IsNumeric(ConsumoLabelControl.Text), ConsumoLabelControl.Text.Substring(1), ConsumoLabelControl.Text), String)
 
         ' Caps the count so the last letter never passes Z. For example, "A" allows 26 and "C"
         ' allows 24.
