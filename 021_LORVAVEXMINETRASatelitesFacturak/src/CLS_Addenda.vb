@@ -90,6 +90,7 @@ Public Class CLS_Addenda
             Dim adendas As CLS_AddendaInfo = SelectAddenda(ComprobanteInfo.ReceptorRfc, ComprobanteInfo.OperationType, 0)
             If adendas IsNot Nothing Then
                 VerifyAddendaInfo(ComprobanteInfo, adendas)
+                Return True
             Else
                 MessageBox.Show("Este cliente no tiene ninguna configuración de Addenda.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return False
