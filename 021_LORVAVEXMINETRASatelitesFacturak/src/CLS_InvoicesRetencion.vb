@@ -285,6 +285,7 @@ Public Class CLS_Prompt
 
         Dim dialogResult As DialogResult = form.ShowDialog()
         value = textBox.Text
+        form.Dispose()
         Return dialogResult
     End Function
 End Class
