@@ -370,4 +370,41 @@ Public Class HostJobTests
         Assert.True(stored.SeEnviaAlGenerar)
         Assert.Equal(4, stored.NoDecimalesCFD)
     End Sub
+
+    ' xFEC500214 (a parking invoice from tickets): two tickets, "101,102", for 232 with IVA 16 are saved as one pre-invoice of
+    ' two lines of 100, subtotal 200 and total 232, then opened for review (xFEC500211).
+    <Fact>
+    Public Sub ParkingTickets_SaveTheWholeAmount()
+        Dim folder = NewFolder(1)
+        Dim cs = Server & Path.GetFileName(folder)
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        ' Branch 1, which the screen bills from.
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_SucursalBAL.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Nombre", "Matriz")}, Nothing, cs)
+        Dim reviewed As CLS_OperacionInfo = Nothing
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired AndAlso Not TypeOf f Is xFEC500214 Then
+                                                 If TypeOf f Is xFEC500211 Then reviewed = CType(f, xFEC500211).OperationInfo
+                                                 f.Close()
+                                             End If
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC500214 With {.RenvovikOnQConfigInfo = New EntityObjects.Interfaces.CLS_GalbedexOnQInfo With {.SerieBoletos = "A", .IVA = 16}}
+                screen.Show()
+                CType(Member(screen, "TextEditDescripcion"), DevExpress.XtraEditors.TextEdit).Text = "101,102"
+                CType(Member(screen, "SpinEditValorUnitario"), DevExpress.XtraEditors.SpinEdit).Value = 232D
+                CType(Member(screen, "SimpleButtonGuardar"), DevExpress.XtraEditors.SimpleButton).PerformClick()
+            End Using
+            Assert.NotNull(reviewed)
+            Dim op = New CLS_OperacionBAL With {.ConnectionString = cs}.GetOperacion(New CLS_SerieBAL().GetSeriesBySerie("A"), reviewed.Id)
+            Assert.Equal(2, op.Detalle.Count)
+            Assert.Equal({200D, 232D}, {Math.Round(op.Subtotal, 2), Math.Round(op.TotalImporte, 2)})
+        Finally
+            RemoveHandler Application.Idle, closer
+            LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
+        End Try
+    End Sub
 End Class
