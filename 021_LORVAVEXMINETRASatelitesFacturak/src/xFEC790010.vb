@@ -105,9 +105,10 @@ Public Class xFEC790010
         Try
             ' The series is created in a modal form, and the list is reloaded afterwards even if
             ' nothing was saved.
-            Dim form As New xFEC240112
-            form.Text = "Alta de Serie"
-            form.ShowDialog(Me)
+            Using form As New xFEC240112
+                form.Text = "Alta de Serie"
+                form.ShowDialog(Me)
+            End Using
 
             XFolios2.InitData()
         Catch ex As Exception
