@@ -127,9 +127,10 @@ Public Class xFEC790010
         Try
             ' XFolios2 is reloaded after the dialog closes, whatever its result, so a newly added
             ' serie appears.
-            Dim dlg As New xFEC240112
-            dlg.Text = "Alta de Serie"
-            dlg.ShowDialog(Me)
+            Using dlg As New xFEC240112
+                dlg.Text = "Alta de Serie"
+                dlg.ShowDialog(Me)
+            End Using
             XFolios2.InitData()
         Catch ex As Exception
             MessageBox.Show(String.Format("AddFolios33SimpleButton_Click_1: {0}", ex.Message))
