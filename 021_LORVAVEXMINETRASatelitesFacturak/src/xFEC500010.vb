@@ -92,6 +92,7 @@ Public Class xFEC500010
                     Dim ModalDateForm As New xFEC520010
                     DResult = ModalDateForm.ShowDialog(Me)
                     TempOperationDate = ModalDateForm.SelectedDate
+                    ModalDateForm.Dispose()
                 Else
                     DResult = Windows.Forms.DialogResult.OK
                     TempOperationDate = Date.Now
