@@ -249,6 +249,7 @@ Public Class xFEC500213
                 Dim DateDlg As New xFEC520010()
                 exitDialog = DateDlg.ShowDialog(Me)
                 DateResult = DateDlg.SelectedDate
+                DateDlg.Dispose()
 
             Else
                 exitDialog = Windows.Forms.DialogResult.OK
