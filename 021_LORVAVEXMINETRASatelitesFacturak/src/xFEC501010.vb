@@ -310,6 +310,7 @@ Public Class xFEC501010
                     Dim FhaEmisionForm As New xFEC520010()
                     SelectedFhaEmision = FhaEmisionForm.ShowDialog(Me)
                     dFHA_EMISION = FhaEmisionForm.SelectedDate
+                    FhaEmisionForm.Dispose()
                 Else
                     SelectedFhaEmision = Windows.Forms.DialogResult.OK
                     dFHA_EMISION = Date.Now
