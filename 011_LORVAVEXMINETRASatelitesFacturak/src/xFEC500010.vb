@@ -131,6 +131,7 @@ Public Class xFEC500010
                     Dim selDate As New xFEC520010
                     dlgResult = selDate.ShowDialog(Me)
                     dfechaFactura = selDate.SelectedDate
+                    selDate.Dispose()
                 Else
                     dlgResult = Windows.Forms.DialogResult.OK
                     dfechaFactura = Date.Now
