@@ -216,6 +216,7 @@ Public Class xFEC500213
                     Dim fechaFacturacionForm As New xFEC520010
                     Result = fechaFacturacionForm.ShowDialog(Me)
                     FechaFacturacion = fechaFacturacionForm.SelectedDate
+                    fechaFacturacionForm.Dispose()
                 Else
                     Result = DialogResult.OK
                     FechaFacturacion = DateTime.Now()
