@@ -311,6 +311,7 @@ Public Class xFEC501010
                     xFEC520010 = New xFEC520010
                     dr = xFEC520010.ShowDialog(Me)
                     Fha_Factura = xFEC520010.SelectedDate
+                    xFEC520010.Dispose()
                 Else
                     dr = Windows.Forms.DialogResult.OK
                     Fha_Factura = Date.Now
