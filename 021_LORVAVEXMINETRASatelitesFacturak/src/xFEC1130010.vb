@@ -489,12 +489,12 @@ Public Class xFEC1130010
             ComplementoId = CType(Me.TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), System.Data.DataRowView).Row("ID").ToString
             Mensaje = String.Format("¿Desea eliminar el [{0}] ?", CType(Me.TempGridCheckMarksSelectionComplemento.GetSelectedRow(0), System.Data.DataRowView).Row("Complemento").ToString)
             If DialogResult.OK = MessageBox.Show(Mensaje, "Complementos", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) Then
-                ' The grid row index j is also used as the row index in DtComplementos. This
-                ' relies on the grid showing rows in table order.
+                ' The grid row index j is turned into its DtComplementos index, so a sorted grid
+                ' removes the right row.
                 For j As Integer = 0 To Me.GridViewComplementos.DataRowCount - 1
 
                     If Me.GridViewComplementos.GetRowCellValue(j, "ID") = ComplementoId Then
-                        Me.DtComplementos.Rows.RemoveAt(j)
+                        Me.DtComplementos.Rows.RemoveAt(Me.GridViewComplementos.GetDataSourceRowIndex(j))
                         Dim totalRow As Integer = DtDocRelacionados.Rows.Count - 1
                         ' A complement can exist before any payment was generated for it.
                         If PagoComplementoIds.Contains(ComplementoId) Then
