@@ -491,9 +491,9 @@ Public Class xFEC1130010
 
                 For row As Integer = 0 To GridViewComplementos.DataRowCount - 1
                     If GridViewComplementos.GetRowCellValue(row, "ID") = IDSelect Then
-                        ' The grid row index is used as the DtComplementos index, so grid order
-                        ' must match table order for the right complement to be removed.
-                        DtComplementos.Rows.RemoveAt(row)
+                        ' The grid row index is turned into its DtComplementos index, so a sorted
+                        ' grid removes the right row.
+                        DtComplementos.Rows.RemoveAt(GridViewComplementos.GetDataSourceRowIndex(row))
                         TotalRowDocRel = DtDocRelacionados.Rows.Count - 1
 
                         If PagoComplementoIds.Contains(IDSelect) Then
