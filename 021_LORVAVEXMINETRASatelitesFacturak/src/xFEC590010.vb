@@ -136,7 +136,11 @@ Public Class xFEC590010
         Dim fields As String
         fields = String.Format("{0}", "Note")
         dtt = tr.GetTiposRelacionesTable(fields, String.Format("{0} in ('{1}')", "Code", TipoRelacionLookUpEdit.EditValue))
-        MemoEdit1.Text = dtt.Rows(0)("Note")
+        If dtt IsNot Nothing AndAlso dtt.Rows.Count > 0 Then
+            MemoEdit1.Text = dtt.Rows(0)("Note")
+        Else
+            MemoEdit1.Text = ""
+        End If
 
         If TipoRelacionLookUpEdit.EditValue <> "01" Then
             Me.GridView1.Columns("Monto").Visible = False
