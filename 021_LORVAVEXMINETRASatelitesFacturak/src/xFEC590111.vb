@@ -147,8 +147,12 @@ Public Class xFEC590111
         ' Single quotes are doubled so the code can sit inside the filter string.
         tipoRelacionTable = tipoRelacionBal.GetTiposRelacionesTable(columns, String.Format("{0} in ('{1}')", "Code", Replace(CStr(TipoRelacionLookUpEdit.EditValue), "'", "''")))
 
-        ' The code must exist in the table; an empty result throws here.
-        MemoEdit1.Text = tipoRelacionTable.Rows(0)("Note")
+        ' A cleared lookup or a code without a note row leaves the note empty.
+        If tipoRelacionTable IsNot Nothing AndAlso tipoRelacionTable.Rows.Count > 0 Then
+            MemoEdit1.Text = tipoRelacionTable.Rows(0)("Note")
+        Else
+            MemoEdit1.Text = ""
+        End If
 
     End Sub
 
