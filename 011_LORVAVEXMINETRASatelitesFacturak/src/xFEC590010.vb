@@ -130,10 +130,14 @@ Public Class xFEC590010
         Dim ColumnsValues As String
         ColumnsValues = String.Format("{1}", "", "Note")
 
-        ' Example filter: "Code in ('01')". Rows(0) needs the selected code to exist in the table.
+        ' Example filter: "Code in ('01')". A cleared lookup or a code without a note row leaves the note empty.
         dtTRel = TipoRelacionBAL.GetTiposRelacionesTable(ColumnsValues, String.Format("{1} in ('{2}')", "", "Code", TipoRelacionLookUpEdit.EditValue))
 
-        MemoEdit1.Text = dtTRel.Rows(0)("Note")
+        If dtTRel IsNot Nothing AndAlso dtTRel.Rows.Count > 0 Then
+            MemoEdit1.Text = dtTRel.Rows(0)("Note")
+        Else
+            MemoEdit1.Text = ""
+        End If
 
         ' Monto can be seen and edited only under relation 01.
         If TipoRelacionLookUpEdit.EditValue <> "01" Then
