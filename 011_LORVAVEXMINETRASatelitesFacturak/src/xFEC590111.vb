@@ -77,8 +77,12 @@ Public Class xFEC590111
         Dim selectFields As String = "Note"
         dt = b.GetTiposRelacionesTable(selectFields, filters)
 
-        ' Rows(0) requires the chosen code to exist in the relation table.
-        MemoEdit1.Text = CStr(dt.Rows(0).Item("Note"))
+        ' A cleared lookup or a code without a note row leaves the note empty.
+        If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
+            MemoEdit1.Text = CStr(dt.Rows(0).Item("Note"))
+        Else
+            MemoEdit1.Text = ""
+        End If
     End Sub
 
     Private Sub AgregarBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles GuardarBarButtonItem.ItemClick
