@@ -167,7 +167,7 @@ Public Class xFEC610014
                                 StartProcessBarLargeButtonItem.PerformClick()
                             End If
                         Else
-                            MessageBox.Show("No se ha configurado [Interfaz Recepcion].", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                            SaveLog("No se ha configurado [Interfaz Recepcion].")
                             Close()
                         End If
                     End If
@@ -198,12 +198,13 @@ Public Class xFEC610014
                                                                                                 "xml",
                                                                                                 True)
                 For Each filename In fileNames
-                    ' Paths over 250 characters are cut to the first 150 characters plus the last
+                    ' Paths over 250 characters are cut to the first 150 characters (more when the
+                    ' folder is longer, so the folder stays whole) plus the last
                     ' 4, which keeps ".xml". For example, a 260-character path becomes 154
                     ' characters. If a file with the shorter name already exists, the file is left
                     ' where it is and loaded under its long name.
                     If filename.Length > 250 Then
-                        Dim FileNamewthouExtension = filename.Substring(0, 150)
+                        Dim FileNamewthouExtension = filename.Substring(0, Math.Max(150, System.IO.Path.GetDirectoryName(filename).Length + 2))
                         Dim fileExtension = filename.Substring(filename.Length - 4, 4)
                         Dim filename2 = FileNamewthouExtension + fileExtension
                         Dim newFile = New FileInfo(filename2)
@@ -401,6 +402,7 @@ Public Class xFEC610014
                     MessageBox.Show(String.Format("ValForBarLargeButtonItem_ItemClick: {0}{1}{2}", ex.Message, vbNewLine, ex.StackTrace))
                 End If
             Finally
+                Forzar = False
                 XtraProgressControl1.Visible = False
                 SetProgramMessage("")
                 bEnableEvents = True
@@ -726,6 +728,8 @@ Public Class xFEC610014
         Catch ex As Exception
             If Not m_AutoProcess Then
                 MessageBox.Show(String.Format("SendResponseToSuppliers: {0}", ex.Message))
+            Else
+                SaveLog(String.Format("SendResponseToSuppliers: {0}", ex.Message))
             End If
         End Try
     End Sub
@@ -765,7 +769,7 @@ Public Class xFEC610014
             If Not m_AutoProcess Then
                 MessageBox.Show(String.Format("SendReportToAdministrator: {0}", ex.Message))
             Else
-                CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Information, "Application")
+                CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
@@ -815,6 +819,7 @@ Public Class xFEC610014
 
             ' The progress control follows the Maximum, Minimum and Value columns of
             ' ImportCFDBAL.ProgressTable through data binding.
+            XtraProgressControl1.DataBindings.Clear()
             XtraProgressControl1.DataBindings.Add("MaxValue", ImportCFDBAL.ProgressTable, "Maximum")
             XtraProgressControl1.DataBindings.Add("MinValue", ImportCFDBAL.ProgressTable, "Minimum")
             XtraProgressControl1.DataBindings.Add("Value", ImportCFDBAL.ProgressTable, "Value")
@@ -831,7 +836,7 @@ Public Class xFEC610014
             ' handler such as Load.
             bEnableEvents = True
             Me.Cursor = Cursors.Default
-            XtraProgressControl1.Dispose()
+            XtraProgressControl1.Visible = False
         End Try
     End Sub
 
@@ -1069,6 +1074,13 @@ Public Class xFEC610014
             ImportCFDBAL.LoadSupplierInfo()
             Do While Not isLastVisibleRow
                 Dim dr As DataRow = XtraImportCFDGrid1.ValidateFilesGridView.GetFocusedDataRow()
+                If dr Is Nothing Then
+                    Dim rowHandle As Integer = XtraImportCFDGrid1.ValidateFilesGridView.FocusedRowHandle
+                    isLastVisibleRow = XtraImportCFDGrid1.ValidateFilesGridView.IsLastVisibleRow
+                    XtraImportCFDGrid1.ValidateFilesGridView.MoveNext()
+                    If XtraImportCFDGrid1.ValidateFilesGridView.FocusedRowHandle = rowHandle Then Exit Do
+                    Continue Do
+                End If
 
                 SplashScreenManager1.SetWaitFormCaption(String.Format("Importando factura {0} de {1}", Counter, Total))
                 SplashScreenManager1.SetWaitFormDescription("Espere un momento por favor...")
@@ -1104,7 +1116,7 @@ Public Class xFEC610014
                         Try
                             If Not System.IO.File.Exists(CFDFileName) Then
                                 Dim encoding As New UTF8Encoding
-                                Dim data As Byte() = encoding.GetBytes(CFDFileName)
+                                Dim data As Byte() = encoding.GetBytes(dr("CFDXMLString").ToString)
                                 CLS_FileAccess.WriteFile(CFDFileName, data)
                             End If
 
@@ -1298,7 +1310,11 @@ Public Class xFEC610014
                 End Try
             Loop
         Catch ex As Exception
-
+            If m_AutoProcess Then
+                SaveLog(String.Format("Import: {0}", ex.Message))
+            Else
+                MessageBox.Show(String.Format("Import: {0}", ex.Message))
+            End If
         End Try
 
         Try
