@@ -619,9 +619,11 @@ Public Class xFEC610015
             End If
 
         Catch ex As Exception
-            ' In auto mode, errors here are dropped without any message.
+            ' In auto mode, errors here are written to the event log instead of a message.
             If Not m_AutoProcess Then
                 MessageBox.Show($"SendResponseToSuppliers: {ex.Message}")
+            Else
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog($"[Valida.NET: {ex.Message}]", "Minetra", EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
@@ -661,7 +663,7 @@ Public Class xFEC610015
             If Not m_AutoProcess Then
                 MessageBox.Show($"SendReportToAdministrator: {ex.Message}")
             Else
-                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog($"[Valida.NET: {ex.Message}]", "Minetra", EventLogEntryType.Information, "Application")
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog($"[Valida.NET: {ex.Message}]", "Minetra", EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
@@ -712,6 +714,7 @@ Public Class xFEC610015
             If IO.Directory.Exists(IIf(Path <> "", Path, gGeneralConfig.ImportInputDirectory)) Then
                 ImportCFDBAL.LoadFilesFromDirectory(IIf(Path <> "", Path, gGeneralConfig.ImportInputDirectory))
             End If
+            XtraProgressControl1.DataBindings.Clear()
             XtraProgressControl1.DataBindings.Add("MaxValue", ImportCFDBAL.ProgressTable, "Maximum")
             XtraProgressControl1.DataBindings.Add("MinValue", ImportCFDBAL.ProgressTable, "Minimum")
             XtraProgressControl1.DataBindings.Add("Value", ImportCFDBAL.ProgressTable, "Value")
@@ -721,7 +724,6 @@ Public Class xFEC610015
             SetProgramMessage()
             Me.bEnableEvents = True
             Me.Cursor = Cursors.Default
-            XtraProgressControl1.Dispose()
         End Try
     End Sub
 
@@ -816,7 +818,7 @@ Public Class xFEC610015
                             End If
 
                             dr("Imported") = CInt(eImportStatusCFD.Pendientes)
-                            drNew("IsResultSent") = DBNull.Value
+                            dr("IsResultSent") = DBNull.Value
                             ' With FTP enabled, a valid XML is copied to an FTP\<EmisorRFC> folder
                             ' under its own folder. For example, C:\in\A1.xml from issuer X goes
                             ' to C:\in\FTP\X\A1.xml.
@@ -842,7 +844,7 @@ Public Class xFEC610015
                             dr("IsValid") = False
                             dr("ResultMessage") = ex.Message
                             dr("Imported") = CInt(eImportStatusCFD.Pendientes)
-                            drNew("IsResultSent") = DBNull.Value
+                            dr("IsResultSent") = DBNull.Value
                         End Try
 
                     End If
@@ -937,12 +939,12 @@ Public Class xFEC610015
                     Dim IsValid As Boolean = ImportCFDBAL.IsValidForImport(ImportCFDBAL.LoadComprobante(CFDFileName, CFDVersion), dr, NumDoc, Forzar, False, Nothing)
                     If IsValid Or Forzar Then
                         ' Errors in the import, Zalrevik export and cancellation steps are
-                        ' swallowed here. The later per-row steps still run for this row.
+                        ' passed to the row's outer handler, and the later per-row steps are skipped.
                         Try
 
 
                             If Not System.IO.File.Exists(CFDFileName) Then
-                                LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(CFDFileName, New System.Text.UTF8Encoding().GetBytes(CFDFileName))
+                                LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(CFDFileName, New System.Text.UTF8Encoding().GetBytes(dr.Item("CFDXMLString").ToString))
                             End If
                             If ImportCFDBAL.ImportCFD(CFDFileName, CFDVersion, dr, "1", False, Nothing) Then
                                 ImportCFDBAL.SetVerificationStatus(dr, eImportStatusCFD.Importadas, True, "Documento importado correctamente")
@@ -1005,7 +1007,7 @@ Public Class xFEC610015
                                 End If
                             End If
                         Catch ex As Exception
-
+                            Throw
                         End Try
 
 
@@ -1117,9 +1119,13 @@ Public Class xFEC610015
                 End Try
             End While
         Catch ex As Exception
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
+            Throw
         End Try
-        ' Closed in its own Try, so a failure here never escapes Import. This includes the case
-        ' where an early exception happened before the wait form was shown.
+        ' Closed in its own Try, so a failure here never escapes Import. On an earlier exception
+        ' the wait form is closed in the Catch above before it is rethrown.
         Try
             SplashScreenManager1.CloseWaitForm()
         Catch ex As Exception
