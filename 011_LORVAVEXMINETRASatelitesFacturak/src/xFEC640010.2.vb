@@ -234,9 +234,9 @@ Partial Public Class xFEC640010
 
                 If Me.FormIsValid Then
 
-                    ' Connection settings are saved only when GenericSQL is the chosen type;
-                    ' InterfazConfig is saved for every type.
-                    If Me.InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL Then
+                    ' Connection settings are saved only when GenericSQL or XMLQR is the chosen
+                    ' type; InterfazConfig is saved for every type.
+                    If Me.InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL Or Me.InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.XMLQR Then
                         Me.InterfaseCtrL_SQLDatabaseConnectionXtraUserControl.Save()
                     End If
 
