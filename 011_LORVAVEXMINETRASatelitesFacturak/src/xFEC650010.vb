@@ -126,19 +126,20 @@ Public Class xFEC650010
     End Sub
 
     Private Sub mWATCHER_FileWatchError(ErrorMsg As String) Handles mWATCHER.FileWatchError
-        LogEvent(String.Format("Ocurrio un error en el objeto mWATCHER ({0}).", ErrorMsg.Trim), EventLogEntryType.Information)
+        LogEvent(String.Format("Ocurrio un error en el objeto mWATCHER ({0}).", ErrorMsg.Trim), EventLogEntryType.Error)
     End Sub
 
     Private Sub LogEvent(ByVal Mensaje As String, _
             Optional ByVal EventType As System.Diagnostics.EventLogEntryType = System.Diagnostics.EventLogEntryType.Information)
-        Dim objAuEventLog As New System.Diagnostics.EventLog
-        ' Registering a new event source needs administrative rights. It is skipped once the
-        ' source exists.
-        If Not EventLog.SourceExists("FacturakService") Then
-            EventLog.CreateEventSource("FacturakService", "FacturakLog")
-        End If
-        objAuEventLog.Source = "FacturakService"
-        objAuEventLog.WriteEntry(Mensaje, EventType)
+        Using objAuEventLog As New System.Diagnostics.EventLog
+            ' Registering a new event source needs administrative rights. It is skipped once the
+            ' source exists.
+            If Not EventLog.SourceExists("FacturakService") Then
+                EventLog.CreateEventSource("FacturakService", "FacturakLog")
+            End If
+            objAuEventLog.Source = "FacturakService"
+            objAuEventLog.WriteEntry(Mensaje, EventType)
+        End Using
     End Sub
 
 End Class
