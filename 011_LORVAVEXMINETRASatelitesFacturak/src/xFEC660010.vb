@@ -407,21 +407,23 @@ Public Class xFEC660010
                     'Impuestos
                     If cfd.Impuestos IsNot Nothing AndAlso cfd.Impuestos.Retenciones IsNot Nothing _
                     AndAlso cfd.Impuestos.Retenciones.Count > 0 Then
+                        .IsrRetenido = 0
+                        .IvaRetenido = 0
                         For Each retencion In cfd.Impuestos.Retenciones
                             ' A retention whose impuesto converts to 0 goes to IsrRetenido and any
-                            ' other to IvaRetenido. Both totals are added to, not reset, so they
-                            ' start from the values loaded with op.
+                            ' other to IvaRetenido. Both totals are reset before the loop and then
+                            ' added to.
                             If CInt(retencion.impuesto) = 0 Then
-                                .IsrRetenido += retencion.importe
+                                .IsrRetenido += retencion.importe * .Paridad
                             Else
-                                .IvaRetenido += retencion.importe
+                                .IvaRetenido += retencion.importe * .Paridad
                             End If
                         Next
                     End If
                     If cfd.Impuestos IsNot Nothing AndAlso cfd.Impuestos.Traslados IsNot Nothing _
                     AndAlso cfd.Impuestos.Traslados.Count > 0 Then
                         ' Only the first transferred tax is read.
-                        .TasaIva = cfd.Impuestos.Traslados.Item(0).tasa * .Paridad
+                        .TasaIva = cfd.Impuestos.Traslados.Item(0).tasa
                         .TotalIva = cfd.Impuestos.Traslados.Item(0).importe * .Paridad
                     End If
                     .TotalImporte = cfd.total * .Paridad
