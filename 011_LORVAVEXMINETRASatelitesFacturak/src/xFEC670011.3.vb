@@ -95,7 +95,7 @@ Partial Public Class xFEC670011
                     ' the default. This must run before the binding further down so the bound
                     ' lookup shows it.
                     If CuentaPagoDefaultLookUpEdit IsNot Nothing AndAlso dtCuentaPago IsNot Nothing AndAlso dtCuentaPago.Rows.Count = 1 AndAlso String.IsNullOrEmpty(GeneralConfigInfo.CuentaPagoDefault) Then
-                        GeneralConfigInfo.CuentaPagoDefault = dtCuentaPago.Rows(0).Item(1).ToString.Trim
+                        GeneralConfigInfo.CuentaPagoDefault = dtCuentaPago.Rows(0).Item(3).ToString.Trim
                     End If
 
                     Me.CFDVersionComboBoxEdit.SelectedItem = GeneralConfigInfo.CFDVersion.ToString
