@@ -222,14 +222,16 @@ Partial Public Class xFEC670011
         ' F4 and double-click both open the same format dialog. Its result is not read back into
         ' this field.
         If e.KeyCode = Keys.F4 Then
-            Dim frm As New xFEC250012
-            frm.ShowDialog()
+            Using frm As New xFEC250012
+                frm.ShowDialog()
+            End Using
         End If
     End Sub
 
     Private Sub txtFormatOutputName_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles txtFormatOutputName.DoubleClick
-        Dim frm As New xFEC250012
-        frm.ShowDialog()
+        Using frm As New xFEC250012
+            frm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub IdProyectoHistrorialButtonEdit_ButtonClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles IdProyectoHistrorialButtonEdit.ButtonClick
