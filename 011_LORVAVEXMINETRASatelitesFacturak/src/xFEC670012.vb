@@ -65,9 +65,12 @@ Public Class xFEC670012
             LoadCompanyInformation()
 
         Catch ex As Exception
-            ' A failure is only reported, and the form stays open with whatever bindings were
-            ' added before the error.
+            ' A failure is reported. When the general configuration itself could not be loaded,
+            ' the form is closed, as there is nothing to edit or save.
             MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            If GeneralConfigInfo Is Nothing Then
+                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+            End If
         End Try
     End Sub
 
