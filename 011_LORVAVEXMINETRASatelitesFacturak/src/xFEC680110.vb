@@ -61,6 +61,7 @@ Public Class xFEC680110
                     AttachResultFileCheckEdit.DataBindings.Add("Checked", gInterfaseBetaConfig, "AttachResultFile")
 
                 Catch ex As Exception
+                    SaveBarLargeButtonItem.Enabled = False
                     MessageBox.Show(String.Format("xFEC680010_Activated: {0}", ex.Message))
                 Finally
                     SetProgramMessage("")
@@ -161,8 +162,8 @@ Public Class xFEC680110
                 Return False
             End If
 
-            ' The address is checked even when sending results by e-mail is off.
-            If (Not CLS_Email.IsValidEmailAddress(EmailForResultsTextEdit.Text)) Then
+            ' The address is checked only when sending results by e-mail is on.
+            If (SendEmailResultsCheckEdit.Checked AndAlso Not CLS_Email.IsValidEmailAddress(EmailForResultsTextEdit.Text)) Then
                 MessageBox.Show("Debe escribir un correo electrónico válido.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 EmailForResultsTextEdit.Focus()
                 Return False
