@@ -74,7 +74,7 @@ Public Class xFEC690010
         If Not (CtrlTipoCfd Is Nothing) Then
             ' The hidden numeric field is kept in step with the dropdown, so anything reading it
             ' sees the chosen Id (1, 2 or 3) as text.
-            CtrlTipoCfd.txtField.Text = CStr(TryCast(sender, LookUpEdit).EditValue)
+            CtrlTipoCfd.txtField.Text = Convert.ToString(TryCast(sender, LookUpEdit).EditValue)
         End If
 
     End Sub
