@@ -53,7 +53,12 @@ Public Class xFEC700010
                             obj.Id *= -1
 
                             Dim oAddendaBAL As New BusinessLayer.CLS_AddendaBAL
-                            oAddendaBAL.Save(obj)
+                            Try
+                                oAddendaBAL.Save(obj)
+                            Catch
+                                obj.Id *= -1
+                                Throw
+                            End Try
 
                             LoadDatasource()
 
