@@ -204,15 +204,19 @@ Public Class xFEC700011
     ''' </summary>
     Private Sub SpinEditAddendaBook_EditValueChanged(sender As Object, e As EventArgs) Handles AddendaBookLookupEdit.EditValueChanged
         Dim dt As New DataTable
-        dt = CoreFoundation.eBook.BusinessLayer.CLS_View.GetSimpleHelpTable(CInt(AddendaBookLookupEdit.EditValue))
+        Dim bookId As Integer = 0
+        If AddendaBookLookupEdit.EditValue IsNot Nothing AndAlso Not IsDBNull(AddendaBookLookupEdit.EditValue) Then
+            bookId = CInt(AddendaBookLookupEdit.EditValue)
+        End If
+        dt = CoreFoundation.eBook.BusinessLayer.CLS_View.GetSimpleHelpTable(bookId)
 
-        If AddendaBookLookupEdit.EditValue > 0 AndAlso dt IsNot Nothing Then
+        If bookId > 0 AndAlso dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
             If Not IsDBNull(dt.Rows(0)(0)) Then
                 AddendaViewLookupEdit.Properties.DataSource = dt
                 AddendaViewLookupEdit.Properties.DisplayMember = "desc_doc"
                 AddendaViewLookupEdit.Properties.ValueMember = "cve_doc"
 
-                AddendaViewLookupEdit.Hide()
+                AddendaViewLookupEdit.Show()
             End If
         Else
             ' A book of 0, or no table returned, clears the view list and refreshes the shown
@@ -352,17 +356,18 @@ Public Class xFEC700011
     End Sub
 
     ''' <summary>
-    ''' Runs on every change of Checked, whether the user or the binding makes it, and does not
-    ''' consult bEnableEvents. Each change first clears the type, book, view and retail-detail
-    ''' fields.
+    ''' Runs on every change of Checked, whether the user or the binding makes it. A change made
+    ''' while bEnableEvents is True first clears the type, book, view and retail-detail fields.
     ''' </summary>
     Private Sub AddendaGeneralCheckEdit_CheckedChanged(sender As Object, e As EventArgs) Handles AddendaGeneralCheckEdit.CheckedChanged
         Try
-            TipoComprobanteButtonEdit.Text = String.Empty
-            AddendaTypeLookupEdit.Text = String.Empty
-            AddendaBookLookupEdit.Text = 0
-            AddendaViewLookupEdit.Text = String.Empty
-            AddendaComplementoCheckEdit.Checked = False
+            If bEnableEvents Then
+                TipoComprobanteButtonEdit.Text = String.Empty
+                AddendaTypeLookupEdit.Text = String.Empty
+                AddendaBookLookupEdit.Text = 0
+                AddendaViewLookupEdit.Text = String.Empty
+                AddendaComplementoCheckEdit.Checked = False
+            End If
 
             ' A general addenda uses the company's own RFC and legal name, so the per-customer
             ' selectors are disabled.
@@ -405,11 +410,11 @@ Public Class xFEC700011
             ' DBNull in the lookups is replaced with 0 before committing, so the row stores 0, as
             ' a new record does, rather than null.
             If IsDBNull(AddendaTypeLookupEdit.EditValue) Then
-                AddendaTypeLookupEdit.Properties.ValueMember = 0
+                AddendaTypeLookupEdit.Properties.ValueMember = "NUM_DOC"
                 AddendaTypeLookupEdit.EditValue = 0
             End If
             If IsDBNull(AddendaBookLookupEdit.EditValue) Then
-                AddendaBookLookupEdit.Properties.ValueMember = 0
+                AddendaBookLookupEdit.Properties.ValueMember = "cve_bloq"
                 AddendaBookLookupEdit.EditValue = 0
             End If
             If IsDBNull(AddendaViewLookupEdit.EditValue) Then
@@ -511,11 +516,12 @@ Public Class xFEC700011
 
                                 ' Started through the shell, so the file opens in the program
                                 ' associated with its extension.
-                                Dim p As New Process()
-                                Dim psi As New ProcessStartInfo(Path)
-                                psi.WorkingDirectory = RootPath
-                                p.StartInfo = psi
-                                p.Start()
+                                Using p As New Process()
+                                    Dim psi As New ProcessStartInfo(Path)
+                                    psi.WorkingDirectory = RootPath
+                                    p.StartInfo = psi
+                                    p.Start()
+                                End Using
                             End If
                         Catch ex As Exception
 
