@@ -126,21 +126,24 @@ Public Class xFEC710010
     End Sub
 
     ''' <summary>
-    ''' Same steps as the Edit button, but without the bEnableEvents guard, the status message or a
-    ''' Try block.
+    ''' Same steps as the Edit button, but without the bEnableEvents guard or the status message.
     ''' </summary>
     Private Sub PrintRulesGridControl_DoubleClick(sender As Object, e As EventArgs) Handles PrintRulesGridControl.DoubleClick
-        If Me.PrintRulesGridControl.DataSource Is Nothing Then Exit Sub
-        If Me.PrintRulesGridView.RowCount <= 0 Then Exit Sub
-        If Me.PrintRulesGridView.GetFocusedRow() Is Nothing Then Exit Sub
-        Dim numDoc As Integer = CInt(Me.PrintRulesGridView.GetFocusedRowCellValue(Me.GridColumnId1))
-        Dim printRuleBAL As CLS_PrintRuleBAL = New CLS_PrintRuleBAL()
-        Dim rule As CLS_RuleInfo = printRuleBAL.GetPrintRule(numDoc)
-        Using frm As xFEC830010 = New xFEC830010()
-            frm.Ruler_Info = rule
-            frm.ShowDialog()
-            GetPrintRulesDataSource()
-        End Using
+        Try
+            If Me.PrintRulesGridControl.DataSource Is Nothing Then Exit Sub
+            If Me.PrintRulesGridView.RowCount <= 0 Then Exit Sub
+            If Me.PrintRulesGridView.GetFocusedRow() Is Nothing Then Exit Sub
+            Dim numDoc As Integer = CInt(Me.PrintRulesGridView.GetFocusedRowCellValue(Me.GridColumnId1))
+            Dim printRuleBAL As CLS_PrintRuleBAL = New CLS_PrintRuleBAL()
+            Dim rule As CLS_RuleInfo = printRuleBAL.GetPrintRule(numDoc)
+            Using frm As xFEC830010 = New xFEC830010()
+                frm.Ruler_Info = rule
+                frm.ShowDialog()
+                GetPrintRulesDataSource()
+            End Using
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+        End Try
     End Sub
 
     ''' <summary>
@@ -162,6 +165,7 @@ Public Class xFEC710010
         ' The list reloads after the modal reorder dialog closes, so any change made there is
         ' shown.
         submitFrm.ShowDialog()
+        submitFrm.Dispose()
         GetPrintRulesDataSource()
     End Sub
 
