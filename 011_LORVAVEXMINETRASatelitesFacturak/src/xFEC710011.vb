@@ -171,6 +171,9 @@ Public Class xFEC710011
                 End If
 
                 FrmRptDesign = New xFERV00010
+                Dim _Designer As xFERV00010 = FrmRptDesign
+                Dim _DesignerTemplateId As Integer = TemplateId
+                Dim _DesignerTemplateName As String = TemplateName
 
                 If Not ReportName Is Nothing AndAlso Not ReportName = String.Empty Then
 
@@ -182,6 +185,7 @@ Public Class xFEC710011
                         ' Flush so the written text reaches the memory stream before the report is
                         ' loaded from it. The stream is closed when the Using ends.
                         writer.Flush()
+                        writer.BaseStream.Position = 0
                         report = XtraReport.FromStream(writer.BaseStream, True)
                     End Using
                     report.XmlDataPath = _NewFacturaPDFPath
@@ -191,8 +195,13 @@ Public Class xFEC710011
                     FrmRptDesign.Show()
 
                     ' SaveReportClicked reads FrmRptDesign, TemplateId and TemplateName, which
-                    ' always hold the most recently opened designer and row.
-                    AddHandler FrmRptDesign.SaveReportClick, New xFERV00010.SaveReportClickEventHandler(AddressOf SaveReportClicked)
+                    ' are set to this designer and row before it runs.
+                    AddHandler FrmRptDesign.SaveReportClick, Sub(s, ev)
+                                                                 FrmRptDesign = _Designer
+                                                                 TemplateId = _DesignerTemplateId
+                                                                 TemplateName = _DesignerTemplateName
+                                                                 SaveReportClicked(s, ev)
+                                                             End Sub
 
                 Else
 
@@ -202,7 +211,12 @@ Public Class xFEC710011
                     FrmRptDesign.XrDesignPanel1.OpenReport(_XtraReport)
                     FrmRptDesign.Show()
 
-                    AddHandler FrmRptDesign.SaveReportClick, New xFERV00010.SaveReportClickEventHandler(AddressOf SaveReportClicked)
+                    AddHandler FrmRptDesign.SaveReportClick, Sub(s, ev)
+                                                                 FrmRptDesign = _Designer
+                                                                 TemplateId = _DesignerTemplateId
+                                                                 TemplateName = _DesignerTemplateName
+                                                                 SaveReportClicked(s, ev)
+                                                             End Sub
 
                 End If
 
