@@ -35,21 +35,25 @@ Public Class xFEC750010
             _fileName = Path.Combine(gSystemConfig.TempDirectory, _fileName)
             _xml.Save(_fileName)
             webXmlBrowse.Navigate(_fileName)
-            Try
-                File.Delete(_fileName)
-            Catch ex As Exception
-            End Try
         Catch ex As Exception
             ' A parse or file error only shows its message, and the form still opens.
             MessageBox.Show(ex.Message & "")
         End Try
     End Sub
 
+    Private Sub xFEC750010_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Try
+            If Not String.IsNullOrEmpty(_fileName) Then
+                File.Delete(_fileName)
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+
     Public Sub ViewXML(ByVal xmlString As String)
         Try
-            InitializeComponent()
             _xml = New Xml.XmlDocument()
-            _xml.LoadXml(m_ComprobanteInfo.CFDXML.Trim())
+            _xml.LoadXml(xmlString.Trim())
 
             _fileName = Path.GetRandomFileName()
             _fileName = Path.Combine(gSystemConfig.TempDirectory, _fileName)
