@@ -20,7 +20,11 @@ Public Class xFEC760010
     End Sub
 
     Private Sub chkbFiltro_CheckedChanged(sender As Object, e As EventArgs) Handles chkbFiltro.CheckedChanged
-        Call MonitorGridView.ShowFindPanel()
+        If chkbFiltro.Checked Then
+            Call MonitorGridView.ShowFindPanel()
+        Else
+            Call MonitorGridView.HideFindPanel()
+        End If
     End Sub
 
 
