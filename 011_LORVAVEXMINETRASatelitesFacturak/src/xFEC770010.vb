@@ -45,20 +45,22 @@ Public Class xFEC770010
             _xml.Save(_fileName)
             webXmlBrowse.Navigate(_fileName)
 
-            ' A failed delete is ignored so the viewer still opens.
-            Try
-                'borrando el archivo guardado
-                IO.File.Delete(_fileName)
-
-            Catch ex As Exception
-
-            End Try
-
         Catch ex As Exception
             ' Any load failure leaves the form open with an empty viewer.
             MessageBox.Show(ex.Message & "")
         End Try
 
+    End Sub
+
+    Private Sub xFEC770010_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        ' A failed delete is ignored so the form still closes.
+        Try
+            'borrando el archivo guardado
+            If _fileName IsNot Nothing Then IO.File.Delete(_fileName)
+
+        Catch ex As Exception
+
+        End Try
     End Sub
 
     ''' <summary>
@@ -70,8 +72,6 @@ Public Class xFEC770010
 
         ' This relies on TempDirectory having been set in Load.
         Try
-            Me.InitializeComponent()
-
             _xml = New Xml.XmlDocument
             _xml.LoadXml(m_ComprobanteInfo.CFDXML.Trim)
 
