@@ -49,7 +49,7 @@ Public Class xFEC810010
                     Throw New Exception("Debe seleccionar por lo menos un cliente para continuar...")
                 Else
                     ' The export, the editing session and the read-back all run inside this
-                    ' handler, so the page advances only once the spreadsheet program has exited.
+                    ' handler, so the page advances only once the editing session has ended.
                     e.Valid = ConvertInformation2ExcelDocument()
                 End If
 
@@ -146,11 +146,14 @@ Public Class xFEC810010
                 ' this file. That directory must not change between export and save.
                 .StartInfo.FileName = FileName & ".xls"
                 .StartInfo.WindowStyle = ProcessWindowStyle.Normal
-                .Start()
-                ' Blocks the UI thread until the process that opened the file exits. The sheet is
+                ' Blocks the UI thread until the process that opened the file exits, when a new one
+                ' was started, and then until the user confirms the editing is done. The sheet is
                 ' read only after that.
-                .WaitForExit()
+                If .Start() Then
+                    .WaitForExit()
+                End If
             End With
+            MessageBox.Show("Presione Aceptar cuando haya guardado y cerrado el archivo.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             CrateTableTmp(FileName)
             returnValue = True
@@ -313,7 +316,7 @@ Public Class xFEC810010
             dtTemporal = dt
             ReadFileData(ExcelFileName)
         Catch ex As Exception
-            MessageBox.Show("CrateTableTmp : " & ex.Message)
+            Throw New Exception("CrateTableTmp : " & ex.Message, ex)
         End Try
     End Sub
 
@@ -355,7 +358,7 @@ Public Class xFEC810010
                 End If
             End If
         Catch ex As Exception
-            MessageBox.Show("ReadFileData : " & ex.Message)
+            Throw New Exception("ReadFileData : " & ex.Message, ex)
         End Try
     End Sub
 
@@ -392,7 +395,7 @@ Public Class xFEC810010
                 End If
             End If
         Catch ex As Exception
-            MessageBox.Show("SaveDataToPrefacturaMinetra : " & ex.Message)
+            Throw New Exception("SaveDataToPrefacturaMinetra : " & ex.Message, ex)
         End Try
     End Function
 
