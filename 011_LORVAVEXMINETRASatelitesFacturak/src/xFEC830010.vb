@@ -27,6 +27,7 @@ Public Class xFEC830010
             End If
         Catch ex As Exception
             Dim s As String = String.Format("{0}: {1}", "xFEC710010_Load", ex.Message)
+            MessageBox.Show(s)
         End Try
     End Sub
 
