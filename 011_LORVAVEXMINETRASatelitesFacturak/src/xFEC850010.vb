@@ -82,17 +82,16 @@ Public Class xFEC850010
 
                         Dim mailTemplateDatasource As List(Of CLS_MailTemplateInfo) = PlantillaGridLookUpEdit.Properties.DataSource
 
-                        ' The template's OperationType is looked up by list position, not by Id.
-                        ' This assumes the Ids run 1, 2, 3… in list order: Id 3 reads item 2.
-                        ' Sorting the popup grid does not change this list order.
-                        .OperationType = mailTemplateDatasource.Item(PlantillaGridLookUpEdit.EditValue - 1).OperationType
+                        ' The template's OperationType is looked up by Id, so gaps or order in the
+                        ' Ids do not matter. Sorting the popup grid does not change this list order.
+                        .OperationType = mailTemplateDatasource.Find(Function(t) t.Id = PlantillaGridLookUpEdit.EditValue).OperationType
 
                         For Each rowField As DataRow In (TryCast(FieldsGridControl.DataSource, DataTable)).Rows
                             rulerFieldNames = New CLS_EmailRulersInfo.RulerFieldNames
                             rulerFieldNames.FieldName = CType(rowField.Item("RuleFieldName"), String)
-                            ' A Valor cell never filled holds DBNull, and converting that to
-                            ' String throws. The message is then shown and nothing is saved.
-                            rulerFieldNames.FieldValue = CType(rowField.Item("RuleFieldValue"), String)
+                            ' A Valor cell never filled holds DBNull, which is saved as an empty
+                            ' string.
+                            rulerFieldNames.FieldValue = Convert.ToString(rowField.Item("RuleFieldValue"))
                             .RulerFieldName.Add(rulerFieldNames)
                         Next
                     End With
