@@ -19,8 +19,8 @@ Public Class xFEC860010
     End Sub
 
     ''' <summary>
-    ''' Each part is saved before the next one is checked, so an exception from a later part leaves
-    ''' the earlier parts already written. The catch below only shows the message and keeps the form
+    ''' Every part is checked before any part is saved, so a missing field in a later part leaves
+    ''' nothing written. The catch below only shows the message and keeps the form
     ''' open.
     ''' </summary>
     Private Sub SaveBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles SaveBarButtonItem.ItemClick
@@ -36,6 +36,21 @@ Public Class xFEC860010
                 For Each _row In _rows
                     _row("OperationId") = Me.m_OperaationId
                 Next
+                ' Comprobar las demás partes antes de guardar cualquiera
+                Call DatosOperacionIsValid()
+                Call DatosNotarioIsValid()
+                If EnajenantesTabularBookXtraUserControl.BookDataset Is Nothing OrElse
+                    EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable Is Nothing OrElse
+                    EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count = 0 Then
+                    XtraTabControl.SelectedTabPage = DatosEnajenantesXtraTabPage
+                    Throw New Exception("Debe establecer enajenante.")
+                End If
+                If AdquirientesTabularBookXtraUserControl.BookDataset Is Nothing OrElse
+                    AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable Is Nothing OrElse
+                    AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count = 0 Then
+                    XtraTabControl.SelectedTabPage = DatosAdquirientesXtraTabPage
+                    Throw New Exception("Debe establecer Adquirientes.")
+                End If
                 Call DescInmueblesTabularBookXtraUserControl.Update()
             Else
                 XtraTabControl.SelectedTabPage = DescInmueblesXtraTabPage
