@@ -187,7 +187,7 @@ Partial Class xFEC930010
         Me.CantidadAduanaTextEdit.Location = New System.Drawing.Point(126, 60)
         Me.CantidadAduanaTextEdit.MenuManager = Me.RibbonControl
         Me.CantidadAduanaTextEdit.Name = "CantidadAduanaTextEdit"
-        Me.CantidadAduanaTextEdit.Properties.Mask.EditMask = "[0-9]{1,14}(.([0-9]{1,3}))?"
+        Me.CantidadAduanaTextEdit.Properties.Mask.EditMask = "[0-9]{1,14}(\.([0-9]{1,3}))?"
         Me.CantidadAduanaTextEdit.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
         Me.CantidadAduanaTextEdit.Size = New System.Drawing.Size(333, 20)
         Me.CantidadAduanaTextEdit.StyleController = Me.LayoutControl1
@@ -232,7 +232,7 @@ Partial Class xFEC930010
         Me.ValorUnitarioAduanaTextEdit.Location = New System.Drawing.Point(126, 108)
         Me.ValorUnitarioAduanaTextEdit.MenuManager = Me.RibbonControl
         Me.ValorUnitarioAduanaTextEdit.Name = "ValorUnitarioAduanaTextEdit"
-        Me.ValorUnitarioAduanaTextEdit.Properties.Mask.EditMask = "[0-9]{1,16}(.([0-9]{1,2}))?"
+        Me.ValorUnitarioAduanaTextEdit.Properties.Mask.EditMask = "[0-9]{1,16}(\.([0-9]{1,2}))?"
         Me.ValorUnitarioAduanaTextEdit.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.RegEx
         Me.ValorUnitarioAduanaTextEdit.Size = New System.Drawing.Size(333, 20)
         Me.ValorUnitarioAduanaTextEdit.StyleController = Me.LayoutControl1
