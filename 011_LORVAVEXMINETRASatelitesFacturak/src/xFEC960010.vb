@@ -93,9 +93,16 @@ Public Class xFEC960010
                     If CreationForm.ShowDialog(Me) = DialogResult.OK Then
                         ' Acutalizar Dataset con nuevo registro
                         BookDataset.HeaderTable.Rows.Add(newRow)
-                        ' If Update throws, the row stays in HeaderTable as added and still shows
-                        ' in the grid.
-                        BookDataset.Update()
+                        ' If Update throws, the row is taken out of HeaderTable again so it does
+                        ' not show in the grid.
+                        Try
+                            BookDataset.Update()
+                        Catch
+                            If newRow.RowState = DataRowState.Added Then
+                                BookDataset.HeaderTable.Rows.Remove(newRow)
+                            End If
+                            Throw
+                        End Try
 
                         ' Refrescar la tabla
                         ComplementoGridView.RefreshData()
