@@ -32,8 +32,8 @@ Public Class xFED100010
             dt.Columns.Add("Id")
             dt.Columns.Add("NoIdentificacion")
             dt.Columns.Add("Descripcion")
-            dt.Columns.Add("ValorUnitario", System.Type.GetType("System.Int32"))
-            dt.Columns.Add("Importe", System.Type.GetType("System.Int32"))
+            dt.Columns.Add("ValorUnitario", System.Type.GetType("System.Decimal"))
+            dt.Columns.Add("Importe", System.Type.GetType("System.Decimal"))
             ' This stays DBNull when an item has no payment. Edit and Delete test for that with
             ' IsDBNull.
             dt.Columns.Add("PagoTerceros")
