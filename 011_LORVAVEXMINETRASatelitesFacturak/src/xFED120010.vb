@@ -101,7 +101,7 @@ Public Class xFED120010
                 Exit Sub
             End If
 
-            Dim dRow As DataRow = GridView1.GetFocusedDataRow
+            Dim dRow As DataRow = GridView1.GetDataRow(GridView1.GetSelectedRows()(0))
             Dim LineNumber = CInt(dRow.Item("NUM_DOC"))
             Dim DeleteRow = BookDataset.HeaderTable.Select($"NUM_DOC={LineNumber}")(0)
             If DeleteRow IsNot Nothing Then
