@@ -48,11 +48,8 @@ Public Class xFED130010
             Application.DoEvents()
 
             If EditingRow IsNot Nothing Then
-                ' The fields are loaded only when NoIdentificacion is not null. A row with other
-                ' values but a null NoIdentificacion opens with empty fields.
-                If Not IsDBNull(EditingRow("NoIdentificacion")) Then
-                    LoadEditingRow()
-                End If
+                ' Each field is loaded from its own column when that column is not null.
+                LoadEditingRow()
 
             End If
 
@@ -85,9 +82,9 @@ Public Class xFED130010
     Private Sub BarButtonItem1_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles SaveBarButtonItem.ItemClick
         Try
 
-            ' The row is written and the dialog closed only when the required fields pass. If
-            ' LoadData fails partway, the columns already written stay changed and the dialog
-            ' remains open.
+            ' The row is written and the dialog closed only when the required fields pass. The
+            ' numbers are converted before any column is written, so non-numeric text leaves the
+            ' row unchanged and the dialog open.
             If IsValid() = True Then
                 LoadData()
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
@@ -167,6 +164,15 @@ Public Class xFED130010
     Private Sub LoadData()
         Try
 
+            Dim valorUnitario As Double
+            Dim importe As Double
+            If String.IsNullOrEmpty(ValorUnitarioTextEdit.Text) = False Then
+                valorUnitario = Convert.ToDouble(ValorUnitarioTextEdit.Text)
+            End If
+            If String.IsNullOrEmpty(ImporteTextEdit.Text) = False Then
+                importe = Convert.ToDouble(ImporteTextEdit.Text)
+            End If
+
             EditingRow("NoIdentificacion") = NoIdentificacionTextEdit.Text
             EditingRow("Descripcion") = DescripcionTextEdit.Text
             EditingRow("Cantidad") = CantidadTextEdit.Text
@@ -174,10 +180,10 @@ Public Class xFED130010
             ' Empty text leaves the row's previous value in place instead of clearing it. Cantidad
             ' above is stored as text, but these two are converted to Double.
             If String.IsNullOrEmpty(ValorUnitarioTextEdit.Text) = False Then
-                EditingRow("ValorUnitario") = Convert.ToDouble(ValorUnitarioTextEdit.Text)
+                EditingRow("ValorUnitario") = valorUnitario
             End If
             If String.IsNullOrEmpty(ImporteTextEdit.Text) = False Then
-                EditingRow("Importe") = Convert.ToDouble(ImporteTextEdit.Text)
+                EditingRow("Importe") = importe
             End If
 
             ' Customs records are linked only when the item already has an id. With IdParte 0 the
