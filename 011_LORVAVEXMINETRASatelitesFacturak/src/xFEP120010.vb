@@ -208,7 +208,7 @@ Public Class xFEP120010
 
             ' A random name gives each load its own file, so showing the XML again after an edit
             ' does not overwrite the file the browser last opened.
-            Dim FileName As String = Path.GetRandomFileName
+            Dim FileName As String = Path.ChangeExtension(Path.GetRandomFileName, ".xml")
             FileName = Path.Combine(gSystemConfig.TempDirectory, FileName)
             XMLDoc.Save(FileName)
 
