@@ -69,8 +69,21 @@ Public Class xFER110011_old
             MessageBox.Show(ex.ToString)
         Finally
             System.Threading.Thread.CurrentThread.CurrentCulture = oOriginalCulture
+            If cr.ReportSource IsNot oRpt Then
+                oRpt.Close()
+                oRpt.Dispose()
+            End If
         End Try
 
+    End Sub
+
+    Private Sub xFER110011_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Dim oRpt As ReportDocument = TryCast(cr.ReportSource, ReportDocument)
+        If oRpt IsNot Nothing Then
+            cr.ReportSource = Nothing
+            oRpt.Close()
+            oRpt.Dispose()
+        End If
     End Sub
 
     Private Function ReportConfigisValid() As Boolean
