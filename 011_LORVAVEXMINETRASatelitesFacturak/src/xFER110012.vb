@@ -93,6 +93,10 @@ Public Class xFER110012
             MessageBox.Show(ex.ToString)
         Finally
             Thread.CurrentThread.CurrentCulture = ci
+            If Not rReportDoc Is cr.ReportSource Then
+                rReportDoc.Close()
+                rReportDoc.Dispose()
+            End If
         End Try
     End Sub
 
@@ -128,6 +132,7 @@ Public Class xFER110012
                 Dim file As String = System.IO.Path.Combine(System.Environment.CurrentDirectory, String.Format("Temp\Report{0}.pdf", Format(Now, "yyyyMMddHHmmss")))
 
                 ExportReport(ExportFormatType.PortableDocFormat, file)
+                If Not System.IO.File.Exists(file) Then Return
 
                 Using obj As New xFER120010
                     With obj
@@ -162,8 +167,8 @@ Public Class xFER110012
                 .Export()
             End With
         Catch ex As Exception
-            ' The error is shown but not rethrown, so the caller still goes on to open the email
-            ' dialog.
+            ' The error is shown but not rethrown; the caller checks for the file before opening
+            ' the email dialog.
             MessageBox.Show(String.Format("ExportReportToWord: {0}", ex.Message))
         End Try
     End Sub
@@ -176,5 +181,12 @@ Public Class xFER110012
         Dim qrBAL As New CLS_QRCodeBAL
         qrBAL.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
         qrBAL.DeleteQRCode(m_ComprobanteInfo)
+
+        Dim doc As ReportDocument = TryCast(Me.cr.ReportSource, ReportDocument)
+        If doc IsNot Nothing Then
+            Me.cr.ReportSource = Nothing
+            doc.Close()
+            doc.Dispose()
+        End If
     End Sub
 End Class
