@@ -154,6 +154,10 @@ Partial Public Class xFER110112
             MessageBox.Show(ex.ToString)
         Finally
             Thread.CurrentThread.CurrentCulture = oCultureSave
+            If cr.ReportSource IsNot rdReporte Then
+                rdReporte.Close()
+                rdReporte.Dispose()
+            End If
         End Try
     End Sub
 
@@ -197,8 +201,11 @@ Partial Public Class xFER110112
                 ' path.
                 Dim PdfFileName As String = System.IO.Path.Combine(Environment.CurrentDirectory, String.Format("Temp\Report{0}.pdf", Format(Now(), "yyyyMMddHHmmss")))
                 ' ExportReport shows its own errors instead of throwing them, so the send dialog
-                ' opens whether or not the PDF was written.
+                ' only opens when the PDF was written.
                 Me.ExportReport(ExportFormatType.PortableDocFormat, PdfFileName)
+                If Not System.IO.File.Exists(PdfFileName) Then
+                    Return
+                End If
                 Using SendForm = New xFER120010()
                     With SendForm
                         .FileName = PdfFileName
@@ -250,6 +257,12 @@ Partial Public Class xFER110112
         Dim oBal As New CLS_QRCodeBAL
         oBal.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
         oBal.DeleteQRCode(Me.m_ComprobanteInfo)
+        Dim oDoc As ReportDocument = TryCast(Me.cr.ReportSource, ReportDocument)
+        If oDoc IsNot Nothing Then
+            Me.cr.ReportSource = Nothing
+            oDoc.Close()
+            oDoc.Dispose()
+        End If
     End Sub
 
 End Class
