@@ -48,14 +48,13 @@ Public Class xFER150010
             ' UUID must be assigned before the form loads, because it is the only lookup key.
             ComprobanteInfo = ComprobanteBAL.GetComprobanteByUUID(UUID)
 
-            Dim SerieBAL As New CLS_SerieBAL
-            Dim SerieInfo As New CLS_SerieInfo
-            SerieInfo = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
-
-            Dim OperacionBAL2 As New CLS_OperacionBAL
-            OperacionInfo = OperacionBAL2.GetOperacionPolizaCXCByUUID(SerieInfo, ComprobanteInfo.UUID)
-
             If ComprobanteInfo IsNot Nothing Then
+                Dim SerieBAL As New CLS_SerieBAL
+                Dim SerieInfo As New CLS_SerieInfo
+                SerieInfo = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
+
+                Dim OperacionBAL2 As New CLS_OperacionBAL
+                OperacionInfo = OperacionBAL2.GetOperacionPolizaCXCByUUID(SerieInfo, ComprobanteInfo.UUID)
 
 
                 ds = ComprobanteBAL.GetComprobantesDocumentRelation(ComprobanteInfo.ReceptorRfc, ComprobanteInfo.UUID, CDec(ComprobanteInfo.FolioNumber), ComprobanteInfo.FolioSeries)
@@ -90,7 +89,7 @@ Public Class xFER150010
 
 
         Catch ex As Exception
-
+            MessageBox.Show(String.Format(ex.Message))
         End Try
     End Sub
     Sub sumarcargos(ds As DataSet)
