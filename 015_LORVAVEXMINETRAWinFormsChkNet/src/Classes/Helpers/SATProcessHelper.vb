@@ -28,13 +28,14 @@ Namespace Classes.Helpers
 
         ''' <summary>
         ''' The steps run in order: stop the program, stop the service, back up, overwrite, run
-        ''' once, restart. Any exception skips the later steps, including the restart, and is only
-        ''' written to the event log.
+        ''' once, restart. Any exception skips the later steps; the service is then restarted, and
+        ''' the exception is written to the event log and passed to the caller.
         ''' </summary>
         Public Sub StartUpdate()
+            Dim servicePath As String = Nothing
             Try
 
-                Dim servicePath As String = GetInstallationPath()
+                servicePath = GetInstallationPath()
 
                 ' A missing settings file or install folder ends the update silently, without a
                 ' log entry.
@@ -67,6 +68,15 @@ Namespace Classes.Helpers
             Catch ex As Exception
                 Logs.EventLogs.Save(String.Format("StartUpdate: {0}", ex.Message),
                                Diagnostics.EventLogEntryType.Error)
+                If Not String.IsNullOrWhiteSpace(servicePath) Then
+                    Try
+                        RestartProcesses(servicePath, "SATProcessService")
+                    Catch restartEx As Exception
+                        Logs.EventLogs.Save(String.Format("StartUpdate: {0}", restartEx.Message),
+                                       Diagnostics.EventLogEntryType.Error)
+                    End Try
+                End If
+                Throw
             End Try
         End Sub
 
@@ -175,12 +185,14 @@ Namespace Classes.Helpers
                     procExecuteExe.StartInfo.UseShellExecute = False
                     procExecuteExe.StartInfo.RedirectStandardOutput = True
                     procExecuteExe.Start()
-                    ' Output is read to the end before waiting, so a child writing more than the
-                    ' pipe buffer cannot block on a full stdout. The wait below only begins once
-                    ' the child closes its output.
-                    Dim output As String = procExecuteExe.StandardOutput.ReadToEnd()
+                    ' Output is read asynchronously, so a child writing more than the pipe buffer
+                    ' cannot block on a full stdout, and the wait below is bounded. A child still
+                    ' running after the wait is killed.
+                    procExecuteExe.BeginOutputReadLine()
 
-                    procExecuteExe.WaitForExit(600000) '10minutos
+                    If Not procExecuteExe.WaitForExit(600000) Then '10minutos
+                        procExecuteExe.Kill()
+                    End If
                 End Using
             Catch ex As Exception
                 Throw New Exception(String.Format("ExecuteChk: {0}", ex.Message), ex)
@@ -242,16 +254,15 @@ Namespace Classes.Helpers
                 Dim executablePath = Path.Combine(servicePath, executableFullPath)
 
 
-                ' A failure while listing these processes returns an empty list, which callers
-                ' read as "not running".
+                ' A failure while listing these processes is passed to the caller.
                 Dim w32Processes As List(Of Win32Process) = Nothing
                 Try
                     w32Processes = Win32Process.GetProcesses()?.Where(Function(x) _
-x.ExecutablePath.Equals(executablePath, StringComparison.OrdinalIgnoreCase))?.ToList()
+String.Equals(x.ExecutablePath, executablePath, StringComparison.OrdinalIgnoreCase))?.ToList()
 
 
                 Catch ex As Exception
-                    Return processList
+                    Throw
                 End Try
 
                 ' A process counts only when its Id appears both here and in the path-filtered
