@@ -119,9 +119,9 @@ Partial Public Class xFEC670011
 
 
             ' When exactly one payment account exists and none is saved, that account is
-            ' preselected. Its value is taken from column 1 of that row.
+            ' preselected. Its value is taken from column 3 of that row.
             If Not dt Is Nothing AndAlso dt.Rows.Count = 1 AndAlso String.IsNullOrEmpty(GeneralConfigInfo.CuentaPagoDefault) Then
-                GeneralConfigInfo.CuentaPagoDefault = dt.Rows(0).Item(1).ToString.Trim
+                GeneralConfigInfo.CuentaPagoDefault = dt.Rows(0).Item(3).ToString.Trim
             End If
 
             ' This matches by name, so the order of the versions added above does not matter.
