@@ -204,9 +204,10 @@ Partial Public Class xFEC670011
                       Me.Project = sProject.GetProjectFromSys(LORVAVEX.PROCNASA.GLOBAL.CONFIG.ProjectCode)
                       If IsNothing(Me.Project) Then Me.Project = LicenseServiceProxy.GetProject(LORVAVEX.PROCNASA.GLOBAL.CONFIG.ProjectCode)
 
-                      Dim ShowForm = New xCNC100014()
-                      ShowForm.Project = Project
-                      ShowForm.ShowDialog()
+                      Using ShowForm As New xCNC100014()
+                        ShowForm.Project = Project
+                        ShowForm.ShowDialog()
+                      End Using
 
                     Else
 
@@ -226,7 +227,7 @@ Partial Public Class xFEC670011
 
                 XtraTabControl.SelectedTabPage = XtraTabPageGeneral
 
-                Dim frmAsistente = New xFEC114010
+                Using frmAsistente As New xFEC114010
                 frmAsistente.CxCConnectionString = GetProjectConnectionString(idProjectSinf)
 
                 If IsRecibonet = True Then
@@ -248,6 +249,7 @@ Partial Public Class xFEC670011
                   ' An unfinished wizard leaves the configuration unsaved.
                   Exit Sub
                 End If
+                End Using
 
               End If
 
