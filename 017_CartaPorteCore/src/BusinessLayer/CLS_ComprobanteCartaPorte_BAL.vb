@@ -292,20 +292,22 @@ Public Class CLS_ComprobanteCartaPorte_BAL
                 Dim BookName As String = theBook.GetBookName(ComprobanteInfo.OperationBookId)
                 SerieInfo = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
                 OperacionInfo = OperacionMain.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
-                ' A SAT cancellation also marks the operation as cancelled, with the invoice's
-                ' CancelledOn and the current time as the SAT date. Otherwise only the SAT flag is
-                ' cleared, and IsCancelled is left as it was.
-                If ComprobanteInfo.isCancelledSAT Then
-                    OperacionInfo.IsCancelled = True
-                    OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
-                    OperacionInfo.IsCancelledonSAT = True
-                    OperacionInfo.CancelledOnSAT = Now
-                Else
-                    OperacionInfo.IsCancelledonSAT = False
-                End If
-                ' actualiza el estado de cancelación en el SAT de la operación
+                If OperacionInfo IsNot Nothing Then
+                    ' A SAT cancellation also marks the operation as cancelled, with the invoice's
+                    ' CancelledOn and the current time as the SAT date. Otherwise only the SAT flag is
+                    ' cleared, and IsCancelled is left as it was.
+                    If ComprobanteInfo.isCancelledSAT Then
+                        OperacionInfo.IsCancelled = True
+                        OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
+                        OperacionInfo.IsCancelledonSAT = True
+                        OperacionInfo.CancelledOnSAT = Now
+                    Else
+                        OperacionInfo.IsCancelledonSAT = False
+                    End If
+                    ' actualiza el estado de cancelación en el SAT de la operación
 
-                m_ComprobanteCartaPorte_DAL.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                    m_ComprobanteCartaPorte_DAL.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                End If
                 Return theResult
             Else
                 Throw New Exception("No se encontró la factura que intenta cancelar.")
@@ -860,9 +862,11 @@ Public Class CLS_ComprobanteCartaPorte_BAL
 
                             'Cancelar Operación y Registrar Folio de Cancelación en Comprobante
                             Dim OperacionInfo As CLS_OperacionInfo = OperacionMain.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
-                            OperacionInfo.IsCancelled = True
-                            OperacionInfo.CancelledOn = Now
-                            OperacionMain.UpdateStatusCancelado(OperacionInfo)
+                            If OperacionInfo IsNot Nothing Then
+                                OperacionInfo.IsCancelled = True
+                                OperacionInfo.CancelledOn = Now
+                                OperacionMain.UpdateStatusCancelado(OperacionInfo)
+                            End If
 
                             ' The DAO is replaced so this update uses the current
                             ' ConnectionString. The failure branch below still uses the existing
@@ -896,9 +900,11 @@ Public Class CLS_ComprobanteCartaPorte_BAL
                                 End If
                             Else
                                 If ComprobanteInfo.isCancelledSAT Then
-                                    OperacionInfo.IsCancelledonSAT = ComprobanteInfo.isCancelledSAT
-                                    OperacionInfo.CancelledOnSAT = ComprobanteInfo.CancelledOnSAT
-                                    OperacionMain.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                                    If OperacionInfo IsNot Nothing Then
+                                        OperacionInfo.IsCancelledonSAT = ComprobanteInfo.isCancelledSAT
+                                        OperacionInfo.CancelledOnSAT = ComprobanteInfo.CancelledOnSAT
+                                        OperacionMain.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                                    End If
                                     m_ComprobanteDAO.UpdateStatusCanceladoOnSATCFDI(ComprobanteInfo)
 
                                     Dim InvoiceControlBal = New CLS_InvoiceControlBAL()
@@ -1182,10 +1188,12 @@ Public Class CLS_ComprobanteCartaPorte_BAL
                 ' status query, not the cancellation reply, therefore decides EsCancelable,
                 ' Estatus and EstatusCancelacion. From the provider reply only the acuse XML is
                 ' kept, and only when it is not blank.
-                Informacion.CodigoEstatus = CfdiStatusInfo.CodigoEstatus
-                Informacion.EsCancelable = CfdiStatusInfo.EsCancelable
-                Informacion.Estatus = CfdiStatusInfo.Estado
-                Informacion.EstatusCancelacion = CfdiStatusInfo.EstatusCancelacion
+                If CfdiStatusInfo IsNot Nothing Then
+                    Informacion.CodigoEstatus = CfdiStatusInfo.CodigoEstatus
+                    Informacion.EsCancelable = CfdiStatusInfo.EsCancelable
+                    Informacion.Estatus = CfdiStatusInfo.Estado
+                    Informacion.EstatusCancelacion = CfdiStatusInfo.EstatusCancelacion
+                End If
             End If
 
             Dim IsCancelable As Boolean = True
@@ -1205,10 +1213,10 @@ Public Class CLS_ComprobanteCartaPorte_BAL
                 ' stays 57, while FolioCancelacion 0 takes the series' NextFolio.
                 nextSerieCancelaFolio = If(ComprobanteInfo.FolioCancelacion > 0, ComprobanteInfo.FolioCancelacion, SerieCancelacionInfo.NextFolio)
                 ComprobanteInfo.FolioCancelacion = nextSerieCancelaFolio
-                Dim PSECFDI As String = Informacion.PAC
+                Dim PSECFDI As String = If(Informacion IsNot Nothing, Informacion.PAC, Nothing)
                 ' A PAC name that does not parse leaves PSECFDICAN at the enum's default value,
                 ' which TryParse assigns on failure.
-                [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(PSECFDI, ComprobanteInfo.PSECFDICAN)
+                If Informacion IsNot Nothing Then [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(PSECFDI, ComprobanteInfo.PSECFDICAN)
             Else
                 ' When the document is not yet cancelled, the attempt is recorded under the CONS
                 ' series as a status query, and FolioCancelacion is left as it was.
