@@ -33,7 +33,7 @@ Namespace BusinessLayer
                 OperationInfo.CveCtaContablePago = MOD_General.gGeneralConfig.CuentaPagoDefault
                 ' A configured account shorter than 10 characters counts as missing and is
                 ' replaced by the account whose description matches "banco".
-                If String.IsNullOrEmpty(OperationInfo.CveCtaContablePago) Or OperationInfo.CveCtaContablePago.Length < 10 Then
+                If String.IsNullOrEmpty(OperationInfo.CveCtaContablePago) OrElse OperationInfo.CveCtaContablePago.Length < 10 Then
                     ' The DAO is created on first need and reused by later calls on this instance.
                     If m_InterfaseDAO Is Nothing Then
                         m_InterfaseDAO = New DataLayer.CLS_GenericSQLInterfaseDAO
