@@ -7,6 +7,7 @@ Imports LORVAVEX.PROCNASA
 Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects
 Imports LORVAVEX.PROCNASA.Funciones
+Imports System.Globalization
 
 #End Region
 
@@ -171,7 +172,7 @@ Namespace DataLayer
                             script.Append(String.Format("'{0}', ", Funciones.sqlEscape(.Version)))
                             script.Append(String.Format("'{0}', ", Funciones.sqlEscape(.TipoRelacionCFDIRelacionado)))
                             script.Append(String.Format("'{0}', ", Funciones.sqlEscape(.UUIDCFDIRelacionado)))
-                            script.Append(String.Format("'{0}', ", .MontoCFDisRelacionados))
+                            script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .MontoCFDisRelacionados))
                             script.Append(String.Format("'{0}', ", Funciones.sqlEscape(.ResidenciaFiscal)))
                             script.Append(String.Format("'{0}', ", Funciones.sqlEscape(.NumRegIdTrib)))
                             script.Append(String.Format("'{0}', ", Funciones.sqlEscape(.UsoCFDI)))
@@ -203,9 +204,9 @@ Namespace DataLayer
                             End If
                         Else
                             If .FechaFactura <> Nothing Then
-                                script.Append(String.Format("'{0}', ", Format(.FechaFactura, "MM/dd/yyyy HH:mm:ss")))
+                                script.Append(String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", .FechaFactura))
                             Else
-                                script.Append(String.Format("'{0}', ", Format(Date.Now, "MM/dd/yyyy HH:mm:ss")))
+                                script.Append(String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", Date.Now))
                             End If
 
 
@@ -217,7 +218,7 @@ Namespace DataLayer
                         script.Append(String.Format("'{0}', ", sqlEscape(.MetodoPago)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.MotivoDescuento)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.Moneda)))
-                        script.Append(String.Format("'{0}', ", .Paridad))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .Paridad))
                         script.Append(String.Format("'{0}', ", sqlEscape(.NumeroControl)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.NumeroOrden)))
                         script.Append(String.Format("'{0}', ", sqlEscape(CStr(.NumeroRemision))))
@@ -243,24 +244,24 @@ Namespace DataLayer
                         script.Append(String.Format("'{0}', ", sqlEscape(.EntregarA.RazonSocial)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.EntregarA.DomicilioFical.Calle)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.EntregarA.DomicilioFical.Estado)))
-                        ' Numbers are formatted with String.Format under the current culture and
-                        ' sent as quoted text. For example, 1234.5 becomes '1234.5' under a
-                        ' period-decimal culture but '1234,5' under a comma-decimal culture.
-                        script.Append(String.Format("'{0}', ", .Subtotal))
-                        script.Append(String.Format("'{0}', ", .DescuentoPorciento))
-                        script.Append(String.Format("'{0}', ", .DescuentoImporte))
-                        script.Append(String.Format("'{0}', ", .IvaRetenido))
-                        script.Append(String.Format("'{0}', ", .IsrRetenido))
-                        script.Append(String.Format("'{0}', ", .IepsPorciento))
-                        script.Append(String.Format("'{0}', ", .IepsImporte))
+                        ' These amounts are formatted with String.Format under the invariant
+                        ' culture and sent as quoted text. For example, 1234.5 always becomes
+                        ' '1234.5', whatever the current culture.
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .Subtotal))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .DescuentoPorciento))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .DescuentoImporte))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .IvaRetenido))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .IsrRetenido))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .IepsPorciento))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .IepsImporte))
                         ' TasaIva and TotalIva fill IvaPorcentaje and IvaImporte. The ISH pair
                         ' that follows is written amount first, then percent, to match the column
                         ' order IshImporte, IshPorcentaje.
-                        script.Append(String.Format("'{0}', ", .TasaIva))
-                        script.Append(String.Format("'{0}', ", .TotalIva))
-                        script.Append(String.Format("'{0}', ", .ISHImporte))
-                        script.Append(String.Format("'{0}', ", .ISHPorciento))
-                        script.Append(String.Format("'{0}', ", .TotalImporte))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .TasaIva))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .TotalIva))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ISHImporte))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ISHPorciento))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .TotalImporte))
                         ' String.Format("{0}", x) turns the value into text before escaping, and a
                         ' Nothing value becomes an empty string. Estatus is therefore stored as
                         ' its text form, and an unset value is stored as ''.
@@ -277,25 +278,25 @@ Namespace DataLayer
                         script.Append(String.Format("'{0}', ", sqlEscape(.Observaciones8)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.Observaciones9)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.Observaciones10)))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico1))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico2))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico3))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico4))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico5))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico6))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico7))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico8))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico9))
-                        script.Append(String.Format("'{0}', ", .ExtraNumerico10))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico1))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico2))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico3))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico4))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico5))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico6))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico7))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico8))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico9))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico10))
                         script.Append(String.Format("'{0}', ", sqlEscape(.NumCtaPago)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.SerieFolioFiscalOriginal)))
                         script.Append(String.Format("'{0}', ", sqlEscape(.FolioFiscalOriginal)))
-                        script.Append(String.Format("'{0}', ", .MontoFolioFiscalOriginal))
+                        script.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .MontoFolioFiscalOriginal))
                         ' This uses a different threshold from the Fecha check. Any date on or
                         ' before 1/1/1950, including an unset one, is written as an unquoted NULL,
                         ' so a date between those limits can fill Fecha above yet store NULL here.
                         ' The trailing ", " must stay on both branches.
-                        script.Append(IIf(.FechaFolioFiscalOriginal > #1/1/1950#, String.Format("'{0}', ", Format(.FechaFolioFiscalOriginal, "MM/dd/yyyy HH:mm:ss")), "NULL, "))
+                        script.Append(IIf(.FechaFolioFiscalOriginal > #1/1/1950#, String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", .FechaFolioFiscalOriginal), "NULL, "))
                         ' These values start the processing columns in their initial state. In
                         ' order: FacturakProcesado '0', FacturakFolio '0', FacturakSerie '',
                         ' FacturakSerieFolio '', then FacturakXml and FacturakUUID as '' on the
