@@ -55,7 +55,7 @@ Partial Friend Class MyApplication
 
             If [GLOBAL].gUsuario Is Nothing OrElse [GLOBAL].gUsuario.Login.Trim = "" Then
                 If e.CommandLine.Count > 0 Then
-                    If PROCNASA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
+                    If e.CommandLine.Count > 1 AndAlso PROCNASA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
                         [GLOBAL].gUsuario = PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
                     Else
                         MessageBox.Show("No existe el usuario", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -66,7 +66,8 @@ Partial Friend Class MyApplication
             End If
 
         Catch exc As Exception
-            MessageBox.Show(exc.TargetSite.Name & " : " & exc.Message)
+            MessageBox.Show(If(exc.TargetSite IsNot Nothing, exc.TargetSite.Name, "") & " : " & exc.Message)
+            e.Cancel = True
         End Try
     End Sub
 
