@@ -76,9 +76,9 @@ Public Class xFEC700010
                                                                      MessageBoxDefaultButton.Button2)
         If (msgbox = Windows.Forms.DialogResult.Yes) Then
             If Not m_ThreadFacturak Is Nothing Then
-                ' Only a thread in exactly the Running state is aborted. A worker that is
-                ' sleeping, blocked or not yet started is left alone.
-                If m_ThreadFacturak.ThreadState = ThreadState.Running Then
+                ' Any live thread is aborted, whether running, sleeping, blocked or in the
+                ' background. A worker that was never started is left alone.
+                If m_ThreadFacturak.IsAlive Then
                     Try
                         m_ThreadFacturak.Abort()
                     Catch ex As ThreadAbortException
@@ -98,7 +98,7 @@ Public Class xFEC700010
     ''' </summary>
     Private Sub xFEC700010_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         If Not m_ThreadFacturak Is Nothing Then
-            If m_ThreadFacturak.ThreadState = ThreadState.Running Then
+            If m_ThreadFacturak.IsAlive Then
                 Try
                     m_ThreadFacturak.Abort()
                 Catch ex As ThreadAbortException
