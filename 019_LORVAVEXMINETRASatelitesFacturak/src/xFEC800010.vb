@@ -8,8 +8,8 @@ Public Class xFEC800010
 
 #Region "Declaraciones"
     ''' <summary>
-    ''' Worker thread. Iniciar starts it, and both closing and disposing abort it only when its
-    ''' state is exactly Running.
+    ''' Worker thread. Iniciar starts it, and both closing and disposing abort it while it is
+    ''' alive.
     ''' </summary>
     Private m_ThreadFacturak As System.Threading.Thread
 
@@ -44,9 +44,9 @@ Public Class xFEC800010
                                     "Seleccione una opción", MessageBoxButtons.YesNo,
                                     MessageBoxIcon.Question, MessageBoxDefaultButton.Button2)
             Case Windows.Forms.DialogResult.Yes
-                ' This is an equality test on flags, so a thread that is waiting, sleeping or
-                ' marked Background does not match and is not aborted.
-                If m_ThreadFacturak IsNot Nothing AndAlso m_ThreadFacturak.ThreadState = Threading.ThreadState.Running Then
+                ' A thread that is still alive is aborted, including one that is waiting,
+                ' sleeping or marked Background.
+                If m_ThreadFacturak IsNot Nothing AndAlso m_ThreadFacturak.IsAlive Then
                     Try
                         m_ThreadFacturak.Abort()
                     Catch ex As Threading.ThreadAbortException
@@ -62,7 +62,7 @@ Public Class xFEC800010
     End Sub
 
     Private Sub xFEC800010_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
-        If m_ThreadFacturak IsNot Nothing AndAlso m_ThreadFacturak.ThreadState = Threading.ThreadState.Running Then
+        If m_ThreadFacturak IsNot Nothing AndAlso m_ThreadFacturak.IsAlive Then
             Try
                 m_ThreadFacturak.Abort()
             Catch ex As Threading.ThreadAbortException
