@@ -70,10 +70,10 @@ Public Class xFEC900010
 
             For Each process As Process In processes
                 ' Only copies started from this same executable path count, so a copy run from
-                ' another folder is not blocked. And evaluates MainModule for every process with
-                ' this name, including the current one.
+                ' another folder is not blocked. AndAlso reads the path only for other processes
+                ' with this name; a process whose path cannot be read is not counted.
                 If ((process.Id <> currentProcess.Id) _
-                    And (process.MainModule.FileName = Application.ExecutablePath)) Then
+                    AndAlso (GetProcessPath(process) = Application.ExecutablePath)) Then
                     ' End stops the process at once, so FormClosing and its confirmation never run
                     ' for the second copy.
                     MessageBox.Show("Interfase ya esta en ejecución", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -300,9 +300,9 @@ Public Class xFEC900010
                 & vbLf & vbLf & "Stack Trace:" & vbLf & ex.StackTrace, "WelvoNia", EventLogEntryType.Error, "Application")
         Catch exc As Exception
             Try
-                MessageBox.Show("Fatal Non-UI Error", _
-                    "Fatal Non-UI Error. Could not write the error to the event log. Reason: " _
-                        & exc.Message, MessageBoxButtons.OK, MessageBoxIcon.Stop)
+                MessageBox.Show("Fatal Non-UI Error. Could not write the error to the event log. Reason: " _
+                        & exc.Message, "Fatal Non-UI Error", _
+                        MessageBoxButtons.OK, MessageBoxIcon.Stop)
             Finally
                 ' The application exits when the event log cannot be written.
                 Application.Exit()
@@ -315,6 +315,14 @@ Public Class xFEC900010
         Return MessageBox.Show("Ocurrio un error en la aplicacion. Contacte a su administrador con la siguiente informacion:" & vbLf & vbLf & e.Message & _
             vbLf & vbLf & "Stack Trace:" & vbLf & e.StackTrace, title, MessageBoxButtons.AbortRetryIgnore, MessageBoxIcon.Stop)
     End Function 's ShowThreadExceptionDialog
+
+    Private Shared Function GetProcessPath(ByVal p As Process) As String
+        Try
+            Return p.MainModule.FileName
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
 
 #End Region
 
