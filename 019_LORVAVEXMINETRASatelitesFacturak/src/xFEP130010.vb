@@ -31,7 +31,7 @@ Public Class xFEP130010
                             MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
             'It kills all thread...
             If Not m_ThreadFacturak Is Nothing Then
-                If m_ThreadFacturak.ThreadState = ThreadState.Running Then
+                If (m_ThreadFacturak.ThreadState And (ThreadState.Unstarted Or ThreadState.Stopped Or ThreadState.AbortRequested Or ThreadState.Aborted)) = 0 Then
                     Try
                         m_ThreadFacturak.Abort()
                     Catch ex As ThreadAbortException
@@ -46,12 +46,12 @@ Public Class xFEP130010
         End If
     End Sub
     ''' <summary>
-    ''' Dispose() from FormClosing also raises this event, so the Running check keeps the second
+    ''' Dispose() from FormClosing also raises this event, so the state check keeps the second
     ''' pass from aborting again.
     ''' </summary>
     Private Sub xFEP130010_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         If Not m_ThreadFacturak Is Nothing Then
-            If m_ThreadFacturak.ThreadState = ThreadState.Running Then
+            If (m_ThreadFacturak.ThreadState And (ThreadState.Unstarted Or ThreadState.Stopped Or ThreadState.AbortRequested Or ThreadState.Aborted)) = 0 Then
                 Try
                     m_ThreadFacturak.Abort()
                 Catch ex As ThreadAbortException
