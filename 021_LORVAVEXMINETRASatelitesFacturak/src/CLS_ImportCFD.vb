@@ -85,6 +85,7 @@ Public Class CLS_ImportCFD
                                             Dim ListReportFiles As List(Of String) = New List(Of String)
                                             '14/07/2021 Ticket 27975-Respuestas InterFacturas--Agregar este Reporte Archivo Acuse.
 
+                                            Dim ReportErrors As New Dictionary(Of DataRow, String)
                                             For Each CFDTableRow As DataRow In ImportCFDXMLTable.Rows
                                                 If EmisorRFC = CFDTableRow("EmisorRFC").ToString().Trim() Then
                                                     If (MOD_General.gInterfaseBetaConfig Is Nothing) Then
@@ -114,6 +115,7 @@ Public Class CLS_ImportCFD
                                                             End Using
                                                             ListReportFiles.Add(UNCFileReportName)
                                                         Catch ex As Exception
+                                                            ReportErrors(CFDTableRow) = ex.Message
                                                         End Try
                                                     End If
                                                 End If
@@ -137,7 +139,11 @@ Public Class CLS_ImportCFD
 
 
                                             For Each NewCFDVoucher As DataRow In NewCFDVoucherRows
-                                                ImportCFDBAL.SetVerificationStatus(NewCFDVoucher, ImportInvalidVoucherState.SentResponse, True, "Envio de resultados: Enviado correctamente a proveedor.")
+                                                If ReportErrors.ContainsKey(NewCFDVoucher) Then
+                                                    ImportCFDBAL.SetVerificationStatus(NewCFDVoucher, ImportInvalidVoucherState.SentResponse, False, String.Format("Envio de resultados: No se pudo generar el acuse: {0}", ReportErrors(NewCFDVoucher)))
+                                                Else
+                                                    ImportCFDBAL.SetVerificationStatus(NewCFDVoucher, ImportInvalidVoucherState.SentResponse, True, "Envio de resultados: Enviado correctamente a proveedor.")
+                                                End If
                                             Next
                                             EmailsSent += 1
                                         End If
@@ -261,6 +267,7 @@ Public Class CLS_ImportCFD
                                             End If
                                             Dim ListReportFiles As List(Of String) = New List(Of String)
                                             '14/07/2021 Ticket 27975-Respuestas InterFacturas--Agregar este Reporte Archivo Acuse.
+                                            Dim ReportErrors As New Dictionary(Of DataRow, String)
                                             For Each CFDTableRow As DataRow In ImportCFDXMLTable.Rows
                                                 If EmisorRFC = CFDTableRow("EmisorRFC").ToString().Trim() Then
                                                     Dim dtDatosXml As DataTable = ImportCFDBAL.GetXmlData(CFDTableRow("CFDXMLString").ToString())
@@ -293,6 +300,7 @@ Public Class CLS_ImportCFD
                                                             End Using
                                                             ListReportFiles.Add(UNCFileReportName)
                                                         Catch ex As Exception
+                                                            ReportErrors(CFDTableRow) = ex.Message
                                                         End Try
                                                     End If
                                                 End If
@@ -314,7 +322,11 @@ Public Class CLS_ImportCFD
                                             End Try
 
                                             For Each NewCFDVoucher As DataRow In NewCFDVoucherRows
-                                                ImportCFDBAL.SetVerificationStatus(NewCFDVoucher, ImportInvalidVoucherState.SentResponse, True, "Envio de resultados: Enviado correctamente a proveedor.")
+                                                If ReportErrors.ContainsKey(NewCFDVoucher) Then
+                                                    ImportCFDBAL.SetVerificationStatus(NewCFDVoucher, ImportInvalidVoucherState.SentResponse, False, String.Format("Envio de resultados: No se pudo generar el acuse: {0}", ReportErrors(NewCFDVoucher)))
+                                                Else
+                                                    ImportCFDBAL.SetVerificationStatus(NewCFDVoucher, ImportInvalidVoucherState.SentResponse, True, "Envio de resultados: Enviado correctamente a proveedor.")
+                                                End If
                                             Next
                                             EmailsSent += 1
                                         End If
