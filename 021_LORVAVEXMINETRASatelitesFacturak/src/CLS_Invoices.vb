@@ -338,7 +338,7 @@ Public Class CLS_Invoices
                 If MessageBox.Show(String.Format("¿Desea enviar la(s) [{0}] pre-factura(s) seleccionada(s)?", TempGridCheckMarksSelection.SelectedCount) _
                         , "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
 
-                    Dim TempCRDOC As New ReportDocument
+                    Using TempCRDOC As New ReportDocument
                     Dim TempDiskFileDestinationOptions As DiskFileDestinationOptions = Nothing
 
                     Dim CarpetaGuardado As New FolderBrowserDialog
@@ -424,6 +424,7 @@ Public Class CLS_Invoices
 
 
                     MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en: " & directory, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End Using
 
                 End If
             End If
@@ -989,9 +990,9 @@ Public Class CLS_Invoices
 
 
                         If TempComprobanteInfo.IsCancelled Then
-                            ' Here only versions 3.2 and 3.0 are retried with the PAC. Every other
+                            ' Here versions 3.2, 3.0, 3.3 and 4.0 are retried with the PAC. Every other
                             ' already-cancelled version only gets the CFD message.
-                            If TempComprobanteInfo.Version = "3.2" OrElse TempComprobanteInfo.Version = "3.0" Then
+                            If TempComprobanteInfo.Version = "3.2" OrElse TempComprobanteInfo.Version = "3.0" OrElse TempComprobanteInfo.Version = "3.3" OrElse TempComprobanteInfo.Version = "4.0" Then
                                 fResult = TempComprobanteBAL.CancelaCFDIRetry(TempComprobanteInfo, MotivoCancelacion, UUID, False)
                             Else
                                 MessageBox.Show("El Comprobante CFD, Serie: " & TempComprobanteInfo.FolioSeries & " Folio: " & TempComprobanteInfo.FolioNumber & " ya está Cancelado. El comprobante es un CFD, no será necesario enviarse al PAC.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1468,7 +1469,7 @@ Public Class CLS_Invoices
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
 
                     If MessageBox.Show("¿Desea exportar los PDFs seleccionados?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                        Dim TempCRDOC As New ReportDocument
+                        Using TempCRDOC As New ReportDocument
                         Dim TempDiskFileDestinationOptions As DiskFileDestinationOptions = Nothing
 
                         Dim CarpetaGuardado As New FolderBrowserDialog
@@ -1585,6 +1586,7 @@ Public Class CLS_Invoices
                         Next
 
                         MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en: " & directory, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        End Using
 
                     End If
                     fIsOK = True
@@ -1612,7 +1614,7 @@ Public Class CLS_Invoices
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
 
                     If MessageBox.Show("¿Desea exportar los PDFs seleccionados?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                        Dim TempCRDOC As New ReportDocument
+                        Using TempCRDOC As New ReportDocument
                         Dim TempDiskFileDestinationOptions As DiskFileDestinationOptions = Nothing
 
                         Dim CarpetaGuardado As New FolderBrowserDialog
@@ -1718,6 +1720,7 @@ Public Class CLS_Invoices
                         Next
 
                         MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en: " & directory, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        End Using
 
                     End If
                     fIsOK = True
@@ -1746,7 +1749,7 @@ Public Class CLS_Invoices
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
 
                     If MessageBox.Show("¿Desea exportar las facturas seleccionadas a Word?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                        Dim TempCRDOC As New ReportDocument
+                        Using TempCRDOC As New ReportDocument
                         Dim TempDiskFileDestinationOptions As DiskFileDestinationOptions = Nothing
 
 
@@ -1824,6 +1827,7 @@ Public Class CLS_Invoices
 
                         Next
                         MessageBox.Show("Archivo(s) guardado(s) correctamente en: " & directory, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        End Using
 
                     End If
                     fIsOK = True
@@ -1851,7 +1855,7 @@ Public Class CLS_Invoices
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
 
                     If MessageBox.Show("¿Desea imprimir los PDFs seleccionados?", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                        Dim TempCRDOC As New ReportDocument
+                        Using TempCRDOC As New ReportDocument
                         Dim TempDiskFileDestinationOptions As DiskFileDestinationOptions = Nothing
 
                         Dim Copias As String = CLS_OpenCommonDialogs.PerformTextParameterDialog("Indique el numero de copias", "No. de Copias", 5, Nothing)
@@ -1942,6 +1946,7 @@ Public Class CLS_Invoices
                         Else
                             MessageBox.Show("Debe especificar el número de copias a imprimir.")
                         End If
+                        End Using
                     End If
                     fIsOK = True
                 End If
