@@ -77,7 +77,7 @@ Public Class CLS_InvoicesPagos
     Public Sub Export2XML(ByVal idRet As String)
         If MessageBox.Show($"¿Desea exportar los XMLs seleccionados?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             Dim fbd As FolderBrowserDialog = New FolderBrowserDialog()
-            fbd.ShowDialog()
+            If fbd.ShowDialog() <> DialogResult.OK Then Exit Sub
 
             Dim Dir As String = fbd.SelectedPath
             Dim idsArray() As Integer
@@ -137,7 +137,7 @@ Public Class CLS_InvoicesPagos
             Dim reportDocument1 As CrystalDecisions.CrystalReports.Engine.ReportDocument = New CrystalDecisions.CrystalReports.Engine.ReportDocument
             Dim DiskOpts As CrystalDecisions.Shared.DiskFileDestinationOptions = Nothing
             Dim fbd As FolderBrowserDialog = New FolderBrowserDialog()
-            fbd.ShowDialog()
+            If fbd.ShowDialog() <> DialogResult.OK Then Exit Sub
 
             Dim Dir As String = fbd.SelectedPath
             ' "12,15,20" becomes {12, 15, 20}. Integer.Parse accepts surrounding spaces but throws
@@ -204,6 +204,7 @@ Public Class CLS_InvoicesPagos
                     ' The report filters on @NUM_DOC, which here is the payment number from the
                     ' grid.
                     ParameterTable.Add("@NUM_DOC", idsArray(idx))
+                    reportDocument1.Dispose()
                     reportDocument1 = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptPath, ParameterTable)
                     BALComprobante.LoadQRCodeParameters(reportDocument1, EOComprobante)
                     ' When FormatOutputName has a pattern, the name comes from
@@ -230,6 +231,7 @@ Public Class CLS_InvoicesPagos
                     MessageBox.Show($"Exportar a PDF {ex.Message}")
                 End Try
             Next
+            reportDocument1.Dispose()
             ' This message appears after the loop, even when items inside it failed.
             MessageBox.Show($"Archivo(s) PDF guardado(s) correctamente en: {Dir}", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
@@ -658,12 +660,12 @@ Public Class CLS_InvoicesPagos
                     ' If GetOperations returns no operations, nothing is stamped and no message is
                     ' shown.
                     If ListEOOperacon IsNot Nothing AndAlso ListEOOperacon.Count > 0 AndAlso BALPago.TimbrarPagoOASIS(ListEOOperacon, EOOperacionRet, operid) Then
-                        Dim strpolnum As String = IIf(EOOperacionRet IsNot Nothing, $" y el comprobante [{EOOperacionRet.FolioSerie}-{EOOperacionRet.FolioNumber}]", "")
+                        Dim strpolnum As String = If(EOOperacionRet IsNot Nothing, $" y el comprobante [{EOOperacionRet.FolioSerie}-{EOOperacionRet.FolioNumber}]", "")
                         MessageBox.Show($"Pago generado correctamente el Pago {strpolnum}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 Else
                     If ListEOOperacon IsNot Nothing AndAlso ListEOOperacon.Count > 0 AndAlso BALPago.TimbrarPago(ListEOOperacon, EOOperacionRet, operid) Then
-                        Dim strpolnum As String = IIf(EOOperacionRet IsNot Nothing, $" y el comprobante [{EOOperacionRet.FolioSerie}-{EOOperacionRet.FolioNumber}]", "")
+                        Dim strpolnum As String = If(EOOperacionRet IsNot Nothing, $" y el comprobante [{EOOperacionRet.FolioSerie}-{EOOperacionRet.FolioNumber}]", "")
                         MessageBox.Show($"Pago generado correctamente el Pago {strpolnum}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
@@ -742,7 +744,7 @@ Public Class CLS_InvoicesPagos
             Dim reportDocument1 As CrystalDecisions.CrystalReports.Engine.ReportDocument = New CrystalDecisions.CrystalReports.Engine.ReportDocument
             Dim DiskOpts As CrystalDecisions.Shared.DiskFileDestinationOptions = Nothing
             Dim fbd As FolderBrowserDialog = New FolderBrowserDialog()
-            fbd.ShowDialog()
+            If fbd.ShowDialog() <> DialogResult.OK Then Exit Sub
 
             Dim Dir As String = fbd.SelectedPath
             Dim pdfok As Integer = 0
@@ -807,6 +809,7 @@ Public Class CLS_InvoicesPagos
                         ' Here @NUM_DOC receives the value from GetComplementoByNumDocP, not the
                         ' grid number.
                         ParameterTable.Add("@NUM_DOC", EOPagoB)
+                        reportDocument1.Dispose()
                         reportDocument1 = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(rptPath, ParameterTable)
 
                         BALComprobante.LoadQRCodeParameters(reportDocument1, EOComprobante)
@@ -825,7 +828,7 @@ Public Class CLS_InvoicesPagos
                         reportDocument1.Export()
                         DiskOpts = Nothing
                         pdfok += 1
-                        ' The document is disposed only after a successful export. The next item
+                        ' The document is disposed after a successful export and before each load. The next item
                         ' gets a new one from LoadRPT.
                         reportDocument1.Dispose()
                     Catch ex As Exception
@@ -833,6 +836,7 @@ Public Class CLS_InvoicesPagos
                     End Try
                 End If
             Next
+            reportDocument1.Dispose()
             ' An item whose export threw is counted in neither pdfok nor pdfnook, so the two
             ' totals can add up to less than the selection.
             MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en " & Dir & ": " & pdfok & vbCrLf & " Archivo(s) PDF no guardado(s): " & pdfnook, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -847,7 +851,7 @@ Public Class CLS_InvoicesPagos
             Dim pdfnook As Integer = 0
             Dim SerieF As String = String.Empty
             Dim fbd As FolderBrowserDialog = New FolderBrowserDialog()
-            fbd.ShowDialog()
+            If fbd.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim idsArray() As Integer
             Dim Dir As String = fbd.SelectedPath
             If idRet.Contains(",") Then
@@ -1046,6 +1050,7 @@ Public Class CLS_InvoicesPagos
             Dim CancelReason As String ' Motivo de Cancelación
             Dim Folioreplacing As String ' Folio Fiscal Reemplazo
             Using FormCancel As Forms.xFEC830010 = New Forms.xFEC830010
+                FormCancel.OnlyBySustitution = (esCancelable = CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE)
                 If FormCancel.ShowDialog() <> DialogResult.OK Then
                     MessageBox.Show("Proceso cancelado al no especificar un motivo de cancelación", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -1277,12 +1282,12 @@ Public Class CLS_InvoicesPagos
 
                 If gGeneralConfig.TipoPagoClientes <> CLS_GeneralConfigInfo.eTipoClientePago.ConClientePagos Then
                     If ListEOOperacon IsNot Nothing AndAlso ListEOOperacon.Count > 0 AndAlso BALPago2.TimbrarPagoOASIS(ListEOOperacon, EOOperacionRet, operid) Then
-                        Dim strpolnum As String = IIf(EOOperacionRet IsNot Nothing, $" y el comprobante [{EOOperacionRet.FolioSerie}-{EOOperacionRet.FolioNumber}]", "")
+                        Dim strpolnum As String = If(EOOperacionRet IsNot Nothing, $" y el comprobante [{EOOperacionRet.FolioSerie}-{EOOperacionRet.FolioNumber}]", "")
                         MessageBox.Show($"Pago generado correctamente el Pago {strpolnum}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 Else
                     If ListEOOperacon IsNot Nothing AndAlso ListEOOperacon.Count > 0 AndAlso BALPago2.TimbrarPago(ListEOOperacon, EOOperacionRet, operid) Then
-                        Dim strpolnum As String = IIf(EOOperacionRet IsNot Nothing, $" y el comprobante [{EOOperacionRet.FolioSerie}-{EOOperacionRet.FolioNumber}]", "")
+                        Dim strpolnum As String = If(EOOperacionRet IsNot Nothing, $" y el comprobante [{EOOperacionRet.FolioSerie}-{EOOperacionRet.FolioNumber}]", "")
                         MessageBox.Show($"Pago generado correctamente el Pago {strpolnum}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
                 End If
@@ -1624,7 +1629,7 @@ Public Class CLS_InvoicesPagos
     Public Sub Export2XMLRECPAG(ByVal idRet As String)
         If MessageBox.Show($"¿Desea exportar los XMLs seleccionados?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             Dim fbd As FolderBrowserDialog = New FolderBrowserDialog()
-            fbd.ShowDialog()
+            If fbd.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim idsArray() As Integer
             Dim Dir As String = fbd.SelectedPath
             If idRet.Contains(",") Then
@@ -1649,7 +1654,7 @@ Public Class CLS_InvoicesPagos
     Public Sub Export2XMLRECPAG2(ByVal idRet As String)
         If MessageBox.Show($"¿Desea exportar los XMLs seleccionados?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             Dim fbd As FolderBrowserDialog = New FolderBrowserDialog()
-            fbd.ShowDialog()
+            If fbd.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim idsArray() As Integer
             Dim Dir As String = fbd.SelectedPath
             If idRet.Contains(",") Then
@@ -1728,7 +1733,7 @@ Public Class CLS_InvoicesPagos
             Dim reportDocument1 As CrystalDecisions.CrystalReports.Engine.ReportDocument = New CrystalDecisions.CrystalReports.Engine.ReportDocument
             Dim DiskOpts As CrystalDecisions.Shared.DiskFileDestinationOptions = Nothing
             Dim fbd As FolderBrowserDialog = New FolderBrowserDialog()
-            fbd.ShowDialog()
+            If fbd.ShowDialog() <> DialogResult.OK Then Exit Sub
 
             Dim Dir As String = fbd.SelectedPath
             Dim DAOS As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL
@@ -1901,6 +1906,7 @@ Public Class CLS_InvoicesPagos
                     End If
                 End If
             Next
+            reportDocument1.Dispose()
             MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en " & Dir & ": " & pdfok & vbCrLf & " Archivo(s) PDF no guardado(s): " & pdfnook, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
     End Sub
