@@ -60,6 +60,7 @@ Public Class xFEC140010
                 sMessage = "Debe escribir un RFC válido. Ejemplo: XAXX010101000"
             End If
             If Not String.IsNullOrEmpty(sMessage) Then
+                MessageBox.Show(sMessage, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 e.Cancel = True
             End If
         End If
@@ -120,6 +121,7 @@ Public Class xFEC140010
             ' The lookup's Text is the Database value, because its display and value members are
             ' both "Database".
             Config.COMPANIES.Add(New CONFIGURATION With {.RFC = RFCTextEdit.Text, .FacturakDb = IdProjectLookUpEdit.Text})
+            ProjectsGridControl.RefreshDataSource()
             DisableControls()
         Catch ex As Exception
             MessageBox.Show("OkSimpleButton_Click:" & ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
