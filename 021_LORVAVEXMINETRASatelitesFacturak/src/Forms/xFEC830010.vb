@@ -30,7 +30,7 @@ Public Class xFEC830010
             If String.IsNullOrEmpty(UUIDTextEdit.Text.Trim) Then
                 Throw New Exception("Debe ingresar el folio fiscal del comprobante.")
             End If
-            If Not System.Text.RegularExpressions.Regex.IsMatch(UUIDTextEdit.Text.Trim, "[a-f0-9A-F]{8}-[a-f0-9A-F]{4}-[a-f0-9A-F]{4}-[a-f0-9A-F]{4}-[a-f0-9A-F]{12}") Then
+            If Not System.Text.RegularExpressions.Regex.IsMatch(UUIDTextEdit.Text.Trim, "^[a-f0-9A-F]{8}-[a-f0-9A-F]{4}-[a-f0-9A-F]{4}-[a-f0-9A-F]{4}-[a-f0-9A-F]{12}\z") Then
                 Throw New Exception("La estructura del folio fiscal no es válido.")
             End If
             Return True
