@@ -259,7 +259,7 @@ Public Class xFEC840011
 
             Try
                 'Si hay algún registro checado entonces
-                If CheckMarkGridSelection.SelectedCount > 0 Then
+                If CheckMarkGridSelection IsNot Nothing AndAlso CheckMarkGridSelection.SelectedCount > 0 Then
                     If MessageBox.Show(String.Format("¿Confirma que desea aplicar los {0} documentos seleccionados?", CheckMarkGridSelection.SelectedCount), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 
                         'Se checa si hay series
@@ -697,8 +697,8 @@ Public Class xFEC840011
     Private Sub FilterGrid()
         Try
 
-            Dim FechaInicial As String = CStr(InitialDateBarEditItem.EditValue)
-            Dim FechaFinal As String = CStr(FinalDateBarEditItem.EditValue)
+            Dim FechaInicial As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
+            Dim FechaFinal As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
 
             ' Both bounds go through GetDate before the null test. A Nothing EditValue becomes an
             ' empty string and passes through unchanged.
