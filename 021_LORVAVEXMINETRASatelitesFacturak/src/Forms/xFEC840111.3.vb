@@ -71,7 +71,11 @@ Partial Public Class xFEC840111
                                                 XtraProgressControl1.Visible = True
                                                 XtraProgressControl1.BringToFront()
                                                 XtraProgressControl1.Reset()
-                                                XtraProgressControl1.MaxValue = CheckMarkGridSelection.SelectedCount
+                                                Dim selectedRows As New List(Of Object)
+                                                For J = 0 To CheckMarkGridSelection.SelectedCount - 1
+                                                    selectedRows.Add(CheckMarkGridSelection.GetSelectedRow(J))
+                                                Next
+                                                XtraProgressControl1.MaxValue = selectedRows.Count
                                                 ' DoEvents lets the progress control paint before
                                                 ' the loop. bEnableEvents is already off, so clicks
                                                 ' that happen here do not start the handlers that
@@ -79,12 +83,12 @@ Partial Public Class xFEC840111
                                                 Application.DoEvents()
 
                                                 Dim countToApply As Integer = 0
-                                                For I = 0 To CheckMarkGridSelection.SelectedCount - 1
-                                                    SetProgramMessage($"Aplicando factura {I + 1} de {CheckMarkGridSelection.SelectedCount}...")
+                                                For I = 0 To selectedRows.Count - 1
+                                                    SetProgramMessage($"Aplicando factura {I + 1} de {selectedRows.Count}...")
                                                     Dim document As New CLS_Book_Document(documentBookInfo)
                                                     ' num_doc of the checked row identifies the template
                                                     ' that gets loaded into the document.
-                                                    document.SetNumDocto(CInt(CheckMarkGridSelection.GetSelectedRow(I)("num_doc")))
+                                                    document.SetNumDocto(CInt(selectedRows(I)("num_doc")))
                                                     Dim bal_facturas As New CLS_FacturasFijasBAL
                                                     ' An order number is requested only when FolioPedido
                                                     ' is not set or the header has no Pedido column.
@@ -99,7 +103,7 @@ Partial Public Class xFEC840111
                                                         ' table.
                                                         If document.dtEnc.Rows(0)("Periodicidad").ToString <> "0" AndAlso document.dtEnc.Rows(0)("Periodicidad").ToString <> "2" Then
                                                             If MessageBox.Show("¿Confirma que desea general Pedido?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                                                                document.dtEnc.Rows(0)("Pedido") = bal_facturas.GeneratePedido(CInt(CheckMarkGridSelection.GetSelectedRow(I)("num_doc")))
+                                                                document.dtEnc.Rows(0)("Pedido") = bal_facturas.GeneratePedido(CInt(selectedRows(I)("num_doc")))
                                                             End If
                                                         Else
                                                             MessageBox.Show("No aplicable a facturas con periodicidad Mensual o Unico", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -108,7 +112,7 @@ Partial Public Class xFEC840111
                                                     ' This links the copy back to the template it came
                                                     ' from, and it must be set before validation and
                                                     ' copying.
-                                                    document.dtEnc.Rows(0)("IDFacturaFija") = CheckMarkGridSelection.GetSelectedRow(I)("num_doc")
+                                                    document.dtEnc.Rows(0)("IDFacturaFija") = selectedRows(I)("num_doc")
                                                     ' A document that fails validation is skipped
                                                     ' without a message. The progress bar still
                                                     ' advances, but countToApply counts only the copies
@@ -153,8 +157,8 @@ Partial Public Class xFEC840111
                                                         ' deleted. The grid's Respuesta cell is also cleared
                                                         ' so the row matches until LoadData replaces the
                                                         ' table.
-                                                        dbCtrlRespuesta.DeleteEncuestaResp(CInt(CheckMarkGridSelection.GetSelectedRow(I)("num_doc")))
-                                                        Dim drview As DataRowView = TryCast(CheckMarkGridSelection.GetSelectedRow(I), DataRowView)
+                                                        dbCtrlRespuesta.DeleteEncuestaResp(CInt(selectedRows(I)("num_doc")))
+                                                        Dim drview As DataRowView = TryCast(selectedRows(I), DataRowView)
                                                         drview("Respuesta") = ""
                                                         countToApply += 1
                                                     End If
