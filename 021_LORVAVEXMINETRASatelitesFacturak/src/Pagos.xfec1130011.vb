@@ -252,6 +252,7 @@ Partial Public Class xFEC1130011
                 End Select
             End If
         Catch ex As Exception
+            MessageBox.Show(String.Format("FindProjectSinfZalrevik: {0}", ex), "Información", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
         Return connection
     End Function
