@@ -32,8 +32,12 @@ Public Class xFEC100010
                 objComprobanteBAL.GetReporteFacRec(1)
             End If
             obj_Configurar_Formulario.Update(objMet)
-            ActualizarPermisosOpciones()
-            MessageBox.Show("Datos Guardados.")
+            Try
+                ActualizarPermisosOpciones()
+                MessageBox.Show("Datos Guardados.")
+            Catch ex As Exception
+                MessageBox.Show(String.Format("ActualizarPermisosOpciones: {0}", ex.Message))
+            End Try
         End If
     End Sub
 
@@ -98,13 +102,14 @@ Public Class xFEC100010
         Try
             Dim objConfigurar_Formulario_BAL As New CLS_Configurar_Formulario_BAL
             ' Every control in this group must be a CheckEdit. A failed cast or Update ends the
-            ' loop silently, leaving later options unsaved.
+            ' loop and is passed to the caller, leaving later options unsaved.
             For Each chekx As Windows.Forms.Control In Me.GroupControlOpciones.Controls
                 Dim checkxx As New CheckEdit
                 Dim chek As Integer = If(DirectCast(chekx, CheckEdit).Checked, 1, 0)
                 objConfigurar_Formulario_BAL.Update(chekx.Tag, chekx.Name, chek, "XFEC630016")
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
