@@ -72,8 +72,8 @@ Public Class xFEC1000110
     End Sub
     ''' <summary>
     ''' A row the SAT reports as VIGENTE or CANCELADO is removed. A row with any other status gets
-    ''' Valido = False and stays. A row with no stored receipt (Nothing or Id &lt;= 0) stays with
-    ''' Valido unchanged.
+    ''' Valido = False and stays. A row with no stored receipt (Nothing or Id &lt;= 0), or whose
+    ''' check throws, stays with Valido unchanged; the first such error is shown after the loop.
     ''' </summary>
     Private Sub ValidarPagosSAT()
         Try
@@ -83,7 +83,9 @@ Public Class xFEC1000110
                 ' dt.Rows inside For Each would break the enumeration.
                 Dim listRemove As New List(Of DataRow)
                 Dim counter As Integer = 0
+                Dim errorFila As String = ""
                 For Each row As DataRow In dt.Rows
+                    Try
                     counter += 1
                     SplashScreenManager1.SetWaitFormDescription($"Validando pagos contra SAT  {counter} de {dt.Rows.Count}")
                     Dim OperacionId As Integer = CInt(row("OperationId"))
@@ -121,11 +123,15 @@ Public Class xFEC1000110
                         End If
 
                     End If
+                    Catch exFila As Exception
+                        If errorFila = "" Then errorFila = exFila.Message
+                    End Try
                 Next
 
                 For Each filaEliminar As DataRow In listRemove
                     dt.Rows.Remove(filaEliminar)
                 Next
+                If errorFila <> "" Then MessageBox.Show(errorFila, "Informacion ", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
             End If
         Catch ex As Exception
@@ -164,6 +170,7 @@ Public Class xFEC1000110
 
                 Dim ComprobanteBAL As New CLS_ComprobanteBAL
                 Dim ComprobanteInfo As New CLS_ComprobanteInfo
+                Dim errores As New List(Of String)
 
 
                 For n = 0 To TempGridCheckMarksSelection.SelectedCount - 1
@@ -209,13 +216,19 @@ Public Class xFEC1000110
                                 TryCast(TempGridCheckMarksSelection.GetSelectedRow(n), DataRowView)("CertificateSerialNumber") = ComprobanteInfoPago.CertificateSerialNumber
                                 TryCast(TempGridCheckMarksSelection.GetSelectedRow(n), DataRowView)("InvoiceDate") = ComprobanteInfoPago.InvoiceDate
                                 TryCast(TempGridCheckMarksSelection.GetSelectedRow(n), DataRowView)("FechaTimbrado") = ComprobanteInfoPago.FechaTimbrado
+                            Else
+                                errores.Add($"Pago {n + 1} ({FolioSeries}): no se obtuvo UUID")
                             End If
                         End If
                     Catch ex As Exception
-
+                        errores.Add($"Pago {n + 1}: {ex.Message}")
                     End Try
                 Next
-                MessageBox.Show("Proceso de Re-Timbrado Finalizado", "Re-Timbrar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                If errores.Count = 0 Then
+                    MessageBox.Show("Proceso de Re-Timbrado Finalizado", "Re-Timbrar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Else
+                    MessageBox.Show("Proceso de Re-Timbrado Finalizado con errores:" & Environment.NewLine & String.Join(Environment.NewLine, errores), "Re-Timbrar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                End If
                 GridControlPagos.RefreshDataSource()
             End If
 
@@ -228,8 +241,7 @@ Public Class xFEC1000110
         End Try
     End Sub
     ''' <summary>
-    ''' Returns Nothing on any exception, because ComprobanteInfoPago is never assigned. The caller
-    ''' treats that as a failed re-stamp.
+    ''' Any exception is passed on to the caller, which treats it as a failed re-stamp.
     ''' </summary>
     Private Function GenerarPago(ListaPagos As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Pago), m_ComprobanteInfo As CLS_ComprobanteInfo) As CLS_ComprobanteInfo
         Dim ComprobanteInfoPago As CLS_ComprobanteInfo
@@ -256,8 +268,8 @@ Public Class xFEC1000110
                 Next
             End If
             ' Postal code, tax residence and NumRegIdTrib come from the first operation in
-            ' OperacionList. If the list is empty, Item(0) throws and the function returns
-            ' Nothing.
+            ' OperacionList. If the list is empty, Item(0) throws and the exception reaches the
+            ' caller.
             Me.OperacionPago = RecepcionPagosBAL.CreateOperacionPago(OperacionList.Item(0).ExpedidoEn.CodigoPostal, OperacionList.Item(0).Receptor.Rfc, OperacionList.Item(0).Receptor.RazonSocial, OperacionList.Item(0).ResidenciaFiscal, OperacionList.Item(0).NumRegIdTrib, "", "", Nothing, m_ComprobanteInfo.FolioSeries, "", "")
 
             ' Receptor RFC and name are overwritten with the current receipt's values, whichever
@@ -266,7 +278,7 @@ Public Class xFEC1000110
             Me.OperacionPago.Receptor.RazonSocial = m_ComprobanteInfo.ReceptorName
             ComprobanteInfoPago = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(Me.OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago(ListaPagos), Nothing, m_ComprobanteInfo)
         Catch ex As Exception
-
+            Throw
         End Try
         Return ComprobanteInfoPago
     End Function
