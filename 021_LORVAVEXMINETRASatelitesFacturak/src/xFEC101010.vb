@@ -78,9 +78,15 @@ Public Class xFEC101010
                 Dim L_RuleNameAnterior As String = RowAnterior("RuleName")
                 Dim L_NumDocAnterior As String = RowAnterior("NUM_DOC")
 
-                ' Only the rule name and id trade places; each row keeps its Prioridad. The moved
-                ' rule therefore takes the priority of the slot it lands in, and saving writes
+                ' The rule name and id trade places; each row keeps its Prioridad unless the upper
+                ' row holds the larger number, in which case the priorities trade too. The moved
+                ' rule therefore takes the smaller of the two priorities, and saving writes
                 ' that value to the rule found by NUM_DOC.
+                If CInt(RowAnterior("Prioridad")) > CInt(RowActual("Prioridad")) Then
+                    Dim L_PrioridadAnterior As Object = RowAnterior("Prioridad")
+                    RowAnterior("Prioridad") = RowActual("Prioridad")
+                    RowActual("Prioridad") = L_PrioridadAnterior
+                End If
                 RowActual.BeginEdit()
                 RowActual("RuleName") = L_RuleNameAnterior
                 RowActual("NUM_DOC") = L_NumDocAnterior
@@ -116,7 +122,12 @@ Public Class xFEC101010
                 Dim L_RuleNameAnterior As String = RowAnterior("RuleName")
                 Dim L_NumDocAnterior As String = RowAnterior("NUM_DOC")
 
-                ' Same swap as btnUp: the priorities stay with their positions.
+                ' Same swap as btnUp: the moved rule takes the larger of the two priorities.
+                If CInt(RowActual("Prioridad")) > CInt(RowAnterior("Prioridad")) Then
+                    Dim L_PrioridadActual As Object = RowActual("Prioridad")
+                    RowActual("Prioridad") = RowAnterior("Prioridad")
+                    RowAnterior("Prioridad") = L_PrioridadActual
+                End If
                 RowActual.BeginEdit()
                 RowActual("RuleName") = L_RuleNameAnterior
                 RowActual("NUM_DOC") = L_NumDocAnterior
