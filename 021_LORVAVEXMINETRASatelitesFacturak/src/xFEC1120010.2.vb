@@ -50,7 +50,7 @@ Partial Public Class xFEC1120010
 
             If SplashScreenManager3 IsNot Nothing Then
                 If Not SplashScreenManager3.IsSplashFormVisible Then
-                    SplashScreenManager1.ShowWaitForm()
+                    SplashScreenManager3.ShowWaitForm()
                 End If
                 SplashScreenManager3.SetWaitFormDescription("Cargando datos del Complemento...")
             End If
