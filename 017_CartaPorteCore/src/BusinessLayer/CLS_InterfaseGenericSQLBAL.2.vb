@@ -222,7 +222,7 @@ Namespace BusinessLayer
                                             Dim cveProducto As Integer = CInt(rows_prod(0)("Num_Doc"))
                                             Dim TipoBookProd As String = "P"
 
-                                            ' Errors here are swallowed without logging, so a
+                                            ' Errors here are logged, so a
                                             ' product whose account fails still lets the invoice
                                             ' continue.
                                             Try
@@ -230,7 +230,7 @@ Namespace BusinessLayer
                                                 Dim bitacoraDAL As New CLS_BitacoraWelvoNiaBAL()
                                                 bitacoraDAL.Save(Me.FillBitacoraObject(OperacionInfo, "Genera CtaContable a Producto", i))
                                             Catch ex As Exception
-
+                                                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
                                             End Try
 
                                         End If
@@ -653,8 +653,12 @@ Namespace BusinessLayer
                             Dim OperacionInfoPago As New CLS_OperacionInfo
                             Dim FolioPago As Integer = 0
                             Dim CveProductoAutomatico As Integer = 0
+                            contSavePrePago = False
+                            ImportadoPrePAgo = False
+                            PagoGUUID = String.Empty
 
                             Try
+                                archivoTXT = IIf(Not IsDBNull(dRow("FacturakFileNameTXT")), dRow("FacturakFileNameTXT"), "")
                                 ' A null Estatus counts as not cancelled and goes to stamping.
                                 If IsDBNull(dRow("Estatus")) OrElse dRow("Estatus") <> "C" Then
 
@@ -687,7 +691,6 @@ Namespace BusinessLayer
 
                                     'Correo del cliente de la tabla de pagos, sin esta asignación solo enviaba al correo que tenia en clientes.
                                     emailPago = OperacionInfoPago.Receptor.Email
-                                    archivoTXT = IIf(Not IsDBNull(dRow("FacturakFileNameTXT")), dRow("FacturakFileNameTXT"), "")
 
                                     ObjInterfase.Id = PagoInfo.Id 'Se guarda el id del documento en el objeto de control (Archivo TXT)
                                     ObjInterfase.RfcEmisor = IIf(Not IsDBNull(dRow("EmisorRFC")), dRow("EmisorRFC"), PagoInfo.RFC)
@@ -807,9 +810,10 @@ Namespace BusinessLayer
                                                 ' than 13 characters throws
                                                 ' ArgumentOutOfRangeException and the payment fails.
                                                 Observaciones = Observaciones.Substring(7, 6)
-                                                oCliente = Client_BL.GetClienteByClave(Observaciones)
+                                                Dim oClienteClave As CLS_ClienteInfo = Client_BL.GetClienteByClave(Observaciones)
 
-                                                If Not IsNothing(oCliente) Then
+                                                If Not IsNothing(oClienteClave) Then
+                                                    oCliente = oClienteClave
                                                     ObjInterfase.Receptor.Email = oCliente.Email
 
                                                     emailPago = ObjInterfase.Receptor.Email
@@ -888,6 +892,7 @@ Namespace BusinessLayer
                                                 ' then Y leave NumeroOrden as "X|Y".
                                                 ObjInterfase.NumeroOrden += IIf(String.IsNullOrEmpty(ObjInterfase.NumeroOrden), FacturasUUID(8), "|" & FacturasUUID(8))
                                             End If
+                                            countRelacionados += 1
                                         Else
                                             'Búsqueda por NoControl
                                             FacturasUUID = Me.GetOperationsByNoControl(dr.NoControl, SerieInfoDR.BookId, SerieInfoDR.Serie, "")
@@ -1178,10 +1183,10 @@ Namespace BusinessLayer
                                                     'Comprobar si ya está Cancelado
                                                     If ComprobanteInfo.IsCancelled Then
 
-                                                        ' True for versions 3.0, 3.2 and 3.3. Any other
+                                                        ' True for versions 3.0, 3.2, 3.3 and 4.0. Any other
                                                         ' version goes to the Else, which reports the
                                                         ' document as already cancelled and throws.
-                                                        If Not (ComprobanteInfo.Version <> "3.2" AndAlso ComprobanteInfo.Version <> "3.0") OrElse ComprobanteInfo.Version = "3.3" Then
+                                                        If Not (ComprobanteInfo.Version <> "3.2" AndAlso ComprobanteInfo.Version <> "3.0") OrElse ComprobanteInfo.Version = "3.3" OrElse ComprobanteInfo.Version = "4.0" Then
                                                             If ComprobanteInfo.isCancelledSAT Then
 
                                                                 CLS_ComprobanteBAL.SetCanceloDocumento(True)
@@ -1229,7 +1234,7 @@ Namespace BusinessLayer
 
                                                     'OJO: Se obtienen datos de la Tabla FACTURAK
                                                     PagoInfo = nSqlDataFeedBack.GetGenericSQLOperationPago(PagoInfo)
-                                                    If ObjInterfase.IDCliente = 0 Then
+                                                    If PagoInfo.IDCliente = 0 Then
                                                         oCliente = Client_BL.GetClienteByRfc(PagoInfo.RFC)
                                                         If Not IsNothing(oCliente) Then NumDoc = oCliente.Id
                                                     Else
@@ -1384,7 +1389,7 @@ Namespace BusinessLayer
                                 If ConfiguracionInfo IsNot Nothing Then
                                     If ConfiguracionInfo.SavePrepago Then
                                         ' A pre-payment is saved only when this row entered the
-                                        ' stamping branch, no payment of the cycle has been
+                                        ' stamping branch, this row has not been
                                         ' stamped, and no UUID was obtained. FolioPago is still 0
                                         ' if the failure happened before the second Save.
                                         If ImportadoPrePAgo And Not contSavePrePago And String.IsNullOrEmpty(PagoGUUID) Then  'Para activar pre-pagos si así se requiere
@@ -1407,7 +1412,7 @@ Namespace BusinessLayer
                                 ObjInterfase.FacturakProcesado = True
                                 ObjInterfase.IsError = True
                                 ObjInterfase.FacturakErrorMessage = ex.Message
-                                ' archivoTXT is set only in the stamping branch and is declared
+                                ' archivoTXT is set at the start of each payment row and is declared
                                 ' for the whole cycle.
                                 ObjInterfase.FacturakFileNameTXT = archivoTXT
 
