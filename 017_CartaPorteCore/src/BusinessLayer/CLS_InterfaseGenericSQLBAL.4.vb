@@ -308,13 +308,13 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                         Dim productosDT As DataTable = Nothing
                         ' The list of products without an account is read once per row. Each
                         ' detail line whose key is in that list gets an account created, so a
-                        ' product repeated in two lines is sent twice. Any error here is ignored,
+                        ' product repeated in two lines is sent twice. Any error here is logged,
                         ' and `it` is logged as the line index.
                         If lOperacion.Detalle.Count > 0 Then
                             If CP_gGeneralConfig.CFDVersion = 4 Then ' CFDI 3.3
                                 productosDT = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta()
                                 For it As Integer = 0 To (lOperacion.Detalle.Count - 1)
-                                    Dim rows As DataRow() = productosDT.Select("Clave='" + lOperacion.Detalle(it).Identificacion.ToString + "'")
+                                    Dim rows As DataRow() = productosDT.Select("Clave='" + lOperacion.Detalle(it).Identificacion.ToString.Replace("'", "''") + "'")
                                     If Not IsNothing(rows) Then
                                         If rows.Length > 0 Then
                                             Dim idprod As Integer = rows(0)("Num_Doc")
@@ -325,6 +325,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                                 Dim oLogBal As New CLS_BitacoraWelvoNiaBAL
                                                 oLogBal.Save(FillBitacoraObject(lOperacion, "Genera CtaContable a Producto", it))
                                             Catch ex As Exception
+                                                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
                                             End Try
                                         End If
                                     End If
@@ -570,7 +571,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                         ' after a specific feedback row (007, 026, 027, 009, 002). With
                         ' ImportProcess 30 that same failure then also gets this generic 002
                         ' feedback row, so one failed document can leave two feedback entries.
-                        If gSystemConfig.ImportProcess = 30 Then
+                        If gSystemConfig IsNot Nothing AndAlso gSystemConfig.ImportProcess = 30 Then
                             Dim strErrorTimbrado As String = ex.Message.ToString.Replace(vbCrLf, "").Replace(vbLf, "").Replace(vbCr, "").Replace("CLS_OperacionBAL.EsPrefacturaValida:", "").Replace("CreateCfdWithLORVAVEXLibrary2:", "").Replace("CLS_ComprobanteDAO.GetComprobante:", "").Replace("CLS_CertificadoDAO.GetCertificadoActivo:", "").Replace("CLS_CertificadoDAO.GetCertificado:", "").Replace("CLS_CertificadoBAL.RestoreCertificadoFileFromDb:", "").Replace("CLS_SerieDAO.GetSerieBySerie:", "").Replace("CLS_InvoiceControlDAO.Insert:", "").Replace("CLS_OperacionBAL.Convert2Comprobante33:", "").Replace("CLS_OperacionBAL.Convert2Comprobante:", "").Replace("CLS_ConfiguracionBAL.Save:", "").Replace("CreateCfdWithLORVAVEXLibrary2.CreateCfdSinTimbrar:", "")
                             Dim UUID As String = ""
                             Dim FolioSeries As String = ""
@@ -659,6 +660,10 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                             Dim oOperacionPago As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo
                             Dim oOperacionBAL As New CLS_OperacionBAL
                             Dim idOpPago As Integer = 0
+                            uxOperationItem = New CLS_InterfaseGenericOperationInfo
+                            If IsDBNull(itemRow("NUM_DOC")) = False Then uxOperationItem.Id = itemRow("NUM_DOC")
+                            vDatarow = Nothing
+                            mensajeerror = IIf(Not IsDBNull(itemRow("FacturakFileNameTXT")), itemRow("FacturakFileNameTXT"), "")
 
                             Try
                                 '<FacturaEncabezadoPago.ID> | Nulo | entero | 10 | SI | NO | Registro
@@ -727,7 +732,6 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                     oPago.NoDeControl = IIf(Not IsDBNull(itemRow("NoDeControl")), itemRow("NoDeControl").ToString(), "")
                                     oOperacionPago.Receptor.Email = IIf(Not IsDBNull(itemRow("ReceptorEmail")), itemRow("ReceptorEmail"), "")
                                     strEmail = oOperacionPago.Receptor.Email
-                                    mensajeerror = IIf(Not IsDBNull(itemRow("FacturakFileNameTXT")), itemRow("FacturakFileNameTXT"), "")
 
                                     uxOperationItem.Id = oPago.Id
                                     uxOperationItem.RfcEmisor = IIf(Not IsDBNull(itemRow("EmisorRFC")), itemRow("EmisorRFC"), oPago.RFC)
@@ -1591,7 +1595,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                 End If
 
                             Catch ex As Exception
-                                If gSystemConfig.ImportProcess = 30 Then
+                                If gSystemConfig IsNot Nothing AndAlso gSystemConfig.ImportProcess = 30 Then
                                     Dim strErrorTimbrado As String = ex.Message.ToString.Replace(vbCrLf, "").Replace(vbLf, "").Replace(vbCr, "").Replace("CLS_OperacionBAL.EsPrefacturaValida:", "").Replace("CreateCfdWithLORVAVEXLibrary2:", "").Replace("CLS_ComprobanteDAO.GetComprobante:", "").Replace("CLS_CertificadoDAO.GetCertificadoActivo:", "").Replace("CLS_CertificadoDAO.GetCertificado:", "").Replace("CLS_CertificadoBAL.RestoreCertificadoFileFromDb:", "").Replace("CLS_SerieDAO.GetSerieBySerie:", "").Replace("CLS_InvoiceControlDAO.Insert:", "").Replace("CLS_OperacionBAL.Convert2Comprobante33:", "").Replace("CLS_OperacionBAL.Convert2Comprobante:", "").Replace("CLS_ConfiguracionBAL.Save:", "").Replace("CreateCfdWithLORVAVEXLibrary2.CreateCfdSinTimbrar:", "")
                                     Dim UUID As String = ""
                                     Dim FolioSeries As String = ""
