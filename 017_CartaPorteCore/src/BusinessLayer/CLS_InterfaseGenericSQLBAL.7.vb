@@ -281,10 +281,10 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 End If
 
                 ' All three keys are read whatever TipoDeAlta is. A DBNull in any of these columns
-                ' fails the String conversion, even for a type that does not use it.
-                Dim CveCtaMayorClientes As String = BookConfGral.dtEnc.Rows(0)("CveCtaMayorClientes")
-                Dim CveCtaMayorProveedores As String = BookConfGral.dtEnc.Rows(0)("CveCtaMayorProveedores")
-                Dim CveCtaMayorProdcts As String = BookConfGral.dtEnc.Rows(0)("CveCtaMayorProdcts")
+                ' is read as an empty string.
+                Dim CveCtaMayorClientes As String = BookConfGral.dtEnc.Rows(0)("CveCtaMayorClientes").ToString()
+                Dim CveCtaMayorProveedores As String = BookConfGral.dtEnc.Rows(0)("CveCtaMayorProveedores").ToString()
+                Dim CveCtaMayorProdcts As String = BookConfGral.dtEnc.Rows(0)("CveCtaMayorProdcts").ToString()
 
                 '*********************
                 Dim BookName As String = ""
