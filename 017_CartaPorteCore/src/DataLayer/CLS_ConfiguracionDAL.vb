@@ -181,7 +181,7 @@ Namespace DataLayer
 
                         .AutomaticSendToMailPagos = IIf(dRow("CorreoEnvioPagosAuto").ToString.Trim.ToUpper = "SI", True, False)
                         .AutomaticSendToPrinterPagos = IIf(dRow("ImpresionAutoPagos").ToString.Trim.ToUpper = "SI", True, False)
-                        .SavePrepago = (dRow("SavePrePago") = True)
+                        .SavePrepago = If(Not IsDBNull(dRow("SavePrePago")), (dRow("SavePrePago") = True), False)
                     End With
                 End If
                 Return ConfiguracionInfo
