@@ -239,7 +239,8 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
 
         If Not String.IsNullOrEmpty(FactUUIDRel) Then
             Dim sbCommand As String = $"Select FolioNumber From dbENC194 WHERE UUID = '{Funciones.sqlEscape(FactUUIDRel)}' And Num_Doc > 0;"
-            SqlHelper.ExecuteNonQuery(sbCommand.ToString, Me.ConnectionString)
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable(sbCommand.ToString, Me.ConnectionString)
+            Return Not dt Is Nothing AndAlso dt.Rows.Count > 0
         End If
     End Function
     Public Sub SimpleUpdatePago(ByVal idPagoEncabezado As Integer)
@@ -280,7 +281,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     If Not String.IsNullOrEmpty(sVal) Then
                         sVal = sVal.Replace(",", "")
                     End If
-                    If IsNumeric(Val(sVal)) Then
+                    If String.IsNullOrWhiteSpace(sVal) OrElse IsNumeric(sVal) Then
                         Return CDec(Val(sVal.ToString.Trim))
                     Else
                         Throw New Exception(String.Format("El valor especificado en la posición [{0}] no es numérica.", Position))
