@@ -212,10 +212,9 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                         ' 1234.50.
                         ValorNumerico = ValorNumerico.Replace(",", "")
                     End If
-                    If IsNumeric(Val(ValorNumerico)) Then
-                        ' Val reads leading numeric characters and uses the period as decimal
-                        ' separator regardless of culture. "12abc" gives 12, and an empty field
-                        ' gives 0.
+                    If String.IsNullOrWhiteSpace(ValorNumerico) OrElse IsNumeric(ValorNumerico) Then
+                        ' Val uses the period as decimal separator regardless of culture. An
+                        ' empty field gives 0; text such as "12abc" is refused above.
                         Return Val(ValorNumerico.ToString.Trim)
                     Else
                         Throw New Exception(String.Format("El valor especificado en la posición [{0}] no es numérica.", Position))
@@ -242,7 +241,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     If Not String.IsNullOrEmpty(ValorNumerico) Then
                         ValorNumerico = ValorNumerico.Replace(",", "")
                     End If
-                    If IsNumeric(Val(ValorNumerico)) Then
+                    If String.IsNullOrWhiteSpace(ValorNumerico) OrElse IsNumeric(ValorNumerico) Then
                         ' For decimals, mandatory means non-zero. An empty field and a literal 0
                         ' are both rejected.
                         If IsMandatory And Val(ValorNumerico.ToString.Trim) = 0 Then
