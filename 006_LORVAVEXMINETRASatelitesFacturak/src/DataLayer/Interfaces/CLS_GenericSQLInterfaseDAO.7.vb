@@ -1,4 +1,5 @@
 Imports System.Data.Common
+Imports System.Globalization
 Imports LORVAVEX.MINETRA.Algoritmos
 Imports LORVAVEX.MINETRA.Satelites.Facturak.Algoritmos
 Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.ClassFactory
@@ -180,7 +181,7 @@ Namespace DataLayer.Interfaces
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.TipoRelacionCFDIRelacionado))))
                             ' The relation UUID goes into the CFDIsRelacionados column.
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.UUIDCFDIRelacionado))))
-                            InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.MontoCFDisRelacionados))))
+                            InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.MontoCFDisRelacionados, CultureInfo.InvariantCulture))))
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.ResidenciaFiscal))))
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.NumRegIdTrib)))
                             InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.UsoCFDI))))
@@ -219,9 +220,9 @@ Namespace DataLayer.Interfaces
                             ' This uses the same rule as the other branch: an unset FechaFactura
                             ' falls back to the current time, so Fecha is never NULL.
                             If Not (.FechaFactura = Nothing) Then
-                                InsertScript.Append(String.Format("'{0}', ", Format(.FechaFactura, "MM/dd/yyyy HH:mm:ss")))
+                                InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", .FechaFactura))
                             Else
-                                InsertScript.Append(String.Format("'{0}', ", Format(Date.Now, "MM/dd/yyyy HH:mm:ss")))
+                                InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", Date.Now))
                             End If
 
                         End If
@@ -232,7 +233,7 @@ Namespace DataLayer.Interfaces
 
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.Moneda)))
                         ' Paridad fills the TipoDeCambio column.
-                        InsertScript.Append(String.Format("'{0}', ", .Paridad))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .Paridad))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.NumeroControl)))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.NumeroOrden)))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.NumeroRemision)))
@@ -258,22 +259,22 @@ Namespace DataLayer.Interfaces
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.EntregarA.RazonSocial)))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.EntregarA.DomicilioFical.Calle)))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.EntregarA.DomicilioFical.Estado)))
-                        InsertScript.Append(String.Format("'{0}', ", .Subtotal))
-                        InsertScript.Append(String.Format("'{0}', ", .DescuentoPorciento))
-                        InsertScript.Append(String.Format("'{0}', ", .DescuentoImporte))
-                        InsertScript.Append(String.Format("'{0}', ", .IvaRetenido))
-                        InsertScript.Append(String.Format("'{0}', ", .IsrRetenido))
-                        InsertScript.Append(String.Format("'{0}', ", .IepsPorciento))
-                        InsertScript.Append(String.Format("'{0}', ", .IepsImporte))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .Subtotal))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .DescuentoPorciento))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .DescuentoImporte))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .IvaRetenido))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .IsrRetenido))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .IepsPorciento))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .IepsImporte))
                         ' TasaIva maps to IvaPorcentaje and TotalIva to IvaImporte.
-                        InsertScript.Append(String.Format("'{0}', ", .TasaIva))
-                        InsertScript.Append(String.Format("'{0}', ", .TotalIva))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .TasaIva))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .TotalIva))
                         ' The amount comes before the percentage here, matching the IshImporte,
                         ' IshPorcentaje column order.
-                        InsertScript.Append(String.Format("'{0}', ", .ISHImporte))
-                        InsertScript.Append(String.Format("'{0}', ", .ISHPorciento))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ISHImporte))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ISHPorciento))
                         ' TotalImporte fills TotalFactura.
-                        InsertScript.Append(String.Format("'{0}', ", .TotalImporte))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .TotalImporte))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(Convert.ToString(.Estatus))))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.MotivoCancelacion)))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.FolioSustitucion)))
@@ -291,25 +292,25 @@ Namespace DataLayer.Interfaces
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.Observaciones9)))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.Observaciones10)))
 
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico1))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico2))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico3))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico4))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico5))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico6))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico7))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico8))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico9))
-                        InsertScript.Append(String.Format("'{0}', ", .ExtraNumerico10))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico1))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico2))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico3))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico4))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico5))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico6))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico7))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico8))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico9))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .ExtraNumerico10))
 
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.NumCtaPago)))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.SerieFolioFiscalOriginal)))
                         InsertScript.Append(String.Format("'{0}', ", Funciones.sqlEscape(.FolioFiscalOriginal)))
-                        InsertScript.Append(String.Format("'{0}', ", .MontoFolioFiscalOriginal))
+                        InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0}', ", .MontoFolioFiscalOriginal))
                         ' Unlike Fecha, this column gets NULL rather than the current time when
                         ' the date is at or before 1/1/1950. That range includes an unset Date.
                         ' The NULL is unquoted and carries its own trailing separator.
-                        InsertScript.Append(IIf(.FechaFolioFiscalOriginal > #1/1/1950#, String.Format("'{0}', ", Format(.FechaFolioFiscalOriginal, "MM/dd/yyyy HH:mm:ss")), "NULL, "))
+                        InsertScript.Append(IIf(.FechaFolioFiscalOriginal > #1/1/1950#, String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", .FechaFolioFiscalOriginal), "NULL, "))
 
                         ' These are the Facturak output columns. FacturakProcesado and
                         ' FacturakFolio start at 0, and FacturakSerie, FacturakSerieFolio,
