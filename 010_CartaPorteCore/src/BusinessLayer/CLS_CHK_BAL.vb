@@ -312,8 +312,8 @@ Public Class CLS_CHK_BAL
             ' call, and neither commit nor rollback is called.
             If connections.GetType().GetProperties().All(Function(p) p.GetValue(connections) Is Nothing) Then Return Result
 
-            ' This is set before any step below runs, and the catch block treats it as the sign
-            ' that there is a transaction to roll back.
+            ' This is set before any step below runs. The catch block rolls back this call's own
+            ' connections, whether or not this assignment was reached.
             SqlHelper.CHKConnections = connections
 
             ' The count returned by the base registration is this method's return value. No later
@@ -429,7 +429,7 @@ Public Class CLS_CHK_BAL
         Catch ex As Exception
             '#### Se cancela transacción
 
-            If SqlHelper.CHKConnections IsNot Nothing Then connections.CloseWithRollBack()
+            If connections IsNot Nothing Then connections.CloseWithRollBack()
             ' The rethrown exception carries only the message, prefixed with the class and method
             ' name. The original exception type and stack trace are not attached, so callers can
             ' tell failures apart only by their text.
