@@ -1230,7 +1230,7 @@ Namespace BusinessLayer
                     ComprobanteInfo.FolioCancelacion = Folio
                     ' When Status.PAC cannot be parsed as a member, TryParse sets PSECFDICAN to
                     ' the enum's zero value.
-                    [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(Status.PAC, ComprobanteInfo.PSECFDICAN)
+                    If Status IsNot Nothing Then [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(Status.PAC, ComprobanteInfo.PSECFDICAN)
                 Else
                     Serie = SerieBal.GetSerieFolio("CONS", 0, tr, False)
                     Folio = Serie.NextFolio
