@@ -259,7 +259,7 @@ Public Class CLS_SatelliteInstaller
 
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
@@ -948,6 +948,7 @@ Public Class CLS_SatelliteInstaller
                         CallBack = New PROCNASA.BackgroundTask.CLS_BackgroundCallBack
                         CallBack.RunMethod(New Thread(Sub() NameForm.VerificationRequirement()))
                     End If
+                    Return response
 
                 End If
 
@@ -1040,6 +1041,7 @@ Public Class CLS_SatelliteInstaller
                     completeEvent.Reset()
                     client.DownloadFileAsync(New System.Uri(InstalacionInfo.URLDescarga), PathFiles.DownloadFullFileName)
                     completeEvent.Wait()
+                    client.Dispose()
                 End If
 
 
@@ -1402,7 +1404,11 @@ Public Class CLS_SatelliteInstaller
                 status.Message = $"Proceso interrumpido. Error: {ex.Message}"
                 SetProgressStatus(status, status.Message)
 
-                ReverseStep(StepTypeUpdate.BackupDB)
+                If ProcessToPerform = 0 Then
+                    ReverseStep(StepTypeUpdate.BackupDB)
+                Else
+                    ReverseStepInstall(StepTypeUpdate.BackupDB)
+                End If
                 Return False
             End Try
         End Function
@@ -1979,7 +1985,7 @@ Public Class CLS_SatelliteInstaller
                     CheckAsRevertedStep(StepTypeUpdate.KillProcess)
                     CheckAsRevertedStep(StepTypeUpdate.DownloadSatellite)
                     CheckAsRevertedStep(StepTypeUpdate.SearchSatellite)
-                Case StepTypeUpdate.CHK, StepTypeUpdate.BackupDB
+                Case StepTypeUpdate.CHK, StepTypeUpdate.BackupDB, StepTypeUpdate.MoveFiles
                     ReturnToFolderDownloadedFiles(listFiles)
                     CheckAsRevertedStep(StepTypeUpdate.BackupFiles)
                     ReverseStepInstall(StepTypeUpdate.UnzipSatellite)
@@ -2152,7 +2158,7 @@ Public Class CLS_SatelliteInstaller
             Try
                 CLS_ProductsProcess.RegisterProductVersion(ProyectInfo.Id, SatelliteName, NewVersion)
             Catch ex As Exception
-
+                Throw
             End Try
         End Sub
 #End Region
@@ -2260,7 +2266,7 @@ Public Class CLS_SatelliteInstaller
                     instancesObj.Save(instanceList)
                 End If
             Catch ex As Exception
-
+                WriteOnLog($"[{Date.Now.ToLocalTime()}] GenerateMinetraUpdaterXml: {ex.Message}")
             End Try
         End Sub
 
