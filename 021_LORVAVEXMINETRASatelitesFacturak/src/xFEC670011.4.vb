@@ -126,8 +126,9 @@ Partial Public Class xFEC670011
                                         End If
 
                                         'Se muestra formulario de Activación
-                                        Dim frmActivarSinf As New WinForms.Chk_Net.Forms.xCNC100014 With {.Project = Project}
-                                        frmActivarSinf.ShowDialog()
+                                        Using frmActivarSinf As New WinForms.Chk_Net.Forms.xCNC100014 With {.Project = Project}
+                                            frmActivarSinf.ShowDialog()
+                                        End Using
                                     Else
                                         Me.XtraTabControl.SelectedTabPage = Me.XtraTabPageModulos
                                         Me.SINFIdTextEdit.Focus()
@@ -153,23 +154,25 @@ Partial Public Class xFEC670011
                             ' The assistant works against the Sinf project chosen above. For
                             ' ReciboNET it assigns no accounts and uses the fixed project code
                             ' "ReciboNET".
-                            formAsistente.CxCConnectionString = GetProjectConnectionString(SinfId)
-                            If IsRecibonet Then
-                                formAsistente.AsignarCuentas = False
-                                formAsistente.ProjectCode = "ReciboNET"
-                            End If
-                            formAsistente.ShowDialog()
-                            ' On completion, automatic CxC accounting is forced on and locked.
-                            ' It is written into GeneralConfigInfo so that the Save below
-                            ' stores it. An incomplete run returns before anything is saved.
-                            If formAsistente.Completado Then
-                                Me.CxCContabilizaAutomaticaCheckEdit.Checked = True
-                                Me.CxCContabilizaAutomaticaCheckEdit.Enabled = False
-                                GeneralConfigInfo.CxCContabilizaAutomatica = True
-                            Else
-                                MessageBox.Show("No se ha completado correctamente el asistente de cambio de versión", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                Return
-                            End If
+                            Using formAsistente
+                                formAsistente.CxCConnectionString = GetProjectConnectionString(SinfId)
+                                If IsRecibonet Then
+                                    formAsistente.AsignarCuentas = False
+                                    formAsistente.ProjectCode = "ReciboNET"
+                                End If
+                                formAsistente.ShowDialog()
+                                ' On completion, automatic CxC accounting is forced on and locked.
+                                ' It is written into GeneralConfigInfo so that the Save below
+                                ' stores it. An incomplete run returns before anything is saved.
+                                If formAsistente.Completado Then
+                                    Me.CxCContabilizaAutomaticaCheckEdit.Checked = True
+                                    Me.CxCContabilizaAutomaticaCheckEdit.Enabled = False
+                                    GeneralConfigInfo.CxCContabilizaAutomatica = True
+                                Else
+                                    MessageBox.Show("No se ha completado correctamente el asistente de cambio de versión", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    Return
+                                End If
+                            End Using
 
                         End If
                     End If
