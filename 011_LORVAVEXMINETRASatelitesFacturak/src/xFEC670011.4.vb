@@ -122,9 +122,10 @@ Partial Public Class xFEC670011
                                             Project = LicenseServiceProxy.GetProject(PROCNASA.GLOBAL.CONFIG.ProjectCode)
                                         End If
 
-                                        Dim xCNC100016 As New xCNC100014
-                                        xCNC100016.Project = Project
-                                        xCNC100016.ShowDialog()
+                                        Using xCNC100016 As New xCNC100014
+                                            xCNC100016.Project = Project
+                                            xCNC100016.ShowDialog()
+                                        End Using
                                     Else
                                         Me.XtraTabControl.SelectedTabPage = Me.XtraTabPageModulos
                                         SINFIdTextEdit.Focus()
@@ -136,26 +137,27 @@ Partial Public Class xFEC670011
 
                             Me.XtraTabControl.SelectedTabPage = Me.XtraTabPageGeneral
 
-                            Dim xFEC670023 As New xFEC114010
-                            xFEC670023.CxCConnectionString = GetProjectConnectionString(iIdSinf)
-                            If IsRecibonet Then
-                                xFEC670023.AsignarCuentas = False
-                                xFEC670023.ProjectCode = "ReciboNET"
-                            End If
-                            xFEC670023.ShowDialog()
-                            'Si el asistente de cambio de versión se finalizó correctamente
-                            If (xFEC670023.Completado) Then
-                                ' EndCurrentEdit has already run, so checking the box alone would
-                                ' not reach the saved settings. The value is also written straight
-                                ' into GeneralConfigInfo, and the box is locked so it cannot be
-                                ' unchecked.
-                                Me.CxCContabilizaAutomaticaCheckEdit.Checked = True
-                                Me.CxCContabilizaAutomaticaCheckEdit.Enabled = False
-                                GeneralConfigInfo.CxCContabilizaAutomatica = True
-                            Else
-                                MessageBox.Show("No se ha completado correctamente el asistente de cambio de versión", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                Return
-                            End If
+                            Using xFEC670023 As New xFEC114010
+                                xFEC670023.CxCConnectionString = GetProjectConnectionString(iIdSinf)
+                                If IsRecibonet Then
+                                    xFEC670023.AsignarCuentas = False
+                                    xFEC670023.ProjectCode = "ReciboNET"
+                                End If
+                                xFEC670023.ShowDialog()
+                                'Si el asistente de cambio de versión se finalizó correctamente
+                                If (xFEC670023.Completado) Then
+                                    ' EndCurrentEdit has already run, so checking the box alone would
+                                    ' not reach the saved settings. The value is also written straight
+                                    ' into GeneralConfigInfo, and the box is locked so it cannot be
+                                    ' unchecked.
+                                    Me.CxCContabilizaAutomaticaCheckEdit.Checked = True
+                                    Me.CxCContabilizaAutomaticaCheckEdit.Enabled = False
+                                    GeneralConfigInfo.CxCContabilizaAutomatica = True
+                                Else
+                                    MessageBox.Show("No se ha completado correctamente el asistente de cambio de versión", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    Return
+                                End If
+                            End Using
                         End If
 
                     End If
