@@ -92,10 +92,9 @@ Public Class xFEC900010
             MessageBoxButtons.YesNo, _
                 MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
             If Not m_ThreadFacturak Is Nothing Then
-                ' The state is compared for equality, so Abort is called only when it is exactly
-                ' Running; a thread that is sleeping, waiting or marked as background is left as
-                ' is.
-                If (m_ThreadFacturak.ThreadState = ThreadState.Running) Then
+                ' Any live thread is aborted, whether running, sleeping, waiting or marked as
+                ' background.
+                If m_ThreadFacturak.IsAlive Then
                     Try
                         m_ThreadFacturak.Abort()
                     Catch ex As ThreadAbortException
@@ -113,7 +112,7 @@ Public Class xFEC900010
     Private Sub xFEC900010_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
 
         If Not m_ThreadFacturak Is Nothing Then
-            If (m_ThreadFacturak.ThreadState = ThreadState.Running) Then
+            If m_ThreadFacturak.IsAlive Then
                 Try
                     m_ThreadFacturak.Abort()
                 Catch ex As ThreadAbortException
