@@ -64,9 +64,9 @@ Public Class xFEC900011
         ' No is the default button, so pressing Enter keeps the interface running.
         If MessageBox.Show("¿Desea salir de la Interfase @Facturak?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
             If Not m_ThreadFacturak Is Nothing Then
-                ' Only a state of exactly Running is aborted; a thread that is sleeping, blocked
-                ' or flagged Background does not compare equal and is left alone.
-                If m_ThreadFacturak.ThreadState = ThreadState.Running Then
+                ' Any live thread is aborted, whether running, sleeping, blocked or flagged
+                ' Background.
+                If m_ThreadFacturak.IsAlive Then
                     Try
                         m_ThreadFacturak.Abort()
                     Catch ex As ThreadAbortException
@@ -85,7 +85,7 @@ Public Class xFEC900011
 
     Private Sub xFEC900011_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
         If Not m_ThreadFacturak Is Nothing Then
-            If m_ThreadFacturak.ThreadState = ThreadState.Running Then
+            If m_ThreadFacturak.IsAlive Then
                 Try
                     m_ThreadFacturak.Abort()
                 Catch ex As ThreadAbortException
