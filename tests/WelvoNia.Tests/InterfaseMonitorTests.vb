@@ -174,6 +174,28 @@ Public Class InterfaseMonitorTests
         Assert.True(File.Exists(Path.Combine(InputDirectory, "error", "BAD01.cpo")))
     End Sub
 
+    ''' <summary>The monitor closed after Iniciar, its worker asleep between rounds: closing it stops the worker.</summary>
+    <Fact>
+    Public Sub ClosingTheMonitorStopsItsWorker()
+        PrepareDatabase()
+        Dim worker As Thread
+        Using monitor As New LORVAVEX.MINETRA.Satelites.Facturak.xFEC900010()
+            monitor.Show()
+            Dim member = Function(name As String) GetType(LORVAVEX.MINETRA.Satelites.Facturak.xFEC900010).GetMember(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Single()
+            CType(CType(member("bbtnIniciar"), Reflection.PropertyInfo).GetValue(monitor), DevExpress.XtraBars.BarItem).PerformClick()
+            worker = CType(CType(member("m_ThreadFacturak"), Reflection.FieldInfo).GetValue(monitor), Thread)
+            Thread.Sleep(1000)
+        End Using
+        Dim ended = Date.Now.AddSeconds(20)
+        While worker.IsAlive AndAlso Date.Now < ended
+            Application.DoEvents()
+            Thread.Sleep(50)
+        End While
+        Dim alive = worker.IsAlive
+        worker.Abort()
+        Assert.False(alive)
+    End Sub
+
     ''' <summary>The interface settings saved and saved again as the configuration screen saves them (CLS_ConfiguracionBAL.Save): the
     ''' monitor loads back the administrator's error address and the second printer it was given.</summary>
     <Fact>
