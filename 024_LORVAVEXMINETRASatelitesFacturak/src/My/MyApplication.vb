@@ -42,7 +42,7 @@ Namespace My
                 If PROCNASA.GLOBAL.gUsuario Is Nothing OrElse PROCNASA.GLOBAL.gUsuario.Login.Trim = "" Then
 
                     If e.CommandLine.Count > 0 Then
-                        If PROCNASA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
+                        If e.CommandLine.Count > 1 AndAlso PROCNASA.Classes.CLS_USUARIO.ExistUsuario_(e.CommandLine(0), e.CommandLine(1)) Then
                             PROCNASA.GLOBAL.gUsuario = PROCNASA.Classes.CLS_USUARIO.GetUsuaurioByLogin_(e.CommandLine(0))
                         Else
                             MessageBox.Show("No existe el usuario", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -69,7 +69,7 @@ Namespace My
                 End If
 
             Catch ex As Exception
-                MessageBox.Show(ex.TargetSite.Name & " : " & ex.Message)
+                MessageBox.Show(If(ex.TargetSite IsNot Nothing, ex.TargetSite.Name, "") & " : " & ex.Message)
             End Try
         End Sub
 
