@@ -43,7 +43,7 @@ Partial Public Class xFEC1120010gsm
 
             If SplashScreenManager3 IsNot Nothing Then
                 If SplashScreenManager3.IsSplashFormVisible = False Then
-                    SplashScreenManager1.ShowWaitForm()
+                    SplashScreenManager3.ShowWaitForm()
                 End If
                 SplashScreenManager3.SetWaitFormDescription("Cargando datos del Complemento...")
             End If
