@@ -144,6 +144,7 @@ Public Class CLS_ImportCFD
                                         '___Creando reporte de validacion
 
                                         Dim ListAcuseValidacion As New List(Of String)
+                                        Dim ErroresAcuse As New Dictionary(Of DataRow, String)
 
                                         ' Builds one acknowledgement PDF for each invoice in the
                                         ' table that has this supplier's RFC, so one email can
@@ -162,8 +163,9 @@ Public Class CLS_ImportCFD
                                                 If gInterfaseBetaConfig.AttachResultFile Then
 
                                                     ' When one report fails to build, that invoice just
-                                                    ' has no PDF. The supplier email still goes out with
-                                                    ' whatever attachments did succeed.
+                                                    ' has no PDF and is marked as not sent. The supplier
+                                                    ' email still goes out with whatever attachments did
+                                                    ' succeed.
                                                     Try
                                                         Dim _tmp = ImportCFDBAL.GetXmlData(_row("CFDXMLString").ToString)
 
@@ -197,7 +199,7 @@ Public Class CLS_ImportCFD
                                                         End Using
                                                         ListAcuseValidacion.Add(_PDFRptFileName)
                                                     Catch ex As Exception
-
+                                                        ErroresAcuse(_row) = ex.Message
                                                     End Try
 
                                                 End If
@@ -229,10 +231,15 @@ Public Class CLS_ImportCFD
                                             End Try
 
                                             ' Marks every invoice of this supplier as sent once
-                                            ' the email call returns. The status covers the whole
-                                            ' supplier group, not just _mainRow.
+                                            ' the email call returns, except those whose
+                                            ' acknowledgement PDF failed. The status covers the
+                                            ' whole supplier group, not just _mainRow.
                                             For Each _rowAux As DataRow In _Results
-                                                ImportCFDBAL.SetVerificationStatus(_rowAux, VerificationStatus.ResultSent, True, $"Envio de resultados: {"Enviado correctamente a proveedor"}.")
+                                                If ErroresAcuse.ContainsKey(_rowAux) Then
+                                                    ImportCFDBAL.SetVerificationStatus(_rowAux, VerificationStatus.ResultSent, False, $"Envio de resultados: No se pudo generar el acuse: {ErroresAcuse(_rowAux)}")
+                                                Else
+                                                    ImportCFDBAL.SetVerificationStatus(_rowAux, VerificationStatus.ResultSent, True, $"Envio de resultados: {"Enviado correctamente a proveedor"}.")
+                                                End If
                                             Next
 
                                             ' Counts emails, not invoices. A supplier with five
@@ -429,6 +436,7 @@ Public Class CLS_ImportCFD
                                         Dim _tmp As DataTable
 
                                         Dim ListAcuseValidacion As New List(Of String)
+                                        Dim ErroresAcuse As New Dictionary(Of DataRow, String)
 
                                         For Each _row As DataRow In ImportCFDXMLTable.Rows
 
@@ -472,7 +480,7 @@ Public Class CLS_ImportCFD
                                                         End Using
                                                         ListAcuseValidacion.Add(_PDFRptFileName)
                                                     Catch ex As Exception
-
+                                                        ErroresAcuse(_row) = ex.Message
                                                     End Try
 
                                                 End If
@@ -498,7 +506,11 @@ Public Class CLS_ImportCFD
                                             End Try
 
                                             For Each _rowAux As DataRow In _Results
-                                                ImportCFDBAL.SetVerificationStatus(_rowAux, VerificationStatus.ResultSent, True, $"Envio de resultados: {"Enviado correctamente a proveedor"}.")
+                                                If ErroresAcuse.ContainsKey(_rowAux) Then
+                                                    ImportCFDBAL.SetVerificationStatus(_rowAux, VerificationStatus.ResultSent, False, $"Envio de resultados: No se pudo generar el acuse: {ErroresAcuse(_rowAux)}")
+                                                Else
+                                                    ImportCFDBAL.SetVerificationStatus(_rowAux, VerificationStatus.ResultSent, True, $"Envio de resultados: {"Enviado correctamente a proveedor"}.")
+                                                End If
                                             Next
 
                                             _Result += 1
