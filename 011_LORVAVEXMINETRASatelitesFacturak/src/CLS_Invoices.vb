@@ -721,7 +721,7 @@ Public Class CLS_Invoices
     ''' <summary>
     ''' Cancels each selected invoice in turn and asks for a reason for each one. Cancelling the
     ''' reason dialog stops the whole run; invoices already processed stay cancelled, and the
-    ''' function returns False. Unlike Cancel, only versions 3.0 and 3.2 already cancelled in the
+    ''' function returns False. As in Cancel, versions 3.0, 3.2, 3.3 and 4.0 already cancelled in the
     ''' system are sent to the PAC again. The closing message appears whatever each result was.
     ''' </summary>
     Public Function CancelMany(ByVal TempGridCheckMarksSelection As LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection, ByVal XtraProgressControl1 As LORVAVEX.MINETRA.WinForms.XtraProgressControl) As Boolean
@@ -771,9 +771,7 @@ Public Class CLS_Invoices
                         End Using
 
                         If TempInvoiceInfo.IsCancelled Then
-                            ' Versions 3.3 and 4.0 already cancelled in the system take the CFD
-                            ' message branch here.
-                            If TempInvoiceInfo.Version = "3.2" OrElse TempInvoiceInfo.Version = "3.0" Then
+                            If TempInvoiceInfo.Version = "3.2" OrElse TempInvoiceInfo.Version = "3.0" OrElse TempInvoiceInfo.Version = "3.3" OrElse TempInvoiceInfo.Version = "4.0" Then
                                 ' facturas cancelada en sistema , envio de acuse al sistema segun lo convcluido
                                 ' En CancelaCFDIRetry, si ya esta cancelada no hace nada. El retry solo es para que se vuelva
                                 ' procesar la cancelacion
@@ -1166,7 +1164,7 @@ Public Class CLS_Invoices
             Else
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
                     If MessageBox.Show("¿Desea exportar los PDFs seleccionados?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                        Dim RptInvoice As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                        Using RptInvoice As New CrystalDecisions.CrystalReports.Engine.ReportDocument
                         Dim DiskOpts As CrystalDecisions.Shared.DiskFileDestinationOptions = Nothing
                         Dim fbd As New FolderBrowserDialog()
                         fbd.ShowDialog()
@@ -1287,6 +1285,7 @@ Public Class CLS_Invoices
                             Next
                             MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en: " & mFolder, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
+                        End Using
                     End If
                 End If
             End If
@@ -1315,7 +1314,7 @@ Public Class CLS_Invoices
             Else
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
                     If MessageBox.Show("¿Desea exportar las facturas seleccionadas a Word?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                        Dim RptInvoice As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                        Using RptInvoice As New CrystalDecisions.CrystalReports.Engine.ReportDocument
                         Dim DiskOpts As CrystalDecisions.Shared.DiskFileDestinationOptions = Nothing
 
                         Dim fbd As New FolderBrowserDialog()
@@ -1395,6 +1394,7 @@ Public Class CLS_Invoices
                             Next
                             MessageBox.Show("Archivo(s) guardado(s) correctamente en: " & mFolder, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
+                        End Using
                     End If
                 End If
             End If
@@ -1422,7 +1422,7 @@ Public Class CLS_Invoices
             Else
                 If TempGridCheckMarksSelection.SelectedCount > 0 Then
                     If MessageBox.Show("¿Desea imprimir los PDFs seleccionados?", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                        Dim RptInvoice As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                        Using RptInvoice As New CrystalDecisions.CrystalReports.Engine.ReportDocument
                         Dim DiskOpts As CrystalDecisions.Shared.DiskFileDestinationOptions = Nothing
 
                         Dim TempNoCopias As String = CLS_OpenCommonDialogs.PerformTextParameterDialog("Indique el numero de copias", "No. de Copias", 5, Nothing)
@@ -1508,6 +1508,7 @@ Public Class CLS_Invoices
                         Else
                             MessageBox.Show("Debe especificar el número de copias a imprimir.")
                         End If
+                        End Using
                     End If
                 End If
             End If
