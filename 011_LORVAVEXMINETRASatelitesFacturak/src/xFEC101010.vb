@@ -73,8 +73,14 @@ Public Class xFEC101010
                     Dim __Num_Doc As String = focusedRow.Item("NUM_DOC")
                     Dim __Out As String = previousRow.Item("RuleName")
                     Dim __Num_Doc_prev As String = previousRow.Item("NUM_DOC")
-                    ' Only RuleName and NUM_DOC are swapped. Prioridad stays with the grid
-                    ' position, so moving a rule gives it the priority of the row it lands on.
+                    ' RuleName and NUM_DOC are swapped. Prioridad stays with the grid position
+                    ' unless the upper row holds the larger number; then the priorities trade
+                    ' too, so the rule moved up takes the smaller one.
+                    If CInt(previousRow.Item("Prioridad")) > CInt(focusedRow.Item("Prioridad")) Then
+                        Dim __Prioridad_prev As Object = previousRow.Item("Prioridad")
+                        previousRow.Item("Prioridad") = focusedRow.Item("Prioridad")
+                        focusedRow.Item("Prioridad") = __Prioridad_prev
+                    End If
                     focusedRow.BeginEdit()
                     focusedRow.Item("RuleName") = __Out
                     focusedRow.Item("NUM_DOC") = __Num_Doc_prev
@@ -118,6 +124,12 @@ Public Class xFEC101010
 
                     Dim __Out As String = nextRow.Item("RuleName")
                     Dim __Num_Doc_prev As String = nextRow.Item("NUM_DOC")
+                    ' As above: the rule moved down takes the larger of the two priorities.
+                    If CInt(focusedRow.Item("Prioridad")) > CInt(nextRow.Item("Prioridad")) Then
+                        Dim __Prioridad As Object = focusedRow.Item("Prioridad")
+                        focusedRow.Item("Prioridad") = nextRow.Item("Prioridad")
+                        nextRow.Item("Prioridad") = __Prioridad
+                    End If
                     focusedRow.BeginEdit()
                     focusedRow.Item("RuleName") = __Out
                     focusedRow.Item("NUM_DOC") = __Num_Doc_prev
