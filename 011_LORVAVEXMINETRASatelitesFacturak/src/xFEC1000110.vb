@@ -77,12 +77,14 @@ Public Class xFEC1000110
                 Dim RowsToDelete As New List(Of DataRow)
 
                 Dim Pos As Integer = 0
+                Dim ErrorFila As String = ""
                 For Each drow As DataRow In dt.Rows
+                    Try
 
                     Pos = Pos + 1
                     SplashScreenManager1.SetWaitFormDescription(String.Format("Validando pagos contra SAT  {0} de {1}", Pos, dt.Rows.Count))
-                    ' A DBNull or non-numeric value here throws to the outer catch. That ends
-                    ' validation for all rows and skips the removal loop, so nothing is dropped.
+                    ' A DBNull or non-numeric value here throws; that row keeps its Valido and
+                    ' the first such error is shown after the loop.
                     Dim ComprobanteId As Integer = drow("OperationId")
 
                     Dim m_Book As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book
@@ -126,12 +128,16 @@ Public Class xFEC1000110
 
                     End If
 
+                    Catch exFila As Exception
+                        If ErrorFila = "" Then ErrorFila = exFila.Message
+                    End Try
                 Next
                 ' Rows are removed after the loop because removing from dt.Rows inside the For
                 ' Each would break the enumeration.
                 For Each MyRow As DataRow In RowsToDelete
                     dt.Rows.Remove(MyRow)
                 Next
+                If ErrorFila <> "" Then MessageBox.Show(ErrorFila, "Informacion ", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Informacion ", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -174,11 +180,12 @@ Public Class xFEC1000110
                     Dim m_Pago As New CLS_Pago
                     Dim ComprobanteBAL As New CLS_ComprobanteBAL()
                     Dim m_ComprobanteInfo As New CLS_ComprobanteInfo()
+                    Dim Errores As New List(Of String)
 
                     For i As Integer = 0 To Me.TempGridCheckMarksSelection.SelectedCount - 1
                         SplashScreenManager1.SetWaitFormDescription(String.Format("Re-Timbrando Pago..{0} de {1}.", i + 1, Me.TempGridCheckMarksSelection.SelectedCount))
                         ' Each row has its own Try so one failing payment does not stop the rest.
-                        ' Failures are silent and the row keeps its old values.
+                        ' A failed row keeps its old values and is listed in the closing message.
                         Try
                             Dim CheckStatus As Boolean = False
                             CheckStatus = CBool(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), System.Data.DataRowView)("Valido"))
@@ -205,8 +212,8 @@ Public Class xFEC1000110
                                 Dim m_Operacion As New CLS_OperacionInfo
                                 PagosList = RecepcionPagosBAL.GetListPagosFromXML(m_ComprobanteInfo.CFDXML)
                                 m_ComprobanteInfo2 = GenerarPago(PagosList, m_ComprobanteInfo)
-                                ' A Nothing result or an empty UUID leaves the row unchanged. An
-                                ' exception raised by this check lands in the empty catch below,
+                                ' A Nothing result or an empty UUID leaves the row unchanged and
+                                ' is listed as an error; an exception lands in the catch below,
                                 ' and the loop moves on.
                                 If m_ComprobanteInfo2 IsNot Nothing And String.IsNullOrEmpty(m_ComprobanteInfo2.UUID) = False Then
 
@@ -217,19 +224,24 @@ Public Class xFEC1000110
                                     CType(TempGridCheckMarksSelection.GetSelectedRow(i), System.Data.DataRowView)("CertificateSerialNumber") = m_ComprobanteInfo2.CertificateSerialNumber
                                     CType(TempGridCheckMarksSelection.GetSelectedRow(i), System.Data.DataRowView)("InvoiceDate") = m_ComprobanteInfo2.InvoiceDate
                                     CType(TempGridCheckMarksSelection.GetSelectedRow(i), System.Data.DataRowView)("FechaTimbrado") = m_ComprobanteInfo2.FechaTimbrado
+                                Else
+                                    Errores.Add(String.Format("Pago {0} ({1}): no se obtuvo UUID", i + 1, FolioSeries))
                                 End If
 
                             End If
 
 
                         Catch ex As Exception
-
+                            Errores.Add(String.Format("Pago {0}: {1}", i + 1, ex.Message))
                         End Try
 
                     Next
 
-                    ' Shown whatever the outcome, even if every row failed.
-                    MessageBox.Show("Proceso de Re-Timbrado Finalizado", "Re-Timbrar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    If Errores.Count = 0 Then
+                        MessageBox.Show("Proceso de Re-Timbrado Finalizado", "Re-Timbrar", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Else
+                        MessageBox.Show("Proceso de Re-Timbrado Finalizado con errores:" & Environment.NewLine & String.Join(Environment.NewLine, Errores), "Re-Timbrar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    End If
 
                     Me.GridControlPagos.RefreshDataSource()
 
@@ -247,7 +259,7 @@ Public Class xFEC1000110
         End If
     End Sub
     ''' <summary>
-    ''' This returns Nothing whenever any step throws.
+    ''' Any exception is passed on to the caller, which lists it as a failed re-stamp.
     ''' </summary>
     Private Function GenerarPago(ByVal ListaPagos As List(Of CLS_Pago), ByVal m_ComprobanteInfo As CLS_ComprobanteInfo) As CLS_ComprobanteInfo
         Try
@@ -284,8 +296,7 @@ Public Class xFEC1000110
             End If
 
             ' Header data comes from the first related operation. If no operation was found,
-            ' OperacionList(0) throws, the empty catch swallows it, and the function returns
-            ' Nothing.
+            ' OperacionList(0) throws and the exception reaches the caller.
             OperacionPago = RecepcionPagosBAL.CreateOperacionPago(OperacionList(0).ExpedidoEn.CodigoPostal, OperacionList(0).Receptor.Rfc, OperacionList(0).Receptor.RazonSocial, OperacionList(0).ResidenciaFiscal, OperacionList(0).NumRegIdTrib, "", "", Nothing, m_ComprobanteInfo.FolioSeries)
 
             ' The receptor always comes from the document being re-stamped, overriding whatever
@@ -299,7 +310,7 @@ Public Class xFEC1000110
 
             Return ComprobanteInfo3
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
