@@ -186,4 +186,30 @@ Public Class ScreenJobsTests
         Assert.Equal(0, New CLS_ImportCFD().SendResultsToSuppliers(table))
         Assert.Equal(False, supplier("IsResultSent"))
     End Sub
+
+    ' CLS_ImportCFD with the acknowledgement PDF asked for but no .rpt stored for its report: the reply goes out without
+    ' it, and the invoice is not marked as answered correctly.
+    <Fact>
+    Public Sub SupplierReplies_AcknowledgementNotMade_NotMarkedSent()
+        Dim db = NewFacturakDatabase()
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("razonSocial", "RECEPTOR", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.eType_String)}, Nothing, Server & db)
+        Dim client = New LORVAVEX.MINETRA.CoreFoundation.Estuder.Businesslayer.CLS_ClientConfiguration().GetConfig()
+        client.SmtpServer = "127.0.0.1" : client.SmtpPort = 2525 : client.SmtpLogin = "recepcion@receptor.example"
+        Call New LORVAVEX.MINETRA.CoreFoundation.Estuder.Businesslayer.CLS_ClientConfiguration().Save(client)
+        LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gInterfaseBetaConfig = New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Interfaces.CLS_InterfaseBetaConfigInfo With {.AttachResultFile = True}
+        Try
+            ' The received invoices' import table, as the import screens fill it.
+            Dim table = New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_ImportCFDXMLDAO(LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, True).ImportCFDXMLTable
+            Dim supplier = table.NewRow()
+            supplier("EmisorRFC") = "AAA010101AAA" : supplier("EmisorRazonSocial") = "Proveedor" : supplier("EmisorEmail") = "prov@example.com"
+            supplier("Serie") = "A" : supplier("Folio") = "1" : supplier("FileName") = "a.xml" : supplier("UUID") = "6F1B2C3D-0000-4000-8000-000000000001"
+            supplier("CFDXMLString") = "<Comprobante NoCertificado=""30001000000500003416"" SubTotal=""100"" Total=""116""/>"
+            table.Rows.Add(supplier)
+            Assert.Equal(1, New CLS_ImportCFD().SendResultsToSuppliers(table))
+            Assert.Equal(False, supplier("IsResultSent"))
+        Finally
+            LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gInterfaseBetaConfig = Nothing
+        End Try
+    End Sub
 End Class
