@@ -579,9 +579,11 @@ Public Class CLS_RecepcionPagos
                                         Flag = False
                                         Exit Function
                                     End If
+                                    Throw
                                 End Try
                             End If
 
+                            If ComprobanteTimbrado Is Nothing Then Throw New Exception("No se pudo timbrar el pago.")
                             If Not OmitirSplash Then SplashScreenManager1.SetWaitFormDescription("Guardando el pago...")
                             .Pago.OperacionId = OperacionPago.Id
                             ' Save returns the new payment id. UpdatePagoGen and the email
@@ -1689,7 +1691,7 @@ Public Class CLS_RecepcionPagos
                             ComprobanteTimbrado = RecepcionPagosBal.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBal.ConvertPagotoCFDPago40(pagolist), addenda)
                         End If
 
-
+                        If ComprobanteTimbrado Is Nothing Then Throw New Exception("No se pudo timbrar el pago.")
                         SplashScreenManager1.SetWaitFormDescription("Guardando el pago...")
                         xFEC112110.Pago.OperacionId = OperacionPago.Id
                         pagolist.Item(0).Id = RecepcionPagosBal.Save(pagolist)
