@@ -250,14 +250,14 @@ Public Class CLS_Interface2Zalrevik
                             ' Any version other than 3.3 goes through the 3.2 branch.
                             If ComprobanteInfo.Version = "3.3" Then
                                 Dim comprobante33 As cfdv3_3.Comprobante = cfdv3_3.Comprobante.LoadFromFile(RowTable2.Item("FullFileName"))
-                                If comprobante33.Impuestos.Traslados.Count > 0 Then
+                                If comprobante33.Impuestos IsNot Nothing AndAlso comprobante33.Impuestos.Traslados IsNot Nothing AndAlso comprobante33.Impuestos.Traslados.Count > 0 Then
                                     'Traslados
                                     ImpuestosTrasladosInfo = CLS_IoXMLBAL.ImpuestosTrasladosComprobante(RowTable2, gMaestraInfo.ID, "3.3")
                                     For Each CLS_gTrasladosInfo As CLS_gTrasladosInfo In ImpuestosTrasladosInfo
                                         CLS_gTrasladosBAL.Save(CLS_gTrasladosInfo, ConnectionString)
                                     Next
                                 End If
-                                If comprobante33.Impuestos.Retenciones.Count > 0 Then
+                                If comprobante33.Impuestos IsNot Nothing AndAlso comprobante33.Impuestos.Retenciones IsNot Nothing AndAlso comprobante33.Impuestos.Retenciones.Count > 0 Then
                                     'Retenciones
                                     ImpuestosRetencionesInfo = CLS_IoXMLBAL.ImpuestosRetencionesComprobante(RowTable2, gMaestraInfo.ID, "3.3")
                                     For Each CLS_gRetencionesInfo As CLS_gRetencionesInfo In ImpuestosRetencionesInfo
@@ -419,10 +419,10 @@ Public Class CLS_Interface2Zalrevik
                         DataParams.Dispose()
                         DataParams = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
                         DRepoInfo = RecepcionPagosBAL.GetXMLByOperacionID(doctosrelList(i).OperacionId)
-                        ' A related document without XML ends the call at once, so later
-                        ' documents in the list are skipped.
+                        ' A related document without XML is skipped, and the later
+                        ' documents in the list are still processed.
                         If DRepoInfo Is Nothing Then
-                            Return ""
+                            Continue For
                         Else
                             XMLPago = DRepoInfo("CFDXML")
                             UUIDPago = DRepoInfo("UUID")
