@@ -267,13 +267,13 @@ Public Class CLS_Interface2Zalrevik
                                 ' Tax rows are only built when the XML has at least one
                                 ' transfer or withholding. Each row is linked through the
                                 ' gMaestra ID saved above.
-                                If comprobante33.Impuestos.Traslados.Count > 0 Then
+                                If comprobante33.Impuestos IsNot Nothing AndAlso comprobante33.Impuestos.Traslados.Count > 0 Then
                                     _Impuestos = CLS_IoXMLBAL.ImpuestosTrasladosComprobante(dr, gMaestraEntity.ID, "3.3")
                                     For Each itt In _Impuestos
                                         gTrasladosBAL.Save(itt, ConnectionString)
                                     Next
                                 End If
-                                If comprobante33.Impuestos.Retenciones.Count > 0 Then
+                                If comprobante33.Impuestos IsNot Nothing AndAlso comprobante33.Impuestos.Retenciones.Count > 0 Then
                                     _RetencionesLocales = CLS_IoXMLBAL.ImpuestosRetencionesComprobante(dr, gMaestraEntity.ID, "3.3")
                                     For Each itt In _RetencionesLocales
                                         gRetencionesBAL.Save(itt, ConnectionString)
@@ -459,10 +459,10 @@ Public Class CLS_Interface2Zalrevik
                         Dim id As Integer = lstDocsRelacionado(i).OperacionId
 
                         drDatosPago = cpBal.GetXMLByOperacionID(id)
-                        ' A missing payment row returns from the whole method at once. Related
-                        ' documents after this one in the list are not processed.
+                        ' A missing payment row is skipped. Related documents after this one
+                        ' in the list are still processed.
                         If drDatosPago Is Nothing Then
-                            Return ""
+                            Continue For
                         Else
                             cfdXml = CType(drDatosPago("CFDXML"), String)
                             pagoUUID = CType(drDatosPago("UUID"), String)
