@@ -216,14 +216,18 @@ Public Class CLS_InvoicesRetencion
 
         Select Case MessageBox.Show(String.Format("¿Desea Cancelar la Factura, Serie: " & f.Retenciones.Serie & " Folio: " & f.Retenciones.FolioInt & " ?", idRet), "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
             Case DialogResult.Yes
-                ' Only receipts already cancelled in the system produce a message. The two
-                ' texts differ by whether the SAT also shows it cancelled.
+                ' Receipts already cancelled in the system produce a message whose text
+                ' differs by whether the SAT also shows it cancelled; the rest are cancelled.
                 If f.Retenciones.IsCancelled Then
                     If f.Retenciones.IsCancelledSAT Then
                         MessageBox.Show("El Comprobante CFDI de Retenciones, Serie: " & f.Retenciones.Serie & " Folio: " & f.Retenciones.FolioInt & " ya está Cancelado correctamente en el sistema y también en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else
                         MessageBox.Show("El Comprobante CFDI de Retenciones, Serie: " & f.Retenciones.Serie & " Folio: " & f.Retenciones.FolioInt & " está Cancelado en el sistema; ahora se enviará al PAC para que su registro en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        balR.CancelarRetencion(f)
                     End If
+                Else
+                    balR.CancelarRetencion(f)
+                    MessageBox.Show("Retencion cancelada correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
         End Select
 
