@@ -192,6 +192,10 @@ Public Class CLS_InvoicesRetencion
                 Return
             ElseIf ret.Retenciones.IsCancelled = True And ret.Retenciones.IsCancelledSAT = False Then
                 MessageBox.Show("El Comprobante CFDI de Retenciones, Serie: " & ret.Retenciones.Serie & " Folio: " & ret.Retenciones.FolioInt & " está Cancelado en el sistema; ahora se enviará al PAC para que su registro en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                bal.CancelarRetencion(ret)
+            Else
+                bal.CancelarRetencion(ret)
+                MessageBox.Show("Retencion cancelada correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         End If
     End Sub
