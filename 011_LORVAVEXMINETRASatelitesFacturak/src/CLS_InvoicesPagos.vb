@@ -83,7 +83,7 @@ Public Class CLS_InvoicesPagos
         If MessageBox.Show("¿Desea exportar los XMLs seleccionados?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
 
             Dim Dialogo As New FolderBrowserDialog
-            Dialogo.ShowDialog()
+            If Dialogo.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim strPath As String = Dialogo.SelectedPath
             Dim regs As Integer()
 
@@ -166,7 +166,7 @@ Public Class CLS_InvoicesPagos
 
             Dim DestOpt As DiskFileDestinationOptions = Nothing
             Dim FolderDialog As New FolderBrowserDialog
-            FolderDialog.ShowDialog()
+            If FolderDialog.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim strPath As String = FolderDialog.SelectedPath
             Dim ids As ArrayList
 
@@ -254,6 +254,7 @@ Public Class CLS_InvoicesPagos
                     ' date-based overloads pass the id returned by GetComplementoByNumDocP.
                     prms.Add("@NUM_DOC", regs(n2))
 
+                    Report.Dispose()
                     Report = CLS_Report.LoadRPT(rptName, prms)
 
                     comprobanteBal.LoadQRCodeParameters(Report, componentInfo)
@@ -292,6 +293,7 @@ Public Class CLS_InvoicesPagos
                 End Try
 
             Next
+            Report.Dispose()
 
             MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en: " & strPath, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
@@ -773,12 +775,12 @@ Public Class CLS_InvoicesPagos
                     ' operation list skips stamping and shows nothing.
                     If CBool(gGeneralConfig.TipoPagoClientes) Then
                         If Not lst Is Nothing AndAlso lst.Count > 0 AndAlso rec.TimbrarPagoOASIS(lst, Operacion, pago) Then
-                            Dim mySer As String = IIf(Operacion Is Nothing = False, String.Format(" y el comprobante [{0}-{1}]", Operacion.FolioSerie, Operacion.FolioNumber), "")
+                            Dim mySer As String = If(Operacion Is Nothing = False, String.Format(" y el comprobante [{0}-{1}]", Operacion.FolioSerie, Operacion.FolioNumber), "")
                             MessageBox.Show(String.Format("Pago generado correctamente el Pago {0}.", mySer), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
                     Else
                         If Not lst Is Nothing AndAlso lst.Count > 0 AndAlso rec.TimbrarPago(lst, Operacion, pago) Then
-                            Dim mySer As String = IIf(Operacion Is Nothing = False, String.Format(" y el comprobante [{0}-{1}]", Operacion.FolioSerie, Operacion.FolioNumber), "")
+                            Dim mySer As String = If(Operacion Is Nothing = False, String.Format(" y el comprobante [{0}-{1}]", Operacion.FolioSerie, Operacion.FolioNumber), "")
                             MessageBox.Show(String.Format("Pago generado correctamente el Pago {0}.", mySer), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
                     End If
@@ -885,7 +887,7 @@ Public Class CLS_InvoicesPagos
 
             Dim DestOpt As DiskFileDestinationOptions = Nothing
             Dim FolderDialog As New FolderBrowserDialog
-            FolderDialog.ShowDialog()
+            If FolderDialog.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim strPath As String = FolderDialog.SelectedPath
             Dim ids As ArrayList
 
@@ -977,6 +979,7 @@ Public Class CLS_InvoicesPagos
                         ' from the grid.
                         prms.Add("@NUM_DOC", DBId)
 
+                        Report.Dispose()
                         Report = CLS_Report.LoadRPT(rptName, prms)
 
                         comprobanteBal.LoadQRCodeParameters(Report, componentInfo)
@@ -1004,13 +1007,14 @@ Public Class CLS_InvoicesPagos
                         DestOpt = Nothing
 
                         okP = okP + 1
-                        ' The document is disposed only after a successful export.
+                        ' The document is disposed after a successful export and before each load.
                         Report.Dispose()
                     Catch ex As Exception
                         MessageBox.Show(String.Format("Exportar a PDF {0}", ex.Message))
                     End Try
                 End If
             Next
+            Report.Dispose()
 
             MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en " & strPath & ": " & CStr(okP) & vbNewLine & " Archivo(s) PDF no guardado(s): " & CStr(conP), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
@@ -1029,7 +1033,7 @@ Public Class CLS_InvoicesPagos
             Dim regs As Integer()
 
             Dim Dialogo As New FolderBrowserDialog
-            Dialogo.ShowDialog()
+            If Dialogo.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim strPath As String = Dialogo.SelectedPath
 
             If idRet.Contains(",") = True Then
@@ -1258,7 +1262,8 @@ Public Class CLS_InvoicesPagos
                             Using frm As New xFEC830010
                                 ' The reason form must close with OK. Any other result exits
                                 ' before the SAT, the accounting or the storage project is
-                                ' touched. OnlyBySustitution is left at the form's default here.
+                                ' touched. OnlyBySustitution is set when the SAT allows only substitution.
+                                frm.OnlyBySustitution = (myEsCancelable = CLS_ComprobanteInfo.eEsCancelable.CancelableBySust)
                                 If frm.ShowDialog() <> DialogResult.OK Then
                                     MessageBox.Show("Proceso cancelado al no especificar un motivo de cancelación", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     Exit Sub
@@ -1522,12 +1527,12 @@ Public Class CLS_InvoicesPagos
 
                     If CBool(gGeneralConfig.TipoPagoClientes) Then
                         If Not lst Is Nothing AndAlso lst.Count > 0 AndAlso rec.TimbrarPagoOASIS(lst, Operacion, pago) Then
-                            Dim mySer As String = IIf(Operacion Is Nothing = False, String.Format(" y el comprobante [{0}-{1}]", Operacion.FolioSerie, Operacion.FolioNumber), "")
+                            Dim mySer As String = If(Operacion Is Nothing = False, String.Format(" y el comprobante [{0}-{1}]", Operacion.FolioSerie, Operacion.FolioNumber), "")
                             MessageBox.Show(String.Format("Pago generado correctamente el Pago {0}.", mySer), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
                     Else
                         If Not lst Is Nothing AndAlso lst.Count > 0 AndAlso rec.TimbrarPago(lst, Operacion, pago) Then
-                            Dim mySer As String = IIf(Operacion Is Nothing = False, String.Format(" y el comprobante [{0}-{1}]", Operacion.FolioSerie, Operacion.FolioNumber), "")
+                            Dim mySer As String = If(Operacion Is Nothing = False, String.Format(" y el comprobante [{0}-{1}]", Operacion.FolioSerie, Operacion.FolioNumber), "")
                             MessageBox.Show(String.Format("Pago generado correctamente el Pago {0}.", mySer), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
                     End If
@@ -1837,7 +1842,7 @@ Public Class CLS_InvoicesPagos
         If MessageBox.Show("¿Desea exportar los XMLs seleccionados?.", "", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
 
             Dim Dialogo As New FolderBrowserDialog
-            Dialogo.ShowDialog()
+            If Dialogo.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim strPath As String = Dialogo.SelectedPath
             Dim regs As Integer()
 
@@ -1929,7 +1934,7 @@ Public Class CLS_InvoicesPagos
 
             Dim DestOpt As DiskFileDestinationOptions = Nothing
             Dim FolderDialog As New FolderBrowserDialog
-            FolderDialog.ShowDialog()
+            If FolderDialog.ShowDialog() <> DialogResult.OK Then Exit Sub
             Dim strPath As String = FolderDialog.SelectedPath
             Dim compBal As New CLS_CompaniaBAL
             Dim compInfo As New CLS_CompaniaInfo
@@ -2086,6 +2091,7 @@ Public Class CLS_InvoicesPagos
                     End Try
                 End If
             Next
+            Report.Dispose()
             MessageBox.Show("Archivo(s) PDF guardado(s) correctamente en " & strPath & ": " & CStr(okP) & vbNewLine & " Archivo(s) PDF no guardado(s): " & CStr(conP), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
         End If
