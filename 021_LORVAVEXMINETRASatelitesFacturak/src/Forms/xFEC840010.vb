@@ -265,7 +265,7 @@ Public Class xFEC840010
             bEnableEvents = False
             Me.Cursor = Cursors.WaitCursor
             Try
-                If CheckMarkGridSelection.SelectedCount > 0 Then
+                If CheckMarkGridSelection IsNot Nothing AndAlso CheckMarkGridSelection.SelectedCount > 0 Then
                     If MessageBox.Show($"¿Confirma que desea aplicar los {CheckMarkGridSelection.SelectedCount} documentos seleccionados?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         Dim bal As CLS_SerieBAL = New CLS_SerieBAL()
                         Dim series As List(Of CLS_SerieInfo) = bal.GetSeries()
@@ -683,8 +683,8 @@ Public Class xFEC840010
     Private Sub FilterGrid()
 
         Try
-            Dim inidate As String = Me.InitialDateBarEditItem.EditValue
-            Dim findate As String = Me.FinalDateBarEditItem.EditValue
+            Dim inidate As String = If(Me.InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(Me.InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
+            Dim findate As String = If(Me.FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(Me.FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
 
             inidate = GetDate(inidate)
             findate = GetDate(findate)
