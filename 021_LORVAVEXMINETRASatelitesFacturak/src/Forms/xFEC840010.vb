@@ -297,20 +297,26 @@ Public Class xFEC840010
                                             Me.XtraProgressControl1.Visible = True
                                             Me.XtraProgressControl1.BringToFront()
                                             Me.XtraProgressControl1.Reset()
+                                            ' The checked rows are read once, so a check box clicked
+                                            ' while DoEvents runs does not shift the rows applied.
+                                            Dim selectedRows As New List(Of Object)
+                                            For j As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
+                                                selectedRows.Add(CheckMarkGridSelection.GetSelectedRow(j))
+                                            Next
                                             ' The bar's maximum is the number of checked rows, so
                                             ' it fills once every row has been processed, skipped
                                             ' ones included.
-                                            Me.XtraProgressControl1.MaxValue = CheckMarkGridSelection.SelectedCount
+                                            Me.XtraProgressControl1.MaxValue = selectedRows.Count
                                             Application.DoEvents()
                                             Dim counter As Integer = 0
 
-                                            For i As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
-                                                Me.SetProgramMessage($"Aplicando factura {i + 1} de {CheckMarkGridSelection.SelectedCount}...")
+                                            For i As Integer = 0 To selectedRows.Count - 1
+                                                Me.SetProgramMessage($"Aplicando factura {i + 1} de {selectedRows.Count}...")
 
                                                 Dim docto_source As New CLS_Book_Document(book_properties)
                                                 ' "num_doc" finds the NUM_DOC column because DataRow
                                                 ' column names are not case-sensitive.
-                                                docto_source.SetNumDocto(CheckMarkGridSelection.GetSelectedRow(i)("num_doc"))
+                                                docto_source.SetNumDocto(selectedRows(i)("num_doc"))
                                                 ' A rejected document is skipped after its own
                                                 ' message box, but the progress bar still steps. The
                                                 ' final count reports only documents actually
