@@ -296,16 +296,22 @@ Public Class xFEC840011
                                             XtraProgressControl1.Visible = True
                                             XtraProgressControl1.BringToFront()
                                             XtraProgressControl1.Reset()
-                                            XtraProgressControl1.MaxValue = CheckMarkGridSelection.SelectedCount
+                                            ' The checked rows are read once, so a check box clicked
+                                            ' while DoEvents runs does not shift the rows applied.
+                                            Dim selectedRows As New List(Of Object)
+                                            For j As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
+                                                selectedRows.Add(CheckMarkGridSelection.GetSelectedRow(j))
+                                            Next
+                                            XtraProgressControl1.MaxValue = selectedRows.Count
                                             Application.DoEvents()
 
                                             Dim TotalArchivos As Integer = 0
 
-                                            For i = 0 To CheckMarkGridSelection.SelectedCount - 1
+                                            For i = 0 To selectedRows.Count - 1
                                                 'notificamos la factura con la que estamos
-                                                SetProgramMessage(String.Format("Aplicando factura {0} de {1}...", i + 1, CheckMarkGridSelection.SelectedCount))
+                                                SetProgramMessage(String.Format("Aplicando factura {0} de {1}...", i + 1, selectedRows.Count))
                                                 Dim bookdocumentbal As New CLS_Book_Document(bookfacturasfijas)
-                                                bookdocumentbal.SetNumDocto(CInt(CheckMarkGridSelection.GetSelectedRow(i)("num_doc")))
+                                                bookdocumentbal.SetNumDocto(CInt(selectedRows(i)("num_doc")))
 
                                                 'validamos que se haga la aplicacion con fecha correcta
                                                 If ValidateDocument(bookdocumentbal.dtEnc.Rows(0)) Then
