@@ -36,7 +36,7 @@ Partial Public Class xFEC840111
             Me.Cursor = Cursors.WaitCursor
 
             Try
-                If CheckMarkGridSelection.SelectedCount > 0 Then
+                If CheckMarkGridSelection IsNot Nothing AndAlso CheckMarkGridSelection.SelectedCount > 0 Then
                     If MessageBox.Show($"¿Confirma que desea aplicar los {CheckMarkGridSelection.SelectedCount} documentos seleccionados?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                         Dim serieBAL As New CLS_SerieBAL
                         Dim seriesList As List(Of CLS_SerieInfo) = serieBAL.GetSeries()
@@ -189,7 +189,7 @@ Partial Public Class xFEC840111
                 MessageBox.Show($"AplicarBarButtonItem_ItemClick: {ex.Message}")
             Finally
                 XtraProgressControl1.Visible = False
-                CheckMarkGridSelection.ClearSelection()
+                If CheckMarkGridSelection IsNot Nothing Then CheckMarkGridSelection.ClearSelection()
                 SetProgramMessage("")
                 bEnableEvents = True
                 Me.Cursor = Cursors.Default
