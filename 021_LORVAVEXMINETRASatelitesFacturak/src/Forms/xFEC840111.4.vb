@@ -329,7 +329,7 @@ Namespace Forms
                 Application.DoEvents()
                 If FacturasFijasBandedGridView.GetFocusedDataSourceRowIndex >= 0 Then
                     ' With no checked rows, the focused row is previewed. With exactly one checked
-                    ' row, the focused row is still the one read, not the checked one.
+                    ' row, the checked one is read.
                     If CheckMarkGridSelection.SelectedCount > 1 Then
                         MessageBox.Show(String.Format("Se ha seleccionado más de una Factura para visualiza,{0}Debe seleccionar únicamente una factura a visualizar.{0}No se realizará ninguna acción.", vbCrLf), "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Else
@@ -369,6 +369,7 @@ Namespace Forms
                                             Dim TableNamePreFacturas As String = cBookFacturasFijas.HeaderTableName
                                             Dim nBookPreFacturaId As Integer = cBookFacturasFijas.Id 'Id de libro de prefacturas
                                             Dim nNumDoc As Integer = IIf(FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString.Trim = "", 0, FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString.Trim)
+                                            If CheckMarkGridSelection.SelectedCount = 1 Then nNumDoc = CInt(CheckMarkGridSelection.GetSelectedRow(0)("num_doc"))
 
                                             'Cambiamos el libro efectivo para obtener pre-facturas
                                             cSerieObject.BookId = nBookPreFacturaId
