@@ -125,8 +125,8 @@ Namespace Forms
 
         Private Sub FilterGrid()
             Try
-                Dim InitialDate As String = CType(InitialDateBarEditItem.EditValue, String)
-                Dim FinalDate As String = CType(FinalDateBarEditItem.EditValue, String)
+                Dim InitialDate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
+                Dim FinalDate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
 
                 'Se formatea la fecha
                 InitialDate = GetDate(InitialDate)
