@@ -83,9 +83,9 @@ Partial Public Class xFEC840111
                     ReDim Preserve attachmentFile(attachmentFile.Length)
                     Dim preFacturaPDFFile As String = Path.Combine(Environment.CurrentDirectory, $"Temp\Prefactura{Format(Now, "yyyyMMddHHmmss")}.pdf")
                     ' GetPrefacturaPDF can return without writing a file: there are no series, the
-                    ' series template differs, or there is no report data. The File.Exists check
-                    ' below is the only sign of success. It also shows a series prompt once for
-                    ' every selected row.
+                    ' series prompt is cancelled, the series template differs, or there is no report
+                    ' data. The File.Exists check below is the only sign of success. It also shows a
+                    ' series prompt once for every selected row.
                     GetPrefacturaPDF(preFacturaPDFFile, OperacionId)
                     If Not File.Exists(preFacturaPDFFile) Then
                         If MessageBox.Show("No se pudo generar el PDF de la pre-factura. ¿Desea continuar?, si continua no se agregara la pre-factura al correo.", "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.No Then
@@ -275,7 +275,7 @@ Partial Public Class xFEC840111
                             ' by "&": the ticket folio, the question folio and the answer text.
                             ' The cell colours come from the ColorFondo and colorText columns of
                             ' each answer row.
-                            stringBuilder &= $"<td style='background: {rowAnswer("ColorFondo")};width: 25%;opacity: 0.4'><a target='_black' style='text-decoration: none;color: {rowAnswer("colorText")};font-size: 18px;' href='{respuestaLink + CLS_Encryption.Encrypt(row.FolioTicket) + "&" + CLS_Encryption.Encrypt(row.FolioPregunta) + "&" + CLS_Encryption.Encrypt(rowAnswer("Respuesta").ToString())}'><span>{ReemplazarCaracteresEspeciales(rowAnswer("Respuesta").ToString())}</span></td>"
+                            stringBuilder &= $"<td style='background: {rowAnswer("ColorFondo")};width: 25%;opacity: 0.4'><a target='_black' style='text-decoration: none;color: {rowAnswer("colorText")};font-size: 18px;' href='{respuestaLink + CLS_Encryption.Encrypt(row.FolioTicket) + "&" + CLS_Encryption.Encrypt(row.FolioPregunta) + "&" + CLS_Encryption.Encrypt(rowAnswer("Respuesta").ToString())}'><span>{ReemplazarCaracteresEspeciales(rowAnswer("Respuesta").ToString())}</span></a></td>"
                             stringBuilder &= "</tr>"
 
                             stringBuilder &= "</table>"
@@ -335,7 +335,7 @@ Partial Public Class xFEC840111
             Dim Series As List(Of CLS_SerieInfo) = _CLS_SerieBAL.GetSeries()
 
             If Series IsNot Nothing AndAlso Series.Count > 0 Then
-                Dim SerieId As Integer = 1
+                Dim SerieId As Integer
                 Using serieForm As New xFrmSimpleLookUpSelector
                     serieForm.Text = "Serie"
                     serieForm.InstructionsLabelControl.Text = "Seleccione una serie, para la pre-factura."
@@ -346,10 +346,10 @@ Partial Public Class xFEC840111
                     serieForm.LookUpEdit.Properties.Columns.Add(New LookUpColumnInfo("Serie"))
                     serieForm.StartPosition = FormStartPosition.CenterScreen
 
-                    If serieForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-                        If serieForm.LookUpEdit.EditValue IsNot Nothing Then
-                            SerieId = CInt(serieForm.LookUpEdit.EditValue)
-                        End If
+                    If serieForm.ShowDialog(Me) = Windows.Forms.DialogResult.OK AndAlso serieForm.LookUpEdit.EditValue IsNot Nothing Then
+                        SerieId = CInt(serieForm.LookUpEdit.EditValue)
+                    Else
+                        Exit Sub
                     End If
                 End Using
 
