@@ -235,7 +235,7 @@ Public Class xFEC840010
             Me.bEnableEvents = False
             Me.Cursor = Cursors.WaitCursor
             Try
-                If CheckMarkGridSelection.SelectedCount > 0 Then
+                If CheckMarkGridSelection IsNot Nothing AndAlso CheckMarkGridSelection.SelectedCount > 0 Then
                     If MessageBox.Show(String.Format("¿Confirma que desea aplicar los {0} documentos seleccionados?", CheckMarkGridSelection.SelectedCount),
                                        "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         Dim NewBAL As New CLS_SerieBAL
@@ -606,8 +606,8 @@ Public Class xFEC840010
 
     Private Sub FilterGrid()
         Try
-            Dim InitialDate As String = CStr(InitialDateBarEditItem.EditValue)
-            Dim FinalDate As String = CStr(FinalDateBarEditItem.EditValue)
+            Dim InitialDate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
+            Dim FinalDate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
             ' Converted before the check, which is harmless because GetDate passes empty text
             ' through.
             InitialDate = GetDate(InitialDate)
