@@ -262,13 +262,19 @@ Public Class xFEC840010
                                             XtraProgressControl1.Visible = True
                                             XtraProgressControl1.BringToFront()
                                             XtraProgressControl1.Reset()
-                                            XtraProgressControl1.MaxValue = CheckMarkGridSelection.SelectedCount
+                                            ' The checked rows are read once, so a check box clicked
+                                            ' while DoEvents runs does not shift the rows applied.
+                                            Dim selectedRows As New List(Of Object)
+                                            For j As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
+                                                selectedRows.Add(CheckMarkGridSelection.GetSelectedRow(j))
+                                            Next
+                                            XtraProgressControl1.MaxValue = selectedRows.Count
                                             Application.DoEvents()
                                             Dim FacturasFijasCut As Integer = 0
-                                            For i As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
-                                                Me.SetProgramMessage(String.Format("Aplicando factura {0} de {1}...", i + 1, CheckMarkGridSelection.SelectedCount))
+                                            For i As Integer = 0 To selectedRows.Count - 1
+                                                Me.SetProgramMessage(String.Format("Aplicando factura {0} de {1}...", i + 1, selectedRows.Count))
                                                 Dim NewPrefacturaFija As New CoreFoundation.eBook.BusinessLayer.CLS_Book_Document(FacturasFijas)
-                                                NewPrefacturaFija.SetNumDocto(CInt(CheckMarkGridSelection.GetSelectedRow(i)("num_doc")))
+                                                NewPrefacturaFija.SetNumDocto(CInt(selectedRows(i)("num_doc")))
                                                 ' ValidateDocument shows its own message for each
                                                 ' document it rejects, so several rejections produce
                                                 ' several dialogs. A rejected document is neither
