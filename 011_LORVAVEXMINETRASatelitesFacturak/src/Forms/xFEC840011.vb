@@ -221,8 +221,8 @@ Public Class xFEC840011
             Cursor = Cursors.WaitCursor
             Try
                 ' CheckMarkGridSelection is created in Load only when series exist. Without series
-                ' this handler ends in the Catch.
-                If CheckMarkGridSelection.SelectedCount > 0 Then
+                ' no document can be checked.
+                If CheckMarkGridSelection IsNot Nothing AndAlso CheckMarkGridSelection.SelectedCount > 0 Then
                     If MessageBox.Show(String.Format("¿Confirma que desea aplicar los {0} documentos seleccionados?", CheckMarkGridSelection.SelectedCount), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                         'Buscamos el serieid
                         Dim BAL As New CLS_SerieBAL()
@@ -603,8 +603,8 @@ Public Class xFEC840011
     End Function
     Private Sub FilterGrid()
         Try
-            Dim currentdate As String = InitialDateBarEditItem.EditValue
-            Dim finaldate As String = FinalDateBarEditItem.EditValue
+            Dim currentdate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
+            Dim finaldate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
             currentdate = GetDate(currentdate)
             finaldate = GetDate(finaldate)
             ' The filter applies only when both dates are set. Until then the grid keeps its
