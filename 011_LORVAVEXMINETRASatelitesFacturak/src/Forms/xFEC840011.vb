@@ -249,15 +249,21 @@ Public Class xFEC840011
                                             XtraProgressControl1.Visible = True
                                             XtraProgressControl1.BringToFront()
                                             XtraProgressControl1.Reset()
-                                            XtraProgressControl1.MaxValue = CheckMarkGridSelection.SelectedCount
+                                            ' The checked rows are read once, so a check box clicked
+                                            ' while DoEvents runs does not shift the rows applied.
+                                            Dim selectedRows As New List(Of Object)
+                                            For j As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
+                                                selectedRows.Add(CheckMarkGridSelection.GetSelectedRow(j))
+                                            Next
+                                            XtraProgressControl1.MaxValue = selectedRows.Count
                                             Application.DoEvents()
                                             Dim successcount As Integer = 0
-                                            For i As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
-                                                SetProgramMessage(String.Format("Aplicando factura {0} de {1}...", (i + 1), CheckMarkGridSelection.SelectedCount))
+                                            For i As Integer = 0 To selectedRows.Count - 1
+                                                SetProgramMessage(String.Format("Aplicando factura {0} de {1}...", (i + 1), selectedRows.Count))
                                                 Dim doc As New CLS_Book_Document(facturasfijasinfo)
                                                 ' DataRow column lookup ignores case, so "num_doc"
                                                 ' matches the NUM_DOC field.
-                                                doc.SetNumDocto(CheckMarkGridSelection.GetSelectedRow(i)("num_doc"))
+                                                doc.SetNumDocto(selectedRows(i)("num_doc"))
                                                 ' Documents that fail validation are skipped, not
                                                 ' aborted. ValidateDocument shows its own message
                                                 ' box for each one, so a large selection can raise
