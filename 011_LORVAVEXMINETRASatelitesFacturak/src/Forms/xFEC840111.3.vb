@@ -17,7 +17,7 @@ Partial Public Class xFEC840111
             bEnableEvents = False
             Me.Cursor = Cursors.WaitCursor
             Try
-                If Me.CheckMarkGridSelection.SelectedCount > 0 Then
+                If Me.CheckMarkGridSelection IsNot Nothing AndAlso Me.CheckMarkGridSelection.SelectedCount > 0 Then
                     If MessageBox.Show(String.Format("¿Confirma que desea aplicar los {0} documentos seleccionados?", Me.CheckMarkGridSelection.SelectedCount), "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
 
                         Dim businessFactory As New BusinessLayer.CLS_SerieBAL
@@ -194,7 +194,7 @@ Partial Public Class xFEC840111
                 ' This runs on success, cancel and error alike. It hides the progress bar, drops
                 ' the selection and re-enables events.
                 Me.XtraProgressControl1.Visible = False
-                Me.CheckMarkGridSelection.ClearSelection()
+                If Me.CheckMarkGridSelection IsNot Nothing Then Me.CheckMarkGridSelection.ClearSelection()
                 SetProgramMessage()
                 bEnableEvents = True
                 Me.Cursor = Cursors.Default
