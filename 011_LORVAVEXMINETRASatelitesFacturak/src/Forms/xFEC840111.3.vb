@@ -63,24 +63,26 @@ Partial Public Class xFEC840111
                                             Me.XtraProgressControl1.Visible = True
                                             Me.XtraProgressControl1.BringToFront()
                                             Me.XtraProgressControl1.Reset()
+                                            ' The checked rows are read once, so a check box clicked
+                                            ' while DoEvents runs does not shift the rows applied.
+                                            Dim selectedRows As New List(Of Object)
+                                            For j As Integer = 0 To Me.CheckMarkGridSelection.SelectedCount - 1
+                                                selectedRows.Add(Me.CheckMarkGridSelection.GetSelectedRow(j))
+                                            Next
                                             ' MaxValue equals the number of selected rows, and
                                             ' PerformStep is called exactly once per row.
-                                            Me.XtraProgressControl1.MaxValue = Me.CheckMarkGridSelection.SelectedCount
+                                            Me.XtraProgressControl1.MaxValue = selectedRows.Count
                                             Application.DoEvents()
 
                                             Dim lFacturasCopiadas As Integer = 0
-                                            ' GetSelectedRow(i) is indexed against SelectedCount.
-                                            ' The selection is not cleared until the Finally
-                                            ' block, so the indexes stay stable for the whole
-                                            ' loop.
-                                            For i As Integer = 0 To Me.CheckMarkGridSelection.SelectedCount - 1
-                                                SetProgramMessage(String.Format("Aplicando factura {0} de {1}...", i + 1, Me.CheckMarkGridSelection.SelectedCount))
+                                            For i As Integer = 0 To selectedRows.Count - 1
+                                                SetProgramMessage(String.Format("Aplicando factura {0} de {1}...", i + 1, selectedRows.Count))
 
                                                 Dim prmFacturasBook_Document As CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = New CoreFoundation.eBook.BusinessLayer.CLS_Book_Document(prmFacturasBookInfo)
                                                 ' This loads the template by its num_doc. The code
                                                 ' then assumes the header table has at least one
                                                 ' row, at Rows(0).
-                                                prmFacturasBook_Document.SetNumDocto(CInt(Me.CheckMarkGridSelection.GetSelectedRow(i)("num_doc")))
+                                                prmFacturasBook_Document.SetNumDocto(CInt(selectedRows(i)("num_doc")))
                                                 Dim prmBusinessFacGenerico As New BusinessLayer.CLS_FacturasFijasBAL
 
                                                 'Validación para generar el pedido
@@ -96,7 +98,7 @@ Partial Public Class xFEC840111
                                                     ' show up to N prompts.
                                                     If prmFacturasBook_Document.dtEnc.Rows(0).Item("Periodicidad").ToString <> "0" AndAlso prmFacturasBook_Document.dtEnc.Rows(0).Item("Periodicidad").ToString <> "2" Then
                                                         If MessageBox.Show("¿Confirma que desea general Pedido?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                                                            prmFacturasBook_Document.dtEnc.Rows(0).Item("Pedido") = prmBusinessFacGenerico.GeneratePedido(CInt(Me.CheckMarkGridSelection.GetSelectedRow(i)("num_doc")))
+                                                            prmFacturasBook_Document.dtEnc.Rows(0).Item("Pedido") = prmBusinessFacGenerico.GeneratePedido(CInt(selectedRows(i)("num_doc")))
                                                         End If
                                                     Else
                                                         MessageBox.Show("No aplicable a facturas con periodicidad Mensual o Unico", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -104,7 +106,7 @@ Partial Public Class xFEC840111
 
                                                 End If
 
-                                                prmFacturasBook_Document.dtEnc.Rows(0).Item("IDFacturaFija") = Me.CheckMarkGridSelection.GetSelectedRow(i)("num_doc")
+                                                prmFacturasBook_Document.dtEnc.Rows(0).Item("IDFacturaFija") = selectedRows(i)("num_doc")
 
                                                 'Validamos si existe algun cliente..
                                                 If ValidateDocument(prmFacturasBook_Document.dtEnc.Rows(0)) Then
@@ -157,10 +159,10 @@ Partial Public Class xFEC840111
 
                                                     'Eliminar las preguntas pendientes..
                                                     Dim prmPreguntasRenovacionBAL As New BusinessLayer.CLS_PreguntasRenovacionBAL
-                                                    prmPreguntasRenovacionBAL.DeleteEncuestaResp(CInt(Me.CheckMarkGridSelection.GetSelectedRow(i)("num_doc")))
+                                                    prmPreguntasRenovacionBAL.DeleteEncuestaResp(CInt(selectedRows(i)("num_doc")))
                                                     ' This mirrors the deleted answers in the bound grid
                                                     ' row.
-                                                    TryCast(Me.CheckMarkGridSelection.GetSelectedRow(i), DataRowView)("Respuesta") = ""
+                                                    TryCast(selectedRows(i), DataRowView)("Respuesta") = ""
                                                     lFacturasCopiadas += 1
                                                 End If
                                                 Me.XtraProgressControl1.PerformStep()
