@@ -321,8 +321,8 @@ Partial Public Class xFEC840111
             Application.DoEvents()
             If FacturasFijasBandedGridView.GetFocusedDataSourceRowIndex >= 0 Then
 
-                ' The preview uses the focused row, so more than one check-marked row is refused
-                ' rather than picking one.
+                ' The preview uses the one check-marked row, or the focused row when none is
+                ' checked, so more than one check-marked row is refused rather than picking one.
                 If CheckMarkGridSelection.SelectedCount > 1 Then
                     MessageBox.Show($"Se ha seleccionado más de una Factura para visualiza,{vbCrLf}Debe seleccionar únicamente una factura a visualizar.{vbCrLf}No se realizará ninguna acción.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     Exit Sub
@@ -365,6 +365,7 @@ Partial Public Class xFEC840111
 
 
                                     Dim numdoc As Integer = IIf(FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString.Trim = "", 0, FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString.Trim)
+                                    If CheckMarkGridSelection.SelectedCount = 1 Then numdoc = CInt(CheckMarkGridSelection.GetSelectedRow(0)("num_doc"))
                                     ' Pointing the series at the fixed-invoice book makes
                                     ' GetOperacion read numdoc from that book instead of the
                                     ' series' own book.
