@@ -125,8 +125,8 @@ Partial Public Class xFEC840111
     ''' </summary>
     Private Sub FilterGrid()
         Try
-            Dim dtIni As String = CStr(InitialDateBarEditItem.EditValue)
-            Dim dtFin As String = CStr(FinalDateBarEditItem.EditValue)
+            Dim dtIni As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
+            Dim dtFin As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
             dtIni = GetDate(dtIni)
             dtFin = GetDate(dtFin)
             ' The query runs only when both dates are set, otherwise the grid keeps its previous
