@@ -115,9 +115,9 @@ Partial Class xFEC840111
                     ' The name is stamped to the second, so two rows processed within the same
                     ' second get the same path and the later export writes over the earlier file.
                     Dim strExporTempFileName As [String] = Path.Combine(Environment.CurrentDirectory, String.Format("Temp\Prefactura{0}.pdf", Format(Now, "yyyyMMddHHmmss")))
-                    ' GetPrefacturaPDF can return without writing a file (no series, a template
-                    ' mismatch, or no report data), so the File.Exists check below is how that is
-                    ' detected.
+                    ' GetPrefacturaPDF can return without writing a file (no series, a cancelled
+                    ' series prompt, a template mismatch, or no report data), so the File.Exists
+                    ' check below is how that is detected.
                     m_PrefacturaNumDoc = m_intNumDoc
                     GetPrefacturaPDF(strExporTempFileName)
                     m_PrefacturaNumDoc = Nothing
@@ -330,7 +330,7 @@ Partial Class xFEC840111
                             ' by '&', in this order: ticket folio, question folio, answer text.
                             ' The colours come straight from the answer row's ColorCabecera,
                             ' ColorFondo and colorText columns.
-                            m_Preguntas += $"<td style='background: {resp("ColorFondo")};width: 25%;opacity: 0.4'><a target='_black' style='text-decoration: none;color: {resp("colorText")};font-size: 18px;' href='{linkResponse}{LORVAVEX.PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(pregunta.FolioTicket)}&{LORVAVEX.PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(pregunta.FolioPregunta)}&{LORVAVEX.PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(resp("Respuesta").ToString())}'><span>{ReemplazarCaracteresEspeciales(resp("Respuesta").ToString())}</span></td>"
+                            m_Preguntas += $"<td style='background: {resp("ColorFondo")};width: 25%;opacity: 0.4'><a target='_black' style='text-decoration: none;color: {resp("colorText")};font-size: 18px;' href='{linkResponse}{LORVAVEX.PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(pregunta.FolioTicket)}&{LORVAVEX.PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(pregunta.FolioPregunta)}&{LORVAVEX.PROCNASA.BusinessLayer.CLS_Encryption.Encrypt(resp("Respuesta").ToString())}'><span>{ReemplazarCaracteresEspeciales(resp("Respuesta").ToString())}</span></a></td>"
                             m_Preguntas += "</tr>"
                             m_Preguntas += "</table>"
 
@@ -391,8 +391,8 @@ Partial Class xFEC840111
     ''' <summary>
     ''' Asks staff for a serie, then exports the pre-invoice of the row being sent (or the focused
     ''' row when none is being sent) to fileName as PDF. A
-    ''' null or empty series list, the mismatch message or missing report data all end without
-    ''' writing the file.
+    ''' null or empty series list, a cancelled series prompt, the mismatch message or missing
+    ''' report data all end without writing the file.
     ''' </summary>
     Private Sub GetPrefacturaPDF(ByVal fileName)
         Try
@@ -404,7 +404,7 @@ Partial Class xFEC840111
 
             If lstSeries IsNot Nothing Then
                 If lstSeries.Count > 0 Then
-                    Dim serieId As Integer = 1
+                    Dim serieId As Integer
 
                     Using lookUpSerie As New PROCNASA.Forms.Generic.xFrmSimpleLookUpSelector
                         lookUpSerie.Text = "Serie"
@@ -419,10 +419,10 @@ Partial Class xFEC840111
 
                         lookUpSerie.StartPosition = FormStartPosition.CenterScreen
 
-                        If lookUpSerie.ShowDialog(Me) = DialogResult.OK Then
-                            If lookUpSerie.LookUpEdit.EditValue IsNot Nothing Then
-                                serieId = CInt(lookUpSerie.LookUpEdit.EditValue)
-                            End If
+                        If lookUpSerie.ShowDialog(Me) = DialogResult.OK AndAlso lookUpSerie.LookUpEdit.EditValue IsNot Nothing Then
+                            serieId = CInt(lookUpSerie.LookUpEdit.EditValue)
+                        Else
+                            Exit Sub
                         End If
 
                     End Using
