@@ -169,6 +169,33 @@ Public Class ScreenJobsTests
         Assert.Single(boxes)
     End Sub
 
+    ' xFEC840111 (fixed pre-invoices) with no folio series: Aplicar asks for the documents to apply, and the screen takes
+    ' clicks again after it.
+    <Fact>
+    Public Sub FixedInvoices_NoSeries_AplicarAsksForDocuments()
+        NewFacturakDatabase()
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired AndAlso Not TypeOf f Is LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.Forms.xFEC840111 Then
+                                                 boxes.Add(Convert.ToString(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                             End If
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.Forms.xFEC840111()
+                screen.Show()
+                boxes.Clear()
+                Control(Of BarButtonItem)(screen, "AplicarBarButtonItem").PerformClick()
+                Assert.True(screen.bEnableEvents)
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Assert.Equal({"Debe seleccionar los documentos que desea aplicar."}, boxes)
+    End Sub
+
     ' CLS_ImportCFD (the import screens' replies to suppliers) with the reply template removed: a file without RFC is passed
     ' over and the next supplier's invoice is still marked as not answered.
     <Fact>
