@@ -160,7 +160,7 @@ Public Class CTRL_GeneralAgrupaciones
 
                 ' Two decimals with a minus sign rather than parentheses, so -1234.5 shows as a
                 ' negative amount with two decimals in the current culture's currency format.
-                e.DisplayText = FormatCurrency(e.Value, 2, TriState.False, TriState.False, TriState.UseDefault)
+                e.DisplayText = FormatCurrency(e.Value, 2, TriState.True, TriState.False, TriState.UseDefault)
             End If
             If e.DataField.Caption = "Registros" Then
                 e.DisplayText = String.Format("{0:D}", e.Value)
