@@ -111,9 +111,9 @@ Public Class CTRL_GeneralAgrupaciones
                 Dim c = CultureInfo.CreateSpecificCulture("en-US")
                 Dim nfi = CType(c.NumberFormat.Clone(), NumberFormatInfo)
                 nfi.CurrencyNegativePattern = 14
-                ' Negatives get a leading minus instead of parentheses, and values under 1 lose
-                ' the leading zero, so -0.5 shows as "-$.50" under en-US.
-                e.DisplayText = FormatCurrency(e.Value, 2, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.UseDefault)
+                ' Negatives get a leading minus instead of parentheses, and values under 1 keep
+                ' the leading zero, so -0.5 shows as "-$0.50" under en-US.
+                e.DisplayText = FormatCurrency(e.Value, 2, Microsoft.VisualBasic.TriState.True, Microsoft.VisualBasic.TriState.False, Microsoft.VisualBasic.TriState.UseDefault)
             End If
 
             If e.DataField.Caption = "Registros" Then
