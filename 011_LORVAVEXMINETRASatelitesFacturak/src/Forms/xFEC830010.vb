@@ -17,7 +17,7 @@ Public Class xFEC830010
             If MotivoCancelacionButtonEdit.Tag.ToString().Equals("01") Then
                 If String.IsNullOrEmpty(UUIDTextEdit.Text.Trim()) Then Throw New Exception("Debe ingresar el folio fiscal del comprobante.")
                 ' Same pattern as the editor's input mask, checked again on the trimmed text.
-                If Not Regex.IsMatch(UUIDTextEdit.Text.Trim(), "[a-f0-9A-F]{8}-[a-f0-9A-F]{4}-[a-f0-9A-F]{4}-[a-f0-9A-F]{4}-[a-f0-9A-F]{12}") Then Throw New Exception("La estructura del folio fiscal no es válido.")
+                If Not Regex.IsMatch(UUIDTextEdit.Text.Trim(), "^[a-f0-9A-F]{8}-[a-f0-9A-F]{4}-[a-f0-9A-F]{4}-[a-f0-9A-F]{4}-[a-f0-9A-F]{12}\z") Then Throw New Exception("La estructura del folio fiscal no es válido.")
             End If
             Return True
         Catch ex As Exception
