@@ -121,10 +121,9 @@ Public Class xFEC500610
                                         bookdocmGestor.dtEnc.Rows(0)("rfccridito") = clientes(0).Rfc
                                     End If
                                     bookdocmGestor.Save()
-                                    ' Sets UltimoCalculo on every loan of this client with num_doc
-                                    ' > 0, not only the ticked one. It runs only after both saves
-                                    ' succeed, and the cut-off date is written as MM/dd/yyyy.
-                                    SqlHelper.ExecuteNonQuery(String.Format("update dbenc112 set UltimoCalculo = '{0}' where cliente = {1} and num_doc > 0", Format(FechaCorteBarEditItem.EditValue, "MM/dd/yyyy"), numcliente), CONFIG.SystemConnectionString)
+                                    ' Sets UltimoCalculo on the ticked loan only. It runs only after
+                                    ' both saves succeed, and the cut-off date is written as MM/dd/yyyy.
+                                    SqlHelper.ExecuteNonQuery(String.Format("update dbenc112 set UltimoCalculo = '{0}' where cliente = {1} and num_doc = {2} and num_doc > 0", Format(FechaCorteBarEditItem.EditValue, "MM/dd/yyyy"), numcliente, drw("Id")), CONFIG.SystemConnectionString)
                                     intcont += 1
                                 End If
                             Catch ex As Exception
