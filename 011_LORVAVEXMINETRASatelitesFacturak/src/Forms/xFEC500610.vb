@@ -143,11 +143,10 @@ Public Class xFEC500610
                                     End If
                                     bookDocumentBO.Save()
 
-                                    ' The last calculation date is kept per client, so every
-                                    ' credit of that client is stamped, not only the selected one.
-                                    ' This runs after the document is saved; if it fails, the
+                                    ' Only the selected credit is stamped with the last calculation
+                                    ' date. This runs after the document is saved; if it fails, the
                                     ' document remains but is not counted.
-                                    Dim querySQL As String = String.Format("update dbenc112 set UltimoCalculo = '{0}' where cliente = {1} and num_doc > 0", Format(FechaCorteBarEditItem.EditValue, "MM/dd/yyyy"), idCliente)
+                                    Dim querySQL As String = String.Format("update dbenc112 set UltimoCalculo = '{0}' where cliente = {1} and num_doc = {2} and num_doc > 0", Format(FechaCorteBarEditItem.EditValue, "MM/dd/yyyy"), idCliente, drCredit("Id"))
                                     SqlHelper.ExecuteNonQuery(querySQL, [GLOBAL].CONFIG.SystemConnectionString)
 
                                     cantDocumentosAprobados += 1
