@@ -177,7 +177,7 @@ Public Class xFER140010
                 ' Rebinding the groupings clears all checks before the selected user's checks are
                 ' set again.
                 ListarBuzones()
-                If Me.UsersListBoxControl IsNot Nothing And Me.UsersListBoxControl.DataSource.Rows.count > 0 Then
+                If Me.UsersListBoxControl IsNot Nothing AndAlso Me.UsersListBoxControl.DataSource IsNot Nothing AndAlso Me.UsersListBoxControl.DataSource.Rows.count > 0 AndAlso Me.ListAgrupation IsNot Nothing Then
                     Me.ListaUsuarioAgrupacion.ForEach(Sub(item As CLS_UsuarioAgrupacion_Info)
                                                           If item.IdUsuario = Me.UsersListBoxControl.SelectedValue.ToString() Then
                                                               For i As Integer = 0 To Me.ListAgrupation.Count - 1
