@@ -162,7 +162,7 @@ Public Class xFER140010
                 ' The group list is rebuilt before ticks are reapplied, because this method only
                 ' ever sets ticks and never clears them.
                 ListarBuzones()
-                If UsersListBoxControl IsNot Nothing And UsersListBoxControl.DataSource.Rows.count > 0 Then
+                If UsersListBoxControl IsNot Nothing AndAlso UsersListBoxControl.DataSource IsNot Nothing AndAlso UsersListBoxControl.DataSource.Rows.count > 0 AndAlso ListAgrupation IsNot Nothing Then
                     ListaUsuarioAgrupacion.ForEach(Sub(item As CLS_UsuarioAgrupacion_Info)
                                                        If item.IdUsuario = UsersListBoxControl.SelectedValue.ToString() Then
                                                            ' The checkbox index matches the ListAgrupation
