@@ -292,8 +292,12 @@ Public Class xCUS010010
             Catch ex As Exception
                 MessageBox.Show(String.Format("ValidateBarLargeButtonItem_ItemClick: {0}{1}{2}", ex.Message, vbCrLf, ex.StackTrace))
             Finally
-                ' The progress control is hidden even when validation throws.
+                ' The progress control is hidden and Validate's wait form closed even when
+                ' validation throws.
                 XtraProgressControl1.Visible = False
+                If SplashScreenManager1.IsSplashFormVisible Then
+                    SplashScreenManager1.CloseWaitForm()
+                End If
                 SetProgramMessage("")
                 bEnableEvents = True
                 MyBase.Cursor = Cursors.Default
@@ -935,6 +939,12 @@ Public Class xCUS010010
         While Not (IsLast)
             Dim dr As DataRow
             dr = XtraImportCFDGrid1.ValidateFilesGridView.GetFocusedDataRow
+            ' A group row has no data row, so it is skipped.
+            If dr Is Nothing Then
+                IsLast = XtraImportCFDGrid1.ValidateFilesGridView.IsLastVisibleRow
+                XtraImportCFDGrid1.ValidateFilesGridView.MoveNext()
+                Continue While
+            End If
             SplashScreenManager1.SetWaitFormCaption((String.Format("Importando factura {0} de {1}", i, NumValidos)))
             SplashScreenManager1.SetWaitFormDescription("Espere un momento por favor...")
 
