@@ -300,6 +300,7 @@ Public Class xCUS010010
                 MessageBox.Show(String.Format("ValidateBarLargeButtonItem_ItemClick: {0}{1}{2}", ex.Message, vbCrLf, ex.StackTrace))
             Finally
                 XtraProgressControl1.Visible = False
+                If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
                 SetProgramMessage("")
                 bEnableEvents = True
                 Me.Cursor = Cursors.Default
@@ -858,6 +859,12 @@ Public Class xCUS010010
 
         While Not FromFirst
             Dim drDoc As DataRow = XtraImportCFDGrid1.ValidateFilesGridView.GetFocusedDataRow
+            ' A group row has no data row, so it is skipped.
+            If drDoc Is Nothing Then
+                FromFirst = XtraImportCFDGrid1.ValidateFilesGridView.IsLastVisibleRow
+                XtraImportCFDGrid1.ValidateFilesGridView.MoveNext()
+                Continue While
+            End If
             SplashScreenManager1.SetWaitFormCaption(String.Format("Importando factura {0} de {1}", Index, UpDtcounterOriginal))
             SplashScreenManager1.SetWaitFormDescription("Espere un momento por favor...")
 
