@@ -142,6 +142,19 @@ Public Class ScreenJobsTests
         End Try
     End Sub
 
+    ' xFEC830010 (cancellation reason 01, by substitution): the replacing folio must be a UUID and nothing more.
+    <Fact>
+    Public Sub CancellationBySubstitution_RefusesAFolioWithExtraText()
+        Using screen As New Forms.xFEC830010 With {.OnlyBySustitution = True}
+            screen.Show()
+            Dim isValid = Function() screen.GetType().GetMethod("FormIsValid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, Nothing)
+            Control(Of TextEdit)(screen, "UUIDTextEdit").Text = "6F1B0C3E-2A4D-4B5E-8C7F-9A0B1C2D3E4F"
+            Assert.True(CBool(isValid()))
+            Control(Of TextEdit)(screen, "UUIDTextEdit").Text = "A6F1B0C3E-2A4D-4B5E-8C7F-9A0B1C2D3E4F0"
+            Assert.Throws(Of TargetInvocationException)(Function() isValid())
+        End Using
+    End Sub
+
     ' xFEC840111 (fixed pre-invoices, Aplicar): a monthly template is due in its next date's month, not while that date is
     ' in a later year, whatever its month (a message says so).
     <Fact>
