@@ -186,9 +186,9 @@ Public Class xFEC610014
                                 Me.StartProcessBarLargeButtonItem.PerformClick()
                             End If
                         Else
-                            ' In auto mode, a missing reception interface configuration shows a
-                            ' warning and closes the form.
-                            MessageBox.Show("No se ha configurado [Interfaz Recepcion].", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            ' In auto mode, a missing reception interface configuration is logged
+                            ' and the form closes.
+                            SaveLog("No se ha configurado [Interfaz Recepcion].")
                             Me.Close()
                         End If
                     End If
@@ -227,7 +227,7 @@ Public Class xFEC610014
 
                     'Intento arreglar error de importación por nombre largo de archivo, si realmente encogendiendolo se recupera el archivo, se sigue con el proceso sino se sigue con el proceso normal
                     If file.Length > 250 Then
-                        Dim ChangedFilName = file.Substring(0, 150) + file.Substring(file.Length - 4, 4)
+                        Dim ChangedFilName = file.Substring(0, Math.Max(150, System.IO.Path.GetDirectoryName(file).Length + 2)) + file.Substring(file.Length - 4, 4)
                         Dim checkFile As New FileInfo(ChangedFilName)
                         If Not checkFile.Exists Then
                             System.IO.File.Move(file, ChangedFilName)
@@ -482,6 +482,7 @@ Public Class xFEC610014
                 End If
 
             Finally
+                Me.Forzar = False
                 Me.XtraProgressControl1.Visible = False
                 Me.SetProgramMessage("")
                 Me.bEnableEvents = True
@@ -846,6 +847,8 @@ Public Class xFEC610014
         Catch ex As Exception
             If Not m_AutoProcess Then
                 MessageBox.Show($"SendResponseToSuppliers: {ex.Message}")
+            Else
+                SaveLog($"SendResponseToSuppliers: {ex.Message}")
             End If
         End Try
     End Sub
@@ -893,7 +896,7 @@ Public Class xFEC610014
                 ' ValidaNetLog.txt.
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog($"[Valida.NET: {ex.Message}]",
                                                                            "Minetra",
-                                                                            EventLogEntryType.Information,
+                                                                            EventLogEntryType.Error,
                                                                             "Application")
             End If
         End Try
@@ -953,6 +956,7 @@ Public Class xFEC610014
                 Me.ImportCFDBAL.LoadFilesFromDirectory(IIf(Path <> "", Path, gGeneralConfig.ImportInputDirectory))
             End If
 
+            Me.XtraProgressControl1.DataBindings.Clear()
             Me.XtraProgressControl1.DataBindings.Add("MaxValue", Me.ImportCFDBAL.ProgressTable, "Maximum")
             Me.XtraProgressControl1.DataBindings.Add("MinValue", Me.ImportCFDBAL.ProgressTable, "Minimum")
             Me.XtraProgressControl1.DataBindings.Add("Value", Me.ImportCFDBAL.ProgressTable, "Value")
@@ -967,7 +971,7 @@ Public Class xFEC610014
             ' Raises bEnableEvents even when called from Load, which had lowered it.
             Me.bEnableEvents = True
             Me.Cursor = Cursors.Default
-            Me.XtraProgressControl1.Dispose()
+            Me.XtraProgressControl1.Visible = False
         End Try
     End Sub
 
@@ -1185,6 +1189,13 @@ Public Class xFEC610014
 
             While Not LastVisibleRow
                 Dim Row As DataRow = Me.XtraImportCFDGrid1.ValidateFilesGridView.GetFocusedDataRow
+                If Row Is Nothing Then
+                    Dim RowHandle As Integer = Me.XtraImportCFDGrid1.ValidateFilesGridView.FocusedRowHandle
+                    LastVisibleRow = Me.XtraImportCFDGrid1.ValidateFilesGridView.IsLastVisibleRow
+                    Me.XtraImportCFDGrid1.ValidateFilesGridView.MoveNext()
+                    If Me.XtraImportCFDGrid1.ValidateFilesGridView.FocusedRowHandle = RowHandle Then Exit While
+                    Continue While
+                End If
                 Me.SplashScreenManager1.SetWaitFormCaption(String.Format("Importando factura {0} de {1}", Counter, Total))
                 Me.SplashScreenManager1.SetWaitFormDescription("Espere un momento por favor...")
                 Dim FileName As String = Row("CFDFileName").ToString.Trim
@@ -1214,7 +1225,7 @@ Public Class xFEC610014
                         Try
                             If IO.File.Exists(FileName) = False Then
                                 Dim encoding As Text.Encoding = New Text.UTF8Encoding
-                                LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(FileName, encoding.GetBytes(FileName))
+                                LORVAVEX.PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(FileName, encoding.GetBytes(Row("CFDXMLString").ToString))
                             End If
 
                             ' When ImportCFD returns False, nothing in this block runs. The
@@ -1422,11 +1433,14 @@ Public Class xFEC610014
                 End Try
             End While
         Catch ex As Exception
-
+            If Me.m_AutoProcess Then
+                SaveLog($"Import: {ex.Message}")
+            Else
+                MessageBox.Show($"Import: {ex.Message}")
+            End If
         End Try
 
-        ' Errors in the loop are swallowed by the outer catch. The wait form is closed here in its
-        ' own Try so that a failure to close is ignored as well.
+        ' The wait form is closed here in its own Try so that a failure to close is ignored.
         Try
             Me.SplashScreenManager1.CloseWaitForm()
         Catch ex As Exception
