@@ -165,7 +165,7 @@ Public Class xFEC610015
                                 StartProcessBarLargeButtonItem.PerformClick()
                             End If
                         Else
-                            MessageBox.Show("No se ha configurado [Interfaz Recepcion].", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                            LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("[Valida.NET: No se ha configurado [Interfaz Recepcion].]", "Minetra", EventLogEntryType.Error, "Application")
                             Me.Close()
                         End If
 
@@ -376,6 +376,7 @@ Public Class xFEC610015
             Catch ex As Exception
                 MessageBox.Show(String.Format("ValForBarLargeButtonItem_ItemClick: {0}{1}{2}", ex.Message, vbCrLf, ex.StackTrace))
             Finally
+                Forzar = False
                 XtraProgressControl1.Visible = False
                 Me.SetProgramMessage("")
                 bEnableEvents = True
@@ -722,7 +723,11 @@ Public Class xFEC610015
 
             End If
         Catch ex As Exception
-            If Not m_AutoProcess Then MessageBox.Show(String.Format("SendResponseToSuppliers: {0}", ex.Message))
+            If Not m_AutoProcess Then
+                MessageBox.Show(String.Format("SendResponseToSuppliers: {0}", ex.Message))
+            Else
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Error, "Application")
+            End If
         End Try
     End Sub
 
@@ -768,7 +773,7 @@ Public Class xFEC610015
             Else
                 ' Unattended runs log to the Windows event log instead of opening a dialog that
                 ' nobody would close.
-                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Information, "Application")
+                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
@@ -822,6 +827,7 @@ Public Class xFEC610015
             End If
 
             'Carga el barra de avance de procesamiento
+            XtraProgressControl1.DataBindings.Clear()
             XtraProgressControl1.DataBindings.Add("MaxValue", ImportCFDBAL.ProgressTable, "Maximum")
             XtraProgressControl1.DataBindings.Add("MinValue", ImportCFDBAL.ProgressTable, "Minimum")
             XtraProgressControl1.DataBindings.Add("Value", ImportCFDBAL.ProgressTable, "Value")
@@ -833,7 +839,6 @@ Public Class xFEC610015
             ' This re-enables handlers even while Load still has them disabled.
             bEnableEvents = True
             Me.Cursor = Cursors.Default
-            XtraProgressControl1.Dispose()
         End Try
 
     End Sub
@@ -1069,7 +1074,7 @@ Public Class xFEC610015
 
                             'Como el archivo se envió al FTP, lo mueve al directorio de trabajo
                             If Not File.Exists(CFDFullName) Then
-                                PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(CFDFullName, New System.Text.UTF8Encoding().GetBytes(CFDFullName))
+                                PROCNASA.BusinessLayer.CLS_FileAccess.WriteFile(CFDFullName, New System.Text.UTF8Encoding().GetBytes(r("CFDXMLString").ToString))
                             End If
 
                             If ImportCFDBAL.ImportCFD(CFDFullName, ComprobanteVersion, r, "1", False, Nothing) = True Then
@@ -1149,6 +1154,7 @@ Public Class xFEC610015
                             End If
 
                         Catch ex As Exception
+                            Throw
                         End Try
 
                         Try
@@ -1237,6 +1243,10 @@ Public Class xFEC610015
             Loop
 
         Catch ex As Exception
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
+            Throw
         End Try
 
         ' This has its own Try because the wait form may never have been shown when an early step
