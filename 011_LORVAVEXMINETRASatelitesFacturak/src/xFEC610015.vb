@@ -134,14 +134,14 @@ Public Class xFEC610015
                     InitData(ComboBoxEditStatus.SelectedIndex)
                     TempGridCheckMarksSelection = New GridCheckMarksSelection(XtraImportCFDGrid1.ValidateFilesGridView)
                     ' In auto mode the whole process starts only when the configuration exists and
-                    ' AutoStart is set. If the configuration is missing, the form warns and
+                    ' AutoStart is set. If the configuration is missing, the form logs it and
                     ' closes. If AutoStart is off, it waits for the user.
                     If m_AutoProcess AndAlso Not gInterfaseBetaConfig Is Nothing Then
                         If gInterfaseBetaConfig.AutoStart Then
                             StartProcessBarLargeButtonItem.PerformClick()
                         End If
                     ElseIf m_AutoProcess Then
-                        MessageBox.Show("No se ha configurado [Interfaz Recepcion].", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("[Valida.NET: No se ha configurado [Interfaz Recepcion].]", "Minetra", EventLogEntryType.Error, "Application")
                         Me.Close()
                     End If
                 Catch ex As Exception
@@ -324,6 +324,7 @@ Public Class xFEC610015
             Catch ex As Exception
                 MessageBox.Show($"ValForBarLargeButtonItem_ItemClick: {ex.Message}{vbCrLf}{ex.StackTrace}")
             Finally
+                Forzar = False
                 Me.XtraProgressControl1.Visible = False
                 Me.SetProgramMessage()
                 Me.bEnableEvents = True
