@@ -179,21 +179,22 @@ Public Class xFEC650010
     End Sub
 
     Private Sub mWATCHER_FileWatchError(ByVal ErrorMsg As String) Handles mWATCHER.FileWatchError
-        LogEvent(String.Format("Ocurrio un error en el objeto mWATCHER ({0}).", ErrorMsg.Trim()))
+        LogEvent(String.Format("Ocurrio un error en el objeto mWATCHER ({0}).", ErrorMsg.Trim()), EventLogEntryType.Error)
     End Sub
 
     Private Sub LogEvent(ByVal Mensaje As String, Optional ByVal EventType As EventLogEntryType = EventLogEntryType.Information)
 
-        Dim objEventLog As New EventLog()
+        Using objEventLog As New EventLog()
 
-        ' Creating an event source needs administrative rights; once it is registered, later runs
-        ' skip this.
-        If Not EventLog.SourceExists("FacturakService") Then
-            EventLog.CreateEventSource("FacturakService", "FacturakLog")
-        End If
+            ' Creating an event source needs administrative rights; once it is registered, later runs
+            ' skip this.
+            If Not EventLog.SourceExists("FacturakService") Then
+                EventLog.CreateEventSource("FacturakService", "FacturakLog")
+            End If
 
-        objEventLog.Source = "FacturakService"
-        objEventLog.WriteEntry(Mensaje, EventType)
+            objEventLog.Source = "FacturakService"
+            objEventLog.WriteEntry(Mensaje, EventType)
+        End Using
 
     End Sub
 
