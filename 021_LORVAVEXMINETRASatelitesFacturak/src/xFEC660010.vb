@@ -434,12 +434,14 @@ Public Class xFEC660010
                     If cfdi.Impuestos.Retenciones IsNot Nothing Then
                         If cfdi.Impuestos.Retenciones.Count > 0 Then
                             ' A retention with tax code 0 is added to retained ISR; every other
-                            ' code is added to retained IVA.
+                            ' code is added to retained IVA. Both totals start from 0.
+                            oOperacion.IsrRetenido = 0
+                            oOperacion.IvaRetenido = 0
                             For Each x In cfdi.Impuestos.Retenciones
                                 If CInt(x.impuesto) = 0 Then
-                                    oOperacion.IsrRetenido += x.importe
+                                    oOperacion.IsrRetenido += x.importe * oOperacion.Paridad
                                 Else
-                                    oOperacion.IvaRetenido += x.importe
+                                    oOperacion.IvaRetenido += x.importe * oOperacion.Paridad
                                 End If
                             Next
                         End If
@@ -451,7 +453,7 @@ Public Class xFEC660010
                         If cfdi.Impuestos.Traslados.Count > 0 Then
                             ' Only the first transferred tax line is read; any further lines are
                             ' not added.
-                            oOperacion.TasaIva = cfdi.Impuestos.Traslados.Item(0).tasa * oOperacion.Paridad
+                            oOperacion.TasaIva = cfdi.Impuestos.Traslados.Item(0).tasa
                             oOperacion.TotalIva = cfdi.Impuestos.Traslados.Item(0).importe * oOperacion.Paridad
                         End If
                     End If
