@@ -176,7 +176,11 @@ Public Class xFEC670010
     End Sub
 
     Private Sub BarLargeButtonItemAyuda_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarLargeButtonItemAyuda.ItemClick
-        System.Diagnostics.Process.Start("")
+        Try
+            System.Diagnostics.Process.Start("")
+        Catch ex As Exception
+            MessageBox.Show(String.Format("BarLargeButtonItemAyuda_ItemClick: {0}", ex.Message))
+        End Try
     End Sub
 
     ''' <summary>
