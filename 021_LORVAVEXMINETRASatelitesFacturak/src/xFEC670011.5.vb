@@ -219,14 +219,16 @@ Partial Public Class xFEC670011
 
     Private Sub txtFormatOutputName_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFormatOutputName.KeyDown
         If e.KeyCode = Keys.F4 Then
-            Dim form As New xFEC250012
-            form.ShowDialog()
+            Using form As New xFEC250012
+                form.ShowDialog()
+            End Using
         End If
     End Sub
 
     Private Sub txtFormatOutputName_DoubleClick(sender As Object, e As EventArgs) Handles txtFormatOutputName.DoubleClick
-        Dim form As New xFEC250012
-        form.ShowDialog()
+        Using form As New xFEC250012
+            form.ShowDialog()
+        End Using
     End Sub
 
     Private Sub IdProyectoHistrorialButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles IdProyectoHistrorialButtonEdit.ButtonClick
