@@ -316,14 +316,16 @@ Partial Public Class xFEC670011
     Private Sub txtFormatOutputName_KeyDown(sender As Object, e As KeyEventArgs) Handles txtFormatOutputName.KeyDown
         If e.KeyCode = Keys.F4 Then
             'Mostrar forma de ayuda de literales
-            Dim oForm As New xFEC250012
-            oForm.ShowDialog()
+            Using oForm As New xFEC250012
+                oForm.ShowDialog()
+            End Using
         End If
     End Sub
 
     Private Sub txtFormatOutputName_DoubleClick(sender As Object, e As EventArgs) Handles txtFormatOutputName.DoubleClick
-        Dim oForm As New xFEC250012
-        oForm.ShowDialog()
+        Using oForm As New xFEC250012
+            oForm.ShowDialog()
+        End Using
     End Sub
 
     Private Sub IdProyectoHistrorialButtonEdit_ButtonClick(sender As Object, e As DevExpress.XtraEditors.Controls.ButtonPressedEventArgs) Handles IdProyectoHistrorialButtonEdit.ButtonClick
