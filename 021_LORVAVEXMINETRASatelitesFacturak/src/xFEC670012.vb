@@ -51,10 +51,13 @@ Public Class xFEC670012
             SendResultsToSuppliersCheckEdit.DataBindings.Add("Checked", gInterfaseBetaConfig, "SendResultsToSuppliers")
 
             ' Errors here are rethrown and end up in the catch below as a message box. The form
-            ' still opens.
+            ' still opens, unless the general configuration itself could not be loaded.
             LoadCompanyInformation()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            If GeneralConfigInfo Is Nothing Then
+                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
+            End If
         End Try
     End Sub
 
