@@ -53,6 +53,7 @@ Public Class xFEC680110
                     AttachResultFileCheckEdit.DataBindings.Add("Checked", gInterfaseBetaConfig, "AttachResultFile")
 
                 Catch ex As Exception
+                    SaveBarLargeButtonItem.Enabled = False
                     MessageBox.Show(String.Format("xFEC680010_Activated: {0}", ex.Message))
                 Finally
                     SetProgramMessage("")
@@ -149,7 +150,7 @@ Public Class xFEC680110
                 MessageBox.Show("Debe seleccionar el directorio de salida para la interfase.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Me.ProcessedPathButtonEdit.Focus()
                 Return False
-            ElseIf Not PROCNASA.BusinessLayer.CLS_Email.IsValidEmailAddress(Me.EmailForResultsTextEdit.Text) Then
+            ElseIf Me.SendEmailResultsCheckEdit.Checked AndAlso Not PROCNASA.BusinessLayer.CLS_Email.IsValidEmailAddress(Me.EmailForResultsTextEdit.Text) Then
                 MessageBox.Show("Debe escribir un correo electrónico válido.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Me.EmailForResultsTextEdit.Focus()
                 Return False
