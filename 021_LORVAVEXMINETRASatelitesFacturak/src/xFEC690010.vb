@@ -63,7 +63,7 @@ Public Class xFEC690010
         If CtrlTipoCfd IsNot Nothing Then
             ' Copies the chosen Id into the hidden text field so the header control keeps the same
             ' value as the dropdown; Id 2 becomes "2".
-            CtrlTipoCfd.txtField.Text = CStr(TryCast(sender, LookUpEdit).EditValue)
+            CtrlTipoCfd.txtField.Text = Convert.ToString(TryCast(sender, LookUpEdit).EditValue)
         End If
     End Sub
 
