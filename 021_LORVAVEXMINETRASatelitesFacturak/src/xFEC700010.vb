@@ -70,7 +70,12 @@ Public Class xFEC700010
               pCLS_Addenda.Id *= -1
 
               Dim bal As New CLS_AddendaBAL
-              bal.Save(pCLS_Addenda)
+              Try
+                bal.Save(pCLS_Addenda)
+              Catch
+                pCLS_Addenda.Id *= -1
+                Throw
+              End Try
 
               LoadDatasource()
               MessageBox.Show("Addenda eliminada correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
