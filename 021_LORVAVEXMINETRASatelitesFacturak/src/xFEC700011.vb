@@ -236,15 +236,19 @@ Public Class xFEC700011
     Private Sub SpinEditAddendaBook_EditValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddendaBookLookupEdit.EditValueChanged
 
         Dim oView As New DataTable
-        oView = CoreFoundation.eBook.BusinessLayer.CLS_View.GetSimpleHelpTable(AddendaBookLookupEdit.EditValue)
-        ' The view list is loaded only for a positive book id. Zero or a cleared value empties the
-        ' list and refreshes the shown view.
-        If AddendaBookLookupEdit.EditValue > 0 AndAlso oView IsNot Nothing Then
+        Dim BookId As Integer = 0
+        If AddendaBookLookupEdit.EditValue IsNot Nothing AndAlso Not IsDBNull(AddendaBookLookupEdit.EditValue) Then
+            BookId = CInt(AddendaBookLookupEdit.EditValue)
+        End If
+        oView = CoreFoundation.eBook.BusinessLayer.CLS_View.GetSimpleHelpTable(BookId)
+        ' The view list is loaded only for a positive book id with views. Zero, a cleared value or
+        ' a book without views empties the list and refreshes the shown view.
+        If BookId > 0 AndAlso oView IsNot Nothing AndAlso oView.Rows.Count > 0 Then
             If Not IsDBNull(oView.Rows(0).Item(0)) Then
                 AddendaViewLookupEdit.Properties.DataSource = oView
                 AddendaViewLookupEdit.Properties.DisplayMember = "desc_doc"
                 AddendaViewLookupEdit.Properties.ValueMember = "cve_doc"
-                AddendaViewLookupEdit.Hide()
+                AddendaViewLookupEdit.Show()
             End If
         Else
             AddendaViewLookupEdit.Properties.DataSource = Nothing
@@ -403,18 +407,21 @@ Public Class xFEC700011
     End Sub
 
     ''' <summary>
-    ''' Every toggle clears the addenda fields, so switching either way discards what was entered.
+    ''' A toggle made while bEnableEvents is True clears the addenda fields, so switching either
+    ''' way discards what was entered; the binding's own change while a record loads does not.
     ''' </summary>
     Private Sub AddendaGeneralCheckEdit_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddendaGeneralCheckEdit.CheckedChanged
 
         Try
 
-            Me.TipoComprobanteButtonEdit.Text = String.Empty
-            Me.AddendaTypeLookupEdit.Text = String.Empty
-            ' 0 shows as "0", the same as the lookup's NullText.
-            Me.AddendaBookLookupEdit.Text = 0
-            Me.AddendaViewLookupEdit.Text = String.Empty
-            Me.AddendaComplementoCheckEdit.Checked = False
+            If bEnableEvents Then
+                Me.TipoComprobanteButtonEdit.Text = String.Empty
+                Me.AddendaTypeLookupEdit.Text = String.Empty
+                ' 0 shows as "0", the same as the lookup's NullText.
+                Me.AddendaBookLookupEdit.Text = 0
+                Me.AddendaViewLookupEdit.Text = String.Empty
+                Me.AddendaComplementoCheckEdit.Checked = False
+            End If
 
             ' A general addenda uses the company's own RFC and name instead of a customer's. It
             ' disables the customer and book fields.
@@ -458,11 +465,11 @@ Public Class xFEC700011
             ' Ctrl+Del on these lookups leaves DBNull. Setting 0 stores the same value as the
             ' column defaults set on load.
             If DBNull.Value.Equals(AddendaTypeLookupEdit.EditValue) Then
-                AddendaTypeLookupEdit.Properties.ValueMember = 0
+                AddendaTypeLookupEdit.Properties.ValueMember = "NUM_DOC"
                 AddendaTypeLookupEdit.EditValue = 0
             End If
             If DBNull.Value.Equals(AddendaBookLookupEdit.EditValue) Then
-                AddendaBookLookupEdit.Properties.ValueMember = 0
+                AddendaBookLookupEdit.Properties.ValueMember = "cve_bloq"
                 AddendaBookLookupEdit.EditValue = 0
             End If
             If DBNull.Value.Equals(AddendaViewLookupEdit.EditValue) Then
@@ -564,9 +571,10 @@ Public Class xFEC700011
                                 ' The temp folder sits under the current directory, not under the
                                 ' application folder.
                                 oProcessInfo.WorkingDirectory = tempDir
-                                Dim oProcess As New Process
-                                oProcess.StartInfo = oProcessInfo
-                                oProcess.Start()
+                                Using oProcess As New Process
+                                    oProcess.StartInfo = oProcessInfo
+                                    oProcess.Start()
+                                End Using
                             End If
                         Catch ex As Exception
                             MessageBox.Show(ex.Message)
