@@ -151,17 +151,21 @@ Public Class xFEC710010
 
     Private Sub PrintRulesGridControl_DoubleClick(sender As Object, e As EventArgs) Handles PrintRulesGridControl.DoubleClick
         ' These are the same preconditions as the Edit button, but this path has no bEnableEvents
-        ' guard and no Catch, so errors from GetPrintRule reach the caller.
-        If Not PrintRulesGridControl.DataSource Is Nothing AndAlso PrintRulesGridView.RowCount > 0 AndAlso Not PrintRulesGridView.GetFocusedRow Is Nothing Then
-            Dim intId As Integer = CInt(PrintRulesGridView.GetFocusedRowCellValue(GridColumnId1))
-            Dim RulesBAL As CLS_PrintRuleBAL = New CLS_PrintRuleBAL()
-            Dim PRintRules As CLS_RuleInfo = RulesBAL.GetPrintRule(intId)
-            Using form As New xFEC830010
-                form.Ruler_Info = PRintRules
-                form.ShowDialog()
-                GetPrintRulesDataSource()
-            End Using
-        End If
+        ' guard; errors are shown here.
+        Try
+            If Not PrintRulesGridControl.DataSource Is Nothing AndAlso PrintRulesGridView.RowCount > 0 AndAlso Not PrintRulesGridView.GetFocusedRow Is Nothing Then
+                Dim intId As Integer = CInt(PrintRulesGridView.GetFocusedRowCellValue(GridColumnId1))
+                Dim RulesBAL As CLS_PrintRuleBAL = New CLS_PrintRuleBAL()
+                Dim PRintRules As CLS_RuleInfo = RulesBAL.GetPrintRule(intId)
+                Using form As New xFEC830010
+                    form.Ruler_Info = PRintRules
+                    form.ShowDialog()
+                    GetPrintRulesDataSource()
+                End Using
+            End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
+        End Try
     End Sub
 
     Private Sub GetPrintRulesDataSource()
@@ -178,6 +182,7 @@ Public Class xFEC710010
         ' shows the new order.
         Dim xForm As xFEC101010 = New xFEC101010
         xForm.ShowDialog()
+        xForm.Dispose()
         GetPrintRulesDataSource()
     End Sub
 End Class
