@@ -152,6 +152,9 @@ Public Class xFEC710011
                 End If
                 'Creamos una instancia del formulario con el diseñador de reportes
                 FrmRptDesign = New xFERV00010
+                Dim Designer As xFERV00010 = FrmRptDesign
+                Dim DesignerTemplateId As Integer = TemplateId
+                Dim DesignerTemplateName As String = TemplateName
                 ' With no report name, the designer starts from a new XtraReportFactura. Otherwise
                 ' it loads the layout stored in the Report column.
                 If Not ReportName Is Nothing AndAlso ReportName <> String.Empty Then
@@ -160,6 +163,7 @@ Public Class xFEC710011
                     Using StreamWriter As StreamWriter = New StreamWriter(New MemoryStream())
                         StreamWriter.Write(ReportLayout)
                         StreamWriter.Flush()
+                        StreamWriter.BaseStream.Position = 0
                         XRpt = XtraReport.FromStream(StreamWriter.BaseStream, True)
                     End Using
                     XRpt.XmlDataPath = TempPdfFacXml
@@ -167,7 +171,13 @@ Public Class xFEC710011
                     FrmRptDesign.XrDesignPanel1.OpenReport(XRpt)
                     FrmRptDesign.Show()
                     'Agregamos el handler al evento SaveReportClick de XtraReportDesigner 
-                    AddHandler FrmRptDesign.SaveReportClick, AddressOf SaveReportClicked
+                    AddHandler FrmRptDesign.SaveReportClick, Sub(s, ev)
+                                                                 ' SaveReportClicked reads these fields, so they are set back to this designer and row.
+                                                                 FrmRptDesign = Designer
+                                                                 TemplateId = DesignerTemplateId
+                                                                 TemplateName = DesignerTemplateName
+                                                                 SaveReportClicked(s, ev)
+                                                             End Sub
                 Else
                     'Creamos un nuevo reporte XtraReportFactura
                     Dim XRpt As New XtraReportFactura
@@ -176,7 +186,13 @@ Public Class xFEC710011
                     FrmRptDesign.XrDesignPanel1.OpenReport(XRpt)
                     FrmRptDesign.Show()
                     'Agregamos el handler al evento SaveReportClick de XtraReportDesigner 
-                    AddHandler FrmRptDesign.SaveReportClick, AddressOf SaveReportClicked
+                    AddHandler FrmRptDesign.SaveReportClick, Sub(s, ev)
+                                                                 ' SaveReportClicked reads these fields, so they are set back to this designer and row.
+                                                                 FrmRptDesign = Designer
+                                                                 TemplateId = DesignerTemplateId
+                                                                 TemplateName = DesignerTemplateName
+                                                                 SaveReportClicked(s, ev)
+                                                             End Sub
                 End If
             End With
         Catch ex As Exception
