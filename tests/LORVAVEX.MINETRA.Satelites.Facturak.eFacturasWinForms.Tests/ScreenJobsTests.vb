@@ -252,4 +252,25 @@ Public Class ScreenJobsTests
             LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gInterfaseBetaConfig = Nothing
         End Try
     End Sub
+
+    ' xFEC680110 (reception interface settings): with result e-mails off, an empty address does not stop the save.
+    <Fact>
+    Public Sub ReceptionInterfaceSettings_NoAddressNeededWithResultMailsOff()
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC680110()
+                Control(Of ButtonEdit)(screen, "ImportPathButtonEdit").Text = "C:\in"
+                Control(Of ButtonEdit)(screen, "ProcessedPathButtonEdit").Text = "C:\out"
+                Control(Of CheckEdit)(screen, "SendEmailResultsCheckEdit").Checked = False
+                Assert.True(CBool(GetType(xFEC680110).GetMethod("FormIsValid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, Nothing)))
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+    End Sub
 End Class
