@@ -15,10 +15,9 @@ Public Class xFEC860010
 
         Try
 
-            ' Sections are written one after another and each is saved as soon as it passes. If a
-            ' later check fails, the earlier sections are already stored. The property
-            ' descriptions come first, so the form refuses to save anything while that grid is
-            ' empty.
+            ' Every section is checked before the first one is saved, so a failed check leaves
+            ' nothing stored. The property descriptions come first, so the form refuses to save
+            ' anything while that grid is empty.
             If DescInmueblesTabularBookXtraUserControl.BookDataset IsNot Nothing AndAlso _
                 DescInmueblesTabularBookXtraUserControl.BookDataset.HeaderTable IsNot Nothing AndAlso _
                 Not DescInmueblesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count = 0 Then
@@ -30,6 +29,21 @@ Public Class xFEC860010
                     oRow("OperationId") = m_OperaationId
 
                 Next
+                ' Comprobar las demás partes antes de guardar cualquiera
+                DatosOperacionIsValid()
+                DatosNotarioIsValid()
+                If EnajenantesTabularBookXtraUserControl.BookDataset Is Nothing OrElse _
+                    EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable Is Nothing OrElse _
+                    EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count = 0 Then
+                    XtraTabControl.SelectedTabPage = DatosEnajenantesXtraTabPage
+                    Throw New Exception("Debe establecer enajenante.")
+                End If
+                If AdquirientesTabularBookXtraUserControl.BookDataset Is Nothing OrElse _
+                    AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable Is Nothing OrElse _
+                    AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count = 0 Then
+                    XtraTabControl.SelectedTabPage = DatosAdquirientesXtraTabPage
+                    Throw New Exception("Debe establecer Adquirientes.")
+                End If
                 DescInmueblesTabularBookXtraUserControl.Update()
             Else
                 XtraTabControl.SelectedTabPage = DescInmueblesXtraTabPage
