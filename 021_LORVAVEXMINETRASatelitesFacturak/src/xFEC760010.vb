@@ -19,7 +19,11 @@ Public Class xFEC760010
         Me.Close()
     End Sub
     Private Sub chkbFiltro_CheckedChanged(sender As Object, e As EventArgs) Handles chkbFiltro.CheckedChanged
-        MonitorGridView.ShowFindPanel()
+        If chkbFiltro.Checked Then
+            MonitorGridView.ShowFindPanel()
+        Else
+            MonitorGridView.HideFindPanel()
+        End If
     End Sub
 #Region "Funciones y Rutinas"
     Private Sub InitData()
