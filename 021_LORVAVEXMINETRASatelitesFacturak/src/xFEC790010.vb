@@ -194,16 +194,15 @@ Public Class xFEC790010
                     Throw New Exception("Debe elegir una version del certificado..")
                 End If
 
-                ' The tax regime is mandatory only for CFD_32 and CFD_22. For 3.3 and 4.0 it may
-                ' stay empty.
+                ' The tax regime is mandatory for CFDI 3.3 and 4.0, the versions offered.
                 If String.IsNullOrEmpty(RegimenFiscalTextBox.Text) Then
-                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI32.ToString Then
+                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Then
                         RegimenFiscalTextBox.Focus()
                         Throw New Exception("En esta version de CFD es obligatorio establecer el Regimen Fiscal del empresa.")
                     End If
                 End If
                 If String.IsNullOrEmpty(RegimenFiscalTextBox.Text) Then
-                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI22.ToString Then
+                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
                         RegimenFiscalTextBox.Focus()
                         Throw New Exception("En esta version de CFD es obligatorio establecer el Regimen Fiscal del empresa.")
                     End If
