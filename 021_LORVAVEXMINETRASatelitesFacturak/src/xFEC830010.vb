@@ -29,7 +29,7 @@ Public Class xFEC830010
                 Me.m_RuleInfo = New CLS_RuleInfo
             End If
         Catch ex As Exception
-            String.Format("xFEC710010_Load: {0}", ex.Message)
+            MessageBox.Show(String.Format("xFEC710010_Load: {0}", ex.Message))
         End Try
     End Sub
 
