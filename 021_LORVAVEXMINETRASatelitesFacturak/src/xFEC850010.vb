@@ -69,7 +69,7 @@ Public Class xFEC850010
                     For Each oRowFD As DataRow In TryCast(FieldsGridControl.DataSource, DataTable).Rows
                         oFieldInfo = New CLS_EmailRulersInfo.RulerFieldNames
                         oFieldInfo.FieldName = oRowFD("RuleFieldName")
-                        oFieldInfo.FieldValue = oRowFD("RuleFieldValue")
+                        oFieldInfo.FieldValue = oRowFD("RuleFieldValue").ToString()
                         .RulerFieldName.Add(oFieldInfo)
                     Next
                 End With
