@@ -56,9 +56,9 @@ Public Class xFEC810010
                     Throw New Exception("Debe seleccionar por lo menos un cliente para continuar...")
                 End If
 
-                ' The page advances only after the spreadsheet application has exited. Read-back
-                ' errors are caught in CrateTableTmp and ReadFileData, so they do not stop the
-                ' wizard from advancing.
+                ' The page advances only once the editing session has ended. Read-back errors
+                ' are thrown on from CrateTableTmp and ReadFileData, so they keep the wizard on
+                ' this page.
                 e.Valid = ConvertInformation2ExcelDocument()
 
             End If
@@ -76,7 +76,7 @@ Public Class xFEC810010
             If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 Dim ExcelFileName As String = dt.Rows(0).Item("FileExcel").ToString()
                 ' Saves the rows of the sheet re-read from disk, not the grid rows. Errors are
-                ' caught inside, so the success message below still appears after a failure.
+                ' thrown on, so the success message below is skipped after a failure.
                 SaveDataToPrefacturaMinetra(ExcelFileName)
                 MessageBox.Show("Informacion se guardo de forma correcta.", "Presione el botón para continuar", MessageBoxButtons.OK)
             End If
@@ -125,11 +125,13 @@ Public Class xFEC810010
             ' directory the file was just saved to.
             new_prog.StartInfo.FileName = ExcelFile + ".xls"
             new_prog.StartInfo.WindowStyle = ProcessWindowStyle.Normal
-            new_prog.Start()
-
-            ' Blocks the UI thread until the spreadsheet application exits. The sheet is read back
-            ' only after that.
-            new_prog.WaitForExit()
+            ' Blocks the UI thread until the process that opened the file exits, when a new one
+            ' was started, and then until the user confirms the editing is done. The sheet is
+            ' read back only after that.
+            If new_prog.Start() Then
+                new_prog.WaitForExit()
+            End If
+            MessageBox.Show("Presione Aceptar cuando haya guardado y cerrado el archivo.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             CrateTableTmp(ExcelFile)
             Return True
         Catch ex As Exception
@@ -295,7 +297,7 @@ Public Class xFEC810010
             ReadFileData(ExcelFileName)
 
         Catch ex As Exception
-            MessageBox.Show("CrateTableTmp : " & ex.Message)
+            Throw New Exception("CrateTableTmp : " & ex.Message, ex)
         End Try
     End Sub
 
@@ -331,7 +333,7 @@ Public Class xFEC810010
                 PreviewGridControl.DataSource = dtTemporal
             End If
         Catch ex As Exception
-            MessageBox.Show("ReadFileData : " & ex.Message)
+            Throw New Exception("ReadFileData : " & ex.Message, ex)
         End Try
     End Sub
 
@@ -353,7 +355,7 @@ Public Class xFEC810010
                 Next
             End If
         Catch ex As Exception
-            MessageBox.Show("SaveDataToPrefacturaMinetra : " & ex.Message)
+            Throw New Exception("SaveDataToPrefacturaMinetra : " & ex.Message, ex)
         End Try
     End Function
 
