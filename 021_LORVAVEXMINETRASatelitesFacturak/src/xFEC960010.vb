@@ -78,7 +78,15 @@ Public Class xFEC960010
 
                         BookDataset.HeaderTable.Rows.Add(rowINE)
                         ' Writes the newly added row to storage right after it joins the table.
-                        BookDataset.Update()
+                        ' If Update throws, the row is taken out of the table again.
+                        Try
+                            BookDataset.Update()
+                        Catch
+                            If rowINE.RowState = DataRowState.Added Then
+                                BookDataset.HeaderTable.Rows.Remove(rowINE)
+                            End If
+                            Throw
+                        End Try
                         Me.ComplementoGridView.RefreshData()
                         ' Lets the grid repaint before returning. bEnableEvents is still false
                         ' here, so button clicks processed now are dropped.
