@@ -25,8 +25,8 @@ Public Class xFED100010
             dt.Columns.Add("Id")
             dt.Columns.Add("NoIdentificacion")
             dt.Columns.Add("Descripcion")
-            dt.Columns.Add("ValorUnitario", Type.GetType("System.Int32"))
-            dt.Columns.Add("Importe", Type.GetType("System.Int32"))
+            dt.Columns.Add("ValorUnitario", Type.GetType("System.Decimal"))
+            dt.Columns.Add("Importe", Type.GetType("System.Decimal"))
             dt.Columns.Add("PagoTerceros")
             dt.Columns.Add("HasPago")
         Catch ex As Exception
