@@ -101,6 +101,9 @@ Public Class xFEP110010
                         ' The loaded invoice replaces the seeded key object, so later steps use
                         ' the stored data.
                         infoComprobante = businessComprobante.GetComprobante(infoComprobante)
+                        If Not ComprobanteIsValidToSend(infoComprobante) Then
+                            Exit Sub
+                        End If
                         Dim businessAddendaType As New CLS_AddendaTypeBAL
                         Dim addendaTypeCode As String = businessAddendaType.GetAddendaTypeCode(infoComprobante)
                         ' An empty code means the customer has no certified addenda type, and
