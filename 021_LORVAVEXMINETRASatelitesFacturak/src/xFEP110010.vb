@@ -106,6 +106,9 @@ Public Class xFEP110010
                     ' the invoice from them.
                     Dim Comprobante As New CLS_ComprobanteInfo With {.Id = Id, .ComprobanteBookId = BookId, .FolioSeries = FolioSeries}
                     Comprobante = CLS_ComprobanteBAL.GetComprobante(Comprobante)
+                    If Not ComprobanteIsValidToSend(Comprobante) Then
+                        Exit Sub
+                    End If
 
                     Dim AddendaTypeCode As String = New CLS_AddendaTypeBAL().GetAddendaTypeCode(Comprobante)
 
