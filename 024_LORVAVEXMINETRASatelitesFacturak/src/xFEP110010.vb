@@ -35,11 +35,10 @@ Public Class xFEP110010
                 Me.Show()
                 Try
                     CreateImageColumn()
-                    ' MonthName uses the current culture, while GetMesNumber only knows the
-                    ' Spanish names. Under another culture the default month maps to 0 and the
-                    ' search rejects it.
+                    ' The month name is taken from a Spanish culture, because GetMesNumber only
+                    ' knows the Spanish names.
                     YearBarEditItem.EditValue = Now.Year
-                    MonthBarEditItem.EditValue = MonthName(Now.Month)
+                    MonthBarEditItem.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
 
                 Catch ex As Exception
                     CLS_EventLog.WriteToEventLog($"xFEP110010_Activated: {ex.Message}", My.Resources.AssemblyName, EventLogEntryType.Error, "Application")
@@ -177,6 +176,9 @@ Public Class xFEP110010
                     Comprobante.ComprobanteBookId = bookId
                     Comprobante.FolioSeries = FolioSeriesValue
                     Comprobante = comprobanteBAL.GetComprobante(Comprobante)
+                    If Not ComprobanteIsValidToSend(Comprobante) Then
+                        Exit Sub
+                    End If
 
                     ' An empty or null addenda type code means the customer cannot be sent to, so
                     ' the send form is never opened.
