@@ -188,7 +188,7 @@ Public Class xFEP120010
 
             If Not Directory.Exists(gSystemConfig.TempDirectory) Then Directory.CreateDirectory(gSystemConfig.TempDirectory)
             ' A random name gives each load its own file to navigate to.
-            Dim FilePath As String = Path.GetRandomFileName
+            Dim FilePath As String = Path.ChangeExtension(Path.GetRandomFileName, ".xml")
             FilePath = Path.Combine(gSystemConfig.TempDirectory, FilePath)
             xml.Save(FilePath)
             WebXMLBrowser.Navigate(FilePath)
