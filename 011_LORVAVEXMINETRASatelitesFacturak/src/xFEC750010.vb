@@ -31,7 +31,7 @@ Public Class xFEC750010
             End If
 
             ' A random name gives each opening its own temporary file.
-            _fileName = Path.GetRandomFileName()
+            _fileName = Path.ChangeExtension(Path.GetRandomFileName(), ".xml")
             _fileName = Path.Combine(gSystemConfig.TempDirectory, _fileName)
             _xml.Save(_fileName)
             webXmlBrowse.Navigate(_fileName)
@@ -55,7 +55,7 @@ Public Class xFEC750010
             _xml = New Xml.XmlDocument()
             _xml.LoadXml(xmlString.Trim())
 
-            _fileName = Path.GetRandomFileName()
+            _fileName = Path.ChangeExtension(Path.GetRandomFileName(), ".xml")
             _fileName = Path.Combine(gSystemConfig.TempDirectory, _fileName)
             _xml.Save(_fileName)
             webXmlBrowse.Navigate(_fileName)
