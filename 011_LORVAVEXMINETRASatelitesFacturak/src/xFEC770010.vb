@@ -73,7 +73,7 @@ Public Class xFEC770010
         ' This relies on TempDirectory having been set in Load.
         Try
             _xml = New Xml.XmlDocument
-            _xml.LoadXml(m_ComprobanteInfo.CFDXML.Trim)
+            _xml.LoadXml(xmlString.Trim)
 
             _fileName = IO.Path.GetRandomFileName()
             _fileName = IO.Path.Combine(gSystemConfig.TempDirectory, _fileName)
