@@ -40,7 +40,7 @@ Public Class xFEC770010
 
             ' GetRandomFileName only builds a name and creates no file; Save creates it inside the
             ' temp folder made above.
-            _fileName = IO.Path.GetRandomFileName()
+            _fileName = IO.Path.ChangeExtension(IO.Path.GetRandomFileName(), ".xml")
             _fileName = IO.Path.Combine(gSystemConfig.TempDirectory, _fileName)
             _xml.Save(_fileName)
             webXmlBrowse.Navigate(_fileName)
@@ -75,7 +75,7 @@ Public Class xFEC770010
             _xml = New Xml.XmlDocument
             _xml.LoadXml(xmlString.Trim)
 
-            _fileName = IO.Path.GetRandomFileName()
+            _fileName = IO.Path.ChangeExtension(IO.Path.GetRandomFileName(), ".xml")
             _fileName = IO.Path.Combine(gSystemConfig.TempDirectory, _fileName)
             _xml.Save(_fileName)
             webXmlBrowse.Navigate(_fileName)
