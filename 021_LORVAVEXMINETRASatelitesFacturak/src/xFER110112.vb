@@ -136,7 +136,10 @@ Public Class xFER110112
             MessageBox.Show(ex.ToString)
         Finally
             System.Threading.Thread.CurrentThread.CurrentCulture = oCI
-
+            If Me.cr.ReportSource IsNot ReportDoc Then
+                ReportDoc.Close()
+                ReportDoc.Dispose()
+            End If
         End Try
 
     End Sub
@@ -183,6 +186,8 @@ Public Class xFER110112
             sFileName = System.IO.Path.Combine(System.Environment.CurrentDirectory, String.Format("Temp\Report{0}.pdf", Format(Now(), "yyyyMMddHHmmss")))
 
             ExportReport(CrystalDecisions.Shared.ExportFormatType.PortableDocFormat, sFileName)
+            ' ExportReport shows its own errors, so the dialog opens only when the PDF was written.
+            If Not System.IO.File.Exists(sFileName) Then Return
 
             ' The dialog receives the exported file path and the invoice's email address, and it
             ' is disposed when it closes.
@@ -237,8 +242,12 @@ Public Class xFER110112
         Dim oBar As New Satelites.Facturak.BusinessLayer.CLS_QRCodeBAL With {.ConnectionString = EVRERA.[GLOBAL].CONFIG.SystemConnectionString}
 
         oBar.DeleteQRCode(Me.m_ComprobanteInfo)
-
-
+        Dim oDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument = TryCast(Me.cr.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
+        If oDoc IsNot Nothing Then
+            Me.cr.ReportSource = Nothing
+            oDoc.Close()
+            oDoc.Dispose()
+        End If
     End Sub
 
 End Class
