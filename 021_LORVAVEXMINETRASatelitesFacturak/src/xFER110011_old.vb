@@ -62,9 +62,21 @@ Public Class xFER110011_old
             MessageBox.Show(ex.ToString)
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = oCI
-
+            If Me.cr.ReportSource IsNot ReportDoc Then
+                ReportDoc.Close()
+                ReportDoc.Dispose()
+            End If
         End Try
 
+    End Sub
+
+    Private Sub xFER110011_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Dim oDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument = TryCast(Me.cr.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
+        If oDoc IsNot Nothing Then
+            Me.cr.ReportSource = Nothing
+            oDoc.Close()
+            oDoc.Dispose()
+        End If
     End Sub
 
     ''' <summary>
