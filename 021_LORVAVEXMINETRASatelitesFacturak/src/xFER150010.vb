@@ -53,20 +53,20 @@ Public Class xFER150010
 
     Private Sub CargarDatos()
 
-        ' Errors in this block end loading without any message.
+        ' Errors in this block end loading and are shown to the user.
         Try
             Dim DS = New DataSet
             Dim objComprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL
             Dim objOperacion = New CLS_OperacionBAL
             ' UUID must be set before the form is shown, because the whole lookup starts from it.
             ComprobanteInfo = objComprobanteBAL.GetComprobanteByUUID(UUID)
-            Dim objSeriesBAL = New BusinessLayer.CLS_SerieBAL
-            Dim objSeries = New CLS_SerieInfo
-            objSeries = objSeriesBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
-            Dim objOperacionBAL = New CLS_OperacionBAL
-            OperacionInfo = objOperacionBAL.GetOperacionPolizaCXCByUUID(objSeries, ComprobanteInfo.UUID)
 
             If ComprobanteInfo IsNot Nothing Then
+                Dim objSeriesBAL = New BusinessLayer.CLS_SerieBAL
+                Dim objSeries = New CLS_SerieInfo
+                objSeries = objSeriesBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
+                Dim objOperacionBAL = New CLS_OperacionBAL
+                OperacionInfo = objOperacionBAL.GetOperacionPolizaCXCByUUID(objSeries, ComprobanteInfo.UUID)
                 DS = objComprobanteBAL.GetComprobantesDocumentRelation(ComprobanteInfo.ReceptorRfc, ComprobanteInfo.UUID, ComprobanteInfo.FolioNumber, ComprobanteInfo.FolioSeries)
                 If DS IsNot Nothing Then
                     ' This table name must match the one sumarcargos reads.
@@ -94,7 +94,7 @@ Public Class xFER150010
 
 
         Catch ex As Exception
-
+            MessageBox.Show(String.Format(ex.Message))
         End Try
 
     End Sub
