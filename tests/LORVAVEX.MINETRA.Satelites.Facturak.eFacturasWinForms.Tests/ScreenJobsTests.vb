@@ -97,6 +97,21 @@ Public Class ScreenJobsTests
         Assert.Equal(DBNull.Value, row("CantidadAduana"))
         Assert.Equal("01012101", row("FraccionArancelaria"))
     End Sub
+    ' xFED130010 (a part of the Por cuenta de terceros complement): a row without identification number opens with its fields.
+    <Fact>
+    Public Sub ThirdPartyPartEditor_RowWithoutIdShowsItsFields()
+        FacturakDatabase()
+        Dim parts As New DataTable()
+        For Each name In {"NoIdentificacion", "Descripcion", "Cantidad", "Unidad", "ValorUnitario", "Importe"}
+            parts.Columns.Add(name)
+        Next
+        Dim row = parts.Rows.Add(Nothing, "Tornillo", "3", "PZA", "2", "6")
+        Using screen As New xFED130010 With {.EditingRow = row}
+            screen.Show()
+            Assert.Equal("Tornillo", Control(Of TextEdit)(screen, "DescripcionTextEdit").Text)
+            Assert.Equal("3", Control(Of TextEdit)(screen, "CantidadTextEdit").Text)
+        End Using
+    End Sub
 
     ' xFEC1170010 (supplier import settings, opened from the menu with no field list): Guardar keeps the stored company key
     ' field, which the empty combo shows only as text.
