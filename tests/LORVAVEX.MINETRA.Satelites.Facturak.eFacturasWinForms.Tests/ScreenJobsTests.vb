@@ -112,6 +112,26 @@ Public Class ScreenJobsTests
             Assert.Equal("3", Control(Of TextEdit)(screen, "CantidadTextEdit").Text)
         End Using
     End Sub
+    ' xFEC790010 (the configuration wizard): CFDI 4.0 without the company's tax regime does not pass the general page.
+    <Fact>
+    Public Sub ConfigWizard_Cfdi40NeedsTheTaxRegime()
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC790010()
+                Control(Of ComboBoxEdit)(screen, "CFDVersionComboBoxEdit").EditValue = "CFDI40"
+                Dim args As New DevExpress.XtraWizard.WizardPageValidatingEventArgs(DevExpress.XtraWizard.Direction.Forward)
+                screen.GetType().GetMethod("GeneralConfigWizardPage_PageValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, {Nothing, args})
+                Assert.False(args.Valid)
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+    End Sub
 
     ' xFEC1170010 (supplier import settings, opened from the menu with no field list): Guardar keeps the stored company key
     ' field, which the empty combo shows only as text.
