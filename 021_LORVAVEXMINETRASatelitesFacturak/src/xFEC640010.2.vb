@@ -135,7 +135,7 @@ Partial Public Class xFEC640010
                 ' If validation fails, nothing is saved and the form stays open.
                 If (FormIsValid()) Then
                     'Save particular datasources...
-                    If (InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL) Then
+                    If (InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.GenericSQL Or InterfazConfig.InterfaseType = CLS_ConfiguracionInfo.eInterfaseType.Soldenia) Then
                         InterfaseCtrL_SQLDatabaseConnectionXtraUserControl.Save()
                     End If
 
