@@ -24,7 +24,7 @@ Public Class xFEC510011
         BarEditItemAnio.EditValue = Now.Year
         ' The month name is taken from a Spanish culture so that GetMesNumber matches it under any
         ' regional setting.
-        BarEditItemMes.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+        BarEditItemMes.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
         Me.WindowState = FormWindowState.Maximized
     End Sub
 

@@ -68,9 +68,9 @@ Partial Public Class xFEC540011
             ' Cargar Años y Meses
             ConfigurationLookUpEdit()
             ' The period defaults to today. For example, in March the month text becomes the name
-            ' of month 3 in a Spanish culture, "marzo".
+            ' of month 3 in Spanish, "Marzo".
             YearSpinEdit.Value = Now.Year
-            MonthComboBoxEdit.Text = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+            MonthComboBoxEdit.Text = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
             ''Habilita el Autofiltro para todas las columnas
             Dim ColumnCount As Integer = Convert.ToInt32(Me.InvoicesGridView.Columns.Count)

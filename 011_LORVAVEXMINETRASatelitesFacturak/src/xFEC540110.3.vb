@@ -90,7 +90,7 @@ Partial Public Class xFEC540110
                     ' These set the default period to the current year and month. The month name
                     ' is taken from a Spanish culture so that it matches the combo's month items.
                     Me.YearSpinEdit.Value = Now.Year
-                    Me.MonthComboBoxEdit.Text = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    Me.MonthComboBoxEdit.Text = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
                     Dim Index As Int32
 

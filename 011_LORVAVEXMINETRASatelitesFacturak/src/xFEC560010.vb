@@ -29,7 +29,7 @@ Public Class xFEC560010
         benumAnio.EditValue = Now.Year
         ' The month name is taken from a Spanish culture so that GetMesNumber, which knows only
         ' Spanish names, matches it under any regional setting.
-        becmbMes.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+        becmbMes.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
         InvoiceFunctions = New CLS_Invoices()
     End Sub
 

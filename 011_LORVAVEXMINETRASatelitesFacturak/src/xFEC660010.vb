@@ -47,7 +47,7 @@ Public Class xFEC660010
                     YearBarEditItem.EditValue = Now.Year
                     ' The month name is taken from a Spanish culture so that GetMesNumber, which
                     ' only recognises the Spanish names listed in the combo, matches it.
-                    MonthBarEditItem.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    MonthBarEditItem.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
                 Catch ex As Exception
                     Dim msgerror As String = $"xFEC660010_Activated: {ex.Message}"

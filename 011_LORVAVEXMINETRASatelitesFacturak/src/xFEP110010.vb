@@ -27,7 +27,7 @@ Public Class xFEP110010
                     YearRepositoryItemSpinEdit.EditValue = Now.Year
                     ' The month name is taken from a Spanish culture so that GetMesNumber, which
                     ' only recognizes Spanish names, matches it under any regional setting.
-                    MonthRepositoryItemComboBox.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    MonthRepositoryItemComboBox.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
                 Catch ex As Exception
                     Dim msgToEventViewer As String = String.Format("xFEP110010_Activated: {0}", ex.Message)
                     CLS_EventLog.WriteToEventLog(msgToEventViewer, My.Resources.AssemblyName, EventLogEntryType.Error, "Application")

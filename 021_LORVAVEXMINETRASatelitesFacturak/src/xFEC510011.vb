@@ -42,7 +42,7 @@ Public Class xFEC510011
         BarEditItemAnio.EditValue = Now.Year
         ' The month name is taken from a Spanish culture so that GetMesNumber, which knows only
         ' Spanish names, matches it under any regional setting.
-        BarEditItemMes.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+        BarEditItemMes.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
         Me.WindowState = FormWindowState.Maximized
     End Sub
 

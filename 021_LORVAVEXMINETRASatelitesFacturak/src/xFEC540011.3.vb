@@ -39,7 +39,7 @@ Partial Public Class xFEC540011
 
 
                     YearSpinEdit.Value = Now.Year
-                    MonthComboBoxEdit.Text = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    MonthComboBoxEdit.Text = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
                     ' The Contains auto-filter is set on every column before the saved layout is
                     ' restored.
                     For iCont As Integer = 0 To CType(InvoicesGridView.Columns.Count - 1, Integer)

@@ -54,7 +54,7 @@ Partial Public Class xFEC540110
                     Me.SetCxcColumns()
 
                     YearSpinEdit.Value = Now.Year
-                    MonthComboBoxEdit.Text = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    MonthComboBoxEdit.Text = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
                     ' Every column's auto-filter row matches by substring instead of the default
                     ' condition.

@@ -43,7 +43,7 @@ Public Class xFEC660010
                     ' The month name is taken from a Spanish culture so that GetMesNumber, which
                     ' knows only Spanish and English names, matches it under any regional setting.
                     YearBarEditItem.EditValue = Now.Year
-                    MonthBarEditItem.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    MonthBarEditItem.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
 
                 Catch ex As Exception

@@ -26,7 +26,7 @@ Public Class xFEP110010
                     YearRepositoryItemSpinEdit.EditValue = Now.Year
                     ' The month name is taken from a Spanish culture so that GetMesNumber, which
                     ' knows only Spanish names, matches it under any regional setting.
-                    MonthRepositoryItemComboBox.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    MonthRepositoryItemComboBox.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
                 Catch ex As Exception
                     CLS_EventLog.WriteToEventLog(String.Format("xFEP110010_Activated: {0}", ex.Message), My.Resources.AssemblyName, EventLogEntryType.Error, "Application")

@@ -90,7 +90,7 @@ Public Class xFEP170010
                     Me.YearSpinEdit.Value = Now.Year
                     ' The month name is taken from a Spanish culture so that GetMesNumber, which
                     ' knows only Spanish names, matches it under any regional setting.
-                    MonthComboBoxEdit.Text = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    MonthComboBoxEdit.Text = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
                 Catch ex As Exception
                     MessageBox.Show(ex.Message)

@@ -38,7 +38,7 @@ Public Class xFEP110010
                     ' The month name is taken from a Spanish culture, because GetMesNumber only
                     ' knows the Spanish names.
                     YearBarEditItem.EditValue = Now.Year
-                    MonthBarEditItem.EditValue = New Globalization.CultureInfo("es-ES").DateTimeFormat.GetMonthName(Now.Month)
+                    MonthBarEditItem.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
                 Catch ex As Exception
                     CLS_EventLog.WriteToEventLog($"xFEP110010_Activated: {ex.Message}", My.Resources.AssemblyName, EventLogEntryType.Error, "Application")
