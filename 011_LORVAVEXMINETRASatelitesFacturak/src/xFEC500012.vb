@@ -148,7 +148,7 @@ Public Class xFEC500012
 #Region "Private Methods"
 
     ''' <summary>
-    ''' Exceptions are shown here and rethrown, so Save and Preview stop when saving fails.
+    ''' Exceptions are passed on, so Save and Preview stop and show the error when saving fails.
     ''' </summary>
     Private Sub grabaValores()
         Try
@@ -162,7 +162,6 @@ Public Class xFEC500012
             bookDocument.dtEnc.Rows(0)("TotalAPagar") = TextEditTotal.Text
             bookDocument.Save()
         Catch ex As Exception
-            MessageBox.Show(String.Format("grabaValores: {0}", ex.Message))
             Throw
         End Try
 

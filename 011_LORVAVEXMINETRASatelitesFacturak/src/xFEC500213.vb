@@ -1140,7 +1140,7 @@ Public Class xFEC500213
         Dim iForm As New xFEC540011
         ' ViewSeries gets the serie in single quotes, such as 'MTYP'. A form with a parent opens
         ' the list as a non-modal MDI child, otherwise it opens modal.
-        If Not Me.Parent Is Nothing Then
+        If Not Me.MdiParent Is Nothing Then
             iForm.MdiParent = Me.MdiParent
             iForm.ViewSeries = String.Format("'{0}'", RenvovikOnQConfigInfo.SerieBoletos)
             iForm.Show()
@@ -1152,7 +1152,7 @@ Public Class xFEC500213
     Private Sub BarLargeButtonItemPendientes_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarLargeButtonItemPendientes.ItemClick
         Dim iForm As New xFEC510010
         ' This follows the same quoting and modal rule as the issued-invoice list.
-        If Not Me.Parent Is Nothing Then
+        If Not Me.MdiParent Is Nothing Then
             iForm.MdiParent = Me.MdiParent
             iForm.ViewSeries = String.Format("'{0}'", RenvovikOnQConfigInfo.SerieBoletos)
             iForm.Show()

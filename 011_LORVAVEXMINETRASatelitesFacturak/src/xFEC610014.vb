@@ -389,7 +389,6 @@ Public Class xFEC610014
                     ' for the PerformClick, or the save handler would do nothing.
                     SaveAndFinishBarLargeButtonItem.PerformClick()
                     bEnableEvents = False
-                    Forzar = False
                 Else
                     If Not m_AutoProcess Then
                         MessageBox.Show("Primero debe especificar los archivos a validar.")

@@ -314,7 +314,6 @@ Public Class xFEC610015
                     SaveAndFinishBarLargeButtonItem.PerformClick()
                     Me.bEnableEvents = False
 
-                    Forzar = False
                 Else
                     If Not m_AutoProcess Then
                         MessageBox.Show("Primero debe especificar los archivos a validar.")

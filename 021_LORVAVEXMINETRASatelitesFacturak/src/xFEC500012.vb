@@ -154,7 +154,6 @@ Public Class xFEC500012
             bookDocument.Save()
 
         Catch ex As Exception
-            MessageBox.Show(String.Format("grabaValores: {0}", ex.Message))
             Throw
         End Try
     End Sub

@@ -1069,7 +1069,7 @@ Public Class xFEC500213
     ''' </summary>
     Private Sub BarLargeButtonItem2_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarLargeButtonItem2.ItemClick
         Dim dlg As New xFEC540011
-        If Not Me.Parent Is Nothing Then
+        If Not Me.MdiParent Is Nothing Then
             dlg.MdiParent = Me.MdiParent
             dlg.ViewSeries = String.Format("'{0}'", RenvovikOnQConfigInfo.SerieBoletos)
             dlg.Show()
@@ -1081,7 +1081,7 @@ Public Class xFEC500213
 
     Private Sub BarLargeButtonItemPendientes_ItemClick(sender As Object, e As ItemClickEventArgs) Handles BarLargeButtonItemPendientes.ItemClick
         Dim dlg As New xFEC510010
-        If Not Me.Parent Is Nothing Then
+        If Not Me.MdiParent Is Nothing Then
             dlg.MdiParent = Me.MdiParent
             dlg.ViewSeries = String.Format("'{0}'", RenvovikOnQConfigInfo.SerieBoletos)
             dlg.Show()

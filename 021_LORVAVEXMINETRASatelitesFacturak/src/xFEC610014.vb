@@ -467,7 +467,6 @@ Public Class xFEC610014
                     Me.bEnableEvents = True
                     Me.SaveAndFinishBarLargeButtonItem.PerformClick()
                     Me.bEnableEvents = False
-                    Me.Forzar = False
                 Else
                     If Not Me.m_AutoProcess Then
                         MessageBox.Show("Primero debe especificar los archivos a validar.")
