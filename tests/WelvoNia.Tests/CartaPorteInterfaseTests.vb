@@ -118,16 +118,17 @@ Public Class CartaPorteInterfaseTests
             Dim member = Function(name As String) GetType(xFEC900010).GetMember(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Single()
             CType(CType(member("bbtnIniciar"), Reflection.PropertyInfo).GetValue(monitor), DevExpress.XtraBars.BarItem).PerformClick()
             Dim worker = CType(CType(member("m_ThreadFacturak"), Reflection.FieldInfo).GetValue(monitor), Thread)
+            ' Done when the worker has written its feedback to the row (FacturakProcesado), after the grid's row. The grid's
+            ' table is read once the worker has ended: a Select made by this thread while the worker writes it may lose the row.
             Dim limit = Date.Now.AddSeconds(60)
-            While Date.Now < limit
+            While CInt(DataAccess.SqlHelper.ExecuteScalar("select count(*) from FacturaEncabezado where FacturakProcesado = 1", interfase)) = 0 AndAlso Date.Now < limit
                 Application.DoEvents()
-                row = dtMENSAJES.Select("Archivo='A - CP001'").FirstOrDefault()
-                If row IsNot Nothing AndAlso (CStr(row("Proceso")).StartsWith("Procesado") OrElse CStr(row("Proceso")).StartsWith("Error")) Then Exit While
                 Thread.Sleep(100)
             End While
             worker.Abort()
             worker.Join(5000)
         End Using
+        row = dtMENSAJES.Select("Archivo='A - CP001'").FirstOrDefault()
 
         Assert.NotNull(row)
         Assert.True(CBool(row("Guardado")))

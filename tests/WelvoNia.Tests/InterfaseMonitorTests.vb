@@ -35,21 +35,21 @@ Public Class InterfaseMonitorTests
         gSystemConfig = New CLS_ConfiguracionBAL().LoadConfiguracionInterfase()
     End Sub
 
-    ''' <summary>Opens the monitor (xFEC900010), clicks Iniciar and waits until the file's row in the message grid is done.</summary>
+    ''' <summary>Opens the monitor (xFEC900010), clicks Iniciar, waits until the worker has recorded the file in the queue and
+    ''' gives the file's row in the message grid.</summary>
     Private Shared Function RunMonitorUntilDone(fileName As String) As DataRow
-        Dim row As DataRow = Nothing
         Using monitor As New LORVAVEX.MINETRA.Satelites.Facturak.xFEC900010()
             monitor.Show()
             Dim member = Function(name As String) GetType(LORVAVEX.MINETRA.Satelites.Facturak.xFEC900010).GetMember(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Single()
             CType(CType(member("bbtnIniciar"), Reflection.PropertyInfo).GetValue(monitor), DevExpress.XtraBars.BarItem).PerformClick()
             Dim worker = CType(CType(member("m_ThreadFacturak"), Reflection.FieldInfo).GetValue(monitor), Thread)
+            ' Done when the worker has recorded the file's end in the queue, its last step for the file (the grid's row is
+            ' written before). The grid's table is read only once the worker has ended: the worker writes it from its own
+            ' thread, and a DataTable.Select made meanwhile by this thread may make the worker's own Select fail, which
+            ' SetNewMensaje swallows, so the file's row would never be added.
             Dim limit = Date.Now.AddSeconds(60)
-            While Date.Now < limit
+            While Not Recorded(QueueRow(fileName)) AndAlso Date.Now < limit
                 Application.DoEvents()
-                row = dtMENSAJES.Select("Archivo='" & fileName & "'").FirstOrDefault()
-                ' Done when the row tells the end and the worker has recorded it in the queue, its last step for the file
-                ' (the grid's Proceso is written before its Error flag, and the queue after both).
-                If row IsNot Nothing AndAlso (CStr(row("Proceso")).StartsWith("Procesado") OrElse CStr(row("Proceso")).StartsWith("Error")) AndAlso Recorded(QueueRow(fileName)) Then Exit While
                 Thread.Sleep(100)
             End While
             ' The worker is stopped before the next test drops its file: a worker still running would take that file before
@@ -62,7 +62,7 @@ Public Class InterfaseMonitorTests
                 Thread.Sleep(50)
             End While
         End Using
-        Return row
+        Return dtMENSAJES.Select("Archivo='" & fileName & "'").FirstOrDefault()
     End Function
 
     Private Shared Function Recorded(queued As DataRow) As Boolean
