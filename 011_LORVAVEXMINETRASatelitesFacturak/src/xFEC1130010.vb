@@ -62,7 +62,7 @@ Public Class xFEC1130010
             YearSpinEdit.Value = Now.Year
             ' The month name is taken from a Spanish culture, because only Spanish names, or
             ' "february", map back to a number in GetMesNumber.
-            MonthComboBoxEdit.Text = Global.System.Globalization.CultureInfo.GetCultureInfo("es-MX").DateTimeFormat.GetMonthName(Now.Month)
+            MonthComboBoxEdit.Text = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
             TempGridCheckMarksSelection = New GridCheckMarksSelection(GridViewFacturas)
             TempGridCheckMarksSelectionComplemento = New GridCheckMarksSelection(GridViewComplementos)
@@ -421,6 +421,11 @@ Public Class xFEC1130010
                 SplashScreenManager1.SetWaitFormDescription("Timbrando el pago...")
                 ' All payments in PagoList go into one stamped document.
                 Dim Comprobante = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago(PagoList), Nothing, Nothing)
+                ' Without a stamped document nothing is saved or posted.
+                If Comprobante Is Nothing Then
+                    If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
+                    Throw New Exception("No fue posible timbrar el pago.")
+                End If
 
 
                 ' The accounting entry is posted here only when no CxC posting process is
@@ -438,10 +443,8 @@ Public Class xFEC1130010
 
                 Dim oBal As New CLS_OperacionBAL
 
-                If Comprobante IsNot Nothing Then
-                    OperacionPago.Id = Comprobante.OperationId
-                    OperacionPago.BookId = Comprobante.OperationBookId
-                End If
+                OperacionPago.Id = Comprobante.OperationId
+                OperacionPago.BookId = Comprobante.OperationBookId
                 oBal.Save(OperacionPago)
 
                 If Comprobante IsNot Nothing Then
@@ -475,7 +478,6 @@ Public Class xFEC1130010
     Private Sub DeleteButton_Click(sender As Object, e As EventArgs) Handles DeleteButton.Click
         Dim IDSelect As Integer = 0
         Dim TotalRowDocRel As Object = 0
-        Dim PosActual As Object = 0
         Dim mensajedelete As String = String.Empty
         Dim IsSuccess As Boolean = False
         Dim ListRemove As New List(Of DataRow)
@@ -529,7 +531,6 @@ Public Class xFEC1130010
                         IsSuccess = True
 
                         TempGridCheckMarksSelectionComplemento.ClearSelection()
-                        PosActual = row
                     End If
                 Next
             End If
@@ -549,8 +550,6 @@ Public Class xFEC1130010
 
                         ' For each later matching row, PosPago is looked up from the row's
                         ' complement ID in PagoComplementoIds.
-                        PosPago = PosActual
-
                         For Each dr As DataRow In DtDocRelacionados.Rows
 
                             If dr("ID") > IDSelect AndAlso dr("IdDocumento") = item.IdDocumento Then
@@ -569,7 +568,6 @@ Public Class xFEC1130010
                                     End If
 
                                 Next
-                                PosPago += 1
                             End If
                         Next
                     Next

@@ -75,7 +75,7 @@ Public Class xFEC1130010
             YearSpinEdit.Value = Now.Year
             ' GetMesNumber maps this text back to a number and returns 0 for any name it doesn't
             ' list, which the search then rejects.
-            MonthComboBoxEdit.Text = Global.System.Globalization.CultureInfo.GetCultureInfo("es-MX").DateTimeFormat.GetMonthName(Now.Month)
+            MonthComboBoxEdit.Text = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
 #End Region
             TempGridCheckMarksSelection = New WinForms.Common.GridCheckMarksSelection(GridViewFacturas)
@@ -413,6 +413,13 @@ Public Class xFEC1130010
                 ' All payments in PagoList go into a single stamped receipt.
                 Dim _objCFD = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago,
                                                                           RecepcionPagosBAL.ConvertPagotoCFDPago(PagoList), Nothing, Nothing)
+                ' Without a stamped receipt nothing is saved or posted.
+                If _objCFD Is Nothing Then
+                    If SplashScreenManager1.IsSplashFormVisible Then
+                        SplashScreenManager1.CloseWaitForm()
+                    End If
+                    Throw New Exception("No fue posible timbrar el pago.")
+                End If
 
                 ' The accounting entry is created here only when no separate accounting process is
                 ' configured. Otherwise cxcFolioPoliza keeps the value from CreateOperacionPago.
@@ -429,10 +436,8 @@ Public Class xFEC1130010
                 'Se guarda la Cabecera del CFD
                 Dim classOperacion As New BusinessLayer.CLS_OperacionBAL
                 ' The operation header is saved with the ids of the operation created by stamping.
-                If Not _objCFD Is Nothing Then
-                    OperacionPago.Id = _objCFD.OperationId
-                    OperacionPago.BookId = _objCFD.OperationBookId
-                End If
+                OperacionPago.Id = _objCFD.OperationId
+                OperacionPago.BookId = _objCFD.OperationBookId
                 classOperacion.Save(OperacionPago)
 
                 'Se actuliza el id del comprobante en el cfdi
@@ -478,7 +483,6 @@ Public Class xFEC1130010
         ' This local hides the ComplementoId field, so deleting does not change the index the
         ' stamp handler uses.
         Dim ComplementoId As Integer = 0
-        Dim PagoId As Integer = 0
         Dim Posicion As Object = 0
         Dim Mensaje As String = String.Empty
         Dim bol As Boolean = False
@@ -527,7 +531,6 @@ Public Class xFEC1130010
 
                         bol = True
                         Me.TempGridCheckMarksSelectionComplemento.ClearSelection()
-                        PagoId = j
                     End If
 
                 Next
@@ -540,7 +543,6 @@ Public Class xFEC1130010
                 Dim posArray As Integer = 0
                 For Each dr As CLS_DoctoRelacionado In listadoDoc
                     ' Each matching row finds its payment through PagoComplementoIds.
-                    posArray = PagoId
                     For Each dt As DataRow In DtDocRelacionados.Rows
 
 
@@ -564,7 +566,6 @@ Public Class xFEC1130010
                                         Exit For
                                     End If
                                 Next
-                                posArray += 1
                             End If
                         End If
 
