@@ -11,7 +11,6 @@ Partial Public Class xFEC1130011
 
     Private Sub DeleteButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteButton.Click
         Dim selectedID As Integer = 0
-        Dim selectedIndex As Object = 0
         Dim selectedImporte As Object = 0
         Dim Mensajes As String = String.Empty
         Dim Pago As Boolean = False
@@ -60,7 +59,6 @@ Partial Public Class xFEC1130011
                         Next
                         Pago = True
                         TempGridCheckMarksSelectionComplemento.ClearSelection()
-                        selectedIndex = iComp
 
                     End If
                 Next
@@ -70,7 +68,6 @@ Partial Public Class xFEC1130011
                 If Not PagoList Is Nothing AndAlso PagoList.Count > 0 Then
                     Dim newcounter As Integer = 0
                     For Each objDr As CLS_DoctoRelacionado In NewFilteredObjects
-                        newcounter = selectedIndex
                         For Each DRs As DataRow In DtDocRelacionados.Rows
                             ' Each later payment on the same invoice gets its installment number
                             ' lowered by one, and both balances raised by the deleted amount.
@@ -95,8 +92,6 @@ Partial Public Class xFEC1130011
                                     End If
 
                                 Next
-
-                                newcounter = newcounter + 1
                             End If
                         Next
                     Next
