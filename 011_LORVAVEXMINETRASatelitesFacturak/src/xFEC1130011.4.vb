@@ -102,20 +102,7 @@ Partial Public Class xFEC1130011
 
                         ' idx is the PagoList position of the current row's complement, found
                         ' through PagoComplementoIds.
-                        idx = 0
-                        Dim child2 As Integer = 0
                         For Each row As DataRow In DtDocRelacionados.Rows
-                            If child2 > 0 Then
-                                If child2 <> CInt(row("ID")) Then
-                                    idx += 1
-                                    child2 = row("ID")
-                                End If
-                            End If
-
-                            If child2 = 0 Then
-                                child2 = row("ID")
-                            End If
-
                             ' Only complements with a higher ID come after the deleted one. Their
                             ' partial payment on the same invoice moves down one number and their
                             ' balances go up by the removed amount. For example, partial 3 with a

@@ -110,20 +110,8 @@ Partial Public Class xFEC1130011
                                     End If
                                 Next
                             End If
-                            index = 0
-                            Dim directorIterador As Integer = 0
                             ' Each matching row finds its payment through PagoComplementoIds.
                             For Each row As DataRow In DtDocRelacionados.Rows
-                                If directorIterador > 0 AndAlso directorIterador <> CInt(row("ID")) Then
-                                    index += 1
-                                    directorIterador = row("ID")
-                                End If
-
-                                ' A value of 0 means no group has been seen yet.
-                                If directorIterador = 0 Then
-                                    directorIterador = row("ID")
-                                End If
-
                                 ' Later complements (higher ID) for the same invoice move back one
                                 ' installment. Both balances grow by the removed payment. For
                                 ' example, ImpPagado 100 turns NumParcialidad 3, ImpSaldoAnt 400,
