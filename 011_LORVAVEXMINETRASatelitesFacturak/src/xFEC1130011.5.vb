@@ -187,7 +187,6 @@ Partial Public Class xFEC1130011
                                 Next
                             Next
                             Dim foundSomeDoctoRelacionado As Boolean = False
-                            Dim ImportePagado As Integer = 0
                             Dim ImporteDiferencia As Double = 0
 
                             For aux As Integer = 0 To pagoInfAux.Documentos.Count - 1
@@ -196,23 +195,13 @@ Partial Public Class xFEC1130011
                                     aux = 3
                                 End If
 
-                                ID2 = Index
-                                ImportePagado = 0
-
-                                ' This relies on rows being ordered by ID ascending and grouped by
-                                ' ID. ImporteDiferencia is set at the edited payment's row and
-                                ' applied to the later rows that follow it.
+                                ' This relies on rows being ordered by ID ascending.
+                                ' ImporteDiferencia is set at the edited payment's row and applied
+                                ' to the later rows that follow it.
                                 For Each RowD As DataRow In Me.DtDocRelacionados.Rows
 
                                     ' ID2 is the row's PagoList position, found through
                                     ' PagoComplementoIds.
-                                    If ImportePagado > 0 Then
-
-                                        If ImportePagado <> CType(RowD("ID"), Integer) Then
-                                            ID2 += 1
-                                            ImportePagado = CType(RowD("ID"), Integer)
-                                        End If
-                                    End If
                                     ID2 = PagoComplementoIds.IndexOf(CInt(RowD("ID")))
 
                                     ' Later payments of the same invoice carry the difference
@@ -239,7 +228,6 @@ Partial Public Class xFEC1130011
                                     ElseIf RowD("ID") = Me.ID AndAlso (RowD("IdDocumento") = pagoInfAux.Documentos(aux).IdDocumento) Then
 
                                         If CType(pagoInf.Documentos(aux).ImpPagado, Double) <> CType(pagoInfAux.Documentos(aux).ImpPagado, Double) Then
-                                            ImportePagado = CType(RowD("ID"), Integer)
                                             ' The difference is old paid minus new paid, so it is
                                             ' positive when the payment was reduced. For example,
                                             ' old 300 and new 200 give 100, which is added to this

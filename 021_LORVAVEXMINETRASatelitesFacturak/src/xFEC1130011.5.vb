@@ -122,7 +122,6 @@ Partial Public Class xFEC1130011
                             Next
                         Next
 
-                        Cobranza = FocusedRow
                         ' Me.ID is the edited complement's ID. Rows with a higher ID are later
                         ' payments whose balances depend on this one.
                         Me.ID = Me.ComplementoId
@@ -168,23 +167,14 @@ Partial Public Class xFEC1130011
                             Next
                         Next
 
-                        Dim IdComp As Integer = 0
                         For iter As Integer = 0 To NewPagoImp.Documentos.Count - 1
                             Dim Difference As Double
-                            Cobranza = FocusedRow
-                            IdComp = 0
 
                             ' The rows must be ordered by ID so that the edited complement's row
                             ' sets Difference before any later complement's row is reached.
                             ' Cobranza is the row's payment in PagoList, found through
                             ' PagoComplementoIds.
                             For Each Row As DataRow In Me.DtDocRelacionados.Rows
-                                If IdComp > 0 Then
-                                    If IdComp <> CInt(Row("ID")) Then
-                                        Cobranza += 1
-                                        IdComp = Row("ID")
-                                    End If
-                                End If
                                 Cobranza = PagoComplementoIds.IndexOf(CInt(Row("ID")))
 
                                 ' Later complements for the same invoice shift both balances by
@@ -207,7 +197,6 @@ Partial Public Class xFEC1130011
                                     End If
 
                                 ElseIf Row("ID") = Me.ID AndAlso Row("IdDocumento") = NewPagoImp.Documentos(iter).IdDocumento AndAlso CDbl(PagoEdit.Documentos(iter).ImpPagado) <> CDbl(NewPagoImp.Documentos(iter).ImpPagado) Then
-                                    IdComp = Row("ID")
                                     ' Difference is old minus new paid amount. A reduced payment
                                     ' leaves more unpaid, so the insoluto balance grows by the
                                     ' same amount.
