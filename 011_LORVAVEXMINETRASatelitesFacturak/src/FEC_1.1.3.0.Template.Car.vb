@@ -24,7 +24,7 @@ Partial Public Class xFEC1130011
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
     Private Sub DeleteButton_Click(sender As Object, e As EventArgs) Handles DeleteButton.Click
-        Dim IDComplemento As Integer = 0, Limit As Object = 0, Detail2 As Object = 0, Msg As String = String.Empty, IsComplementoDeleted As Boolean = False
+        Dim IDComplemento As Integer = 0, Limit As Object = 0, Msg As String = String.Empty, IsComplementoDeleted As Boolean = False
         Dim RowsToDelete As New List(Of DataRow)
         Dim DoctosToDelete As New List(Of CLS_DoctoRelacionado)
 
@@ -69,7 +69,6 @@ Partial Public Class xFEC1130011
                         Next
                         IsComplementoDeleted = True
                         TempGridCheckMarksSelectionComplemento.ClearSelection()
-                        Detail2 = Index
                     End If
                 Next
             End If
@@ -87,7 +86,6 @@ Partial Public Class xFEC1130011
                         For Each DoctoEliminado As CLS_DoctoRelacionado In DoctosToDelete
                             ' Contador2 is each matching later row's receipt in PagoList,
                             ' found through PagoComplementoIds.
-                            Contador2 = CInt(Detail2)
                             For Each DoctoR As DataRow In DtDocRelacionados.Rows
                                 If DoctoR("ID") > IDComplemento Then
                                     If DoctoR("IdDocumento") = DoctoEliminado.IdDocumento Then 'NumParcialidad - ImpSaldoAnt - ImpPagado - ImpSaldoInsoluto
@@ -106,7 +104,6 @@ Partial Public Class xFEC1130011
                                                 Exit For
                                             End If
                                         Next
-                                        Contador2 += 1
                                     End If
                                 End If
                             Next
