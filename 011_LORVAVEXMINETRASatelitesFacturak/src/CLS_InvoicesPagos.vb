@@ -1007,8 +1007,6 @@ Public Class CLS_InvoicesPagos
                         DestOpt = Nothing
 
                         okP = okP + 1
-                        ' The document is disposed after a successful export and before each load.
-                        Report.Dispose()
                     Catch ex As Exception
                         MessageBox.Show(String.Format("Exportar a PDF {0}", ex.Message))
                     End Try

@@ -828,9 +828,6 @@ Public Class CLS_InvoicesPagos
                         reportDocument1.Export()
                         DiskOpts = Nothing
                         pdfok += 1
-                        ' The document is disposed after a successful export and before each load. The next item
-                        ' gets a new one from LoadRPT.
-                        reportDocument1.Dispose()
                     Catch ex As Exception
                         MessageBox.Show($"Exportar a PDF {ex.Message}")
                     End Try
