@@ -146,14 +146,15 @@ Partial Public Class xFEC500210
                                     TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("IsGenerated") = 1
                                 End If
                             Else
-                                ' Multi-company invoicing needs at least one configured
-                                ' connection. Without one the exception is caught below and only
-                                ' its message is shown.
-                                If lstDatabaseConnectionInfo IsNot Nothing AndAlso lstDatabaseConnectionInfo.Count > 0 Then
+                                ' Multi-company invoicing needs two configured connections, the
+                                ' first company on connection 0 and the second on connection 1.
+                                ' Without them the exception is caught below and only its message
+                                ' is shown.
+                                If lstDatabaseConnectionInfo IsNot Nothing AndAlso lstDatabaseConnectionInfo.Count > 1 Then
                                     Dim oSerieBAL As New Satelites.Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(0))}
                                     varSerieResult = oSerieBAL.GetSeriesBySerie(OperacionInfo.FolioSerie)
 
-                                    oSerieBAL = New Satelites.Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(0))}
+                                    oSerieBAL = New Satelites.Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(1))}
                                     varSerieResultNc = oSerieBAL.GetSeriesBySerie(OperacionInfo.FolioSerie)
 
                                     Dim OperacionBAL1 As New CLS_OperacionBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(0))}
@@ -173,7 +174,7 @@ Partial Public Class xFEC500210
                                         ComprobanteBAL.PrintAndSendByMail(cComprobanteInfo, True, True)
                                     End If
 
-                                    OperacionBAL1 = New CLS_OperacionBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(0))}
+                                    OperacionBAL1 = New CLS_OperacionBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(1))}
                                     Dim OperacionInfoNc As CLS_OperacionInfo = OperacionBAL1.GetOperacionByNumeroControl(varSerieResultNc, OperacionInfo)
 
                                     Dim cComprobanteInfoNc As CLS_ComprobanteInfo
@@ -181,7 +182,7 @@ Partial Public Class xFEC500210
                                         OperacionInfoNc.InvoiceDate = varFhaGenerar
                                         OperacionInfoNc.TipoComprobante = TipoComprobanteInfo
                                         cComprobanteInfoNc = OperacionBAL1.CreateCfdWithLorvavexLibrary2(OperacionInfoNc)
-                                        Dim ComprobanteBAL As New CLS_ComprobanteBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(0))}
+                                        Dim ComprobanteBAL As New CLS_ComprobanteBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(lstDatabaseConnectionInfo(1))}
                                         ComprobanteBAL.PrintAndSendByMail(cComprobanteInfoNc, True, True)
                                     End If
 
@@ -412,7 +413,7 @@ Partial Public Class xFEC500210
                     ' nocontrol and nodeorden, so "X123" becomes "123". Otherwise
                     ' extranumericodet10 is turned to text, trimmed and loses its first two
                     ' characters: 5123 becomes "23".
-                    If Not IsNothing(vResp) AndAlso vResp.StartsWith("X") Then
+                    If vResp.StartsWith("X") Then
                         vSql = String.Format("update {0} set nocontrol = substring(rtrim(ltrim(nocontrol)),2,50) , nodeorden = substring(rtrim(ltrim(nodeorden)),2,50) where extranumerico7 = {1}", BookInfo.HeaderTableName, iDocNum)
                     Else
                         vSql = String.Format("update {0} set extranumericodet10 = substring(rtrim(ltrim(str(extranumericodet10))),3,50) where extranumericodet7 = {1} ", BookInfo.DetailTableName, iDocNum)

@@ -164,14 +164,15 @@ Partial Public Class xFEC500210
                                 TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("IsGenerated") = 1
                             End If
                         Else
-                            ' Without configured OnQ connections the exception below ends
-                            ' generation, and its message reaches the user through the outer
-                            ' handler.
-                            If oDatabaseConnectionInfo IsNot Nothing AndAlso oDatabaseConnectionInfo.Count > 0 Then
+                            ' The first company uses connection 0 and the IC counterpart
+                            ' connection 1. Without two configured OnQ connections the exception
+                            ' below ends generation, and its message reaches the user through
+                            ' the outer handler.
+                            If oDatabaseConnectionInfo IsNot Nothing AndAlso oDatabaseConnectionInfo.Count > 1 Then
                                 SerieBAL = New CLS_SerieBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(0))}
                                 SerieInfoAdd = SerieBAL.GetSeriesBySerie(OperacionInfo.FolioSerie)
 
-                                SerieBAL = New CLS_SerieBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(0))}
+                                SerieBAL = New CLS_SerieBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(1))}
                                 SerieInfoIC = SerieBAL.GetSeriesBySerie(OperacionInfo.FolioSerie)
 
                                 Dim OperacionBALAdd As New CLS_OperacionBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(0))}
@@ -190,7 +191,7 @@ Partial Public Class xFEC500210
                                     bCfdComprobanteBAL.PrintAndSendByMail(ComprobanteInfo, True, True)
                                 End If
 
-                                OperacionBALAdd = New CLS_OperacionBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(0))}
+                                OperacionBALAdd = New CLS_OperacionBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(1))}
 
                                 Dim OperacionInfoIC As CLS_OperacionInfo = OperacionBALAdd.GetOperacionByNumeroControl(SerieInfoIC, OperacionInfo)
                                 If OperacionInfoIC IsNot Nothing AndAlso OperacionInfoIC.Id > 0 Then
@@ -200,7 +201,7 @@ Partial Public Class xFEC500210
                                     ' The IC document is built without addenda.
                                     oComprobanteICInfo = OperacionBALAdd.CreateCfdWithLorvavexLibrary2(OperacionInfoIC)
 
-                                    Dim bCfdComprobanteBAL As New CLS_ComprobanteBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(0))}
+                                    Dim bCfdComprobanteBAL As New CLS_ComprobanteBAL With {.ConnectionString = oDatabaseConnectionBAL.GetConnectionString(oDatabaseConnectionInfo(1))}
                                     bCfdComprobanteBAL.PrintAndSendByMail(oComprobanteICInfo, True, True)
                                 End If
 
@@ -420,7 +421,7 @@ Partial Public Class xFEC500210
                     sSql = String.Format("select nocontrol from {0} where extranumerico7 = {1}", iBook.HeaderTableName, intNumDoc)
                     Dim strNoControl As String = Convert.ToString(SqlHelper.ExecuteScalar(sSql, CONFIG.SystemConnectionString, 300))
 
-                    If Not IsNothing(strNoControl) AndAlso strNoControl.StartsWith("X") Then
+                    If strNoControl.StartsWith("X") Then
                         ' A leading "X" on nocontrol is dropped from both nocontrol and nodeorden
                         ' by taking from position 2 on, e.g. "X4521" becomes "4521".
                         sSql = String.Format("update {0} set nocontrol = substring(rtrim(ltrim(nocontrol)),2,50) , nodeorden = substring(rtrim(ltrim(nodeorden)),2,50) where extranumerico7 = {1}", iBook.HeaderTableName, intNumDoc)
