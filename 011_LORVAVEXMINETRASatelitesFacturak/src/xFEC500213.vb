@@ -318,9 +318,9 @@ Public Class xFEC500213
                                 End If
                             Else
                                 ' The first serie lookup and CFD use connection 0, and the second
-                                ' serie lookup and CFD use connection 1. With only one configured
-                                ' connection, the second lookup throws at Item(1).
-                                If Not DatabaseConnectionInfoList Is Nothing AndAlso DatabaseConnectionInfoList.Count > 0 Then
+                                ' serie lookup and CFD use connection 1, so this branch needs two
+                                ' configured connections.
+                                If Not DatabaseConnectionInfoList Is Nothing AndAlso DatabaseConnectionInfoList.Count > 1 Then
                                     Dim SerieBal2 As New BusinessLayer.CLS_SerieBAL() With {.ConnectionString = oDatabaseConnectionBal.GetConnectionString(DatabaseConnectionInfoList.Item(0))}
                                     oBookInfo = SerieBal2.GetSeriesBySerie(OperacionInfo.FolioSerie)
                                     SerieBal2 = New BusinessLayer.CLS_SerieBAL() With {.ConnectionString = oDatabaseConnectionBal.GetConnectionString(DatabaseConnectionInfoList.Item(1))}
@@ -582,7 +582,7 @@ Public Class xFEC500213
                     ' is turned into text with STR, trimmed, and loses its first two characters,
                     ' so "12345" becomes "345". An empty or null nocontrol takes this second
                     ' branch.
-                    If Not IsNothing(rResulstado) AndAlso rResulstado <> "" AndAlso rResulstado.Substring(0, 1) = "X" Then
+                    If rResulstado.StartsWith("X") Then
                         sqlString = String.Format("update {0} set nocontrol = substring(rtrim(ltrim(nocontrol)),2,50) , nodeorden = substring(rtrim(ltrim(nodeorden)),2,50) where extranumerico7 = {1}", bookInfo.HeaderTableName, NumDoc)
                     Else
                         sqlString = String.Format("update {0} set extranumericodet10 = substring(rtrim(ltrim(str(extranumericodet10))),3,50) where extranumericodet7 = {1} ", bookInfo.DetailTableName, NumDoc)

@@ -332,7 +332,7 @@ Public Class xFEC500213
                                     TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("IsGenerated") = 1
                                     MessageBox.Show("CFDs generados correctamente", "Presione el boton para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 End If
-                            ElseIf LisConnections IsNot Nothing AndAlso LisConnections.Count > 0 Then
+                            ElseIf LisConnections IsNot Nothing AndAlso LisConnections.Count > 1 Then
                                 'process no single series
                                 oSerieUnica = New Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = ListoadConnections.GetConnectionString(LisConnections(0))}.GetSeriesBySerie(operationInfo.FolioSerie)
                                 oSerieContinua = New Facturak.BusinessLayer.CLS_SerieBAL With {.ConnectionString = ListoadConnections.GetConnectionString(LisConnections(1))}.GetSeriesBySerie(operationInfo.FolioSerie)
@@ -562,7 +562,7 @@ Public Class xFEC500213
                     ' dropped from nocontrol and nodeorden ("X123" becomes "123"). Otherwise the
                     ' detail value loses its first two digits (99123 becomes 123). SQL substring
                     ' is 1-based, so a start of 2 drops one character and a start of 3 drops two.
-                    If Not IsNothing(serie_name) AndAlso serie_name <> "" AndAlso serie_name.Substring(0, 1) = "X" Then
+                    If serie_name.StartsWith("X") Then
                         strSQL = String.Format("update {0} set nocontrol = substring(rtrim(ltrim(nocontrol)),2,50) , nodeorden = substring(rtrim(ltrim(nodeorden)),2,50) where extranumerico7 = {1}", oBookInfo.HeaderTableName, num_doc)
                     Else
                         strSQL = String.Format("update {0} set extranumericodet10 = substring(rtrim(ltrim(str(extranumericodet10))),3,50) where extranumericodet7 = {1} ", oBookInfo.DetailTableName, num_doc)
