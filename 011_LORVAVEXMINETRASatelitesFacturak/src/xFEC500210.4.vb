@@ -555,7 +555,6 @@ Partial Public Class xFEC500210
                 Next
                 Tabla.Rows.Add(Fila)
             End While
-            Lector.Close()
             Resultado = Tabla
         Catch Ex As Exception
             MessageBox.Show("GetCSVFileData : " & Ex.Message)
