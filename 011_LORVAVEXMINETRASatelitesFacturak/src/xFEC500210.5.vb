@@ -22,7 +22,6 @@ Imports LORVAVEX.PROCNASA.GLOBAL
 Imports LORVAVEX.PROCNASA.Entidades.Data
 Imports LORVAVEX.PROCNASA.Data
 Imports System.Linq
-Imports System.Collections.Generic
 Imports DevExpress.XtraEditors.Repository
 Imports LORVAVEX.MINETRA.WinForms.Common
 
