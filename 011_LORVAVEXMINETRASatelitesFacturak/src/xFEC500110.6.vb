@@ -48,11 +48,9 @@ Partial Public Class xFEC500110
                     ' document number; the note is saved only when the dialog returns OK.
                     lvl_Form.Num_Doc = lvl_Num_Doc
                     lvl_Form.SaveNote()
-                    lvl_Form.Dispose()
-                    lvl_Form = Nothing
-                Else
-                    lvl_Form.Dispose()
                 End If
+                lvl_Form.Dispose()
+                lvl_Form = Nothing
             End If
 
 
