@@ -22,7 +22,6 @@ Public Class xFEC500010
 #Region "Propiedades"
 
     Dim bEnableEvents As Boolean = True
-    Private bGeneratingCfd As Boolean = False
     Private TempGridCheckMarksSelection As GridCheckMarksSelection
     Dim dtOperationTable As DataTable
     Private FacturakPermissions As CLS_PERMISOS
@@ -100,8 +99,10 @@ Public Class xFEC500010
     End Sub
 
     Private Sub bbtnCFD_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnCFD.ItemClick
-        If bGeneratingCfd Then Exit Sub
-        bGeneratingCfd = True
+        ' The form's re-entry flag, shared with the addenda button, keeps a second click during
+        ' the batch's DoEvents from issuing the same documents again.
+        If bEnableEvents = False Then Exit Sub
+        bEnableEvents = False
         Try
             If Not TempGridCheckMarksSelection Is Nothing AndAlso TempGridCheckMarksSelection.SelectedCount > 0 Then
 
@@ -194,7 +195,7 @@ Public Class xFEC500010
             MessageBox.Show(ex.Message)
 
         Finally
-            bGeneratingCfd = False
+            bEnableEvents = True
             XtraProgressControl1.Visible = False
             TempGridCheckMarksSelection.ClearSelection()
         End Try

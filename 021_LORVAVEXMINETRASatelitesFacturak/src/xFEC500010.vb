@@ -11,7 +11,6 @@ Imports DevExpress.XtraGrid.Selection
 Public Class xFEC500010
 
     Dim bEnableEvents As Boolean = True
-    Private bGeneratingCfd As Boolean = False
 
     Private TempGridCheckMarksSelection As GridCheckMarksSelection
     Private dtOperationTable As DataTable
@@ -70,8 +69,10 @@ Public Class xFEC500010
     End Sub
 
     Private Sub bbtnCFD_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnCFD.ItemClick
-        If bGeneratingCfd Then Exit Sub
-        bGeneratingCfd = True
+        ' The form's re-entry flag, shared with the addenda button, keeps a second click during
+        ' the batch's DoEvents from issuing the same documents again.
+        If bEnableEvents = False Then Exit Sub
+        bEnableEvents = False
         Try
             If Not Me.TempGridCheckMarksSelection Is Nothing AndAlso Me.TempGridCheckMarksSelection.SelectedCount > 0 Then
                 Dim iDocId As Integer
@@ -149,7 +150,7 @@ Public Class xFEC500010
         Catch ex As Exception
             MessageBox.Show(ex.Message & "")
         Finally
-            bGeneratingCfd = False
+            bEnableEvents = True
             XtraProgressControl1.Visible = False
             ' Clearing again here means the checks are dropped even when a document throws
             ' mid-batch.
