@@ -544,7 +544,7 @@ Public Class CLS_Interface2Zalrevik
 
             End If
             bitacoraEntity.Message = ex.Message
-            bitacoraBAL.Save(bitacoraEntity)
+            ' The caller logs the error and reports the UUID as failed.
             Throw
 
         Finally
@@ -588,8 +588,6 @@ Public Class CLS_Interface2Zalrevik
             Dim gMaestraEntity As Entity.CLS_gMaestraInfo
 
             bitacoraEntity = New CLS_BitacoraInfo()
-            connection.Dispose()
-            connection = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
 
             ' An empty UUID does nothing and the method returns 0.
             If Not String.IsNullOrEmpty(UUID) Then

@@ -490,7 +490,7 @@ Public Class CLS_Interface2Zalrevik
                 BitacoraInfo.XML = "0"
             End If
             BitacoraInfo.Message = ex.Message
-            BitacoraBAL.Save(BitacoraInfo)
+            ' The caller logs the error and reports the UUID as failed.
             Throw
         Finally
             If Not DataParams Is Nothing Then DataParams.Dispose()
@@ -523,8 +523,6 @@ Public Class CLS_Interface2Zalrevik
             Dim gMaestraBAL As New CLS_gMaestraBAL
             Dim gMaestraInfo As CLS_gMaestraInfo
             BitacoraInfo = New CLS_BitacoraInfo()
-            DataParams.Dispose()
-            DataParams = New CLS_SqlCommandWithTransaction(ZalrevikonnectionString)
             ' An empty UUID does nothing and writes no log.
             If Not String.IsNullOrEmpty(UUID) Then
                 ' The XML is fetched before the existence check, so it is read even when the
