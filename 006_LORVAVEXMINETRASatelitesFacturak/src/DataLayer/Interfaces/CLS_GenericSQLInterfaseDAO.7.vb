@@ -209,12 +209,11 @@ Namespace DataLayer.Interfaces
                             ' A Date equal to Nothing is the default DateTime value. In that case
                             ' the current local time is stored instead.
                             If Not (.FechaFolioFiscalOriginal = Nothing) Then
-                                ' Dates are written as month/day/year with 24-hour time. Reading
-                                ' them back correctly depends on the database accepting that
-                                ' order.
-                                InsertScript.Append(String.Format("'{0}', ", Format(.FechaFolioFiscalOriginal, "MM/dd/yyyy HH:mm:ss")))
+                                ' Dates are written as invariant ISO 8601 text, which the
+                                ' database reads the same way whatever its date settings.
+                                InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", .FechaFolioFiscalOriginal))
                             Else
-                                InsertScript.Append(String.Format("'{0}', ", Format(Date.Now, "MM/dd/yyyy HH:mm:ss")))
+                                InsertScript.Append(String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", Date.Now))
                             End If
                         Else
                             ' This uses the same rule as the other branch: an unset FechaFactura
