@@ -194,13 +194,11 @@ Namespace DataLayer
                         ' local time.
                         If [GLOBAL].CONFIG.LicenseSerial = "LICENSE-SERIAL-PLACEHOLDER" Then
                             If .FechaFolioFiscalOriginal <> Nothing Then
-                                ' The "/" and ":" in this custom format are the current culture's
-                                ' date and time separators. The month-first text is then read by
-                                ' the server under its own date settings. For example, 03/04/2024
-                                ' is meant as March 4.
-                                script.Append(String.Format("'{0}', ", Format(.FechaFolioFiscalOriginal, "MM/dd/yyyy HH:mm:ss")))
+                                ' Dates are written as invariant ISO 8601 text, which the server
+                                ' reads the same way whatever its own date settings.
+                                script.Append(String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", .FechaFolioFiscalOriginal))
                             Else
-                                script.Append(String.Format("'{0}', ", Format(Date.Now, "MM/dd/yyyy HH:mm:ss")))
+                                script.Append(String.Format(CultureInfo.InvariantCulture, "'{0:yyyy-MM-ddTHH:mm:ss}', ", Date.Now))
                             End If
                         Else
                             If .FechaFactura <> Nothing Then
