@@ -703,7 +703,6 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                 If IsDBNull(itemRow("Estatus")) = True OrElse itemRow("Estatus") <> "C" Then 'Status = C Pendiente de cancelación
 
                                     Dim strSerieP As String = gGeneralConfig.SeriePAGDefault
-                                    uxOperationItem = New CLS_InterfaseGenericOperationInfo
                                     Dim oPago As New CLS_Pago
                                     Dim oCliente As New CLS_ClienteInfo
                                     Dim oPRODUCTOINFO As New CLS_ProductoInfo
