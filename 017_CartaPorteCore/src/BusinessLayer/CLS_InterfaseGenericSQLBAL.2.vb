@@ -892,7 +892,6 @@ Namespace BusinessLayer
                                                 ' then Y leave NumeroOrden as "X|Y".
                                                 ObjInterfase.NumeroOrden += IIf(String.IsNullOrEmpty(ObjInterfase.NumeroOrden), FacturasUUID(8), "|" & FacturasUUID(8))
                                             End If
-                                            countRelacionados += 1
                                         Else
                                             'Búsqueda por NoControl
                                             FacturasUUID = Me.GetOperationsByNoControl(dr.NoControl, SerieInfoDR.BookId, SerieInfoDR.Serie, "")
@@ -908,9 +907,8 @@ Namespace BusinessLayer
                                             If PagoInfo.Documentos(countRelacionados).IdDocumento = "" Then
                                                 Throw New Exception($"La factura relacionada [{dr.NoControl}] no tiene UUID")
                                             End If
-
-                                            countRelacionados += 1
                                         End If
+                                        countRelacionados += 1
 
                                         Dim sBL As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_PolizaBAL(DefaultBookPoliza) With {.ConnectionString = MOD_General.gSinfConnectionString}
 
