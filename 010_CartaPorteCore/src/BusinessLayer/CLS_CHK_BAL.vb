@@ -429,7 +429,7 @@ Public Class CLS_CHK_BAL
         Catch ex As Exception
             '#### Se cancela transacción
 
-            If connections IsNot Nothing Then connections.CloseWithRollBack()
+            connections.CloseWithRollBack()
             ' The rethrown exception carries only the message, prefixed with the class and method
             ' name. The original exception type and stack trace are not attached, so callers can
             ' tell failures apart only by their text.
