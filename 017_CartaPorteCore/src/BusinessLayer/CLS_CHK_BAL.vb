@@ -324,9 +324,9 @@ Public Class CLS_CHK_BAL
             _conexiones.CloseWithCommit()
 
         Catch ex As Exception
-            ' The guard reads this call's own _conexiones, so the rollback runs even when the
-            ' exception comes before the assignment at 232.
-            If _conexiones IsNot Nothing Then _conexiones.CloseWithRollBack()
+            ' This call's own _conexiones is rolled back, even when the exception comes before
+            ' the assignment to SqlHelper.CHKConnections.
+            _conexiones.CloseWithRollBack()
             Dim _errMsg = String.Format("CLS_CHK_BAL.ExecuteAssemblyBookStructure: {0}", ex.Message)
             Console.WriteLine(_errMsg)
             ' Callers get a plain Exception that holds only the prefixed message text. The
