@@ -1213,10 +1213,12 @@ Public Class CLS_ComprobanteCartaPorte_BAL
                 ' stays 57, while FolioCancelacion 0 takes the series' NextFolio.
                 nextSerieCancelaFolio = If(ComprobanteInfo.FolioCancelacion > 0, ComprobanteInfo.FolioCancelacion, SerieCancelacionInfo.NextFolio)
                 ComprobanteInfo.FolioCancelacion = nextSerieCancelaFolio
-                Dim PSECFDI As String = If(Informacion IsNot Nothing, Informacion.PAC, Nothing)
-                ' A PAC name that does not parse leaves PSECFDICAN at the enum's default value,
-                ' which TryParse assigns on failure.
-                If Informacion IsNot Nothing Then [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(PSECFDI, ComprobanteInfo.PSECFDICAN)
+                If Informacion IsNot Nothing Then
+                    Dim PSECFDI As String = Informacion.PAC
+                    ' A PAC name that does not parse leaves PSECFDICAN at the enum's default value,
+                    ' which TryParse assigns on failure.
+                    [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(PSECFDI, ComprobanteInfo.PSECFDICAN)
+                End If
             Else
                 ' When the document is not yet cancelled, the attempt is recorded under the CONS
                 ' series as a status query, and FolioCancelacion is left as it was.
