@@ -33,6 +33,7 @@ Namespace Classes.Helpers
         ''' </summary>
         Public Sub StartUpdate()
             Dim servicePath As String = Nothing
+            Dim serviceName As String = "SATProcessService"
             Try
 
                 servicePath = GetInstallationPath()
@@ -52,8 +53,6 @@ Namespace Classes.Helpers
                     StopExe(servicePath, executableServer)
                 End If
 
-                Dim serviceName As String = "SATProcessService"
-
                 If IsServiceRunning(servicePath, serviceName) Then
                     StopService(servicePath, serviceName)
                 End If
@@ -70,7 +69,7 @@ Namespace Classes.Helpers
                                Diagnostics.EventLogEntryType.Error)
                 If Not String.IsNullOrWhiteSpace(servicePath) Then
                     Try
-                        RestartProcesses(servicePath, "SATProcessService")
+                        RestartProcesses(servicePath, serviceName)
                     Catch restartEx As Exception
                         Logs.EventLogs.Save(String.Format("StartUpdate: {0}", restartEx.Message),
                                        Diagnostics.EventLogEntryType.Error)
