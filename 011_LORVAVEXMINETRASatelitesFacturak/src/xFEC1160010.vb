@@ -780,8 +780,8 @@ Public Class xFEC1160010
             Next
 
             If Worker IsNot Nothing Then
-                ' A final 100 leaves the bar full even when rows were skipped or a code failed to
-                ' connect.
+                ' A final 100 leaves the bar full even when rows were skipped, for example when
+                ' the run was cancelled partway.
                 Worker.ReportProgress(100)
             End If
 
