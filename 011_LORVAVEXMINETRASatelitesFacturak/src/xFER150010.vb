@@ -89,7 +89,7 @@ Public Class xFER150010
 
 
         Catch ex As Exception
-            MessageBox.Show(String.Format(ex.Message))
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
     Sub sumarcargos(ds As DataSet)

@@ -94,7 +94,7 @@ Public Class xFER150010
 
 
         Catch ex As Exception
-            MessageBox.Show(String.Format(ex.Message))
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
