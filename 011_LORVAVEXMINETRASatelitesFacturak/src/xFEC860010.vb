@@ -60,80 +60,59 @@ Public Class xFEC860010
             End If
 
             ' Guardar datos del operacion
-            If DatosOperacionIsValid() Then
-                ' Only the first row is used. The dataset was loaded with an OperationId filter,
-                ' so there is at most one row per operation here.
-                If DatosOperacion.HeaderTable.Rows.Count > 0 Then
-                    DatosOperacion.HeaderTable.Rows(0)("FechaInstNotarial") = FechaInstNotarialTextEdit.EditValue
-                    ' Val never raises an error. If the value arrives as text, it reads only
-                    ' leading digits and a period, ignoring culture, and non-numeric text gives 0.
-                    DatosOperacion.HeaderTable.Rows(0)("IVA") = Val(IvaTextEdit.EditValue)
-                    DatosOperacion.HeaderTable.Rows(0)("MontoOperacion") = Val(MontoOperacionTextEdit.EditValue)
-                    DatosOperacion.HeaderTable.Rows(0)("NumInstrumentoNotarial") = NumInstrumentoNotarialTextEdit.Text
-                    DatosOperacion.HeaderTable.Rows(0)("Subtotal") = Val(SubTotalTextEdit.EditValue)
-                    DatosOperacion.HeaderTable.Rows(0)("OperationId") = Me.m_OperaationId
-                Else
-                    ' No row was stored for this operation yet, so Update will insert this one.
-                    Dim _DataRow As DataRow = DatosOperacion.HeaderTable.NewRow
-                    _DataRow("FechaInstNotarial") = FechaInstNotarialTextEdit.EditValue
-                    _DataRow("IVA") = Val(IvaTextEdit.EditValue)
-                    _DataRow("MontoOperacion") = Val(MontoOperacionTextEdit.EditValue)
-                    _DataRow("NumInstrumentoNotarial") = NumInstrumentoNotarialTextEdit.Text
-                    _DataRow("Subtotal") = Val(SubTotalTextEdit.EditValue)
-                    _DataRow("OperationId") = Me.m_OperaationId
-                    DatosOperacion.HeaderTable.Rows.Add(_DataRow)
-                End If
-                Call DatosOperacion.Update()
+            ' Only the first row is used. The dataset was loaded with an OperationId filter,
+            ' so there is at most one row per operation here.
+            If DatosOperacion.HeaderTable.Rows.Count > 0 Then
+                DatosOperacion.HeaderTable.Rows(0)("FechaInstNotarial") = FechaInstNotarialTextEdit.EditValue
+                ' Val never raises an error. If the value arrives as text, it reads only
+                ' leading digits and a period, ignoring culture, and non-numeric text gives 0.
+                DatosOperacion.HeaderTable.Rows(0)("IVA") = Val(IvaTextEdit.EditValue)
+                DatosOperacion.HeaderTable.Rows(0)("MontoOperacion") = Val(MontoOperacionTextEdit.EditValue)
+                DatosOperacion.HeaderTable.Rows(0)("NumInstrumentoNotarial") = NumInstrumentoNotarialTextEdit.Text
+                DatosOperacion.HeaderTable.Rows(0)("Subtotal") = Val(SubTotalTextEdit.EditValue)
+                DatosOperacion.HeaderTable.Rows(0)("OperationId") = Me.m_OperaationId
+            Else
+                ' No row was stored for this operation yet, so Update will insert this one.
+                Dim _DataRow As DataRow = DatosOperacion.HeaderTable.NewRow
+                _DataRow("FechaInstNotarial") = FechaInstNotarialTextEdit.EditValue
+                _DataRow("IVA") = Val(IvaTextEdit.EditValue)
+                _DataRow("MontoOperacion") = Val(MontoOperacionTextEdit.EditValue)
+                _DataRow("NumInstrumentoNotarial") = NumInstrumentoNotarialTextEdit.Text
+                _DataRow("Subtotal") = Val(SubTotalTextEdit.EditValue)
+                _DataRow("OperationId") = Me.m_OperaationId
+                DatosOperacion.HeaderTable.Rows.Add(_DataRow)
             End If
+            Call DatosOperacion.Update()
 
             ' Guardar datos notario
-            If DatosNotarioIsValid() Then
-
-                If DatosNotarios.HeaderTable.Rows.Count > 0 Then
-                    DatosNotarios.HeaderTable.Rows(0)("Adscripcion") = AdsripcionTextEdit.Text
-                    DatosNotarios.HeaderTable.Rows(0)("CURP") = CurpTextEdit.Text
-                    DatosNotarios.HeaderTable.Rows(0)("EntidadFederativa") = EntidadFederativaTextEdit.Text
-                    DatosNotarios.HeaderTable.Rows(0)("NumNotaria") = NumNotariaTextEdit.Text
-                    DatosNotarios.HeaderTable.Rows(0)("OperationId") = Me.m_OperaationId
-                Else
-                    Dim myRow As DataRow = DatosNotarios.HeaderTable.NewRow
-                    myRow("Adscripcion") = AdsripcionTextEdit.Text
-                    myRow("CURP") = CurpTextEdit.Text
-                    myRow("EntidadFederativa") = EntidadFederativaTextEdit.Text
-                    myRow("NumNotaria") = NumNotariaTextEdit.Text
-                    myRow("OperationId") = Me.m_OperaationId
-                    DatosNotarios.HeaderTable.Rows.Add(myRow)
-                End If
-                Call DatosNotarios.Update()
+            If DatosNotarios.HeaderTable.Rows.Count > 0 Then
+                DatosNotarios.HeaderTable.Rows(0)("Adscripcion") = AdsripcionTextEdit.Text
+                DatosNotarios.HeaderTable.Rows(0)("CURP") = CurpTextEdit.Text
+                DatosNotarios.HeaderTable.Rows(0)("EntidadFederativa") = EntidadFederativaTextEdit.Text
+                DatosNotarios.HeaderTable.Rows(0)("NumNotaria") = NumNotariaTextEdit.Text
+                DatosNotarios.HeaderTable.Rows(0)("OperationId") = Me.m_OperaationId
+            Else
+                Dim myRow As DataRow = DatosNotarios.HeaderTable.NewRow
+                myRow("Adscripcion") = AdsripcionTextEdit.Text
+                myRow("CURP") = CurpTextEdit.Text
+                myRow("EntidadFederativa") = EntidadFederativaTextEdit.Text
+                myRow("NumNotaria") = NumNotariaTextEdit.Text
+                myRow("OperationId") = Me.m_OperaationId
+                DatosNotarios.HeaderTable.Rows.Add(myRow)
             End If
+            Call DatosNotarios.Update()
 
             ' Guardar enajenantes
-            If Not EnajenantesTabularBookXtraUserControl.BookDataset Is Nothing AndAlso
-                EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable IsNot Nothing AndAlso
-                EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count <> 0 Then
-                Dim _rows As DataRow() = EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable.Select(String.Empty, Nothing, DataViewRowState.CurrentRows)
-                For Each _row In _rows
-                    _row("OperationId") = Me.m_OperaationId
-                Next
-                Call EnajenantesTabularBookXtraUserControl.Update()
-            Else
-                XtraTabControl.SelectedTabPage = DatosEnajenantesXtraTabPage
-                Throw New Exception("Debe establecer enajenante.")
-            End If
+            For Each _row In EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable.Select(String.Empty, Nothing, DataViewRowState.CurrentRows)
+                _row("OperationId") = Me.m_OperaationId
+            Next
+            Call EnajenantesTabularBookXtraUserControl.Update()
 
             ' Guardar Adquirientes
-            If Not AdquirientesTabularBookXtraUserControl.BookDataset Is Nothing AndAlso
-              AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable IsNot Nothing AndAlso
-              AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count <> 0 Then
-                Dim _rows As DataRow() = AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Select(String.Empty, Nothing, DataViewRowState.CurrentRows)
-                For Each _row In _rows
-                    _row("OperationId") = Me.m_OperaationId
-                Next
-                Call AdquirientesTabularBookXtraUserControl.Update()
-            Else
-                XtraTabControl.SelectedTabPage = DatosAdquirientesXtraTabPage
-                Throw New Exception("Debe establecer Adquirientes.")
-            End If
+            For Each _row In AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Select(String.Empty, Nothing, DataViewRowState.CurrentRows)
+                _row("OperationId") = Me.m_OperaationId
+            Next
+            Call AdquirientesTabularBookXtraUserControl.Update()
 
             ' The form closes only when all five parts were saved without an exception.
             MessageBox.Show("Complemento agregado correctamente.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)

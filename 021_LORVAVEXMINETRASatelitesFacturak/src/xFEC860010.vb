@@ -50,82 +50,60 @@ Public Class xFEC860010
                 Throw New Exception("Debe establecer las descripciones del inmueble o inmuebles. ")
             End If
 
-            ' The validators never return False. They throw instead, so this If is always true
-            ' when reached, and a failure jumps straight to the Catch below.
-            If DatosOperacionIsValid() Then
-                ' The dataset was loaded filtered by OperationId, so only row 0 is edited or
-                ' created. Any further rows for the same operation are left as they are.
-                If DatosOperacion.HeaderTable.Rows.Count > 0 Then
-                    DatosOperacion.HeaderTable.Rows(0)("FechaInstNotarial") = FechaInstNotarialTextEdit.EditValue
-                    ' Val reads digits with '.' as the decimal point and stops at the first
-                    ' character it cannot read. For example, "12.5" gives 12.5.
-                    DatosOperacion.HeaderTable.Rows(0)("IVA") = Val(IvaTextEdit.EditValue)
-                    DatosOperacion.HeaderTable.Rows(0)("MontoOperacion") = Val(MontoOperacionTextEdit.EditValue)
-                    DatosOperacion.HeaderTable.Rows(0)("NumInstrumentoNotarial") = NumInstrumentoNotarialTextEdit.Text
-                    DatosOperacion.HeaderTable.Rows(0)("Subtotal") = Val(SubTotalTextEdit.EditValue)
-                    DatosOperacion.HeaderTable.Rows(0)("OperationId") = m_OperaationId
-                Else
-                    Dim dr As DataRow = DatosOperacion.HeaderTable.NewRow()
-                    dr("FechaInstNotarial") = FechaInstNotarialTextEdit.EditValue
-                    dr("IVA") = Val(IvaTextEdit.EditValue)
-                    dr("MontoOperacion") = Val(MontoOperacionTextEdit.EditValue)
-                    dr("NumInstrumentoNotarial") = NumInstrumentoNotarialTextEdit.Text
-                    dr("Subtotal") = Val(SubTotalTextEdit.EditValue)
-                    dr("OperationId") = m_OperaationId
-                    DatosOperacion.HeaderTable.Rows.Add(dr)
-                End If
-                DatosOperacion.Update()
+            ' The dataset was loaded filtered by OperationId, so only row 0 is edited or
+            ' created. Any further rows for the same operation are left as they are.
+            If DatosOperacion.HeaderTable.Rows.Count > 0 Then
+                DatosOperacion.HeaderTable.Rows(0)("FechaInstNotarial") = FechaInstNotarialTextEdit.EditValue
+                ' Val reads digits with '.' as the decimal point and stops at the first
+                ' character it cannot read. For example, "12.5" gives 12.5.
+                DatosOperacion.HeaderTable.Rows(0)("IVA") = Val(IvaTextEdit.EditValue)
+                DatosOperacion.HeaderTable.Rows(0)("MontoOperacion") = Val(MontoOperacionTextEdit.EditValue)
+                DatosOperacion.HeaderTable.Rows(0)("NumInstrumentoNotarial") = NumInstrumentoNotarialTextEdit.Text
+                DatosOperacion.HeaderTable.Rows(0)("Subtotal") = Val(SubTotalTextEdit.EditValue)
+                DatosOperacion.HeaderTable.Rows(0)("OperationId") = m_OperaationId
+            Else
+                Dim dr As DataRow = DatosOperacion.HeaderTable.NewRow()
+                dr("FechaInstNotarial") = FechaInstNotarialTextEdit.EditValue
+                dr("IVA") = Val(IvaTextEdit.EditValue)
+                dr("MontoOperacion") = Val(MontoOperacionTextEdit.EditValue)
+                dr("NumInstrumentoNotarial") = NumInstrumentoNotarialTextEdit.Text
+                dr("Subtotal") = Val(SubTotalTextEdit.EditValue)
+                dr("OperationId") = m_OperaationId
+                DatosOperacion.HeaderTable.Rows.Add(dr)
             End If
+            DatosOperacion.Update()
 
             ' Like the operation data, the notary data keeps a single row per operation.
-            If DatosNotarioIsValid() Then
-                If DatosNotarios.HeaderTable.Rows.Count > 0 Then
-                    DatosNotarios.HeaderTable.Rows(0)("Adscripcion") = AdsripcionTextEdit.Text
-                    DatosNotarios.HeaderTable.Rows(0)("CURP") = CurpTextEdit.Text
-                    DatosNotarios.HeaderTable.Rows(0)("EntidadFederativa") = EntidadFederativaTextEdit.Text
-                    DatosNotarios.HeaderTable.Rows(0)("NumNotaria") = NumNotariaTextEdit.Text
-                    DatosNotarios.HeaderTable.Rows(0)("OperationId") = m_OperaationId
-                Else
-                    Dim dr As DataRow = DatosNotarios.HeaderTable.NewRow()
-                    dr("Adscripcion") = AdsripcionTextEdit.Text
-                    dr("CURP") = CurpTextEdit.Text
-                    dr("EntidadFederativa") = EntidadFederativaTextEdit.Text
-                    dr("NumNotaria") = NumNotariaTextEdit.Text
-                    dr("OperationId") = m_OperaationId
-                    DatosNotarios.HeaderTable.Rows.Add(dr)
-                End If
-                DatosNotarios.Update()
-            End If
-
-            If EnajenantesTabularBookXtraUserControl.BookDataset IsNot Nothing AndAlso _
-    EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable IsNot Nothing AndAlso _
-    Not EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count = 0 Then
-
-                For Each oRow As DataRow In EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable.Select("", Nothing, DataViewRowState.CurrentRows)
-
-                    oRow("OperationId") = m_OperaationId
-
-                Next
-                EnajenantesTabularBookXtraUserControl.Update()
+            If DatosNotarios.HeaderTable.Rows.Count > 0 Then
+                DatosNotarios.HeaderTable.Rows(0)("Adscripcion") = AdsripcionTextEdit.Text
+                DatosNotarios.HeaderTable.Rows(0)("CURP") = CurpTextEdit.Text
+                DatosNotarios.HeaderTable.Rows(0)("EntidadFederativa") = EntidadFederativaTextEdit.Text
+                DatosNotarios.HeaderTable.Rows(0)("NumNotaria") = NumNotariaTextEdit.Text
+                DatosNotarios.HeaderTable.Rows(0)("OperationId") = m_OperaationId
             Else
-                XtraTabControl.SelectedTabPage = DatosEnajenantesXtraTabPage
-                Throw New Exception("Debe establecer enajenante.")
+                Dim dr As DataRow = DatosNotarios.HeaderTable.NewRow()
+                dr("Adscripcion") = AdsripcionTextEdit.Text
+                dr("CURP") = CurpTextEdit.Text
+                dr("EntidadFederativa") = EntidadFederativaTextEdit.Text
+                dr("NumNotaria") = NumNotariaTextEdit.Text
+                dr("OperationId") = m_OperaationId
+                DatosNotarios.HeaderTable.Rows.Add(dr)
             End If
+            DatosNotarios.Update()
 
-            If AdquirientesTabularBookXtraUserControl.BookDataset IsNot Nothing AndAlso _
-AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable IsNot Nothing AndAlso _
-Not AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Rows.Count = 0 Then
+            For Each oRow As DataRow In EnajenantesTabularBookXtraUserControl.BookDataset.HeaderTable.Select("", Nothing, DataViewRowState.CurrentRows)
 
-                For Each oRow As DataRow In AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Select("", Nothing, DataViewRowState.CurrentRows)
+                oRow("OperationId") = m_OperaationId
 
-                    oRow("OperationId") = m_OperaationId
+            Next
+            EnajenantesTabularBookXtraUserControl.Update()
 
-                Next
-                AdquirientesTabularBookXtraUserControl.Update()
-            Else
-                XtraTabControl.SelectedTabPage = DatosAdquirientesXtraTabPage
-                Throw New Exception("Debe establecer Adquirientes.")
-            End If
+            For Each oRow As DataRow In AdquirientesTabularBookXtraUserControl.BookDataset.HeaderTable.Select("", Nothing, DataViewRowState.CurrentRows)
+
+                oRow("OperationId") = m_OperaationId
+
+            Next
+            AdquirientesTabularBookXtraUserControl.Update()
 
             MessageBox.Show("Complemento agregado correctamente.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Close()
