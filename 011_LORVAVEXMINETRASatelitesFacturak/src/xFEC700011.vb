@@ -410,11 +410,9 @@ Public Class xFEC700011
             ' DBNull in the lookups is replaced with 0 before committing, so the row stores 0, as
             ' a new record does, rather than null.
             If IsDBNull(AddendaTypeLookupEdit.EditValue) Then
-                AddendaTypeLookupEdit.Properties.ValueMember = "NUM_DOC"
                 AddendaTypeLookupEdit.EditValue = 0
             End If
             If IsDBNull(AddendaBookLookupEdit.EditValue) Then
-                AddendaBookLookupEdit.Properties.ValueMember = "cve_bloq"
                 AddendaBookLookupEdit.EditValue = 0
             End If
             If IsDBNull(AddendaViewLookupEdit.EditValue) Then

@@ -465,11 +465,9 @@ Public Class xFEC700011
             ' Ctrl+Del on these lookups leaves DBNull. Setting 0 stores the same value as the
             ' column defaults set on load.
             If DBNull.Value.Equals(AddendaTypeLookupEdit.EditValue) Then
-                AddendaTypeLookupEdit.Properties.ValueMember = "NUM_DOC"
                 AddendaTypeLookupEdit.EditValue = 0
             End If
             If DBNull.Value.Equals(AddendaBookLookupEdit.EditValue) Then
-                AddendaBookLookupEdit.Properties.ValueMember = "cve_bloq"
                 AddendaBookLookupEdit.EditValue = 0
             End If
             If DBNull.Value.Equals(AddendaViewLookupEdit.EditValue) Then
