@@ -139,6 +139,13 @@ Public Class xFEC710011
         End Try
     End Sub
 
+    Private Sub SaveFromDesigner(designer As xFERV00010, designerTemplateId As Integer, designerTemplateName As String)
+        FrmRptDesign = designer
+        TemplateId = designerTemplateId
+        TemplateName = designerTemplateName
+        SaveReportClicked(designer, EventArgs.Empty)
+    End Sub
+
     Private Sub SetReportTemplateWithDevExpress(TemplateInfo As CLS_PrintTemplateInfo)
         Try
 
@@ -196,12 +203,7 @@ Public Class xFEC710011
 
                     ' SaveReportClicked reads FrmRptDesign, TemplateId and TemplateName, which
                     ' are set to this designer and row before it runs.
-                    AddHandler FrmRptDesign.SaveReportClick, Sub(s, ev)
-                                                                 FrmRptDesign = _Designer
-                                                                 TemplateId = _DesignerTemplateId
-                                                                 TemplateName = _DesignerTemplateName
-                                                                 SaveReportClicked(s, ev)
-                                                             End Sub
+                    AddHandler FrmRptDesign.SaveReportClick, Sub() SaveFromDesigner(_Designer, _DesignerTemplateId, _DesignerTemplateName)
 
                 Else
 
@@ -211,12 +213,7 @@ Public Class xFEC710011
                     FrmRptDesign.XrDesignPanel1.OpenReport(_XtraReport)
                     FrmRptDesign.Show()
 
-                    AddHandler FrmRptDesign.SaveReportClick, Sub(s, ev)
-                                                                 FrmRptDesign = _Designer
-                                                                 TemplateId = _DesignerTemplateId
-                                                                 TemplateName = _DesignerTemplateName
-                                                                 SaveReportClicked(s, ev)
-                                                             End Sub
+                    AddHandler FrmRptDesign.SaveReportClick, Sub() SaveFromDesigner(_Designer, _DesignerTemplateId, _DesignerTemplateName)
 
                 End If
 

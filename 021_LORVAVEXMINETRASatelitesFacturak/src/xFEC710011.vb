@@ -128,6 +128,14 @@ Public Class xFEC710011
         End Try
     End Sub
 
+    Private Sub SaveFromDesigner(designer As xFERV00010, designerTemplateId As Integer, designerTemplateName As String)
+        ' SaveReportClicked reads these fields, so they are set back to this designer and row.
+        FrmRptDesign = designer
+        TemplateId = designerTemplateId
+        TemplateName = designerTemplateName
+        SaveReportClicked(designer, EventArgs.Empty)
+    End Sub
+
     Private Sub SetReportTemplateWithDevExpress(TemplateInfo As CLS_PrintTemplateInfo)
         Try
             With Me.GridView1
@@ -171,13 +179,7 @@ Public Class xFEC710011
                     FrmRptDesign.XrDesignPanel1.OpenReport(XRpt)
                     FrmRptDesign.Show()
                     'Agregamos el handler al evento SaveReportClick de XtraReportDesigner 
-                    AddHandler FrmRptDesign.SaveReportClick, Sub(s, ev)
-                                                                 ' SaveReportClicked reads these fields, so they are set back to this designer and row.
-                                                                 FrmRptDesign = Designer
-                                                                 TemplateId = DesignerTemplateId
-                                                                 TemplateName = DesignerTemplateName
-                                                                 SaveReportClicked(s, ev)
-                                                             End Sub
+                    AddHandler FrmRptDesign.SaveReportClick, Sub() SaveFromDesigner(Designer, DesignerTemplateId, DesignerTemplateName)
                 Else
                     'Creamos un nuevo reporte XtraReportFactura
                     Dim XRpt As New XtraReportFactura
@@ -186,13 +188,7 @@ Public Class xFEC710011
                     FrmRptDesign.XrDesignPanel1.OpenReport(XRpt)
                     FrmRptDesign.Show()
                     'Agregamos el handler al evento SaveReportClick de XtraReportDesigner 
-                    AddHandler FrmRptDesign.SaveReportClick, Sub(s, ev)
-                                                                 ' SaveReportClicked reads these fields, so they are set back to this designer and row.
-                                                                 FrmRptDesign = Designer
-                                                                 TemplateId = DesignerTemplateId
-                                                                 TemplateName = DesignerTemplateName
-                                                                 SaveReportClicked(s, ev)
-                                                             End Sub
+                    AddHandler FrmRptDesign.SaveReportClick, Sub() SaveFromDesigner(Designer, DesignerTemplateId, DesignerTemplateName)
                 End If
             End With
         Catch ex As Exception
