@@ -225,11 +225,8 @@ Public Class xFEC790010
                     Me.CFDVersionComboBoxEdit.Focus()
                     Throw New Exception("Debe elegir una version del certificado..")
                 End If
-                If String.IsNullOrEmpty(Me.RegimenFiscalTextBox.Text) AndAlso Me.CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Then
-                    Me.RegimenFiscalTextBox.Focus()
-                    Throw New Exception("En esta version de CFD es obligatorio establecer el Regimen Fiscal del empresa.")
-                End If
-                If String.IsNullOrEmpty(Me.RegimenFiscalTextBox.Text) AndAlso Me.CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
+                If String.IsNullOrEmpty(Me.RegimenFiscalTextBox.Text) AndAlso (Me.CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString OrElse
+                    Me.CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString) Then
                     Me.RegimenFiscalTextBox.Focus()
                     Throw New Exception("En esta version de CFD es obligatorio establecer el Regimen Fiscal del empresa.")
                 End If

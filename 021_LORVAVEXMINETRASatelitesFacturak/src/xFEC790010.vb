@@ -196,13 +196,8 @@ Public Class xFEC790010
 
                 ' The tax regime is mandatory for CFDI 3.3 and 4.0, the versions offered.
                 If String.IsNullOrEmpty(RegimenFiscalTextBox.Text) Then
-                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString Then
-                        RegimenFiscalTextBox.Focus()
-                        Throw New Exception("En esta version de CFD es obligatorio establecer el Regimen Fiscal del empresa.")
-                    End If
-                End If
-                If String.IsNullOrEmpty(RegimenFiscalTextBox.Text) Then
-                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
+                    If CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI33.ToString OrElse
+                        CFDVersionComboBoxEdit.EditValue = CLS_GeneralConfigInfo.eCFDVersion.CFDI40.ToString Then
                         RegimenFiscalTextBox.Focus()
                         Throw New Exception("En esta version de CFD es obligatorio establecer el Regimen Fiscal del empresa.")
                     End If
