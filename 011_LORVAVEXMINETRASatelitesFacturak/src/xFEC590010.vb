@@ -467,10 +467,11 @@ Public Class xFEC590010
             ' dr has rows.
             If ex.Message.Contains("ValidateTotalNotasCredito") Then
                 IsValid = False
-                For iMonto As Integer = 0 To Math.Min(dr.Count, MontosOriginales.Count) - 1
-                    dr(iMonto).Monto = MontosOriginales(iMonto)
-                Next
             End If
+            ' Any step may have converted Monto already, so the amounts go back to what was entered.
+            For iMonto As Integer = 0 To Math.Min(dr.Count, MontosOriginales.Count) - 1
+                dr(iMonto).Monto = MontosOriginales(iMonto)
+            Next
             MessageBox.Show(String.Format("Problemas al guardar Relacion: {0}", ex.Message), "Relación de documentos", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' The form closes only when at least one document is related and no validation step

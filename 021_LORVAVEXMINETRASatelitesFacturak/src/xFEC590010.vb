@@ -456,10 +456,11 @@ Public Class xFEC590010
         Catch ex As Exception
             If ex.Message.Contains("ValidateTotalNotasCredito") Then
                 Permite = False
-                For iMonto As Integer = 0 To Math.Min(dr.Count, MontosOriginales.Count) - 1
-                    dr(iMonto).Monto = MontosOriginales(iMonto)
-                Next
             End If
+            ' Any step may have converted Monto already, so the amounts go back to what was entered.
+            For iMonto As Integer = 0 To Math.Min(dr.Count, MontosOriginales.Count) - 1
+                dr(iMonto).Monto = MontosOriginales(iMonto)
+            Next
             MessageBox.Show(String.Format("Problemas al guardar Relacion: {0}",
                                       ex.Message), "Relación de documentos",
                             MessageBoxButtons.OK,
