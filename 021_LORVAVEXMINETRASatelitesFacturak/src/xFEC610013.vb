@@ -439,7 +439,7 @@ Public Class xFEC610013
             Dim RowsImported() As DataRow
             RowsImported = ImportCFDBAL.ImportCFDXMLTable.Select("Imported = 0 or Imported = 1", "", DataViewRowState.CurrentRows)
             'El boton de Envio de respuesta solo sirve para proveedores y solo cuando hay archivos importados
-            SendResponseBarLargeButtonItem.Enabled = (CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas AndAlso Not RowsImported Is Nothing AndAlso RowsImported.Length > 0)
+            SendResponseBarLargeButtonItem.Enabled = (CFDDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas AndAlso Not RowsImported Is Nothing AndAlso RowsImported.Length > 0)
         End If
         ' An empty grid starts a new session, so closing the form will again check for unsaved
         ' changes.
