@@ -104,7 +104,7 @@ Partial Class xFEC540011
                                     ' A payment with no PUUID has not been stamped and may be
                                     ' cancelled together with the invoice. A stamped payment stops
                                     ' the whole cancellation.
-                                    If String.IsNullOrEmpty(rPago("PUUID")) Then
+                                    If String.IsNullOrEmpty(rPago("PUUID").ToString()) Then
                                         If MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                                             pagosPorCancelar.Add(rPago("idPago").ToString)
                                         Else

@@ -111,7 +111,7 @@ Partial Public Class xFEC540011
                             If dtrecepcionpagos IsNot Nothing Then
                                 If dtrecepcionpagos.Rows.Count > 0 Then
                                     If drNew("IsCancelled").ToString.Trim <> "True" Then
-                                        If String.IsNullOrEmpty(drNew("PUUID")) Then
+                                        If String.IsNullOrEmpty(drNew("PUUID").ToString()) Then
                                             Dim result As DialogResult = MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
                                             If (result = Windows.Forms.DialogResult.Yes) Then
                                                 pagosPorCancelar.Add(drNew("idPago").ToString())
