@@ -264,7 +264,7 @@ Partial Public Class xFEC540110
                         ' An empty PUUID means the payment was never stamped, so the user may
                         ' cancel it along with the invoice. A stamped payment blocks the
                         ' cancellation.
-                        If String.IsNullOrEmpty(CStr(pagosInfo.Rows(0)("PUUID"))) Then
+                        If String.IsNullOrEmpty(pagosInfo.Rows(0)("PUUID").ToString()) Then
                             Dim respuestaCancelarPago As DialogResult = MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo,
                         MessageBoxIcon.Question)
                             If respuestaCancelarPago = DialogResult.Yes Then
