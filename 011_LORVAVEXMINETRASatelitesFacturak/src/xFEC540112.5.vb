@@ -267,6 +267,9 @@ Partial Public Class xFEC540112
 
             End If
         Catch ex As Exception
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             MessageBox.Show("GeneraPolizasBarButtonItem_ItemClick: " & ex.Message)
         Finally
             ' Runs on every exit, including cancel and error, so any check-mark selection is
@@ -496,6 +499,9 @@ Partial Public Class xFEC540112
                 End If
 
             Catch ex As Exception
+                If SplashScreenManager1.IsSplashFormVisible Then
+                    SplashScreenManager1.CloseWaitForm()
+                End If
                 MessageBox.Show("CargaFacturasPorAnio: " & ex.Message)
             Finally
                 TempGridCheckMarksSelection.ClearSelection()

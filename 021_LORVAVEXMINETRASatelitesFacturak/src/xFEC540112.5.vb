@@ -264,6 +264,7 @@ Partial Public Class xFEC540112
             End If
 
         Catch ex As Exception
+            If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             MessageBox.Show("GeneraPolizasBarButtonItem_ItemClick: " & ex.Message)
         Finally
             ' Check marks are cleared on every exit path, including after a failure.
@@ -444,6 +445,7 @@ Partial Public Class xFEC540112
             End If
 
         Catch ex As Exception
+            If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             MessageBox.Show("CargaFacturasPorAnio: " & ex.Message)
         Finally
             TempGridCheckMarksSelection.ClearSelection()
