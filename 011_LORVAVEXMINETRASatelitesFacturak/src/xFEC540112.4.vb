@@ -279,20 +279,15 @@ Partial Public Class xFEC540112
             MessageBox.Show($"NewCancelBarButtonItem_ItemClick: {exc.Message}", "", MessageBoxButtons.OK,
                             MessageBoxIcon.Exclamation)
         Finally
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
             If bDispose Then
-                If SplashScreenManager1.IsSplashFormVisible Then
-                    SplashScreenManager1.CloseWaitForm()
-                End If
                 SetProgramMessage(String.Empty)
                 ' Reloads the grid so the cancelled invoice and its new columns are shown.
                 SearchSimpleButton.PerformClick()
             End If
-            If Not SplashScreenManager1 Is Nothing Then
-                If SplashScreenManager1.IsSplashFormVisible Then
-                    SplashScreenManager1.CloseWaitForm()
-                End If
-                SplashScreenManager1.Dispose()
-            End If
+            SplashScreenManager1.Dispose()
 
             bEnableEvents = True
             Cursor = Cursors.Default

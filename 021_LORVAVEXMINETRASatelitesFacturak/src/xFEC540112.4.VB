@@ -164,8 +164,8 @@ Partial Public Class xFEC540112
                 If splash.IsSplashFormVisible Then splash.CloseWaitForm()
                 MessageBox.Show(String.Format("NewCancelBarButtonItem_ItemClick: {0}", ex.Message), "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Finally
+                If splash.IsSplashFormVisible Then splash.CloseWaitForm()
                 If canDoAction Then
-                    If splash.IsSplashFormVisible Then splash.CloseWaitForm()
                     SetProgramMessage(String.Empty)
                     SearchSimpleButton.PerformClick()
                 End If
