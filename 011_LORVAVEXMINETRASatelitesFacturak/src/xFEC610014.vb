@@ -1312,6 +1312,9 @@ Public Class xFEC610014
             If m_AutoProcess Then
                 SaveLog(String.Format("Import: {0}", ex.Message))
             Else
+                If SplashScreenManager1.IsSplashFormVisible Then
+                    SplashScreenManager1.CloseWaitForm()
+                End If
                 MessageBox.Show(String.Format("Import: {0}", ex.Message))
             End If
         End Try

@@ -1435,6 +1435,7 @@ Public Class xFEC610014
             If Me.m_AutoProcess Then
                 SaveLog($"Import: {ex.Message}")
             Else
+                If Me.SplashScreenManager1.IsSplashFormVisible Then Me.SplashScreenManager1.CloseWaitForm()
                 MessageBox.Show($"Import: {ex.Message}")
             End If
         End Try
