@@ -612,12 +612,8 @@ Public Class xFEC840010
 
     Private Sub FilterGrid()
         Try
-            Dim InitialDate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-            Dim FinalDate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-            ' Converted before the check, which is harmless because GetDate passes empty text
-            ' through.
-            InitialDate = GetDate(InitialDate)
-            FinalDate = GetDate(FinalDate)
+            Dim InitialDate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
+            Dim FinalDate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
             ' The filter is rebuilt only when both dates are set; with one missing, the grid keeps
             ' its current rows. Both bounds are inclusive.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
@@ -635,51 +631,32 @@ Public Class xFEC840010
 
     End Sub
 
-    ''' <summary>
-    ''' Turns day/month/year text into year, month and day joined with no separator, so DD/MM/YYYY
-    ''' gives YYYYMMDD. Parts are joined as they come, without padding, and text with fewer than
-    ''' three parts throws. Empty or Nothing input is returned unchanged.
-    ''' </summary>
-    Private Function GetDate(ByVal Datet As String) As String
-        Dim NewDateText As String = ""
-        If Not String.IsNullOrEmpty(Datet) Then
-            Dim Year As String = ""
-            Dim Month As String = ""
-            Dim Day As String = ""
-            Dim Datep As String() = Datet.Split("/"c)
-            Year = Datep(2)
-            Month = Datep(1)
-            Day = Datep(0)
-            NewDateText = String.Format("{0}{1}{2}", Year, Month, Day)
-            Return NewDateText
-        Else
-            Return Datet
-        End If
-    End Function
-
     Private Sub AceptChanges()
         If CTRL_FactFija.ConfigurationIsValid Then
             If Not String.IsNullOrWhiteSpace(CStr(Me.BarEditItem1.EditValue)) Then
                 If MessageBox.Show("Confirma que desea modificar las descripciones de los registros seleccionados?",
                                 "Informacion", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                     Me.SplashScreenManager1.ShowWaitForm()
-                    Me.SplashScreenManager1.SetWaitFormCaption("Esperando conexion")
-                    Me.SplashScreenManager1.SetWaitFormDescription("Cambiando descripciones...")
-                    Dim NewBookBAL As New CLS_Book
-                    Dim NewFactFija = New CoreFoundation.eBook.BusinessLayer.CLS_Book_Document(NewBookBAL.GetBook("eFact_FacturasFijas"))
-                    ' The text from getNewtext replaces the combined text before the loop writes
-                    ' it.
-                    Me.BarEditItem1.EditValue = Me.CTRL_FactFija.getNewtext
-                    For i As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
-                        Me.SplashScreenManager1.SetWaitFormCaption(String.Format("Modificando {0} de {1}", i + 1, CheckMarkGridSelection.SelectedCount))
-                        Application.DoEvents()
-                        NewFactFija.SetNumDocto(CInt(CheckMarkGridSelection.GetSelectedRow(i)("num_doc")))
-                        ' Every selected document gets the same text in its first detail line,
-                        ' replacing whatever it held.
-                        NewFactFija.dtDet.Rows(0)("Descripcion") = Me.BarEditItem1.EditValue
-                        NewFactFija.Save()
-                    Next
-                    Me.SplashScreenManager1.CloseWaitForm()
+                    Try
+                        Me.SplashScreenManager1.SetWaitFormCaption("Esperando conexion")
+                        Me.SplashScreenManager1.SetWaitFormDescription("Cambiando descripciones...")
+                        Dim NewBookBAL As New CLS_Book
+                        Dim NewFactFija = New CoreFoundation.eBook.BusinessLayer.CLS_Book_Document(NewBookBAL.GetBook("eFact_FacturasFijas"))
+                        ' The text from getNewtext replaces the combined text before the loop writes
+                        ' it.
+                        Me.BarEditItem1.EditValue = Me.CTRL_FactFija.getNewtext
+                        For i As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
+                            Me.SplashScreenManager1.SetWaitFormCaption(String.Format("Modificando {0} de {1}", i + 1, CheckMarkGridSelection.SelectedCount))
+                            Application.DoEvents()
+                            NewFactFija.SetNumDocto(CInt(CheckMarkGridSelection.GetSelectedRow(i)("num_doc")))
+                            ' Every selected document gets the same text in its first detail line,
+                            ' replacing whatever it held.
+                            NewFactFija.dtDet.Rows(0)("Descripcion") = Me.BarEditItem1.EditValue
+                            NewFactFija.Save()
+                        Next
+                    Finally
+                        Me.SplashScreenManager1.CloseWaitForm()
+                    End Try
                 End If
                 ' Runs whether or not the user confirmed, leaving description mode.
                 CancelChanges()

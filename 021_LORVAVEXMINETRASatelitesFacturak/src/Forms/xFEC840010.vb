@@ -689,11 +689,8 @@ Public Class xFEC840010
     Private Sub FilterGrid()
 
         Try
-            Dim inidate As String = If(Me.InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(Me.InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-            Dim findate As String = If(Me.FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(Me.FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-
-            inidate = GetDate(inidate)
-            findate = GetDate(findate)
+            Dim inidate As String = If(Me.InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(Me.InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
+            Dim findate As String = If(Me.FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(Me.FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
 
             ' The filter is only applied once both dates are set. Until then the grid keeps
             ' whatever it showed before.
@@ -717,25 +714,6 @@ Public Class xFEC840010
 
     End Sub
 
-    Private Function GetDate(Datet As String) As String
-        Dim resp As String
-        If Not (String.IsNullOrEmpty(Datet)) Then
-            Dim anio As String = ""
-            Dim mes As String = ""
-            Dim dia As String = ""
-            ' Expects day/month/year text split by "/" and rebuilds it as year, month, day. For
-            ' example "05/03/2024" becomes "20240305". Text with fewer than three parts throws.
-            Dim sdate As String() = Datet.Split("/")
-            anio = sdate(2)
-            mes = sdate(1)
-            dia = sdate(0)
-            resp = $"{anio}{mes}{dia}"
-        Else
-            resp = Datet
-        End If
-        Return resp
-    End Function
-
     Private Sub AceptChanges()
 
         If CTRL_FactFija.ConfigurationIsValid Then
@@ -746,24 +724,27 @@ Public Class xFEC840010
                 'Perform DB Actions
                 If MessageBox.Show("Confirma que desea modificar las descripciones de los registros seleccionados?", "Informacion", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     Me.SplashScreenManager1.ShowWaitForm()
-                    Me.SplashScreenManager1.SetWaitFormCaption("Esperando conexion")
-                    Me.SplashScreenManager1.SetWaitFormDescription("Cambiando descripciones...")
+                    Try
+                        Me.SplashScreenManager1.SetWaitFormCaption("Esperando conexion")
+                        Me.SplashScreenManager1.SetWaitFormDescription("Cambiando descripciones...")
 
-                    Dim book_bal As CLS_Book = New CLS_Book()
-                    Dim source_doc As CLS_Book_Document = New CLS_Book_Document(book_bal.GetBook("eFact_FacturasFijas"))
-                    ' Every checked document gets the same new text in the Descripcion of its
-                    ' first detail row only.
-                    Me.BarEditItem1.EditValue = CTRL_FactFija.getNewtext
-                    For i As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
-                        Me.SplashScreenManager1.SetWaitFormCaption($"Modificando {i + 1} de {CheckMarkGridSelection.SelectedCount}")
-                        Application.DoEvents()
-                        source_doc.SetNumDocto(Me.CheckMarkGridSelection.GetSelectedRow(i).Item("num_doc"))
-                        source_doc.dtDet.Rows(0).Item("Descripcion") = Me.BarEditItem1.EditValue
-                        ' Each document is saved separately. An exception partway leaves the
-                        ' earlier ones saved.
-                        source_doc.Save()
-                    Next
-                    Me.SplashScreenManager1.CloseWaitForm()
+                        Dim book_bal As CLS_Book = New CLS_Book()
+                        Dim source_doc As CLS_Book_Document = New CLS_Book_Document(book_bal.GetBook("eFact_FacturasFijas"))
+                        ' Every checked document gets the same new text in the Descripcion of its
+                        ' first detail row only.
+                        Me.BarEditItem1.EditValue = CTRL_FactFija.getNewtext
+                        For i As Integer = 0 To CheckMarkGridSelection.SelectedCount - 1
+                            Me.SplashScreenManager1.SetWaitFormCaption($"Modificando {i + 1} de {CheckMarkGridSelection.SelectedCount}")
+                            Application.DoEvents()
+                            source_doc.SetNumDocto(Me.CheckMarkGridSelection.GetSelectedRow(i).Item("num_doc"))
+                            source_doc.dtDet.Rows(0).Item("Descripcion") = Me.BarEditItem1.EditValue
+                            ' Each document is saved separately. An exception partway leaves the
+                            ' earlier ones saved.
+                            source_doc.Save()
+                        Next
+                    Finally
+                        Me.SplashScreenManager1.CloseWaitForm()
+                    End Try
                 End If
                 ' Resets the ribbon and re-enables the grid whether the user answered yes or no.
                 Me.CancelChanges()
