@@ -609,10 +609,8 @@ Public Class xFEC840011
     End Function
     Private Sub FilterGrid()
         Try
-            Dim currentdate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-            Dim finaldate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-            currentdate = GetDate(currentdate)
-            finaldate = GetDate(finaldate)
+            Dim currentdate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
+            Dim finaldate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
             ' The filter applies only when both dates are set. Until then the grid keeps its
             ' previous rows. Both bounds are inclusive.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
@@ -625,28 +623,6 @@ Public Class xFEC840011
             Throw New Exception(ex.Message)
         End Try
     End Sub
-
-    ''' <summary>
-    ''' Expects day/month/year text separated by "/". It reorders the parts into yyyyMMdd:
-    ''' dd/MM/yyyy becomes yyyyMMdd. Text with fewer than three parts throws IndexOutOfRange. Empty
-    ''' or Nothing is returned unchanged.
-    ''' </summary>
-    Private Function GetDate(Datet As String) As String
-        Dim newDate As String = ""
-        If Not String.IsNullOrEmpty(Datet) Then
-            Dim año As String = ""
-            Dim mes As String = ""
-            Dim dia As String = ""
-            Dim array() As String = Datet.Split("/"c)
-            año = array(2)
-            mes = array(1)
-            dia = array(0)
-            newDate = $"{año}{mes}{dia}"
-            Return newDate
-        Else
-            Return Datet
-        End If
-    End Function
 
     Private CTRL_FactFija As CTRL_FacFija
     Private Sub AceptChanges()

@@ -703,13 +703,8 @@ Public Class xFEC840011
     Private Sub FilterGrid()
         Try
 
-            Dim FechaInicial As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-            Dim FechaFinal As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-
-            ' Both bounds go through GetDate before the null test. A Nothing EditValue becomes an
-            ' empty string and passes through unchanged.
-            FechaInicial = GetDate(FechaInicial)
-            FechaFinal = GetDate(FechaFinal)
+            Dim FechaInicial As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
+            Dim FechaFinal As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
 
             ' Both dates are required; with only one set, the grid keeps its current data. Both
             ' bounds are inclusive days: anything before the day after the final date is in range.
@@ -729,26 +724,6 @@ Public Class xFEC840011
 
     End Sub
 
-    ''' <summary>
-    ''' Expects day/month/year text separated by "/" and returns the parts joined as year, month,
-    ''' day with no separator, each part kept exactly as written. Empty text is returned as is. Text
-    ''' with fewer than two slashes throws IndexOutOfRangeException.
-    ''' </summary>
-    Private Function GetDate(Datet As String) As String
-        If Not String.IsNullOrEmpty(Datet) Then
-            Dim year As String = ""
-            Dim month As String = ""
-            Dim day As String = ""
-
-            Dim Date1 As String() = Datet.Split("/"c)
-            year = Date1(2)
-            month = Date1(1)
-            day = Date1(0)
-            Return String.Format("{0}{1}{2}", year, month, day)
-        Else
-            Return Datet
-        End If
-    End Function
     Private Sub AceptChanges()
         If CTRL_FactFija.ConfigurationIsValid Then
             'Si hay un valor para cambiar
