@@ -125,10 +125,8 @@ Partial Public Class xFEC840111
     ''' </summary>
     Private Sub FilterGrid()
         Try
-            Dim dtIni As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-            Dim dtFin As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-            dtIni = GetDate(dtIni)
-            dtFin = GetDate(dtFin)
+            Dim dtIni As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
+            Dim dtFin As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
             ' The query runs only when both dates are set, otherwise the grid keeps its previous
             ' data.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
@@ -151,32 +149,6 @@ Partial Public Class xFEC840111
 
 
     End Sub
-
-    ''' <summary>
-    ''' Empty or null text comes back unchanged, which lets FilterGrid call this before it checks
-    ''' that both dates are set.
-    ''' </summary>
-    Private Function GetDate(Datet As String) As String
-        Dim dt As String = ""
-        If Not String.IsNullOrEmpty(Datet) Then
-            Dim Year As String = ""
-            Dim Mes As String = ""
-            Dim Day As String = ""
-            ' The text needs at least two '/' separators, otherwise newStrings(2) throws.
-            Dim newStrings() As String = Datet.Split("/"c)
-            Year = newStrings(2)
-            Mes = newStrings(1)
-            Day = newStrings(0)
-            ' Day/month/year text becomes year-month-day with no separators: "DD/MM/YYYY" gives
-            ' "YYYYMMDD", a form SQL Server casts to datetime whatever its language setting. The
-            ' parts are joined as given, so day and month must already have two digits.
-            dt = $"{Year}{Mes}{Day}"
-            Return dt
-        Else
-            Return Datet
-        End If
-
-    End Function
 
     Private Sub AceptChanges()
         If CTRL_FactFija.ConfigurationIsValid Then

@@ -125,12 +125,8 @@ Namespace Forms
 
         Private Sub FilterGrid()
             Try
-                Dim InitialDate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-                Dim FinalDate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("dd/MM/yyyy", System.Globalization.CultureInfo.InvariantCulture))
-
-                'Se formatea la fecha
-                InitialDate = GetDate(InitialDate)
-                FinalDate = GetDate(FinalDate)
+                Dim InitialDate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
+                Dim FinalDate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
 
                 ' The grid is only reloaded when both dates are set. Otherwise the current rows
                 ' stay.
@@ -154,27 +150,6 @@ Namespace Forms
                 Throw New Exception(ex.Message)
             End Try
         End Sub
-
-        Private Function GetDate(ByVal Datet As String) As String
-            If Not String.IsNullOrEmpty(Datet) Then
-                'Crea variables
-                Dim year_ As String = ""
-                Dim month_ As String = ""
-                Dim day_ As String = ""
-                Dim DateArray As String() = Datet.Split("/"c)
-
-                year_ = DateArray(2)
-                month_ = DateArray(1)
-                day_ = DateArray(0)
-
-                ' Turns "dd/MM/yyyy" into the unseparated year-month-day form, so "05/03/2024"
-                ' becomes "20240305". The input must split into at least three parts on "/", or
-                ' indexing throws.
-                Return String.Format("{0}{1}{2}", year_, month_, day_)
-            Else
-                Return Datet
-            End If
-        End Function
 
         Private Sub AceptChanges()
             ' When ConfigurationIsValid is false, only the message is shown and nothing is saved.
