@@ -20,9 +20,6 @@ Namespace Forms
 Partial Class xFEC840111
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
-    ' NUM_DOC of the row SendEmail is currently exporting; Nothing outside SendEmail.
-    Private m_PrefacturaNumDoc As Integer? = Nothing
-
 
 #Region "Email"
 
@@ -118,9 +115,7 @@ Partial Class xFEC840111
                     ' GetPrefacturaPDF can return without writing a file (no series, a cancelled
                     ' series prompt, a template mismatch, or no report data), so the File.Exists
                     ' check below is how that is detected.
-                    m_PrefacturaNumDoc = m_intNumDoc
-                    GetPrefacturaPDF(strExporTempFileName)
-                    m_PrefacturaNumDoc = Nothing
+                    GetPrefacturaPDF(strExporTempFileName, m_intNumDoc)
                     If (File.Exists(strExporTempFileName)) Then
                         m_DataFiles(m_DataFiles.Length - 1) = strExporTempFileName
                     Else
@@ -199,7 +194,6 @@ Partial Class xFEC840111
             ' address editor) also unchecks every row, and rows not yet sent must be checked
             ' again. It also restores bEnableEvents, which EmailClienteBarButtonItem_ItemClick
             ' cleared before calling.
-            m_PrefacturaNumDoc = Nothing
             CheckMarkGridSelection.ClearSelection()
             SetProgramMessage("")
             Me.Cursor = Cursors.Default
@@ -389,12 +383,11 @@ Partial Class xFEC840111
     End Function
 
     ''' <summary>
-    ''' Asks staff for a serie, then exports the pre-invoice of the row being sent (or the focused
-    ''' row when none is being sent) to fileName as PDF. A
-    ''' null or empty series list, a cancelled series prompt, the mismatch message or missing
+    ''' Asks staff for a serie, then exports the pre-invoice of document intNum_Doc to fileName as
+    ''' PDF. A null or empty series list, a cancelled series prompt, the mismatch message or missing
     ''' report data all end without writing the file.
     ''' </summary>
-    Private Sub GetPrefacturaPDF(ByVal fileName)
+    Private Sub GetPrefacturaPDF(ByVal fileName, ByVal intNum_Doc As Integer)
         Try
             Dim m_OperationBal As New CLS_OperacionBAL
             Dim m_TipoComprobanteBal As New CLS_TipoComprobanteBAL
@@ -442,10 +435,6 @@ Partial Class xFEC840111
 
                     Dim m_HeaderTableName As [String] = m_BookInfoFactura.HeaderTableName
                     Dim m_BookId As Int32 = m_BookInfoFactura.Id
-                    ' The row being sent is used when SendEmail sets it; otherwise a blank focused
-                    ' NUM_DOC becomes 0. IIf evaluates both branches, so the cell value is read twice.
-                    Dim intNum_Doc As Integer = If(m_PrefacturaNumDoc.HasValue, m_PrefacturaNumDoc.Value, IIf(FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString().Trim() = "", 0, FacturasFijasBandedGridView.GetFocusedRowCellValue("NUM_DOC").ToString().Trim()))
-
                     m_SerieInfo.BookId = m_BookId
 
                     Dim m_TipoComprobanteInfo As CLS_TipoComprobanteInfo = m_TipoComprobanteBal.GetTipoComprobante(m_SerieInfo.OperationType)
