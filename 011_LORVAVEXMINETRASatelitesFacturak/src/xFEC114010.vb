@@ -765,9 +765,9 @@ Public Class xFEC114010
                 sender.Text = dr("CveCtaContable").ToString().Trim()
                 sender.Tag = dr("CveCtaContable")
             End If
-            Me.SetProgramMessage("")
         Catch ex As Exception
             MessageBox.Show(String.Format("Cuentas_Help: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
             Me.SetProgramMessage("")
         End Try
     End Sub

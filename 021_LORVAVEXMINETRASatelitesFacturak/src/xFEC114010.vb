@@ -813,9 +813,9 @@ Public Class xFEC114010
                 sender.Text = DataRow("CveCtaContable").ToString.Trim
                 sender.Tag = DataRow("CveCtaContable")
             End If
-            SetProgramMessage("")
         Catch ex As Exception
             MessageBox.Show(String.Format("Cuentas_Help: {0}", ex.Message), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        Finally
             SetProgramMessage("")
         End Try
     End Sub
