@@ -186,7 +186,7 @@ Partial Public Class xFEC540011
                             ' An empty PUUID means the payment is not stamped. The user may cancel
                             ' it with the invoice, and declining aborts. A stamped payment always
                             ' blocks cancellation.
-                            If (String.IsNullOrEmpty(rpAcuse.Rows(0)("PUUID"))) Then
+                            If (String.IsNullOrEmpty(rpAcuse.Rows(0)("PUUID").ToString())) Then
                                 If MessageBox.Show($"La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                                     Dim pagos As New CLS_InvoicesPagos()
                                     ' This flag tells Cancel that the payment was cancelled here.
