@@ -102,7 +102,7 @@ Partial Public Class xFEC540112
                             ' An empty PUUID means the payment was never stamped. It may be
                             ' cancelled along with the invoice. A stamped payment stops the
                             ' cancellation.
-                            If String.IsNullOrEmpty(dataComplementosPagos.Rows(0)("PUUID")) Then
+                            If String.IsNullOrEmpty(dataComplementosPagos.Rows(0)("PUUID").ToString()) Then
                                 If MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                                     Dim CLS_Pago As New CLS_InvoicesPagos
                                     ' This flag goes to Cancel so it knows a payment complement is
