@@ -259,7 +259,7 @@ Partial Public Class xFEC540011
                             ' An empty PUUID means the payment was never stamped, so it can be
                             ' cancelled together with the invoice. Declining aborts the whole
                             ' cancellation. A stamped payment always blocks it.
-                            If String.IsNullOrEmpty(tableComprobantePago.Rows(0)("PUUID")) Then
+                            If String.IsNullOrEmpty(tableComprobantePago.Rows(0)("PUUID").ToString()) Then
                                 If MessageBox.Show(String.Format("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?"), "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
                                     Dim recipe = New CLS_InvoicesPagos()
                                     ' This flag is passed to Cancel, so the invoice cancellation
