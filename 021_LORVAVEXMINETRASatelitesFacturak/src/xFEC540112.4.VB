@@ -52,7 +52,7 @@ Partial Public Class xFEC540112
                     If CDec(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not (TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty), TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0)) Then
                         Dim hasPayment = New CLS_RecepcionPagosBAL().GetComprobantesByUUID(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
                         If hasPayment IsNot Nothing AndAlso hasPayment.Rows.Count > 0 AndAlso hasPayment.Rows(0).Item("IsCancelled").ToString.Trim <> "True" Then
-                            If String.IsNullOrEmpty(hasPayment.Rows(0).Item("PUUID")) Then
+                            If String.IsNullOrEmpty(hasPayment.Rows(0).Item("PUUID").ToString()) Then
                                 If MessageBox.Show("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                                     Dim cancelPago = New CLS_InvoicesPagos
                                     bolPagado = True
