@@ -60,9 +60,9 @@ Partial Public Class xFEC1120010
 
             Dim Fecha As Date = FechaPagoTextEdit.EditValue
             Dim Today As New Date(Now.Year, Now.Month, Now.Day, 0, 0, 0)
-            ' Today is midnight of the current day, so any date up to midnight at the start of
-            ' tomorrow is accepted. Only dates past that point are rejected.
-            If Fecha > Today.AddDays(1) Then
+            ' Today is midnight of the current day, so any date before midnight at the start of
+            ' tomorrow is accepted. Dates from that point on are rejected.
+            If Fecha >= Today.AddDays(1) Then
                 FechaPagoTextEdit.Focus()
                 Throw New Exception(String.Format("La fecha de pago no puede ser mayor a la fecha de hoy. [{0}] es mayor a [{1}].", FechaPagoTextEdit.Text, Now.ToString("yyyy-MM-ddTHH:mm:ss")))
             End If
@@ -94,8 +94,11 @@ Partial Public Class xFEC1120010
                 Throw New Exception("Si la Moneda es diferente de MXN, debe existir información en el atributo TipoCambio")
             End If
 
-            If MonedaButtonEdit.Text = "MXN" AndAlso TipoCambioTextEdit.Text <> "1" Then
+            ' Under CFD version 3.3 an MXN payment carries no TipoCambio; under 4.0 a rate given
+            ' must be 1 (a saved payment holds it as 1.000000).
+            If gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 AndAlso MonedaButtonEdit.Text = "MXN" AndAlso TipoCambioTextEdit.Text <> "" AndAlso Val(TipoCambioTextEdit.Text) <> 1 Then
                 TipoCambioTextEdit.Focus()
+                Throw New Exception("Si la Moneda es MXN, el atributo TipoCambio debe contener el valor 1")
             End If
 
             ' For any payment form code outside this list, the payer and beneficiary account
@@ -304,15 +307,14 @@ Partial Public Class xFEC1120010
             divisa = MonedaButtonEdit.EditValue
         End If
 
+        DocumentosGridView.SetColumnError(MonedaDRGridColumn, "")
         For i As Integer = 0 To DocumentosGridView.DataRowCount - 1
             Dim dr As DataRow = DocumentosGridView.GetDataRow(i)
 
             If 0 <> String.Compare(divisa, CType(DocumentosGridView.GetRowCellValue(i, MonedaDRGridColumn), String), True) AndAlso String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(i, TipoCambioDRGridColumn)) Then
-                ' The error is set on the column, not the cell, so each row overwrites it. What
-                ' remains reflects the last row processed.
+                ' The error is set on the column, not the cell, and stays once any row lacks an
+                ' exchange rate.
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "Si la moneda es diferente a la moneda de pago es importante especificar el tipo de cambio.")
-            Else
-                DocumentosGridView.SetColumnError(MonedaDRGridColumn, "")
             End If
 
             ' Rows whose paid amount is null, empty or zero add nothing.
