@@ -111,9 +111,8 @@ Partial Public Class xFEC1120010gsm
                 FechaPagoTextEdit.Focus()
                 Throw New Exception("El campo FechaPago es obligatorio.")
             End If
-            ' The limit is midnight at the start of tomorrow. Any time today, and exactly 00:00
-            ' tomorrow, still pass.
-            If CDate(FechaPagoTextEdit.EditValue) > New DateTime(Now.Year, Now.Month, Now.Day).AddDays(1) Then
+            ' The limit is midnight at the start of tomorrow. Any time today still passes.
+            If CDate(FechaPagoTextEdit.EditValue) >= New DateTime(Now.Year, Now.Month, Now.Day).AddDays(1) Then
                 FechaPagoTextEdit.Focus()
                 Throw New Exception(String.Format("La fecha de pago no puede ser mayor a la fecha de hoy. [{0}] es mayor a [{1}].", FechaPagoTextEdit.Text, Now.ToString("yyyy-MM-ddTHH:mm:ss")))
             End If
@@ -233,7 +232,7 @@ Partial Public Class xFEC1120010gsm
                 End If
 
 
-                If Convert.ToDouble(lCurrentRow("ImpPagado")) = 0 Then
+                If Convert.ToDouble(lCurrentRow("ImpPagado")) <= 0 Then
                     DocumentosGridView.FocusedRowHandle = i
                     DocumentosGridView.FocusedColumn = DocumentosGridView.VisibleColumns(8)
                     DocumentosGridView.ShowEditor()
@@ -342,6 +341,7 @@ Partial Public Class xFEC1120010gsm
     Private Sub ActualizaMonto()
         Dim ImpPagado As Double = 0
         Dim Decimales As Integer = 0
+        Dim FaltaTipoCambio As Boolean = False
         For r As Integer = 0 To (DocumentosGridView.DataRowCount - 1)
             Dim drCurrentRow As DataRow = DocumentosGridView.GetDataRow(r)
             If Not IsDBNull(drCurrentRow("TipoCambioHOY")) AndAlso Not String.IsNullOrEmpty(drCurrentRow("TipoCambioHOY")) AndAlso CDbl(drCurrentRow("TipoCambioHOY")) <> 0 Then
@@ -363,14 +363,16 @@ Partial Public Class xFEC1120010gsm
                 Dim Pagado As Double = MontoPagoMXN * TipoCambioDR
                 Pagado = Math.Round(Pagado, 2)
                 drCurrentRow("ImpPagado") = Pagado
-                drCurrentRow("ImpSaldoInsoluto") = drCurrentRow("ImpSaldoAnt") - Pagado
+                If Not IsDBNull(drCurrentRow("ImpSaldoAnt")) AndAlso Not String.IsNullOrEmpty(drCurrentRow("ImpSaldoAnt")) Then
+                    drCurrentRow("ImpSaldoInsoluto") = drCurrentRow("ImpSaldoAnt") - Pagado
+                End If
 
             End If
 
-            ' SetColumnError marks the whole column, not one cell, so each row overwrites the
-            ' state left by the row before it. What stays shown is decided by the row processed
-            ' last. The currency comparison ignores case.
-            If String.Compare(MonedaButtonEdit.EditValue, DocumentosGridView.GetRowCellValue(r, MonedaDRGridColumn), True) <> 0 AndAlso String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn)) Then
+            ' SetColumnError marks the whole column, not one cell, so once a row lacks a needed
+            ' rate the error stays set for the remaining rows. The currency comparison ignores case.
+            If FaltaTipoCambio OrElse (String.Compare(MonedaButtonEdit.EditValue, DocumentosGridView.GetRowCellValue(r, MonedaDRGridColumn), True) <> 0 AndAlso String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn))) Then
+                FaltaTipoCambio = True
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "Si la moneda es diferente a la moneda de pago es importante especificar el tipo de cambio.")
             Else
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "")
