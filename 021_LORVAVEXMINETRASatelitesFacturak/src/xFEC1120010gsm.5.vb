@@ -23,6 +23,8 @@ Partial Public Class xFEC1120010gsm
         Dim MontoPagado As Double
         Dim MontoActual As Double
 
+        If Not CType(sender, DevExpress.XtraEditors.CheckEdit).Checked Then Exit Sub
+
         ' Deletion runs only while more than one row exists, so the payment never loses its last
         ' invoice.
         If DocumentosGridView.RowCount > 1 Then

@@ -166,7 +166,15 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Function
 
         Friend Sub RaiseCellValueChanged(rowHandle As Integer, column As GridColumn, value As Object)
-            TryCast(column?.ColumnEdit, DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit)?.RaiseCheckedChanged(Grid)
+            ' As in the real grid, the sender is a check editor holding the cell's new state.
+            Dim checkItem = TryCast(column?.ColumnEdit, DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit)
+            If checkItem IsNot Nothing Then
+                Dim editor As New DevExpress.XtraEditors.CheckEdit()
+                editor.Properties.ValueChecked = checkItem.ValueChecked
+                editor.Properties.ValueUnchecked = checkItem.ValueUnchecked
+                editor.EditValue = value
+                checkItem.RaiseCheckedChanged(editor)
+            End If
             RaiseEvent CellValueChanged(Me, New CellValueChangedEventArgs(rowHandle, column, value))
         End Sub
 
