@@ -363,9 +363,9 @@ Partial Public Class xFEC1120110
             End If
         End If
 
-        ' Runs for every validated cell while tips are enabled and writes dTotalPagos, rounded,
-        ' into the row's GranTotal.
-        If gGeneralConfig.TipoPagoClientes <> CLS_GeneralConfigInfo.eTipoClientePago.NoDefinido Then
+        ' Runs for the paid amount and tip cells while tips are enabled and writes dTotalPagos,
+        ' rounded, into the row's GranTotal.
+        If gGeneralConfig.TipoPagoClientes <> CLS_GeneralConfigInfo.eTipoClientePago.NoDefinido AndAlso (DocumentosGridView.FocusedColumn.FieldName = "ImpPagado" OrElse DocumentosGridView.FocusedColumn.FieldName = "PropinaPagada") Then
             Dim iDec As Integer = Decimales(DocumentosGridView.GetRowCellValue(DocumentosGridView.FocusedRowHandle, DocumentosGridView.Columns("MonedaDR")))
             DocumentosGridView.SetFocusedRowCellValue(GranTotal, Math.Round(dTotalPagos, iDec))
         End If
