@@ -234,6 +234,7 @@ Partial Public Class xFEC1120110
                 If MonedaButtonEdit.Text = "MXN" Then
                     If TipoCambioTextEdit.Text <> "1" Then
                         TipoCambioTextEdit.Focus()
+                        Throw New Exception("Si la Moneda es MXN, el valor del atributo TipoCambio debe ser 1")
                     End If
                 End If
             ElseIf gGeneralConfig.CFDVersion = eCFDVersion.CFDI33 Then
