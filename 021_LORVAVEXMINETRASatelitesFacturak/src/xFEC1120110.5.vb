@@ -84,11 +84,11 @@ Partial Public Class xFEC1120110
 
         For index = 0 To DocumentosGridView.DataRowCount - 1
             Dim row = DocumentosGridView.GetDataRow(index)
-            ' The error is set on the whole column, so each row's check replaces the message left
-            ' by the row before.
-            If String.Compare(Me.MonedaButtonEdit.EditValue, DocumentosGridView.GetRowCellValue(index, MonedaDRGridColumn), True) <> 0 AndAlso String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn)) Then
+            ' The error is set on the whole column, so it is cleared only at the first row and any
+            ' later row may still set it.
+            If String.Compare(Me.MonedaButtonEdit.EditValue, DocumentosGridView.GetRowCellValue(index, MonedaDRGridColumn), True) <> 0 AndAlso String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn))) Then
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "Si la moneda es diferente a la moneda de pago es importante especificar el tipo de cambio.")
-            Else
+            ElseIf index = 0 Then
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "")
             End If
             ' The order matters: DBNull is ruled out before the string test, and the string test
@@ -100,7 +100,7 @@ Partial Public Class xFEC1120110
                 ' being by zero.
                 Dim tipoCambio As Double = 1
                 If String.Compare(DocumentosGridView.GetRowCellValue(index, MonedaDRGridColumn), MonedaButtonEdit.EditValue, True) <> 0 Then
-                    If Not String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn)) Then
+                    If Not String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn))) Then
                         If CDbl(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn)) > 0 Then
                             tipoCambio = CDbl(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn))
                         End If
@@ -117,7 +117,7 @@ Partial Public Class xFEC1120110
 
                     Dim tipoCambio As Double = 1
                     If String.Compare(DocumentosGridView.GetRowCellValue(index, MonedaDRGridColumn), MonedaButtonEdit.EditValue, True) <> 0 Then
-                        If Not String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn)) Then
+                        If Not String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn))) Then
                             If CDbl(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn)) > 0 Then
                                 tipoCambio = CDbl(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn))
                             End If
@@ -131,7 +131,7 @@ Partial Public Class xFEC1120110
                     Dim tipoCambio As New Double
                     tipoCambio = 1
                     If String.Compare(DocumentosGridView.GetRowCellValue(index, MonedaDRGridColumn), MonedaButtonEdit.EditValue, True) <> 0 Then
-                        If Not String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn)) Then
+                        If Not String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn))) Then
                             If CDbl(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn)) > 0 Then
                                 tipoCambio = CDbl(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn))
                             End If
