@@ -352,7 +352,11 @@ Partial Public Class xFEC1130011
                 Dim newComp As New CLS_ComprobanteInfo
                 newComp = ComprobanteBAL.GetComprobanteByUUID(eachElement.IdDocumento)
                 oSerie = CLS_SerieBAL.GetSeriesBySerie(eachElement.Serie)
-                newOP = OperacionBAL.GetOperacion(oSerie, newComp.OperationId)
+                If newComp IsNot Nothing AndAlso oSerie IsNot Nothing Then
+                  newOP = OperacionBAL.GetOperacion(oSerie, newComp.OperationId)
+                Else
+                  newOP = Nothing
+                End If
 
                 If newOP IsNot Nothing Then
                   OperacionList.Add(newOP)
