@@ -98,7 +98,12 @@ Public Class xFEC220012
                             ' is changed.
                             oTemplate.Id *= -1
                             Dim oMailTemplatesBAL As New CLS_MailTemplateBAL
-                            oMailTemplatesBAL.Save(oTemplate)
+                            Try
+                                oMailTemplatesBAL.Save(oTemplate)
+                            Catch
+                                oTemplate.Id *= -1
+                                Throw
+                            End Try
                             LoadDatasource()
                             MessageBox.Show(
                             "Plantilla de correo eliminada correctamente.",
