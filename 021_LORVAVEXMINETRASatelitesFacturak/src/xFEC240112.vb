@@ -52,7 +52,7 @@ Public Class xFEC240112
         Try
             ' Any non-null result for the trimmed series code counts as a duplicate, and nothing
             ' is saved.
-            If Not IsNothing((New CLS_SerieBAL).GetSeriesBySerie(SerieTextEdit.Text.Trim)) Then
+            If Not IsNothing((New CLS_SerieBAL).GetSeriesBySerie(UCase(SerieTextEdit.Text.Trim))) Then
                 MessageBox.Show("La serie capturada ya existe.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
             End If
@@ -73,7 +73,7 @@ Public Class xFEC240112
                     .OperationType = objCLS_TipoComprobanteInfo.Id,
                     .Rfc = New CLS_CompaniaBAL().GetCompaniaInfo().Rfc,
                     .SerialKey = "",
-                    .Serie = UCase(SerieTextEdit.Text),
+                    .Serie = UCase(SerieTextEdit.Text.Trim),
                     .TimbraFactura = If(TimbraFacturaCheckEdit.Checked, "S", "N"),
                 .XmlFolios = ""
             }
