@@ -81,7 +81,7 @@ Public Class xFEC240210
                 tmpTipo = Me.cmbTipo.SelectedText
                 ' This compares the displayed text exactly and is case-sensitive. Only this match
                 ' sets IsRetencion to True.
-                If String.Equals(cmbTipo.Text, "RETENCIONES") Then Me.m_SerieInfo.IsRetencion = True
+                Me.m_SerieInfo.IsRetencion = String.Equals(cmbTipo.Text, "RETENCIONES")
                 ' SelectedValue comes from the num_doc column set as ValueMember in InitData.
                 Me.m_SerieInfo.OperationType = cmbTipo.SelectedValue
             End If
@@ -135,7 +135,7 @@ Public Class xFEC240210
         Try
 
             Dim serieBAL As CLS_SerieBAL = New CLS_SerieBAL()
-            m_SerieInfo = LoadXmlFile(FileName)
+            If LoadXmlFile(FileName) Is Nothing Then Return False
             ' If an exception occurs, the function ends without Return, so VB returns False.
             Return serieBAL.IsValidSerialKey(Me.m_SerieInfo)
         Catch ex As Exception
@@ -233,6 +233,7 @@ Public Class xFEC240210
             foliosinfo.SerialKey = SerieInfo.SerialKey
             foliosinfo.XmlFolios = SerieInfo.XmlFolios
 
+            SerieInfo.Folios.Clear()
             SerieInfo.Folios.Add(foliosinfo)
 
             Dim strMsg As String = ""
