@@ -49,7 +49,9 @@ Public Class xFEC240310
 
                     Dim objBusinessLayer As New CLS_SerieBAL
                     If Not objBusinessLayer.SatFoliosTableExists Then
+                        bEnableEvents = True
                         UpdateBarLargeButtonItem.PerformClick()
+                        bEnableEvents = False
                     End If
                     Me.GridControlListadoFolios.DataSource = objBusinessLayer.GetSeriesListadoTable
 
@@ -169,6 +171,7 @@ Public Class xFEC240310
                         ' The success message appears only on a True return. A False return shows
                         ' nothing.
                         If objBusiness.DownloadFoliosFromSAT() Then
+                            Me.GridControlListadoFolios.DataSource = objBusiness.GetSeriesListadoTable
                             MessageBox.Show("Consulta de Folios del FTP SAT descargados correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
                     End If
