@@ -258,6 +258,7 @@ Public Class xFEC500011
             Dim TiposComprobante As List(Of CLS_TipoComprobanteInfo) = tc_bal.GetTiposComprobante
             With Me.cmbOperacionType.Properties.Items
                 .BeginUpdate()
+                .Clear()
                 For Each tp As CLS_TipoComprobanteInfo In TiposComprobante
                     .Add(tp.Descripcion)
                 Next
