@@ -33,8 +33,8 @@ Partial Public Class xFEC500110
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
     ''' <summary>
-    ''' Callers cannot await this. Control returns to them at the first Await, and any later
-    ''' exception surfaces on the UI thread instead.
+    ''' Callers cannot await this. Control returns to them at the first Await, and any
+    ''' exception is shown to the user in a message box instead.
     ''' </summary>
     Public Async Sub ImportacionComprobante(m_OperacionInfo As CLS_OperacionInfo, mensaje As String)
         Try
@@ -138,8 +138,8 @@ Partial Public Class xFEC500110
                 End If
             End If
         Catch ex As Exception
-            ' Only the message is kept; the original exception type and stack trace are lost.
-            Throw New Exception($"importacionComprobante: {ex.Message}")
+            ' Only the message is shown; the original exception type and stack trace are lost.
+            MessageBox.Show($"importacionComprobante: {ex.Message}", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
