@@ -167,7 +167,7 @@ Public Class xFEC500510
 
                 ' Quotes are doubled so a typed number containing an apostrophe cannot break the
                 ' DataTable.Select filter. Only an exact NoDeControl match is found.
-                Dim strSelect = String.Format("NoDeControl='{0}'", txtDocumento.Text.Replace("'", "''"))
+                Dim strSelect = String.Format("NoDeControl='{0}'", txtDocumento.Text.Trim().Replace("'", "''"))
 
                 Dim foundRows() As DataRow
 
@@ -238,6 +238,7 @@ Public Class xFEC500510
                         ' comes after the account at 1329: a stored account number on a cash
                         ' invoice is wiped here.
                         MetodoPagoComboBox.Text = m_GenericOperationInfo.MetodoPago
+                        MetodoPagoComboBox_SelectedIndexChanged(MetodoPagoComboBox, EventArgs.Empty)
 
                         'Habilita las opciones para actualizar datos del documento
                         BarLargeButtonItemPrint.Enabled = True
