@@ -283,10 +283,10 @@ Public Class xFEC501010
         Dim ProductoInfo As New CLS_ProductoInfo
         Dim ControlProducto As New CLS_ProductoBAL
         Dim CveProd As String = ""
-        ' Declared once for the whole run. It only ever moves from True to False: at 339, on
-        ' the first line item whose key is in the list of products without an account. From
-        ' then on every later row in the same run takes the branch at 424, and the summary at
-        ' 437 is not shown.
+        ' Declared once for the whole run and set back to True for each pre-invoice. It moves
+        ' from True to False at 339, on a line item whose key is in the list of products
+        ' without an account. That row then takes the branch at 424, and when it is the last
+        ' row the summary at 437 is not shown.
         Dim bCveProd As Boolean = True
         Dim PreFacturaFuera As Boolean = False
         Try
@@ -304,7 +304,7 @@ Public Class xFEC501010
 
                 ' When the configuration asks for it, the user picks one emission date, which
                 ' is applied to every selected pre-invoice.
-                If ConfigGeneral.MostrarFhaGenerarCFD Then
+                If Not ConfigGeneral Is Nothing AndAlso ConfigGeneral.MostrarFhaGenerarCFD Then
                     dFHA_EMISION = Date.Now
                     'Mensaje para Indicar Fha de Emision
                     Dim FhaEmisionForm As New xFEC520010()
@@ -382,6 +382,7 @@ Public Class xFEC501010
                                     If ControlOperacionInfo.Detalle.Count > 0 Then
                                         If ConfigGeneral.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                                             Dim dtProducts As DataTable = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta
+                                            bCveProd = True
                                             For i As Integer = 0 To ControlOperacionInfo.Detalle.Count - 1
                                                 Dim rows() As DataRow
                                                 ' A match in this table means the product has no
@@ -397,9 +398,8 @@ Public Class xFEC501010
                                             Next
                                         End If
 
-                                        ' Generation goes ahead only while no product seen so
-                                        ' far in this run has lacked an accounting account.
-                                        ' Under V40 that includes this operation's lines.
+                                        ' Generation goes ahead only while no product of this
+                                        ' operation lacks an accounting account.
                                         If bCveProd Then
 
                                             'Carga la Addenda
@@ -441,6 +441,7 @@ Public Class xFEC501010
                                                     Exit Sub
                                                 End If
                                             End If
+                                            zAmountComprobantesCreatedOnCFDv1 = 0
                                             ' When this returns Nothing, nothing is printed or
                                             ' sent for this row.
                                             cfdi = ControlOperacion.CreateCfdWithLorvavexLibrary2(ControlOperacionInfo, addenda)
@@ -914,6 +915,7 @@ cfdIncremented:
 
             Dim fillCombo As DevExpress.XtraEditors.Controls.ComboBoxItemCollection = Me.cmbOperacionType.Properties.Items
             fillCombo.BeginUpdate()
+            fillCombo.Clear()
             For Each tipoComprobante As CLS_TipoComprobanteInfo In bookList
                 fillCombo.Add(tipoComprobante.Descripcion)
             Next
@@ -1071,6 +1073,7 @@ cfdIncremented:
         Dim bookAyudasAlert As String() = {"eFact_CompanyInfo", "eFact_Sucursales"}
 
         SplashScreenManager.ShowForm(Me, GetType(WaitForm1), True, True, False)
+        Try
         SplashScreenManager.Default.SetWaitFormDescription("Creando Books para Complemento Comercio Exterior")
 
         'Complemento Comercio Exterior
@@ -1132,7 +1135,9 @@ cfdIncremented:
         'Creating and verifying help Fields---eMoneda
         cceComExt.ChangeHelpMoneda()
 
-        SplashScreenManager.CloseForm()
+        Finally
+            SplashScreenManager.CloseForm()
+        End Try
 
     End Sub
 
@@ -1185,7 +1190,7 @@ cfdIncremented:
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
 
     End Sub
@@ -1203,9 +1208,8 @@ cfdIncremented:
                     Me.XtraProgressControl1.MaxValue = Me.TempGridCheckMarksSelection.SelectedCount
                     Application.DoEvents()
 
-                    ' An exception on any row ends the loop and is swallowed by the empty
-                    ' Catch. Rows deleted before it stay deleted, no message is shown, and the
-                    ' grid is not reloaded.
+                    ' An exception on any row ends the loop. Rows deleted before it stay
+                    ' deleted; the Catch shows the message and reloads the grid.
                     For c As Integer = 0 To Me.TempGridCheckMarksSelection.SelectedCount - 1
 
                         NumDoc = CType(Me.TempGridCheckMarksSelection.GetSelectedRow(c), DataRowView)("num_doc")
@@ -1225,7 +1229,10 @@ cfdIncremented:
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Me.XtraProgressControl1.Visible = False
+            Me.TempGridCheckMarksSelection.ClearSelection()
+            InitData()
         End Try
     End Sub
 #End Region
