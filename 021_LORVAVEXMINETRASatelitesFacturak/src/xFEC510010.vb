@@ -159,15 +159,19 @@ Public Class xFEC510010
                     ' One step per selected document, so the control reaches MaxValue when the
                     ' loop ends.
                     XtraProgressControl1.MaxValue = TempGridCheckMarksSelection.SelectedCount
+                    Dim SelectedRows(TempGridCheckMarksSelection.SelectedCount - 1) As DataRowView
+                    For SelectedIndex As Integer = 0 To SelectedRows.Length - 1
+                        SelectedRows(SelectedIndex) = TryCast(TempGridCheckMarksSelection.GetSelectedRow(SelectedIndex), DataRowView)
+                    Next
                     ' DoEvents repaints the progress control on the UI thread. It also lets other
                     ' queued clicks run while the loop is in progress.
                     Application.DoEvents()
-                    For SelectedIndex As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
-                        ComprobanteId = CInt(TryCast(TempGridCheckMarksSelection.GetSelectedRow(SelectedIndex), DataRowView)("num_doc"))
-                        BookId = CInt(TryCast(TempGridCheckMarksSelection.GetSelectedRow(SelectedIndex), DataRowView)("BookId"))
-                        Serie = TryCast(TempGridCheckMarksSelection.GetSelectedRow(SelectedIndex), DataRowView)("FolioSeries").ToString
+                    For SelectedIndex As Integer = 0 To SelectedRows.Length - 1
+                        ComprobanteId = CInt(SelectedRows(SelectedIndex)("num_doc"))
+                        BookId = CInt(SelectedRows(SelectedIndex)("BookId"))
+                        Serie = SelectedRows(SelectedIndex)("FolioSeries").ToString
                         ' A DBNull Email gives "" through ToString.
-                        EMail = TryCast(TempGridCheckMarksSelection.GetSelectedRow(SelectedIndex), DataRowView)("Email").ToString
+                        EMail = SelectedRows(SelectedIndex)("Email").ToString
                         ComprobanteInfo = New CLS_ComprobanteInfo With {.Id = ComprobanteId, .ComprobanteBookId = BookId, .FolioSeries = Serie}
                         ComprobanteInfo = ComprobanteBAL.GetComprobante(ComprobanteInfo)
 
@@ -183,7 +187,7 @@ Public Class xFEC510010
                                 ' Writing IsSent = 1 into the selected row marks it in
                                 ' dtPendingToSend, so the later LoadGridDatasource filter drops it
                                 ' without querying the database again.
-                                TryCast(TempGridCheckMarksSelection.GetSelectedRow(SelectedIndex), DataRowView)("IsSent") = 1
+                                SelectedRows(SelectedIndex)("IsSent") = 1
                             End If
                         Else
 
@@ -215,7 +219,7 @@ Public Class xFEC510010
                             errorsProcessingDocuments = (errorsProcessingDocuments) OrElse Not (SendStatus > 0)
 
                             If SendStatus > 0 Then
-                                TryCast(TempGridCheckMarksSelection.GetSelectedRow(SelectedIndex), DataRowView)("IsSent") = 1
+                                SelectedRows(SelectedIndex)("IsSent") = 1
                             End If
                         End If
                         XtraProgressControl1.PerformStep()
