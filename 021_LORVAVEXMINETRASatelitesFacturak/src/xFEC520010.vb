@@ -47,10 +47,10 @@ Public Class xFEC520010
             Exit Sub
         End If
 
-        ' Compares full date and time, not whole days: at 10:00 on the 5th the limit is 10:00 on
-        ' the 2nd.
+        ' Compares full date and time, not whole days, as stamping allows 72 hours: at 10:00 on
+        ' the 5th the limit is 10:00 on the 2nd, and the message names that time.
         If Not (df >= Now.AddHours(-72)) Then
-            MessageBox.Show(String.Format("La fecha de Facturación NO puede ser anterior al dia {0}", Now.AddHours(-72).ToShortDateString))
+            MessageBox.Show(String.Format("La fecha de Facturación NO puede ser anterior al dia {0}", Now.AddHours(-72).ToString("g")))
             Me.xdtpFecha.DateTime = Now
             Exit Sub
         End If
