@@ -84,10 +84,11 @@ Public Class xFEC530110
                                 ' FileName, so the two names match.
                                 m_TipoInfo.ReportName = m_FileAttach.FileName
                                 m_TipoBAL.SaveReportLayout(m_TipoInfo, m_TipoInfo.Report)
-                                CopyAndReplaceFile(etxtFileName.Text, m_FileAttach.FileName)
-                                ' Replication runs last and uses the attachment's ProgramSec and
-                                ' IdSec.
+                                ' Replication uses the attachment's ProgramSec and IdSec. The local
+                                ' copy runs last, so a failed copy is reported once replication is
+                                ' done.
                                 Replicar(m_FileAttach.ProgramSec, m_FileAttach.IdSec)
+                                CopyAndReplaceFile(etxtFileName.Text, m_FileAttach.FileName)
                                 MessageBox.Show("Archivo de Crystal Reports publicado correctamente.", _
                                     "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                 Me.DialogResult=DialogResult.OK
@@ -122,6 +123,7 @@ Public Class xFEC530110
 			openDlg.Multiselect = False
 			openDlg.Title = "Seleccione archivo de rpt"
 			openDlg.Filter = "Archivos de Crystal Reports (*.rpt)|*.rpt"
+			openDlg.RestoreDirectory = True
 			openDlg.ShowDialog()
 
 			' Paths over 99 characters are rejected. A cancelled dialog returns an empty FileName
@@ -132,9 +134,10 @@ Public Class xFEC530110
 				MessageBox.Show("Excedió el número máximo de caracteres perimitidos.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
 			End If
 
-			openDlg.RestoreDirectory = True
 		Catch ex As Exception
 			MessageBox.Show("ShowDialogBrowseFile: " & ex.Message)
+		Finally
+			openDlg.Dispose()
 		End Try
 	End Sub
 
@@ -192,9 +195,10 @@ Public Class xFEC530110
                 Console.WriteLine("El archivo de origen no existe: " & sourceFilePath)
             End If
         Catch ex As Exception
-            ' Errors are only written to the console and are not rethrown, so the publish still
-            ' reports success.
+            ' Errors are written to the console and rethrown, so the publish does not report
+            ' success.
             Console.WriteLine("Error al copiar el archivo: " & ex.Message)
+            Throw
         End Try
         'espera una señal de entrada del usuario
         Console.ReadLine()
