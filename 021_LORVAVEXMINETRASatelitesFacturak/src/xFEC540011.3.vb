@@ -45,8 +45,8 @@ Partial Public Class xFEC540011
                     For iCont As Integer = 0 To CType(InvoicesGridView.Columns.Count - 1, Integer)
                         InvoicesGridView.Columns.Item(iCont).OptionsFilter.AutoFilterCondition = DevExpress.XtraGrid.Columns.AutoFilterCondition.Contains
                     Next
-                    ' InvoiceFunctions is created only here. FormClosing and every action handler
-                    ' call it, so they depend on Load having reached this point.
+                    ' InvoiceFunctions is created only here. Every action handler calls it, so they
+                    ' depend on Load having reached this point; FormClosing skips the layout without it.
                     InvoiceFunctions = New CLS_Invoices
                     InvoiceFunctions.RestoreDevexpressLayout(Me, InvoicesGridView)
 
@@ -84,7 +84,7 @@ Partial Public Class xFEC540011
     Private Sub xFEC540010_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ' This saves the layout that Load restores.
-        InvoiceFunctions.SaveDevexpressLayout(Me, InvoicesGridView)
+        If InvoiceFunctions IsNot Nothing Then InvoiceFunctions.SaveDevexpressLayout(Me, InvoicesGridView)
 
     End Sub
     Private Sub GridView1_RowStyle(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowStyleEventArgs) Handles InvoicesGridView.RowStyle
@@ -217,6 +217,7 @@ Partial Public Class xFEC540011
             Dim SerieInfo As New CLS_SerieInfo
             Dim serieBAL As New BusinessLayer.CLS_SerieBAL
             Dim pagoCancelado As Boolean = False
+            Dim idPagoPendiente As String = Nothing
             Try
 
                 ' Every later step reads only GetSelectedRow(0), so exactly one checked row is
@@ -247,7 +248,7 @@ Partial Public Class xFEC540011
                 ' version 3.3.
                 If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And ComprobanteInfo.Version = "3.3" Then
                     Dim CFDAmount = CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString(), Decimal)
-                    Dim SaldoPendiente = CType(IIf(Not TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = Nothing, TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0), Decimal)
+                    Dim SaldoPendiente = CType(IIf(Not IsDBNull(TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")) AndAlso Not TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = Nothing, TryCast(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0), Decimal)
                     ' A balance different from the total means part of the invoice has been paid.
                     ' For example, a Total of 1160 with a Saldo of 1160 skips the payment lookup,
                     ' while a Saldo of 500 triggers it. A missing Saldo is taken as 0.
@@ -261,11 +262,10 @@ Partial Public Class xFEC540011
                             ' cancellation. A stamped payment always blocks it.
                             If String.IsNullOrEmpty(tableComprobantePago.Rows(0)("PUUID").ToString()) Then
                                 If MessageBox.Show(String.Format("La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?"), "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
-                                    Dim recipe = New CLS_InvoicesPagos()
                                     ' This flag is passed to Cancel, so the invoice cancellation
                                     ' knows a payment was cancelled in this same operation.
                                     pagoCancelado = True
-                                    recipe.CancelarPago(tableComprobantePago.Rows(0)("idPago").ToString(), False)
+                                    idPagoPendiente = tableComprobantePago.Rows(0)("idPago").ToString()
                                 Else
                                     Exit Sub
                                 End If
@@ -286,6 +286,10 @@ Partial Public Class xFEC540011
                 ' query falls through to the "No Cancelable" message.
                 If cancelable IsNot Nothing AndAlso BusinessLayer.CLS_CancelacionCFDI.GetEnumEsCancelable(cancelable.EsCancelable) <> CLS_ComprobanteInfo.eEsCancelable.NO_CANCELABLE Then
                     SetProgramMessage("Intentando cancelar la factura seleccionada...")
+                    If pagoCancelado Then
+                        Dim recipe = New CLS_InvoicesPagos()
+                        recipe.CancelarPago(idPagoPendiente, False)
+                    End If
                     bSeCancelo = InvoiceFunctions.Cancel(TempGridCheckMarksSelection, XtraProgressControl1, pagoCancelado, False)
 
 
