@@ -151,6 +151,7 @@ Partial Public Class xFEC540110
                             If String.Compare(rowComprobante.Item("FolioSeries").ToString, rowSeriePago.Item("Series").ToString) = 0 Then
                                 RemoveRows.Add(rowComprobante)
                                 HasSeries = True
+                                Exit For
                             Else
                                 HasSeries = False
                             End If
