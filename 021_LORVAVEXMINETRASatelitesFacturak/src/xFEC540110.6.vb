@@ -207,8 +207,8 @@ Partial Public Class xFEC540110
 
                     ' The voucher part of the message is added only when _POL is not Nothing after
                     ' the payment is generated.
-                    Dim MsgCom As String = IIf(Not _POL Is Nothing, String.Format(" y el comprobante [{0}-{1}]", _POL.FolioSerie, _POL.FolioNumber), "")
-                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", _POL.cxcFolioPoliza, MsgCom), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Dim MsgCom As String = If(Not _POL Is Nothing, String.Format(" y el comprobante [{0}-{1}]", _POL.FolioSerie, _POL.FolioNumber), "")
+                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", If(_POL Is Nothing, "", _POL.cxcFolioPoliza), MsgCom), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             Catch ex As Exception
                 MessageBox.Show("ProcesoPagosAldevia_ItemClick: " & ex.Message)
