@@ -81,8 +81,9 @@ Public Class xFEC550010
             Me.Cursor = Cursors.WaitCursor
             Try
                 If Not Me.IsReciboNET Then
-                    Dim FacturasPendientesCanceladas As New xFEC600010
-                    FacturasPendientesCanceladas.ShowDialog()
+                    Using FacturasPendientesCanceladas As New xFEC600010
+                        FacturasPendientesCanceladas.ShowDialog()
+                    End Using
                 End If
                 ' This reloads after the dialog closes so the grid shows what changed there. It
                 ' also runs when IsReciboNET skips the dialog.
