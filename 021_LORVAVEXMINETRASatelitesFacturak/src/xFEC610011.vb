@@ -103,7 +103,7 @@ Public Class xFEC610011
         Try
             OpenFileDialog(XSDFileButtonEdit, "*.xsd")
         Catch ex As Exception
-            MessageBox.Show("XsdFilenameRepositoryItemButtonEdit_ButtonClick: {0}", ex.Message)
+            MessageBox.Show(String.Format("XsdFilenameRepositoryItemButtonEdit_ButtonClick: {0}", ex.Message))
         End Try
     End Sub
 
@@ -222,8 +222,9 @@ Public Class xFEC610011
                                 CFDRow("ReceptorNombre") = .Receptor.nombre
                                 CFDRow("Serie") = .serie
                                 ' The Folio column is Integer, so a folio that cannot convert to
-                                ' Integer throws here and stops the remaining files.
-                                CFDRow("Folio") = .folio
+                                ' Integer is left empty.
+                                Dim FolioValue As Integer
+                                If Integer.TryParse(Convert.ToString(.folio), FolioValue) Then CFDRow("Folio") = FolioValue
                                 CFDRow("Fecha") = .fecha
                                 CFDRow("Subtotal") = .subTotal
                                 CFDRow("Total") = .total
@@ -285,6 +286,7 @@ Public Class xFEC610011
             Me.Cursor = Cursors.WaitCursor
             Try
                 ValidateCFDForImport()
+                If ImportInComboBoxEdit.SelectedIndex < 0 Then Exit Sub
                 If ComprobantesGridCheckMarkSelection IsNot Nothing AndAlso ComprobantesGridCheckMarkSelection.SelectedCount > 0 Then
                     ' The count restarts on each import click.
                     Counter = 0
