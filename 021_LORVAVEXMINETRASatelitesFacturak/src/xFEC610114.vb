@@ -391,7 +391,7 @@ Public Class xFEC610114
                 RelocateProgressControl()
                 XtraProgressControl1.Visible = True
                 ' Forzar makes Import count and accept every row, not only valid ones. It is
-                ' cleared after the save.
+                ' cleared in Finally, so a failed run does not force a later one.
                 Forzar = True
 
                 SetProgramMessage("Validando los requerimientos del SAT...")
@@ -418,7 +418,6 @@ Public Class xFEC610114
                 'Se guarda automáticamente las importaciones
                 SaveAndFinishBarLargeButtonItem.PerformClick()
                 bEnableEvents = False
-                Forzar = False
 
             Else
                 If Not m_AutoProcess Then MessageBox.Show("Primero debe especificar los archivos a validar.")
@@ -431,6 +430,7 @@ Public Class xFEC610114
                 MessageBox.Show(String.Format("ValForBarLargeButtonItem_ItemClick: {0}{1}{2}", ex.Message, vbCrLf, ex.StackTrace))
             End If
         Finally
+            Forzar = False
             XtraProgressControl1.Visible = False
             SetProgramMessage("")
             bEnableEvents = True
@@ -833,6 +833,7 @@ Public Class xFEC610114
             ' does not exist, nothing is loaded and no message is shown.
             If IO.Directory.Exists(IIf(Path <> "", Path, gGeneralConfig.ImportInputDirectory)) Then ImportCFDBAL.LoadFilesFromDirectory(IIf(Path <> "", Path, gGeneralConfig.ImportInputDirectory))
 
+            XtraProgressControl1.DataBindings.Clear()
             XtraProgressControl1.DataBindings.Add("MaxValue", ImportCFDBAL.ProgressTable, "Maximum")
             XtraProgressControl1.DataBindings.Add("MinValue", ImportCFDBAL.ProgressTable, "Minimum")
             XtraProgressControl1.DataBindings.Add("Value", ImportCFDBAL.ProgressTable, "Value")
@@ -850,7 +851,6 @@ Public Class xFEC610114
             ' Load reach the start handler. Load sets the flag to False before it calls InitData.
             bEnableEvents = True
             Me.Cursor = Cursors.Default
-            XtraProgressControl1.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -951,7 +951,7 @@ Public Class xFEC610114
                         End If
                         ' Imported is reset to 0, so a revalidated row counts as not yet imported.
                         FocusedRow("Imported") = 0
-                        CFDINRowClone("IsResultSent") = DBNull.Value
+                        FocusedRow("IsResultSent") = DBNull.Value
 
                         If FocusedRow.Item("IsValid") AndAlso ActivarFTP Then
                             Dim ValidateFile As String = FocusedRow("CFDFileName")
@@ -978,7 +978,7 @@ Public Class xFEC610114
                         FocusedRow.Item("IsValid") = False
                         FocusedRow.Item("ResultMessage") = ex.Message
                         FocusedRow("Imported") = 0
-                        CFDINRowClone("IsResultSent") = DBNull.Value
+                        FocusedRow("IsResultSent") = DBNull.Value
                     End Try
                 End If
 
@@ -1288,7 +1288,8 @@ Public Class xFEC610114
             End While
 
         Catch ex As Exception
-
+            If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
+            Throw
         End Try
 
         Try
@@ -1369,17 +1370,17 @@ Public Class xFEC610114
                     Dim CurrentFile As Integer = 1
                     For Each FileName As String In FileNames
 
-                        If FileName.Contains("'") Then
+                        If My.Computer.FileSystem.GetName(FileName).Contains("'") Then
                             Dim oldName As String = My.Computer.FileSystem.GetName(FileName)
                             My.Computer.FileSystem.RenameFile(FileName, oldName.Replace("'", ""))
-                            FileName = FileName.Replace("'", "")
+                            FileName = IO.Path.Combine(IO.Path.GetDirectoryName(FileName), oldName.Replace("'", ""))
                         End If
 
                         SplashScreenManager1.SetWaitFormCaption(String.Format("Cargando archivo {0} de {1}...", CurrentFile, FileNames.Length))
                         SplashScreenManager1.SetWaitFormDescription(FileName & "...")
                         ' Rows are matched on the full path after apostrophes are removed, so
                         ' loading the same folder again adds only new files.
-                        Dim SearchString As String = String.Format("{0}='{1}'", "CfdFileName", FileName)
+                        Dim SearchString As String = String.Format("{0}='{1}'", "CfdFileName", FileName.Replace("'", "''"))
                         Dim FilteredRows() As DataRow = dtCFDIn.Select(SearchString)
                         If Not FilteredRows Is Nothing AndAlso FilteredRows.Length = 0 Then
                             Dim CurrentFileInfo As New System.IO.FileInfo(FileName)
