@@ -46,6 +46,7 @@ Public Class xFEC680010
                     SendResultsToSuppliersCheckEdit.DataBindings.Add("Checked", gInterfaseBetaConfig, "SendResultsToSuppliers")
                 Catch ex As Exception
                     MessageBox.Show(String.Format("xFEC680010_Activated: {0}", ex.Message))
+                    SaveBarLargeButtonItem.Enabled = False
                 Finally
                     SetProgramMessage("")
                     ' This is reset in Finally so a failed load does not leave the toolbar and
