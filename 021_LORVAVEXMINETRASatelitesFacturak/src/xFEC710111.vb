@@ -79,7 +79,7 @@ Public Class xFEC710111
                     If Not m_FileAttach Is Nothing Then
                         Dim lFileInfo As New FileInfo(etxtFileName.Text.Trim)
                         If lFileInfo.Exists Then
-                            Dim lFileStream As New FileStream(lFileInfo.FullName, FileMode.Open, FileAccess.Read)
+                            Using lFileStream As New FileStream(lFileInfo.FullName, FileMode.Open, FileAccess.Read)
                             ' VB array bounds are upper indexes, hence Length - 1. CInt limits the
                             ' size to Int32.
                             Dim lBlobData(CInt(lFileStream.Length) - 1) As Byte
@@ -120,6 +120,7 @@ Public Class xFEC710111
                                 lFileStream.Close()
                                 MessageBox.Show("El archivo no puede ser mayor a 3 MB", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If
+                            End Using
                         Else
                             MessageBox.Show("No encuentro el archivo seleccionado.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         End If
@@ -147,9 +148,10 @@ Public Class xFEC710111
             lFileDialog.Multiselect = False
             lFileDialog.Title = "Seleccione archivo de rpt"
             lFileDialog.Filter = "Archivos de Crystal Reports (*.rpt)|*.rpt"
-            lFileDialog.ShowDialog()
-            ' Paths longer than 99 characters are refused. A cancelled dialog leaves FileName
-            ' empty, which passes and clears the field.
+            If lFileDialog.ShowDialog() <> DialogResult.OK Then
+                Return
+            End If
+            ' Paths longer than 99 characters are refused.
             If lFileDialog.FileName.Length <= 99 Then
                 etxtFileName.Text = lFileDialog.FileName
             Else
