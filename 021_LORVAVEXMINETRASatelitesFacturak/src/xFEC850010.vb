@@ -214,7 +214,9 @@ Public Class xFEC850010
             ' The list is reloaded before assigning the new Id, so the new template is present in
             ' the DataSource when it is selected.
             LoadEmailTemplate()
-            PlantillaGridLookUpEdit.EditValue = oMailTemplate.m_nIdtemplate
+            If oMailTemplate.m_nIdtemplate > 0 Then
+                PlantillaGridLookUpEdit.EditValue = oMailTemplate.m_nIdtemplate
+            End If
         End Using
     End Sub
 #End Region
