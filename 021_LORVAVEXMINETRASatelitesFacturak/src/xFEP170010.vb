@@ -157,6 +157,7 @@ Public Class xFEP170010
     Private Function GetXML(comprobantes As DataTable)
         Dim ProgresBar As SplashScreenManager = New SplashScreenManager(Me, GetType(WaitForm1), False, False)
         Dim count As Integer = 1
+        Dim completed As Boolean = False
         Try
             SetProgramMessage("Procesando Información..")
             ProgresBar.ShowWaitForm()
@@ -174,11 +175,14 @@ Public Class xFEP170010
                 SavePagos(XML, OperationiId, ComprobanteId, RFC)
                 count += 1
             Next
+            completed = True
         Catch ex As Exception
             MessageBox.Show(String.Format("GetXML: {0}", ex.Message))
         Finally
             ProgresBar.CloseWaitForm()
-            MessageBox.Show(String.Format("Relación de pagos de {0} {1} finalizado correctamente.", MonthComboBoxEdit.Text, YearSpinEdit.Value), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            If completed Then
+                MessageBox.Show(String.Format("Relación de pagos de {0} {1} finalizado correctamente.", MonthComboBoxEdit.Text, YearSpinEdit.Value), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
             SetProgramMessage("")
         End Try
     End Function
@@ -310,14 +314,14 @@ Public Class xFEP170010
                                             End If
 
                                             ' When the TipoCambioDR column exists, the assignment
-                                            ' below replaces this "1", and a row without that
-                                            ' attribute gets 0.
+                                            ' below replaces this "1" with the row's value; a row
+                                            ' without that attribute keeps 1 for MXN, else gets 0.
                                             If docto.MonedaDR.Equals("MXN") Then
                                                 docto.TipoCambioDR = "1"
                                             End If
 
                                             If ds.Tables("DoctoRelacionado").Columns.Contains("TipoCambioDR").ToString Then
-                                                docto.TipoCambioDR = IIf(_dr("TipoCambioDR").ToString = "", 0, _dr("TipoCambioDR"))
+                                                docto.TipoCambioDR = IIf(_dr("TipoCambioDR").ToString = "", IIf(docto.MonedaDR.Equals("MXN"), "1", 0), _dr("TipoCambioDR"))
 
                                             End If
 
