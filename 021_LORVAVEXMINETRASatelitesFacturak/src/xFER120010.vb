@@ -81,6 +81,7 @@ Public Class xFER120010
             End With
             bResult = True
           Catch ex As Exception
+            MessageBox.Show("SendSimpleMailWithAttachment:" + ex.Message)
             bResult = False
           End Try
           Return bResult
