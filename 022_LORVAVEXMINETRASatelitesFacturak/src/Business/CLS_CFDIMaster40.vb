@@ -980,7 +980,7 @@ Namespace Business
                 Dim bookBal As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book
                 Dim bookId = bookBal.GetBook(BookName).Id
                 Dim cveBloq = bookId
-                Dim FechaAlta = Date.ParseExact(DateTime.Now.ToShortDateString(), "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
+                Dim FechaAlta = DateTime.Today
 
                 ' The truncate has to come before the Fill and the bulk insert, so the catalogue
                 ' replaces the table's rows instead of adding to them.
@@ -1066,13 +1066,14 @@ Namespace Business
                 ' effect at once. With the shared connection it is part of TransactionEbook, and
                 ' SQL Server rolls back a TRUNCATE along with the transaction.
                 If SqlHelper.CHKConnections Is Nothing OrElse SqlHelper.CHKConnections.ConnectionEbook Is Nothing Then
-                    Dim Conexion = New SqlConnection()
-                    Conexion.ConnectionString = CONFIG.SystemConnectionString
-                    Conexion.Open()
+                    Using Conexion = New SqlConnection()
+                        Conexion.ConnectionString = CONFIG.SystemConnectionString
+                        Conexion.Open()
 
-                    Dim TSQL = New SqlCommand("Truncate table " + tableName, Conexion)
-                    TSQL.ExecuteNonQuery()
-                    Conexion.Close()
+                        Dim TSQL = New SqlCommand("Truncate table " + tableName, Conexion)
+                        TSQL.ExecuteNonQuery()
+                        Conexion.Close()
+                    End Using
                 Else
                     Dim Conexion = New SqlCommand("Truncate table " + tableName, SqlHelper.CHKConnections.ConnectionEbook, SqlHelper.CHKConnections.TransactionEbook)
                     Conexion.ExecuteNonQuery()
@@ -1127,13 +1128,14 @@ Namespace Business
                                   "WHERE CVE_BLOQ = " & cveBloq
 
                 If SqlHelper.CHKConnections Is Nothing OrElse SqlHelper.CHKConnections.ConnectionEbook Is Nothing Then
-                    Dim Conexion = New SqlConnection()
-                    Conexion.ConnectionString = CONFIG.SystemConnectionString
-                    Conexion.Open()
+                    Using Conexion = New SqlConnection()
+                        Conexion.ConnectionString = CONFIG.SystemConnectionString
+                        Conexion.Open()
 
-                    Dim TSQL = New SqlCommand(sSQL, Conexion)
-                    TSQL.ExecuteNonQuery()
-                    Conexion.Close()
+                        Dim TSQL = New SqlCommand(sSQL, Conexion)
+                        TSQL.ExecuteNonQuery()
+                        Conexion.Close()
+                    End Using
                 Else
                     Dim Conexion = New SqlCommand(sSQL, SqlHelper.CHKConnections.ConnectionEbook, SqlHelper.CHKConnections.TransactionEbook)
                     Conexion.ExecuteNonQuery()
@@ -1207,7 +1209,7 @@ Namespace Business
                 If query IsNot Nothing AndAlso query.Count > 0 Then
                     ' Letters are sorted as strings, so the highest single letter comes last.
                     Dim orderedList = query.ToList().OrderBy(Of String)(Function(f) f.Letter).ToList()
-                    Dim lastField = orderedList.Last(Function(f) Not String.IsNullOrEmpty(f.Letter))
+                    Dim lastField = orderedList.LastOrDefault(Function(f) Not String.IsNullOrEmpty(f.Letter))
                     If lastField IsNot Nothing Then
                         Dim letters() As Char = "ABCDEFGHIJKLMNOPQRSTUVWXYZ".ToCharArray()
                         ' Trim and ToUpper let a stored " c" count as C.
