@@ -153,7 +153,6 @@ Namespace Business
                     Else
                         m_gComprobanteDAL.Update(gComprobanteInfo, Transaction)
                     End If
-                    m_gComprobanteDAL.Update(gComprobanteInfo, Transaction)
                     Return gComprobanteInfo.Id
                 Else
                     If Transaction Is Nothing Then
@@ -241,7 +240,7 @@ Namespace Business
                 'Guardar el reporte
                 Dim filebal As New eBook.BusinessLayer.CLS_FileAttach
                 'Buscar el archivo
-                Dim fileInfo As eBook.EntityObjects.CLS_FileAttachInfo = filebal.GetFileAttach("dbCONF_REPORTES", IdReporte, False)
+                Dim fileInfo As eBook.EntityObjects.CLS_FileAttachInfo = filebal.GetFileAttach("dbCONF_REPORTES", IdReporte, True)
                 ' If no attachment with a positive Id exists for this report, a new one is built
                 ' for the same key and inserted by the save below.
                 If fileInfo Is Nothing OrElse fileInfo.Id <= 0 Then
@@ -253,7 +252,7 @@ Namespace Business
                     ' date is the time of the last call, not the time of creation.
                     .AttachDate = Now()
                     .FileName = "ZalrevikRPTver11.rpt"
-                    .FileData = RPTFile
+                    If RPTFile IsNot Nothing Then .FileData = RPTFile
                 End With
                 ' IdReporte must already hold the final report Id at this point, because the
                 ' attachment is linked to it through IdSec.
@@ -1188,7 +1187,7 @@ Namespace Business
                 info.Add(oItemInfo)
                 oItemInfo = New eBook.BusinessLayer.CLS_Template_Fields
                 oItemInfo.Coord_X = 5
-                oItemInfo.Coord_Y = 405
+                oItemInfo.Coord_Y = 425
                 oItemInfo.Description = "NumeroPedimento"
                 oItemInfo.FieldName = "NumeroPedimento"
                 oItemInfo.FieldType = "TEXTO"
