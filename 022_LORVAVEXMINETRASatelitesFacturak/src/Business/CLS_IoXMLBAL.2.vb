@@ -272,9 +272,9 @@ Namespace Business
                         'Veificar si hay trasladosLocales
                         Dim nodos As XmlElement
                         If nodeItem.GetElementsByTagName("implocal:TrasladosLocales").Count > 0 Then
-                            ' In the 3.2 variant only the first TrasladosLocales element is read.
-                            ' A hotel tax in a later element is not picked up.
-                            nodos = nodeItem.GetElementsByTagName("implocal:TrasladosLocales").Item(0)
+                            ' In the 3.2 variant every TrasladosLocales element is read.
+                            For i As Integer = 0 To nodeItem.GetElementsByTagName("implocal:TrasladosLocales").Count - 1
+                            nodos = nodeItem.GetElementsByTagName("implocal:TrasladosLocales").Item(i)
                             ' Parsing the element as a fragment lets DataSet infer one table whose
                             ' columns are the element's attributes, one row per element. With no
                             ' schema, inferred columns are text, so the values are converted on
@@ -293,6 +293,7 @@ Namespace Business
                                     gMaestraInfo.ISHImporte = dr("Importe")
                                 End If
                             Next
+                            Next
                         End If
                     End If
                 Next
@@ -310,7 +311,7 @@ Namespace Business
                         'Veificar si hay trasladosLocales
                         Dim nodos As XmlElement
                         If nodeItem.GetElementsByTagName("implocal:TrasladosLocales").Count > 0 Then
-                            ' Unlike the 3.2 overload, every TrasladosLocales element is read
+                            ' As in the 3.2 overload, every TrasladosLocales element is read
                             ' here.
                             For i As Integer = 0 To nodeItem.GetElementsByTagName("implocal:TrasladosLocales").Count - 1
                                 nodos = nodeItem.GetElementsByTagName("implocal:TrasladosLocales").Item(i)
@@ -347,8 +348,9 @@ Namespace Business
                         'Veificar si hay retencionesLocales
                         Dim nodos As XmlElement
                         If nodeItem.GetElementsByTagName("implocal:RetencionesLocales").Count > 0 Then
-                            ' Only the first RetencionesLocales element is read.
-                            nodos = nodeItem.GetElementsByTagName("implocal:RetencionesLocales").Item(0)
+                            ' Every RetencionesLocales element is read.
+                            For i As Integer = 0 To nodeItem.GetElementsByTagName("implocal:RetencionesLocales").Count - 1
+                            nodos = nodeItem.GetElementsByTagName("implocal:RetencionesLocales").Item(i)
                             Dim s As New XmlTextReader(nodos.OuterXml, XmlNodeType.Element, Nothing)
                             Dim dsT As New DataSet()
                             dsT.ReadXml(s)
@@ -375,6 +377,7 @@ Namespace Business
                                 End Select
 
 
+                            Next
                             Next
 
                         End If
