@@ -332,9 +332,12 @@ Namespace Business
                         .TipoDeCambio = Row("TipoCambio")
                         .Informacion = "No se ha validado este documento."
 
-                        ' There is no fallback here. If no unclassified group exists for this
-                        ' Origen and type, .Id is read from Nothing and the call throws.
-                        .AgrupacionId = oAgrupacionBAL.GetAgrupacionSinClasificar(.Origen, .TipoComprobante).Id
+                        ' As in the other overload, the lookup falls back to "egreso" for "N", then
+                        ' to "ingreso". If all of them are missing, AgrupacionId keeps its default.
+                        Dim AgrupacionesSinClasificar As CLS_AgrupacionesInfo = oAgrupacionBAL.GetAgrupacionSinClasificar(.Origen, .TipoComprobante)
+                        If AgrupacionesSinClasificar Is Nothing AndAlso Trim(Row("TipoComprobante")) = "N" Then AgrupacionesSinClasificar = oAgrupacionBAL.GetAgrupacionSinClasificar(.Origen, "egreso")
+                        If AgrupacionesSinClasificar Is Nothing Then AgrupacionesSinClasificar = oAgrupacionBAL.GetAgrupacionSinClasificar(.Origen, "ingreso")
+                        If AgrupacionesSinClasificar IsNot Nothing Then .AgrupacionId = AgrupacionesSinClasificar.Id
 
                     End With
 
