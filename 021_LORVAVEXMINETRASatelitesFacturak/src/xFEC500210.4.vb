@@ -117,6 +117,10 @@ Partial Public Class xFEC500210
                                     End If
                                 End If
                             Loop
+                            Catch ex As Exception
+                                ' A line that can't be read sends this file to the Error folder
+                                ' and the import goes on with the next file.
+                                CalcularImportes = False
                             Finally
                             ' The reader must be closed before the file is moved, because an open
                             ' handle blocks File.Move.
