@@ -82,7 +82,8 @@ Partial Public Class xFEC500210
                         Dim SumatoriasIVADescuento As Double = 0
                         Dim SumatoriasDescuento As Double = 0
                         Dim SumatoriasSubTotalDescuento As Double = 0
-                        ' Only the two total checks below can clear this flag.
+                        ' Only a line that can't be read and the two total checks below can
+                        ' clear this flag.
                         Dim OperacionExitosa As Boolean = True
                         Try
                         While Not sr.EndOfStream
@@ -92,9 +93,8 @@ Partial Public Class xFEC500210
                             If Not strLineaSeparada Is Nothing AndAlso strArchivoInicial.Trim <> String.Empty Then
                                 ' The first pipe field selects the record type (T, I, M, S or D),
                                 ' and any other type is ignored. A line with fewer fields than the
-                                ' indexes read below throws. That exception ends the whole batch
-                                ' in the outer Catch: files already moved stay moved, and the rest
-                                ' stay in the input folder.
+                                ' indexes read below throws. That file then goes to the Error
+                                ' folder and the batch goes on with the next file.
                                 Select Case strLineaSeparada(0)
                                     Case "T"
                                         '+++++++++++++++++++++++++++ Encabezado +++++++++++++++++++++++++++++
@@ -118,8 +118,8 @@ Partial Public Class xFEC500210
 
                                         ' String fields become numbers through Visual Basic
                                         ' conversion, which follows the current culture's decimal
-                                        ' separator. A non-numeric field throws and stops the
-                                        ' batch.
+                                        ' separator. A non-numeric field throws and sends the
+                                        ' file to the Error folder.
                                         Sumatorias += CDbl(DetalleOperacion.Importe)
                                         SumatoriasIVA += CDbl(DetalleOperacion.IvaImporte)
                                     Case "S"
@@ -134,6 +134,8 @@ Partial Public Class xFEC500210
                             End If
 
                         End While
+                        Catch ex As Exception
+                            OperacionExitosa = False
                         Finally
                         ' The reader must be closed before File.Move, because an open handle would
                         ' make the move fail.
