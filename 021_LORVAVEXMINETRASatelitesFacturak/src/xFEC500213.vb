@@ -323,7 +323,7 @@ Public Class xFEC500213
                                 comprobante = operationBAL.CreateCfdWithLorvavexLibrary2(operationInfo, oAddenda)
                                 Dim comprobanteBAL As New Facturak.BusinessLayer.CLS_ComprobanteBAL
                                 'Imprimir_Enviar_Facturas
-                                Dim PrintresulSend As Integer = comprobanteBAL.PrintAndSendByMail(comprobante, True, True)
+                                Dim PrintresulSend As Integer = comprobanteBAL.PrintAndSendByMail(comprobante, RenvovikOnQConfigInfo Is Nothing OrElse bImprimirFactura, True)
                                 'Notas de credito
                                 If operationInfo.ExtraNumerico8 <> 0 Then comprobanteBAL.GeneraNotaCredito(operationInfo, bImprimirFactura, RenvovikOnQConfigInfo)
 
