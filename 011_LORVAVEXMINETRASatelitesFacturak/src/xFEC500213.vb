@@ -222,8 +222,9 @@ Public Class xFEC500213
                     FechaFacturacion = DateTime.Now()
                 End If
 
-                ' Imprimir only reaches GeneraNotaCredito, while the invoice itself is always sent
-                ' with both flags True. The print question is asked even when the date dialog was
+                ' Imprimir decides the printing of GeneraNotaCredito, and of the invoice when an
+                ' OnQ configuration exists; otherwise, and in the multi-company branch, the invoice
+                ' is always printed. The print question is asked even when the date dialog was
                 ' cancelled. Without RenvovikOnQConfigInfo, which is loaded only when
                 ' ImportProcessPrefacturas is 2, it stays False.
                 Dim Imprimir As Boolean = False
@@ -301,7 +302,7 @@ Public Class xFEC500213
 
                                 Dim cfdbal As New BusinessLayer.CLS_ComprobanteBAL
 
-                                CFDGenerados = cfdbal.PrintAndSendByMail(ComprobanteInfo, True, True)
+                                CFDGenerados = cfdbal.PrintAndSendByMail(ComprobanteInfo, RenvovikOnQConfigInfo Is Nothing OrElse Imprimir, True)
 
                                 ' A credit note follows the invoice whenever ExtraNumerico8 is
                                 ' non-zero, whatever count PrintAndSendByMail returned.
