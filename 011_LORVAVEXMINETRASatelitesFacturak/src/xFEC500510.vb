@@ -141,7 +141,7 @@ Public Class xFEC500510
             If Me.txtDocumento.Text.Trim() <> String.Empty Then
                 ' Single quotes are doubled for the DataTable.Select expression. For example, a
                 ' control number of O'A becomes the filter NoDeControl='O''A'.
-                Dim selectionFilter As String = String.Format("NoDeControl='{0}'", Me.txtDocumento.Text.Replace("'", "''"))
+                Dim selectionFilter As String = String.Format("NoDeControl='{0}'", Me.txtDocumento.Text.Trim().Replace("'", "''"))
                 ' Matches against the cached table from LoadAndRefreshDocumentsTable, not the
                 ' database. Only the first matching row is used.
                 Dim aDataRowArray As DataRow() = dtOperationTable.Select(selectionFilter)
