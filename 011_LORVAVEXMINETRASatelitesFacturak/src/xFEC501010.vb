@@ -305,7 +305,7 @@ Public Class xFEC501010
                 ' When the configuration asks for it, the user picks the invoice date, and any
                 ' result other than OK ends the handler without generating. Otherwise the current
                 ' date and time are used for every document in the run.
-                If GeneralConfigInfo.MostrarFhaGenerarCFD Then
+                If GeneralConfigInfo IsNot Nothing AndAlso GeneralConfigInfo.MostrarFhaGenerarCFD Then
                     Fha_Factura = Date.Now
 
                     xFEC520010 = New xFEC520010
@@ -392,6 +392,7 @@ Public Class xFEC501010
                                 ' per document. Every detail line is checked, so CveProd ends with
                                 ' the key of the last offending line.
                                 Dim dtSinCta As DataTable = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta()
+                                ValidProd = True
                                 For xDet1 As Integer = 0 To TPCOperacion.Detalle.Count - 1
                                     Dim Filtrado As DataRow() = dtSinCta.Select("Clave='" & TPCOperacion.Detalle(xDet1).Identificacion.ToString & "'")
                                     If Not IsNothing(Filtrado) AndAlso Filtrado.Length > 0 Then
@@ -446,6 +447,7 @@ Public Class xFEC501010
                                     End If
                                 End If
 
+                                i = 0
                                 ' Returns Nothing when no document was produced, and then nothing
                                 ' is printed or sent.
                                 CFDITemp = CLS_OperacionBusinessLayer.CreateCfdWithLorvavexLibrary2(TPCOperacion, AddendaInfo)
@@ -895,6 +897,7 @@ Public Class xFEC501010
 
             Dim myCmbItems As DevExpress.XtraEditors.Controls.ComboBoxItemCollection = cmbOperacionType.Properties.Items
             myCmbItems.BeginUpdate()
+            myCmbItems.Clear()
             For Each ComprobanteInfo As CLS_TipoComprobanteInfo In lstTiposComprobante
                 myCmbItems.Add(ComprobanteInfo.Descripcion)
             Next
@@ -1061,6 +1064,7 @@ Public Class xFEC501010
 
         SplashScreenManager.ShowForm(Me,
                           GetType(WaitForm1), True, True, False)
+        Try
 
         SplashScreenManager.Default.SetWaitFormDescription("Creando Books para Complemento Comercio Exterior")
 
@@ -1121,12 +1125,14 @@ Public Class xFEC501010
         ' Runs last, after the Moneda catalog book has been filled.
         books.ChangeHelpMoneda()
 
-        SplashScreenManager.CloseForm()
+        Finally
+            SplashScreenManager.CloseForm()
+        End Try
     End Sub
 
     ''' <summary>
     ''' Works only for one ticked row whose voucher type has an operation type configured, and only
-    ''' when the series has a BookId above zero. Exceptions are swallowed without a message.
+    ''' when the series has a BookId above zero. An exception is shown in a message.
     ''' </summary>
     Private Sub RelacionadosBarButtonItem_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles RelacionadosBarButtonItem.ItemClick
         Try
@@ -1171,12 +1177,14 @@ Public Class xFEC501010
 
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End Try
     End Sub
 
     ''' <summary>
     ''' Asks once, then deletes every ticked pre-invoice by series BookId and num_doc. An exception
-    ''' ends the loop silently, and documents deleted before it stay deleted.
+    ''' ends the loop with a message, documents deleted before it stay deleted, and the grid is
+    ''' reloaded.
     ''' </summary>
     Private Sub EliminarBarButtonItem_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles EliminarBarButtonItem.ItemClick
         Try
@@ -1212,7 +1220,10 @@ Public Class xFEC501010
                 End If
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            XtraProgressControl1.Visible = False
+            TempGridCheckMarksSelection.ClearSelection()
+            InitData()
         End Try
     End Sub
 
