@@ -200,6 +200,7 @@ Partial Class xFEC501011
         Me.ImporteTextEdit.Name = "ImporteTextEdit"
         Me.ImporteTextEdit.Properties.Appearance.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold)
         Me.ImporteTextEdit.Properties.Appearance.Options.UseFont = True
+        Me.ImporteTextEdit.Properties.Mask.EditMask = "n2"
         Me.ImporteTextEdit.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.ImporteTextEdit.Properties.NullText = "0"
         Me.ImporteTextEdit.Size = New System.Drawing.Size(100, 20)
@@ -635,6 +636,7 @@ Partial Class xFEC501011
         Me.TipoCambioTextEdit.Name = "TipoCambioTextEdit"
         Me.TipoCambioTextEdit.Properties.DisplayFormat.FormatString = "N2"
         Me.TipoCambioTextEdit.Properties.EditFormat.FormatString = "N2"
+        Me.TipoCambioTextEdit.Properties.Mask.EditMask = "N2"
         Me.TipoCambioTextEdit.Properties.Mask.MaskType = DevExpress.XtraEditors.Mask.MaskType.Numeric
         Me.TipoCambioTextEdit.Properties.NullText = "1"
         Me.TipoCambioTextEdit.Size = New System.Drawing.Size(100, 20)
