@@ -200,11 +200,15 @@ Public Class xFEC510010
                     Dim iSent As Integer
                     Dim bError As Boolean
 
-                    For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
-                        ComprobanteId = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("num_doc")
-                        BookId = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("BookId")
-                        Serie = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("FolioSeries").ToString
-                        Email = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("Email").ToString
+                    Dim SelectedRows(TempGridCheckMarksSelection.SelectedCount - 1) As DataRowView
+                    For i As Integer = 0 To SelectedRows.Length - 1
+                        SelectedRows(i) = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)
+                    Next
+                    For i As Integer = 0 To SelectedRows.Length - 1
+                        ComprobanteId = SelectedRows(i)("num_doc")
+                        BookId = SelectedRows(i)("BookId")
+                        Serie = SelectedRows(i)("FolioSeries").ToString
+                        Email = SelectedRows(i)("Email").ToString
 
                         ComprobanteInfo = New CLS_ComprobanteInfo
                         ComprobanteInfo.Id = ComprobanteId
@@ -223,7 +227,7 @@ Public Class xFEC510010
                             bIsSpecial = CLS_SpecialCustomerSender.PerformSpecialCustomerAddendaSenderForm(iAddendaId, ComprobanteInfo)
                             bError = bError Or Not bIsSpecial
                             If bIsSpecial Then
-                                TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("IsSent") = 1
+                                SelectedRows(i)("IsSent") = 1
                             End If
                         Else
                             ' The address from the grid replaces the stored one for this send.
@@ -261,7 +265,7 @@ Public Class xFEC510010
                                 ' Writing IsSent into the row view changes dtPendingToSend itself,
                                 ' and the row filter in LoadGridDatasource then drops the row
                                 ' after the loop; the database is not read again.
-                                TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("IsSent") = 1
+                                SelectedRows(i)("IsSent") = 1
                             End If
                         End If
 
