@@ -100,16 +100,20 @@ Public Class xFEC510010
                     Me.XtraProgressControl1.Reset()
                     ' One step per selected invoice, so the bar fills when the loop ends.
                     Me.XtraProgressControl1.MaxValue = TempGridCheckMarksSelection.SelectedCount
+                    Dim SelectedRows(TempGridCheckMarksSelection.SelectedCount - 1) As DataRowView
+                    For i As Integer = 0 To SelectedRows.Length - 1
+                        SelectedRows(i) = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)
+                    Next
                     ' Lets the progress control paint before the blocking loop starts. The
                     ' DoEvents inside the loop keeps it repainting per invoice.
                     Application.DoEvents()
 
-                    For i As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
+                    For i As Integer = 0 To SelectedRows.Length - 1
 
-                        numDoc = CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("num_doc"), Integer)
-                        bookid = CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("BookId"), Integer)
-                        serie = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("FolioSeries").ToString
-                        email = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("Email").ToString
+                        numDoc = CType(SelectedRows(i).Item("num_doc"), Integer)
+                        bookid = CType(SelectedRows(i).Item("BookId"), Integer)
+                        serie = SelectedRows(i).Item("FolioSeries").ToString
+                        email = SelectedRows(i).Item("Email").ToString
 
                         cinfo = New CLS_ComprobanteInfo With {.Id = numDoc, .ComprobanteBookId = bookid, .FolioSeries = serie}
                         ' The invoice is looked up by document id, book id and series together.
@@ -124,7 +128,7 @@ Public Class xFEC510010
                                 ' Setting IsSent = 1 in the in-memory table is what makes
                                 ' LoadGridDatasource's filter drop the row. The list is not
                                 ' reloaded from the database.
-                                TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("IsSent") = 1
+                                SelectedRows(i).Item("IsSent") = 1
                                 enviostatus = 1
                             Else
                                 enviostatus = 0
@@ -139,7 +143,7 @@ Public Class xFEC510010
                             ' as failed and leaves the row pending.
                             enviostatus = _cinv.SendByMailSelector(cinfo)
 
-                            If enviostatus > 0 Then TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("IsSent") = 1
+                            If enviostatus > 0 Then SelectedRows(i).Item("IsSent") = 1
                         End If
 
                         facturastotal += 1
