@@ -147,6 +147,7 @@ Public Class xFEC530110
             vShowDialog.Multiselect = False
             vShowDialog.Title = "Seleccione archivo de rpt"
             vShowDialog.Filter = "Archivos de Crystal Reports (*.rpt)|*.rpt"
+            vShowDialog.RestoreDirectory = True
             vShowDialog.ShowDialog()
 
             ' Paths longer than 99 characters are refused and the text box keeps its old value. A
@@ -157,9 +158,10 @@ Public Class xFEC530110
                 MessageBox.Show("Excedió el número máximo de caracteres perimitidos.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
-            vShowDialog.RestoreDirectory = True
         Catch ex As Exception
             MessageBox.Show("ShowDialogBrowseFile: " & ex.Message)
+        Finally
+            vShowDialog.Dispose()
         End Try
     End Sub
 
