@@ -82,8 +82,8 @@ Public Class xFEC530130
                 Dim idRequest
                 Dim allInstalled As Boolean = True
                 Dim anyInstalled As Boolean = False
-                ' With no rows checked, SelectionIsValid returns True, this loop does nothing and
-                ' the success message still shows.
+                ' SelectionIsValid returns False when no rows are checked, so this loop always
+                ' has rows to install.
                 For i As Integer = 0 To Me.TempGridCheckMarksSelection.SelectedCount - 1
                     Dim installed As Integer = -1
                     idRequest = Me.TempGridCheckMarksSelection.GetSelectedRow(i)("idRequest")
@@ -197,8 +197,12 @@ Public Class xFEC530130
     ''' <returns>True/False</returns>
     Private Function SelectionIsValid() As Boolean
         Try
-            ' Exit Function and the Catch both return the default False. Only a pass with no row
-            ' in status 0 returns True.
+            ' Exit Function and the Catch both return the default False. Only a pass with at least
+            ' one row and no row in status 0 returns True.
+            If Me.TempGridCheckMarksSelection.SelectedCount = 0 Then
+                MessageBox.Show("Seleccione al menos una plantilla.")
+                Exit Function
+            End If
             For i As Integer = 0 To Me.TempGridCheckMarksSelection.SelectedCount - 1
                 If Me.TempGridCheckMarksSelection.GetSelectedRow(i)("status") = 0 Then 'PENDIENTE
                     MessageBox.Show("Se ha seleccionado una plantilla que no ha sido modificada por el servicio de soporte, favor de seleccionar únicamente los terminados en estatus Terminado.")
