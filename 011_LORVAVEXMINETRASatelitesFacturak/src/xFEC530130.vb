@@ -47,8 +47,8 @@ Public Class xFEC530130
 
     Private Sub InstallBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles InstallBarButtonItem.ItemClick
         Try
-            ' SelectionIsValid returns False when a Pendiente row is checked or the check throws,
-            ' so nothing is installed.
+            ' SelectionIsValid returns False when no row or a Pendiente row is checked or the
+            ' check throws, so nothing is installed.
             If Not SelectionIsValid() Then Return
             Dim oFacturakServiceProxy As New CLS_FacturakServiceProxy
             oFacturakServiceProxy.ActiveService = oFacturakServiceProxy.FacturakServiceActive()
@@ -132,6 +132,10 @@ Public Class xFEC530130
     End Sub
     Private Function SelectionIsValid() As Boolean
         Try
+            If TempGridCheckMarksSelection.SelectedCount = 0 Then
+                MessageBox.Show("Seleccione al menos una plantilla.")
+                Exit Function
+            End If
             For i = 0 To TempGridCheckMarksSelection.SelectedCount - 1
                 If TempGridCheckMarksSelection.GetSelectedRow(i)("status") = 0 Then
                     MessageBox.Show("Se ha seleccionado una plantilla que no ha sido modificada por el servicio de soporte, favor de seleccionar únicamente los terminados en estatus Terminado.")
