@@ -308,4 +308,36 @@ Public Class ScreenJobsTests
             RemoveHandler Application.Idle, closer
         End Try
     End Sub
+    ' xFEC500210 (pre-invoices, Micros POS import) with two tickets in the input folder whose "M" line lacks its fields:
+    ' each goes to the Error folder, and the first does not stop the second.
+    <Fact>
+    Public Sub MicrosImport_UnreadableTicketsGoToErrorOneByOne()
+        Dim db = NewFacturakDatabase()
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "micros_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        IO.Directory.CreateDirectory(folder)
+        For Each name In {"a.tck", "b.tck"}
+            IO.File.WriteAllText(IO.Path.Combine(folder, name), "T|1|x|100|x|x|x|x|x|x|116" & vbCrLf & "M|1" & vbCrLf)
+        Next
+        Call New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book().VerifyBookStruct(LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces.CLS_GalbedexOnQBAL.GetBookStructure("LORVAVEX.MINETRA.Satelites.Facturak"), False)
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.Interfaces.CLS_GalbedexOnQBAL.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("DirectorioDeEntrada", folder, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto),
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("IVAPorcentaje", 16, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numero),
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("ISHPorcentaje", 0, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numero),
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Serie", "A", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto)}, Nothing, Server & db)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired AndAlso Not TypeOf f Is xFEC500210 Then f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC500210()
+                screen.Show()
+                Control(Of BarButtonItem)(screen, "bbtnImportMicrosPOS").PerformClick()
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Assert.Empty(IO.Directory.GetFiles(folder, "*.tck"))
+    End Sub
 End Class
