@@ -26,14 +26,14 @@ Public Class xFEC520010
         End If
 
 
-        ' Bounds include time of day: at 10:00 on the 10th, the earliest accepted is 10:00 on the
-        ' 7th.
+        ' Bounds include time of day, as stamping allows 72 hours: at 10:00 on the 10th, the
+        ' earliest accepted is 10:00 on the 7th, and the message names that time.
         If dtFecha > Now Then
             MessageBox.Show("La fecha de Facturación NO puede ser posterior al día de hoy.")
             ' Rejected dates reset the editor to now; the dialog stays open.
             Me.xdtpFecha.DateTime = Now
         ElseIf dtFecha < Now.AddHours(-72) Then
-            MessageBox.Show(String.Format("La fecha de Facturación NO puede ser anterior al dia {0}", Now.AddHours(-72).ToShortDateString))
+            MessageBox.Show(String.Format("La fecha de Facturación NO puede ser anterior al dia {0}", Now.AddHours(-72).ToString("g")))
             Me.xdtpFecha.DateTime = Now
         Else
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
