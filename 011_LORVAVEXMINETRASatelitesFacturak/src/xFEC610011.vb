@@ -240,8 +240,9 @@ Public Class xFEC610011
                                 newRow("ReceptorNombre") = .Receptor.nombre
                                 newRow("Serie") = .serie
                                 ' The Folio column is Integer, so a folio that cannot convert to
-                                ' Integer throws on assignment and ends the whole commit.
-                                newRow("Folio") = .folio
+                                ' Integer is left empty.
+                                Dim FolioValue As Integer
+                                If Integer.TryParse(Convert.ToString(.folio), FolioValue) Then newRow("Folio") = FolioValue
                                 newRow("Fecha") = .fecha
                                 newRow("Subtotal") = .subTotal
                                 newRow("Total") = .total
@@ -312,6 +313,7 @@ Public Class xFEC610011
             Cursor = Cursors.WaitCursor
             Try
                 Me.ValidateCFDForImport()
+                If ImportInComboBoxEdit.SelectedIndex < 0 Then Exit Sub
                 If ComprobantesGridCheckMarkSelection IsNot Nothing AndAlso ComprobantesGridCheckMarkSelection.SelectedCount > 0 Then
 
                     ' Reset on each click so the messages report only this run.
