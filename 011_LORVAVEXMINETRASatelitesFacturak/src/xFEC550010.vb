@@ -75,8 +75,9 @@ Public Class xFEC550010
             Try
                 If Me.IsReciboNET Then
                 Else
-                    Dim PdtesCancel As New xFEC600010
-                    PdtesCancel.ShowDialog()
+                    Using PdtesCancel As New xFEC600010
+                        PdtesCancel.ShowDialog()
+                    End Using
                 End If
                 ' The grid reloads after the dialog closes, so changes made there show up here.
                 Me.InitData()
