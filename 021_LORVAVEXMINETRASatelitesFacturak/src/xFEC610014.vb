@@ -995,6 +995,7 @@ Public Class xFEC610014
                 Me.XtraImportCFDGrid1.ValidateFilesGridView.MoveFirst()
 
                 Me.SplashScreenManager1.ShowWaitForm()
+                Try
                 Dim LastVisibleRow As Boolean = False
                 Dim i As Integer = 1
 
@@ -1073,7 +1074,7 @@ Public Class xFEC610014
                             ' Validation always leaves Imported at 0, so Import decides the final
                             ' state.
                             Row("Imported") = 0
-                            drFilaCFDFile("IsResultSent") = DBNull.Value
+                            Row("IsResultSent") = DBNull.Value
                             'Para tratar los acuses FTP
                             If CBool(Row("IsValid") AndAlso Me.ActivarFTP) Then
                                 Dim archivoXml As String = CStr(Row("CFDFileName"))
@@ -1092,7 +1093,7 @@ Public Class xFEC610014
                             Row("IsValid") = False
                             Row("ResultMessage") = ex.Message
                             Row("Imported") = 0
-                            drFilaCFDFile("IsResultSent") = DBNull.Value
+                            Row("IsResultSent") = DBNull.Value
                         End Try
                     End If
 
@@ -1128,7 +1129,9 @@ Public Class xFEC610014
                     Next
                     Me.XtraImportCFDGrid1.ValidatedFilesGridControl.RefreshDataSource()
                 End If
+                Finally
                 Me.SplashScreenManager1.CloseWaitForm()
+                End Try
             End If
         End If
 
@@ -1432,12 +1435,8 @@ Public Class xFEC610014
                 End Try
             End While
         Catch ex As Exception
-            If Me.m_AutoProcess Then
-                SaveLog($"Import: {ex.Message}")
-            Else
-                If Me.SplashScreenManager1.IsSplashFormVisible Then Me.SplashScreenManager1.CloseWaitForm()
-                MessageBox.Show($"Import: {ex.Message}")
-            End If
+            If Me.SplashScreenManager1.IsSplashFormVisible Then Me.SplashScreenManager1.CloseWaitForm()
+            Throw New Exception($"Import: {ex.Message}")
         End Try
 
         ' The wait form is closed here in its own Try so that a failure to close is ignored.
