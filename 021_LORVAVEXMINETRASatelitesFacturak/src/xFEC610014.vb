@@ -1534,19 +1534,19 @@ Public Class xFEC610014
 
                     For Each InputFile In InputFiles
 
-                        ' The apostrophe is removed before the path goes into the Select filter
-                        ' below. RenameFile takes the bare new name, not a full path.
-                        If InputFile.Contains("'") Then
+                        ' The apostrophe is removed from the file name; the folder keeps its
+                        ' name. RenameFile takes the bare new name, not a full path.
+                        If My.Computer.FileSystem.GetName(InputFile).Contains("'") Then
                             Dim oldFilName = My.Computer.FileSystem.GetName(InputFile)
                             Dim NewFilName = oldFilName.Replace("'", "")
                             My.Computer.FileSystem.RenameFile(InputFile, NewFilName)
-                            InputFile = InputFile.Replace("'", "")
+                            InputFile = IO.Path.Combine(IO.Path.GetDirectoryName(InputFile), NewFilName)
                         End If
 
                         Me.SplashScreenManager1.SetWaitFormCaption(String.Format("Cargando archivo {0} de {1}...", CounterFile, InputFiles.Length))
                         Me.SplashScreenManager1.SetWaitFormDescription(InputFile & "...")
 
-                        Dim FilterQuery As String = String.Format("{0}='{1}'", "CfdFileName", InputFile)
+                        Dim FilterQuery As String = String.Format("{0}='{1}'", "CfdFileName", InputFile.Replace("'", "''"))
 
                         Dim dtRows() As DataRow = Me.dtCFDIn.Select(FilterQuery)
                         ' Loading the same folder again does not add a file twice.
