@@ -855,6 +855,7 @@ Public Class xFEC610014
                 CFDWebServiceProxy.ActiveService = CFDWebServiceProxy.FacturakServiceActive()
                 XtraImportCFDGrid1.ValidateFilesGridView.MoveFirst()
                 SplashScreenManager1.ShowWaitForm()
+                Try
                 Dim isLastVisibleRow As Boolean = False
                 Dim rc As Integer = 1
                 ' Walks the grid by moving the focused row, not by looping over dtCFDIn, so rows
@@ -953,7 +954,7 @@ Public Class xFEC610014
 
                             drSource("Imported") = 0
 
-                            rCFDTmp("IsResultSent") = DBNull.Value
+                            drSource("IsResultSent") = DBNull.Value
 
                             If (CBool(drSource("IsValid"))) AndAlso (ActivarFTP) Then
                                 'Acciones de FTP
@@ -983,7 +984,7 @@ Public Class xFEC610014
                             drSource("IsValid") = False
                             drSource("ResultMessage") = ex.Message
                             drSource("Imported") = 0
-                            rCFDTmp("IsResultSent") = DBNull.Value
+                            drSource("IsResultSent") = DBNull.Value
                         End Try
                     End If
                     isLastVisibleRow = XtraImportCFDGrid1.ValidateFilesGridView.IsLastVisibleRow
@@ -1013,7 +1014,9 @@ Public Class xFEC610014
                     XtraImportCFDGrid1.ValidatedFilesGridControl.RefreshDataSource()
                 End If
 
+                Finally
                 SplashScreenManager1.CloseWaitForm()
+                End Try
 
             End If
         End If
@@ -1309,14 +1312,10 @@ Public Class xFEC610014
                 End Try
             Loop
         Catch ex As Exception
-            If m_AutoProcess Then
-                SaveLog(String.Format("Import: {0}", ex.Message))
-            Else
-                If SplashScreenManager1.IsSplashFormVisible Then
-                    SplashScreenManager1.CloseWaitForm()
-                End If
-                MessageBox.Show(String.Format("Import: {0}", ex.Message))
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
             End If
+            Throw New Exception(String.Format("Import: {0}", ex.Message))
         End Try
 
         Try
