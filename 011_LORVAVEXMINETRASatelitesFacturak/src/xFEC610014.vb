@@ -1376,14 +1376,14 @@ Public Class xFEC610014
                     Dim rc As Integer = 1
 
                     For Each FileNam As String In CFDFiles
-                        If FileNam.Contains("'") Then
+                        If My.Computer.FileSystem.GetName(FileNam).Contains("'") Then
                             Dim file = My.Computer.FileSystem.GetName(FileNam)
                             My.Computer.FileSystem.RenameFile(FileNam, file.Replace("'", ""))
-                            FileNam = FileNam.Replace("'", "")
+                            FileNam = IO.Path.Combine(IO.Path.GetDirectoryName(FileNam), file.Replace("'", ""))
                         End If
                         SplashScreenManager1.SetWaitFormCaption(String.Format("Cargando archivo {0} de {1}...", rc, CFDFiles.Length))
                         SplashScreenManager1.SetWaitFormDescription(FileNam & "...")
-                        Dim vFilter As String = String.Format("{0}='{1}'", "CfdFileName", FileNam)
+                        Dim vFilter As String = String.Format("{0}='{1}'", "CfdFileName", FileNam.Replace("'", "''"))
                         Dim FilterResult As DataRow() = dtCFDIn.[Select](vFilter)
                         ' A file already in the table, matched on CfdFileName after apostrophes
                         ' are removed, is not added again. This is why the same folder can be
