@@ -947,7 +947,7 @@ Public Class xFEC610015
                         '-------
                         'Indica que no ha sido importado
                         r("Imported") = 0
-                        dr("IsResultSent") = DBNull.Value
+                        r("IsResultSent") = DBNull.Value
 
                         ' Only valid rows are copied, and only when ActivarFTP is set. The target
                         ' is <XML folder>\FTP\<EmisorRFC>, so C:\in\A1.xml goes to
@@ -976,7 +976,7 @@ Public Class xFEC610015
                         r("ResultMessage") = gEx.Message
                         'Indica que no ha sido importado
                         r("Imported") = 0
-                        dr("IsResultSent") = DBNull.Value
+                        r("IsResultSent") = DBNull.Value
                     End Try
 
                 End If
