@@ -869,6 +869,7 @@ Public Class xFEC610015
             XtraImportCFDGrid1.ValidateFilesGridView.MoveFirst()
 
             SplashScreenManager1.ShowWaitForm()
+            Try
 
             Dim IsLast As Boolean = False
             Dim rowIndex As Integer = 1
@@ -1003,7 +1004,9 @@ Public Class xFEC610015
                 XtraImportCFDGrid1.ValidatedFilesGridControl.RefreshDataSource()
 
             End If
+            Finally
             SplashScreenManager1.CloseWaitForm()
+            End Try
 
         End If
 
