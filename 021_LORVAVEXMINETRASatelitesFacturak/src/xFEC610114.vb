@@ -202,7 +202,7 @@ Public Class xFEC610114
             For Each filePath As String In OpenFiles
                 'Nombre Muy largo
                 If filePath.Length > 250 Then
-                    Dim NewFileName = filePath.Substring(0, 150) & filePath.Substring(filePath.Length - 4, 4)
+                    Dim NewFileName = filePath.Substring(0, Math.Max(150, System.IO.Path.GetDirectoryName(filePath).Length + 2)) & filePath.Substring(filePath.Length - 4, 4)
                     If Not New System.IO.FileInfo(NewFileName).Exists Then
                         System.IO.File.Move(filePath, NewFileName)
                         filePath = NewFileName
@@ -878,6 +878,7 @@ Public Class xFEC610114
 
             XtraImportCFDGrid1.ValidateFilesGridView.MoveFirst() 'Mueve al inicio
             SplashScreenManager1.ShowWaitForm() 'Muestra mensaje Cargando
+            Try
             Dim GridIsLastVisibleRow As Boolean = False
             Dim NumCFD As Integer = 1
             ' Rows are visited by moving the grid focus. Only rows visible in the view are
@@ -1009,8 +1010,9 @@ Public Class xFEC610114
                 XtraImportCFDGrid1.ValidatedFilesGridControl.RefreshDataSource()
             End If
 
-            ' The wait form is closed only here, after the whole walk.
+            Finally
             SplashScreenManager1.CloseWaitForm() 'Oculta mensaje de cargando
+            End Try
         End If
 
     End Sub
