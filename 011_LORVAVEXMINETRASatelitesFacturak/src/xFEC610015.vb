@@ -748,6 +748,7 @@ Public Class xFEC610015
                 ProyService.ActiveService = ProyService.FacturakServiceActive()
                 XtraImportCFDGrid1.ValidateFilesGridView.MoveFirst()
                 SplashScreenManager1.ShowWaitForm()
+                Try
                 Dim IsLastRow As Boolean = False
                 Dim RowIndex As Integer = 1
                 While (Not IsLastRow)
@@ -880,7 +881,9 @@ Public Class xFEC610015
                 End If
 
 
+                Finally
                 SplashScreenManager1.CloseWaitForm()
+                End Try
             End If
         End If
     End Sub
