@@ -30,8 +30,7 @@ Public Class xFEC560010
     Private Sub bbtnGenerarArchivo_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnGenerarArchivo.ItemClick
         Try
 
-            m_anio = CInt(benumAnio.EditValue)
-            m_mes = GetMesNumber(becmbMes.EditValue.ToString)
+            ' Year and month are those of the last query that filled the grid.
             ' DataSource stays empty until Consultar has run, so this is the test for a finished
             ' query.
             If CType(GridControl1.DataSource, DataView) IsNot Nothing Then
@@ -92,6 +91,7 @@ Public Class xFEC560010
 
             m_anio = CInt(benumAnio.EditValue)
             m_mes = GetMesNumber(becmbMes.EditValue.ToString)
+            GridControl1.DataSource = Nothing
 
             Me.Text = String.Format("Reporte mensual SAT [{0}]", becmbMes.EditValue.ToString)
 
