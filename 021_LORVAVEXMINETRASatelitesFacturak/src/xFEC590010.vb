@@ -218,6 +218,7 @@ Public Class xFEC590010
                             serieDocInfo = (New CLS_SerieBAL).GetSeriesBySerie(serieActual)
                             ComprobanteInfo = comprobantebal.GetComprobanteBySerieFolio(documentor.FolioSeries, documentor.FolioNumber)
                             OperacionInfo = OperacionBAL.GetOperacion(serieDocInfo, ComprobanteInfo.OperationId)
+                            ValidateTotalNotasCredito(ComprobanteInfo, documentor)
                             OperacionInfo.Id = 0
                             OperacionInfo.FolioNumber = 0
                             OperacionInfo.Serie = (New CLS_SerieBAL).GetSeriesBySerie(SerieLabelControl_1.Text)
@@ -519,19 +520,26 @@ Public Class xFEC590010
             Dim ComprobanteRelacionDAL As New CLS_DocumentoRelacionBAL
             dr.Clear()
             dr = ComprobanteRelacionDAL.GetDocumentoRelacionTable(SerieInfo.BookId, OperationId)
+            MetodoPagoList.Clear()
 
             For Each DocumentoRelacional As CLS_DocumentoRelacionInfo In dr
                 DocumentoRelacional.IVA /= DocumentoRelacional.Paridad
                 DocumentoRelacional.SubTotal /= DocumentoRelacional.Paridad
                 DocumentoRelacional.Total /= DocumentoRelacional.Paridad
                 DocumentoRelacional.Monto /= CType(TipoCambioTextEdit.Text, Double)
+                Dim serieDocInfo As CLS_SerieInfo = (New CLS_SerieBAL).GetSeriesBySerie(DocumentoRelacional.FolioSeries)
+                Dim ComprobanteInfo As CLS_ComprobanteInfo = (New CLS_ComprobanteBAL).GetComprobanteBySerieFolio(DocumentoRelacional.FolioSeries, DocumentoRelacional.FolioNumber)
+                MetodoPagoList.Add((New CLS_OperacionBAL).GetOperacionByComprobante(serieDocInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId).MetodoPago)
             Next
 
             Return True
 
 
         Catch ex As Exception
-
+            dr = New List(Of CLS_DocumentoRelacionInfo)
+            MetodoPagoList.Clear()
+            MessageBox.Show("LoadDocumentosRelacionados: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         End Try
     End Function
     Private Function CheckFactura() As Boolean
@@ -562,7 +570,6 @@ Public Class xFEC590010
             Dim OperacionBAL As New CLS_OperacionBAL
             Dim OperacionInfo As CLS_OperacionInfo = OperacionBAL.GetOperacionByComprobante(serieDocInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
             MetodoPago = OperacionInfo.MetodoPago
-            MetodoPagoList.Add(OperacionInfo.MetodoPago)
 
             Dim tc As CLS_TipoComprobanteInfo = (New CLS_TipoComprobanteBAL).GetTipoComprobante(serieDocInfo.OperationType)
 
@@ -688,6 +695,7 @@ Public Class xFEC590010
                 DocumentoInfo.TipoRelacion = TipoRelacionLookUpEdit.EditValue
                 DocumentoInfo.Saldo = CType(PolizaPBAL.GetSaldoFactura(ClienteInfo.CveCtaContable, SerieTextEdit.Text, FolioTextEdit.Text), Double)
                 dr.Add(DocumentoInfo)
+                MetodoPagoList.Add(OperacionInfo.MetodoPago)
                 If (dr.Count = 1) Then
                     If DocumentoInfo.Moneda <> MonedaLookUpEdit.Text Then
                         If DocumentoInfo.Moneda <> "MXN" Then
@@ -728,6 +736,7 @@ Public Class xFEC590010
                             If dr(x).ComprobanteBookId = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), CLS_DocumentoRelacionInfo).ComprobanteBookId And dr(x).ComprobanteId = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), CLS_DocumentoRelacionInfo).ComprobanteId Then
                                 SubtotalCalculado -= dr(x).Monto
                                 dr.RemoveAt(x)
+                                MetodoPagoList.RemoveAt(x)
                                 SubTotalLabelControl_1.Text = SubtotalCalculado
                                 Exit For
                             End If
@@ -741,7 +750,8 @@ Public Class xFEC590010
                 RFCLabelControl_1.Text = ""
             End If
         Catch ex As Exception
-
+            MessageBox.Show("DelSimpleButton_Click: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            InitData()
         End Try
 
     End Sub
@@ -890,10 +900,10 @@ Public Class xFEC590010
                 If Paridad > 1 Then
                     Total *= Paridad
                 End If
-                If MontoPagado > saldo And MetodoPagoList.Item(rowHandle) = "PPD" Then
+                If MontoPagado > saldo And MetodoPagoList.Item(view.GetDataSourceRowIndex(rowHandle)) = "PPD" Then
                     MessageBox.Show($"El monto no puede ser mayor al total de la factura, agregue una cantidad menor")
                     Exit Sub
-                ElseIf MontoPagado > Total And MetodoPagoList.Item(rowHandle) = "PUE" Then
+                ElseIf MontoPagado > Total And MetodoPagoList.Item(view.GetDataSourceRowIndex(rowHandle)) = "PUE" Then
                     MessageBox.Show($"El monto no puede ser mayor al total de la factura, agregue una cantidad menor")
                     Exit Sub
                 End If
