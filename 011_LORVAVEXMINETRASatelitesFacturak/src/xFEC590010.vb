@@ -544,7 +544,9 @@ Public Class xFEC590010
             Next
             LoadDocumentosRelacionados = True
         Catch ex As Exception
-
+            dr = New List(Of CLS_DocumentoRelacionInfo)
+            MessageBox.Show("LoadDocumentosRelacionados: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         End Try
 
     End Function
@@ -735,7 +737,8 @@ Public Class xFEC590010
                 RFCLabelControl_1.Text = ""
             End If
         Catch ex As Exception
-
+            MessageBox.Show("DelSimpleButton_Click: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            InitData()
         End Try
 
     End Sub
