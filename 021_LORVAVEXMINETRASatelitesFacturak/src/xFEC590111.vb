@@ -184,10 +184,7 @@ Public Class xFEC590111
             operacion.UUIDCFDIRelacionado = ""
             operacion.TipoRelacionCFDIRelacionado = ""
 
-            ' Every existing relation of this operation is removed before the ticked rows are
-            ' written, so unticked rows disappear. If a later step throws, the catch only shows a
-            ' message.
-            documentoRelacionBal.Delete(SerieInfo.BookId, Me.OperationId)
+            Dim relacionesNuevas As New List(Of CLS_DocumentoRelacionInfo)
 
             If TempGridCheckMarksSelection.SelectedCount > 0 Then
                 For x As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
@@ -233,7 +230,7 @@ Public Class xFEC590111
 
                     End With
 
-                    documentoRelacionBal.Save(documentoRelacionInfo)
+                    relacionesNuevas.Add(documentoRelacionInfo)
 
                 Next
 
@@ -242,6 +239,14 @@ Public Class xFEC590111
                 ' Set only when at least one row is ticked; otherwise the loaded value is kept.
                 operacion.GenNotaAnticipo = If(GeneraNotaCheckEdit.Checked, True, False)
             End If
+
+            ' Every existing relation of this operation is removed before the ticked rows are
+            ' written, so unticked rows disappear. The voucher lookups run first, so a failed
+            ' lookup leaves the stored relations as they were.
+            documentoRelacionBal.Delete(SerieInfo.BookId, Me.OperationId)
+            For Each relacionNueva As CLS_DocumentoRelacionInfo In relacionesNuevas
+                documentoRelacionBal.Save(relacionNueva)
+            Next
 
             ' IdPrefactura equals OperationId here, so a new form with OperationId 0 saves nothing
             ' but still shows the success message.
@@ -395,6 +400,8 @@ Public Class xFEC590111
             System.Windows.Forms.Application.DoEvents()
             Return True
         Catch ex As Exception
+            MessageBox.Show(String.Format("Problemas al cargar Documentos: {0}.", ex.Message), "Informacion", MessageBoxButtons.OK)
+            Return False
         End Try
     End Function
 
