@@ -108,11 +108,7 @@ Public Class xFEC590111
             UpdInfo.UUIDCFDIRelacionado = ""
             UpdInfo.TipoRelacionCFDIRelacionado = ""
 
-            balDocumentoRelacion = New CLS_DocumentoRelacionBAL
-            ' All links stored for this operation are deleted first, so the selected rows replace
-            ' them. With no row selected the operation keeps the empty UUID and relation type set
-            ' above.
-            balDocumentoRelacion.Delete(SerieInfo.BookId, CInt(OperationId))
+            Dim relacionesNuevas As New List(Of CLS_DocumentoRelacionInfo)
 
             If TempGridCheckMarksSelection.SelectedCount > 0 Then
                 For i = 0 To TempGridCheckMarksSelection.SelectedCount - 1
@@ -146,12 +142,21 @@ Public Class xFEC590111
                     infododr.UUID = infoComprobante.UUID
                     infododr.TipoRelacion = CStr(TipoRelacionLookUpEdit.EditValue)
                     infododr.Monto = CDbl(Monto)
-                    balDocumentoRelacion.Save(infododr)
+                    relacionesNuevas.Add(infododr)
                 Next
                 UpdInfo.UUIDCFDIRelacionado = uuids
                 UpdInfo.TipoRelacionCFDIRelacionado = If(String.IsNullOrEmpty(uuids), "", TipoRelacion)
                 UpdInfo.GenNotaAnticipo = CBool(If(GeneraNotaCheckEdit.Checked, 1, 0))
             End If
+            ' All links stored for this operation are deleted, so the selected rows replace them.
+            ' The voucher lookups run first, so a failed lookup leaves the stored links as they
+            ' were. With no row selected the operation keeps the empty UUID and relation type set
+            ' above.
+            balDocumentoRelacion = New CLS_DocumentoRelacionBAL
+            balDocumentoRelacion.Delete(SerieInfo.BookId, CInt(OperationId))
+            For Each relacionNueva As CLS_DocumentoRelacionInfo In relacionesNuevas
+                balDocumentoRelacion.Save(relacionNueva)
+            Next
             ' IdPrefactura was copied from OperationId, so nothing is written to the operation
             ' when OperationId is 0 or less.
             If IdPrefactura > 0 Then
@@ -169,7 +174,7 @@ Public Class xFEC590111
 
     ''' <summary>
     ''' Fills the grid with this receptor's advance invoices and their balances. Any exception is
-    ''' swallowed and the function then returns False.
+    ''' shown and the function then returns False.
     ''' </summary>
     Public Function InitData() As Boolean
         Try
@@ -256,6 +261,8 @@ Public Class xFEC590111
 
             Return True
         Catch ex As System.Exception
+            MessageBox.Show($"Problemas al cargar Documentos: {ex.Message}.", "Informacion", MessageBoxButtons.OK)
+            Return False
         End Try
     End Function
 
