@@ -114,9 +114,7 @@ Public Class xFEC590110
             oOperacionInfo.UUIDCFDIRelacionado = ""
             oOperacionInfo.TipoRelacionCFDIRelacionado = ""
 
-            ' Existing links are removed first and only the ticked rows are written back, so
-            ' unticking every row leaves the operation with no links.
-            oDocuBal.Delete(SerieInfo.BookId, OperationId)
+            Dim relacionesNuevas As New List(Of CLS_DocumentoRelacionInfo)
 
             If TempGridCheckMarksSelection.SelectedCount > 0 Then
                 For i As Int32 = 0 To TempGridCheckMarksSelection.SelectedCount - 1
@@ -130,7 +128,6 @@ Public Class xFEC590110
                     Dim oSerieInfo As CLS_SerieInfo = (New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL).GetSeriesBySerie(folioSerie)
                     Dim oComprob As CLS_ComprobanteInfo = oCompBal.GetComprobanteBySerieFolio(folioSerie, ifolio)
 
-                    Dim oDRBAL As New CLS_DocumentoRelacionBAL
                     Dim oDRInfo As New CLS_DocumentoRelacionInfo
 
                     oDRInfo.ComprobanteBookId = oComprob.ComprobanteBookId
@@ -151,13 +148,21 @@ Public Class xFEC590110
                     oDRInfo.UUID = oComprob.UUID
                     oDRInfo.TipoRelacion = TipoRelacionLookUpEdit.EditValue
                     oDRInfo.Monto = Monto
-                    oDRBAL.Save(oDRInfo)
+                    relacionesNuevas.Add(oDRInfo)
                 Next
 
                 oOperacionInfo.UUIDCFDIRelacionado = stringUUIDs
                 ' The relation type is stored only when at least one UUID was collected.
                 oOperacionInfo.TipoRelacionCFDIRelacionado = IIf(String.IsNullOrEmpty(stringUUIDs), "", tipoRelacion)
             End If
+
+            ' Existing links are removed and only the ticked rows are written back, so unticking
+            ' every row leaves the operation with no links. The voucher lookups run first, so a
+            ' failed lookup leaves the stored links as they were.
+            oDocuBal.Delete(SerieInfo.BookId, OperationId)
+            For Each relacionNueva As CLS_DocumentoRelacionInfo In relacionesNuevas
+                oDocuBal.Save(relacionNueva)
+            Next
 
             ' The links above are written even when this is skipped; only the operation record
             ' depends on a positive id.
