@@ -105,10 +105,7 @@ Public Class xFEC590110
             _CLS_OperacionInfo.Id = IdPrefactura
             _CLS_OperacionInfo.UUIDCFDIRelacionado = ""
             _CLS_OperacionInfo.TipoRelacionCFDIRelacionado = ""
-            ' Existing relations for this operation are removed first and the checked rows are
-            ' saved again. With nothing checked, the operation keeps no relations and both
-            ' relation fields stay empty.
-            _CLS_DocumentoRelacionBAL.Delete(SerieInfo.BookId, OperationId)
+            Dim relacionesNuevas As New List(Of CLS_DocumentoRelacionInfo)
             If TempGridCheckMarksSelection.SelectedCount > 0 Then
                 For X As Integer = 0 To TempGridCheckMarksSelection.SelectedCount - 1
                     Dim Folio As Integer = TryCast(TempGridCheckMarksSelection.GetSelectedRow(X), DataRowView)("FolioNumber")
@@ -123,7 +120,6 @@ Public Class xFEC590110
                     _CLS_ComprobanteInfo = New CLS_ComprobanteInfo
                     _CLS_ComprobanteInfo = _CLS_ComprobanteBAL.GetComprobanteBySerieFolio(Serie, Folio)
                     'Save DocumentoRelacion
-                    Dim _DocumentoRelacionBAL As New CLS_DocumentoRelacionBAL
                     Dim _CLS_DocumentoRelacionInfo As New CLS_DocumentoRelacionInfo
                     _CLS_DocumentoRelacionInfo.ComprobanteBookId = _CLS_ComprobanteInfo.ComprobanteBookId
                     _CLS_DocumentoRelacionInfo.ComprobanteId = _CLS_ComprobanteInfo.Id
@@ -143,12 +139,20 @@ Public Class xFEC590110
                     _CLS_DocumentoRelacionInfo.UUID = _CLS_ComprobanteInfo.UUID
                     _CLS_DocumentoRelacionInfo.TipoRelacion = TipoRelacionLookUpEdit.EditValue
                     _CLS_DocumentoRelacionInfo.Monto = Monto
-                    _DocumentoRelacionBAL.Save(_CLS_DocumentoRelacionInfo)
+                    relacionesNuevas.Add(_CLS_DocumentoRelacionInfo)
                 Next
                 _CLS_OperacionInfo.UUIDCFDIRelacionado = UUIDCFDIRelacionado
                 ' The relation type is stored only when at least one UUID was collected.
                 _CLS_OperacionInfo.TipoRelacionCFDIRelacionado = If(String.IsNullOrEmpty(UUIDCFDIRelacionado), "", TipoRelacionCFDIRelacionado)
             End If
+            ' Existing relations for this operation are removed and the checked rows are saved
+            ' again. With nothing checked, the operation keeps no relations and both relation
+            ' fields stay empty. The voucher lookups run first, so a failed lookup leaves the
+            ' stored relations as they were.
+            _CLS_DocumentoRelacionBAL.Delete(SerieInfo.BookId, OperationId)
+            For Each relacionNueva As CLS_DocumentoRelacionInfo In relacionesNuevas
+                _CLS_DocumentoRelacionBAL.Save(relacionNueva)
+            Next
 
             ' IdPrefactura equals OperationId here. The operation is saved only when it is
             ' positive, although the relation rows above are written either way.
