@@ -527,7 +527,7 @@ Public Class xFEC610013
             Else
                 ' In auto process no dialog can be answered, so the error goes to the Windows
                 ' Application event log instead.
-                CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Information, "Application")
+                CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
