@@ -546,7 +546,7 @@ Public Class xFEC610013
             If Not m_AutoProcess Then
                 MessageBox.Show($"SendReportToAdministrator: {ex.Message}")
             Else
-                CLS_EventLog.WriteToEventLog($"[Valida.NET: {ex.Message}]", "Minetra", EventLogEntryType.Information, "Application")
+                CLS_EventLog.WriteToEventLog($"[Valida.NET: {ex.Message}]", "Minetra", EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
