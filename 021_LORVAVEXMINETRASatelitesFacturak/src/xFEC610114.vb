@@ -784,7 +784,7 @@ Public Class xFEC610114
             If Not m_AutoProcess Then
                 MessageBox.Show(String.Format("SendReportToAdministrator: {0}", ex.Message))
             Else
-                CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", System.Diagnostics.EventLogEntryType.Information, "Application")
+                CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", System.Diagnostics.EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
