@@ -621,12 +621,12 @@ Public Class xCUS010010
                 End If
             End If
         Catch ex As Exception
-            ' In AutoProcess, errors go to the Windows Application event log as Information
+            ' In AutoProcess, errors go to the Windows Application event log as Error
             ' entries under source "Minetra". The supplier sender drops them silently.
             If Not AutoProcess Then
                 MessageBox.Show(String.Format("SendReportToAdministrator: {0}", ex.Message))
             Else
-                CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Information, "Application")
+                CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
