@@ -593,8 +593,8 @@ Public Class xCUS010010
                 MessageBox.Show(String.Format("SendReportToAdministrator: {0}", ex.Message))
             Else
                 ' In auto-process mode failures go to the Windows Application event log as
-                ' Information entries.
-                LORVAVEX.EVRERA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Information, "Application")
+                ' Error entries.
+                LORVAVEX.EVRERA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("[Valida.NET: {0}]", ex.Message), "Minetra", EventLogEntryType.Error, "Application")
             End If
         End Try
     End Sub
