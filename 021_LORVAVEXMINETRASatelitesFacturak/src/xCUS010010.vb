@@ -809,7 +809,7 @@ Public Class xCUS010010
                             ' senders. A validated row therefore counts toward responses even
                             ' before any import.
                             dr("Imported") = 0
-                            TempRow("IsResultSent") = DBNull.Value
+                            dr("IsResultSent") = DBNull.Value
 
                             If CBool(dr("IsValid")) AndAlso ActivarFTP Then
 
@@ -849,7 +849,7 @@ Public Class xCUS010010
                             dr("IsValid") = False
                             dr("ResultMessage") = ex.Message
                             dr("Imported") = 0
-                            TempRow("IsResultSent") = DBNull.Value
+                            dr("IsResultSent") = DBNull.Value
                         End Try
                     End If
 
