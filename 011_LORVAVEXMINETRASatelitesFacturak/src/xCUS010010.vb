@@ -750,7 +750,7 @@ Public Class xCUS010010
                             End If
 
                             drDoc("Imported") = 0
-                            drDocs("IsResultSent") = DBNull.Value
+                            drDoc("IsResultSent") = DBNull.Value
                             If CType(drDoc("IsValid"), Boolean) = True AndAlso ActivarFTP Then
 
                                 Dim File As String = CType(drDoc("CFDFileName"), String)
@@ -781,7 +781,7 @@ Public Class xCUS010010
                             drDoc("IsValid") = False
                             drDoc("ResultMessage") = ex.Message
                             drDoc("Imported") = 0
-                            drDocs("IsResultSent") = DBNull.Value
+                            drDoc("IsResultSent") = DBNull.Value
                         End Try
                     End If
                     FromFirst = XtraImportCFDGrid1.ValidateFilesGridView.IsLastVisibleRow
