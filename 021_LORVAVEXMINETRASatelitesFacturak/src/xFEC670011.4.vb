@@ -538,8 +538,11 @@ Partial Public Class xFEC670011
             GeneralConfigInfo.AppendTaxAlways = AppendTaxAlwaysCheckEdit.Checked
 
             GeneralConfigInfo.CierreDiarioActivo = CierresDiariosCheckEdit.Checked
-            ' CInt throws on empty or non-numeric text, which aborts the rest of this method.
-            GeneralConfigInfo.IdProjectHistorial = CInt(IdProyectoHistrorialButtonEdit.Text)
+            ' Empty or non-numeric text leaves the stored value as it was.
+            Dim idProyectoHistorial As Integer
+            If Integer.TryParse(IdProyectoHistrorialButtonEdit.Text, idProyectoHistorial) Then
+                GeneralConfigInfo.IdProjectHistorial = idProyectoHistorial
+            End If
 
             ' This only disables the editor. Nothing here enables it again when daily closings
             ' are turned on.
