@@ -415,9 +415,11 @@ Partial Public Class xFEC670011
             GeneralConfigInfo.AppendTaxAlways = AppendTaxAlwaysCheckEdit.Checked
 
             GeneralConfigInfo.CierreDiarioActivo = CierresDiariosCheckEdit.Checked
-            ' CInt throws on empty or non-numeric text, and the assignments after it are then
-            ' skipped.
-            GeneralConfigInfo.IdProjectHistorial = CInt(IdProyectoHistrorialButtonEdit.Text)
+            ' Empty or non-numeric text leaves the stored value as it was.
+            Dim idProyectoHistorial As Integer
+            If Integer.TryParse(IdProyectoHistrorialButtonEdit.Text, idProyectoHistorial) Then
+                GeneralConfigInfo.IdProjectHistorial = idProyectoHistorial
+            End If
             ' This only disables the editor and never enables it again.
             If CierresDiariosCheckEdit.Checked = False Then
                 IdProyectoHistrorialButtonEdit.Enabled = False
