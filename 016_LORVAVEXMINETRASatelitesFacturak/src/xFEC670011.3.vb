@@ -508,9 +508,12 @@ Partial Public Class xFEC670011
 
 
       GeneralConfigInfo.CierreDiarioActivo = CierresDiariosCheckEdit.Checked
-      ' CInt throws on an empty or non-numeric id. A failure anywhere in this Try skips the
-      ' remaining assignments, shows the error and returns normally, so the save continues.
-      GeneralConfigInfo.IdProjectHistorial = CInt(IdProyectoHistrorialButtonEdit.Text)
+      ' An empty or non-numeric id leaves the stored value as it was. A failure anywhere in
+      ' this Try skips the remaining assignments, shows the error and returns normally.
+      Dim idProyectoHistorial As Integer
+      If Integer.TryParse(IdProyectoHistrorialButtonEdit.Text, idProyectoHistorial) Then
+        GeneralConfigInfo.IdProjectHistorial = idProyectoHistorial
+      End If
       ' With daily closing off, the history project field is disabled after its value has been
       ' stored.
       If CierresDiariosCheckEdit.Checked = False Then
