@@ -51,11 +51,11 @@ Public Class xFEC670012
             SendResultsToSuppliersCheckEdit.DataBindings.Add("Checked", gInterfaseBetaConfig, "SendResultsToSuppliers")
 
             ' Errors here are rethrown and end up in the catch below as a message box. The form
-            ' still opens, unless the general configuration itself could not be loaded.
+            ' still opens, unless the general or interface configuration could not be loaded.
             LoadCompanyInformation()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            If GeneralConfigInfo Is Nothing Then
+            If GeneralConfigInfo Is Nothing OrElse gInterfaseBetaConfig Is Nothing Then
                 Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
             End If
         End Try
@@ -66,6 +66,8 @@ Public Class xFEC670012
     ''' not saved either.
     ''' </summary>
     Private Sub GeneralConfigWizardPage_PageCommit(sender As Object, e As EventArgs) Handles GeneralConfigWizardPage.PageCommit
+        EndCurrentEdit()
+        EndControlCurrentEdit(Me.EmailForResultsTextEdit, "Text")
         Dim facturakBusinesLayer As New CLS_GeneralConfigBAL()
         facturakBusinesLayer.Save(GeneralConfigInfo)
 
