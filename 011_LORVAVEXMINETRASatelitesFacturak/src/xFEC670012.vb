@@ -65,16 +65,18 @@ Public Class xFEC670012
             LoadCompanyInformation()
 
         Catch ex As Exception
-            ' A failure is reported. When the general configuration itself could not be loaded,
-            ' the form is closed, as there is nothing to edit or save.
+            ' A failure is reported. When the general or interface configuration could not be
+            ' loaded, the form is closed, as there is nothing to edit or save.
             MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            If GeneralConfigInfo Is Nothing Then
+            If GeneralConfigInfo Is Nothing OrElse gInterfaseBetaConfig Is Nothing Then
                 Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
             End If
         End Try
     End Sub
 
     Private Sub GeneralConfigWizardPage_PageCommit(sender As Object, e As EventArgs) Handles GeneralConfigWizardPage.PageCommit
+        EndCurrentEdit()
+        EndControlCurrentEdit(EmailForResultsTextEdit, "Text")
         Dim _ClsGeneralConfigBAL As New CLS_GeneralConfigBAL
         'guardamos los datos de configuracion general
         _ClsGeneralConfigBAL.Save(GeneralConfigInfo)
