@@ -340,4 +340,31 @@ Public Class ScreenJobsTests
         End Try
         Assert.Empty(IO.Directory.GetFiles(folder, "*.tck"))
     End Sub
+
+    ' xFEC670011 (general settings) with the history project field left empty: the fields after it are still taken, so
+    ' the save does not store stale values.
+    <Fact>
+    Public Sub GeneralSettings_EmptyHistoryProject_LaterFieldsStillTaken()
+        NewFacturakDatabase()
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             boxes.Add(Convert.ToString(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC670011()
+                screen.Show()
+                GetType(xFEC670011).GetMethod("xFEC670011_Activated", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, {screen, EventArgs.Empty})
+                Control(Of ButtonEdit)(screen, "IdProyectoHistrorialButtonEdit").Text = ""
+                Control(Of TextEdit)(screen, "CorreosPagoTextEdit").Text = "pagos@example.com"
+                GetType(xFEC670011).GetMethod("EndCurrentEdit", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, Nothing)
+                Dim info = GetType(xFEC670011).GetField("GeneralConfigInfo", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(screen)
+                Assert.Equal("pagos@example.com", CStr(CallByName(info, "CorreosPago", CallType.Get)))
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+    End Sub
 End Class
