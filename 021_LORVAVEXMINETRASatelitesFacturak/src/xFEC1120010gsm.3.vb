@@ -170,7 +170,7 @@ Partial Public Class xFEC1120010gsm
 
             ValidarMoneda(MonedaButtonEdit.EditValue)
 
-            CuentaPagoButtonEdit.Text = ""
+            If dtAccounts Is Nothing OrElse dtAccounts.Rows.Count <> 1 Then CuentaPagoButtonEdit.Text = ""
 
             'Se revisa la moneda, si es mexicana el tipo de cambio es 1 y no es necesario
             If MonedaButtonEdit.Text = "MXN" Then
@@ -457,8 +457,8 @@ Partial Public Class xFEC1120010gsm
             TipoCambioTextEdit.Text = ""
             TipoCambioTextEdit.Enabled = False
         Else
-            TipoCambioTextEdit.Focus()
             TipoCambioTextEdit.Enabled = True
+            TipoCambioTextEdit.Focus()
         End If
 
         ' Only the first document row is checked, so all rows are assumed to share its currency.
