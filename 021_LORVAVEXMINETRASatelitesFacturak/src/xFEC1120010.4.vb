@@ -162,7 +162,7 @@ Partial Public Class xFEC1120010
                     Throw New Exception("Si el valor de MetodoDePagoDR es PPD (Pago en parcialidades) se deben registrar los atributos NumParcialidad, ImpSaldoAnt e ImpSaldoInsoluto.")
                 End If
 
-                If Convert.ToDouble(dr("ImpPagado")) = 0 Then
+                If Convert.ToDouble(dr("ImpPagado")) <= 0 Then
                     DocumentosGridView.FocusedRowHandle = i
                     DocumentosGridView.FocusedColumn = DocumentosGridView.VisibleColumns.Item(8)
                     DocumentosGridView.ShowEditor()
