@@ -198,10 +198,9 @@ Partial Public Class xFEC1120110
             Else
                 Dim FechaPago As DateTime = CType(FechaPagoTextEdit.EditValue, DateTime)
                 Dim FechaActual As New DateTime(Now.Year, Now.Month, Now.Day, 0, 0, 0) 'Con esto nos aseguramos que la fecha actual no tiene HORA
-                ' FechaActual is today at midnight, so the limit is tomorrow at 00:00. A date of
-                ' tomorrow with no time passes, but any later moment fails. The message shows the
-                ' current time rather than that limit.
-                If FechaPago > FechaActual.AddDays(1) Then
+                ' FechaActual is today at midnight, so the limit is tomorrow at 00:00, which already
+                ' fails. The message shows the current time rather than that limit.
+                If FechaPago >= FechaActual.AddDays(1) Then
                     FechaPagoTextEdit.Focus()
                     Throw New Exception(String.Format("La fecha de pago no puede ser mayor a la fecha de hoy. [{0}] es mayor a [{1}].", FechaPagoTextEdit.Text, Now.ToString("yyyy-MM-ddTHH:mm:ss")))
                 End If
@@ -300,7 +299,7 @@ Partial Public Class xFEC1120110
                     DocumentosGridView.ShowEditor()
                     Throw New Exception("Si el valor de MetodoDePagoDR es PPD (Pago en parcialidades) se deben registrar los atributos NumParcialidad, ImpSaldoAnt e ImpSaldoInsoluto.")
 
-                ElseIf Convert.ToDouble(Renglon("ImpPagado")) = 0 Then
+                ElseIf Convert.ToDouble(Renglon("ImpPagado")) <= 0 Then
                     DocumentosGridView.FocusedRowHandle = i
                     If gGeneralConfig.TipoPagoClientes = eTipoClientePago.Propina Then
                         DocumentosGridView.FocusedColumn = DocumentosGridView.VisibleColumns(9)
