@@ -309,6 +309,8 @@ Partial Public Class xFEC1120010
 
         Idx = Me.DocumentosGridView.FocusedRowHandle
 
+        If Not CType(sender, DevExpress.XtraEditors.CheckEdit).Checked Then Exit Sub
+
         ' At least one document must remain, so the last row can never be deleted from the grid.
         If Me.DocumentosGridView.RowCount > 1 Then
             If DialogResult.Yes = MessageBox.Show(String.Format("¿Desea eliminar el comprobante con Folio [{0}]?",
