@@ -311,7 +311,7 @@ Partial Public Class xFEC1120010
         For i As Integer = 0 To DocumentosGridView.DataRowCount - 1
             Dim dr As DataRow = DocumentosGridView.GetDataRow(i)
 
-            If 0 <> String.Compare(divisa, CType(DocumentosGridView.GetRowCellValue(i, MonedaDRGridColumn), String), True) AndAlso String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(i, TipoCambioDRGridColumn)) Then
+            If 0 <> String.Compare(divisa, CType(DocumentosGridView.GetRowCellValue(i, MonedaDRGridColumn), String), True) AndAlso String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(i, TipoCambioDRGridColumn))) Then
                 ' The error is set on the column, not the cell, and stays once any row lacks an
                 ' exchange rate.
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "Si la moneda es diferente a la moneda de pago es importante especificar el tipo de cambio.")
@@ -323,7 +323,7 @@ Partial Public Class xFEC1120010
                 ' The divisor stays 1 when the currencies match, or when TipoCambioDR is empty or
                 ' not positive. For example, ImpPagado 500 with TipoCambioDR 25 adds 20.
                 If String.Compare(CType(DocumentosGridView.GetRowCellValue(i, MonedaDRGridColumn), String), divisa, True) <> 0 Then
-                    If Not String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(i, TipoCambioDRGridColumn)) Then
+                    If Not String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(i, TipoCambioDRGridColumn))) Then
                         If CType(DocumentosGridView.GetRowCellValue(i, TipoCambioDRGridColumn), Double) > 0 Then
                             TipoCambioDoctoRel = CType(DocumentosGridView.GetRowCellValue(i, TipoCambioDRGridColumn), Double)
                         End If
