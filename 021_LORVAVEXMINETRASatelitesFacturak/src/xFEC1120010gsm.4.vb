@@ -371,7 +371,7 @@ Partial Public Class xFEC1120010gsm
 
             ' SetColumnError marks the whole column, not one cell, so once a row lacks a needed
             ' rate the error stays set for the remaining rows. The currency comparison ignores case.
-            If FaltaTipoCambio OrElse (String.Compare(MonedaButtonEdit.EditValue, DocumentosGridView.GetRowCellValue(r, MonedaDRGridColumn), True) <> 0 AndAlso String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn))) Then
+            If FaltaTipoCambio OrElse (String.Compare(MonedaButtonEdit.EditValue, DocumentosGridView.GetRowCellValue(r, MonedaDRGridColumn), True) <> 0 AndAlso String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn)))) Then
                 FaltaTipoCambio = True
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "Si la moneda es diferente a la moneda de pago es importante especificar el tipo de cambio.")
             Else
@@ -384,7 +384,7 @@ Partial Public Class xFEC1120010gsm
                 ' currency and the rate is above 0. In every other case the amount is added as is.
                 Dim TipoCambio As Double = 1
                 If String.Compare(DocumentosGridView.GetRowCellValue(r, MonedaDRGridColumn), MonedaButtonEdit.EditValue, True) <> 0 AndAlso
-                    Not String.IsNullOrEmpty(DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn)) AndAlso
+                    Not String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn))) AndAlso
                     CDbl(DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn)) > 0 Then
                     TipoCambio = DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn)
                 End If
