@@ -389,6 +389,7 @@ Public Class xFEC1130010
     Private Sub GurdarBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles GurdarBarButtonItem.ItemClick
 
 
+        Try
         ' Stamping needs at least one complement and at least one related invoice.
         If Me.DtComplementos.Rows.Count > 0 Then
             If Me.DtDocRelacionados.Rows.Count > 0 Then
@@ -470,6 +471,13 @@ Public Class xFEC1130010
             MessageBox.Show("El pago debe tener almenos un complemento", "Pago", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Pago", MessageBoxButtons.OK)
+        Finally
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
+        End Try
 
     End Sub
 
