@@ -402,6 +402,7 @@ Public Class xFEC1130010
 
     Private Sub GurdarBarButtonItem_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles GurdarBarButtonItem.ItemClick
 
+        Try
         If DtComplementos.Rows.Count > 0 Then
             If DtDocRelacionados.Rows.Count > 0 Then
                 If Not SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.ShowWaitForm()
@@ -467,6 +468,13 @@ Public Class xFEC1130010
         Else
             MessageBox.Show("El pago debe tener almenos un complemento", "Pago", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "Pago", MessageBoxButtons.OK)
+        Finally
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
+        End Try
     End Sub
 
     Private Sub SimpleButtonVistaPrevia_Click(sender As Object, e As EventArgs) Handles SimpleButtonVistaPrevia.Click
