@@ -365,7 +365,7 @@ Partial Public Class xFEC1130011
                     Dim ComprobanteRelInfo As New CLS_ComprobanteInfo
                     ComprobanteRelInfo = ComprobanteBal.GetComprobanteByUUID(doctoRel.IdDocumento)
                     serieInfo = SerieBal.GetSeriesBySerie(doctoRel.Serie)
-                    InfoOperacion = OperacionBal.GetOperacion(serieInfo, ComprobanteRelInfo.OperationId)
+                    InfoOperacion = If(ComprobanteRelInfo Is Nothing OrElse serieInfo Is Nothing, Nothing, OperacionBal.GetOperacion(serieInfo, ComprobanteRelInfo.OperationId))
                     If InfoOperacion IsNot Nothing Then
                         Me.OperacionList.Add(InfoOperacion)
                     End If
