@@ -98,7 +98,7 @@ Partial Public Class xFEC1130012
                                                             ComprobanteTemp = ComprobanteBAL.GetComprobanteByUUID(Doc.IdDocumento)
                                                             Serie = SerieBAL.GetSeriesBySerie(Doc.Serie)
 
-                                                            Operacion = OperationBAL.GetOperacion(Serie, ComprobanteTemp.OperationId)
+                                                            Operacion = If(ComprobanteTemp Is Nothing OrElse Serie Is Nothing, Nothing, OperationBAL.GetOperacion(Serie, ComprobanteTemp.OperationId))
                                                             If (Operacion IsNot Nothing) Then
                                                                 OperacionList.Add(Operacion)
                                                             End If
