@@ -593,7 +593,7 @@ Salir:
                                     Dim ComprobanteInfo As New CLS_ComprobanteInfo
                                     ComprobanteInfo = ComprobanteBal.GetComprobanteByUUID(b.IdDocumento)
                                     SerieInfo = SerieBal.GetSeriesBySerie(b.Serie)
-                                    OperacionInfo = OperacionBal.GetOperacion(SerieInfo, ComprobanteInfo.OperationId)
+                                    OperacionInfo = If(ComprobanteInfo Is Nothing OrElse SerieInfo Is Nothing, Nothing, OperacionBal.GetOperacion(SerieInfo, ComprobanteInfo.OperationId))
                                     If OperacionInfo IsNot Nothing Then OperacionList.Add(OperacionInfo)
                                 Next
                             Next
