@@ -119,7 +119,7 @@ Partial Public Class xFEC1130012
                     ' Only an increase is checked against the remaining balance. For example,
                     ' going from 100 to 150 paid gives 50, which is rejected if TotalImporte is
                     ' 30.
-                    If CDbl(pagInfo.Documentos(idoc).ImpPagado) < CDbl(pagAux.Documentos(idoc).ImpPagado) AndAlso diferencia > autoOp.TotalImporte Then
+                    If CDbl(pagInfo.Documentos(idoc).ImpPagado) < CDbl(pagAux.Documentos(idoc).ImpPagado) AndAlso If(autoOp.Moneda = "USD", diferencia * CDbl(autoOp.Paridad), diferencia) > autoOp.TotalImporte Then
                       MessageBox.Show("La factura [" & autoOp.UUID & "] sobrepasa su saldo y no se puede incrementar el ImpPagado en este complemento", "Comprobante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                       GoTo Finalizar
                     End If
