@@ -112,7 +112,7 @@ Partial Public Class xFEC1130011
                                         ' Only increases are checked. For example, with a balance
                                         ' of 300, raising the paid amount from 500 to 900 gives
                                         ' 400 > 300 and is rejected.
-                                        If Difference > Convert.ToDouble(itemOp.TotalImporte) Then
+                                        If If(itemOp.Moneda = "USD", Difference * CDbl(itemOp.Paridad), Difference) > Convert.ToDouble(itemOp.TotalImporte) Then
                                             MessageBox.Show("La factura [" + itemOp.UUID + "] sobrepasa su saldo y no se puede incrementar el ImpPagado en este complemento", "Comprobante", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                                             GoTo Salir
                                         End If
