@@ -131,7 +131,7 @@ Partial Public Class xFEC1130011
                                             ' TotalImporte is treated as the invoice's pending
                                             ' balance. For example, a balance of 150 allows
                                             ' raising ImpPagado from 100 to 250 but not to 260.
-                                            If cantidad > CDbl(OperacionInfo.TotalImporte) Then
+                                            If If(OperacionInfo.Moneda = "USD", cantidad * CType(OperacionInfo.Paridad, Double), cantidad) > CDbl(OperacionInfo.TotalImporte) Then
                                                 System.Windows.Forms.MessageBox.Show("La factura [" & OperacionInfo.UUID & "] sobrepasa su saldo y no se puede incrementar el ImpPagado en este complemento", "Comprobante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                                 GoTo FinEdicion
                                             End If
