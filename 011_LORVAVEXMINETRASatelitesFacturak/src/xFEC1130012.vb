@@ -255,7 +255,7 @@ Public Class xFEC1130012
                                             ' Raising ImpPagado is allowed only while the increase
                                             ' does not exceed the invoice's remaining
                                             ' TotalImporte. Otherwise nothing is changed.
-                                            If DifSaldo > i.TotalImporte Then
+                                            If If(i.Moneda = "USD", DifSaldo * i.Paridad, DifSaldo) > i.TotalImporte Then
                                                 MessageBox.Show("La factura [" & i.UUID & "] sobrepasa su saldo y no se puede incrementar el ImpPagado en este complemento", "Comprobante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                                                 GoTo Salir
                                             End If
