@@ -367,4 +367,47 @@ Public Class ScreenJobsTests
             RemoveHandler Application.Idle, closer
         End Try
     End Sub
+
+    ' xFEC1120010 (the payment editor): a payment dated tomorrow is refused, since the payment date can't be after today.
+    <Fact>
+    Public Sub PaymentEditor_RefusesTomorrowsDate()
+        FacturakDatabase()
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC1120010()
+                GetType(xFEC1120010).GetField("CuentaContableCliente", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(screen, "1105")
+                Control(Of ButtonEdit)(screen, "LugarExpedicionButtonEdit").Text = "Matriz"
+                Control(Of ButtonEdit)(screen, "CuentaPagoButtonEdit").EditValue = "1102"
+                Dim fecha = Control(Of DateEdit)(screen, "FechaPagoTextEdit")
+                fecha.EditValue = Today.AddDays(1)
+                ' The stand-in's date picker shows its text once it has a window, as the real editor always does.
+                Dim picker = CType(GetType(DateEdit).GetProperty("Picker", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(fecha), Control).Handle
+                Dim refused = Assert.Throws(Of TargetInvocationException)(Function() GetType(xFEC1120010).GetMethod("FormIsValid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, Nothing))
+                Assert.StartsWith("La fecha de pago no puede ser mayor a la fecha de hoy.", refused.InnerException.Message)
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+    End Sub
+
+    ' xFEC1120110 (the payment editor with tips): a dollar invoice whose exchange rate came empty from the book; typing the
+    ' payment's exchange rate recalculates the amount from the other invoice.
+    <Fact>
+    Public Sub TipPaymentEditor_DocumentWithoutRate_RecalculatesTheAmount()
+        FacturakDatabase()
+        Using screen As New xFEC1120110()
+            screen.SetDocuments(New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado) From {
+                New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado With {.IdDocumento = "6F1B2C3D-0000-4000-8000-000000000001", .MonedaDR = "USD", .TipoCambioDR = Nothing, .MetodoDePagoDR = "PPD", .ImpSaldoAnt = "100", .ImpPagado = "0", .ImpSaldoInsoluto = "100"},
+                New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado With {.IdDocumento = "6F1B2C3D-0000-4000-8000-000000000002", .MonedaDR = "MXN", .TipoCambioDR = "1", .MetodoDePagoDR = "PUE", .ImpSaldoAnt = "50", .ImpPagado = "50", .ImpSaldoInsoluto = "0"}})
+            screen.Monedas = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_CFDIMonedaInfo)
+            Control(Of ButtonEdit)(screen, "MonedaButtonEdit").EditValue = "MXN"
+            Control(Of TextEdit)(screen, "TipoCambioTextEdit").Text = "1"
+            Assert.Equal(50.0, Convert.ToDouble(Control(Of SpinEdit)(screen, "MontoSpinEdit").EditValue))
+        End Using
+    End Sub
 End Class
