@@ -33,14 +33,14 @@ Partial Public Class xFEC540011
             ' The count is read once, so the selection must not change while the loop runs.
             Dim selectedRows As Integer = TempGridCheckMarksSelection.SelectedCount
             For Row As Integer = 0 To selectedRows - 1 Step 1
-                splashScreenManager.ShowWaitForm()
+                If Not splashScreenManager.IsSplashFormVisible Then splashScreenManager.ShowWaitForm()
                 splashScreenManager.SetWaitFormCaption("Espere un momento...")
                 Dim rowHandle As DataRowView = TryCast(TempGridCheckMarksSelection.GetSelectedRow(Row), DataRowView)
                 Dim uuid As String = rowHandle("UUID").ToString
                 Dim ComprobanteManager As New DOL.CLS_ComprobanteBAL, ComprobanteInfo As New CLS_ComprobanteInfo
                 ComprobanteInfo = ComprobanteManager.GetComprobante(uuid)
-                Dim AddendaManager As New DOL.CLS_AddendaBAL, CfdXML As String = ComprobanteInfo.CFDXML
-                If Not String.IsNullOrEmpty(ComprobanteInfo.CFDXML.Trim) AndAlso AddendaManager.CFDXMLAlreadyHasAddenda(ComprobanteInfo.CFDXML) Then AddendaManager.RemoveAddendaNode(ComprobanteInfo)
+                Dim AddendaManager As New DOL.CLS_AddendaBAL, CfdXML As String = If(ComprobanteInfo IsNot Nothing, ComprobanteInfo.CFDXML, Nothing)
+                If ComprobanteInfo IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(ComprobanteInfo.CFDXML) AndAlso AddendaManager.CFDXMLAlreadyHasAddenda(ComprobanteInfo.CFDXML) Then AddendaManager.RemoveAddendaNode(ComprobanteInfo)
                 If ComprobanteInfo IsNot Nothing AndAlso ComprobanteInfo.Id > 0 Then
                     splashScreenManager.SetWaitFormDescription(String.Format("Validando factura {0}{1}.", ComprobanteInfo.FolioSeries, ComprobanteInfo.FolioNumber))
                     If ComprobanteInfo.IsCancelled Then TotalCanceladosEnSistema += 1
