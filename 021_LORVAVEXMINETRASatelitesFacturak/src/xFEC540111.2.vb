@@ -85,9 +85,9 @@ Partial Public Class xFEC540111
     End Sub
 
     Private Sub xFEC540010_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' This relies on Load having created InvoiceFunctions. The layout saved here is the one
+        ' The layout is saved only if Load created InvoiceFunctions. The layout saved here is the one
         ' the next Load restores.
-        InvoiceFunctions.SaveDevexpressLayout(Me, Me.InvoicesGridView)
+        If InvoiceFunctions IsNot Nothing Then InvoiceFunctions.SaveDevexpressLayout(Me, Me.InvoicesGridView)
     End Sub
 
     Private Sub GridView1_RowStyle(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowStyleEventArgs) Handles InvoicesGridView.RowStyle
