@@ -95,7 +95,7 @@ Partial Public Class xFEC540112
 
     Private Sub xFEC540010_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' InvoiceFunctions is created in Load.
-        InvoiceFunctions.SaveDevexpressLayout(Me, InvoicesGridView)
+        If InvoiceFunctions IsNot Nothing Then InvoiceFunctions.SaveDevexpressLayout(Me, InvoicesGridView)
     End Sub
 
     Private Sub GridView1_RowStyle(sender As Object, e As DevExpress.XtraGrid.Views.Grid.RowStyleEventArgs) Handles InvoicesGridView.RowStyle
