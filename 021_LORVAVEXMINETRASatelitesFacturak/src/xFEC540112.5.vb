@@ -177,7 +177,8 @@ Partial Public Class xFEC540112
 
 
         Catch ex As Exception
-
+            If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
+            MessageBox.Show("FactPendxPagarBarButtonItem_ItemClick: " & ex.Message)
         Finally
 
             SetProgramMessage("")
