@@ -156,6 +156,10 @@ Partial Public Class xFEC540112
                 CargaPxP = True
             End If
         Catch ex As Exception
+            If SplashScreenManager1.IsSplashFormVisible Then
+                SplashScreenManager1.CloseWaitForm()
+            End If
+            MessageBox.Show("FactPendxPagarBarButtonItem_ItemClick: " & ex.Message)
         Finally
             SetProgramMessage("")
             bEnableEvents = True
