@@ -96,9 +96,9 @@ Partial Public Class xFEC540110
     End Sub
 
     Private Sub xFEC540010_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
-        ' InvoiceFunctions is created during Load, so the layout can be saved only after Load has
-        ' got that far.
-        InvoiceFunctions.SaveDevexpressLayout(Me, Me.InvoicesGridView)
+        ' InvoiceFunctions is created during Load, so the layout is saved only when Load has got
+        ' that far.
+        If InvoiceFunctions IsNot Nothing Then InvoiceFunctions.SaveDevexpressLayout(Me, Me.InvoicesGridView)
     End Sub
 
     Private Sub GridView1_RowStyle(ByVal sender As Object, ByVal e As DevExpress.XtraGrid.Views.Grid.RowStyleEventArgs) Handles InvoicesGridView.RowStyle
