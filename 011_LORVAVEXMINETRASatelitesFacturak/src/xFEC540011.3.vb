@@ -119,7 +119,7 @@ Partial Public Class xFEC540011
     Private Sub xFEC540010_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' Saving on every close pairs with the restore in Load, so each session starts from the
         ' last grid arrangement.
-        InvoiceFunctions.SaveDevexpressLayout(Me, Me.InvoicesGridView)
+        If InvoiceFunctions IsNot Nothing Then InvoiceFunctions.SaveDevexpressLayout(Me, Me.InvoicesGridView)
     End Sub
 
 End Class
