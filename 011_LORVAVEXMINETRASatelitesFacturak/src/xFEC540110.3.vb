@@ -141,8 +141,9 @@ Partial Public Class xFEC540110
     End Sub
 
     Private Sub xFEC540010_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' The layout is saved on every close, whatever way the form is closed.
-        Me.InvoiceFunctions.SaveDevexpressLayout(Me, Me.InvoicesGridView)
+        ' The layout is saved on every close, whatever way the form is closed, once Load has
+        ' created InvoiceFunctions.
+        If Me.InvoiceFunctions IsNot Nothing Then Me.InvoiceFunctions.SaveDevexpressLayout(Me, Me.InvoicesGridView)
     End Sub
 
 
