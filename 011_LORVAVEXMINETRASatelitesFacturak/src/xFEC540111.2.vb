@@ -79,7 +79,7 @@ Partial Public Class xFEC540111
     ''' session.
     ''' </summary>
     Private Sub xFEC540010_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        InvoiceFunctions.SaveDevexpressLayout(Me, InvoicesGridView)
+        If InvoiceFunctions IsNot Nothing Then InvoiceFunctions.SaveDevexpressLayout(Me, InvoicesGridView)
     End Sub
 
     ''' <summary>
