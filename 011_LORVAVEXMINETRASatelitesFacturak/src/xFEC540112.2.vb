@@ -105,7 +105,7 @@ Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
     Private Sub xFEC540010_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' This saves the same view whose layout Load restores.
-        InvoiceFunctions.SaveDevexpressLayout(Me, InvoicesGridView)
+        If InvoiceFunctions IsNot Nothing Then InvoiceFunctions.SaveDevexpressLayout(Me, InvoicesGridView)
     End Sub
 
     Private Sub GridView1_RowStyle(sender As Object, e As RowStyleEventArgs) Handles InvoicesGridView.RowStyle
