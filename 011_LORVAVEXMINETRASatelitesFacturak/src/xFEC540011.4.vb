@@ -177,7 +177,7 @@ Partial Public Class xFEC540011
                     ' A balance that differs from the total means something was applied. For
                     ' example, Total 1160.00 with Saldo 1160.00 skips the lookup, while Saldo
                     ' 400.00 looks up payments. A Saldo of zero compares as 0.
-                    If CDec(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString, 0)) Then
+                    If CDec(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not IsDBNull(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")) AndAlso Not CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString, 0)) Then
                         Dim rp As New Complementos.CLS_RecepcionPagosBAL
                         Dim rpAcuse As DataTable = rp.GetComprobantesByUUID(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
                         ' Only the first payment row is checked, and a payment already marked
