@@ -95,7 +95,7 @@ Partial Class xFEC540011
                     If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And comprobanteInfo.Version = "3.3" Then
                         ' A balance that differs from the total means payments were applied. An
                         ' empty Saldo is read as 0.
-                        If CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString <> CType(IIf(Not CType(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo"), VariantType) = VariantType.Empty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString, 0), Decimal) Then
+                        If CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString <> CType(IIf(Not IsDBNull(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")) AndAlso Not CType(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo"), VariantType) = VariantType.Empty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString, 0), Decimal) Then
                             Dim resultado As DataTable = (New BusinessLayer.Complementos.CLS_RecepcionPagosBAL).GetComprobantesByUUID(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString)
                             Dim pagosPorCancelar As New List(Of String)
 
