@@ -154,7 +154,7 @@ Partial Public Class xFEC540110
                 ' The payment lookup runs only when the row's Total differs from its Saldo; a
                 ' Saldo equal to vbEmpty is taken as 0. For example, Total 1160 with Saldo 1160
                 ' skips the lookup, while Total 1160 with Saldo 400 checks for payments.
-                If CDec(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString) <> CDec(IIf(Not CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = vbEmpty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString, 0)) Then
+                If CDec(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString) <> CDec(IIf(Not IsDBNull(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")) AndAlso Not CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = vbEmpty, CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString, 0)) Then
                     Dim dtPagos As DataTable = New BusinessLayer.Complementos.CLS_RecepcionPagosBAL().GetComprobantesByUUID(CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
                     ' Only the first payment row is examined, and a row whose IsCancelled text is
                     ' "True" is ignored. An empty PUUID means the payment is not stamped and may
