@@ -89,7 +89,7 @@ Partial Public Class xFEC540112
                 ' 1160 and Saldo 580. When Saldo equals VariantType.Empty (0), 0 is used instead.
                 If (CDec(TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0),
                                       DataRowView)("Total").ToString()) <> CDec(
-                        IIf(Not TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty,
+                        IIf(Not IsDBNull(TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")) AndAlso Not TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty,
                         TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0))) Then
                     'Si la factura tiene un saldo diferente al total podria tener complementos de pagos adjuntos.
 
