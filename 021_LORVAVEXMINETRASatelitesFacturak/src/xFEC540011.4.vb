@@ -99,7 +99,7 @@ Partial Public Class xFEC540011
                 If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 OrElse gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     ' An empty Saldo counts as 0. The payment check below runs whenever Total and
                     ' Saldo differ, which includes that case unless Total is also 0.
-                    Dim saldoCFDI As Decimal = CDec(IIf(Not (TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = vbEmpty), TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0))
+                    Dim saldoCFDI As Decimal = CDec(IIf(Not IsDBNull(TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")) AndAlso Not (TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = vbEmpty), TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0))
                     Dim totalCFDI As Decimal = TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()
                     If totalCFDI <> saldoCFDI Then
                         Dim dtrecepcionpagos As DataTable = (New Complementos.CLS_RecepcionPagosBAL()).GetComprobantesByUUID(TryCast(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
