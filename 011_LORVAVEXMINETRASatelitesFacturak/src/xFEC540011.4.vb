@@ -148,6 +148,7 @@ Partial Public Class xFEC540011
             Dim CfdiHere As CLS_SerieInfo = New CLS_SerieInfo()
             Dim CfdiBAL = New CLS_SerieBAL()
             Dim cancelopago As Boolean
+            Dim idPagoPendiente As String = Nothing
             Dim Msg As String = Nothing
             Try
                 ' Zero or several checked rows do nothing. With several, the checks are also
@@ -188,10 +189,9 @@ Partial Public Class xFEC540011
                             ' blocks cancellation.
                             If (String.IsNullOrEmpty(rpAcuse.Rows(0)("PUUID").ToString())) Then
                                 If MessageBox.Show($"La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                                    Dim pagos As New CLS_InvoicesPagos()
                                     ' This flag tells Cancel that the payment was cancelled here.
                                     cancelopago = True
-                                    pagos.CancelarPago(rpAcuse.Rows(0)("idPago").ToString(), False)
+                                    idPagoPendiente = rpAcuse.Rows(0)("idPago").ToString()
                                 Else
                                     Exit Sub
                                 End If
@@ -204,11 +204,15 @@ Partial Public Class xFEC540011
                     End If
                 End If
                 ' The status is queried by issuer, receiver, total and UUID. A null result is
-                ' treated like No and shows the not-cancellable message. A payment cancelled above
-                ' stays cancelled in that case.
+                ' treated like No and shows the not-cancellable message. The payment chosen above is
+                ' cancelled only when the invoice can be cancelled.
                 Dim dtEstado = CLS_ComprobanteBAL.GetCfdiStatus(Info.EmisorRFC, Info.ReceptorRfc, CDbl(Info.Total), Info.UUID)
                 If Not dtEstado Is Nothing AndAlso dtEstado.EsCancelable <> SAT.CLS_CfdiStatusBAL.eEsCancelable.No Then
                     Me.SetProgramMessage("Intentando cancelar la factura seleccionada...")
+                    If cancelopago Then
+                        Dim pagos As New CLS_InvoicesPagos()
+                        pagos.CancelarPago(idPagoPendiente, False)
+                    End If
                     IsCancelado = InvoiceFunctions.Cancel(TempGridCheckMarksSelection, XtraProgressControl1, cancelopago, False)
                     ' This result is read after Cancel and alone decides the archive notification,
                     ' independently of IsCancelado.
