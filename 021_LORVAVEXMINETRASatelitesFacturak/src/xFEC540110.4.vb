@@ -444,11 +444,9 @@ Partial Public Class xFEC540110
             Try
 
 
-                ' The confirmation shows the serie and folio of the focused row, while the
-                ' scheduling call receives the checked selection.
-                If MessageBox.Show(String.Format("¿Confirma que desea agendar la factura [{0}{1}]", _
-                                   InvoicesGridView.GetFocusedRowCellValue(GridColumnSerie), _
-                                   InvoicesGridView.GetFocusedRowCellValue(GridColumnFolio)), _
+                ' The confirmation states how many checked rows the scheduling call receives.
+                If MessageBox.Show(String.Format("¿Confirma que desea agendar las [{0}] facturas seleccionadas?", _
+                                   TempGridCheckMarksSelection.SelectedCount), _
                                    "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
 
                     Me.SetProgramMessage("Calendarizando factura seleccionada...")
