@@ -223,7 +223,7 @@ Partial Public Class xFEC540110
 
             Try
                 'Aqui mandamos a agendar la factura
-                If MessageBox.Show($"¿Confirma que desea agendar la factura [{InvoicesGridView.GetFocusedRowCellValue(GridColumnSerie)}{InvoicesGridView.GetFocusedRowCellValue(GridColumnFolio)}]",
+                If MessageBox.Show($"¿Confirma que desea agendar las [{TempGridCheckMarksSelection.SelectedCount}] facturas seleccionadas?",
                            "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
                     SetProgramMessage("Calendarizando factura seleccionada...")
 
