@@ -115,8 +115,8 @@ Partial Public Class xFEC540110
 
                     ' For serie "A" and folio 15 the suffix reads " y el comprobante [A-15]". It
                     ' is empty when no payment document was returned.
-                    Dim cNumPoliza As String = IIf(PagoOperacionInfo IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", PagoOperacionInfo.FolioSerie, PagoOperacionInfo.FolioNumber), "")
-                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", PagoOperacionInfo.cxcFolioPoliza, cNumPoliza), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    Dim cNumPoliza As String = If(PagoOperacionInfo IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", PagoOperacionInfo.FolioSerie, PagoOperacionInfo.FolioNumber), "")
+                    MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", If(PagoOperacionInfo Is Nothing, "", PagoOperacionInfo.cxcFolioPoliza), cNumPoliza), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
