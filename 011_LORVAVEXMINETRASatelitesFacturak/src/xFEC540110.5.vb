@@ -516,8 +516,8 @@ Partial Public Class xFEC540110
 
                             If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
 
-                            Dim mensaje As String = IIf(ocOperacion IsNot Nothing, $" y el comprobante [{ocOperacion.FolioSerie}-{ocOperacion.FolioNumber}]", "")
-                            MessageBox.Show($"Pago generado correctamente con la poliza [{ocOperacion.cxcFolioPoliza}]{mensaje}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            Dim mensaje As String = If(ocOperacion IsNot Nothing, $" y el comprobante [{ocOperacion.FolioSerie}-{ocOperacion.FolioNumber}]", "")
+                            MessageBox.Show($"Pago generado correctamente con la poliza [{ocOperacion?.cxcFolioPoliza}]{mensaje}.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                         End If
                     End If
 
