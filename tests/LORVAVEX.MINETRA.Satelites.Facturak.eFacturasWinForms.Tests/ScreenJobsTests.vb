@@ -410,4 +410,39 @@ Public Class ScreenJobsTests
             Assert.Equal(50.0, Convert.ToDouble(Control(Of SpinEdit)(screen, "MontoSpinEdit").EditValue))
         End Using
     End Sub
+
+    ' xFEC540011 (issued invoices, Validar vs SAT) with ticked invoices that the lookup by UUID does not find: the validation
+    ' goes on past them to its summary instead of stopping on an error.
+    <Fact>
+    Public Sub IssuedInvoices_SatValidation_GoesOnPastAnInvoiceNotFound()
+        NewFacturakDatabase()
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             boxes.Add(Convert.ToString(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC540011()
+                screen.Show()
+                Dim invoices As New DataTable()
+                invoices.Columns.Add("UUID")
+                invoices.Columns.Add("isCancelled", GetType(Boolean))
+                invoices.Columns.Add("EstatusCancelacion", GetType(Integer))
+                invoices.Rows.Add("6F1B2C3D-0000-4000-8000-00000000000A", False, 0)
+                invoices.Rows.Add("6F1B2C3D-0000-4000-8000-00000000000B", False, 0)
+                Control(Of DevExpress.XtraGrid.GridControl)(screen, "InvoicesGridControl").DataSource = invoices
+                Dim selection = CType(GetType(xFEC540011).GetField("TempGridCheckMarksSelection", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(screen), LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection)
+                selection.SelectAll()
+                Assert.Equal(2, selection.SelectedCount)
+                boxes.Clear()
+                Control(Of BarButtonItem)(screen, "ValidarVsSATBarButtonItem").PerformClick()
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Assert.DoesNotContain(boxes, Function(b) b.StartsWith("ValidateEstatusOnSAT"))
+        Assert.Contains(boxes, Function(b) b.StartsWith("El proceso de valicación ha finalizado"))
+    End Sub
 End Class
