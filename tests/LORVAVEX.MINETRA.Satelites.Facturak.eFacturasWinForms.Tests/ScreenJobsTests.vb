@@ -445,4 +445,32 @@ Public Class ScreenJobsTests
         Assert.DoesNotContain(boxes, Function(b) b.StartsWith("ValidateEstatusOnSAT"))
         Assert.Contains(boxes, Function(b) b.StartsWith("El proceso de valicación ha finalizado"))
     End Sub
+
+    ' xFEC540011 (issued invoices) opened on a project whose Facturak books are not made yet: Load reports its error, and
+    ' the screen still closes.
+    <Fact>
+    Public Sub IssuedInvoices_LoadFailed_ScreenStillCloses()
+        Dim config = LORVAVEX.PROCNASA.GLOBAL.CONFIG, user = LORVAVEX.PROCNASA.GLOBAL.gUsuario, general = LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gGeneralConfig
+        Use(NewProjectDatabase("efw_issued"))
+        LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gGeneralConfig = Nothing
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             boxes.Add(Convert.ToString(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC540011()
+                screen.Show()
+                screen.Close()
+                Assert.True(screen.IsDisposed)
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+            LORVAVEX.PROCNASA.GLOBAL.CONFIG = config : LORVAVEX.PROCNASA.GLOBAL.gUsuario = user
+            LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gGeneralConfig = general
+        End Try
+        Assert.Contains(boxes, Function(b) b.StartsWith("xFEC540011_Load"))
+    End Sub
 End Class
