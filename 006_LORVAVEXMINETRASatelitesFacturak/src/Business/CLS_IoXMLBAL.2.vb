@@ -205,9 +205,9 @@ Partial Public Class CLS_IoXMLBAL
         For i As Integer = 0 To Comprobante.Complemento.Any.Count
             For Each xmlElementItem As XmlElement In Comprobante.Complemento.Any
                 If xmlElementItem.Name = "implocal:ImpuestosLocales" AndAlso xmlElementItem.GetElementsByTagName("implocal:TrasladosLocales").Count > 0 Then
-                    ' For 3.2 only the first TrasladosLocales element is read. The 3.3 overload
-                    ' walks all of them.
-                    Dim ununods As XmlNode = xmlElementItem.GetElementsByTagName("implocal:TrasladosLocales").Item(0)
+                    ' As in the 3.3 overload, every TrasladosLocales element is read.
+                    For k As Integer = 0 To xmlElementItem.GetElementsByTagName("implocal:TrasladosLocales").Count - 1
+                    Dim ununods As XmlNode = xmlElementItem.GetElementsByTagName("implocal:TrasladosLocales").Item(k)
                     ' Each TrasladosLocales node is parsed on its own. Its attributes become the
                     ' columns of Tables(0), one row per node, so the column names must match the
                     ' attribute names exactly.
@@ -223,6 +223,7 @@ Partial Public Class CLS_IoXMLBAL
                             gMaestraInfo.ISHPorcentaje = rowItem("TasadeTraslado")
                             gMaestraInfo.ISHImporte = rowItem("Importe")
                         End If
+                    Next
                     Next
                 End If
             Next
@@ -262,8 +263,9 @@ Partial Public Class CLS_IoXMLBAL
 
             For Each implocalItem As XmlElement In Comprobante.Complemento.Any
                 If implocalItem.Name = "implocal:ImpuestosLocales" AndAlso implocalItem.GetElementsByTagName("implocal:RetencionesLocales").Count > 0 Then
-                    ' Only the first RetencionesLocales element is read.
-                    Dim implocalNode As XmlNode = implocalItem.GetElementsByTagName("implocal:RetencionesLocales").Item(0)
+                    ' Every RetencionesLocales element is read.
+                    For k As Integer = 0 To implocalItem.GetElementsByTagName("implocal:RetencionesLocales").Count - 1
+                    Dim implocalNode As XmlNode = implocalItem.GetElementsByTagName("implocal:RetencionesLocales").Item(k)
                     Dim xmlReader As XmlTextReader = New XmlTextReader(implocalNode.OuterXml, XmlNodeType.Element, Nothing)
                     Dim implocalDs As DataSet = New DataSet()
                     implocalDs.ReadXml(xmlReader)
@@ -281,6 +283,7 @@ Partial Public Class CLS_IoXMLBAL
                                 infoImplocal.importe = CType(dr("Importe"), Decimal)
                                 returnCollectionLocal.Add(infoImplocal)
                         End Select
+                    Next
                     Next
                 End If
             Next
