@@ -252,9 +252,12 @@ Partial Public Class CLS_IoXMLBAL
                 .TipoDeCambio = CDbl(Row("TipoCambio"))
                 .Informacion = "No se ha validado este documento."
 
-                ' This requires an unclassified grouping for the origin and type, because there is
-                ' no fallback here as in the other overload.
-                .AgrupacionId = AgrupBal.GetAgrupacionSinClasificar(.Origen, .TipoComprobante).Id
+                ' As in the other overload, the lookup falls back to "egreso" for N, then to
+                ' "ingreso". If all of them find nothing, AgrupacionId keeps its default.
+                Dim agrupacion As Entity.CLS_AgrupacionesInfo = AgrupBal.GetAgrupacionSinClasificar(.Origen, .TipoComprobante)
+                If agrupacion Is Nothing AndAlso Trim(CStr(Row("TipoComprobante"))) = "N" Then agrupacion = AgrupBal.GetAgrupacionSinClasificar(.Origen, "egreso")
+                If agrupacion Is Nothing Then agrupacion = AgrupBal.GetAgrupacionSinClasificar(.Origen, "ingreso")
+                If agrupacion IsNot Nothing Then .AgrupacionId = agrupacion.Id
 
             End With
             Return gMaestraInfo
