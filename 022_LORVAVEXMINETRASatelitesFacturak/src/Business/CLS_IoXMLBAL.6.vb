@@ -189,7 +189,7 @@ Partial Public Class CLS_IoXMLBAL
                 .Folio = Comprobante.Folio
                 .FormaDePago = Comprobante.FormaPago
                 .IdgMaestra = 0      'Se refiere a id de la tabla gMaestra
-                If Comprobante.Impuestos.Traslados.Count > 0 Then .Iva = CDbl(Comprobante.Impuestos.Traslados(0).Importe)
+                If Comprobante.Impuestos IsNot Nothing AndAlso Comprobante.Impuestos.Traslados IsNot Nothing AndAlso Comprobante.Impuestos.Traslados.Count > 0 Then .Iva = CDbl(Comprobante.Impuestos.Traslados(0).Importe)
                 .NoCertificadoSAT = _ds.Tables("TimbreFiscalDigital").Rows.Item(0)("noCertificadoSAT").ToString
 
                 .Confirmacion = Comprobante.Confirmacion
@@ -379,9 +379,9 @@ Partial Public Class CLS_IoXMLBAL
         Dim xmlDoc As New Xml.XmlDocument
         ' Malformed XML throws here, before any file is written.
         xmlDoc.LoadXml(xml)
-        ' The XML is written to a temporary file in the current directory, named from Rnd(), for
-        ' example "0.7055475.xml". The reader overload below takes a file path, not text.
-        Dim FileName As String = IO.Path.Combine(IO.Directory.GetCurrentDirectory, String.Format("{0}.xml", Rnd()))
+        ' The XML is written to a temporary file in the current directory, named from a new Guid.
+        ' The reader overload below takes a file path, not text.
+        Dim FileName As String = IO.Path.Combine(IO.Directory.GetCurrentDirectory, String.Format("{0}.xml", Guid.NewGuid()))
         xmlDoc.Save(FileName)
 
         Dim gComprobante As Entity.CLS_gComprobanteInfo = Nothing
