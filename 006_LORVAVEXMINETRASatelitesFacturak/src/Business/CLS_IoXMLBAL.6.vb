@@ -165,7 +165,7 @@ Partial Public Class CLS_IoXMLBAL
                 .Folio = Comprobante.Folio
                 .FormaDePago = Comprobante.FormaPago
                 .IdgMaestra = 0
-                If Comprobante.Impuestos.Traslados.Count > 0 Then
+                If Comprobante.Impuestos IsNot Nothing AndAlso Comprobante.Impuestos.Traslados IsNot Nothing AndAlso Comprobante.Impuestos.Traslados.Count > 0 Then
                     .Iva = Convert.ToDouble(Comprobante.Impuestos.Traslados(0).Importe)
                 End If
                 .NoCertificadoSAT = result.Tables("TimbreFiscalDigital").Rows(0)("noCertificadoSAT").ToString
@@ -357,15 +357,15 @@ Partial Public Class CLS_IoXMLBAL
     End Function
 
     ''' <summary>
-    ''' Writes the XML to a file in the current directory named from Rnd, for example
-    ''' "0.7055475.xml", then reuses the file-based overload with that path.
+    ''' Writes the XML to a file in the current directory named from a new Guid, then reuses the
+    ''' file-based overload with that path.
     ''' </summary>
     Public Shared Function CreategComprobanteObject(Id As Integer, xml As String) As CLS_gComprobanteInfo
         Dim xmlDoc As New System.Xml.XmlDocument
         ' Malformed XML throws here, before any file is written.
         xmlDoc.LoadXml(xml)
         Dim path As String = System.IO.Path.Combine(Directory.GetCurrentDirectory, String.Format("{0}.xml",
-                                                                                                 Rnd))
+                                                                                                 Guid.NewGuid()))
         xmlDoc.Save(path)
         'Depues de guardado el archivo xml se procede a relanzar el proceso llamando esta misma funcion 
         Dim data As CLS_gComprobanteInfo = Nothing
