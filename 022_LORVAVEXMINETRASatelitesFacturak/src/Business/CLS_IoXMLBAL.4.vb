@@ -216,7 +216,7 @@ Namespace Business
 
                     ' The VAT is added to whatever .Iva already holds on a passed-in object. Only
                     ' tax "002" counts. For example, transfers of 16.00 and 8.00 add 24.00.
-                    If comprobante.Impuestos.Traslados.Count > 0 Then
+                    If comprobante.Impuestos IsNot Nothing AndAlso comprobante.Impuestos.Traslados IsNot Nothing AndAlso comprobante.Impuestos.Traslados.Count > 0 Then
 
                         For Each traslado As cfdv3_3.ComprobanteImpuestosTraslado In comprobante.Impuestos.Traslados
                             Select Case traslado.Impuesto
