@@ -193,7 +193,7 @@ Partial Public Class CLS_IoXMLBAL
 
                 ' Only transferred taxes with code "002" are summed into Iva. The sum adds to
                 ' whatever Iva the passed-in object already holds.
-                If Comprobante.Impuestos.Traslados.Count > 0 Then
+                If Comprobante.Impuestos IsNot Nothing AndAlso Comprobante.Impuestos.Traslados IsNot Nothing AndAlso Comprobante.Impuestos.Traslados.Count > 0 Then
                     For Each Traslado As ComprobanteImpuestosTraslado In Comprobante.Impuestos.Traslados
                         Select Case Traslado.Impuesto
                             Case "002"
