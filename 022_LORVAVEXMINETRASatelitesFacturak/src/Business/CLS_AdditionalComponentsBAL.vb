@@ -40,10 +40,12 @@ Public Class CLS_AdditionalComponentsBAL
                 For Each E As Entity.CLS_gMaestraInfo In Entities
                     If Not String.IsNullOrEmpty(E.XML) Then
                         xmlpath = bal.DownloadXml(E.XML)
-                        ' If the import throws, the loop stops at this entity, after its downloaded
-                        ' file is deleted. Entities after it are not processed.
+                        ' If the import throws, the error is ignored, so its downloaded file is
+                        ' still deleted and the entities after it are still processed.
                         Try
                             FillAdditionalBooks(E.Origen, xmlpath)
+                        Catch ex As Exception
+
                         Finally
                             ' A failed delete is ignored, so a temporary file that cannot be removed
                             ' does not stop the remaining entities from being imported.
@@ -2490,8 +2492,8 @@ Public Class CLS_AdditionalComponentsBAL
         End Function
 
         ''' <summary>
-        ''' Merges into the caller's dataset instead of writing, keyed by Clave without regard to
-        ''' kind. A Nothing or empty BookDataSet is replaced by the built dataset. Returns True.
+        ''' Merges into the caller's dataset instead of writing, keyed by Clave and kind
+        ''' (CodigoProducto). A Nothing or empty BookDataSet is replaced by the built dataset. Returns True.
         ''' </summary>
         Public Function SaveProductTrabajador(XmlPath As String, ByRef BookDataSet As CLS_BookDataset) As Boolean
             Dim db As CLS_BookDataset = GetProductTrabajadorFromXML(XmlPath)
@@ -2505,7 +2507,7 @@ Public Class CLS_AdditionalComponentsBAL
                             NewRow(col.ColumnName) = SourceRow.Item(col.ColumnName)
                         Next
 
-                        Dim drows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + NewRow("Clave") + "'")
+                        Dim drows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + NewRow("Clave") + "' AND CodigoProducto = '" + NewRow("CodigoProducto") + "'")
 
                         If drows Is Nothing OrElse drows.Count < 1 Then
                             BookDataSet.HeaderTable.Rows.Add(NewRow)
