@@ -92,11 +92,13 @@ Namespace Business
                             Dim xmlPath As String = maestraBAL.DownloadXml(maestraInfo.XML)
                             Try
                                 FillAdditionalBooks(maestraInfo.Origen, xmlPath)
+                            Catch ex As Exception
+
                             Finally
                                 ' The downloaded copy is removed once both catalogs for the record
                                 ' have been processed, or when processing fails. A failed delete is
                                 ' ignored so the loop moves on. An exception from FillAdditionalBooks
-                                ' still leaves the loop, so later records are not processed in that run.
+                                ' is ignored too, so later records are still processed in that run.
                                 Try
                                     File.Delete(xmlPath)
                                 Catch ex As Exception
@@ -2151,7 +2153,7 @@ Namespace Business
                                     Dim eProductList As List(Of CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo) = eProductBAL.FindBy(eProductInfo)
                                     If Not eProductList Is Nothing AndAlso eProductList.Count > 0 Then
                                     Else
-                                        Dim eProductDataRow() As DataRow = eTrabajadorProductoDataSet.HeaderTable.Select("Clave = '" + eProductcode + "' ")
+                                        Dim eProductDataRow() As DataRow = eTrabajadorProductoDataSet.HeaderTable.Select("Clave = '" + eProductcode + "' AND CodigoProducto = 'D'")
                                         If Not eProductDataRow Is Nothing AndAlso eProductDataRow.Count > 0 Then
                                         Else
                                             Dim row As DataRow = eTrabajadorProductoDataSet.HeaderTable.NewRow
@@ -2245,7 +2247,7 @@ Namespace Business
             End Function
 
             ''' <summary>
-            ''' Merges into a review dataset, keyed by Clave. Otherwise the rules are the same as
+            ''' Merges into a review dataset, keyed by Clave and CodigoProducto. Otherwise the rules are the same as
             ''' SaveClient's merge, and the result is always True.
             ''' </summary>
             Public Function SaveProductTrabajador(ByVal XmlPath As String, ByRef BookDataSet As CoreFoundation.eBook.BusinessLayer.CLS_BookDataset) As Boolean
@@ -2259,7 +2261,7 @@ Namespace Business
                                 Row(column.ColumnName) = SourceRow.Item(column.ColumnName)
                             Next
 
-                            Dim rows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + Row("Clave") + "'")
+                            Dim rows As DataRow() = BookDataSet.HeaderTable.Select("Clave = '" + Row("Clave") + "' AND CodigoProducto = '" + Row("CodigoProducto") + "'")
                             If rows Is Nothing OrElse rows.Count < 1 Then
                                 BookDataSet.HeaderTable.Rows.Add(Row)
                             End If
