@@ -191,4 +191,23 @@ Public Class ImportationTests
         Assert.Contains("<td align=""center"">BBB020202BBB</td>", html)
         Assert.Contains("<td align=""center"">0</td>", html)
     End Sub
+
+    ''' <summary>A 3.3 invoice without the optional taxes block (a sale with no tax) still gives its summary, by both 3.3 readers, with no VAT.</summary>
+    <Fact>
+    Public Sub CreategComprobanteObject3_3_InvoiceWithoutTaxes_GivesItsSummary()
+        Dim file As String = Path.Combine(dir, "s.xml")
+        IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""3.3"" Serie=""A"" Folio=""8""" &
+            " Fecha=""2021-03-05T10:00:00"" FormaPago=""03"" SubTotal=""100.00"" Moneda=""MXN"" Total=""100.00"" TipoDeComprobante=""I"" MetodoPago=""PUE"" LugarExpedicion=""64000"">" &
+            "<cfdi:Emisor Rfc=""" & Company & """ Nombre=""EMISORA"" RegimenFiscal=""601""/><cfdi:Receptor Rfc=""BBB020202BBB"" Nombre=""RECEPTORA"" UsoCFDI=""G03""/>" &
+            "<cfdi:Conceptos>" & Concepto & "</cfdi:Conceptos><cfdi:Complemento>" &
+            "<tfd:TimbreFiscalDigital Version=""1.1"" UUID=""UUID-S"" FechaTimbrado=""2021-03-05T10:05:00"" RfcProvCertif=""SAT970701NN3"" SelloCFD=""S"" NoCertificadoSAT=""1"" SelloSAT=""T""/>" &
+            "</cfdi:Complemento></cfdi:Comprobante>")
+
+        Dim info = Business.CLS_IoXMLBAL.CreategComprobanteObject3_3(Nothing, EntityObjects.cfdv3_3.Comprobante.LoadFromFile(file), file)
+        Dim read = Business.CLS_IoXMLBAL.CreategComprobanteObject3_3(Nothing, file, 5)
+
+        Assert.Equal(New Object() {"UUID-S", "BBB020202BBB", 0.0}, New Object() {info.UUID, info.ReceptorRFC, info.Iva})
+        Assert.Equal(New Object() {"UUID-S", "BBB020202BBB", 0.0}, New Object() {read.UUID, read.ReceptorRFC, read.Iva})
+    End Sub
 End Class
