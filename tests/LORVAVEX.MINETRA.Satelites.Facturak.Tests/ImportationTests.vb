@@ -210,4 +210,24 @@ Public Class ImportationTests
         Assert.Equal(New Object() {"UUID-S", "BBB020202BBB", 0.0}, New Object() {info.UUID, info.ReceptorRFC, info.Iva})
         Assert.Equal(New Object() {"UUID-S", "BBB020202BBB", 0.0}, New Object() {read.UUID, read.ReceptorRFC, read.Iva})
     End Sub
+
+    ''' <summary>A 3.3 invoice whose local taxes complement holds two payroll-tax retention elements gives both retentions.</summary>
+    <Fact>
+    Public Sub GetRetencionesLocales33_TwoRetentionElements_GivesBoth()
+        Dim file As String = Path.Combine(dir, "l.xml")
+        IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:implocal=""http://www.sat.gob.mx/implocal"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""3.3""" &
+            " Serie=""A"" Folio=""9"" Fecha=""2021-03-05T10:00:00"" FormaPago=""03"" SubTotal=""100.00"" Moneda=""MXN"" Total=""95.00"" TipoDeComprobante=""I"" MetodoPago=""PUE"" LugarExpedicion=""64000"">" &
+            "<cfdi:Emisor Rfc=""" & Company & """ Nombre=""EMISORA"" RegimenFiscal=""601""/><cfdi:Receptor Rfc=""BBB020202BBB"" Nombre=""RECEPTORA"" UsoCFDI=""G03""/>" &
+            "<cfdi:Conceptos>" & Concepto & "</cfdi:Conceptos><cfdi:Complemento>" &
+            "<implocal:ImpuestosLocales version=""1.0"" TotaldeRetenciones=""5.00"" TotaldeTraslados=""0.00"">" &
+            "<implocal:RetencionesLocales ImpLocRetenido=""ISN"" TasadeRetencion=""3.00"" Importe=""3.00""/>" &
+            "<implocal:RetencionesLocales ImpLocRetenido=""ISN"" TasadeRetencion=""2.00"" Importe=""2.00""/></implocal:ImpuestosLocales>" &
+            "<tfd:TimbreFiscalDigital Version=""1.1"" UUID=""UUID-L"" FechaTimbrado=""2021-03-05T10:05:00"" RfcProvCertif=""SAT970701NN3"" SelloCFD=""S"" NoCertificadoSAT=""1"" SelloSAT=""T""/>" &
+            "</cfdi:Complemento></cfdi:Comprobante>")
+
+        Dim retenciones = New Business.CLS_IoXMLBAL().GetRetencionesLocales33(9, EntityObjects.cfdv3_3.Comprobante.LoadFromFile(file))
+
+        Assert.Equal(New Decimal() {3D, 2D}, retenciones.Select(Function(r) r.importe).ToArray())
+    End Sub
 End Class
