@@ -43,6 +43,7 @@ Public Class xFEC680010
 
                 Catch ex As Exception
                     MessageBox.Show(String.Format("xFEC680010_Activated: {0}", ex.Message))
+                    SaveBarLargeButtonItem.Enabled = False
                 Finally
                     Me.SetProgramMessage("")
                     Me.bEnableEvents = True
