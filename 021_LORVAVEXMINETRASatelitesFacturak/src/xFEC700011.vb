@@ -599,7 +599,7 @@ Public Class xFEC700011
                         Dim defaultExtension As String = filename
                         Dim dotIndex As Integer = filename.LastIndexOf(".")
                         If dotIndex > 0 Then
-                            defaultExtension = New String(Mid(filename, dotIndex).ToCharArray)
+                            defaultExtension = New String(Mid(filename, dotIndex + 1).ToCharArray)
                         End If
                         Dim saveFileName As String = WinForms.Common.Classes.CLS_FileAccess.PerformSaveFileDialog("Guardar Como", "(*.*)|*.*", defaultExtension)
                         If Not String.IsNullOrEmpty(saveFileName.ToString.Trim) Then
