@@ -77,6 +77,7 @@ Public Class xFEC710111
                         file_info = New FileInfo(etxtFileName.Text.Trim)
                         If file_info.Exists Then
                             fstream = New FileStream(file_info.FullName, FileMode.Open, FileAccess.Read)
+                            Using fstream
                             ' The whole file is read before the size check below; a zero-length
                             ' file gives an empty array.
                             ReDim bb(CInt(fstream.Length) - 1)
@@ -115,6 +116,7 @@ Public Class xFEC710111
                             Catch ex As Exception
                                 MessageBox.Show(ex.Message)
                             End Try
+                            End Using
                         Else
                             MessageBox.Show("No encuentro el archivo seleccionado.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         End If
@@ -145,9 +147,10 @@ Public Class xFEC710111
                 .Multiselect = False
                 .Title = "Seleccione archivo de rpt"
                 .Filter = "Archivos de Crystal Reports (*.rpt)|*.rpt"
-                .ShowDialog()
-                ' The full path is limited to 99 characters. Cancelling the dialog gives an empty
-                ' name, which passes and clears the field.
+                If .ShowDialog() <> Windows.Forms.DialogResult.OK Then
+                    Return
+                End If
+                ' The full path is limited to 99 characters.
                 If .FileName.Length <= 99 Then
                     etxtFileName.Text = .FileName
                 Else
