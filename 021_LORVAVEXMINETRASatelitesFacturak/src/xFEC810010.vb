@@ -119,7 +119,7 @@ Public Class xFEC810010
             ' ReadFileData, so the three names must stay in step.
             CLS_Excel.Save2ExcelFile(dt, Environment.CurrentDirectory, ExcelFile)
 
-            Dim new_prog As System.Diagnostics.Process = New System.Diagnostics.Process()
+            Using new_prog As System.Diagnostics.Process = New System.Diagnostics.Process()
 
             ' A relative name opened through the file association. It resolves against the current
             ' directory the file was just saved to.
@@ -133,6 +133,7 @@ Public Class xFEC810010
             Else
                 MessageBox.Show("Presione Aceptar cuando haya guardado y cerrado el archivo.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
+            End Using
             CrateTableTmp(ExcelFile)
             Return True
         Catch ex As Exception
@@ -229,7 +230,7 @@ Public Class xFEC810010
     End Function
 
     ''' <summary>
-    ''' Copies ordinals 1 through 20 by position, so ordinal 0 keeps the row's new auto-increment
+    ''' Copies ordinals 1 through 21 by position, so ordinal 0 keeps the row's new auto-increment
     ''' Id. This assumes the sheet read back keeps the column order of GetPrincipalDatatable.
     ''' Inserting or moving a column there shifts which values are carried over, and it also carries
     ''' over the earlier Serie, Sucursal and currency values.
@@ -255,6 +256,7 @@ Public Class xFEC810010
         newRow(18) = FullRow(18)
         newRow(19) = FullRow(19)
         newRow(20) = FullRow(20)
+        newRow(21) = FullRow(21)
         Return newRow
     End Function
 
