@@ -139,7 +139,7 @@ Public Class xFEC810010
             File = String.Format("{0}\{1}", Environment.CurrentDirectory, FileName)
             CLS_Excel.Save2ExcelFile(dt, Environment.CurrentDirectory, FileName)
 
-            Dim ls_proceso As New Diagnostics.Process
+            Using ls_proceso As New Diagnostics.Process
 
             With ls_proceso
                 ' A relative name, resolved against the current directory like the later reads of
@@ -155,6 +155,7 @@ Public Class xFEC810010
                     MessageBox.Show("Presione Aceptar cuando haya guardado y cerrado el archivo.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
             End With
+            End Using
 
             CrateTableTmp(FileName)
             returnValue = True
@@ -259,7 +260,7 @@ Public Class xFEC810010
     End Function
 
     ''' <summary>
-    ''' Copies positions 1 through 20 from the earlier sheet, while position 0 (the Id) keeps the
+    ''' Copies positions 1 through 21 from the earlier sheet, while position 0 (the Id) keeps the
     ''' value autoincrement gave the new row. This relies on both tables sharing the column order
     ''' built in GetPrincipalDatatable.
     ''' </summary>
@@ -285,6 +286,7 @@ Public Class xFEC810010
         newRow.Item(18) = FullRow.Item(18)
         newRow.Item(19) = FullRow.Item(19)
         newRow.Item(20) = FullRow.Item(20)
+        newRow.Item(21) = FullRow.Item(21)
 
         Return newRow
     End Function
