@@ -62,7 +62,7 @@ Public Class xFEC830010
                         For Each oRow As DataRow In oFieldsTable.Rows
                             oInfo = New CLS_RuleInfo.CLS_RuleFieldsInfo
                             oInfo.RuleFieldName = CStr(oRow("RuleFieldName"))
-                            oInfo.RuleFieldValue = CStr(oRow("RuleFieldValue"))
+                            oInfo.RuleFieldValue = oRow("RuleFieldValue").ToString
                             Me.m_RuleInfo.Rules.Add(oInfo)
                         Next
                     End If
