@@ -60,7 +60,7 @@ Public Class xFEC830010
                         For Each row As DataRow In dtFields.Rows
                             objRuleFieldInfo = New BusinessLayer.CLS_RuleInfo.CLS_RuleFieldsInfo
                             objRuleFieldInfo.RuleFieldName = row.Item("RuleFieldName")
-                            objRuleFieldInfo.RuleFieldValue = row.Item("RuleFieldValue")
+                            objRuleFieldInfo.RuleFieldValue = row.Item("RuleFieldValue").ToString
                             m_RuleInfo.Rules.Add(objRuleFieldInfo)
                         Next
                     End If
