@@ -264,7 +264,9 @@ Public Class xFEC850010
             xForm.ShowDialog()
             LoadEmailTemplate()
             ' The template list is reloaded first so the new Id is present before it is selected.
-            PlantillaGridLookUpEdit.EditValue = xForm.m_nIdtemplate
+            If xForm.m_nIdtemplate > 0 Then
+                PlantillaGridLookUpEdit.EditValue = xForm.m_nIdtemplate
+            End If
         End Using
     End Sub
 End Class
