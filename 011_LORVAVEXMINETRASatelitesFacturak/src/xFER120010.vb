@@ -87,7 +87,7 @@ Public Class xFER120010
 
     ''' <summary>
     ''' Returns True only when the send call does not throw. It returns False on an empty recipient
-    ''' list, a send failure, or an invalid file or configuration; the last two show a message
+    ''' list, a send failure, or an invalid file or configuration; the last three show a message
     ''' first.
     ''' </summary>
     Private Function SendSimpleMailWithAttachment(ByVal FileName As String, ByVal Subject As String, ByVal Body As String) As Boolean
@@ -119,7 +119,7 @@ Public Class xFER120010
 
                             bMailSent = True
                         Catch ex As Exception
-
+                            MessageBox.Show("SendSimpleMailWithAttachment:" & ex.Message)
                             bMailSent = False
                         End Try
                         Return bMailSent
