@@ -473,4 +473,21 @@ Public Class ScreenJobsTests
         End Try
         Assert.Contains(boxes, Function(b) b.StartsWith("xFEC540011_Load"))
     End Sub
+
+    ' xFEC810010 (pre-invoice import wizard): going back and forward again keeps the Importe edited in the sheet.
+    <Fact>
+    Public Sub PreinvoiceImportWizard_KeepsTheEditedImporte()
+        Dim sheet As New DataTable()
+        For Each name In {"Id", "Serie", "Sucursal", "FormadePago", "CondicionesDePago", "MetodoDePago", "NumCtaPago", "IdCliente", "ReceptorRFC", "Moneda", "TipoDeCambio",
+                          "Subtotal", "Descuento", "Iva", "IvaCalvulado", "TotalAPagar", "Cantidad", "Unidad", "NoIndentificacion", "Descripcion", "ValorUnitario", "Importe"}
+            sheet.Columns.Add(name, GetType(Object))
+        Next
+        Dim edited = sheet.Rows.Add(1, "A", 1, "PUE", "", "01", "", 7, "XAXX010101000", "MXN", 1, 200D, 0D, 16D, 32D, 232D, 2, "PZA", 1, "Tornillo", 100D, 200D)
+        Dim fresh = sheet.Clone().NewRow()
+        Using screen As New xFEC810010()
+            Dim row = CType(GetType(xFEC810010).GetMethod("VerifyDtInformation", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, {fresh, edited}), DataRow)
+            Assert.Equal(100D, row("ValorUnitario"))
+            Assert.Equal(200D, row("Importe"))
+        End Using
+    End Sub
 End Class
