@@ -89,7 +89,12 @@ Public Class xFEC220012
                     ' and passed to Save. An Id of 0 stays 0.
                     template.Id *= -1
                     Dim mailTemplateBal As New CLS_MailTemplateBAL()
-                    mailTemplateBal.Save(template)
+                    Try
+                        mailTemplateBal.Save(template)
+                    Catch
+                        template.Id *= -1
+                        Throw
+                    End Try
                     LoadDatasource()
                     MessageBox.Show("Plantilla de correo eliminada correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
