@@ -42,7 +42,7 @@ Public Class xFEC240112
 
             ' A non-Nothing result means the series already exists, so the form stops before
             ' building or saving anything.
-            If Not IsNothing(bal.GetSeriesBySerie(SerieTextEdit.Text.Trim)) Then
+            If Not IsNothing(bal.GetSeriesBySerie(UCase(SerieTextEdit.Text.Trim))) Then
                 MessageBox.Show("La serie capturada ya existe.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Return
             End If
@@ -66,7 +66,7 @@ Public Class xFEC240112
                 .OperationType = _TipoComprobanteInfo.Id
                 .Rfc = New CLS_CompaniaBAL().GetCompaniaInfo().Rfc
                 .SerialKey = ""
-                .Serie = UCase(SerieTextEdit.Text)
+                .Serie = UCase(SerieTextEdit.Text.Trim)
                 ' The stamping flag is stored as the text "S" or "N", not as a Boolean.
                 .TimbraFactura = If(TimbraFacturaCheckEdit.Checked = True, "S", "N")
                 .XmlFolios = ""
