@@ -69,9 +69,7 @@ Public Class xFEC240210
                 Dim mSerieDesc = cmbTipo.SelectedText
                 ' This compares the displayed text exactly, so the type description must read
                 ' RETENCIONES.
-                If cmbTipo.Text = "RETENCIONES" Then
-                    m_SerieInfo.IsRetencion = True
-                End If
+                m_SerieInfo.IsRetencion = (cmbTipo.Text = "RETENCIONES")
                 ' The value comes from the num_doc column bound in InitData.
                 m_SerieInfo.OperationType = CInt(cmbTipo.SelectedValue)
             End If
@@ -123,7 +121,7 @@ Public Class xFEC240210
     Private Function ValidateFile(ByVal FileName As String) As Boolean
         Try
             Dim mMgr As New CLS_SerieBAL
-            m_SerieInfo = LoadXmlFile(FileName)
+            If LoadXmlFile(FileName) Is Nothing Then Return False
             Dim mBoo = mMgr.IsValidSerialKey(m_SerieInfo)
 
             Return mBoo
@@ -189,7 +187,7 @@ Public Class xFEC240210
             mFolio.LastFolio = SerieInfo.LastFolio
             mFolio.SerialKey = SerieInfo.SerialKey
             mFolio.XmlFolios = SerieInfo.XmlFolios
-            ' Each forward pass through the summary page adds another entry to Folios.
+            SerieInfo.Folios.Clear()
             SerieInfo.Folios.Add(mFolio)
             Dim result As String = ""
             Try
