@@ -70,7 +70,7 @@ Public Class xFEC240410
                 MessageBox.Show("Falta el folio final.")
                 TextEditFolioFinal.Focus()
                 result = False
-            ElseIf (Convert.ToInt32(TextEditFolioInicial.Text.Trim()) > Convert.ToInt32(TextEditFolioFinal.Text.Trim())) Then
+            ElseIf (Convert.ToInt64(TextEditFolioInicial.Text.Trim()) > Convert.ToInt64(TextEditFolioFinal.Text.Trim())) Then
                 MessageBox.Show("El folio inicial no puede ser mayor al folio final.")
                 TextEditFolioInicial.Focus()
                 result = False
