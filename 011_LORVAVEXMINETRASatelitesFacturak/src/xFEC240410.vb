@@ -75,9 +75,9 @@ Public Class xFEC240410
             End If
 
             ' Equal folios are accepted, so a range may hold a single folio. A
-            ' non-numeric or out-of-range value makes Convert.ToInt32 throw, and that error ends
+            ' non-numeric or out-of-range value makes Convert.ToInt64 throw, and that error ends
             ' up in the catch below.
-            If Convert.ToInt32(TextEditFolioInicial.Text.Trim) > Convert.ToInt32(TextEditFolioFinal.Text.Trim) Then
+            If Convert.ToInt64(TextEditFolioInicial.Text.Trim) > Convert.ToInt64(TextEditFolioFinal.Text.Trim) Then
                 MessageBox.Show("El folio inicial no puede ser mayor al folio final.")
                 TextEditFolioInicial.Focus()
                 Return False
