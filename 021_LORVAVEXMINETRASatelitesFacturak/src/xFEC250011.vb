@@ -112,6 +112,7 @@ Public Class xFEC250011
             xyz.Show()
         Else
             xyz.ShowDialog()
+            xyz.Dispose()
         End If
     End Sub
 
@@ -130,7 +131,7 @@ Public Class xFEC250011
             ' editor shows even if the BodyInnerHTML binding did not push it.
             EmailTemplate.Body = BodyHtmlEditor.BodyInnerHTML
         Catch ex As Exception
-            MessageBox.Show($"EndCurrentEdit: {ex.Message}")
+            Throw
         End Try
     End Sub
 
