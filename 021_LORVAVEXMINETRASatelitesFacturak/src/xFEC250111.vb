@@ -169,6 +169,7 @@ Public Class xFEC250111
             formTpl.Show()
         Else
             formTpl.ShowDialog()
+            formTpl.Dispose()
         End If
     End Sub
 #End Region
@@ -196,7 +197,7 @@ Public Class xFEC250111
             ' current HTML even if that binding did not push it.
             EmailTemplate.Body = Me.BodyHtmlEditor.BodyInnerHTML
         Catch ex As Exception
-            MessageBox.Show(String.Format("EndCurrentEdit: {0}", ex.Message))
+            Throw
         End Try
     End Sub
 
