@@ -78,8 +78,8 @@ Public Class xFEC250011
             Me.Cursor = Cursors.WaitCursor
             Try
                 ' Pending edits are pushed into EmailTemplate before validating, or the value in
-                ' the focused field could be left out of the save. EndCurrentEdit shows its own
-                ' errors and does not rethrow, so validation and save still run.
+                ' the focused field could be left out of the save. EndCurrentEdit rethrows its
+                ' errors to the Catch below, so nothing is saved after a failure.
                 EndCurrentEdit()
 
                 If FormIsValid() Then
@@ -107,6 +107,7 @@ Public Class xFEC250011
         ' parent.
         If Me.MdiParent Is Nothing Then
             frm.ShowDialog()
+            frm.Dispose()
         Else
             frm.MdiParent = Me.MdiParent
             frm.Show()
@@ -129,7 +130,7 @@ Public Class xFEC250011
             ' template holds the HTML the editor shows now.
             EmailTemplate.Body = BodyHtmlEditor.BodyInnerHTML
         Catch ex As Exception
-            MessageBox.Show(String.Format("EndCurrentEdit: {0}", ex.Message))
+            Throw
         End Try
     End Sub
 
