@@ -111,11 +111,12 @@ Public Class xFEC250111
             frmCampos.Show()
         Else
             frmCampos.ShowDialog()
+            frmCampos.Dispose()
         End If
     End Sub
 
     ''' <summary>
-    ''' Errors are shown and not rethrown, so the save continues after a failure here.
+    ''' Errors are rethrown to the caller, which shows them, so the save stops after a failure.
     ''' </summary>
     Private Sub EndCurrentEdit()
         Try
@@ -132,7 +133,7 @@ Public Class xFEC250111
             EmailTemplate.Body = BodyHtmlEditor.BodyInnerHTML
 
         Catch ex As Exception
-            MessageBox.Show($"EndCurrentEdit: {ex.Message}")
+            Throw
         End Try
     End Sub
 
