@@ -32,10 +32,11 @@ Partial Public Class xFEC500110
         Try
             Dim tiposcomprob As List(Of CLS_TipoComprobanteInfo) = New CLS_TipoComprobanteBAL().GetTiposComprobante()
 
-            ' Items are appended, never cleared. Every InitData call, including the one after a
-            ' note is saved, adds the comprobante types again.
+            ' Items are cleared and refilled on every InitData call, including the one after a
+            ' note is saved.
             With cmbOperacionType.Properties.Items
                 .BeginUpdate()
+                .Clear()
                 For Each tipo As CLS_TipoComprobanteInfo In tiposcomprob
                     .Add(tipo.Descripcion)
                 Next
