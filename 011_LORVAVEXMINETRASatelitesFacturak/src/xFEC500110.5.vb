@@ -44,6 +44,7 @@ Partial Public Class xFEC500110
             Dim TiposComprobante As List(Of CLS_TipoComprobanteInfo) = oCLS_TipoComprobanteBAL.GetTiposComprobante
             Dim ComboItems As ComboBoxItemCollection = cmbOperacionType.Properties.Items
             ComboItems.BeginUpdate()
+            ComboItems.Clear()
             For Each TipoComprobanteInfo As CLS_TipoComprobanteInfo In TiposComprobante
                 ComboItems.Add(TipoComprobanteInfo.Descripcion)
             Next
