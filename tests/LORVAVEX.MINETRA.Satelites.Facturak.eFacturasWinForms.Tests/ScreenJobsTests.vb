@@ -490,4 +490,33 @@ Public Class ScreenJobsTests
             Assert.Equal(200D, row("Importe"))
         End Using
     End Sub
+
+    ' xFEC240410 (folio file of a series): a last folio above the 32-bit range, which the series stores as a Long, passes.
+    <Fact>
+    Public Sub FolioFile_TakesALastFolioAboveInt32()
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             boxes.Add(f.Text) : f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC240410()
+                screen.Show()
+                Control(Of TextEdit)(screen, "TextEditRFC").Text = "AAA010101AAA"
+                Control(Of TextEdit)(screen, "TextEditSerie").Text = "A"
+                Control(Of TextEdit)(screen, "TextEditNodeAprobacion").Text = "123"
+                Control(Of TextEdit)(screen, "TextEditAnodeAprobacion").Text = "2026"
+                Control(Of TextEdit)(screen, "TextEditFolioInicial").Text = "1"
+                Control(Of TextEdit)(screen, "TextEditFolioFinal").Text = "3000000000"
+                Control(Of TextEdit)(screen, "TextEditIdLicencia").Text = "7"
+                Control(Of TextEdit)(screen, "TextEditIdProyecto").Text = "9"
+                Assert.True(CBool(GetType(xFEC240410).GetMethod("FormIsValid", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, Nothing)))
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Assert.Empty(boxes)
+    End Sub
 End Class
