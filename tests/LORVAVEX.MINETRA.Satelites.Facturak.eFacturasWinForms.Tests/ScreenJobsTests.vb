@@ -519,4 +519,26 @@ Public Class ScreenJobsTests
         End Try
         Assert.Empty(boxes)
     End Sub
+
+    ' xFEC240210 (activating a series from its file): RETENCIONES chosen, then, back on the type page, another type: the
+    ' series is no longer a retention series.
+    <Fact>
+    Public Sub SeriesActivation_AnotherTypeChosenIsNoRetention()
+        FacturakDatabase()
+        Using screen As New xFEC240210()
+            screen.Show()
+            Dim tipo = Control(Of ComboBox)(screen, "cmbTipo")
+            Dim leaveTypePage = Sub() GetType(xFEC240210).GetMethod("WizardControl1_SelectedPageChanging", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, {Nothing,
+                New DevExpress.XtraWizard.WizardPageChangingEventArgs(Control(Of DevExpress.XtraWizard.WizardPage)(screen, "wpTipoDocumentos"), Control(Of DevExpress.XtraWizard.WizardPage)(screen, "wpInfo"), DevExpress.XtraWizard.Direction.Forward)})
+            Dim serie = Function() CType(GetType(xFEC240210).GetField("m_SerieInfo", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(screen), LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo)
+            Dim retenciones = tipo.FindStringExact("RETENCIONES")
+            Assert.True(retenciones >= 0)
+            tipo.SelectedIndex = retenciones
+            leaveTypePage()
+            Assert.True(serie().IsRetencion)
+            tipo.SelectedIndex = If(retenciones = 0, 1, 0)
+            leaveTypePage()
+            Assert.False(serie().IsRetencion)
+        End Using
+    End Sub
 End Class
