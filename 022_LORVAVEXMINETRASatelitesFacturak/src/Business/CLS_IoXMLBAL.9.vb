@@ -319,7 +319,7 @@ Partial Public Class CLS_IoXMLBAL
                             If objComprobante.Version = "3.3" Then
                                 Dim mComprobante As LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante
                                 mComprobante = LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante.LoadFromFile(CStr(zDr("FullFileName")))
-                                If mComprobante.Impuestos.Traslados.Count > 0 Then
+                                If mComprobante.Impuestos IsNot Nothing AndAlso mComprobante.Impuestos.Traslados IsNot Nothing AndAlso mComprobante.Impuestos.Traslados.Count > 0 Then
                                     ListGtraslados = CLS_IoXMLBAL.ImpuestosTrasladosComprobante(zDr, objGmaestra.ID, "3.3")
 
                                     For Each gtraslado In ListGtraslados
@@ -327,7 +327,7 @@ Partial Public Class CLS_IoXMLBAL
                                     Next
                                 End If
 
-                                If mComprobante.Impuestos.Retenciones.Count > 0 Then
+                                If mComprobante.Impuestos IsNot Nothing AndAlso mComprobante.Impuestos.Retenciones IsNot Nothing AndAlso mComprobante.Impuestos.Retenciones.Count > 0 Then
                                     ListGretenciones = CLS_IoXMLBAL.ImpuestosRetencionesComprobante(zDr, objGmaestra.ID, "3.3")
 
                                     For Each gretencion In ListGretenciones
