@@ -235,8 +235,6 @@ Namespace Business
             If reporte.ActualizarPorChk Then
                 ' This block runs only under the same ActualizarPorChk condition as the report
                 ' save. The attachment is keyed by "dbCONF_REPORTES" plus the report Id.
-                Dim RPTFile As Byte() = Nothing
-
                 'Guardar el reporte
                 Dim filebal As New eBook.BusinessLayer.CLS_FileAttach
                 'Buscar el archivo
@@ -250,9 +248,9 @@ Namespace Business
                 With fileInfo
                     ' The attach date and file name are overwritten on every update, so the stored
                     ' date is the time of the last call, not the time of creation.
+                    ' The file data, read with the attachment above, is kept.
                     .AttachDate = Now()
                     .FileName = "ZalrevikRPTver11.rpt"
-                    If RPTFile IsNot Nothing Then .FileData = RPTFile
                 End With
                 ' IdReporte must already hold the final report Id at this point, because the
                 ' attachment is linked to it through IdSec.
