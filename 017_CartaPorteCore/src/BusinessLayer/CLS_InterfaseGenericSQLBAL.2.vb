@@ -619,10 +619,6 @@ Namespace BusinessLayer
 
 
                     'Recepción de pagos
-                    Dim contSavePrePago As Boolean = False
-                    Dim ImportadoPrePAgo As Boolean = False
-                    Dim PagoGUUID As String = String.Empty
-
                     'Obteniendo las filas
                     Dim nSQLDataPagosDAO As New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_GenericSQLInterfaseDAO(Me.GenericSQLConnectionString)
                     Dim DTPagos As DataTable = nSQLDataPagosDAO.GetInvoicesToProcessPago()
@@ -653,9 +649,9 @@ Namespace BusinessLayer
                             Dim OperacionInfoPago As New CLS_OperacionInfo
                             Dim FolioPago As Integer = 0
                             Dim CveProductoAutomatico As Integer = 0
-                            contSavePrePago = False
-                            ImportadoPrePAgo = False
-                            PagoGUUID = String.Empty
+                            Dim contSavePrePago As Boolean = False
+                            Dim ImportadoPrePAgo As Boolean = False
+                            Dim PagoGUUID As String = String.Empty
 
                             Try
                                 archivoTXT = IIf(Not IsDBNull(dRow("FacturakFileNameTXT")), dRow("FacturakFileNameTXT"), "")
