@@ -2155,11 +2155,7 @@ Public Class CLS_SatelliteInstaller
 
 #Region "Registrar Instalacion en BD"
         Public Sub RegisterInstallation()
-            Try
-                CLS_ProductsProcess.RegisterProductVersion(ProyectInfo.Id, SatelliteName, NewVersion)
-            Catch ex As Exception
-                Throw
-            End Try
+            CLS_ProductsProcess.RegisterProductVersion(ProyectInfo.Id, SatelliteName, NewVersion)
         End Sub
 #End Region
 
