@@ -598,9 +598,7 @@ Public Class CLS_RecepcionPagos
                             operacionBAL.Save(OperacionPago)
 
 
-                            If Not ComprobanteTimbrado Is Nothing Then
-                                RecepcionPagosBal.UpdatePagoGen(pagolist.Item(0).Id, ComprobanteTimbrado.Id, ComprobanteTimbrado.ComprobanteBookId, OperacionPago.Id)
-                            End If
+                            RecepcionPagosBal.UpdatePagoGen(pagolist.Item(0).Id, ComprobanteTimbrado.Id, ComprobanteTimbrado.ComprobanteBookId, OperacionPago.Id)
 
                             ' Posting happens only when automatic CxC posting is enabled.
                             If gGeneralConfig.CxCContabilizaAutomatica Then
@@ -1699,9 +1697,7 @@ Public Class CLS_RecepcionPagos
                         OperacionPago.BookId = ComprobanteTimbrado.OperationBookId
                         Operabal.Save(OperacionPago)
 
-                        If Not ComprobanteTimbrado Is Nothing Then
-                            RecepcionPagosBal.UpdatePagoGen(pagolist.Item(0).Id, ComprobanteTimbrado.Id, ComprobanteTimbrado.ComprobanteBookId, OperacionPago.Id)
-                        End If
+                        RecepcionPagosBal.UpdatePagoGen(pagolist.Item(0).Id, ComprobanteTimbrado.Id, ComprobanteTimbrado.ComprobanteBookId, OperacionPago.Id)
                         OperacionPago.IsGenerated = True
                         ' The operation is marked as generated only after the stamp and the
                         ' payment link are stored.
