@@ -423,10 +423,7 @@ Public Class xFEC1130010
                 ' All payments in PagoList go into one stamped document.
                 Dim Comprobante = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago(PagoList), Nothing, Nothing)
                 ' Without a stamped document nothing is saved or posted.
-                If Comprobante Is Nothing Then
-                    If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
-                    Throw New Exception("No fue posible timbrar el pago.")
-                End If
+                If Comprobante Is Nothing Then Throw New Exception("No fue posible timbrar el pago.")
 
 
                 ' The accounting entry is posted here only when no CxC posting process is
@@ -448,11 +445,9 @@ Public Class xFEC1130010
                 OperacionPago.BookId = Comprobante.OperationBookId
                 oBal.Save(OperacionPago)
 
-                If Comprobante IsNot Nothing Then
-                    For Each pago As CLS_Pago In PagoList
-                        RecepcionPagosBAL.UpdatePagoGen(pago.Id, Comprobante.Id, Comprobante.ComprobanteBookId, OperacionPago.Id)
-                    Next
-                End If
+                For Each pago As CLS_Pago In PagoList
+                    RecepcionPagosBAL.UpdatePagoGen(pago.Id, Comprobante.Id, Comprobante.ComprobanteBookId, OperacionPago.Id)
+                Next
 
                 Dim cadena As String = CStr(IIf(OperacionPago IsNot Nothing, $" y el comprobante [{OperacionPago.FolioSerie}-{OperacionPago.FolioNumber}]", ""))
 

@@ -416,9 +416,6 @@ Public Class xFEC1130010
                                                                           RecepcionPagosBAL.ConvertPagotoCFDPago(PagoList), Nothing, Nothing)
                 ' Without a stamped receipt nothing is saved or posted.
                 If _objCFD Is Nothing Then
-                    If SplashScreenManager1.IsSplashFormVisible Then
-                        SplashScreenManager1.CloseWaitForm()
-                    End If
                     Throw New Exception("No fue posible timbrar el pago.")
                 End If
 
@@ -442,15 +439,12 @@ Public Class xFEC1130010
                 classOperacion.Save(OperacionPago)
 
                 'Se actuliza el id del comprobante en el cfdi
-                If Not _objCFD Is Nothing Then
-                    For Each r As CLS_Pago In PagoList
+                For Each r As CLS_Pago In PagoList
 
 
-                        ' Links each saved payment to the stamped receipt and its operation.
-                        RecepcionPagosBAL.UpdatePagoGen(r.Id, _objCFD.Id, _objCFD.ComprobanteBookId, OperacionPago.Id)
-                    Next
-
-                End If
+                    ' Links each saved payment to the stamped receipt and its operation.
+                    RecepcionPagosBAL.UpdatePagoGen(r.Id, _objCFD.Id, _objCFD.ComprobanteBookId, OperacionPago.Id)
+                Next
 
 
                 ' Pago generado correctamente [with comprobante] o[without comprobante].
