@@ -39,7 +39,7 @@ Partial Public Class xFEC540011
                 Dim uuid As String = rowHandle("UUID").ToString
                 Dim ComprobanteManager As New DOL.CLS_ComprobanteBAL, ComprobanteInfo As New CLS_ComprobanteInfo
                 ComprobanteInfo = ComprobanteManager.GetComprobante(uuid)
-                Dim AddendaManager As New DOL.CLS_AddendaBAL, CfdXML As String = If(ComprobanteInfo IsNot Nothing, ComprobanteInfo.CFDXML, Nothing)
+                Dim AddendaManager As New DOL.CLS_AddendaBAL
                 If ComprobanteInfo IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(ComprobanteInfo.CFDXML) AndAlso AddendaManager.CFDXMLAlreadyHasAddenda(ComprobanteInfo.CFDXML) Then AddendaManager.RemoveAddendaNode(ComprobanteInfo)
                 If ComprobanteInfo IsNot Nothing AndAlso ComprobanteInfo.Id > 0 Then
                     splashScreenManager.SetWaitFormDescription(String.Format("Validando factura {0}{1}.", ComprobanteInfo.FolioSeries, ComprobanteInfo.FolioNumber))
