@@ -409,7 +409,8 @@ Public Class xFEC610015
             Catch ex As Exception
                 MessageBox.Show(String.Format("ImportBarLargeButtonItem_ItemClick: {0}", ex.Message))
             Finally
-                ' Import may leave the wait form open after an exception, so it is closed here.
+                ' Import closes the wait form itself before it rethrows; this only makes sure it
+                ' is not left open.
                 If SplashScreenManager1.IsSplashFormVisible Then
                     SplashScreenManager1.CloseWaitForm()
                 End If
@@ -1251,8 +1252,8 @@ Public Class xFEC610015
             Throw
         End Try
 
-        ' This has its own Try because the wait form may never have been shown when an early step
-        ' failed.
+        ' This has its own Try so that a failure to close is ignored. On an earlier exception the
+        ' Catch above has already closed the wait form before rethrowing.
         Try
             SplashScreenManager1.CloseWaitForm()
         Catch ex As Exception
