@@ -301,11 +301,14 @@ Public Class xFEC501010
 
                 Dim MinetraConfigBusinessLayer As New CLS_GeneralConfigBAL
                 Dim GeneralConfigInfo As CLS_GeneralConfigInfo = MinetraConfigBusinessLayer.LoadGeneralConfiguracion
+                If GeneralConfigInfo Is Nothing Then
+                    Throw New Exception("No fue posible cargar la configuración general de facturak.")
+                End If
 
                 ' When the configuration asks for it, the user picks the invoice date, and any
                 ' result other than OK ends the handler without generating. Otherwise the current
                 ' date and time are used for every document in the run.
-                If GeneralConfigInfo IsNot Nothing AndAlso GeneralConfigInfo.MostrarFhaGenerarCFD Then
+                If GeneralConfigInfo.MostrarFhaGenerarCFD Then
                     Fha_Factura = Date.Now
 
                     xFEC520010 = New xFEC520010
@@ -317,13 +320,7 @@ Public Class xFEC501010
                     Fha_Factura = Date.Now
                 End If
 
-                Dim ConnectionString As String
-
-                If GeneralConfigInfo IsNot Nothing Then
-                    ConnectionString = GetSinfConnectionString()
-                Else
-                    Throw New Exception("No fue posible cargar la configuración general de facturak.")
-                End If
+                Dim ConnectionString As String = GetSinfConnectionString()
 
 
                 If dr = Windows.Forms.DialogResult.OK Then

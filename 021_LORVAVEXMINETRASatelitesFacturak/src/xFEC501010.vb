@@ -301,10 +301,13 @@ Public Class xFEC501010
                 Dim ControlTipoComprobanteInfo As CLS_TipoComprobanteInfo
                 'Verificamos la Configuracion de la Empresa si genera Cfd o CFDv2(CFDi)
                 Dim ConfigGeneral As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+                If ConfigGeneral Is Nothing Then
+                    Throw New Exception("No fue posible cargar la configuración general de facturak.")
+                End If
 
                 ' When the configuration asks for it, the user picks one emission date, which
                 ' is applied to every selected pre-invoice.
-                If Not ConfigGeneral Is Nothing AndAlso ConfigGeneral.MostrarFhaGenerarCFD Then
+                If ConfigGeneral.MostrarFhaGenerarCFD Then
                     dFHA_EMISION = Date.Now
                     'Mensaje para Indicar Fha de Emision
                     Dim FhaEmisionForm As New xFEC520010()
@@ -317,11 +320,7 @@ Public Class xFEC501010
                 End If
 
 
-                If Not ConfigGeneral Is Nothing Then
-                    GetSinfConnectionString()
-                Else
-                    Throw New Exception("No fue posible cargar la configuración general de facturak.")
-                End If
+                GetSinfConnectionString()
 
                 ' Cancelling the emission date dialog ends the handler with no message and
                 ' nothing generated.
