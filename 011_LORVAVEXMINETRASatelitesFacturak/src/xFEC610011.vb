@@ -312,8 +312,7 @@ Public Class xFEC610011
             bEnableEvents = False
             Cursor = Cursors.WaitCursor
             Try
-                Me.ValidateCFDForImport()
-                If ImportInComboBoxEdit.SelectedIndex < 0 Then Exit Sub
+                If Not Me.ValidateCFDForImport() Then Exit Sub
                 If ComprobantesGridCheckMarkSelection IsNot Nothing AndAlso ComprobantesGridCheckMarkSelection.SelectedCount > 0 Then
 
                     ' Reset on each click so the messages report only this run.
@@ -532,11 +531,12 @@ Public Class xFEC610011
         End Try
     End Sub
 
-    Private Sub ValidateCFDForImport()
+    Private Function ValidateCFDForImport() As Boolean
         Try
-            ' This only checks that a destination was picked. Otherwise it prompts and puts focus
-            ' on the combo.
+            ' This only checks that a destination was picked. Otherwise it prompts, puts focus
+            ' on the combo and returns False.
             If ImportInComboBoxEdit.SelectedIndex >= 0 Then
+                Return True
             Else
                 MessageBox.Show("Debe elegir hacia donde desea importar los comprobantes.")
                 ImportInComboBoxEdit.Focus()
@@ -544,7 +544,8 @@ Public Class xFEC610011
         Catch ex As Exception
             MessageBox.Show(String.Format("ValidateCFDForImport: {0}", ex.Message))
         End Try
-    End Sub
+        Return False
+    End Function
 
     ''' <summary>
     ''' Returns the first matching current row. It returns Nothing when the table is empty, nothing

@@ -285,8 +285,7 @@ Public Class xFEC610011
             bEnableEvents = False
             Me.Cursor = Cursors.WaitCursor
             Try
-                ValidateCFDForImport()
-                If ImportInComboBoxEdit.SelectedIndex < 0 Then Exit Sub
+                If Not ValidateCFDForImport() Then Exit Sub
                 If ComprobantesGridCheckMarkSelection IsNot Nothing AndAlso ComprobantesGridCheckMarkSelection.SelectedCount > 0 Then
                     ' The count restarts on each import click.
                     Counter = 0
@@ -462,18 +461,20 @@ Public Class xFEC610011
         End Try
     End Sub
 
-    Private Sub ValidateCFDForImport()
+    Private Function ValidateCFDForImport() As Boolean
         Try
             ' A destination must be chosen before any import.
             If ImportInComboBoxEdit.SelectedIndex < 0 Then
                 MessageBox.Show("Debe elegir hacia donde desea importar los comprobantes.")
                 ImportInComboBoxEdit.Focus()
-                Exit Sub
+                Return False
             End If
+            Return True
         Catch ex As Exception
             MessageBox.Show(String.Format("ValidateCFDForImport: {0}", ex.Message))
+            Return False
         End Try
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Returns the first current, non-deleted row with that path, or Nothing. A Nothing name is
