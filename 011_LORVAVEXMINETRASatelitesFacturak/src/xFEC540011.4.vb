@@ -189,7 +189,8 @@ Partial Public Class xFEC540011
                             ' blocks cancellation.
                             If (String.IsNullOrEmpty(rpAcuse.Rows(0)("PUUID").ToString())) Then
                                 If MessageBox.Show($"La factura seleccionada tiene un pago sin timbrar, ¿Desea cancelar el pago junto con la factura?", "Seleccione una opción", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                                    ' This flag tells Cancel that the payment was cancelled here.
+                                    ' The payment is cancelled below, just before Cancel, and this
+                                    ' flag tells Cancel about it.
                                     cancelopago = True
                                     idPagoPendiente = rpAcuse.Rows(0)("idPago").ToString()
                                 Else
