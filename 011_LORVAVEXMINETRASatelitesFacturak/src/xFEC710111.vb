@@ -78,44 +78,44 @@ Public Class xFEC710111
                         If file_info.Exists Then
                             fstream = New FileStream(file_info.FullName, FileMode.Open, FileAccess.Read)
                             Using fstream
-                            ' The whole file is read before the size check below; a zero-length
-                            ' file gives an empty array.
-                            ReDim bb(CInt(fstream.Length) - 1)
-                            fstream.Read(bb, 0, CInt(fstream.Length))
-                            ' The limit is 3 * 1024 * 1024 = 3,145,728 bytes; a file of exactly
-                            ' that size is accepted.
-                            If fstream.Length > 3 * 1024 * 1024 Then
-                                MessageBox.Show("El archivo no puede ser mayor a 3 MB", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                Return
-                            End If
-
-                            m_FileAttach.FileName = file_info.Name
-                            m_FileAttach.FileData = bb
-                            m_FileAttach.ContentType = file_info.Extension
-                            fstream.Close()
-                            ' Answering No keeps the existing attachment, but the template save
-                            ' above has already happened.
-                            If m_FileAttach.Id > 0 Then
-                                If MessageBox.Show("Existe publicado previamente un archivo RPT, ¿Desea reemplazarlo?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
+                                ' The whole file is read before the size check below; a zero-length
+                                ' file gives an empty array.
+                                ReDim bb(CInt(fstream.Length) - 1)
+                                fstream.Read(bb, 0, CInt(fstream.Length))
+                                ' The limit is 3 * 1024 * 1024 = 3,145,728 bytes; a file of exactly
+                                ' that size is accepted.
+                                If fstream.Length > 3 * 1024 * 1024 Then
+                                    MessageBox.Show("El archivo no puede ser mayor a 3 MB", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     Return
                                 End If
-                            End If
-                            Try
-                                BAL_FileAttach.Save(m_FileAttach)
 
-                                ' The template records only the file name without its path, in
-                                ' both ReportName and Report.
-                                m_TemplateInfo.ReportType = "Rpt"
-                                m_TemplateInfo.ReportName = m_FileAttach.FileName
-                                m_TemplateInfo.Report = m_FileAttach.FileName
-                                m_TemplateBAL.Save(m_TemplateInfo)
+                                m_FileAttach.FileName = file_info.Name
+                                m_FileAttach.FileData = bb
+                                m_FileAttach.ContentType = file_info.Extension
+                                fstream.Close()
+                                ' Answering No keeps the existing attachment, but the template save
+                                ' above has already happened.
+                                If m_FileAttach.Id > 0 Then
+                                    If MessageBox.Show("Existe publicado previamente un archivo RPT, ¿Desea reemplazarlo?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
+                                        Return
+                                    End If
+                                End If
+                                Try
+                                    BAL_FileAttach.Save(m_FileAttach)
 
-                                MessageBox.Show("Archivo de Crystal Reports publicado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                DialogResult = DialogResult.OK
-                                Close()
-                            Catch ex As Exception
-                                MessageBox.Show(ex.Message)
-                            End Try
+                                    ' The template records only the file name without its path, in
+                                    ' both ReportName and Report.
+                                    m_TemplateInfo.ReportType = "Rpt"
+                                    m_TemplateInfo.ReportName = m_FileAttach.FileName
+                                    m_TemplateInfo.Report = m_FileAttach.FileName
+                                    m_TemplateBAL.Save(m_TemplateInfo)
+
+                                    MessageBox.Show("Archivo de Crystal Reports publicado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    DialogResult = DialogResult.OK
+                                    Close()
+                                Catch ex As Exception
+                                    MessageBox.Show(ex.Message)
+                                End Try
                             End Using
                         Else
                             MessageBox.Show("No encuentro el archivo seleccionado.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
