@@ -141,20 +141,20 @@ Public Class xFEC810010
 
             Using ls_proceso As New Diagnostics.Process
 
-            With ls_proceso
-                ' A relative name, resolved against the current directory like the later reads of
-                ' this file. That directory must not change between export and save.
-                .StartInfo.FileName = FileName & ".xls"
-                .StartInfo.WindowStyle = ProcessWindowStyle.Normal
-                ' Blocks the UI thread until the process that opened the file exits. When no new
-                ' process was started (the file went to one already running), the user confirms
-                ' instead that the editing is done. The sheet is read only after that.
-                If .Start() Then
-                    .WaitForExit()
-                Else
-                    MessageBox.Show("Presione Aceptar cuando haya guardado y cerrado el archivo.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                End If
-            End With
+                With ls_proceso
+                    ' A relative name, resolved against the current directory like the later reads of
+                    ' this file. That directory must not change between export and save.
+                    .StartInfo.FileName = FileName & ".xls"
+                    .StartInfo.WindowStyle = ProcessWindowStyle.Normal
+                    ' Blocks the UI thread until the process that opened the file exits. When no new
+                    ' process was started (the file went to one already running), the user confirms
+                    ' instead that the editing is done. The sheet is read only after that.
+                    If .Start() Then
+                        .WaitForExit()
+                    Else
+                        MessageBox.Show("Presione Aceptar cuando haya guardado y cerrado el archivo.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    End If
+                End With
             End Using
 
             CrateTableTmp(FileName)

@@ -121,18 +121,18 @@ Public Class xFEC810010
 
             Using new_prog As System.Diagnostics.Process = New System.Diagnostics.Process()
 
-            ' A relative name opened through the file association. It resolves against the current
-            ' directory the file was just saved to.
-            new_prog.StartInfo.FileName = ExcelFile + ".xls"
-            new_prog.StartInfo.WindowStyle = ProcessWindowStyle.Normal
-            ' Blocks the UI thread until the process that opened the file exits. When no new
-            ' process was started (the file went to one already running), the user confirms
-            ' instead that the editing is done. The sheet is read back only after that.
-            If new_prog.Start() Then
-                new_prog.WaitForExit()
-            Else
-                MessageBox.Show("Presione Aceptar cuando haya guardado y cerrado el archivo.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            End If
+                ' A relative name opened through the file association. It resolves against the current
+                ' directory the file was just saved to.
+                new_prog.StartInfo.FileName = ExcelFile + ".xls"
+                new_prog.StartInfo.WindowStyle = ProcessWindowStyle.Normal
+                ' Blocks the UI thread until the process that opened the file exits. When no new
+                ' process was started (the file went to one already running), the user confirms
+                ' instead that the editing is done. The sheet is read back only after that.
+                If new_prog.Start() Then
+                    new_prog.WaitForExit()
+                Else
+                    MessageBox.Show("Presione Aceptar cuando haya guardado y cerrado el archivo.", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                End If
             End Using
             CrateTableTmp(ExcelFile)
             Return True
