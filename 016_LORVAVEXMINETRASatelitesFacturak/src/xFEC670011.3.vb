@@ -228,27 +228,27 @@ Partial Public Class xFEC670011
                 XtraTabControl.SelectedTabPage = XtraTabPageGeneral
 
                 Using frmAsistente As New xFEC114010
-                frmAsistente.CxCConnectionString = GetProjectConnectionString(idProjectSinf)
+                  frmAsistente.CxCConnectionString = GetProjectConnectionString(idProjectSinf)
 
-                If IsRecibonet = True Then
-                  frmAsistente.AsignarCuentas = False
-                  frmAsistente.ProjectCode = "ReciboNET"
-                End If
+                  If IsRecibonet = True Then
+                    frmAsistente.AsignarCuentas = False
+                    frmAsistente.ProjectCode = "ReciboNET"
+                  End If
 
-                frmAsistente.ShowDialog()
+                  frmAsistente.ShowDialog()
 
-                ' The wizard turns on automatic accounting and locks the checkbox.
-                ' GeneralConfigInfo is set directly because EndCurrentEdit has already copied
-                ' the control values.
-                If frmAsistente.Completado = True Then
-                  CxCContabilizaAutomaticaCheckEdit.Checked = True
-                  CxCContabilizaAutomaticaCheckEdit.Enabled = False
-                  GeneralConfigInfo.CxCContabilizaAutomatica = True
-                Else
-                  MessageBox.Show("No se ha completado correctamente el asistente de cambio de versión", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                  ' An unfinished wizard leaves the configuration unsaved.
-                  Exit Sub
-                End If
+                  ' The wizard turns on automatic accounting and locks the checkbox.
+                  ' GeneralConfigInfo is set directly because EndCurrentEdit has already copied
+                  ' the control values.
+                  If frmAsistente.Completado = True Then
+                    CxCContabilizaAutomaticaCheckEdit.Checked = True
+                    CxCContabilizaAutomaticaCheckEdit.Enabled = False
+                    GeneralConfigInfo.CxCContabilizaAutomatica = True
+                  Else
+                    MessageBox.Show("No se ha completado correctamente el asistente de cambio de versión", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    ' An unfinished wizard leaves the configuration unsaved.
+                    Exit Sub
+                  End If
                 End Using
 
               End If
