@@ -612,11 +612,11 @@ Public Class xFEC840010
 
     Private Sub FilterGrid()
         Try
-            Dim InitialDate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
-            Dim FinalDate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
             ' The filter is rebuilt only when both dates are set; with one missing, the grid keeps
             ' its current rows. Both bounds are inclusive.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
+                Dim InitialDate As String = CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
+                Dim FinalDate As String = CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
                 BookDataset = New CoreFoundation.eBook.BusinessLayer.CLS_BookDataset("eFact_FacturasFijas",
                            String.Format("SiguienteFecha >= cast('{0}' as datetime) and SiguienteFecha < dateadd(day, 1, cast('{1}' as datetime))", InitialDate, FinalDate))
                 PrefacturasGridControl.DataSource = BookDataset.HeaderTable

@@ -689,12 +689,11 @@ Public Class xFEC840010
     Private Sub FilterGrid()
 
         Try
-            Dim inidate As String = If(Me.InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(Me.InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
-            Dim findate As String = If(Me.FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(Me.FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
-
             ' The filter is only applied once both dates are set. Until then the grid keeps
             ' whatever it showed before.
             If Me.InitialDateBarEditItem.EditValue IsNot Nothing AndAlso Me.FinalDateBarEditItem.EditValue IsNot Nothing Then
+                Dim inidate As String = CDate(Me.InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
+                Dim findate As String = CDate(Me.FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
                 ' The dates are embedded in the filter text, so single quotes are doubled before
                 ' they go inside the quoted literal.
                 inidate = inidate.Replace("'", "''")
