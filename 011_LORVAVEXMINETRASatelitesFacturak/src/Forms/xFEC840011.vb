@@ -609,11 +609,11 @@ Public Class xFEC840011
     End Function
     Private Sub FilterGrid()
         Try
-            Dim currentdate As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
-            Dim finaldate As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
             ' The filter applies only when both dates are set. Until then the grid keeps its
             ' previous rows. Both bounds are inclusive.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
+                Dim currentdate As String = CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
+                Dim finaldate As String = CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
                 BookDataset = New CLS_BookDataset("eFact_FacturasFijas", $"SiguienteFecha >= cast('{currentdate}' as datetime) and SiguienteFecha < dateadd(day, 1, cast('{finaldate}' as datetime))")
                 PrefacturasGridControl.DataSource = BookDataset.HeaderTable
                 PrefacturasGridControl.RefreshDataSource()

@@ -703,12 +703,11 @@ Public Class xFEC840011
     Private Sub FilterGrid()
         Try
 
-            Dim FechaInicial As String = If(InitialDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
-            Dim FechaFinal As String = If(FinalDateBarEditItem.EditValue Is Nothing, String.Empty, CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture))
-
             ' Both dates are required; with only one set, the grid keeps its current data. Both
             ' bounds are inclusive days: anything before the day after the final date is in range.
             If InitialDateBarEditItem.EditValue IsNot Nothing AndAlso FinalDateBarEditItem.EditValue IsNot Nothing Then
+                Dim FechaInicial As String = CDate(InitialDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
+                Dim FechaFinal As String = CDate(FinalDateBarEditItem.EditValue).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)
                 ' Replacing BookDataset drops any grid edits that Save has not yet written.
                 BookDataset = New CLS_BookDataset("eFact_FacturasFijas", String.Format("SiguienteFecha >= cast('{0}' as datetime) and SiguienteFecha < dateadd(day, 1, cast('{1}' as datetime))", FechaInicial, FechaFinal))
                 PrefacturasGridControl.DataSource = BookDataset.HeaderTable
