@@ -106,23 +106,16 @@ Public Class xFER120010
                     If Not String.IsNullOrEmpty(sTo) Then
 
                         Dim aTo As String() = sTo.Split(New Char() {";"c})
-                        Dim bMailSent As String = False
 
-                        Try
+                        ' A send failure is shown by the Catch below, which returns False.
+                        With config
 
-                            With config
+                            ' SmtpLogin is both the SMTP user and the sender address.
+                            PROCNASA.BusinessLayer.CLS_Email.SendEmailMessage(.SmtpServer, .SmtpPort, .SmtpLogin, .SmtpPass, .SmtpLogin, .ClientName, aTo, Subject, Body, False, True, AttachmentDocument, config.SmtpSSL)
 
-                                ' SmtpLogin is both the SMTP user and the sender address.
-                                PROCNASA.BusinessLayer.CLS_Email.SendEmailMessage(.SmtpServer, .SmtpPort, .SmtpLogin, .SmtpPass, .SmtpLogin, .ClientName, aTo, Subject, Body, False, True, AttachmentDocument, config.SmtpSSL)
+                        End With
 
-                            End With
-
-                            bMailSent = True
-                        Catch ex As Exception
-                            MessageBox.Show("SendSimpleMailWithAttachment:" & ex.Message)
-                            bMailSent = False
-                        End Try
-                        Return bMailSent
+                        Return True
                     End If
                 Else
                     Throw New Exception("La configuracion general del módulo no es valida. Complete la configuracion con la tecla F5.")

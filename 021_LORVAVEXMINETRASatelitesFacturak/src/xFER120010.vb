@@ -74,17 +74,11 @@ Public Class xFER120010
           If String.IsNullOrEmpty(EmailDestination) Then Exit Function
           ' Addresses are split on semicolons and passed as they are, without trimming.
           Dim arrEmailDestination() As String = EmailDestination.Split(";"c)
-          Dim bResult As String = False
-          Try
-            With gconfig
-              LORVAVEX.PROCNASA.BusinessLayer.CLS_Email.SendEmailMessage(.SmtpServer, .SmtpPort, .SmtpLogin, .SmtpPass, .SmtpLogin, .ClientName, arrEmailDestination, Subject, Body, False, True, arrFiles, gconfig.SmtpSSL)
-            End With
-            bResult = True
-          Catch ex As Exception
-            MessageBox.Show("SendSimpleMailWithAttachment:" + ex.Message)
-            bResult = False
-          End Try
-          Return bResult
+          ' A send failure is shown by the Catch below, which returns False.
+          With gconfig
+            LORVAVEX.PROCNASA.BusinessLayer.CLS_Email.SendEmailMessage(.SmtpServer, .SmtpPort, .SmtpLogin, .SmtpPass, .SmtpLogin, .ClientName, arrEmailDestination, Subject, Body, False, True, arrFiles, gconfig.SmtpSSL)
+          End With
+          Return True
         Else
           Throw New Exception("La configuracion general del módulo no es valida. Complete la configuracion con la tecla F5.")
         End If
@@ -92,7 +86,7 @@ Public Class xFER120010
         Throw New Exception("El archivo especificado no es válido.")
       End If
     Catch ex As Exception
-      ' Both configuration and file errors end here and the function returns False, so the user
+      ' Send, configuration and file errors end here and the function returns False, so the user
       ' sees this message and then the failure message.
       MessageBox.Show("SendSimpleMailWithAttachment:" + ex.Message)
     End Try
