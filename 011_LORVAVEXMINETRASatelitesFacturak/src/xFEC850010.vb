@@ -83,7 +83,7 @@ Public Class xFEC850010
                         Dim mailTemplateDatasource As List(Of CLS_MailTemplateInfo) = PlantillaGridLookUpEdit.Properties.DataSource
 
                         ' The template's OperationType is looked up by Id, so gaps or order in the
-                        ' Ids do not matter. Sorting the popup grid does not change this list order.
+                        ' Ids do not matter.
                         .OperationType = mailTemplateDatasource.Find(Function(t) t.Id = PlantillaGridLookUpEdit.EditValue).OperationType
 
                         For Each rowField As DataRow In (TryCast(FieldsGridControl.DataSource, DataTable)).Rows
