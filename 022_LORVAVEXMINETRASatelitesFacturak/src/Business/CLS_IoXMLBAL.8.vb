@@ -11,7 +11,8 @@ Namespace Business
         ''' builds the master, invoice, tax, payment and payroll books for the rest, and inserts
         ''' each group in one call. Progress goes through Callback events (NEWROW, MESSAGESPLASH,
         ''' UPDATEROW, UPDATESTATUS). A multi-company log with one entry per file is always saved at
-        ''' the end, and source files are deleted after processing.
+        ''' the end, and source files processed without error are deleted once their group is
+        ''' inserted.
         ''' </summary>
         Public Sub ImportarXMLBULK(
                               ByVal Callback As LORVAVEX.PROCNASA.BackgroundTask.CLS_BackgroundCallBack,
@@ -111,6 +112,10 @@ Namespace Business
                                 ' Cleared per group so only this group's files are built;
                                 ' FullfileNames and uuids are not cleared.
                                 uuidTable.Clear()
+                                For Each bookTable As DataTable In {nomTable, comprobanteTable, comprobanteDetTable, trasTable, retTable, pagosTable, pagosDoctosTable, pagosImpuestoTable, pagosTrasTable, pagosRetTable, bitTable, reciboTable, ComercioExteriorTable, ComercioExteriorMercanciaTable, MercanciaDescripcionEspecificaTable}
+                                    bookTable.Clear()
+                                Next
+                                Dim groupDetails As New List(Of Entities.Zalrevik.Multiempresa.CLS_BitacoraMultiempresa_Info.detailsInfo)
 
                                 'Aqui valida que solo revise 100
                                 For t = 0 To 99
@@ -129,7 +134,8 @@ Namespace Business
                                         'comprobar que tiene Archivo sin UUID
                                         NumError += 1
                                     Else
-                                        If FullfileNames.Contains("UUID") Then
+                                        If FullfileNames.Contains("'" & UUIDFromFile.Replace("'", "''") & "'") Then
+                                            NumError += 1
                                         Else
 
                                             Dim row = uuidTable.NewRow()
@@ -218,8 +224,9 @@ Namespace Business
                                         Dim uuidfile As String
 
                                         uuidfile = GetUUID(CStr(Rowdtfiles("File")))
-                                        ' The total excludes files without a UUID counted so far,
-                                        ' so it can shrink as later groups are read. For example,
+                                        ' The total excludes files without a UUID, or repeating
+                                        ' one, counted so far, so it can shrink as later groups are
+                                        ' read. For example,
                                         ' 250 files with 4 missing in the first group show
                                         ' "Importando 1 de 246".
                                         Callback.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "MESSAGESPLASH", .MssgGral = String.Format("Importando {0} de {1}", NumRow, Files.Count - NumError), .MssgDet = uuidfile})
@@ -776,17 +783,10 @@ Namespace Business
                                         End If
 
 
-                                        Try
-
-                                            ' Deletes the source XML of every file that reached
-                                            ' this block, whatever its result. A failed delete is
-                                            ' ignored. Deletion happens before the group's books
-                                            ' are inserted below.
-                                            IO.File.Delete(DataRowResult("FullFileName"))
-
-                                        Catch ex As Exception
-
-                                        End Try
+                                        ' Files without an error are kept for the group; their
+                                        ' source XML is deleted only after the group's books are
+                                        ' inserted below.
+                                        If String.IsNullOrEmpty(sqlOutput) Then groupDetails.Add(bitacoraDetails)
 
                                         ' StrValue carries IsValid, and MssgGral carries the final
                                         ' ResultMessage, including any auto-import error.
@@ -803,8 +803,9 @@ Namespace Business
                                 Dim sqlOutputResult As String
 
                                 ' One insert per group for all books built in it; an empty string
-                                ' is taken as success. Per-file results have already been sent by
-                                ' this point, so they do not reflect the outcome of this insert.
+                                ' is taken as success. Per-file screen results have already been
+                                ' sent by this point, so they do not reflect the outcome of this
+                                ' insert.
                                 sqlOutputResult = If(uuids.Count > 0, _gMaestraDataBulk.InsertBooksG(), String.Empty)
 
                                 If String.IsNullOrEmpty(sqlOutputResult) Then
@@ -822,10 +823,24 @@ Namespace Business
                                         Next
                                     End If
 
+                                    For Each groupDetail In groupDetails
+                                        Try
+                                            IO.File.Delete(groupDetail.Archivo)
+                                        Catch ex As Exception
+
+                                        End Try
+                                    Next
+                                Else
+                                    ' The group was not stored: its files stay on disk and
+                                    ' their log entries take the insert error.
+                                    For Each groupDetail In groupDetails
+                                        groupDetail.Status = "ERROR"
+                                        groupDetail.Mensaje = sqlOutputResult
+                                    Next
                                 End If
 
                                 ' Ends the outer While once the rows processed equal the files
-                                ' that had a UUID: 250 files with 4 lacking one stop after 246
+                                ' that had a new UUID: 250 files with 4 lacking one stop after 246
                                 ' rows. It is tested after each group but only takes effect when
                                 ' the current pass over Files ends. NumRow and NumError are not
                                 ' reset between passes.
@@ -850,8 +865,8 @@ Namespace Business
                 Callback.FireEvent(New PROCNASA.BackgroundTask.CLS_BackgroundResponseInfo() With {.StepCustom = "MESSAGESPLASH", .MssgGral = "Por favor espere un momento..", .MssgDet = "Guardado Bitacora"})
                 Dim bitacoraMultiBAL As New CLS_BitacoraMultiempresa_BAL
                 BitacoraMulti.details = BitacoraMultiDetails
-                ' Counts every file with a UUID, whatever its result: 250 files with 4 lacking one
-                ' record 246.
+                ' Counts every file with a UUID not already read, whatever its result: 250 files
+                ' with 4 lacking one record 246.
                 BitacoraMulti.NumImportados = Files.Count - BitacoraMulti.NumError
                 BitacoraMulti.FechaTerminacion = Date.Now
                 bitacoraMultiBAL.Save(BitacoraMulti)
