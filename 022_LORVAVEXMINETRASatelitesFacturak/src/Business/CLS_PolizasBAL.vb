@@ -66,6 +66,7 @@ Namespace Business
 
 
                 oButtonBAL.Save(oButtonInfo)
+                Return oButtonInfo.OptionTypeId
 
 
             Catch ex As Exception
@@ -207,6 +208,7 @@ Namespace Business
 
 
                 oButtonBAL.Save(oButtonInfo)
+                Return oButtonInfo.OptionTypeId
 
 
             Catch ex As Exception
@@ -333,6 +335,7 @@ Namespace Business
 
 
                 oButtonBAL.Save(oButtonInfo)
+                Return oButtonInfo.OptionTypeId
 
 
             Catch ex As Exception
