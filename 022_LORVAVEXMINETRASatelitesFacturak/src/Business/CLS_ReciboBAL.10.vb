@@ -151,7 +151,7 @@ Namespace Business
                                 detPagos.Monto = IIf(oRow("Monto").ToString() = "", 0, oRow("Monto").ToString())
                             End If
                             If ds_cfd.Tables("Pago").Columns.Contains("NumOperacion").ToString Then
-                                oDocumentosPagadosInfo.NumOperacion = oRow("NumOperacion").ToString()
+                                detPagos.NumOperacion = oRow("NumOperacion").ToString()
                             End If
                             If ds_cfd.Tables("Pago").Columns.Contains("RfcEmisorCtaOrd").ToString Then
                                 detPagos.RfcEmisorCtaOrd = oRow("RfcEmisorCtaOrd").ToString()
