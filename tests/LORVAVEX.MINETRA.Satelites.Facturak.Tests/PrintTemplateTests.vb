@@ -35,4 +35,28 @@ Public Class PrintTemplateTests
         Assert.Equal(id, bal.Save(template))
         Assert.Equal("Report2.repx", bal.GetPrintTemplatesTable().Rows.Cast(Of DataRow).Single()("ReportName"))
     End Sub
+
+    ''' <summary>
+    ''' The payroll receipts' report as the Zalrevik setup makes it on every start (CLS_ReciboBAL.GetOrCreateDefaultFormatPrint):
+    ''' a run after its .rpt file is attached keeps that file.
+    ''' </summary>
+    <Fact>
+    Public Sub ReceiptsReportKeepsItsAttachedFileWhenTheSetupRunsAgain()
+        Dim name As String = "FacturakLib_" & Guid.NewGuid().ToString("N")
+        Using cn As New SqlConnection(Server & "master"), cmd As New SqlCommand("CREATE DATABASE " & name, cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = Server & name}
+        [GLOBAL].gUsuario = New Classes.CLS_USUARIO With {.Login = "test"}
+        Dim recibos As New Satelites.Facturak.Business.CLS_ReciboBAL
+        Dim id As Integer = recibos.GetOrCreateDefaultFormatPrint()
+        Dim files As New CLS_FileAttach
+        Dim rpt = files.GetFileAttach("dbCONF_REPORTES", id, True)
+        rpt.FileData = New Byte() {1, 2, 3}
+        files.Save(rpt)
+
+        Assert.Equal(id, recibos.GetOrCreateDefaultFormatPrint())
+        Assert.Equal(New Byte() {1, 2, 3}, files.GetFileData(rpt.Id))
+    End Sub
 End Class

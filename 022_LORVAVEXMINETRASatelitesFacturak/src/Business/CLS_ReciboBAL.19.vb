@@ -303,13 +303,13 @@ Partial Public Class CLS_ReciboBAL
         Dim FileData As Byte() = Nothing
         If ReportInfo.ActualizarPorChk Then
             Dim FileAttachBAL As New CLS_FileAttach
-            Dim FileAttachInfo As CLS_FileAttachInfo = FileAttachBAL.GetFileAttach("dbCONF_REPORTES", IdReport, False)
+            Dim FileAttachInfo As CLS_FileAttachInfo = FileAttachBAL.GetFileAttach("dbCONF_REPORTES", IdReport, True)
             ' The attachment is keyed by the program name and the report id, and a new record is
             ' created when none exists for that pair.
             If FileAttachInfo Is Nothing OrElse Not FileAttachInfo.Id > 0 Then FileAttachInfo = New CLS_FileAttachInfo With {.ProgramSec = "dbCONF_REPORTES", .IdSec = IdReport}
             FileAttachInfo.AttachDate = Now
             FileAttachInfo.FileName = "ReciboZalrevikRPT_V12_08.rpt"
-            FileAttachInfo.FileData = FileData
+            If FileData IsNot Nothing Then FileAttachInfo.FileData = FileData
             FileAttachBAL.Save(FileAttachInfo)
         End If
 
