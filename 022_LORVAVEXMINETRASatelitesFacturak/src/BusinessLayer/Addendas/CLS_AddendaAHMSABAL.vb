@@ -270,6 +270,10 @@ Public Class CLS_AddendaAHMSABAL
 
                     CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("Addenda xmlns:dralanix=""http://www.dralanix.example/xsd/AddendaAHM1"" xmlns="""" ", _
                                                             "cfdi:Addenda xmlns:dralanix=""http://www.dralanix.example/xsd/AddendaAHM1"" xsi:schemaLocation = ""http://www.dralanix.example/xsd/AddendaAHM1 http://www.dralanix.example/xsd/AddendaAHM1/AddendaAHM.xsd""")
+
+                    If CfdInfo.CFDXML.Contains("<cfdi:Addenda xmlns:dralanix=") Then
+                        CfdInfo.CFDXML = CfdInfo.CFDXML.Replace("</Addenda>", "</cfdi:Addenda>")
+                    End If
                 End If
 
                 ' Every empty default-namespace declaration followed by a space is removed
