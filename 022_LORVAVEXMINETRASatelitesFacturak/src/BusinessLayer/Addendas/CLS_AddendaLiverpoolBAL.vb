@@ -306,7 +306,7 @@ Public Class CLS_AddendaLiverpoolBAL
                 .FieldName = "AIRIIdentification"
                 .FieldType = "TEXTO"
                 .isMandatory = True
-                .Length = 5
+                .Length = 20
                 .Letter = ""
                 .Read_Only = False
                 .SectionType = "E"
