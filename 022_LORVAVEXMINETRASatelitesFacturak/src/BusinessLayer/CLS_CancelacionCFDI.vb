@@ -287,7 +287,7 @@ Namespace BusinessLayer
                         Exit Function
                     End If
                 End If
-                RequiereAceptacion = False
+                RequiereAceptacion = True
             Catch ex As Exception
                 Throw New Exception(String.Format("RequiereAceptacion: {0}", ex.Message))
             End Try
@@ -863,7 +863,7 @@ Namespace BusinessLayer
                     ComprobanteInfo.FolioCancelacion = FolioCancelacion
                     ' When the PAC name does not parse, TryParse sets PSECFDICAN to the enum's
                     ' zero value.
-                    [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiSt.PAC, ComprobanteInfo.PSECFDICAN)
+                    If Not CfdiSt Is Nothing Then [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiSt.PAC, ComprobanteInfo.PSECFDICAN)
                 Else
                     SerieInfo = m_SerieBAL.GetSerieFolio(SeriesDefault.ConsultasCancelacion, 0, False)
                     FolioCancelacion = SerieInfo.NextFolio
@@ -881,7 +881,7 @@ Namespace BusinessLayer
                     .UUID_ = CancelacionInfo.UUID
                     .FolioSerie_ = SerieInfo.Serie
                     .FolioNumber_ = FolioCancelacion
-                    [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiSt.PAC, .PSECFDI_)
+                    If Not CfdiSt Is Nothing Then [Enum].TryParse(Of CLS_GeneralConfigInfo.ePSECFDI)(CfdiSt.PAC, .PSECFDI_)
                 End With
 
                 If CancelacionInfo.Details Is Nothing Then
