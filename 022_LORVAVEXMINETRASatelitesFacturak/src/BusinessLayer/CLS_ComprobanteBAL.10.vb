@@ -178,7 +178,7 @@ Partial Public Class CLS_ComprobanteBAL
     End Function
 
     Public Function CreateComprobanteBook() As Integer
-        CreateComprobanteBook(Now.Year)
+        Return CreateComprobanteBook(Now.Year)
     End Function
 
     Public Function CreateComprobanteBook(ByVal Year As Integer) As Integer
@@ -241,7 +241,7 @@ Partial Public Class CLS_ComprobanteBAL
     End Function
 
     Public Shared Function CheckFields() As Integer
-        CheckFields(Now.Year)
+        Return CheckFields(Now.Year)
     End Function
 
     Public Shared Function CheckFields(ByVal Year As Integer) As Integer
