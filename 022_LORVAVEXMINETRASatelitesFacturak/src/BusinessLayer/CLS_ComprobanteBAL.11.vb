@@ -612,13 +612,13 @@ Namespace BusinessLayer
 
 
         ''' <summary>
-        ''' Returns the index of the first table with this name that has the column. Returns 0 when
-        ''' none matches or on error, which cannot be told apart from a match on the first table.
+        ''' Returns the index of the first table with this name that has the column. Returns -1 when
+        ''' none matches, and 0 on error, which cannot be told apart from a match on the first table.
         ''' </summary>
         Public Function GetIndexFromDataSet(ByVal DataSet As DataSet, ByVal TableName As String, ByVal FieldName As String) As Integer
             Try
                 Dim index As Integer
-                Dim ValidIndex As Integer
+                Dim ValidIndex As Integer = -1
                 For index = 0 To DataSet.Tables.Count - 1
                     If DataSet.Tables(index).TableName = TableName Then
                         If DataSet.Tables(index).Columns.Contains(FieldName) Then
@@ -695,13 +695,13 @@ Namespace BusinessLayer
         End Function
 
         ''' <summary>
-        ''' Errors are swallowed and Nothing is returned.
+        ''' Errors are rethrown with the method name prefixed.
         ''' </summary>
         Public Function GetAyudaPagosCancelados(ByVal RFCCliente As String) As DataTable
             Try
                 Return m_ComprobanteDAO.GetAyudaPagosCancelados(RFCCliente)
             Catch ex As Exception
-
+                Throw New Exception(String.Format("GetAyudaPagosCancelados: {0}", ex.Message))
             End Try
         End Function
 
