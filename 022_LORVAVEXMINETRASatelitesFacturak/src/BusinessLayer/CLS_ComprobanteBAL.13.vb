@@ -374,13 +374,14 @@ Namespace BusinessLayer
                                                              pathOutput,
                                                              Me.GetComprobanteOutputFileName(ComprobanteInfo))
 
-                                    ' File.Copy does not overwrite. An existing target throws into
-                                    ' the empty catch, and when the XML copy fails the PDF copy is
-                                    ' never attempted.
-                                    System.IO.File.Copy(String.Format("{0}.xml", FileName), String.Concat(pathOutput.Trim, ".xml"))
-                                    System.IO.File.Copy(String.Format("{0}.pdf", FileName), String.Concat(pathOutput.Trim, ".pdf"))
+                                    ' File.Copy overwrites an existing target. A copy error is
+                                    ' logged, and when the XML copy fails the PDF copy is never
+                                    ' attempted.
+                                    System.IO.File.Copy(String.Format("{0}.xml", FileName), String.Concat(pathOutput.Trim, ".xml"), True)
+                                    System.IO.File.Copy(String.Format("{0}.pdf", FileName), String.Concat(pathOutput.Trim, ".pdf"), True)
 
                                 Catch ex As Exception
+                                    EVRERA.BusinessLayer.CLS_EventLog.WriteToEventLog(String.Format("Error en copia de archivos a carpeta de salida ({0}_{1}) - {2}", ComprobanteInfo.FolioSeries, ComprobanteInfo.FolioNumber.ToString, ex.Message), My.Application.Info.AssemblyName, EventLogEntryType.Error)
                                 End Try
                             Else
                                 If ProcesoImportacion = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak.ToString Then
@@ -448,6 +449,8 @@ Namespace BusinessLayer
                 End If
 
             End Try
+
+            Return iValue
 
         End Function
 
