@@ -284,4 +284,16 @@ Public Class ComprobanteEmitidoTests
         Dim [next] As Integer = qr.Save(New CLS_QRCodeInfo With {.ComprobanteId = 3, .ComprobanteBookId = 12, .Direction = direction, .QRCode = {3}})
         Assert.Equal(latest + 1, [next])
     End Sub
+
+    ' Printing an invoice with sending off (PrintAndSendByMail's send False) leaves it unsent, so it is still to be mailed.
+    <Fact>
+    Public Sub PrintAndSendByMail_WithSendingOff_LeavesTheInvoiceUnsent()
+        Dim cs As String = Nothing
+        Dim invoice = NewInvoice(cs, "cliente" & Guid.NewGuid().ToString("N").Substring(0, 8) & "@correo.example")
+        SetUpMail(invoice.OperationType)
+
+        Call New CLS_ComprobanteBAL With {.ConnectionString = cs}.PrintAndSendByMail(invoice, False, False)
+
+        Assert.False(Reload(invoice).IsSent)
+    End Sub
 End Class

@@ -94,10 +94,10 @@ Namespace BusinessLayer
                                 Dim ComprobanteBal As New CLS_ComprobanteBAL() With {.ConnectionString = ConnectionString}
                                 ComprobanteBal.LoadQRCodeParameters(rpt, ComprobanteInfo,
                                                                     New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.InternalBooks.CLS_DatabaseConnectionInfo() With {
-                                                                        .Server = (Params(0).ToString.Split("=")).Last(),
-                                                                        .Database = (Params(1).ToString.Split("=")).Last(),
-                                                                        .UserName = (Params(2).ToString.Split("=")).Last(),
-                                                                        .Password = (Params(3).ToString.Split("=")).Last()
+                                                                        .Server = Params(0),
+                                                                        .Database = Params(1),
+                                                                        .UserName = Params(2),
+                                                                        .Password = Params(3)
                                                                        }
                                                             )
 
@@ -219,7 +219,7 @@ Namespace BusinessLayer
                 End If
             End Try
 
-
+            Return MessageSent
         End Function
         Public Function PrintAndSendByMail(ByVal ComprobanteInfo As CLS_ComprobanteInfo, Optional ByVal Print As Boolean = True, Optional ByVal Send As Boolean = True) As Integer
             Dim rpt As New ReportDocument()
@@ -309,7 +309,8 @@ Namespace BusinessLayer
                                 Try
                                     rpt.Export()
                                 Catch ex As Exception
-                                    Return 0
+                                    If File.Exists(filename & ".xml") Then File.Delete(filename & ".xml")
+                                    Throw
                                 End Try
 
                                 ExportOpts = Nothing
@@ -342,7 +343,7 @@ Namespace BusinessLayer
                                 End If
                                 If Send Then
                                     Try
-                                        If ComprobanteInfo.Email IsNot String.Empty Then
+                                        If ComprobanteInfo.Email <> String.Empty Then
                                             If Not MailTemplateInfo.SendByWebService Then
                                                 MessageSent = CLS_Email.SendEmailMessage(GeneralCfg.SmtpServer,
                                                                     GeneralCfg.SmtpPort,
@@ -393,6 +394,7 @@ Namespace BusinessLayer
                                             Dim oProcessAbrir As New Process()
                                             oProcessAbrir.StartInfo = oInfoAbrir
                                             oProcessAbrir.Start()
+                                            oProcessAbrir.Dispose()
                                         End If
 
                                         Dim attachmentBal As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileFieldAttachmentBAL = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_FileFieldAttachmentBAL() With {.ConnectionString = ConnectionString}
@@ -401,7 +403,6 @@ Namespace BusinessLayer
                                 Else
                                     If Print Then rpt.PrintToPrinter(ComprobanteInfo.Impresiones, False, 0, 0)
                                 End If
-                                ComprobanteInfo.IsSent = True
                                 SetStatusEnvio(ComprobanteInfo)
                                 Try
                                     Dim galbedexInfo As CLS_GalbedexOnQInfo
