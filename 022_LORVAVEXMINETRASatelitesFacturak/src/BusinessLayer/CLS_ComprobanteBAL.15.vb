@@ -64,8 +64,8 @@ Namespace BusinessLayer
                     ' are cleared further down, so it has to stay above those resets.
                     Dim Observaciones As String = String.Format("Refacturacion Folio: {0} Factura: {1}-{2} Factura Generada {3}-{4}", OperationInfo.NumeroOrden, _
                                                             dtFacturaOriginal.Rows(0)("FolioSerie"), dtFacturaOriginal.Rows(0)("FolioNumber"), OperationInfo.FolioSerie, OperationInfo.FolioNumber.ToString())
-                    TipoComprobanteInfo = TipoComprobanteBAL.GetTipoComprobante(SerieInfo.OperationType)
                     If Not IsNothing(SerieInfo) Then
+                        TipoComprobanteInfo = TipoComprobanteBAL.GetTipoComprobante(SerieInfo.OperationType)
                         ' These clear the identifiers and folio carried by the incoming operation.
                         ' Id is set again from Save's return value, and ExtraNumerico8 no longer
                         ' points at the original invoice.
