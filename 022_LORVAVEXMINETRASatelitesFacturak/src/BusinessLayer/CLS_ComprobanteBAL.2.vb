@@ -305,9 +305,11 @@ Partial Public Class CLS_ComprobanteBAL
                             Dim AcuseCancelado As String = If(BookName = "eFact_SRecibidas09", "Recibidas", CancelaCFDI_OLD(ComprobanteInfo, generalConfig))
                             If Not String.IsNullOrEmpty(AcuseCancelado) Then
                                 Cancelado = 1
-                                OperacionInfo.IsCancelledonSAT = True
-                                OperacionInfo.CancelledOnSAT = Now
-                                OperacionDAOEx.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                                If OperacionInfo IsNot Nothing Then
+                                    OperacionInfo.IsCancelledonSAT = True
+                                    OperacionInfo.CancelledOnSAT = Now
+                                    OperacionDAOEx.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                                End If
                                 ComprobanteInfo.isCancelledSAT = True
                                 ComprobanteInfo.CancelledOnSAT = Now
                                 ComprobanteInfo.AcuseCancelado = AcuseCancelado
@@ -390,9 +392,11 @@ Partial Public Class CLS_ComprobanteBAL
                 End If
 
                 OperacionInfo = OperacionDAOEx.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
-                OperacionInfo.IsCancelled = True
-                OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
-                OperacionDAOEx.UpdateStatusCancelado(OperacionInfo)
+                If OperacionInfo IsNot Nothing Then
+                    OperacionInfo.IsCancelled = True
+                    OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
+                    OperacionDAOEx.UpdateStatusCancelado(OperacionInfo)
+                End If
 
 
                 ' Only CFDI versions 1.1, 3.2 and 3.3 get the SAT-cancelled marks. Other versions
@@ -400,9 +404,11 @@ Partial Public Class CLS_ComprobanteBAL
                 If (generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32) Or generalConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                     Try
                         Cancelado = 1
-                        OperacionInfo.IsCancelledonSAT = True
-                        OperacionInfo.CancelledOnSAT = Now
-                        OperacionDAOEx.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                        If OperacionInfo IsNot Nothing Then
+                            OperacionInfo.IsCancelledonSAT = True
+                            OperacionInfo.CancelledOnSAT = Now
+                            OperacionDAOEx.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                        End If
                         ComprobanteInfo.isCancelledSAT = True
                         ComprobanteInfo.CancelledOnSAT = Now
                         m_ComprobanteDAO.UpdateStatusCanceladoOnSATCFDI(ComprobanteInfo)
@@ -487,18 +493,20 @@ Partial Public Class CLS_ComprobanteBAL
                     SerieInfo = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
                 End If
                 OperacionInfo = OperacionDAOEx.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
-                If ComprobanteInfo.isCancelledSAT Then
-                    OperacionInfo.IsCancelled = True
-                    OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
-                    OperacionInfo.IsCancelledonSAT = True
-                    OperacionInfo.CancelledOnSAT = Now
-                Else
-                    OperacionInfo.IsCancelledonSAT = False
-                End If
+                If OperacionInfo IsNot Nothing Then
+                    If ComprobanteInfo.isCancelledSAT Then
+                        OperacionInfo.IsCancelled = True
+                        OperacionInfo.CancelledOn = ComprobanteInfo.CancelledOn
+                        OperacionInfo.IsCancelledonSAT = True
+                        OperacionInfo.CancelledOnSAT = Now
+                    Else
+                        OperacionInfo.IsCancelledonSAT = False
+                    End If
 
-                ' Both branches end here, so the operation's SAT status is written even when it
-                ' was just cleared.
-                OperacionDAOEx.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                    ' Both branches end here, so the operation's SAT status is written even when it
+                    ' was just cleared.
+                    OperacionDAOEx.UpdateStatusCanceladoOnSATCFDI(OperacionInfo)
+                End If
 
                 Return Cancelado
             Else
