@@ -69,20 +69,22 @@ Partial Public Class CLS_ComprobanteBAL
 
                 ' CancelledOn is copied from the invoice, but CancelledOnSAT takes a fresh Now. It
                 ' can therefore differ slightly from the invoice's own timestamp.
-                If ComprobanteInfo.IsCancelled Then
-                    ocpinfo.IsCancelled = True
-                    ocpinfo.CancelledOn = ComprobanteInfo.CancelledOn
-                    ocpinfo.IsCancelledonSAT = True
-                    ocpinfo.CancelledOnSAT = Now
-                Else
-                    ocpinfo.IsCancelled = False
-                    ocpinfo.IsCancelledonSAT = False
-                End If
+                If Not ocpinfo Is Nothing Then
+                    If ComprobanteInfo.IsCancelled Then
+                        ocpinfo.IsCancelled = True
+                        ocpinfo.CancelledOn = ComprobanteInfo.CancelledOn
+                        ocpinfo.IsCancelledonSAT = True
+                        ocpinfo.CancelledOnSAT = Now
+                    Else
+                        ocpinfo.IsCancelled = False
+                        ocpinfo.IsCancelledonSAT = False
+                    End If
 
-                ' Both updates run, so the operation's cancellation and SAT-cancellation status
-                ' are written separately.
-                OperacionDAO.UpdateStatusCancelado(ocpinfo)
-                OperacionDAO.UpdateStatusCanceladoOnSATCFDI(ocpinfo)
+                    ' Both updates run, so the operation's cancellation and SAT-cancellation status
+                    ' are written separately.
+                    OperacionDAO.UpdateStatusCancelado(ocpinfo)
+                    OperacionDAO.UpdateStatusCanceladoOnSATCFDI(ocpinfo)
+                End If
 
 
                 Return comprobanteId
@@ -95,8 +97,7 @@ Partial Public Class CLS_ComprobanteBAL
     End Function
 
     ''' <summary>
-    ''' Always returns True. The Catch discards any exception from loading or updating, so callers
-    ''' cannot detect a failure.
+    ''' Returns True when the status was reset, or False when loading or updating fails.
     ''' </summary>
     Public Function SetEstatusIni(ByVal comprobanteid As Integer) As Boolean
 
@@ -107,12 +108,13 @@ Partial Public Class CLS_ComprobanteBAL
             Dim comprobanteinfoP As New CLS_ComprobanteInfo
             comprobanteinfoP.Id = comprobanteid
             comprobanteinfoP.ComprobanteBookId = bookid
-            comprobanteinfoP = Me.GetComprobanteRecibido(comprobanteid)
             m_ComprobanteDAO = New CLS_ComprobanteDAO
             m_ComprobanteDAO.ConnectionString = Me.ConnectionString
+            comprobanteinfoP = Me.GetComprobanteRecibido(comprobanteid)
             m_ComprobanteDAO.UpdateStatusIni(comprobanteinfoP)
 
         Catch ex As Exception
+            Return False
         End Try
 
         Return True
@@ -430,12 +432,14 @@ Partial Public Class CLS_ComprobanteBAL
             SerieInfo = sebal.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
             OperacionPInfo = OperacionDAOP.GetOperacionByComprobante(SerieInfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
 
-            OperacionPInfo.IsProgramado = ComprobanteInfo.IsProgramado
-            OperacionPInfo.IsPaid = ComprobanteInfo.IsPaid
-            OperacionPInfo.PaidOn = ComprobanteInfo.PaidOn
-            OperacionPInfo.EstadoPagado = ComprobanteInfo.EstadoPagado
-            OperacionDAOP.UpdateStatusPagado(OperacionPInfo)
-            OperacionDAOP.UpdateStatusPagado2(OperacionPInfo)
+            If Not OperacionPInfo Is Nothing Then
+                OperacionPInfo.IsProgramado = ComprobanteInfo.IsProgramado
+                OperacionPInfo.IsPaid = ComprobanteInfo.IsPaid
+                OperacionPInfo.PaidOn = ComprobanteInfo.PaidOn
+                OperacionPInfo.EstadoPagado = ComprobanteInfo.EstadoPagado
+                OperacionDAOP.UpdateStatusPagado(OperacionPInfo)
+                OperacionDAOP.UpdateStatusPagado2(OperacionPInfo)
+            End If
 
             Return iResult
         Catch ex As Exception
