@@ -257,7 +257,7 @@ Namespace BusinessLayer
                             If sRptFilePath IsNot Nothing AndAlso Not sRptFilePath.Trim() = "" Then
 
                                 'cargo el rpt
-                                Dim rptReport As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                                Dim rptReport As CrystalDecisions.CrystalReports.Engine.ReportDocument
                                 strNombreArchivoEdoCuenta = gSystemConfig.TempDirectory & $"EdoCuenta_{ComprobanteInfo.NumeroControl.ToString.Trim()}.pdf"
 
                                 'carto el reporte
@@ -269,15 +269,18 @@ Namespace BusinessLayer
                             }
 
                                 With rptReport
-                                    'exporto el reporte a PDF 
-                                    .ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
-                                    .ExportOptions.ExportFormatType = ExportFormatType.WordForWindows
-                                    .ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions
-                                    .ExportOptions.ExportFormatType = ExportFormatType.PortableDocFormat
-                                    .ExportOptions.DestinationOptions = olddfdo
-                                    .Export()
-                                    .Close()
-                                    .Dispose()
+                                    Try
+                                        'exporto el reporte a PDF 
+                                        .ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
+                                        .ExportOptions.ExportFormatType = ExportFormatType.WordForWindows
+                                        .ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions
+                                        .ExportOptions.ExportFormatType = ExportFormatType.PortableDocFormat
+                                        .ExportOptions.DestinationOptions = olddfdo
+                                        .Export()
+                                    Finally
+                                        .Close()
+                                        .Dispose()
+                                    End Try
                                     olddfdo = Nothing
                                 End With
                             End If
@@ -296,7 +299,7 @@ Namespace BusinessLayer
 
                 If oMailTemplateInfo.SendPdfFile Then lstAttach.Add($"{strNombreArchivo}.pdf")
 
-                If oMailTemplateInfo.SendIdReport > 0 Then lstAttach.Add($"{strNombreArchivoEdoCuenta}")
+                If oMailTemplateInfo.SendIdReport > 0 AndAlso File.Exists(strNombreArchivoEdoCuenta) Then lstAttach.Add($"{strNombreArchivoEdoCuenta}")
                 If oGeneralConfigInfo.IsAutoSendAcuse AndAlso
                 ComprobanteInfo.isCancelledSAT AndAlso
                Not ComprobanteInfo.AcuseCancelado.Trim() = "" Then
@@ -457,9 +460,9 @@ Namespace BusinessLayer
                         cliente.SendInvoiceEmail(GeneralCfg.SmtpServer, GeneralCfg.SmtpPort, GeneralCfg.SmtpLogin, GeneralCfg.SmtpPass, oMailTemplateInfo.Email,
                                                                                 oMailTemplateInfo.DisplayName,
                                                                                 oMailTemplateInfo.Subject, oMailTemplateInfo.Body & " <BR><BR><FONT FACE=""verdana"" color=#BDBDBD size=1>" & GeneralCfg.ClientName & " " & GeneralCfg.AdministratorEmail,
-                                                                                    oReceivers.ToArray(), PROCNASA.BusinessLayer.CLS_Xml.GetXMLString($"{strNombreArchivo}.xml"),
+                                                                                    oReceivers.ToArray(), If(oMailTemplateInfo.SendXmlFile, PROCNASA.BusinessLayer.CLS_Xml.GetXMLString($"{strNombreArchivo}.xml"), String.Empty),
                                                                                 $"{sNombreCortoComprobante}.xml",
-                                                                                PROCNASA.BusinessLayer.CLS_FileAccess.GetFileAsByteArray($"{strNombreArchivo}.pdf"),
+                                                                                If(oMailTemplateInfo.SendPdfFile, PROCNASA.BusinessLayer.CLS_FileAccess.GetFileAsByteArray($"{strNombreArchivo}.pdf"), Nothing),
                                                                                 $"{sNombreCortoComprobante}.pdf"
                                                                                 )
                     End If
