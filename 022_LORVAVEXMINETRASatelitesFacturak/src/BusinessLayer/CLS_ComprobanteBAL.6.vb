@@ -140,24 +140,27 @@ Namespace BusinessLayer
                                     Dim Path As String
                                     Path = ReportBAL.GetRPTFilePath(Environment.CurrentDirectory, MailTemplateInfo.SendIdReport)
                                     If Not Path Is Nothing AndAlso Path.Trim <> "" Then
-                                        Dim reporte As New CrystalDecisions.CrystalReports.Engine.ReportDocument
+                                        Dim reporte As CrystalDecisions.CrystalReports.Engine.ReportDocument
                                         reporte = LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL.LoadRPT(Path, param)
+                                        Try
 
-                                        ' Named by control number in the temp directory. The
-                                        ' cleanup below does not delete this file.
-                                        Dim file As String = MOD_General.gSystemConfig.TempDirectory & String.Format("EdoCuenta_{0}.pdf", ComprobanteInfo.NumeroControl.ToString.Trim)
+                                            ' Named by control number in the temp directory. The
+                                            ' cleanup below does not delete this file.
+                                            Dim file As String = MOD_General.gSystemConfig.TempDirectory & String.Format("EdoCuenta_{0}.pdf", ComprobanteInfo.NumeroControl.ToString.Trim)
 
-                                        DiskOption = New CrystalDecisions.Shared.DiskFileDestinationOptions With {.DiskFileName = file}
+                                            DiskOption = New CrystalDecisions.Shared.DiskFileDestinationOptions With {.DiskFileName = file}
 
-                                        reporte.ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
-                                        reporte.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
-                                        reporte.ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions
-                                        reporte.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
-                                        reporte.ExportOptions.DestinationOptions = DiskOption
-                                        reporte.Export()
-                                        ListAttachFile.Add(String.Format("{0}", file))
-                                        reporte.Close()
-                                        reporte.Dispose()
+                                            reporte.ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
+                                            reporte.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
+                                            reporte.ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions
+                                            reporte.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
+                                            reporte.ExportOptions.DestinationOptions = DiskOption
+                                            reporte.Export()
+                                            ListAttachFile.Add(String.Format("{0}", file))
+                                        Finally
+                                            reporte.Close()
+                                            reporte.Dispose()
+                                        End Try
                                         DiskOption = Nothing
                                     End If
                                 End If
@@ -190,8 +193,9 @@ Namespace BusinessLayer
                             ' "C:\tmp\A12", InStrRev returns 7 and Substring(7) gives "A12". With
                             ' no backslash the whole string is kept.
                             Dim onlyFileName As String = PDFfile.Substring(InStrRev(PDFfile, "\"))
+                            Dim pdfToSend As String = If(PDFfileAttach IsNot Nothing, PDFfileAttach, String.Format("{0}.pdf", PDFfile))
 
-                            webService.SendInvoiceEmail(GeneralCfg.SmtpServer, GeneralCfg.SmtpPort, GeneralCfg.SmtpLogin, GeneralCfg.SmtpPass, MailTemplateInfo.Email, MailTemplateInfo.DisplayName, MailTemplateInfo.Subject, MailTemplateInfo.Body + " <BR><BR><FONT FACE=""verdana"" color=#BDBDBD size=1>" & GeneralCfg.ClientName + " " + GeneralCfg.AdministratorEmail, ListMailTo.ToArray, CLS_Xml.GetXMLString(String.Format("{0}.xml", PDFfile), ""), String.Format("{0}.xml", onlyFileName), CLS_FileAccess.GetFileAsByteArray(String.Format("{0}.pdf", PDFfile)), String.Format("{0}.pdf", onlyFileName))
+                            webService.SendInvoiceEmail(GeneralCfg.SmtpServer, GeneralCfg.SmtpPort, GeneralCfg.SmtpLogin, GeneralCfg.SmtpPass, MailTemplateInfo.Email, MailTemplateInfo.DisplayName, MailTemplateInfo.Subject, MailTemplateInfo.Body + " <BR><BR><FONT FACE=""verdana"" color=#BDBDBD size=1>" & GeneralCfg.ClientName + " " + GeneralCfg.AdministratorEmail, ListMailTo.ToArray, If(MailTemplateInfo.SendXmlFile, CLS_Xml.GetXMLString(String.Format("{0}.xml", PDFfile), ""), Nothing), String.Format("{0}.xml", onlyFileName), If(MailTemplateInfo.SendPdfFile, CLS_FileAccess.GetFileAsByteArray(pdfToSend), Nothing), String.Format("{0}.pdf", onlyFileName))
                         End If
                     Catch ex As Exception
                         ' Wraps every send failure in one message, keeping the inner message when
@@ -255,37 +259,42 @@ Namespace BusinessLayer
                         Dim GeneralCfg = ClientCfg.GetConfig
 
                         Dim RptFacturaDefault As New CrystalDecisions.CrystalReports.Engine.ReportDocument
-                        Dim DiskOption As CrystalDecisions.Shared.DiskFileDestinationOptions
-                        Dim pathFileReport As String
-                        Dim SerieBAL As New CLS_SerieBAL With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
-                        Dim serieInfo = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
-                        Dim oDs As DataSet = Nothing
-                        oDs = ComprobanteBAL.GetReportDataSource(ComprobanteInfo, serieInfo)
+                        Try
+                            Dim DiskOption As CrystalDecisions.Shared.DiskFileDestinationOptions
+                            Dim pathFileReport As String
+                            Dim SerieBAL As New CLS_SerieBAL With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
+                            Dim serieInfo = SerieBAL.GetSeriesBySerie(ComprobanteInfo.FolioSeries)
+                            Dim oDs As DataSet = Nothing
+                            oDs = ComprobanteBAL.GetReportDataSource(ComprobanteInfo, serieInfo)
 
-                        If Not PrintTemplateInfo Is Nothing Then
-                            Dim PrintBAL As New CLS_PrintTemplateBAL
-                            pathFileReport = MOD_General.gSystemConfig.TempDirectory & PrintBAL.LookForRPTPublished(PrintTemplateInfo)
-                        Else
-                            pathFileReport = MOD_General.gSystemConfig.TempDirectory & ComprobanteBAL.LookForRPTPublished(ComprobanteInfo)
-                        End If
+                            If Not PrintTemplateInfo Is Nothing Then
+                                Dim PrintBAL As New CLS_PrintTemplateBAL
+                                pathFileReport = MOD_General.gSystemConfig.TempDirectory & PrintBAL.LookForRPTPublished(PrintTemplateInfo)
+                            Else
+                                pathFileReport = MOD_General.gSystemConfig.TempDirectory & ComprobanteBAL.LookForRPTPublished(ComprobanteInfo)
+                            End If
 
-                        RptFacturaDefault.Load(pathFileReport)
-                        RptFacturaDefault.SetDataSource(oDs)
-                        ComprobanteBAL.LoadQRCodeParameters(RptFacturaDefault, ComprobanteInfo)
+                            RptFacturaDefault.Load(pathFileReport)
+                            RptFacturaDefault.SetDataSource(oDs)
+                            ComprobanteBAL.LoadQRCodeParameters(RptFacturaDefault, ComprobanteInfo)
 
-                        ' Same naming as the mail attachment, so two exports of one folio within
-                        ' the same second share a name.
-                        PDFfile = String.Format("{0}{1}{2}_{3}", OutPath, serieInfo.Serie.Trim, ComprobanteInfo.FolioNumber, Format(Now, "yyyyMMddHHmmss"))
+                            ' Same naming as the mail attachment, so two exports of one folio within
+                            ' the same second share a name.
+                            PDFfile = String.Format("{0}{1}{2}_{3}", OutPath, serieInfo.Serie.Trim, ComprobanteInfo.FolioNumber, Format(Now, "yyyyMMddHHmmss"))
 
-                        DiskOption = New CrystalDecisions.Shared.DiskFileDestinationOptions
-                        DiskOption.DiskFileName = String.Format("{0}.pdf", PDFfile)
+                            DiskOption = New CrystalDecisions.Shared.DiskFileDestinationOptions
+                            DiskOption.DiskFileName = String.Format("{0}.pdf", PDFfile)
 
-                        RptFacturaDefault.ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
-                        RptFacturaDefault.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
-                        RptFacturaDefault.ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions
-                        RptFacturaDefault.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
-                        RptFacturaDefault.ExportOptions.DestinationOptions = DiskOption
-                        RptFacturaDefault.Export()
+                            RptFacturaDefault.ExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
+                            RptFacturaDefault.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.WordForWindows
+                            RptFacturaDefault.ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions
+                            RptFacturaDefault.ExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.PortableDocFormat
+                            RptFacturaDefault.ExportOptions.DestinationOptions = DiskOption
+                            RptFacturaDefault.Export()
+                        Finally
+                            RptFacturaDefault.Close()
+                            RptFacturaDefault.Dispose()
+                        End Try
 
                     End If
                 End If
