@@ -186,6 +186,7 @@ Namespace BusinessLayer
 
                                             m_StreamWriter.Write(strReporte)
                                             m_StreamWriter.Flush()
+                                            m_StreamWriter.BaseStream.Position = 0
 
                                             Dim rptCustomPrint As XtraReport = XtraReport.FromStream(m_StreamWriter.BaseStream, True)
                                             ' A cancelled invoice gets a "CANCELADO" watermark on
@@ -346,9 +347,10 @@ Namespace BusinessLayer
         ''' HH:mm:ss|1500.00|240.00|1|I|pedimento|date|aduana|.
         ''' </summary>
         Public Function CreateMonthlySatReport(ByVal Data As DataTable, ByVal FileName As String, ByVal anio As Integer, mes As Integer) As StreamWriter
+            Dim writer As StreamWriter = Nothing
             Try
 
-                Dim writer As New StreamWriter(FileName)
+                writer = New StreamWriter(FileName)
 
                 Dim receptor As New StringBuilder
                 Dim identificacion As New StringBuilder
@@ -455,6 +457,9 @@ Namespace BusinessLayer
                 Return writer
 
             Catch exc As Exception
+                If writer IsNot Nothing Then
+                    writer.Close()
+                End If
                 Throw exc
             End Try
         End Function
