@@ -296,4 +296,21 @@ Public Class ComprobanteEmitidoTests
 
         Assert.False(Reload(invoice).IsSent)
     End Sub
+
+    ' An invoice line with two pedimentos, as the print data (GetReportDataSource) splits its Book_Detail: one line for each
+    ' pedimento with its date and customs office, and the Book_Detail line keeps both.
+    <Fact>
+    Public Sub BookDetailInfoAduanera_LineWithTwoPedimentos_GivesOneLineEachAndKeepsTheDetail()
+        Dim detail As New DataTable("Book_Detail")
+        For Each column In {"cont_det", "Pedimento", "FhaPedimento", "Aduana"}
+            detail.Columns.Add(column)
+        Next
+        detail.Rows.Add(0, "21 47 3807 1000001,21 47 3807 1000002", "01/02/2021,03/02/2021", "NUEVO LAREDO,MANZANILLO")
+
+        Dim split = New CLS_ComprobanteBAL().GetBookDetailInfoAduanera(detail)
+
+        Assert.Equal({"21 47 3807 1000001|01/02/2021|NUEVO LAREDO", "21 47 3807 1000002|03/02/2021|MANZANILLO"},
+                     split.Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r("Pedimento"), r("FhaPedimento"), r("Aduana"))))
+        Assert.Equal("21 47 3807 1000001,21 47 3807 1000002", detail.Rows(0)("Pedimento"))
+    End Sub
 End Class

@@ -18,6 +18,7 @@ Namespace BusinessLayer
         ''' <param name="ComprobanteInfo">Información del comprobante a representar</param>
         ''' <returns>Conjunto de datos</returns>
         Public Function GetComprobanteDataSource(ByVal ComprobanteInfo As CLS_ComprobanteInfo) As DataSet
+            Dim originalCFDXML As String = Nothing
             Try
                 Dim comprobante As New DataTable("CFD")
                 comprobante.Columns.Add("OperationId", GetType(Integer))
@@ -108,9 +109,9 @@ Namespace BusinessLayer
                 Dim addendaMaestra As CLS_AddendaBAL = New CLS_AddendaBAL()
 
                 ' The removal calls below receive the whole ComprobanteInfo and can rewrite
-                ' CFDXML. This copy is put back before the return, so after a normal return the
+                ' CFDXML. This copy is put back before the return and when an error occurs, so the
                 ' caller's object still holds the full stamped XML.
-                Dim originalCFDXML As String = ComprobanteInfo.CFDXML
+                originalCFDXML = ComprobanteInfo.CFDXML
 
                 ' A Nothing CFDXML makes Trim throw here, and the caller sees it as the wrapped
                 ' exception below.
@@ -250,13 +251,12 @@ Namespace BusinessLayer
 
 
                             ' These tables are added with no columns so that lookups by these
-                            ' names succeed. If the XML already produced any of them, Add throws
-                            ' and the whole call fails.
-                            ds.Tables.Add("Domicilio")
-                            ds.Tables.Add("DomicilioFiscal")
-                            ds.Tables.Add("Expedidoen")
-                            ds.Tables.Add("Impuestos")
-                            ds.Tables.Add("Traslado")
+                            ' names succeed. A table the XML already produced is kept as it is.
+                            If Not ds.Tables.Contains("Domicilio") Then ds.Tables.Add("Domicilio")
+                            If Not ds.Tables.Contains("DomicilioFiscal") Then ds.Tables.Add("DomicilioFiscal")
+                            If Not ds.Tables.Contains("Expedidoen") Then ds.Tables.Add("Expedidoen")
+                            If Not ds.Tables.Contains("Impuestos") Then ds.Tables.Add("Impuestos")
+                            If Not ds.Tables.Contains("Traslado") Then ds.Tables.Add("Traslado")
 
                             If ds.Tables.Contains("Nomina") Then
 
@@ -330,6 +330,7 @@ Namespace BusinessLayer
                 dsXML.Dispose()
                 Return ds
             Catch ex As Exception
+                If originalCFDXML IsNot Nothing Then ComprobanteInfo.CFDXML = originalCFDXML
                 ' Callers get a plain Exception whose message starts with the method name. The
                 ' original exception is not attached as the inner exception.
                 Dim errorMessage As String = String.Format("CLS_ComprobanteBAL.GetComprobanteDataSource: {0}", ex.Message)
@@ -385,13 +386,13 @@ Namespace BusinessLayer
                             For contadorTemp = 0 To (arrPedimento.Length - 1)
 
 
-                                ' The source row is overwritten before each ImportRow, so after
-                                ' the loop it keeps the values of the last entry. The caller's
-                                ' Book_Detail table is this same table, so its rows change too.
-                                detRow("Pedimento") = arrPedimento(contadorTemp).ToString.Trim
-                                detRow("FhaPedimento") = arrfhaPedimento(contadorTemp).ToString.Trim
-                                detRow("Aduana") = arrAduana(contadorTemp).ToString.Trim
+                                ' Each entry is written to the imported copy, so the source row
+                                ' keeps its original lists.
                                 dtBookDetailNew.ImportRow(detRow)
+                                Dim newRow As DataRow = dtBookDetailNew.Rows(dtBookDetailNew.Rows.Count - 1)
+                                newRow("Pedimento") = arrPedimento(contadorTemp).ToString.Trim
+                                newRow("FhaPedimento") = arrfhaPedimento(contadorTemp).ToString.Trim
+                                newRow("Aduana") = arrAduana(contadorTemp).ToString.Trim
 
                             Next
                         Else
@@ -529,8 +530,7 @@ Namespace BusinessLayer
 
                                 Dim dtDetalleAduanera As DataTable
                                 ' This passes the table already added as Book_Detail, so the
-                                ' cont_det numbering and the pedimento overwrites show there as
-                                ' well.
+                                ' cont_det numbering shows there as well.
                                 dtDetalleAduanera = GetBookDetailInfoAduanera(dtDetalleOriginal)
 
                                 dtDetalleAduanera.TableName = "Book_Detail_InfoAduana"
