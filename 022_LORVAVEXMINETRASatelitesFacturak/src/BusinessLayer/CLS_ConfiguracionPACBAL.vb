@@ -226,7 +226,7 @@ Namespace BusinessLayer
                 FieldInfo = New CoreFoundation.eBook.BusinessLayer.CLS_Template_Fields
                 With FieldInfo
                     .Coord_X = 5
-                    .Coord_Y = 145
+                    .Coord_Y = 165
                     .DefaultValue = ""
                     .Description = "Clave"
                     .Documentation = "Clave única para identificar al PAC"
