@@ -240,6 +240,7 @@ Public Class CLS_TotalesPagoBAL
     Try
       ' Only a positive Id updates; zero and negative Ids are inserted. The result is whatever the
       ' data layer call returns.
+      TotalesDAL.ConnectionString = ConnectionString
       If TotalesInfo.Id > 0 Then
         Return TotalesDAL.Update(TotalesInfo)
       Else
@@ -253,6 +254,7 @@ Public Class CLS_TotalesPagoBAL
 
   Public Function GetEntityObject(Id As Long) As CLS_TotalesPagoInfo
     Try
+      TotalesDAL.ConnectionString = ConnectionString
       Return TotalesDAL.GetEntityObject(Id)
     Catch ex As Exception
       Throw New Exception(String.Format("GetEntityObject: {0}", ex.Message))
@@ -261,6 +263,7 @@ Public Class CLS_TotalesPagoBAL
 
   Public Function GetEntityObjectByOperationId(OperationId As Long) As CLS_TotalesPagoInfo
     Try
+      TotalesDAL.ConnectionString = ConnectionString
       Return TotalesDAL.GetEntityObjectByOperationId(OperationId)
     Catch ex As Exception
       Throw New Exception(String.Format("GetEntityObjectByOperationId: {0}", ex.Message))
@@ -269,6 +272,7 @@ Public Class CLS_TotalesPagoBAL
 
   Public Function GetEntityObjects() As List(Of CLS_TotalesPagoInfo)
     Try
+      TotalesDAL.ConnectionString = ConnectionString
       Return TotalesDAL.GetEntityObjects()
     Catch ex As Exception
       Throw New Exception(String.Format("GetEntityObjects: {0}", ex.Message))
