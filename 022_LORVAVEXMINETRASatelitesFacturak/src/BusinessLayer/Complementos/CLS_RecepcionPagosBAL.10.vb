@@ -75,11 +75,11 @@ Partial Public Class CLS_RecepcionPagosBAL
                         .Credito = DocRel.ImpPagado
                         .SerieReferencia = DocRel.Serie
                         ' Same rate rules as the row-based version below: fallback to 1, then
-                        ' replaced by Monto / ImpPagado when the currencies differ.
+                        ' replaced by the document's own rate when the currencies differ.
                         .Paridad = IIf(Val(Pago.TipoCambioP) <= 0, 1, Val(Pago.TipoCambioP))
                         .Moneda = Pago.MonedaP
                         If Pago.MonedaP <> DocRel.MonedaDR Then
-                            .Paridad = (Pago.Monto) / (DocRel.ImpPagado)
+                            .Paridad = If(Val(DocRel.TipoCambioDR) > 0, 1 / Val(DocRel.TipoCambioDR), (Pago.Monto) / (DocRel.ImpPagado))
                         End If
                         .MontoXML = IIf(Val(DocRel.TipoCambioDR) <= 0, 1, Val(DocRel.TipoCambioDR))
                         .RFCxml = Pago.RFC
@@ -184,9 +184,9 @@ Partial Public Class CLS_RecepcionPagosBAL
 
                     If Pago.MonedaP <> DocRel.MonedaDR Then
                         ' When the payment currency differs from the document currency, the rate
-                        ' becomes the ratio between the two amounts. For example, Monto 1000 with
-                        ' ImpPagado 50 gives Paridad 20, which replaces the rate from TipoCambioP.
-                        row("Paridad") = (Pago.Monto) / (DocRel.ImpPagado)
+                        ' comes from the document's own TipoCambioDR. For example, TipoCambioDR
+                        ' 0.05 gives Paridad 20, which replaces the rate from TipoCambioP.
+                        row("Paridad") = If(Val(DocRel.TipoCambioDR) > 0, 1 / Val(DocRel.TipoCambioDR), (Pago.Monto) / (DocRel.ImpPagado))
                     End If
 
                     ' MontoXML holds the document's own exchange rate, with the same fallback to 1
