@@ -55,10 +55,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ' The icon is attached only when the resource path is non-empty and the file
                 ' exists. Otherwise the button is saved without an IconPath.
                 If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
-                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                     nCLS_ButtonInfo.IconPath = m_linkpath
                 End If
                 m_buttonId = mCLS_ButtonBAL.Save(nCLS_ButtonInfo)
+                If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
+                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                End If
             End If
             ' A fresh object per button keeps fields such as IconPath from the previous button out
             ' of the next save when that button's icon file is missing.
@@ -89,10 +91,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 m_linkpath = GetResourceIcon_Path("BtnVerXML")
 
                 If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
-                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                     nCLS_ButtonInfo.IconPath = m_linkpath
                 End If
                 m_buttonId = mCLS_ButtonBAL.Save(nCLS_ButtonInfo)
+                If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
+                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                End If
             End If
 
             nCLS_ButtonInfo = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -119,10 +123,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 m_linkpath = GetResourceIcon_Path("BtnExpXML")
                 If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
-                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                     nCLS_ButtonInfo.IconPath = m_linkpath
                 End If
                 m_buttonId = mCLS_ButtonBAL.Save(nCLS_ButtonInfo)
+                If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
+                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                End If
             End If
 
             nCLS_ButtonInfo = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -149,10 +155,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 m_linkpath = GetResourceIcon_Path("BtnExpPDF")
                 If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
-                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                     nCLS_ButtonInfo.IconPath = m_linkpath
                 End If
                 m_buttonId = mCLS_ButtonBAL.Save(nCLS_ButtonInfo)
+                If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
+                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                End If
             End If
 
             nCLS_ButtonInfo = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -183,10 +191,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 m_linkpath = GetResourceIcon_Path("RPT")
                 If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
-                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
                     nCLS_ButtonInfo.IconPath = m_linkpath
                 End If
                 m_buttonId = mCLS_ButtonBAL.Save(nCLS_ButtonInfo)
+                If (Not String.IsNullOrEmpty(m_linkpath) AndAlso File.Exists(m_linkpath)) Then
+                    mCLS_ButtonBAL.UploadIconImageFile(m_buttonId, m_linkpath, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                End If
 
             Else
                 ' Only "Visualizar Factura" is updated when it already exists. Every match gets
@@ -200,6 +210,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 Next
             End If
 
+            Return True
         End If
 
     End Function
