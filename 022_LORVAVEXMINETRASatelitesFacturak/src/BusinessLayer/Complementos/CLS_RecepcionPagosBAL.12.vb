@@ -382,8 +382,10 @@ Namespace BusinessLayer.Complementos
             Dim ComplementoPAgoId = GetComplementoByNumDocP(idPAG, comInfo.ComprobanteBookId)
 
             ' Any positive count from the data layer counts as a successful deletion.
-            If _RecepcionPagosDAO.SuprimirPago(ComplementoPAgoId) > 0 Then
+            Dim Suprimidos = _RecepcionPagosDAO.SuprimirPago(ComplementoPAgoId)
+            If Suprimidos > 0 Then
                 If Pregunta = True Then MessageBox.Show("Se ha suprimido el pago correctamente", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return Suprimidos
             Else
                 If Pregunta = True Then MessageBox.Show("Error al suprimir el pago", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
