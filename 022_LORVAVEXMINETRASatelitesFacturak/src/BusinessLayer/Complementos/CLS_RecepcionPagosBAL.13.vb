@@ -363,13 +363,15 @@ Namespace BusinessLayer.Complementos
                     iconFilePath = GetResourceIcon_Path("BtnTimbRet")
                     If Not String.IsNullOrEmpty(iconFilePath) Then
                         If System.IO.File.Exists(iconFilePath) Then
-                            Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
                             probar_Op.IconPath = iconFilePath
                         End If
                     End If
                     ' idOk takes the Id returned by Save for this button and keeps it until the
                     ' next button is saved.
                     idOk = Busqueda_opciones.Save(probar_Op)
+                    If Not String.IsNullOrEmpty(iconFilePath) AndAlso System.IO.File.Exists(iconFilePath) Then
+                        Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
+                    End If
                 End If
 
 
@@ -406,11 +408,13 @@ Namespace BusinessLayer.Complementos
                     iconFilePath = GetResourceIcon_Path("BtnVerXML")
                     If Not String.IsNullOrEmpty(iconFilePath) Then
                         If System.IO.File.Exists(iconFilePath) Then
-                            Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
                             probar_Op.IconPath = iconFilePath
                         End If
                     End If
                     idOk = Busqueda_opciones.Save(probar_Op)
+                    If Not String.IsNullOrEmpty(iconFilePath) AndAlso System.IO.File.Exists(iconFilePath) Then
+                        Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
+                    End If
                 End If
 
                 'Opcion 3
@@ -446,11 +450,13 @@ Namespace BusinessLayer.Complementos
                     iconFilePath = GetResourceIcon_Path("BtnExpXML")
                     If Not String.IsNullOrEmpty(iconFilePath) Then
                         If System.IO.File.Exists(iconFilePath) Then
-                            Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
                             probar_Op.IconPath = iconFilePath
                         End If
                     End If
                     idOk = Busqueda_opciones.Save(probar_Op)
+                    If Not String.IsNullOrEmpty(iconFilePath) AndAlso System.IO.File.Exists(iconFilePath) Then
+                        Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
+                    End If
                 End If
 
 
@@ -487,11 +493,13 @@ Namespace BusinessLayer.Complementos
                     iconFilePath = GetResourceIcon_Path("BtnExpPDF")
                     If Not String.IsNullOrEmpty(iconFilePath) Then
                         If System.IO.File.Exists(iconFilePath) Then
-                            Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
                             probar_Op.IconPath = iconFilePath
                         End If
                     End If
                     idOk = Busqueda_opciones.Save(probar_Op)
+                    If Not String.IsNullOrEmpty(iconFilePath) AndAlso System.IO.File.Exists(iconFilePath) Then
+                        Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
+                    End If
                 End If
 
 
@@ -528,11 +536,13 @@ Namespace BusinessLayer.Complementos
                     iconFilePath = GetResourceIcon_Path("BtnImport2Zalrevik")
                     If Not String.IsNullOrEmpty(iconFilePath) Then
                         If System.IO.File.Exists(iconFilePath) Then
-                            Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
                             probar_Op.IconPath = iconFilePath
                         End If
                     End If
                     idOk = Busqueda_opciones.Save(probar_Op)
+                    If Not String.IsNullOrEmpty(iconFilePath) AndAlso System.IO.File.Exists(iconFilePath) Then
+                        Busqueda_opciones.UploadIconImageFile(idOk, iconFilePath, PROCNASA.[Global].gUsuario.Iniciales)
+                    End If
                 End If
 
                 probar_Op = New CLS_ButtonInfo
