@@ -517,7 +517,7 @@ Namespace BusinessLayer.Complementos
 
                 With objTemplateFields
                     .Coord_X = 5
-                    .Coord_Y = 460
+                    .Coord_Y = 480
                     .Description = "NoDeControl"
                     .FieldName = "NoDeControl"
                     .FieldType = "TEXTO"
@@ -527,7 +527,7 @@ Namespace BusinessLayer.Complementos
                     .Letter = ""
                     .Read_Only = False
                     .SectionType = "E"
-                    .TabIndex = 35
+                    .TabIndex = 36
                     .Width = 112
                     .Documentation = "NoDeControl"
                     objTemplateFieldCollection.Add(objTemplateFields)
