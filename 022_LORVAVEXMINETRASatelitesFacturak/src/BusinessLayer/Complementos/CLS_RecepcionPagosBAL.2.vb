@@ -65,7 +65,8 @@ Namespace BusinessLayer.Complementos
 
             ' A count above zero from the DAO counts as a deletion. Either way, the message boxes
             ' appear only when Pregunta is True.
-            If _RecepcionPagosDAO.SuprimirPago(idPAG) > 0 Then
+            Dim result As Integer = _RecepcionPagosDAO.SuprimirPago(idPAG)
+            If result > 0 Then
                 If Pregunta Then
                     MessageBox.Show("Se ha suprimido el pago correctamente", "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
@@ -74,6 +75,7 @@ Namespace BusinessLayer.Complementos
                     MessageBox.Show("Error al suprimir el pago", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
             End If
+            Return result
         End Function
 
         Public Overridable Function RepSubPagosRecibidos() As Integer
