@@ -76,10 +76,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ' non-empty and the file exists on disk. Otherwise the button is saved with
                 ' whatever IconPath it already had, or none for a new one.
                 If Not String.IsNullOrEmpty(IconImagePath) AndAlso System.IO.File.Exists(IconImagePath) Then
-                    cls_button.UploadIconImageFile(newId, IconImagePath, gUsuario.Iniciales)
                     newBtn.IconPath = IconImagePath
                 End If
                 newId = cls_button.Save(newBtn)
+                If Not String.IsNullOrEmpty(IconImagePath) AndAlso System.IO.File.Exists(IconImagePath) Then
+                    cls_button.UploadIconImageFile(newId, IconImagePath, gUsuario.Iniciales)
+                End If
             End If
             Dim moduleName As String = My.Application.Info.Title
 
@@ -113,10 +115,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 IconImagePath = GetResourceIcon_Path("BtnTimbrado")
                 If Not String.IsNullOrEmpty(IconImagePath) AndAlso System.IO.File.Exists(IconImagePath) Then
-                    cls_button.UploadIconImageFile(newId, IconImagePath, gUsuario.Iniciales)
                     newBtn.IconPath = IconImagePath
                 End If
                 newId = cls_button.Save(newBtn)
+                If Not String.IsNullOrEmpty(IconImagePath) AndAlso System.IO.File.Exists(IconImagePath) Then
+                    cls_button.UploadIconImageFile(newId, IconImagePath, gUsuario.Iniciales)
+                End If
             End If
 
             newBtn = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -148,10 +152,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 IconImagePath = GetResourceIcon_Path("BtnEnvio")
                 If Not String.IsNullOrEmpty(IconImagePath) AndAlso System.IO.File.Exists(IconImagePath) Then
-                    cls_button.UploadIconImageFile(newId, IconImagePath, gUsuario.Iniciales)
                     newBtn.IconPath = IconImagePath
                 End If
                 newId = cls_button.Save(newBtn)
+                If Not String.IsNullOrEmpty(IconImagePath) AndAlso System.IO.File.Exists(IconImagePath) Then
+                    cls_button.UploadIconImageFile(newId, IconImagePath, gUsuario.Iniciales)
+                End If
             End If
 
             newBtn = New CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo
@@ -249,10 +255,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 IconImagePath = GetResourceIcon_Path("BtnCancelarVSAT")
                 If Not String.IsNullOrEmpty(IconImagePath) AndAlso System.IO.File.Exists(IconImagePath) Then
-                    cls_button.UploadIconImageFile(newId, IconImagePath, gUsuario.Iniciales)
                     newBtn.IconPath = IconImagePath
                 End If
                 newId = cls_button.Save(newBtn)
+                If Not String.IsNullOrEmpty(IconImagePath) AndAlso System.IO.File.Exists(IconImagePath) Then
+                    cls_button.UploadIconImageFile(newId, IconImagePath, gUsuario.Iniciales)
+                End If
             End If
 
 
