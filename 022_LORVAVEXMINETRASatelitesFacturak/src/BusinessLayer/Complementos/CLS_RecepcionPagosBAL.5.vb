@@ -82,9 +82,10 @@ Partial Public Class CLS_RecepcionPagosBAL
         DoctoRelacionado.TipoCambioFactura = IIf(Operation.Moneda = "MXN", "1", Operation.Paridad)
         DoctoRelacionado.MetodoDePagoDR = Operation.MetodoPago
 
-        ' The previous balance is always the full total plus tip, even when only the remainder is
-        ' paid.
-        DoctoRelacionado.ImpSaldoAnt = IIf(Operation.Propina > 0, (TotalImporte + Operation.Propina).ToString("N2").Replace(",", ""), TotalImporte.ToString("N2").Replace(",", ""))
+        ' The previous balance is the amount still owed plus tip: the remainder when earlier
+        ' partial amounts exist, else the full total.
+        Dim SaldoAnterior As Double = If(IsTwoPayment, TotalComplemento, TotalImporte)
+        DoctoRelacionado.ImpSaldoAnt = IIf(Operation.Propina > 0, (SaldoAnterior + Operation.Propina).ToString("N2").Replace(",", ""), SaldoAnterior.ToString("N2").Replace(",", ""))
         DoctoRelacionado.PropinaAnt = Operation.ExtraNumerico1
         ' The paid tip is set on both paths.
         DoctoRelacionado.PropinaPagada = IIf(Operation.ExtraNumerico1 > 0, Operation.ExtraNumerico1.ToString("N2").Replace(",", ""), 0)
@@ -108,7 +109,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             End If
         End If
 
-        ' A single payment leaves 0; the example above leaves 1000 - 350 = 650.
+        ' A single payment leaves 0, and so does paying the remainder, as in the 350 example above.
         DoctoRelacionado.ImpSaldoInsoluto = CDbl(DoctoRelacionado.ImpSaldoAnt) - CDbl(DoctoRelacionado.ImpPagado)
 
         If MOD_General.gGeneralConfig.TipoPagoClientes Then
