@@ -357,7 +357,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End Select
 
                 ' Overwrites the date the library put on the CFD with the date computed above.
-                CFD.Fecha = CDate(ComprobanteXML.Fecha)
+                If CFD IsNot Nothing Then CFD.Fecha = CDate(ComprobanteXML.Fecha)
 
                 If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     Dim ComprobanteXMLObject As Object
