@@ -39,7 +39,7 @@ Namespace BusinessLayer.Complementos
                         ElseIf (EmisorInfo.DomicilioFical.CodigoPostal = "32360") Then
                             fecha = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "Central America Standard Time")
                         ElseIf (EmisorInfo.DomicilioFical.CodigoPostal = "83293") Then
-                            fecha = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "Pacific Standard Time (Mexico)")
+                            fecha = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "US Mountain Standard Time")
                         End If
                         ' The converted time is rebuilt from its parts so that, like the local
                         ' value, it carries whole seconds only.
