@@ -281,9 +281,9 @@ Namespace BusinessLayer.Complementos
         End Function
 
         ''' <summary>
-        ''' Posts each payment in the list as its own entry. The client, account and payment date
-        ''' all come from the first payment and are applied to every payment. An empty list throws
-        ''' at Pago(0).
+        ''' Posts each payment in the list as its own entry, with its own payment date. The client
+        ''' and account come from the first payment and are applied to every payment. An empty
+        ''' list throws at Pago(0).
         ''' </summary>
         Public Function GenerarPolizaPagoMulti(ByVal Pago As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Pago), Optional ByVal EsCancelacion As Boolean = False, Optional IDCliente As Integer = 0, Optional dtTableAux As DataTable = Nothing, Optional fechaTimbrado As DateTime = Nothing) As String
             Dim ContabilizoCorrectamente As String = ""
@@ -291,8 +291,6 @@ Namespace BusinessLayer.Complementos
                 If String.IsNullOrEmpty(Me.ConnectionString) Then
                     Throw New Exception("No estableció la conexión para el sistema contable.")
                 End If
-                ' Every payment is posted with the first payment's date, not its own.
-                Dim fechaPago As Date = CDate(Pago(0).FechaPago)
                 Dim nombreDeCliente As String = ""
                 Dim cveCtaContable As String = ""
                 Dim cliente As New CoreFoundation.eBOOK.BusinessLayer.DefaultBooks.Client With {.ConnectionString = Me.ConnectionString}
@@ -352,21 +350,19 @@ Namespace BusinessLayer.Complementos
                             End If
                             newBk.HeaderTable.Rows.Add(row)
                         Next
-                        ' PolizaNo is overwritten on each pass, so after the loop it holds the
-                        ' number returned for the last payment only.
-                        PolizaNo = contabiliza.ContabilizaPagoCxC(cveCtaContable, CDbl(pg.Monto), pg.MonedaP, pg.CuentaPago, fechaPago, newBk, EsCancelacion, fechaTimbrado)
+                        ' Each posted entry is logged, and the result keeps the number of the last one
+                        ' posted.
+                        PolizaNo = contabiliza.ContabilizaPagoCxC(cveCtaContable, CDbl(pg.Monto), pg.MonedaP, pg.CuentaPago, CDate(pg.FechaPago), newBk, EsCancelacion, fechaTimbrado)
+                        If PolizaNo > 0 Then
+                            Dim b1 As New CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
+                            b1.PushBitacora(gUsuario.ID, CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Poliza, "Póliza fué Grabada con éxito, con el Folio #" & PolizaNo)
+                            ContabilizoCorrectamente = PolizaNo
+                        End If
                     Next
                 Else
                     Throw New Exception("No fue posible encontrar la configuración del sistema contable SINF.")
                 End If
 
-                ' Only the last payment's entry number decides whether a log entry is written and
-                ' what is returned.
-                If PolizaNo > 0 Then
-                    Dim b1 As New CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
-                    b1.PushBitacora(gUsuario.ID, CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.Poliza, "Póliza fué Grabada con éxito, con el Folio #" & PolizaNo)
-                    ContabilizoCorrectamente = PolizaNo
-                End If
             End If
             Return ContabilizoCorrectamente
         End Function
