@@ -151,7 +151,7 @@ Partial Public Class CLS_ComprobanteBAL
                     }
                     QRBal.BuildAndInsertQRCode(ComprobanteInfo)
 
-                    ReportDoc = New ReportDocument
+                    ReportDoc.Dispose()
                     ReportDoc = CLS_ReportBAL.LoadRPT(rptPath, params, CONFIG.SystemConnectionString)
 
                     diskOpts = New DiskFileDestinationOptions With {
