@@ -278,9 +278,9 @@ Namespace BusinessLayer.Interfaces
             CadenaEscape = Cadena
             CadenaEscape = Replace(CadenaEscape, "&apos;", "'")
             CadenaEscape = Replace(CadenaEscape, "&quot;", """")
-            CadenaEscape = Replace(CadenaEscape, "&amp;", "&")
             CadenaEscape = Replace(CadenaEscape, "&lt;", "<")
             CadenaEscape = Replace(CadenaEscape, "&gt;", ">")
+            CadenaEscape = Replace(CadenaEscape, "&amp;", "&")
             ' A line feed followed by one space is removed first, so the indentation space after a
             ' break goes with it; bare line feeds are removed next. Only one space per break is
             ' dropped: Chr(10) & "  x" becomes " x". Carriage returns are kept.
