@@ -164,11 +164,12 @@ Namespace BusinessLayer.Interfaces
                             '+Valida el archivo si el path es mayor a 250
                             If (xmlFile.Length > 250) Then
                                 ' Paths over 250 characters are shortened to their first 150
-                                ' characters plus the last four, which keeps the ".xml" extension.
-                                ' A 300-character path becomes 154 characters. If a file with the
-                                ' shorter name already exists, the file is not moved and the long
-                                ' path is used.
-                                Dim nombre_nuevo = xmlFile.Substring(0, 150) & xmlFile.Substring(xmlFile.Length - 4, 4)
+                                ' characters, or to their folder and the name's first character when
+                                ' the folder is longer, plus the last four, which keeps the ".xml"
+                                ' extension. A 300-character path becomes 154 characters. If a file
+                                ' with the shorter name already exists, the file is not moved and
+                                ' the long path is used.
+                                Dim nombre_nuevo = xmlFile.Substring(0, Math.Max(150, Path.GetDirectoryName(xmlFile).Length + 2)) & xmlFile.Substring(xmlFile.Length - 4, 4)
                                 Dim oRenFile = New FileInfo(nombre_nuevo)
                                 If Not oRenFile.Exists Then
                                     File.Move(xmlFile, nombre_nuevo)
@@ -197,7 +198,7 @@ Namespace BusinessLayer.Interfaces
                                         nRow.Item("FileName") = fiCFDFile.Name
                                     End If
                                     nRow.Item("CFDXMLString") = ReadTextFile(fiCFDFile.FullName, Nothing)
-                                    Dim _Filename As String = nRow("FileName")
+                                    Dim _Filename As String = fiCFDFile.Name
 
 
                                     ' The address is taken only when the name holds "@", "(" and
@@ -207,8 +208,10 @@ Namespace BusinessLayer.Interfaces
                                     If _Filename.IndexOf("@") >= 0 And _Filename.IndexOf("(") >= 0 And _Filename.IndexOf(")") >= 0 Then
                                         Dim Email As String = _Filename.Substring(_Filename.IndexOf("(") + 1)
                                         Email = Email.Substring(Email.IndexOf("(") + 1)
-                                        Email = Email.Substring(0, Email.IndexOf(")"))
-                                        nRow.Item("EmisorEmail") = Email
+                                        If Email.IndexOf(")") >= 0 Then
+                                            Email = Email.Substring(0, Email.IndexOf(")"))
+                                            nRow.Item("EmisorEmail") = Email
+                                        End If
                                     End If
 
 
@@ -223,6 +226,7 @@ Namespace BusinessLayer.Interfaces
                 Else
                     Throw New Exception("El directorio especificado es inválido.")
                 End If
+                Return True
             Catch ex As Exception
                 Dim msg As String = String.Format("CLS_ImportCFDBAL.LoadFilesFromDirectory: {0}", ex.Message)
                 Console.WriteLine(msg)
