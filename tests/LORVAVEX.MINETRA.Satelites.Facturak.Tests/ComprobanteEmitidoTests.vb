@@ -313,4 +313,27 @@ Public Class ComprobanteEmitidoTests
                      split.Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r("Pedimento"), r("FhaPedimento"), r("Aduana"))))
         Assert.Equal("21 47 3807 1000001,21 47 3807 1000002", detail.Rows(0)("Pedimento"))
     End Sub
+
+    ' Grupo Dalmelio's interface (CLS_IntefazGrupoDalmelioBAL.SaveFile_XML_InputDirectory) copies an issued invoice's XML
+    ' from its series folder into the output folder under the interface file's name, also when the output folder is set
+    ' without its trailing separator.
+    <Fact>
+    Public Sub GrupoDalmelioSaveFile_OutputFolderWithoutTrailingSeparator_CopiesIntoIt()
+        Dim cs As String = Server & FacturakDatabase()
+        Call OperacionTests.NewSerie(cs, "D")
+        Dim output As String = Path.Combine(Path.GetTempPath(), "dalmelio_" & Guid.NewGuid().ToString("N"))
+        Dim serieFolder As String = Path.Combine(output, "_202603", "_D")
+        Directory.CreateDirectory(serieFolder)
+        File.WriteAllText(Path.Combine(serieFolder, "D7.xml"), "<a/>")
+        Dim before As String = MOD_General.gSystemConfig.OutputDirectory
+        MOD_General.gSystemConfig.OutputDirectory = output
+        Try
+            BusinessLayer.Interfaces.CLS_IntefazGrupoDalmelioBAL.SaveFile_XML_InputDirectory(New CLS_InterfaseGenericOperationInfo With {.FacturakFileNameTXT = "F001.txt"},
+                New CLS_ComprobanteInfo With {.FolioSeries = "D", .FolioNumber = 7, .InvoiceDate = New Date(2026, 3, 5)})
+        Finally
+            MOD_General.gSystemConfig.OutputDirectory = before
+        End Try
+
+        Assert.True(File.Exists(Path.Combine(output, "F001.xml")))
+    End Sub
 End Class

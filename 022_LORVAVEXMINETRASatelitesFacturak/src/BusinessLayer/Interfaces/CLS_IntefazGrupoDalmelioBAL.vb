@@ -40,8 +40,8 @@ Public Class CLS_IntefazGrupoDalmelioBAL
                 Loop
                 If SourceFile = String.Empty Then Throw New System.Exception($"no existe el archivo XML {FileNamePDFXML} en el directorio de salida.")
 
-                ' OutputDirectory is joined without a separator, so it must end with a backslash.
-                FileSystem.FileCopy(AddendaDirectory & SourceFile, gSystemConfig.OutputDirectory & FacturakFileName)
+                ' OutputDirectory is normalised by the path helper before the file name is joined.
+                FileSystem.FileCopy(AddendaDirectory & SourceFile, mod_path_(gSystemConfig.OutputDirectory) & FacturakFileName)
             End If
 
         Catch ex As System.Exception
