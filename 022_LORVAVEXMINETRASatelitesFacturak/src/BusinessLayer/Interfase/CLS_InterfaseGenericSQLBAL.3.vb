@@ -471,7 +471,7 @@ Namespace BusinessLayer.Interfase
                         Dim ListFileRes As New List(Of String)
                         ListFileRes.Add(SQLOperacionInfo.FacturakFileNameTXT)
                         ListFileRes.Add("")
-                        ListFileRes.Add(SQLOperacionInfo.Serie.Serie)
+                        ListFileRes.Add(SQLOperacionInfo.FolioSerie)
                         ListFileRes.Add(SQLOperacionInfo.FacturakFolio)
                         ListFileRes.Add("008")
                         ListFileRes.Add(String.Format("{0} ({1})", "Error en Serie", "La serie de la factura, no se encuentra configurada en facturak."))
