@@ -346,7 +346,7 @@ Partial Public Class CLS_ReciboBAL
 			Dim ObjFileAttachBAL As New eBook.BusinessLayer.CLS_FileAttach
 			' The template record is keyed by the program section dbCONF_REPORTES and the report
 			' id. An existing record is updated instead of being duplicated.
-			Dim ObjFileAttachInfo As eBook.EntityObjects.CLS_FileAttachInfo = ObjFileAttachBAL.GetFileAttach("dbCONF_REPORTES", ReportId, False)
+			Dim ObjFileAttachInfo As eBook.EntityObjects.CLS_FileAttachInfo = ObjFileAttachBAL.GetFileAttach("dbCONF_REPORTES", ReportId, True)
 			If ObjFileAttachInfo Is Nothing OrElse ObjFileAttachInfo.Id <= 0 Then
 				ObjFileAttachInfo = New eBook.EntityObjects.CLS_FileAttachInfo With {.ProgramSec = "dbCONF_REPORTES", .IdSec = ReportId}
 
@@ -354,7 +354,7 @@ Partial Public Class CLS_ReciboBAL
 
 			ObjFileAttachInfo.AttachDate = Now
 			ObjFileAttachInfo.FileName = "ReciboZalrevikRPT_V12_08.rpt"
-			ObjFileAttachInfo.FileData = bFileData
+			If bFileData IsNot Nothing Then ObjFileAttachInfo.FileData = bFileData
 
 			ObjFileAttachBAL.Save(ObjFileAttachInfo)
 
