@@ -81,11 +81,13 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ' The icon is attached only when the image was written to disk. Otherwise the
                 ' button is still saved, without changing IconPath.
                 If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
-                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
                     SchBtn.IconPath = ResourceIconPath
                 End If
-                ' The id returned here is the one passed to UploadIconImageFile in the next block.
+                ' The icon is uploaded under the id this Save returns.
                 SavedButtonId = _FacturaBookBtn.Save(SchBtn)
+                If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
+                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
+                End If
             End If
             '////////////////////////////////////////////////////////////////////////////////////
             '   BOTON VerXML
@@ -121,10 +123,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 ResourceIconPath = GetResourceIcon_Path("BtnVerXML")
                 If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
-                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
                     SchBtn.IconPath = ResourceIconPath
                 End If
                 SavedButtonId = _FacturaBookBtn.Save(SchBtn)
+                If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
+                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
+                End If
             End If
 
             '////////////////////////////////////////////////////////////////////////////////////
@@ -163,10 +167,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 ResourceIconPath = GetResourceIcon_Path("BtnSuprimirPago")
                 If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
-                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
                     SchBtn.IconPath = ResourceIconPath
                 End If
                 SavedButtonId = _FacturaBookBtn.Save(SchBtn)
+                If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
+                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
+                End If
             End If
 
             '////////////////////////////////////////////////////////////////////////////////////
@@ -203,10 +209,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 ResourceIconPath = GetResourceIcon_Path("BtnExpXML")
                 If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
-                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
                     SchBtn.IconPath = ResourceIconPath
                 End If
                 SavedButtonId = _FacturaBookBtn.Save(SchBtn)
+                If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
+                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
+                End If
             End If
             '////////////////////////////////////////////////////////////////////////////////////
             '   BOTON DESCARGAR PDF
@@ -242,10 +250,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 ResourceIconPath = GetResourceIcon_Path("BtnExpPDF")
                 If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
-                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
                     SchBtn.IconPath = ResourceIconPath
                 End If
                 SavedButtonId = _FacturaBookBtn.Save(SchBtn)
+                If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
+                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
+                End If
             End If
 
             '////////////////////////////////////////////////////////////////////////////////////
@@ -282,10 +292,12 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End With
                 ResourceIconPath = GetResourceIcon_Path("BtnImport2Zalrevik")
                 If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
-                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
                     SchBtn.IconPath = ResourceIconPath
                 End If
                 SavedButtonId = _FacturaBookBtn.Save(SchBtn)
+                If Not String.IsNullOrEmpty(ResourceIconPath) AndAlso File.Exists(ResourceIconPath) Then
+                    _FacturaBookBtn.UploadIconImageFile(SavedButtonId, ResourceIconPath, gUsuario.Iniciales)
+                End If
             End If
             bRet = True
         End If
@@ -300,10 +312,9 @@ Partial Public Class CLS_RecepcionPagosBAL
         Try
             ' The folder sits beside the executable and is created on first use.
             Dim tmpFolder = Path.Combine(Application.StartupPath, "CXCTmp")
-            ' The name is the key plus a timestamp down to the second, e.g.
-            ' BtnExpPDF_yyyyMMddHHmmss.PNG. Two calls with the same key in the same second write
-            ' the same file, and the second overwrites the first.
-            Dim filename = String.Format("{0}_{1}.PNG", btnIcon, Format(Now, "yyyyMMddHHmmss"))
+            ' The name is the key, e.g. BtnExpPDF.PNG, so each run overwrites the file of the
+            ' run before instead of adding another.
+            Dim filename = String.Format("{0}.PNG", btnIcon)
             Dim FullPath = Path.Combine(tmpFolder, filename)
             Dim ImageIconRes As Bitmap = Nothing
             If Not Directory.Exists(tmpFolder) Then Directory.CreateDirectory(tmpFolder)
@@ -326,6 +337,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 Case Else : Return ""
             End Select
             ImageIconRes.Save(FullPath)
+            ImageIconRes.Dispose()
             Return FullPath
 
         Catch ex As Exception
