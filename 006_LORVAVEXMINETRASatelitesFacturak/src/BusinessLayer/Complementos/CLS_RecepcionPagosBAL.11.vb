@@ -60,7 +60,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                         .Moneda = Pago.MonedaP
 
                         If Pago.MonedaP <> depago.MonedaDR Then
-                            .Paridad = Pago.Monto / depago.ImpPagado
+                            .Paridad = If(Val(depago.TipoCambioDR) > 0, 1 / Val(depago.TipoCambioDR), Pago.Monto / depago.ImpPagado)
                         End If
 
                         .MontoXML = IIf(Val(depago.TipoCambioDR) <= 0, 1, Val(depago.TipoCambioDR))
@@ -141,10 +141,10 @@ Partial Public Class CLS_RecepcionPagosBAL
                     fila("Moneda") = Pago.MonedaP
 
                     If Pago.MonedaP <> depago.MonedaDR Then
-                        ' When the payment and document currencies differ, the rate is taken from
-                        ' the amounts instead. For example, Monto 1000 over ImpPagado 50 gives a
-                        ' Paridad of 20.
-                        fila("Paridad") = Pago.Monto / depago.ImpPagado
+                        ' When the payment and document currencies differ, the rate comes from the
+                        ' document's own TipoCambioDR instead. For example, TipoCambioDR 0.05 gives
+                        ' a Paridad of 20.
+                        fila("Paridad") = If(Val(depago.TipoCambioDR) > 0, 1 / Val(depago.TipoCambioDR), Pago.Monto / depago.ImpPagado)
                     End If
 
                     ' This holds the document exchange rate, with the same fallback to 1.
