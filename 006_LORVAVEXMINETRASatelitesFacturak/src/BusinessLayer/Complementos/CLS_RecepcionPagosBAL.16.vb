@@ -463,7 +463,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
             item = New CLS_Template_Fields()
             item.Coord_X = 5
-            item.Coord_Y = 460
+            item.Coord_Y = 480
             item.Description = "NoDeControl"
             item.FieldName = "NoDeControl"
             item.FieldType = "TEXTO"
@@ -473,7 +473,7 @@ Partial Public Class CLS_RecepcionPagosBAL
             item.Letter = ""
             item.Read_Only = False
             item.SectionType = "E"c
-            item.TabIndex = 35
+            item.TabIndex = 36
             item.Width = 112
             item.Documentation = "NoDeControl"
             objTemplateFieldCollection.Add(item)
