@@ -23,7 +23,7 @@ Partial Public Class CLS_RecepcionPagosBAL
     ''' Registers the six payment-screen buttons (view, view XML, download XML, download PDF,
     ''' delete, send to archive) for the configuration IntegradorId. Nothing is written when
     ''' IntegradorId is 0 or negative. Every button follows the same steps: look it up, fill in its
-    ''' fields, upload its icon, then save.
+    ''' fields, save, then upload its icon.
     ''' </summary>
     Public Function AddBotonesVisualesToSubset(ByVal IntegradorId As Integer) As Boolean
         Dim BtnIconPath As String = ""
@@ -31,7 +31,7 @@ Partial Public Class CLS_RecepcionPagosBAL
 
         If IntegradorId > 0 Then
             ' One CLS_Button instance serves all six lookups, uploads and saves. ConfigId carries
-            ' the id returned by each Save into the next block's icon upload.
+            ' the id returned by each Save into that button's own icon upload.
             Dim Button As New CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_Button
             Dim ButtonList As List(Of CoreFoundation.eBOOK.EntityObjects.InternalBooks.CLS_ButtonInfo)
 
@@ -326,11 +326,9 @@ Partial Public Class CLS_RecepcionPagosBAL
             ' Files go to a CXCTmp folder under the application's startup directory, which is
             ' created on first use.
             Dim Candidate As String = Path.Combine(Application.StartupPath, "CXCTmp")
-            ' The file name is the key plus the current time to the second, as in
-            ' BtnVerXML_yyyyMMddHHmmss.PNG. Each call in a new second writes a new file, and this
-            ' method never deletes any of them. Two calls for the same key within one second write
-            ' to the same path.
-            Dim LocalImage As String = String.Format("{0}_{1}.PNG", btnIcon, Format(Now, "yyyyMMddHHmmss"))
+            ' The file name is the key, as in BtnVerXML.PNG, so each call overwrites the file of
+            ' the call before instead of adding another.
+            Dim LocalImage As String = String.Format("{0}.PNG", btnIcon)
             Dim LocalImageFq As String = Path.Combine(Candidate, LocalImage)
 
             If Not Directory.Exists(Candidate) Then Directory.CreateDirectory(Candidate)
@@ -371,6 +369,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 ' The directory already exists at this point, so Save only needs write access to
                 ' it.
                 BtnTempLocalImage.Save(LocalImageFq)
+                BtnTempLocalImage.Dispose()
                 Return LocalImageFq
             End If
 
