@@ -108,4 +108,25 @@ Public Class ComplementosTests
 
         Assert.Equal(2, notas.Rows.Count)
     End Sub
+
+    ''' <summary>An immediate payment of an invoice of 1000.00 whose earlier amounts (relation 07) of 400.00 and 250.00 are
+    ''' recorded against it: it pays the 350.00 left, which is also its previous balance, so nothing is left unpaid.</summary>
+    <Fact>
+    Public Sub PagoInmediatoOfTheRemainderLeavesNothingUnpaid()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim relaciones As New CLS_DocumentoRelacionBAL With {.ConnectionString = cs}
+        For Each monto In {400D, 250D}
+            relaciones.Save(New CLS_DocumentoRelacionInfo With {.OperationBookId = 12, .OperationId = 7, .TipoRelacion = "07", .Monto = monto,
+                .FolioSeries = "A", .FolioNumber = "1", .Moneda = "MXN", .Paridad = 1, .InvoiceDate = Date.Today, .FechaTimbrado = Date.Today})
+        Next
+        Dim op As New CLS_OperacionInfo With {.BookId = 12, .Id = 7, .FormaPago = "03", .MetodoPago = "PPD", .Moneda = "MXN", .TotalImporte = 1000D,
+            .TipoRelacionCFDIRelacionado = "07", .UUIDCFDIRelacionado = "UUID-ANTICIPO-1", .FechaFactura = Date.Today}
+        op.Receptor.Rfc = "XAXX010101000"
+
+        Dim docto = New BusinessLayer.Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = cs}.InsPagoInmediato(op).Documentos(0)
+
+        Assert.Equal(350D, CDec(docto.ImpPagado))
+        Assert.Equal(350D, CDec(docto.ImpSaldoAnt))
+        Assert.Equal(0D, CDec(docto.ImpSaldoInsoluto))
+    End Sub
 End Class

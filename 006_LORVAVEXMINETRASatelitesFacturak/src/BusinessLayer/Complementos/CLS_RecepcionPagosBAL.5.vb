@@ -66,9 +66,10 @@ Partial Public Class CLS_RecepcionPagosBAL
         ' Unlike TipoCambioDR, the invoice rate for MXN is "1" rather than blank.
         doctorelacionado.TipoCambioFactura = IIf(Operation.Moneda = "MXN", "1", Operation.Paridad)
         doctorelacionado.MetodoDePagoDR = Operation.MetodoPago
-        ' The previous balance is always the full amount plus the tip, with no credit deduction.
-        ' So the outstanding balance works out to exactly the credit already applied.
-        doctorelacionado.ImpSaldoAnt = IIf(Operation.Propina > 0, (Importe + Convert.ToDouble(Operation.Propina)).ToString("N2").Replace(",", ""), Importe.ToString("N2").Replace(",", ""))
+        ' The previous balance is the amount still owed plus the tip: the amount left after the
+        ' credit already applied, else the full amount.
+        Dim saldoAnterior As Double = If(hayCreditoDisponible, tmpImporte, Importe)
+        doctorelacionado.ImpSaldoAnt = IIf(Operation.Propina > 0, (saldoAnterior + Convert.ToDouble(Operation.Propina)).ToString("N2").Replace(",", ""), saldoAnterior.ToString("N2").Replace(",", ""))
         doctorelacionado.PropinaAnt = Operation.ExtraNumerico1
         ' PropinaPagada is set whether or not a credit note applies.
         doctorelacionado.PropinaPagada = IIf(Operation.ExtraNumerico1 > 0, Operation.ExtraNumerico1.ToString("N2").Replace(",", ""), 0)
@@ -91,8 +92,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                 End If
             End If
         End If
-        ' With credit applied, the outstanding balance is the credit, for example 1050.00 - 800.00
-        ' = 250.00. Without credit, ImpPagado equals ImpSaldoAnt and the balance is 0.
+        ' ImpPagado equals ImpSaldoAnt, with or without credit applied, so the balance is 0.
         doctorelacionado.ImpSaldoInsoluto = doctorelacionado.ImpSaldoAnt - doctorelacionado.ImpPagado
         If gGeneralConfig.TipoPagoClientes <> CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eTipoClientePago.Ninguno Then
             doctorelacionado.PropinaInsoluto = CDbl(doctorelacionado.PropinaAnt).ToString("N2").Replace(",", "") - CDbl(doctorelacionado.PropinaPagada).ToString("N2").Replace(",", "")
