@@ -281,4 +281,33 @@ Public Class TimbradoTests
         Dim div = New CLS_RetencionesBAL().GetRetencion20(id).Complementos.OfType(Of CFDLib.Entities.Retenciones.Complemento.DividendosEntity)().Single().DividOUtil
         Assert.Equal({"Sociedad Nacional", ""}, {div.TipoSocDistrDiv, div.CveTipDivOUtil})
     End Sub
+
+    ' A payment complement while the configuration names a CFD version other than 3.3 and 4.0: no CFD is generated, and
+    ' the caller gets the method's own message instead of a null reference.
+    <Fact>
+    Public Sub PaymentComplement_UnderAnotherCfdVersion_IsRefusedWithItsMessage()
+        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+        NewPreInvoice(cs, serie)
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        Call New CLS_FoliosControlBAL().AddFolios(10)
+        Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        config.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32
+        Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
+        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        Dim payment As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "P01", .FechaFactura = Date.Today}
+        payment.ExpedidoEn.CodigoPostal = "42501"
+        payment.Receptor.Rfc = "XAXX010101000"
+        payment.Receptor.RazonSocial = "PUBLICO EN GENERAL"
+        payment.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago"})
+        Dim pago As New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
+            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .Monto = "1508.00",
+            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
+                .IdDocumento = "5FB2822E-396D-4725-8521-CDC4BDD20CCF", .Serie = "A", .Folio = "1", .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00",
+                .ImpPagado = "1508.00", .ImpSaldoInsoluto = "0.00"}}}}
+
+        Dim refused = Assert.ThrowsAny(Of Exception)(Function() New BusinessLayer.Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = cs}.CreateCfdWithLorvavexLibrary2(payment, pago))
+
+        Assert.Contains("No se pudo generar [CFD] en este momento", refused.Message)
+    End Sub
 End Class

@@ -259,7 +259,7 @@ Namespace BusinessLayer.Complementos
 
                     ' The date after the time zone conversion is copied onto the stamped result,
                     ' so that is the date saved as InvoiceDate.
-                    nuevo_CFD.Fecha = objComprobante.Fecha
+                    If Not nuevo_CFD Is Nothing Then nuevo_CFD.Fecha = objComprobante.Fecha
                     If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                         Dim nuevo_pacCred As CFDLib.PacService.CLS_Credentials_Info
                         Dim nuevo_CFD_BAL As Object
