@@ -44,8 +44,8 @@ Namespace BusinessLayer.Complementos
                             FechaLocal = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "Pacific Standard Time (Mexico)")
                         ElseIf EmisorInfo.DomicilioFical.CodigoPostal = "32360" Then 'Central America Standard Time  - Mexico HORA DE MEXIICO
                             FechaLocal = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "Central America Standard Time")
-                        ElseIf EmisorInfo.DomicilioFical.CodigoPostal = "83293" Then 'Pacific Standard Time (Mexico)  HORA PACIFICO
-                            FechaLocal = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "Pacific Standard Time (Mexico)")
+                        ElseIf EmisorInfo.DomicilioFical.CodigoPostal = "83293" Then 'US Mountain Standard Time  HORA PACIFICO (SONORA)
+                            FechaLocal = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "US Mountain Standard Time")
                         End If
                         ' Rebuilding the date from its parts drops fractional seconds and leaves
                         ' the Kind Unspecified.
