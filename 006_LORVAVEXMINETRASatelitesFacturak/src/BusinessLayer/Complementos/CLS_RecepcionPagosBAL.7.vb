@@ -321,7 +321,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                     ElseIf EmisorInfo.DomicilioFical.CodigoPostal = "32360" Then
                         m_FechaFactura = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(DateTime.Now.ToLocalTime(), "Central America Standard Time")
                     ElseIf EmisorInfo.DomicilioFical.CodigoPostal = "83293" Then
-                        m_FechaFactura = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(DateTime.Now.ToLocalTime(), "Pacific Standard Time (Mexico)")
+                        m_FechaFactura = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(DateTime.Now.ToLocalTime(), "US Mountain Standard Time")
                     End If
                     .Fecha = New DateTime(m_FechaFactura.Year, m_FechaFactura.Month, m_FechaFactura.Day, m_FechaFactura.Hour, m_FechaFactura.Minute, m_FechaFactura.Second)
                 Else
