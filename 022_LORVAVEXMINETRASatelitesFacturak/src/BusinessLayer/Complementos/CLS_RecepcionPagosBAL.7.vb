@@ -298,7 +298,7 @@ Partial Public Class CLS_RecepcionPagosBAL
                     ElseIf EmisorInfo.DomicilioFical.CodigoPostal = "32360" Then
                         FechaActual = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "Central America Standard Time")
                     ElseIf EmisorInfo.DomicilioFical.CodigoPostal = "83293" Then
-                        FechaActual = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "Pacific Standard Time (Mexico)")
+                        FechaActual = TimeZoneInfo.ConvertTimeBySystemTimeZoneId(Now.ToLocalTime(), "US Mountain Standard Time")
 
                     End If
                     .Fecha = New Date(FechaActual.Year, FechaActual.Month, FechaActual.Day, FechaActual.Hour, FechaActual.Minute, FechaActual.Second)
