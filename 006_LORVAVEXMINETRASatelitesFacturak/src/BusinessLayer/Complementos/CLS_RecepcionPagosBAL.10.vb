@@ -312,9 +312,9 @@ Namespace BusinessLayer.Complementos
         End Function
 
         ''' <summary>
-        ''' Posts one entry per payment in the list. The client, its account and the posting date
-        ''' all come from the first payment. Only the number of the last entry is logged and
-        ''' returned.
+        ''' Posts one entry per payment in the list, each on its own payment date. The client and
+        ''' its account come from the first payment. Every entry is logged, and the number of the
+        ''' last one posted is returned.
         ''' </summary>
         Public Function GenerarPolizaPagoMulti(ByVal Pago As List(Of EntityObjects.Complementos.CLS_Pago), Optional ByVal EsCancelacion As Boolean = False, Optional ByVal IDCliente As Integer = 0, Optional dtTableAux As DataTable = Nothing, Optional fechaTimbrado As Date = Nothing) As String
             Dim Salida As String = ""
@@ -323,8 +323,6 @@ Namespace BusinessLayer.Complementos
                     Throw New Exception("No estableció la conexión para el sistema contable.")
                 End If
 
-                ' An empty list fails here, because the first element is read without a check.
-                Dim FechaPago As Date = CDate(Pago(0).FechaPago)
                 Dim Cuenta As String = ""
 
                 Dim CTX As New LogicLayerBook.DefaultBooks.Client
@@ -407,18 +405,17 @@ Namespace BusinessLayer.Complementos
                                 DS.HeaderTable.Rows.Add(DRow)
                             Next
 
-                            ' IDLecturaPoliza is overwritten on each pass, so only the last
-                            ' payment's number reaches the check below.
-                            IDLecturaPoliza = ContBAL.ContabilizaPagoCxC(Cuenta, CDbl(_Pago.Monto), _Pago.MonedaP, _Pago.CuentaPago, FechaPago, DS, EsCancelacion, fechaTimbrado)
+                            ' Each posted entry is logged, and Salida keeps the number of the last
+                            ' one posted.
+                            IDLecturaPoliza = ContBAL.ContabilizaPagoCxC(Cuenta, CDbl(_Pago.Monto), _Pago.MonedaP, _Pago.CuentaPago, CDate(_Pago.FechaPago), DS, EsCancelacion, fechaTimbrado)
+                            If IDLecturaPoliza > 0 Then
+                                Dim BitacoraBAL As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
+                                BitacoraBAL.PushBitacora(PROCNASA.[GLOBAL].gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ModificarDatosDeUnaImportacion, "Póliza fué Grabada con éxito, con el Folio #" & IDLecturaPoliza)
+                                Salida = IDLecturaPoliza
+                            End If
                         Next
                     Else
                         Throw New Exception("No fue posible encontrar la configuración del sistema contable SINF.")
-                    End If
-
-                    If IDLecturaPoliza > 0 Then
-                        Dim BitacoraBAL As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
-                        BitacoraBAL.PushBitacora(PROCNASA.[GLOBAL].gUsuario.ID, LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ModificarDatosDeUnaImportacion, "Póliza fué Grabada con éxito, con el Folio #" & IDLecturaPoliza)
-                        Salida = IDLecturaPoliza
                     End If
                 End If 'Cliente
             End If
