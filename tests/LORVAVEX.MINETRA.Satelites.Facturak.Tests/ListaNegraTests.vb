@@ -56,4 +56,19 @@ Public Class ListaNegraTests
         Assert.Equal(0, cleanRow("BlackListSAT"))
         Assert.DoesNotContain("lista(s) del SAT", CStr(cleanRow("ResultMessage")))
     End Sub
+
+    ' The lookup reads the blacklist of the database its ConnectionString names: an RFC listed in that database is found
+    ' while the system's connection points at another database.
+    <Fact>
+    Public Sub RFCExists_ReadsTheDatabaseItsConnectionStringNames()
+        Dim cs = Server & NewFacturakDatabase()
+        NewFacturakDatabase()
+        CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BusinessLayer.CLS_ListanegraBAL.BookName, New List(Of CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New CoreFoundation.Common.DataLayer.CLS_FieldValues("RFC", Listed),
+            New CoreFoundation.Common.DataLayer.CLS_FieldValues("Nombre", "LISTADA SA DE CV"),
+            New CoreFoundation.Common.DataLayer.CLS_FieldValues("Tipo", "4")}, Nothing, cs)
+        Dim lista As New BusinessLayer.CLS_ListanegraBAL With {.ConnectionString = cs}
+        Assert.Equal(4, lista.RFCExists(Listed))
+        Assert.Equal(0, lista.RFCExists(Clean))
+    End Sub
 End Class

@@ -94,8 +94,7 @@ Namespace BusinessLayer
                     Dim nombreDescarga As String = ""
 
                     '69 Descarga Contribuyentes que Incumplen
-                    Using ms As New MemoryStream(New WebClient().DownloadData(url69Incumplidos))
-                        Dim workbookDescarga = New XLWorkbook(ms)
+                    Using wc As New WebClient(), ms As New MemoryStream(wc.DownloadData(url69Incumplidos)), workbookDescarga As New XLWorkbook(ms)
                         Dim worksheetDescarga = workbookDescarga.Worksheet(1)
                         ' Only the first worksheet is read, from its first to its last used cell.
                         ' An empty sheet has no used cell, and this line then fails.
@@ -128,8 +127,7 @@ Namespace BusinessLayer
 
                     '69 Descarga No localizados
 
-                    Using ms As New MemoryStream(New WebClient().DownloadData(url69Localizados))
-                        Dim workbookDescarga = New XLWorkbook(ms)
+                    Using wc As New WebClient(), ms As New MemoryStream(wc.DownloadData(url69Localizados)), workbookDescarga As New XLWorkbook(ms)
                         Dim worksheetDescarga = workbookDescarga.Worksheet(1)
                         Dim DescargaTable As IXLTable = worksheetDescarga.Range(worksheetDescarga.FirstCellUsed.Address, worksheetDescarga.LastCellUsed.Address).CreateTable
 
@@ -151,8 +149,7 @@ Namespace BusinessLayer
                     End Using
 
                     '69B Descarga Contribuyentes Presuntos
-                    Using ms As New MemoryStream(New WebClient().DownloadData(url69bPresuntos))
-                        Dim workbookDescarga = New XLWorkbook(ms)
+                    Using wc As New WebClient(), ms As New MemoryStream(wc.DownloadData(url69bPresuntos)), workbookDescarga As New XLWorkbook(ms)
                         Dim worksheetDescarga = workbookDescarga.Worksheet(1)
                         Dim DescargaTable As IXLTable = worksheetDescarga.Range(worksheetDescarga.FirstCellUsed.Address, worksheetDescarga.LastCellUsed.Address).CreateTable
 
@@ -175,8 +172,7 @@ Namespace BusinessLayer
 
                     '69B Descarga Contribuyentes Definitivos
 
-                    Using ms As New MemoryStream(New WebClient().DownloadData(url69bDefinitivos))
-                        Dim workbookDescarga = New XLWorkbook(ms)
+                    Using wc As New WebClient(), ms As New MemoryStream(wc.DownloadData(url69bDefinitivos)), workbookDescarga As New XLWorkbook(ms)
                         Dim worksheetDescarga = workbookDescarga.Worksheet(1)
                         Dim DescargaTable As IXLTable = worksheetDescarga.Range(worksheetDescarga.FirstCellUsed.Address, worksheetDescarga.LastCellUsed.Address).CreateTable
 
@@ -200,8 +196,7 @@ Namespace BusinessLayer
 
                     '69B Descarga Contribuyentes Desvirtuados
 
-                    Using ms As New MemoryStream(New WebClient().DownloadData(url69bDesvirtuados))
-                        Dim workbookDescarga = New XLWorkbook(ms)
+                    Using wc As New WebClient(), ms As New MemoryStream(wc.DownloadData(url69bDesvirtuados)), workbookDescarga As New XLWorkbook(ms)
                         Dim worksheetDescarga = workbookDescarga.Worksheet(1)
                         Dim DescargaTable As IXLTable = worksheetDescarga.Range(worksheetDescarga.FirstCellUsed.Address, worksheetDescarga.LastCellUsed.Address).CreateTable
 
@@ -245,7 +240,7 @@ Namespace BusinessLayer
         End Function
 
         Public Function GetListanegra(TipoLista As Integer) As List(Of CLS_ListanegraInfo)
-            Dim objListanegra As New CLS_ListanegraDAO()
+            Dim objListanegra As CLS_ListanegraDAO = m_ListanegraDAL
             Return objListanegra.GetListanegra(TipoLista)
         End Function
 
@@ -254,7 +249,7 @@ Namespace BusinessLayer
         ''' </summary>
         Public Function RFCExists(ByVal RFC As String) As Integer 'LISTA NEGRA
 
-            Dim objBook As New CLS_ListanegraDAO()
+            Dim objBook As CLS_ListanegraDAO = m_ListanegraDAL
 
             Return objBook.ExistsRFC(RFC)
 
