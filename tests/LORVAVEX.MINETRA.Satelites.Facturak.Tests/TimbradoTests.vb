@@ -310,4 +310,24 @@ Public Class TimbradoTests
 
         Assert.Contains("No se pudo generar [CFD] en este momento", refused.Message)
     End Sub
+
+    ' A payment abroad to its effective beneficiary (the flag set) whose country of residence is stored as well: the retention
+    ' is read with the payment's beneficiary, not as a payment to a non-beneficiary.
+    <Fact>
+    Public Sub Retention_WithAPaymentAbroadToItsEffectiveBeneficiary_CarriesTheBeneficiary()
+        Dim cs As String = Nothing
+        Dim id = NewRetention(cs)
+        CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_PagosaExtranjerosBAL.BookName, New List(Of CLS_FieldValues) From {
+            New CLS_FieldValues("NoRetencin", CDec(id), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numero),
+            New CLS_FieldValues("EsBenefEfectDelCobro", 1, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.SiNo),
+            New CLS_FieldValues("PaisDeResidPara", "USA", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto),
+            New CLS_FieldValues("ConceptoPago", "1", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto),
+            New CLS_FieldValues("DescripcionConc", "Servicios de consultoría", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto),
+            New CLS_FieldValues("RFC", "XEXX010101000", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto),
+            New CLS_FieldValues("NomDenRazSocB", "CONSULTORES DEL NORTE", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto)}, Nothing, cs)
+        Dim pago = New CLS_RetencionesBAL().GetRetencion20(id).Complementos.OfType(Of CFDLib.Entities.Retenciones.Complemento.PagosaextranjerosEntity)().Single()
+        Assert.Equal("SI", pago.EsBenefEfectDelCobro)
+        Assert.Null(pago.NoBeneficiario)
+        Assert.Equal("CONSULTORES DEL NORTE", pago.Beneficiario.NomDenRazSocB)
+    End Sub
 End Class

@@ -291,10 +291,10 @@ Namespace BusinessLayer
                         With pagosaExtranjeros
                             .Version = If(book.HeaderTable.Rows(i)("Version") IsNot DBNull.Value, book.HeaderTable.Rows(i)("Version"), "1.0")
                             .EsBenefEfectDelCobro = If(book.HeaderTable.Rows(i)("EsBenefEfectDelCobro") IsNot DBNull.Value, If(CBool(book.HeaderTable.Rows(i)("EsBenefEfectDelCobro")), "SI", "NO"), "NO")
-                            ' EsBenefEfectDelCobro is always "SI" or "NO" at this point, so the
-                            ' IsNullOrEmpty test never holds. NoBeneficiario is built exactly when
-                            ' PaisDeResidPara is not null, whatever the SI/NO flag says.
-                            .NoBeneficiario = If(String.IsNullOrEmpty(.EsBenefEfectDelCobro) OrElse book.HeaderTable.Rows(i)("PaisDeResidPara") IsNot DBNull.Value, New CFDLib.Entities.Retenciones.Complemento.PENoBeneficiarioEntity With {
+                            ' EsBenefEfectDelCobro is always "SI" or "NO" at this point.
+                            ' NoBeneficiario is built exactly when the flag is not "SI" and
+                            ' PaisDeResidPara is not null.
+                            .NoBeneficiario = If(.EsBenefEfectDelCobro <> "SI" AndAlso book.HeaderTable.Rows(i)("PaisDeResidPara") IsNot DBNull.Value, New CFDLib.Entities.Retenciones.Complemento.PENoBeneficiarioEntity With {
                      .ConceptoPago = If(book.HeaderTable.Rows(i)("ConceptoPago") IsNot DBNull.Value, book.HeaderTable.Rows(i)("ConceptoPago"), String.Empty),
                      .DescripcionConcepto = If(book.HeaderTable.Rows(i)("DescripcionConc") IsNot DBNull.Value, book.HeaderTable.Rows(i)("DescripcionConc"), String.Empty),
                       .PaisDeResidParaEfecFisc = If(book.HeaderTable.Rows(i)("PaisDeResidPara") IsNot DBNull.Value, book.HeaderTable.Rows(i)("PaisDeResidPara"), String.Empty)
