@@ -150,11 +150,10 @@ Partial Public Class CLS_RetencionesBAL
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
                         btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                     End If
+                    btnBAL.CommitTransaction()
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
-                Finally
-                    btnBAL.CommitTransaction()
                 End Try
             End If
 
@@ -201,11 +200,10 @@ Partial Public Class CLS_RetencionesBAL
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
                         btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                     End If
+                    btnBAL.CommitTransaction()
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
-                Finally
-                    btnBAL.CommitTransaction()
                 End Try
             End If
 
@@ -252,11 +250,10 @@ Partial Public Class CLS_RetencionesBAL
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
                         btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                     End If
+                    btnBAL.CommitTransaction()
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
-                Finally
-                    btnBAL.CommitTransaction()
                 End Try
             End If
 
@@ -302,11 +299,10 @@ Partial Public Class CLS_RetencionesBAL
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
                         btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                     End If
+                    btnBAL.CommitTransaction()
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
-                Finally
-                    btnBAL.CommitTransaction()
                 End Try
             End If
 
@@ -353,11 +349,10 @@ Partial Public Class CLS_RetencionesBAL
                     If Not String.IsNullOrEmpty(icoPath) AndAlso File.Exists(icoPath) Then
                         btnBAL.UploadIconImageFile(btnId, icoPath, gUsuario.Iniciales)
                     End If
+                    btnBAL.CommitTransaction()
                 Catch ex As Exception
                     btnBAL.RollBackTransaction()
                     Throw ex
-                Finally
-                    btnBAL.CommitTransaction()
                 End Try
             End If
 
@@ -417,6 +412,7 @@ Partial Public Class CLS_RetencionesBAL
 
 
             icoContent.Save(icoFilePath)
+            icoContent.Dispose()
 
             Return icoFilePath
 
