@@ -245,10 +245,10 @@ Partial Public Class CLS_RetencionesBAL
                         .Version = If(Ds.HeaderTable.Rows(i)("Version") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("Version"), "1.0")
                         .EsBenefEfectDelCobro = If(Ds.HeaderTable.Rows(i)("EsBenefEfectDelCobro") IsNot DBNull.Value, If(Ds.HeaderTable.Rows(i)("EsBenefEfectDelCobro"), "SI", "NO"), "NO")
                         ' EsBenefEfectDelCobro is always "SI" or "NO" at this point.
-                        ' NoBeneficiario is therefore built exactly when PaisDeResidPara has a
-                        ' value. Beneficiario below is built only when NoBeneficiario is Nothing,
-                        ' so a row never carries both.
-                        .NoBeneficiario = If(String.IsNullOrEmpty(.EsBenefEfectDelCobro) OrElse Ds.HeaderTable.Rows(i)("PaisDeResidPara") IsNot DBNull.Value,
+                        ' NoBeneficiario is built exactly when the flag is not "SI" and
+                        ' PaisDeResidPara has a value. Beneficiario below is built only when
+                        ' NoBeneficiario is Nothing, so a row never carries both.
+                        .NoBeneficiario = If(.EsBenefEfectDelCobro <> "SI" AndAlso Ds.HeaderTable.Rows(i)("PaisDeResidPara") IsNot DBNull.Value,
                                              New CFDLib.Entities.Retenciones.Complemento.PENoBeneficiarioEntity() With
                                              {
                                                  .ConceptoPago = If(Ds.HeaderTable.Rows(i)("ConceptoPago") IsNot DBNull.Value, Ds.HeaderTable.Rows(i)("ConceptoPago"), String.Empty),
