@@ -266,10 +266,10 @@ Partial Public Class CLS_RetencionesBAL
                         .Version = If(itmBook.HeaderTable.Rows(pagoExtranjero).Item("Version") IsNot DBNull.Value, itmBook.HeaderTable.Rows(pagoExtranjero).Item("Version"), "1.0")
                         .EsBenefEfectDelCobro = If(itmBook.HeaderTable.Rows(pagoExtranjero).Item("EsBenefEfectDelCobro") IsNot DBNull.Value, If(CBool(itmBook.HeaderTable.Rows(pagoExtranjero).Item("EsBenefEfectDelCobro")), "SI", "NO"), "NO")
 
-                        ' The line above always sets EsBenefEfectDelCobro to "SI" or "NO", so it
-                        ' is never empty. In practice, the presence of PaisDeResidPara alone
-                        ' chooses between NoBeneficiario and Beneficiario.
-                        .NoBeneficiario = If(String.IsNullOrEmpty(.EsBenefEfectDelCobro) OrElse itmBook.HeaderTable.Rows(pagoExtranjero).Item("PaisDeResidPara") IsNot DBNull.Value,
+                        ' The line above always sets EsBenefEfectDelCobro to "SI" or "NO".
+                        ' NoBeneficiario is built when the flag is not "SI" and PaisDeResidPara
+                        ' has a value; otherwise Beneficiario is.
+                        .NoBeneficiario = If(.EsBenefEfectDelCobro <> "SI" AndAlso itmBook.HeaderTable.Rows(pagoExtranjero).Item("PaisDeResidPara") IsNot DBNull.Value,
                                New Retenciones.Complemento.PENoBeneficiarioEntity With {
                                     .ConceptoPago = If(itmBook.HeaderTable.Rows(pagoExtranjero).Item("ConceptoPago") IsNot DBNull.Value, itmBook.HeaderTable.Rows(pagoExtranjero).Item("ConceptoPago"), String.Empty),
                                     .DescripcionConcepto = If(itmBook.HeaderTable.Rows(pagoExtranjero).Item("DescripcionConc") IsNot DBNull.Value, itmBook.HeaderTable.Rows(pagoExtranjero).Item("DescripcionConc"), String.Empty),
