@@ -311,10 +311,9 @@ Namespace BusinessLayer
                             ' non-beneficiary forms by being empty.
                             .EsBenefEfectDelCobro = If(tdsH.HeaderTable.Rows(i).Item("EsBenefEfectDelCobro") IsNot DBNull.Value, If(tdsH.HeaderTable.Rows(i).Item("EsBenefEfectDelCobro"), "SI", "NO"), "NO")
 
-                            ' EsBenefEfectDelCobro was just set to "SI" or "NO", so it is never
-                            ' empty here. Whether NoBeneficiario is built therefore depends only
-                            ' on PaisDeResidPara having a value.
-                            .NoBeneficiario = If(String.IsNullOrEmpty(.EsBenefEfectDelCobro) OrElse tdsH.HeaderTable.Rows(i).Item("PaisDeResidPara") IsNot DBNull.Value, New Complemento.PENoBeneficiarioEntity With { _
+                            ' EsBenefEfectDelCobro was just set to "SI" or "NO". NoBeneficiario is
+                            ' built when the flag is not "SI" and PaisDeResidPara has a value.
+                            .NoBeneficiario = If(.EsBenefEfectDelCobro <> "SI" AndAlso tdsH.HeaderTable.Rows(i).Item("PaisDeResidPara") IsNot DBNull.Value, New Complemento.PENoBeneficiarioEntity With { _
                                                                                                                                                   .ConceptoPago = If(tdsH.HeaderTable.Rows(i).Item("ConceptoPago") IsNot DBNull.Value, tdsH.HeaderTable.Rows(i).Item("ConceptoPago"), String.Empty), _
                                                                                                                                                   .DescripcionConcepto = If(tdsH.HeaderTable.Rows(i).Item("DescripcionConc") IsNot DBNull.Value, tdsH.HeaderTable.Rows(i).Item("DescripcionConc"), String.Empty), _
                                                                                                                                                   .PaisDeResidParaEfecFisc = If(tdsH.HeaderTable.Rows(i).Item("PaisDeResidPara") IsNot DBNull.Value, tdsH.HeaderTable.Rows(i).Item("PaisDeResidPara"), String.Empty) _
