@@ -104,8 +104,7 @@ Namespace BusinessLayer
                     Dim Nombre As String = ""
                     ' Each workbook is downloaded fully into memory. Any network or format error
                     ' skips all remaining lists and goes to the catch.
-                    Using stream = New MemoryStream(New WebClient().DownloadData(Url1))
-                        Dim workbook = New XLWorkbook(stream)
+                    Using client As New WebClient(), stream As New MemoryStream(client.DownloadData(Url1)), workbook As New XLWorkbook(stream)
                         Dim sh = workbook.Worksheet(1)
                         ' Only the first worksheet is read, from its first to its last used cell.
                         Dim rango = sh.Range(sh.FirstCellUsed().Address, sh.LastCellUsed().Address)
@@ -133,8 +132,7 @@ Namespace BusinessLayer
                             End If
                         Next
                     End Using
-                    Using stream = New MemoryStream(New WebClient().DownloadData(Url2))
-                        Dim workbook = New XLWorkbook(stream)
+                    Using client As New WebClient(), stream As New MemoryStream(client.DownloadData(Url2)), workbook As New XLWorkbook(stream)
                         Dim sh = workbook.Worksheet(1)
                         Dim rango = sh.Range(sh.FirstCellUsed().Address, sh.LastCellUsed().Address)
                         Dim table = rango.CreateTable()
@@ -154,8 +152,7 @@ Namespace BusinessLayer
                             End If
                         Next
                     End Using
-                    Using stream = New MemoryStream(New WebClient().DownloadData(Url3))
-                        Dim workbook = New XLWorkbook(stream)
+                    Using client As New WebClient(), stream As New MemoryStream(client.DownloadData(Url3)), workbook As New XLWorkbook(stream)
                         Dim sh = workbook.Worksheet(1)
                         Dim rango = sh.Range(sh.FirstCellUsed().Address, sh.LastCellUsed().Address)
                         Dim table = rango.CreateTable()
@@ -175,8 +172,7 @@ Namespace BusinessLayer
                             End If
                         Next
                     End Using
-                    Using stream = New MemoryStream(New WebClient().DownloadData(Url4))
-                        Dim workbook = New XLWorkbook(stream)
+                    Using client As New WebClient(), stream As New MemoryStream(client.DownloadData(Url4)), workbook As New XLWorkbook(stream)
                         Dim sh = workbook.Worksheet(1)
                         Dim rango = sh.Range(sh.FirstCellUsed().Address, sh.LastCellUsed().Address)
                         Dim table = rango.CreateTable()
@@ -196,8 +192,7 @@ Namespace BusinessLayer
                             End If
                         Next
                     End Using
-                    Using stream = New MemoryStream(New WebClient().DownloadData(Url5))
-                        Dim workbook = New XLWorkbook(stream)
+                    Using client As New WebClient(), stream As New MemoryStream(client.DownloadData(Url5)), workbook As New XLWorkbook(stream)
                         Dim sh = workbook.Worksheet(1)
                         Dim rango = sh.Range(sh.FirstCellUsed().Address, sh.LastCellUsed().Address)
                         Dim table = rango.CreateTable()
@@ -232,11 +227,11 @@ Namespace BusinessLayer
         End Function
 
         Public Function GetListanegra(TipoLista As Integer) As List(Of EntityObjects.CLS_ListanegraInfo)
-            Return New DataLayer.CLS_ListanegraDAO().GetListanegra(TipoLista)
+            Return m_ListanegraDAL.GetListanegra(TipoLista)
         End Function
 
         Public Function RFCExists(RFC As String) As Integer
-            Return New DataLayer.CLS_ListanegraDAO().ExistsRFC(RFC)
+            Return m_ListanegraDAL.ExistsRFC(RFC)
         End Function
 
 #End Region
