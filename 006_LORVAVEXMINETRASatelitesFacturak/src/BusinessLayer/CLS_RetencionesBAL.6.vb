@@ -62,10 +62,12 @@ Namespace BusinessLayer
                         ' without an IconPath.
                         pathFile = GetResourceIcon_Path("BtnVerRPT")
                         If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
-                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
                             .IconPath = pathFile
                         End If
                         res = BookButtonBAL.Save(BookButtonInfo)
+                        If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
+                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
+                        End If
                     End With
                 End If
 
@@ -95,10 +97,12 @@ Namespace BusinessLayer
                         .Enabled = True
                         pathFile = GetResourceIcon_Path("BtnVerXML")
                         If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
-                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
                             .IconPath = pathFile
                         End If
                         res = BookButtonBAL.Save(BookButtonInfo)
+                        If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
+                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
+                        End If
                     End With
                 End If
 
@@ -127,10 +131,12 @@ Namespace BusinessLayer
                         .Enabled = True
                         pathFile = GetResourceIcon_Path("BtnCancelRet")
                         If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
-                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
                             .IconPath = pathFile
                         End If
                         res = BookButtonBAL.Save(BookButtonInfo)
+                        If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
+                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
+                        End If
                     End With
                 End If
 
@@ -160,10 +166,12 @@ Namespace BusinessLayer
                         .Enabled = True
                         pathFile = GetResourceIcon_Path("BtnExpXML")
                         If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
-                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
                             .IconPath = pathFile
                         End If
                         res = BookButtonBAL.Save(BookButtonInfo)
+                        If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
+                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
+                        End If
                     End With
                 End If
 
@@ -192,10 +200,12 @@ Namespace BusinessLayer
                         .Enabled = True
                         pathFile = GetResourceIcon_Path("BtnExpPDF")
                         If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
-                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
                             .IconPath = pathFile
                         End If
                         res = BookButtonBAL.Save(BookButtonInfo)
+                        If Not String.IsNullOrEmpty(pathFile) AndAlso System.IO.File.Exists(pathFile) Then
+                            BookButtonBAL.UploadIconImageFile(res, pathFile, gUsuario.Iniciales)
+                        End If
                     End With
                 End If
 
@@ -248,6 +258,7 @@ Namespace BusinessLayer
                 End Select
                 ' This line is reached only for a listed key, so bitMap is never Nothing here.
                 bitMap.Save(pathIconFile)
+                bitMap.Dispose()
                 Return pathIconFile
             Catch ex As Exception
                 Throw ex
