@@ -171,7 +171,11 @@ Namespace BusinessLayer.Interfaces
                         Catch ex As Exception
                             'Esto lo hago para que si hay algun error al momento de actualizar la factura con el texto del error
                             'trate de al menos actualizarla para que no la marque como procesada
-                            DAO.SimpleUpdate(myOperation.Id)
+                            Try
+                                DAO.SimpleUpdate(myOperation.Id)
+                            Catch exUpdate As Exception
+                                SetNewMensaje(DrMensaje, 999, True, exUpdate.Message)
+                            End Try
                             SetNewMensaje(DrMensaje, 999, True, ex.Message)
                         End Try
                     Next
@@ -493,8 +497,8 @@ Namespace BusinessLayer.Interfaces
                         End If
 
                         Dim ReceiverErrorText As String = String.Empty
-                        ' An empty reply stores nothing and raises no error, so IsSent stays
-                        ' False.
+                        ' An empty reply stores nothing and is reported as an error, so IsSent
+                        ' stays False.
                         If Not String.IsNullOrEmpty(ReceptorResponse) Then
                             Dim objXMLDOM As New Xml.XmlDocument
                             ' With no resolver, external references in the reply are not fetched
@@ -502,9 +506,14 @@ Namespace BusinessLayer.Interfaces
                             objXMLDOM.XmlResolver = Nothing
                             objXMLDOM.LoadXml(ReceptorResponse.Trim)
                             ' The status is read as an attribute of the root element. A reply
-                            ' without that attribute raises an exception on the next line.
+                            ' without that attribute is treated as not accepted.
                             Dim AcuseNode As Xml.XmlNode = objXMLDOM.DocumentElement.Attributes.GetNamedItem(ResponseNodeName)
-                            Dim AcuseValue As String = AcuseNode.InnerText
+                            Dim AcuseValue As String = String.Empty
+                            If AcuseNode IsNot Nothing Then
+                                AcuseValue = AcuseNode.InnerText
+                            Else
+                                ReceiverErrorText = String.Format("La respuesta del receptor no contiene el atributo {0}.", ResponseNodeName)
+                            End If
                             ' The comparison ignores case and surrounding spaces.
                             If AcuseValue.Trim.ToUpper = AcceptResponse.Trim.ToUpper Then
                                 'Si dio aceptado le pongo la marca de enviado
@@ -523,6 +532,8 @@ Namespace BusinessLayer.Interfaces
                                 End If
                                 Throw New Exception(ReceiverErrorText)
                             End If
+                        Else
+                            Throw New Exception("El receptor no devolvió respuesta.")
                         End If
                     Case Else
 
