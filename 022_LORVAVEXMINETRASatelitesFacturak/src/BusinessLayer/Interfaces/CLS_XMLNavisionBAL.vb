@@ -282,7 +282,7 @@ Namespace BusinessLayer.Interfaces
                 operacionInfo.CondicionesPago = NavisionConfigInfo.CondicionesPago
                 operacionInfo.MetodoPago = NavisionConfigInfo.MetodoPago
                 operacionInfo.Moneda = CStr(dtInvoice.Rows(0)("currencyID".ToString()))
-                operacionInfo.Paridad = CDec(1)
+                operacionInfo.Paridad = CDec(NavisionConfigInfo.Paridad)
                 operacionInfo.NumeroControl = dtInvoice.Rows(0)("referencenumber").ToString
                 operacionInfo.NumeroOrden = dtInvoice.Rows(0)("sellToPersonalaccountID").ToString
 
