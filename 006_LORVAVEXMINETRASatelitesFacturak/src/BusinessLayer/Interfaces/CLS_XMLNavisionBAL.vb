@@ -261,8 +261,8 @@ Public Class CLS_XMLNavisionBAL
 
             ' Only the first Invoice row is read. Any further rows in the file are ignored.
             operacion.Moneda = CStr(dtHdr.Rows(0)("currencyID".ToString))
-            ' The exchange rate is fixed at 1, whatever currencyID says.
-            operacion.Paridad = 1
+            ' The exchange rate is the one configured for this interface.
+            operacion.Paridad = NavisionConfigInfo.Paridad
             operacion.NumeroControl = dtHdr.Rows(0)("referencenumber").ToString
 
             operacion.NumeroOrden = dtHdr.Rows(0)("sellToPersonalaccountID").ToString
