@@ -129,4 +129,26 @@ Public Class ComplementosTests
         Assert.Equal(350D, CDec(docto.ImpSaldoAnt))
         Assert.Equal(0D, CDec(docto.ImpSaldoInsoluto))
     End Sub
+
+    ''' <summary>A foreign-trade (CCE) file of the flat-file interface, one goods block, its line ending in a pipe, without exchange
+    ''' rate or USD total: both read as 0 and the one good is read.</summary>
+    <Fact>
+    Public Sub CceFileWithoutExchangeRateReadsZeroAndItsGood()
+        Dim file As String = IO.Path.GetTempFileName()
+        Try
+            Dim fields As String() = Enumerable.Repeat("", 43).ToArray()
+            fields(1) = "1.1" : fields(2) = "2" : fields(3) = "A1" : fields(7) = "FOB"
+            fields(31) = "P1" : fields(32) = "84713001" : fields(33) = "2" : fields(34) = "06" : fields(35) = "10" : fields(36) = "20"
+            IO.File.WriteAllText(file, String.Join("|", fields) & "|")
+            Dim info As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_FileInfo With {.FileCCE = file}
+
+            Call New Satelites.Facturak.BusinessLayer.Interfase.CLS_InterfaseBAL().GetInfoCCEFromFile(info)
+
+            Assert.Equal(0D, info.CCE(0).TipoCambioUSD)
+            Assert.Equal(0D, info.CCE(0).TotalUSD)
+            Assert.Equal("P1", Assert.Single(info.CCE(0).Mercancias).NoIdentificacion)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
 End Class

@@ -439,8 +439,8 @@ Public Class CLS_InterfaseBAL
                     .Observaciones = fields(9).Trim
                     ' Convert.ToDecimal parses using the thread culture set in ProcessFacturas.
                     ' Blank text gives 0.
-                    .TipoCambioUSD = IIf(Not String.IsNullOrEmpty(fields(10).Trim), Convert.ToDecimal(fields(10).Trim), 0)
-                    .TotalUSD = IIf(Not String.IsNullOrEmpty(fields(11).Trim), Convert.ToDecimal(fields(11).Trim), 0)
+                    .TipoCambioUSD = If(Not String.IsNullOrEmpty(fields(10).Trim), Convert.ToDecimal(fields(10).Trim), 0D)
+                    .TotalUSD = If(Not String.IsNullOrEmpty(fields(11).Trim), Convert.ToDecimal(fields(11).Trim), 0D)
 
                     .Emisor = New CLS_Emisor
                     .Emisor.Curp = fields(12).Trim
@@ -473,7 +473,7 @@ Public Class CLS_InterfaseBAL
                     ' 31 and 43, and at 55 the loop stops because 55 < 56.
                     Dim cont As Integer = 31
                     Do
-                        If fields.Count >= (cont + 1) Then          'Validar que el dato en la posición 1 exista
+                        If fields.Count >= (cont + 10) Then          'Validar que los datos del bloque existan
                             Dim oMercancia As New CLS_Mercancia
                             oMercancia.NoIdentificacion = fields(cont).trim
                             oMercancia.FraccionArancelaria = fields(cont + 1).trim
