@@ -502,8 +502,8 @@ Public Class CLS_InterfaseBAL
                         .Incoterm = mArrayOfString(7).Trim
                         If Not String.IsNullOrEmpty(mArrayOfString(8).Trim) Then .Subdivision = Convert.ToInt32(mArrayOfString(8).Trim)
                         .Observaciones = mArrayOfString(9).Trim
-                        .TipoCambioUSD = IIf(Not String.IsNullOrEmpty(mArrayOfString(10).Trim), Convert.ToDecimal(mArrayOfString(10).Trim), 0)
-                        .TotalUSD = IIf(Not String.IsNullOrEmpty(mArrayOfString(11).Trim), Convert.ToDecimal(mArrayOfString(11).Trim), 0)
+                        .TipoCambioUSD = If(Not String.IsNullOrEmpty(mArrayOfString(10).Trim), Convert.ToDecimal(mArrayOfString(10).Trim), 0D)
+                        .TotalUSD = If(Not String.IsNullOrEmpty(mArrayOfString(11).Trim), Convert.ToDecimal(mArrayOfString(11).Trim), 0D)
 
                         'inicializador del emisor
                         .Emisor = New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Emisor()
@@ -538,9 +538,9 @@ Public Class CLS_InterfaseBAL
                         .Mercancias = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia)()
 
                         ' Goods blocks start at index 31 and step by 12 (31, 43, 55...). A block
-                        ' starts whenever its first index exists, and reads offsets 0 to 9.
+                        ' is read when its offsets 0 to 9 all exist.
                         Dim currentIndex As Integer = 31
-                        Do While mArrayOfString.Count >= (currentIndex + 1)
+                        Do While mArrayOfString.Count >= (currentIndex + 10)
                             Dim mercancia As New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Mercancia()
 
                             mercancia.NoIdentificacion = mArrayOfString(currentIndex).Trim
