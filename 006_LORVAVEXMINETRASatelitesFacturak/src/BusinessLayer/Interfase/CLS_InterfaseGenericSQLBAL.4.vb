@@ -434,9 +434,9 @@ Namespace BusinessLayer.Interfase
                         Dim ListFileRes As New List(Of String)
                         ListFileRes.Add(SQLOperacionInfo.FacturakFileNameTXT)
                         ListFileRes.Add("")
-                        ' This entry reads the Serie object already on the operation, because the
-                        ' lookup found no record.
-                        ListFileRes.Add(SQLOperacionInfo.Serie.Serie)
+                        ' This entry takes the imported series text, because the lookup found no
+                        ' record.
+                        ListFileRes.Add(SQLOperacionInfo.FolioSerie)
                         ListFileRes.Add(SQLOperacionInfo.FacturakFolio)
                         ListFileRes.Add("008")
                         ListFileRes.Add(String.Format("{0} ({1})", "Error en Serie", "La serie de la factura, no se encuentra configurada en facturak."))
