@@ -69,9 +69,9 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 End If
                 ' All three keys are read for every type, but only the one for the requested type
                 ' is checked for empty.
-                Dim CveCtaMayorClientes As String = book.dtEnc.Rows(0)("CveCtaMayorClientes")
-                Dim CveCtaMayorProveedores As String = book.dtEnc.Rows(0)("CveCtaMayorProveedores")
-                Dim CveCtaMayorProdcts As String = book.dtEnc.Rows(0)("CveCtaMayorProdcts")
+                Dim CveCtaMayorClientes As String = book.dtEnc.Rows(0)("CveCtaMayorClientes").ToString
+                Dim CveCtaMayorProveedores As String = book.dtEnc.Rows(0)("CveCtaMayorProveedores").ToString
+                Dim CveCtaMayorProdcts As String = book.dtEnc.Rows(0)("CveCtaMayorProdcts").ToString
 
                 Dim TablaMaestra As String = ""
                 Dim CampoName As String = ""
