@@ -58,10 +58,9 @@ Namespace BusinessLayer.Interfase
                         If cdocConfig Is Nothing OrElse cdocConfig.dtEnc.Rows.Count = 0 Then Throw New Exception("No encontré el documento [1] en el book eConfigGeral")
 
                         ' Both parent keys are read for either record type, so both columns must
-                        ' exist and hold a value; a null value cannot be converted to String and
-                        ' ends in the catch message.
-                        Dim ctamayorclientes As String = cdocConfig.dtEnc.Rows(0)("CveCtaMayorClientes")
-                        Dim ctamayorproductos As String = cdocConfig.dtEnc.Rows(0)("CveCtaMayorProdcts")
+                        ' exist; a null value is read as empty.
+                        Dim ctamayorclientes As String = cdocConfig.dtEnc.Rows(0)("CveCtaMayorClientes").ToString
+                        Dim ctamayorproductos As String = cdocConfig.dtEnc.Rows(0)("CveCtaMayorProdcts").ToString
 
                         Dim cveMayor As String = ""
                         Dim CampoDescrip As String = ""
