@@ -56,10 +56,10 @@ Namespace BusinessLayer.Interfase
                             Throw New Exception("No encontré el documento [1] en el book eConfigGeral")
                         End If
 
-                        ' Both main-account columns are read whatever TipoAlta is, so the settings
-                        ' row must hold both.
-                        Dim CveCtaMayorCliente As String = BookDocumentConfigGral.dtEnc.Rows(0)("CveCtaMayorClientes")
-                        Dim CveCtaMayorProducto As String = BookDocumentConfigGral.dtEnc.Rows(0)("CveCtaMayorProdcts")
+                        ' Both main-account columns are read whatever TipoAlta is; a null value is
+                        ' read as empty.
+                        Dim CveCtaMayorCliente As String = BookDocumentConfigGral.dtEnc.Rows(0)("CveCtaMayorClientes").ToString
+                        Dim CveCtaMayorProducto As String = BookDocumentConfigGral.dtEnc.Rows(0)("CveCtaMayorProdcts").ToString
 
                         Dim CtaMayor As String = ""
                         Dim tblName As String = ""
