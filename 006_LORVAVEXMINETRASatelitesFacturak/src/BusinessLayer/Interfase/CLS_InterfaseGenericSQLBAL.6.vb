@@ -69,13 +69,12 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 If BookDocument.dtEnc Is Nothing OrElse BookDocument.dtEnc.Rows.Count <= 0 Then
                     Throw New Exception("No se encontró el documento [" & intNumDocto & "] en el book eConfigGral")
                 End If
-                ' CStr throws on DBNull, so the client and product major-account columns must be
-                ' filled. The supplier column falls back to "" and is then rejected only when
-                ' TipoDeAlta is "PROV".
-                Dim CveCtaMayorCxC As String = CStr(BookDocument.dtEnc.Rows(0)("CveCtaMayorClientes"))
+                ' A null major-account column is read as "" and is then rejected only when it is
+                ' the one the requested TipoDeAlta needs.
+                Dim CveCtaMayorCxC As String = BookDocument.dtEnc.Rows(0)("CveCtaMayorClientes").ToString
                 Dim CveCtaMayorCxP As String = CStr(IIf((IsDBNull(BookDocument.dtEnc.Rows(0)("CveCtaMayorProveedores"))), "",
                                                BookDocument.dtEnc.Rows(0)("CveCtaMayorProveedores")))
-                Dim CveCtaMayorProduct As String = CStr(BookDocument.dtEnc.Rows(0)("CveCtaMayorProdcts"))
+                Dim CveCtaMayorProduct As String = BookDocument.dtEnc.Rows(0)("CveCtaMayorProdcts").ToString
 
                 Dim TabName As String = "" 'Para el DocDataTable
                 Dim InduceDescriptionField As String = ""           'Para el DocDataTable
