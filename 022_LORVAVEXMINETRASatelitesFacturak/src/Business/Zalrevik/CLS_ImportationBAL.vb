@@ -499,7 +499,7 @@ Namespace Business.Zalrevik
                             For Each row As DataRow In dataSet.Tables("AddendaNumOrden").Rows
                                 ' A null local number counts as 0, so such a row receives the
                                 ' folio minus one.
-                                Dim NUM_DOC As Integer = If(row.Item("NUM_DOC") <> DBNull.Value, Convert.ToInt32(row.Item("NUM_DOC").ToString()), 0)
+                                Dim NUM_DOC As Integer = If(Not IsDBNull(row.Item("NUM_DOC")), Convert.ToInt32(row.Item("NUM_DOC").ToString()), 0)
                                 row.Item("NUM_DOC") = AddendaNumOrdeId + NUM_DOC
                             Next
 
