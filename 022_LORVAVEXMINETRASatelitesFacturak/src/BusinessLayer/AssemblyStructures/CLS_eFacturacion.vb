@@ -1084,7 +1084,7 @@ Public Class CLS_eFacturacion
 
         Try
 
-            If IO.File.Exists(OpenSSLInstaller) Then
+            If IO.File.Exists(InstallerFullPath) Then
                 'Si existe el instalado lo instala
                 Using proc As New Process()
                     Dim RegCDD As New ProcessStartInfo(InstallerFullPath, Parameters)
