@@ -414,7 +414,7 @@ Public Class CLS_AddendaBAL
 #Region "Agregando Campos Calculados de totales y items"
             '-- Agregando campo calculado fCOUNT para contar los detalles 
             DsAddenda.Tables("HEADER").Columns.Add("fCOUNT", GetType(Int32))
-            DsAddenda.Tables("HEADER").Columns.Add("fITEMS", GetType(Int32))
+            DsAddenda.Tables("HEADER").Columns.Add("fITEMS", GetType(Double))
             DsAddenda.Tables("HEADER").Columns.Add("fCOUNtLINES", GetType(Int32))
 
             '-- Obteniendo el monton total en letra
@@ -583,7 +583,7 @@ Public Class CLS_AddendaBAL
             If AddendaInfo.AddendaBookId > 0 Then
                 ' Se obtiene el DocId con la funcion GetAddendaDocumentId
                 ' que retorna el Id del Documento que contiene la addenda
-                Dim objCLS_AddendaBal As New CLS_AddendaBal()
+                Dim objCLS_AddendaBal As New CLS_AddendaBal() With {.ConnectionString = Me.ConnectionString}
                 Dim AddendaId = objCLS_AddendaBal.GetAddendaDocumentId(AddendaInfo.AddendaBookId, OperacionInfo.Id, OperacionInfo.BookId)
 
                 ' When the operation has no addenda document, the tables built from the operation
@@ -606,7 +606,7 @@ Public Class CLS_AddendaBAL
 
                     '-- Agregando campo calculado fCOUNT para contar los detalles 
                     DsAddenda.Tables("AddendaHeader").Columns.Add("fCOUNT", GetType(Int32))
-                    DsAddenda.Tables("AddendaHeader").Columns.Add("fITEMS", GetType(Int32))
+                    DsAddenda.Tables("AddendaHeader").Columns.Add("fITEMS", GetType(Double))
 
                     '-- Obteniendo el monton total en letra
                     DsAddenda.Tables("AddendaHeader").Columns.Add("LETTERAMOUNT", GetType(String))
