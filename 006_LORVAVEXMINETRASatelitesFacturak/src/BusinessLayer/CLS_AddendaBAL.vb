@@ -360,7 +360,7 @@ Namespace BusinessLayer
                 '  a).-En Header se agregan las siguientes columnas:
                 '       fCount, fItems, fCountLines, LETTERAMOUNT
                 Result.Tables("HEADER").Columns.Add("fCOUNT", GetType(Integer))
-                Result.Tables("HEADER").Columns.Add("fITEMS", GetType(Integer))
+                Result.Tables("HEADER").Columns.Add("fITEMS", GetType(Double))
                 Result.Tables("HEADER").Columns.Add("fCOUNtLINES", GetType(Integer)) 'columna mágica para el # de líneas por página, es acumulado
                 Result.Tables("HEADER").Columns.Add("LETTERAMOUNT", GetType(String))
                 '
@@ -507,7 +507,7 @@ Namespace BusinessLayer
 
                 'Obtener los datos de la tabla de configuracion de addenda
                 If AddendaInfo.AddendaBookId > 0 Then
-                    Dim AddendaBAL As New CLS_AddendaBAL
+                    Dim AddendaBAL As New CLS_AddendaBAL With {.ConnectionString = Me.ConnectionString}
                     Dim AddendaDocId As Integer = AddendaBAL.GetAddendaDocumentId(AddendaInfo.AddendaBookId, OperacionInfo.Id, OperacionInfo.BookId)
                     If AddendaDocId > 0 Then
                         'Obtener la tabla de encabezado
@@ -526,7 +526,7 @@ Namespace BusinessLayer
                         '  a).-En Header se agregan las siguientes columnas:
                         '       fCount, fItems, LETTERAMOUNT
                         Result.Tables("AddendaHeader").Columns.Add("fCOUNT", GetType(Integer))
-                        Result.Tables("AddendaHeader").Columns.Add("fITEMS", GetType(Integer))
+                        Result.Tables("AddendaHeader").Columns.Add("fITEMS", GetType(Double))
                         Result.Tables("AddendaHeader").Columns.Add("LETTERAMOUNT", GetType(String))
                         '
                         '  b).-En Detalles se agregan las siguientes columnas:
