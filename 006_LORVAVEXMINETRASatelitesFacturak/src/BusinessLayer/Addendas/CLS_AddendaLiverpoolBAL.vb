@@ -270,7 +270,7 @@ Public Class CLS_AddendaLiverpoolBAL
             Field.FieldName = "AIRIIdentification"
             Field.FieldType = "TEXTO"
             Field.isMandatory = True
-            Field.Length = 5
+            Field.Length = 20
             Field.Letter = ""
             Field.Read_Only = False
             Field.SectionType = "E"c
