@@ -263,8 +263,9 @@ Public Class CLS_CancelacionCFDI
 
     ''' <summary>
     ''' Acceptance is never required for totals of 5000 or less, for nómina, egreso, traslado, pago
-    ''' or retención types, or for the two listed receptor RFCs. Example: 5000.00 returns False,
-    ''' while 5000.01 goes on to the type checks.
+    ''' or retención types, for the two listed receptor RFCs, or within 72 hours of stamping;
+    ''' otherwise it is required. Example: 5000.00 returns False, while 5000.01 goes on to the type
+    ''' checks.
     ''' </summary>
     Public Function RequiereAceptacion(ByVal ComprobanteInfo As CLS_ComprobanteInfo) As Boolean
 
@@ -286,7 +287,7 @@ Public Class CLS_CancelacionCFDI
 
             Dim ContraStuff = ComprobanteInfo.FechaTimbrado.AddHours(72)
             Dim Comp = Date.Compare(ContraStuff, Now)
-            Return False
+            Return Comp <= 0
 
         Catch ex As Exception
             Throw New Exception($"RequiereAceptacion: {ex.Message}")
