@@ -195,11 +195,15 @@ Namespace BusinessLayer.Interfaces
                             'actualiza el registro en la base de datos
                             Try
                                 ' If the full feedback update fails, the fallback updates by Id
-                                ' only. An exception from SimpleUpdate is not caught here, so it
-                                ' reaches the outer Catch and ends ProcessFacturas.
+                                ' only. An exception from SimpleUpdate is reported, and the loop
+                                ' goes on.
                                 GenericDAO.UpdateFeedBackInfo(SQLOperacionInfo)
                             Catch ex As Exception
-                                GenericDAO.SimpleUpdate(SQLOperacionInfo.Id)
+                                Try
+                                    GenericDAO.SimpleUpdate(SQLOperacionInfo.Id)
+                                Catch exUpdate As Exception
+                                    Call SetNewMensaje(drMessage, 999, True, exUpdate.Message)
+                                End Try
                                 Call SetNewMensaje(drMessage, 999, True, ex.Message)
                             End Try
                         Next
@@ -573,17 +577,17 @@ Namespace BusinessLayer.Interfaces
                             End If
                             Msg = String.Empty
 
-                            ' An empty response saves nothing and throws nothing, so the caller
-                            ' marks the invoice processed without error.
+                            ' An empty response saves nothing and is reported as an error.
                             If Not String.IsNullOrEmpty(RespuestaDeTransmision) Then
                                 Dim doc As New XmlDocument
                                 doc.LoadXml(RespuestaDeTransmision.Trim)
 
                                 ' Acceptance is read from the documentStatus attribute of the root
-                                ' element, trimmed and compared case-insensitively. If the
-                                ' attribute is missing, the call fails and the row ends as an
-                                ' error.
-                                If doc.DocumentElement.Attributes.GetNamedItem(ResponseNodeName).InnerText.Trim.ToUpper = AcceptResponse.Trim.ToUpper Then
+                                ' element, trimmed and compared case-insensitively. A response
+                                ' without that attribute is treated as not accepted.
+                                Dim AcuseNode As XmlNode = doc.DocumentElement.Attributes.GetNamedItem(ResponseNodeName)
+                                If AcuseNode Is Nothing Then Msg = $"La respuesta del receptor no contiene el atributo {ResponseNodeName}."
+                                If AcuseNode IsNot Nothing AndAlso AcuseNode.InnerText.Trim.ToUpper = AcceptResponse.Trim.ToUpper Then
                                     Comprobante.IsSent = True
                                     Comprobante.ReceptorResponse = RespuestaDeTransmision.Trim
                                     ComprobanteBAL.Save(Comprobante, Date.MinValue)
@@ -607,6 +611,8 @@ Namespace BusinessLayer.Interfaces
                                     Throw New Exception(Msg)
                                 End If
 
+                            Else
+                                Throw New Exception("El receptor no devolvió respuesta.")
                             End If
 
                         End If
