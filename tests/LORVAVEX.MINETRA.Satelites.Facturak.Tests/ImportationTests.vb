@@ -230,4 +230,27 @@ Public Class ImportationTests
 
         Assert.Equal(New Decimal() {3D, 2D}, retenciones.Select(Function(r) r.importe).ToArray())
     End Sub
+
+    ''' <summary>A 3.3 invoice without the optional taxes block, read into an import grid that has a Retencion column, is a valid row.</summary>
+    <Fact>
+    Public Sub GetXmlFileInfo_InvoiceWithoutTaxes_IsAValidRow()
+        Dim file As String = Path.Combine(dir, "n.xml")
+        IO.File.WriteAllText(file, "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" Version=""3.3"" Serie=""A"" Folio=""8""" &
+            " Fecha=""2021-03-05T10:00:00"" FormaPago=""03"" SubTotal=""100.00"" Moneda=""MXN"" Total=""100.00"" TipoDeComprobante=""I"" MetodoPago=""PUE"" LugarExpedicion=""64000"">" &
+            "<cfdi:Emisor Rfc=""" & Company & """ Nombre=""EMISORA"" RegimenFiscal=""601""/><cfdi:Receptor Rfc=""BBB020202BBB"" Nombre=""RECEPTORA"" UsoCFDI=""G03""/>" &
+            "<cfdi:Conceptos>" & Concepto & "</cfdi:Conceptos><cfdi:Complemento>" &
+            "<tfd:TimbreFiscalDigital Version=""1.1"" UUID=""UUID-N"" FechaTimbrado=""2021-03-05T10:05:00"" RfcProvCertif=""SAT970701NN3"" SelloCFD=""S"" NoCertificadoSAT=""1"" SelloSAT=""T""/>" &
+            "</cfdi:Complemento></cfdi:Comprobante>")
+        Dim grid As New DataTable
+        For Each c In {"FullFileName", "FileName", "Origen", "TipoComprobante", "Serie", "Folio", "FechaTimbrado", "UUID", "FechaFacturacion", "RFCEmisor", "RFCReceptor", "Subtotal",
+                       "Total", "Iva", "Retencion", "Xml", "RazonSocialEmisor", "RazonSocialReceptor", "Anio", "Mes", "Moneda", "TipoCambio", "FormaDePago", "MetodoDePago",
+                       "IsValid", "Version", "ResultMessage", "IdBitacora"}
+            grid.Columns.Add(c)
+        Next
+
+        Dim row As DataRow = New Business.CLS_IoXMLBAL().GetXmlFileInfo("Fecha de Timbrado", file, "", grid, Nothing)
+
+        Assert.Equal(New Object() {"1", "UUID-N", ""}, New Object() {row("IsValid").ToString(), row("UUID").ToString(), row("ResultMessage").ToString()})
+    End Sub
 End Class

@@ -95,9 +95,14 @@ Partial Public Class CLS_IoXMLBAL
                     xmlData.ReadXml(sr)
                 End Try
 
+                ' A document without a Comprobante table, such as a withholding, goes through the
+                ' 3.3 block, which checks its root element.
+                Dim versionComprobante As String = "3.3"
+                If xmlData.Tables.Contains("Comprobante") Then versionComprobante = xmlData.Tables.Item("Comprobante").Rows(0)("Version").ToString
+
                 ' The three version checks are separate Ifs. Any other version leaves the row
                 ' empty apart from its defaults, and the log records it as "Archivo Invalido".
-                If xmlData.Tables.Item("Comprobante").Rows(0)("Version").ToString = "2.2" Then
+                If versionComprobante = "2.2" Then
                     With vRow
                         .BeginEdit()
                         vRow("FullFileName") = FilePath
@@ -178,7 +183,7 @@ Partial Public Class CLS_IoXMLBAL
                     End With
                 End If
 
-                If xmlData.Tables.Item("Comprobante").Rows(0)("Version").ToString = "3.2" Then
+                If versionComprobante = "3.2" Then
                     With vRow
                         .BeginEdit()
                         vRow("FullFileName") = FilePath
@@ -278,7 +283,7 @@ Partial Public Class CLS_IoXMLBAL
                 End If
 
 
-                If xmlData.Tables.Item("Comprobante").Rows(0)("Version").ToString = "3.3" Then
+                If versionComprobante = "3.3" Then
                     With vRow
                         .BeginEdit()
                         vRow("FullFileName") = FilePath
@@ -340,9 +345,9 @@ Partial Public Class CLS_IoXMLBAL
                                         End Select
                                     Next
                                 End If
-                                ' Retencion is written only when the table has the column, so
-                                ' tables without it still import.
-                                If vRow.Table.Columns.Contains("Retencion") Then
+                                ' Retencion is written only when the table has the column and the
+                                ' document has a taxes node, so tables without it still import.
+                                If vRow.Table.Columns.Contains("Retencion") AndAlso rdggg.Impuestos IsNot Nothing Then
                                     vRow("Retencion") = rdggg.Impuestos.TotalImpuestosRetenidos
                                 End If
 
@@ -430,7 +435,7 @@ Partial Public Class CLS_IoXMLBAL
             If IsWebImporting Then
                 BitacoraInfo.Usuario = "Desconocido"
                 BitacoraInfo.Evento = "Importación Web"
-                comprobanteBal.Save(BitacoraInfo)
+                vRow("IdBitacora") = comprobanteBal.Save(BitacoraInfo)
 
                 ' In web imports, a failed row is turned back into an exception after it is
                 ' logged. The throw replaces the return, so the caller gets no row.
@@ -443,10 +448,9 @@ Partial Public Class CLS_IoXMLBAL
                 BitacoraInfo.Usuario = PROCNASA.GLOBAL.gUsuario.Login
                 BitacoraInfo.Evento = "Importación"
 
+                ' IdBitacora links the row to the log entry that Save returns.
+                vRow("IdBitacora") = comprobanteBal.Save(BitacoraInfo)
             End If
-
-            ' IdBitacora links the row to the log entry that Save returns.
-            vRow("IdBitacora") = comprobanteBal.Save(BitacoraInfo)
         End Try
 
         Return vRow
