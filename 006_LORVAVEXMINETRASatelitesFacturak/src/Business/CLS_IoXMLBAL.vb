@@ -107,10 +107,14 @@ Namespace Business
                     AddHandler ds.Tables.CollectionChanging, New CollectionChangeEventHandler(AddressOf Tables_CollectionChanging)
                     ds.ReadXml(stream)
                 End Try
+                ' A document without a Comprobante table, such as a retention document, goes
+                ' through the 3.3 block, which checks its root element.
+                Dim VersionComprobante As String = "3.3"
+                If ds.Tables.Contains("Comprobante") Then VersionComprobante = ds.Tables("Comprobante").Rows(0).Item("Version").ToString
                 ' The three version checks are separate Ifs on the same attribute, so at most one
                 ' branch runs. Any other version leaves the row unfilled, and the log then records
                 ' "Archivo Invalido" and "Desconocido".
-                If ds.Tables("Comprobante").Rows(0).Item("Version").ToString = "2.2" Then
+                If VersionComprobante = "2.2" Then
                     newRow.BeginEdit()
                     newRow("FullFileName") = FilePath
                     ' This splits on backslash only, so a path with forward slashes is stored
@@ -173,7 +177,7 @@ Namespace Business
                         End If
                     End If
                 End If
-                If ds.Tables("Comprobante").Rows(0).Item("Version").ToString = "3.2" Then
+                If VersionComprobante = "3.2" Then
                     newRow.BeginEdit()
                     newRow("FullFileName") = FilePath
                     newRow("FileName") = FilePath.Split("\").Last()
@@ -255,7 +259,7 @@ Namespace Business
                         End If
                     End If
                 End If
-                If ds.Tables("Comprobante").Rows(0).Item("Version").ToString = "3.3" Then
+                If VersionComprobante = "3.3" Then
                     newRow.BeginEdit()
                     newRow("FullFileName") = FilePath
                     newRow("FileName") = FilePath.Split("\").Last()
@@ -382,12 +386,11 @@ Namespace Business
                 BitacoraInfo.Origen = IIf(Not IsDBNull(newRow.Item("Origen")), newRow.Item("Origen"), "Desconocido")
                 BitacoraInfo.FechaDeEvento = Now.Date
                 ' Web imports save the log before any rethrow, so a failure is recorded even
-                ' though the exception then leaves the method and no row is returned. A successful
-                ' web import also reaches the second Save below.
+                ' though the exception then leaves the method and no row is returned.
                 If Me.IsWebImporting Then
                     BitacoraInfo.Usuario = "Desconocido"
                     BitacoraInfo.Evento = "Importación Web"
-                    BitacoraBAL.Save(BitacoraInfo)
+                    newRow.Item("IdBitacora") = BitacoraBAL.Save(BitacoraInfo)
                     If Not IsDBNull(newRow.Item("IsValid")) AndAlso newRow.Item("IsValid") = 2 Then
                         If Not IsDBNull(newRow.Item("ResultMessage")) Then
                             If Not String.IsNullOrEmpty(newRow.Item("ResultMessage")) Then
@@ -402,9 +405,9 @@ Namespace Business
                     ' failures come back as rows with IsValid = 2.
                     BitacoraInfo.Usuario = PROCNASA.GLOBAL.gUsuario.Login
                     BitacoraInfo.Evento = "Importación"
+                    ' IdBitacora stores the value Save returns, which ties the row to its log entry.
+                    newRow.Item("IdBitacora") = BitacoraBAL.Save(BitacoraInfo)
                 End If
-                ' IdBitacora stores the value Save returns, which ties the row to its log entry.
-                newRow.Item("IdBitacora") = BitacoraBAL.Save(BitacoraInfo)
             End Try
             Return newRow
         End Function
