@@ -49,6 +49,7 @@ Public Class CLS_PolizasBAL
             ' file stay stored.
             btn.OptionTypeId = GetOrCreatePolizasFactura()
             mngrBtn.Save(btn)
+            Return btn.OptionTypeId
         Catch ex As Exception
             ' Callers receive a plain Exception that carries only the original message, so a Catch
             ' that filters on a specific exception type will not match here.
@@ -146,6 +147,7 @@ Public Class CLS_PolizasBAL
             btn.ProcessType = CLS_ButtonInfo.eType.ChildBehavior
             btn.OptionTypeId = GetOrCreatePolizasFacturaProveedores()
             mngrBtn.Save(btn)
+            Return btn.OptionTypeId
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
@@ -230,6 +232,7 @@ Public Class CLS_PolizasBAL
             btn.ProcessType = CLS_ButtonInfo.eType.ChildBehavior
             btn.OptionTypeId = GetOrCreatePolizasNotaCredito()
             mngrBtn.Save(btn)
+            Return btn.OptionTypeId
         Catch ex As Exception
             Throw New Exception(ex.Message)
         End Try
