@@ -57,8 +57,10 @@ Partial Public Class CLS_ComprobanteBAL
                 .EstatusCancelacion = ComprobanteInfo.EstatusCancelacion
                 .ComprobanteBookId = ComprobanteInfo.ComprobanteBookId
                 .ComprobanteId = ComprobanteInfo.Id
-                .OperacionBookId = OperacionInfo.BookId
-                .OperacionId = OperacionInfo.Id
+                If OperacionInfo IsNot Nothing Then
+                    .OperacionBookId = OperacionInfo.BookId
+                    .OperacionId = OperacionInfo.Id
+                End If
                 .MotivoSAT = Motivo
                 .FolioSustitucion = FolioSustitucion
             End With
