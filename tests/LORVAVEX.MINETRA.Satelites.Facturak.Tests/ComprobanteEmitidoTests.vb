@@ -336,4 +336,19 @@ Public Class ComprobanteEmitidoTests
 
         Assert.True(File.Exists(Path.Combine(output, "F001.xml")))
     End Sub
+
+    ' In production a voucher with no operation behind it (OperationId 0, as an imported one has) is cancelled at the PAC
+    ' and in the system alike.
+    <Fact>
+    Public Sub Cancel_InProduction_OfAVoucherWithoutOperation_IsCancelledInTheSystemToo()
+        Dim cs As String = Nothing
+        Dim invoice = NewInvoice(cs, enProduccion:=True)
+        Dim voucher = Reload(invoice)
+        voucher.OperationId = 0
+        Dim bal As New CLS_ComprobanteBAL With {.ConnectionString = cs}
+        Assert.Equal(1, bal.CancelaComprobante(voucher, "02", Nothing, False))
+        Dim saved = Reload(invoice)
+        Assert.True(saved.IsCancelled)
+        Assert.True(saved.isCancelledSAT)
+    End Sub
 End Class

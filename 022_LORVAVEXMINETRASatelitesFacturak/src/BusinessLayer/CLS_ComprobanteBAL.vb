@@ -305,9 +305,11 @@ Partial Public Class CLS_ComprobanteBAL
                                 ComprobanteInfo.OperationId = GetOperationIdByPoliza(ComprobanteInfo.FolioNumber, ComprobanteInfo.UUID, serieinfo, operacionDAO)
                             End If
                             Dim operaciontInfo As CLS_OperacionInfo = operacionDAO.GetOperacionByComprobante(serieinfo, ComprobanteInfo.OperationBookId, ComprobanteInfo.OperationId)
-                            operaciontInfo.IsCancelled = True
-                            operaciontInfo.CancelledOn = Now()
-                            operacionDAO.UpdateStatusCancelado(operaciontInfo)
+                            If operaciontInfo IsNot Nothing Then
+                                operaciontInfo.IsCancelled = True
+                                operaciontInfo.CancelledOn = Now()
+                                operacionDAO.UpdateStatusCancelado(operaciontInfo)
+                            End If
 
                             m_ComprobanteDAO = New CLS_ComprobanteDAO() With {.ConnectionString = ConnectionString}
 
@@ -351,9 +353,11 @@ Partial Public Class CLS_ComprobanteBAL
                             End If
 
                             If ComprobanteInfo.isCancelledSAT Then
-                                operaciontInfo.IsCancelledonSAT = ComprobanteInfo.isCancelledSAT
-                                operaciontInfo.CancelledOnSAT = ComprobanteInfo.CancelledOnSAT
-                                operacionDAO.UpdateStatusCanceladoOnSATCFDI(operaciontInfo)
+                                If operaciontInfo IsNot Nothing Then
+                                    operaciontInfo.IsCancelledonSAT = ComprobanteInfo.isCancelledSAT
+                                    operaciontInfo.CancelledOnSAT = ComprobanteInfo.CancelledOnSAT
+                                    operacionDAO.UpdateStatusCanceladoOnSATCFDI(operaciontInfo)
+                                End If
 
                                 m_ComprobanteDAO.UpdateStatusCanceladoOnSATCFDI(ComprobanteInfo)
 
