@@ -1683,14 +1683,17 @@ Namespace BusinessLayer.Interfaces
                     ' Reversal filter. An entry is skipped when a later entry_id with the same
                     ' trans_id and accounting_id_desc carries minus its absolute amount. For a
                     ' charge of 50 at entry 1 and -50 at entry 2, the charge is skipped. The -50
-                    ' still reaches AddInvoiceDetail, whose detail branches drop non-positive
-                    ' amounts.
+                    ' is skipped too, since an earlier entry carries its opposite amount.
                     Dim sFiltro As String = String.Format("trans_id = {0}  and accounting_id_desc = '{1}' and ledger_entry_amount={2} AND entry_id>{3}",
                                                           dtTransRow("trans_id").ToString.Trim, dtTransRow("accounting_id_desc").ToString.Trim.Replace("'", "''"),
                                                            If(dtTransRow("ledger_entry_amount") < 0, dtTransRow("ledger_entry_amount").ToString.Trim, (dtTransRow("ledger_entry_amount") * -1).ToString.Trim),
                                                           dtTransRow("entry_id").ToString.Trim)
                     Dim Duplicados() As DataRow = dtArchivoXMLDetalle.Select(sFiltro)
+                    Dim sFiltroReverso As String = String.Format("trans_id = {0}  and accounting_id_desc = '{1}' and ledger_entry_amount={2} AND entry_id<{3}",
+                                                          dtTransRow("trans_id").ToString.Trim, dtTransRow("accounting_id_desc").ToString.Trim.Replace("'", "''"),
+                                                          (dtTransRow("ledger_entry_amount") * -1).ToString.Trim, dtTransRow("entry_id").ToString.Trim)
                     If Not Duplicados Is Nothing AndAlso Duplicados.Length > 0 Then
+                    ElseIf dtTransRow("ledger_entry_amount") < 0 AndAlso dtArchivoXMLDetalle.Select(sFiltroReverso).Length > 0 Then
                     Else
                         ' Payment entries never become detail lines; they only decide the payment
                         ' method in the loop below.
@@ -1769,10 +1772,9 @@ Namespace BusinessLayer.Interfaces
                     Dim ValorSerie As New CLS_SerieInfo
                     Dim SerieBAL As New CLS_SerieBAL
                     SerieBAL.ConnectionString = ConnectionString
-                    ' This relative path resolves against the process's current directory. The
-                    ' field setup checks for the same executable under Application.StartupPath
-                    ' instead.
-                    If File.Exists("InterfaseHilton.exe") Then
+                    ' The executable is looked for under Application.StartupPath, as in the field
+                    ' setup.
+                    If File.Exists(String.Format("{0}InterfaseHilton.exe", Funciones.mod_path_(Application.StartupPath))) Then
                         If Pagotarjeta Then
                             ValorSerie = SerieBAL.GetSeriesBySerie(IIf(Not IsDBNull(RenvovikOnQConfigInfo.SerieCXC.ToString()), RenvovikOnQConfigInfo.SerieCXC.ToString(), IIf(Not IsDBNull(RenvovikOnQConfigInfo.Serie.ToString()), RenvovikOnQConfigInfo.Serie.ToString(), SerieBAL.GetSerie(1))))
                         Else
@@ -1792,7 +1794,7 @@ Namespace BusinessLayer.Interfaces
                     Prefactura.BookId = ValorSerie.BookId
                     Prefactura.Sucursal = branch
 
-                    If File.Exists("InterfaseHilton.exe") Then
+                    If File.Exists(String.Format("{0}InterfaseHilton.exe", Funciones.mod_path_(Application.StartupPath))) Then
                         ' RFCPublicoGral is matched by substring, ignoring case, so several RFCs
                         ' can be listed in the one field. A match switches to SeriePublicoGral
                         ' and, when GetBookIdConcentrador returns a positive id, overrides the
@@ -1844,13 +1846,13 @@ Namespace BusinessLayer.Interfaces
             Catch ex As Exception
                 Dim sMsgUsuario As String = String.Format("ErrorImportacion: {0}: {1}", fileInfo.Name, ex.Message)
                 ex = New CoreException(ex.Message, sMsgUsuario)
-                ' Errors are also written to the Windows event log with entry type Information.
+                ' Errors are also written to the Windows event log with entry type Error.
                 CoreException.CoreException_MoverArchivosImportacion_AError(fileInfo.Name, String.Format("{0}\error", Funciones.mod_path_(RenvovikOnQConfigInfo.DirectorioDeSalida)))
                 Dim bitbal As New CLS_Bitacora
                 'Insertarmos en bitácora
                 bitbal.PushBitacora([GLOBAL].gUsuario.ID, CLS_BitacoraInfo.eType.ERROR, sMsgUsuario)
                 'Insertamos en log de eventos
-                CLS_EventLog.WriteToEventLog(sMsgUsuario, "InterfazXMLOnQ", EventLogEntryType.Information, "Application")
+                CLS_EventLog.WriteToEventLog(sMsgUsuario, "InterfazXMLOnQ", EventLogEntryType.Error, "Application")
                 ' Callers only see False; the exception is not rethrown.
                 Return False
             End Try
