@@ -288,10 +288,10 @@ Namespace BusinessLayer.Interfaces
                                     sealAlgorithm = facturaHandler.ValidateData(certificatePath, CStr(originalString), Lines64(sello))
                                     If String.IsNullOrEmpty(sealAlgorithm) Then sealAlgorithm &= facturaHandler.ValidateData(certificatePath, ReplaceSpecialCharacters(CStr(originalString)), Lines64(sello))
                                     If String.IsNullOrEmpty(sealAlgorithm) Then sealAlgorithm &= facturaHandler.ValidateData(certificatePath, ReplaceSpecialCharacters2(CStr(originalString)), Lines64(sello))
-                                    ' For these listed emitter RFCs, the algorithm is set from the
-                                    ' version alone, whatever ValidateData returned.
+                                    ' For these listed emitter RFCs, once the seal has verified, the
+                                    ' algorithm is set from the version alone.
                                     Dim exceptionRfcs As String() = New String() {"AAA010101AA1", "BBB020202BB2", "CCC030303CC3", "DDD040404DD4", "EEEE050505EE5"}
-                                    If exceptionRfcs.Contains(rfcEmisor) Then sealAlgorithm = If(version = "3.3" OrElse version = "4.0", "SHA256", "SHA1")
+                                    If exceptionRfcs.Contains(rfcEmisor) AndAlso Not String.IsNullOrEmpty(sealAlgorithm) Then sealAlgorithm = If(version = "3.3" OrElse version = "4.0", "SHA256", "SHA1")
                                     If String.IsNullOrEmpty(sealAlgorithm) Then Throw New Exception("El sello digital no es válido.")
                                     ' Both cutoffs use a strict >, so a receipt dated exactly at
                                     ' the cutoff is not held to the required algorithm.
@@ -305,8 +305,8 @@ Namespace BusinessLayer.Interfaces
                                 End If
                             Else
                                 ' When the local seal check is skipped, the algorithm reported in
-                                ' step 777 is always SHA1, whatever the version.
-                                sealAlgorithm = "SHA1"
+                                ' step 777 is set from the version.
+                                sealAlgorithm = If(version = "3.3" OrElse version = "4.0", "SHA256", "SHA1")
                             End If
                             SetVerificationStatus(row, 5, True, "")
                         Catch ex As Exception
@@ -319,7 +319,7 @@ Namespace BusinessLayer.Interfaces
                             ' These version cutoffs use >=, so a receipt dated exactly on the
                             ' cutoff date is already rejected.
                             If fechaComprobante >= New DateTime(2012, 7, 1) AndAlso (version = "3.0" Or version = "2.0") Then Throw New Exception("Después del 01/07/2012 no puede utilizar versiones 2.0 o 3.0")
-                            If fechaComprobante >= New DateTime(2022, 5, 1) AndAlso version = "3.3" Then Throw New Exception("Después del 01/05/2022 no puede utilizar versiones menores al 4.0")
+                            If fechaComprobante >= New DateTime(2022, 5, 1) AndAlso version <> "4.0" Then Throw New Exception("Después del 01/05/2022 no puede utilizar versiones menores al 4.0")
                             ' Content is reread from the XML with the addenda removed.
                             If Not validatedInSAT Then ReadBasicContent(row, LoadComprobante2(xmlWithoutAddenda, version))
 
