@@ -1642,9 +1642,16 @@ Namespace BusinessLayer.Interfaces
                                                           If(dr("ledger_entry_amount") < 0, dr("ledger_entry_amount").ToString.Trim(), (dr("ledger_entry_amount") * -1).ToString.Trim()),
                                                           dr("entry_id").ToString.Trim())
                     Dim vRows As DataRow() = dtDataTransacciones.Select(sFilter)
+                    ' A reversal (a negative row whose opposite amount an earlier entry carries) is
+                    ' skipped too, as its charge was.
+                    Dim sFilterReverso As String = String.Format("trans_id = {0}  and accounting_id_desc = '{1}' and ledger_entry_amount={2} AND entry_id<{3}",
+                                                          dr("trans_id").ToString.Trim(),
+                                                          PROCNASA.Funciones.sqlEscape(dr("accounting_id_desc").ToString.Trim()),
+                                                          (dr("ledger_entry_amount") * -1).ToString.Trim(),
+                                                          dr("entry_id").ToString.Trim())
                     ' Only rows with no later counter-entry reach AddInvoiceDetail. PAYMNT rows
                     ' never do, so payments never become invoice lines.
-                    If vRows Is Nothing OrElse vRows.Length <= 0 Then
+                    If (vRows Is Nothing OrElse vRows.Length <= 0) AndAlso Not (dr("ledger_entry_amount") < 0 AndAlso dtDataTransacciones.Select(sFilterReverso).Length > 0) Then
 
                         If Not (dr("entry_type").ToString.Trim.ToUpper = "PAYMNT") Then
                             AddInvoiceDetail(dr("trans_desc").ToString.Trim, dr("ledger_entry_amount").ToString.Trim, dr("bus_date").ToString.Trim, oPrefactura, RenvovikOnQConfigInfo.TipoBusqueda)
@@ -1729,9 +1736,9 @@ Namespace BusinessLayer.Interfaces
                     oPrefactura.TotalImporte = oPrefactura.Subtotal + oPrefactura.ISHImporte + oPrefactura.TotalIva
                     Dim oSerie As New CLS_SerieInfo
                     Dim oSerieBAL As New CLS_SerieBAL With {.ConnectionString = ConnectionString}
-                    ' This relative path is resolved against the current working directory,
-                    ' whereas the configuration screen checks next to Application.StartupPath.
-                    If File.Exists("InterfaseHilton.exe") Then
+                    ' The executable is looked for next to Application.StartupPath, as in the
+                    ' configuration screen.
+                    If File.Exists(String.Format("{0}InterfaseHilton.exe", PROCNASA.Funciones.mod_path_(Application.StartupPath))) Then
                         If sVauchersCuentas Then
                             ' A direct-bill invoice takes SerieCXC; every other invoice takes the
                             ' general Serie.
@@ -1753,7 +1760,7 @@ Namespace BusinessLayer.Interfaces
                     oPrefactura.Sucursal = osucursal
 
                     'Consultar si es serie de Publico general
-                    If File.Exists("InterfaseHilton.exe") Then
+                    If File.Exists(String.Format("{0}InterfaseHilton.exe", PROCNASA.Funciones.mod_path_(Application.StartupPath))) Then
                         ' RFCPublicoGral is matched as a case-insensitive substring, so one
                         ' setting can list several RFCs. A match switches to SeriePublicoGral.
                         ' When GetBookIdConcentrador returns a positive id, both the invoice and
@@ -1823,7 +1830,7 @@ Namespace BusinessLayer.Interfaces
                 CoreException.CoreException_MoverArchivosImportacion_AError(fileInfo.Name, String.Format("{0}\error", PROCNASA.Funciones.mod_path_(RenvovikOnQConfigInfo.DirectorioDeSalida)))
                 Dim m_BitacoraBAL As New CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
                 m_BitacoraBAL.PushBitacora(PROCNASA.GLOBAL.gUsuario.ID, CoreFoundation.Estuder.EntityObjects.CLS_BitacoraInfo.eType.ErrorImportacion, Mensaje)
-                PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(Mensaje, "InterfazXMLOnQ", EventLogEntryType.Information, "Application")
+                PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(Mensaje, "InterfazXMLOnQ", EventLogEntryType.Error, "Application")
                 Return False
             End Try
 
