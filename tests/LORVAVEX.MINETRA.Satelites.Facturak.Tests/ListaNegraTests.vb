@@ -71,4 +71,28 @@ Public Class ListaNegraTests
         Assert.Equal(4, lista.RFCExists(Listed))
         Assert.Equal(0, lista.RFCExists(Clean))
     End Sub
+
+    ''' <summary>A version 3.2 invoice dated after 31/03/2023 fails the content check, as every version below 4.0 does.</summary>
+    <Fact>
+    Public Sub ValidateSATRequirements_Version32DatedAfterMarch2023_FailsTheContentCheck()
+        NewFacturakDatabase()
+        Dim import As New CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, Path.GetTempPath(), eImportStatusCFD.Pendientes) With {.TempPath = Path.GetTempPath()}
+        Dim row = import.ImportCFDXMLTable.NewRow()
+        row("CFDFileName") = "v32.xml" : row("FileName") = "v32.xml"
+        row("CFDXMLString") = "<?xml version=""1.0"" encoding=""utf-8""?>" &
+            "<cfdi:Comprobante xmlns:cfdi=""http://www.sat.gob.mx/cfd/3"" xmlns:tfd=""http://www.sat.gob.mx/TimbreFiscalDigital"" version=""3.2"" serie=""A"" folio=""8""" &
+            " fecha=""2024-03-05T10:00:00"" formaDePago=""PAGO EN UNA SOLA EXHIBICION"" subTotal=""100.00"" total=""116.00"" tipoDeComprobante=""ingreso"" metodoDePago=""01"" LugarExpedicion=""MONTERREY"">" &
+            "<cfdi:Emisor rfc=""" & Clean & """ nombre=""PROVEEDORA""><cfdi:RegimenFiscal Regimen=""601""/></cfdi:Emisor>" &
+            "<cfdi:Receptor rfc=""EKU9003173C9"" nombre=""ESCUELA KEMPER URGATE""/>" &
+            "<cfdi:Conceptos><cfdi:Concepto cantidad=""2"" unidad=""PIEZA"" descripcion=""Tornillo"" valorUnitario=""50"" importe=""100""/></cfdi:Conceptos>" &
+            "<cfdi:Impuestos totalImpuestosTrasladados=""16.00""><cfdi:Traslados><cfdi:Traslado impuesto=""IVA"" tasa=""16.00"" importe=""16.00""/></cfdi:Traslados></cfdi:Impuestos>" &
+            "<cfdi:Complemento><tfd:TimbreFiscalDigital version=""1.0"" UUID=""" & Guid.NewGuid().ToString().ToUpper() & """ FechaTimbrado=""2024-03-05T10:01:00""/></cfdi:Complemento>" &
+            "</cfdi:Comprobante>"
+        import.ImportCFDXMLTable.Rows.Add(row)
+
+        import.ValidateSATRequirements()
+
+        Assert.Contains("no puede utilizar versiones menores al 4.0", CStr(row("ResultMessage")))
+        Assert.Equal(False, row("BasicContent"))
+    End Sub
 End Class

@@ -306,7 +306,7 @@ siguiente2:
                                     End If
                                 End If
                             Else
-                                algoritmo = "SHA1"
+                                algoritmo = If(currentVersion = "3.3" OrElse currentVersion = "4.0", "SHA256", "SHA1")
                             End If
 
                             SetVerificationStatus(row, 5, True, "")
@@ -319,7 +319,7 @@ siguiente2:
                             'Validar la versión del CFD
                             If dateCreated >= CDate("2012-07-01") AndAlso (currentVersion = "3.0" Or currentVersion = "2.0") Then
                                 Throw New Exception("Después del 01/07/2012 no puede utilizar versiones 2.0 o 3.0")
-                            ElseIf dateCreated >= CDate("2023-04-01") AndAlso currentVersion = "3.3" Then
+                            ElseIf dateCreated >= CDate("2023-04-01") AndAlso currentVersion <> "4.0" Then
                                 Throw New Exception("Después del 31/03/2023 no puede utilizar versiones menores al 4.0")
                             End If
 
