@@ -375,7 +375,7 @@ LabelSkipXMLAddendaNoOpenTag:
                                 Throw New Exception("El CFD especificado no tiene el atributo sello.")
                             End If
                         Else
-                            algoritmoUsadoEnSello = "SHA1"
+                            algoritmoUsadoEnSello = If(version = "3.3" OrElse version = "4.0", "SHA256", "SHA1")
                         End If
 
                         SetVerificationStatus(dr, 5, True, "")
@@ -391,7 +391,7 @@ OriginalSkipped:
                         End If
 
                         'Actualiza estatus legal. http://dof.gob.mx/nota_detalle.php?codigo=5642304&fecha=17/03/2022
-                        If fecha >= #4/1/2023# AndAlso (version = "3.3") Then
+                        If fecha >= #4/1/2023# AndAlso (version <> "4.0") Then
                             Throw New Exception("Después del 31/03/2023 no puede utilizar versiones menores al 4.0")
                         End If
 
