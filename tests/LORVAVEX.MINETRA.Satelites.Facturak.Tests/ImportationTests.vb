@@ -253,4 +253,18 @@ Public Class ImportationTests
 
         Assert.Equal(New Object() {"1", "UUID-N", ""}, New Object() {row("IsValid").ToString(), row("UUID").ToString(), row("ResultMessage").ToString()})
     End Sub
+
+    ''' <summary>A folder holding a file whose name has an address and a ")" before its "(" still loads, with its other files.</summary>
+    <Fact>
+    Public Sub LoadFilesFromDirectory_NameWithAddressAndClosingParenthesisFirst_LoadsTheFolder()
+        IO.File.WriteAllText(Path.Combine(dir, "Pedido 12) compras@cliente.com (copia.xml"), "<a/>")
+        IO.File.WriteAllText(Path.Combine(dir, "Factura (ventas@proveedor.com).xml"), "<a/>")
+        Dim bal As New BusinessLayer.Interfaces.CLS_ImportCFDBAL(dir)
+
+        Assert.True(bal.LoadFilesFromDirectory(dir))
+
+        Dim rows = bal.ImportCFDXMLTable.Rows.Cast(Of DataRow)().OrderBy(Function(r) CStr(r("FileName"))).ToList()
+        Assert.Equal(New String() {"Factura (ventas@proveedor.com).xml", "Pedido 12) compras@cliente.com (copia.xml"}, rows.Select(Function(r) CStr(r("FileName"))).ToArray())
+        Assert.Equal("ventas@proveedor.com", rows(0)("EmisorEmail"))
+    End Sub
 End Class

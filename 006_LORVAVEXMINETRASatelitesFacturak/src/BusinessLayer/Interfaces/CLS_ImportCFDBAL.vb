@@ -177,12 +177,13 @@ Namespace BusinessLayer.Interfaces
                         For Each strFile As String In aFiles
 
                             ' Paths longer than 250 characters are cut to their first 150
-                            ' characters plus the last 4, which keeps the extension. A
+                            ' characters, or to their folder and the name's first character when
+                            ' the folder is longer, plus the last 4, which keeps the extension. A
                             ' 300-character path becomes 154 characters. The file is renamed only
                             ' if that shorter name is free; otherwise the long path is kept as it
                             ' is.
                             If strFile.Length > 250 Then
-                                Dim NomArchivo As Object = strFile.Substring(0, 150) & strFile.Substring(strFile.Length - 4, 4)
+                                Dim NomArchivo As Object = strFile.Substring(0, Math.Max(150, Path.GetDirectoryName(strFile).Length + 2)) & strFile.Substring(strFile.Length - 4, 4)
                                 Dim fArchivo As New FileInfo(CStr(NomArchivo))
 
                                 If fArchivo.Exists = False Then
@@ -211,7 +212,7 @@ Namespace BusinessLayer.Interfaces
                                     End If
                                     dRow("CFDXMLString") = ReadTextFile(cFile.FullName, Nothing)
 
-                                    Dim FI As String = CStr(dRow("FileName"))
+                                    Dim FI As String = cFile.Name
                                     ' The sender email is taken from the file name. The text runs
                                     ' from the second "(" up to the next ")", or from the first
                                     ' "(" if there is only one. Both "name(A(B)).xml" and
@@ -220,9 +221,11 @@ Namespace BusinessLayer.Interfaces
 
                                         Dim EM As String = FI.Substring(FI.IndexOf("(") + 1)
                                         EM = EM.Substring(EM.IndexOf("(") + 1)
-                                        EM = EM.Substring(0, EM.IndexOf(")"))
+                                        If EM.IndexOf(")") >= 0 Then
+                                            EM = EM.Substring(0, EM.IndexOf(")"))
 
-                                        dRow("EmisorEmail") = EM
+                                            dRow("EmisorEmail") = EM
+                                        End If
                                     End If
 
                                     SetDirectoryGroupId(cFile, dRow)
@@ -239,6 +242,7 @@ Namespace BusinessLayer.Interfaces
                     ' "CLS_ImportCFDBAL.LoadFilesFromDirectory: ...".
                     Throw New Exception("El directorio especificado es inválido.")
                 End If
+                Return True
             Catch ex As Exception
                 Dim sMsg As String = String.Format("CLS_ImportCFDBAL.LoadFilesFromDirectory: {0}", ex.Message)
                 Console.WriteLine(sMsg)
