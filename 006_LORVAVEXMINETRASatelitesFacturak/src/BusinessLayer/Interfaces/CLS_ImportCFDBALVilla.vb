@@ -188,11 +188,12 @@ Namespace BusinessLayer.Interfaces
                     If files IsNot Nothing AndAlso files.Length > 0 Then
                         For Each File As String In files
                             ' Paths longer than 250 characters are renamed to their first 150
-                            ' characters plus the last 4, which is the extension. A 300-character
-                            ' path becomes 154 characters. If that shorter name already exists,
-                            ' the file keeps its long path.
+                            ' characters, or to their folder and the name's first character when
+                            ' the folder is longer, plus the last 4, which is the extension. A
+                            ' 300-character path becomes 154 characters. If that shorter name
+                            ' already exists, the file keeps its long path.
                             If File.Length > 250 Then
-                                Dim Nvofile = File.Substring(0, 150) & File.Substring(File.Length - 4, 4)
+                                Dim Nvofile = File.Substring(0, Math.Max(150, Path.GetDirectoryName(File).Length + 2)) & File.Substring(File.Length - 4, 4)
                                 Dim Info As New FileInfo(Nvofile)
                                 If Info.Exists = False Then
                                     IO.File.Move(File, Nvofile)
@@ -214,12 +215,14 @@ Namespace BusinessLayer.Interfaces
                                         dr("FileName") = fInfo.Name
                                     End If
                                     dr("CFDXMLString") = ReadTextFile(fInfo.FullName, Nothing)
-                                    Dim FileNomb As String = dr.Item("FileName")
+                                    Dim FileNomb As String = fInfo.Name
                                     If FileNomb.IndexOf("@") >= 0 And FileNomb.IndexOf("(") >= 0 And FileNomb.IndexOf(")") >= 0 Then
                                         Dim Indice = FileNomb.Substring(FileNomb.IndexOf("(") + 1)
                                         Indice = Indice.Substring(Indice.IndexOf("(") + 1)
-                                        Indice = Indice.Substring(0, Indice.IndexOf(")"))
-                                        dr("EmisorEmail") = Indice
+                                        If Indice.IndexOf(")") >= 0 Then
+                                            Indice = Indice.Substring(0, Indice.IndexOf(")"))
+                                            dr("EmisorEmail") = Indice
+                                        End If
                                     End If
                                     SetDirectoryGroupId(fInfo, dr)
                                     Me.ImportCFDXMLTable.Rows.Add(dr)
@@ -230,6 +233,7 @@ Namespace BusinessLayer.Interfaces
                 Else
                     Throw New Exception("El directorio especificado es inválido.")
                 End If
+                Return True
             Catch ex As Exception
                 ' Any failure on a single file, such as a move or a read, ends the whole load.
                 ' Rows added before the failure stay in the table.
