@@ -55,9 +55,8 @@ Public Class CLS_IntefazGrupoDalmelioBAL
                 Do While FilePDF <> "" AndAlso Char.IsDigit(FilePDF(ArchivoNombre.Length))
                     FilePDF = Dir()
                 Loop
-                ' The name is appended directly to OutputDirectory, so that setting needs its
-                ' trailing separator.
-                FileCopy(Path + FilePDF, gSystemConfig.OutputDirectory + NombreArchPDF)
+                ' OutputDirectory is normalised by the path helper before the name is appended.
+                FileCopy(Path + FilePDF, mod_path_(gSystemConfig.OutputDirectory) + NombreArchPDF)
 
 
             End If
