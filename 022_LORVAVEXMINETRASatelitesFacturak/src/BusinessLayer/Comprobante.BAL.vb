@@ -186,7 +186,7 @@ Partial Public Class CLS_ComprobanteBAL
             If mailTemplateInfo.SendXmlFile Then sendToList.Add($"{strFilePath}.xml")
 
             If mailTemplateInfo.SendPdfFile Then sendToList.Add($"{strFilePath}.pdf")
-            If mailTemplateInfo.SendIdReport > 0 Then sendToList.Add($"{filePathIdReport}")
+            If mailTemplateInfo.SendIdReport > 0 AndAlso File.Exists(filePathIdReport) Then sendToList.Add($"{filePathIdReport}")
             If GralInfo.IsAutoSendAcuse Then
                 If ComprobanteInfo.isCancelledSAT Then
                     If ComprobanteInfo.AcuseCancelado.Trim <> "" Then
@@ -307,9 +307,9 @@ Partial Public Class CLS_ComprobanteBAL
                                                                       mailTemplateInfo.Subject,
                                                                       mailTemplateInfo.Body & " <BR><BR><FONT FACE=""verdana"" color=#BDBDBD size=1>" & GeneralCfg.ClientName & " " & GeneralCfg.AdministratorEmail,
                                                                       listOfEmails2.ToArray,
-                                                                      CLS_Xml.GetXMLString($"{strFilePath}.xml", ""),
+                                                                      If(mailTemplateInfo.SendXmlFile, CLS_Xml.GetXMLString($"{strFilePath}.xml", ""), Nothing),
                                                                       $"{FilePathPDF}.xml",
-                                                                      CLS_FileAccess.GetFileAsByteArray($"{strFilePath}.pdf"),
+                                                                      If(mailTemplateInfo.SendPdfFile, CLS_FileAccess.GetFileAsByteArray($"{strFilePath}.pdf"), Nothing),
                                                                       $"{FilePathPDF}.pdf")
 
                 End If
