@@ -69,10 +69,10 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                         Throw New Exception("No encontré el documento [1] en el book eConfigGeral")
                     End If
 
-                    ' Both parent keys are read even though only one is used, so a DBNull in
-                    ' either column fails the String conversion and ends in the catch below.
-                    Dim CveCtaMayorCliente As String = oDocConfigGral.dtEnc.Rows(0)("CveCtaMayorClientes")
-                    Dim CveCtaMayorProductos As String = oDocConfigGral.dtEnc.Rows(0)("CveCtaMayorProdcts")
+                    ' Both parent keys are read even though only one is used; a null value is
+                    ' read as empty.
+                    Dim CveCtaMayorCliente As String = oDocConfigGral.dtEnc.Rows(0)("CveCtaMayorClientes").ToString
+                    Dim CveCtaMayorProductos As String = oDocConfigGral.dtEnc.Rows(0)("CveCtaMayorProdcts").ToString
                     '3.2.- Recupero la información fiscal del Cliente y el producto
                     Dim CtaMayor As String = ""
                     Dim Nombre As String = ""
