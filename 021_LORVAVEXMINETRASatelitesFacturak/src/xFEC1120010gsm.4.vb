@@ -341,6 +341,7 @@ Partial Public Class xFEC1120010gsm
     Private Sub ActualizaMonto()
         Dim ImpPagado As Double = 0
         Dim Decimales As Integer = 0
+        DocumentosGridView.SetColumnError(MonedaDRGridColumn, "")
         For r As Integer = 0 To (DocumentosGridView.DataRowCount - 1)
             Dim drCurrentRow As DataRow = DocumentosGridView.GetDataRow(r)
             If Not IsDBNull(drCurrentRow("TipoCambioHOY")) AndAlso Not String.IsNullOrEmpty(drCurrentRow("TipoCambioHOY")) AndAlso CDbl(drCurrentRow("TipoCambioHOY")) <> 0 Then
@@ -368,13 +369,11 @@ Partial Public Class xFEC1120010gsm
 
             End If
 
-            ' SetColumnError marks the whole column, not one cell, so it is cleared only at the
-            ' first row and, once a row lacks a needed rate, the error stays set for the remaining
-            ' rows. The currency comparison ignores case.
+            ' SetColumnError marks the whole column, not one cell, so it is cleared before the
+            ' loop and, once a row lacks a needed rate, the error stays set for the remaining rows.
+            ' The currency comparison ignores case.
             If String.Compare(MonedaButtonEdit.EditValue, DocumentosGridView.GetRowCellValue(r, MonedaDRGridColumn), True) <> 0 AndAlso String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(r, TipoCambioDRGridColumn))) Then
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "Si la moneda es diferente a la moneda de pago es importante especificar el tipo de cambio.")
-            ElseIf r = 0 Then
-                DocumentosGridView.SetColumnError(MonedaDRGridColumn, "")
             End If
 
             'Calcula Total
