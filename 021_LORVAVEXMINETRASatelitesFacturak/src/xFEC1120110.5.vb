@@ -82,14 +82,13 @@ Partial Public Class xFEC1120110
         Dim numDecimales As Integer = 0
         Dim totalPropina As Double = 0
 
+        DocumentosGridView.SetColumnError(MonedaDRGridColumn, "")
         For index = 0 To DocumentosGridView.DataRowCount - 1
             Dim row = DocumentosGridView.GetDataRow(index)
-            ' The error is set on the whole column, so it is cleared only at the first row and any
-            ' later row may still set it.
+            ' The error is set on the whole column, so it is cleared before the loop and any row
+            ' may set it.
             If String.Compare(Me.MonedaButtonEdit.EditValue, DocumentosGridView.GetRowCellValue(index, MonedaDRGridColumn), True) <> 0 AndAlso String.IsNullOrEmpty(Convert.ToString(DocumentosGridView.GetRowCellValue(index, TipoCambioDRGridColumn))) Then
                 DocumentosGridView.SetColumnError(MonedaDRGridColumn, "Si la moneda es diferente a la moneda de pago es importante especificar el tipo de cambio.")
-            ElseIf index = 0 Then
-                DocumentosGridView.SetColumnError(MonedaDRGridColumn, "")
             End If
             ' The order matters: DBNull is ruled out before the string test, and the string test
             ' before CDbl. Rows that are empty or zero add nothing.
