@@ -79,48 +79,47 @@ Public Class xFEC710111
                     If Not m_FileAttach Is Nothing Then
                         Dim lFileInfo As New FileInfo(etxtFileName.Text.Trim)
                         If lFileInfo.Exists Then
+                            Dim lBlobData() As Byte
                             Using lFileStream As New FileStream(lFileInfo.FullName, FileMode.Open, FileAccess.Read)
                                 ' VB array bounds are upper indexes, hence Length - 1. CInt limits the
                                 ' size to Int32.
-                                Dim lBlobData(CInt(lFileStream.Length) - 1) As Byte
+                                ReDim lBlobData(CInt(lFileStream.Length) - 1)
                                 lFileStream.Read(lBlobData, 0, CInt(lFileStream.Length))
-                                ' The limit is 3 MB: 3 × 1024 × 1024 = 3145728 bytes. Larger files are
-                                ' rejected after they have been read.
-                                If lFileStream.Length <= 3145728 Then
-                                    m_FileAttach.FileName = lFileInfo.Name
-                                    m_FileAttach.FileData = lBlobData
-                                    m_FileAttach.ContentType = lFileInfo.Extension
-                                    lFileStream.Close()
-
-                                    ' An Id above zero means a file is already stored. Answering No
-                                    ' leaves by Exit Try, so the Finally block still resets the flag,
-                                    ' but the template saved above stays saved.
-                                    If m_FileAttach.Id > 0 AndAlso MessageBox.Show("Existe publicado previamente un archivo RPT, ¿Desea reemplazarlo?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
-                                        Exit Try
-                                    End If
-
-                                    Try
-                                        m_FileBAL.Save(m_FileAttach)
-
-                                        ' The template is pointed at the file only after the
-                                        ' attachment save succeeds.
-                                        m_TemplateInfo.ReportType = "Rpt"
-                                        m_TemplateInfo.ReportName = m_FileAttach.FileName
-                                        m_TemplateInfo.Report = m_FileAttach.FileName
-                                        m_TemplateBAL.Save(m_TemplateInfo)
-
-                                        MessageBox.Show("Archivo de Crystal Reports publicado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                        DialogResult = DialogResult.OK
-                                        Me.Close()
-                                    Catch ex As System.Exception
-                                        ' Errors here keep the dialog open so the user can retry.
-                                        MessageBox.Show(ex.Message)
-                                    End Try
-                                Else
-                                    lFileStream.Close()
-                                    MessageBox.Show("El archivo no puede ser mayor a 3 MB", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                                End If
                             End Using
+                            ' The limit is 3 MB: 3 × 1024 × 1024 = 3145728 bytes. Larger files are
+                            ' rejected after they have been read.
+                            If lBlobData.Length <= 3145728 Then
+                                m_FileAttach.FileName = lFileInfo.Name
+                                m_FileAttach.FileData = lBlobData
+                                m_FileAttach.ContentType = lFileInfo.Extension
+
+                                ' An Id above zero means a file is already stored. Answering No
+                                ' leaves by Exit Try, so the Finally block still resets the flag,
+                                ' but the template saved above stays saved.
+                                If m_FileAttach.Id > 0 AndAlso MessageBox.Show("Existe publicado previamente un archivo RPT, ¿Desea reemplazarlo?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+                                    Exit Try
+                                End If
+
+                                Try
+                                    m_FileBAL.Save(m_FileAttach)
+
+                                    ' The template is pointed at the file only after the
+                                    ' attachment save succeeds.
+                                    m_TemplateInfo.ReportType = "Rpt"
+                                    m_TemplateInfo.ReportName = m_FileAttach.FileName
+                                    m_TemplateInfo.Report = m_FileAttach.FileName
+                                    m_TemplateBAL.Save(m_TemplateInfo)
+
+                                    MessageBox.Show("Archivo de Crystal Reports publicado correctamente.", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    DialogResult = DialogResult.OK
+                                    Me.Close()
+                                Catch ex As System.Exception
+                                    ' Errors here keep the dialog open so the user can retry.
+                                    MessageBox.Show(ex.Message)
+                                End Try
+                            Else
+                                MessageBox.Show("El archivo no puede ser mayor a 3 MB", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            End If
                         Else
                             MessageBox.Show("No encuentro el archivo seleccionado.", "Importante", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         End If
