@@ -92,7 +92,6 @@ Public Class xFEC710111
                                 m_FileAttach.FileName = file_info.Name
                                 m_FileAttach.FileData = bb
                                 m_FileAttach.ContentType = file_info.Extension
-                                fstream.Close()
                                 ' Answering No keeps the existing attachment, but the template save
                                 ' above has already happened.
                                 If m_FileAttach.Id > 0 Then
