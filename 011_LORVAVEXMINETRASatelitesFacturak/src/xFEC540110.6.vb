@@ -452,7 +452,7 @@ Partial Public Class xFEC540110
             SearchSimpleButton.PerformClick()
             If SplashScreenManager1.IsSplashFormVisible Then SplashScreenManager1.CloseWaitForm()
             Dim PagoRelacionadoText As String = If(PagoRelacionado IsNot Nothing, String.Format(" y el comprobante [{0}-{1}]", PagoRelacionado.FolioSerie, PagoRelacionado.FolioNumber), "")
-            System.Windows.Forms.MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", If(PagoRelacionado Is Nothing, "", PagoRelacionado.cxcFolioPoliza), PagoRelacionadoText), "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+            System.Windows.Forms.MessageBox.Show(String.Format("Pago generado correctamente con la poliza [{0}]{1}.", PagoRelacionado?.cxcFolioPoliza, PagoRelacionadoText), "Información", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
 
           End If
         End If
