@@ -300,7 +300,6 @@ Partial Public Class CLS_ReciboBAL
             IdReport = If(.Id > 0, .Id, IdReport)
         End With
 
-        Dim FileData As Byte() = Nothing
         If ReportInfo.ActualizarPorChk Then
             Dim FileAttachBAL As New CLS_FileAttach
             Dim FileAttachInfo As CLS_FileAttachInfo = FileAttachBAL.GetFileAttach("dbCONF_REPORTES", IdReport, True)
@@ -309,7 +308,7 @@ Partial Public Class CLS_ReciboBAL
             If FileAttachInfo Is Nothing OrElse Not FileAttachInfo.Id > 0 Then FileAttachInfo = New CLS_FileAttachInfo With {.ProgramSec = "dbCONF_REPORTES", .IdSec = IdReport}
             FileAttachInfo.AttachDate = Now
             FileAttachInfo.FileName = "ReciboZalrevikRPT_V12_08.rpt"
-            If FileData IsNot Nothing Then FileAttachInfo.FileData = FileData
+            ' The file data, read with the attachment above, is kept.
             FileAttachBAL.Save(FileAttachInfo)
         End If
 
