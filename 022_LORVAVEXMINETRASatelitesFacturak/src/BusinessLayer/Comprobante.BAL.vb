@@ -41,7 +41,7 @@ Namespace BusinessLayer
 Partial Public Class CLS_ComprobanteBAL
 
     Public Function SendReciboNomina(ComprobanteInfo As CLS_ComprobanteInfo, GeneralCfg As LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects.CLS_EstuderConfigurationInfo, PrintTemplateInfo As CLS_PrintTemplateInfo, ConnectionInfo As CLS_DatabaseConnectionInfo) As Integer
-        Dim ReportDoc As New CrystalDecisions.CrystalReports.Engine.ReportDocument()
+        Dim ReportDoc As CrystalDecisions.CrystalReports.Engine.ReportDocument = Nothing
         Dim EmailRulerBAL As New CLS_EmailRulerBAL
 
         Try
@@ -151,7 +151,6 @@ Partial Public Class CLS_ComprobanteBAL
                     }
                     QRBal.BuildAndInsertQRCode(ComprobanteInfo)
 
-                    ReportDoc.Dispose()
                     ReportDoc = CLS_ReportBAL.LoadRPT(rptPath, params, CONFIG.SystemConnectionString)
 
                     diskOpts = New DiskFileDestinationOptions With {
