@@ -109,7 +109,7 @@ Namespace BusinessLayer
                 Dim addendaMaestra As CLS_AddendaBAL = New CLS_AddendaBAL()
 
                 ' The removal calls below receive the whole ComprobanteInfo and can rewrite
-                ' CFDXML. This copy is put back before the return and when an error occurs, so the
+                ' CFDXML. This copy is put back when the call ends, by a return or an error, so the
                 ' caller's object still holds the full stamped XML.
                 originalCFDXML = ComprobanteInfo.CFDXML
 
@@ -324,18 +324,17 @@ Namespace BusinessLayer
                     ds.Tables.Add("Traslados")
                 End If
 
-                ComprobanteInfo.CFDXML = originalCFDXML
-
                 ' ds holds copies of the XML tables, so disposing dsXML leaves them intact.
                 dsXML.Dispose()
                 Return ds
             Catch ex As Exception
-                If originalCFDXML IsNot Nothing Then ComprobanteInfo.CFDXML = originalCFDXML
                 ' Callers get a plain Exception whose message starts with the method name. The
                 ' original exception is not attached as the inner exception.
                 Dim errorMessage As String = String.Format("CLS_ComprobanteBAL.GetComprobanteDataSource: {0}", ex.Message)
                 Console.WriteLine(errorMessage)
                 Throw New Exception(errorMessage)
+            Finally
+                If originalCFDXML IsNot Nothing Then ComprobanteInfo.CFDXML = originalCFDXML
             End Try
         End Function
 
