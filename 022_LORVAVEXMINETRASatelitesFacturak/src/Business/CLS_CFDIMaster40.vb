@@ -1072,7 +1072,6 @@ Namespace Business
 
                         Dim TSQL = New SqlCommand("Truncate table " + tableName, Conexion)
                         TSQL.ExecuteNonQuery()
-                        Conexion.Close()
                     End Using
                 Else
                     Dim Conexion = New SqlCommand("Truncate table " + tableName, SqlHelper.CHKConnections.ConnectionEbook, SqlHelper.CHKConnections.TransactionEbook)
@@ -1134,7 +1133,6 @@ Namespace Business
 
                         Dim TSQL = New SqlCommand(sSQL, Conexion)
                         TSQL.ExecuteNonQuery()
-                        Conexion.Close()
                     End Using
                 Else
                     Dim Conexion = New SqlCommand(sSQL, SqlHelper.CHKConnections.ConnectionEbook, SqlHelper.CHKConnections.TransactionEbook)
