@@ -1985,7 +1985,7 @@ Namespace Business
             ReportInfo.SQLStatement = StrSql
             Dim Questions As New List(Of CLS_ReportQuestionInfo)
             Dim QuestionRep As CLS_ReportQuestionInfo
-            If ReportInfo Is Nothing OrElse Not ReportInfo.Id > 0 Then
+            If Not ReportInfo.Id > 0 Then
                 QuestionRep = New CLS_ReportQuestionInfo()
                 With QuestionRep
                     .FilterName = "@ANIO"
