@@ -240,8 +240,7 @@ Namespace BusinessLayer
         End Function
 
         Public Function GetListanegra(TipoLista As Integer) As List(Of CLS_ListanegraInfo)
-            Dim objListanegra As CLS_ListanegraDAO = m_ListanegraDAL
-            Return objListanegra.GetListanegra(TipoLista)
+            Return m_ListanegraDAL.GetListanegra(TipoLista)
         End Function
 
         ''' <summary>
@@ -249,9 +248,7 @@ Namespace BusinessLayer
         ''' </summary>
         Public Function RFCExists(ByVal RFC As String) As Integer 'LISTA NEGRA
 
-            Dim objBook As CLS_ListanegraDAO = m_ListanegraDAL
-
-            Return objBook.ExistsRFC(RFC)
+            Return m_ListanegraDAL.ExistsRFC(RFC)
 
         End Function
 
