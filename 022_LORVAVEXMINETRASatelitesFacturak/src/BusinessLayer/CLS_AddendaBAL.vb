@@ -583,8 +583,7 @@ Public Class CLS_AddendaBAL
             If AddendaInfo.AddendaBookId > 0 Then
                 ' Se obtiene el DocId con la funcion GetAddendaDocumentId
                 ' que retorna el Id del Documento que contiene la addenda
-                Dim objCLS_AddendaBal As New CLS_AddendaBal() With {.ConnectionString = Me.ConnectionString}
-                Dim AddendaId = objCLS_AddendaBal.GetAddendaDocumentId(AddendaInfo.AddendaBookId, OperacionInfo.Id, OperacionInfo.BookId)
+                Dim AddendaId = GetAddendaDocumentId(AddendaInfo.AddendaBookId, OperacionInfo.Id, OperacionInfo.BookId)
 
                 ' When the operation has no addenda document, the tables built from the operation
                 ' details stay.
