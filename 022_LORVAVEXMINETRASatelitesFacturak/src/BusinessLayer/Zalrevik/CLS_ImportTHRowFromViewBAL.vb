@@ -187,9 +187,9 @@ Public Class CLS_ImportTHRowFromViewBAL
                     End If
 
                     ' Val reads only the leading numeric characters, uses "." as the decimal
-                    ' separator whatever the culture, and returns 0 when none are found. For
-                    ' example, "abc" gives 0, "" gives 0 and "12abc" gives 12.
-                    If IsNumeric(Val(Value)) Then
+                    ' separator whatever the culture, and returns 0 when none are found. A blank
+                    ' field gives 0, while text such as "abc" or "12abc" is rejected as non-numeric.
+                    If String.IsNullOrWhiteSpace(Value) OrElse IsNumeric(Value) Then
                         ' Val returns a Double, so CDec keeps only about 15 significant digits. A
                         ' Nothing element fails here on ToString and is rethrown from the catch.
                         Return CDec(Val(Value.ToString.Trim))
