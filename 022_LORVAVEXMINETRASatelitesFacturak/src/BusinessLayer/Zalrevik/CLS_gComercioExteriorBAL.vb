@@ -1572,8 +1572,8 @@ Namespace BusinessLayer.Zalrevik
         ''' <summary>
         ''' Deletes every row in one complement table whose OperacionId equals Id, so it clears all
         ''' rows tied to one invoice at once, not a single record. Opcion picks the table. The
-        ''' result is 0 when nothing is reported deleted, when the option is unknown, or when any
-        ''' exception occurs, because the catch below discards errors.
+        ''' result is 0 when nothing is reported deleted or when the option is unknown. Errors are
+        ''' rethrown with the original exception attached.
         ''' </summary>
         Public Function DeleteComercioExterior(ByVal Opcion As String, ByVal Id As Integer) As Integer
 
@@ -1605,7 +1605,7 @@ Namespace BusinessLayer.Zalrevik
                     ' Id is an Integer, so it is formatted as a plain number, and the table name
                     ' comes from the DAO rather than from the caller. The filter column matches
                     ' the hidden OperacionId field that every template here carries.
-                    SQLQuery = String.Format("DELETE FROM {0} WHERE OperacionId = {1}",
+                    SQLQuery = String.Format("DELETE FROM {0} WHERE OperacionId = {1}; SELECT @@ROWCOUNT",
                             TableName, Id)
 
                     ' The count comes from SqlHelper.ExecuteScalar. The query runs on this class's
@@ -1615,11 +1615,11 @@ Namespace BusinessLayer.Zalrevik
                 End If
 
             Catch ex As Exception
+                Throw New Exception(String.Format("DeleteComercioExterior: {0}", ex.Message), ex)
             End Try
 
-            ' IIf turns zero and negative results into 0. The catch above is empty, so a failing
-            ' delete also ends here with 0. A caller therefore cannot tell a failure apart from an
-            ' invoice that had no rows.
+            ' IIf turns zero and negative results into 0. A failing delete is rethrown above and
+            ' does not reach here.
             Return IIf(RecordsAffected > 0, RecordsAffected, 0)
 
         End Function
