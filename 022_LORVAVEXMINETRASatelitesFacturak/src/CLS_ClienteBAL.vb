@@ -24,7 +24,7 @@ Public Class CLS_ClienteBAL
         Dim id_ As Integer
 
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             If Not ExisteCliente(ClienteInfo, "") Then
                 id_ = m_ClienteDAO.Insert(ClienteInfo, "")
             Else
@@ -43,7 +43,7 @@ Public Class CLS_ClienteBAL
         Dim id_ As Integer
 
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
 
             If Not ExisteCliente(ClienteInfo, "") Then
                 id_ = m_ClienteDAO.Insert(ClienteInfo, "")
@@ -60,7 +60,7 @@ Public Class CLS_ClienteBAL
     Public Function SaveToFillCatalog(ClienteInfo As CLS_ClienteInfo) As Integer
         Dim id_ As Integer
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
 
             If ClienteInfo.Rfc.Trim() <> "" Then
 
@@ -78,14 +78,14 @@ Public Class CLS_ClienteBAL
             End If
             Return id_
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
     Public Function SaveToFillCatalogByClave(ClienteInfo As CLS_ClienteInfo) As Integer
         Dim id_ As Integer
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
 
             Dim clienteByClave As CLS_ClienteInfo = m_ClienteDAO.GetClienteByClave(ClienteInfo.ClaveCliente)
 
@@ -97,11 +97,13 @@ Public Class CLS_ClienteBAL
                 id_ = m_ClienteDAO.Insert(ClienteInfo, "")
 
                 PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("Salgo Insert: " & ClienteInfo.Rfc.ToString & " NRES=" & id_, "Interfase", System.Diagnostics.EventLogEntryType.Information, "Application")
+            Else
+                id_ = clienteByClave.Id
             End If
 
             Return id_
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
@@ -116,20 +118,22 @@ Public Class CLS_ClienteBAL
             FindClient.RazonSocial = ClienteInfo.RazonSocial
             FindClient.DomicilioFical = ClienteInfo.DomicilioFical
 
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             FindClientes = m_ClienteDAO.FindBy(FindClient)
 
-            If FindClientes Is Nothing Then
+            If FindClientes Is Nothing OrElse FindClientes.Count = 0 Then
                 PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("No existe: " & ClienteInfo.Rfc.ToString, "Interfase", System.Diagnostics.EventLogEntryType.Information, "Application")
 
                 id_ = m_ClienteDAO.Insert(ClienteInfo, "")
 
                 PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("Salgo Insert: " & ClienteInfo.Rfc.ToString & " NRES=" & id_, "Interfase", System.Diagnostics.EventLogEntryType.Information, "Application")
+            Else
+                id_ = FindClientes(0).Id
             End If
 
             Return id_
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
@@ -224,7 +228,7 @@ Public Class CLS_ClienteBAL
     Public Function SaveToFillCatalog(ClienteInfo As CLS_ClienteInfo, remoteConnection As String) As Integer
         Dim id_ As Integer
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
 
             If Not ExisteCliente(ClienteInfo, remoteConnection) Then
 
@@ -245,13 +249,13 @@ Public Class CLS_ClienteBAL
 
             Return id_
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
     Public Function GetClienteByClave(ClaveCliente As String) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Return m_ClienteDAO.GetClienteByClave(ClaveCliente)
         Catch ex As Exception
             Throw ex
@@ -260,7 +264,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByReferencia(Referencia As String) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Return m_ClienteDAO.GetClienteByReferencia(Referencia)
         Catch ex As Exception
             Throw ex
@@ -269,7 +273,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfc(RFC As String) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Return m_ClienteDAO.GetClienteByRfc(RFC)
         Catch ex As Exception
             Throw ex
@@ -278,7 +282,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfcNum_Doc(RFC As String, NumeroDocumento As String) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Return m_ClienteDAO.GetClienteByRfc(RFC, NumeroDocumento)
         Catch ex As Exception
             Throw ex
@@ -287,7 +291,7 @@ Public Class CLS_ClienteBAL
 
     Private Function ExisteCliente(ClienteInfo As CLS_ClienteInfo, Optional remoteConnection As String = "") As Boolean
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Dim clientePresente As CLS_ClienteInfo
             If remoteConnection = "" Then
                 If ClienteInfo.ClaveCliente = "0" OrElse String.IsNullOrEmpty(ClienteInfo.ClaveCliente) Then
@@ -319,7 +323,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetCatalogoDeClientes() As DataTable
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Return m_ClienteDAO.GetCatalogoDeClientes()
         Catch ex As Exception
             Throw ex
@@ -374,6 +378,7 @@ Public Class CLS_ClienteBAL
                     If Not String.IsNullOrEmpty(archivoIcono) Then
                         If File.Exists(archivoIcono) Then
                             bllButton.UploadIconImageFile(IdBtn, archivoIcono, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                            File.Delete(archivoIcono)
                         End If
                     End If
                 End If
@@ -407,9 +412,11 @@ Public Class CLS_ClienteBAL
 
                     IdBtn = bllButton.Save(ButtonInfo)
 
+                    archivoIcono = GetResourceIcon_Path("BtnFacturasXCliente")
                     If Not String.IsNullOrEmpty(archivoIcono) Then
                         If File.Exists(archivoIcono) Then
                             bllButton.UploadIconImageFile(IdBtn, archivoIcono, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                            File.Delete(archivoIcono)
                         End If
                     End If
                 End If
@@ -464,6 +471,7 @@ Public Class CLS_ClienteBAL
                 If Not String.IsNullOrEmpty(archivoIcono) Then
                     If File.Exists(archivoIcono) Then
                         bllButton.UploadIconImageFile(IdBtn, archivoIcono, PROCNASA.GLOBAL.gUsuario.Iniciales)
+                        File.Delete(archivoIcono)
                     End If
                 End If
             End If
@@ -489,7 +497,9 @@ Public Class CLS_ClienteBAL
                     Return ""
             End Select
 
-            tmpIconImage.Save(tmpIconPath)
+            Using tmpIconImage
+                tmpIconImage.Save(tmpIconPath)
+            End Using
 
             Return tmpIconPath
 
@@ -501,7 +511,7 @@ Public Class CLS_ClienteBAL
 
     Public Sub VerifyValidaCtaContable()
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             m_ClienteDAO.VerifyValidaCtaContable()
         Catch ex As Exception
             Throw ex
@@ -510,7 +520,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfc(RFC As String, IDCliente As Integer) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Return m_ClienteDAO.GetClienteByRfc(RFC, IDCliente)
         Catch ex As Exception
             Throw ex
@@ -519,7 +529,7 @@ Public Class CLS_ClienteBAL
 
     Public Function GetClienteByRfcClave(RFC As String, IDCliente As Integer) As CLS_ClienteInfo
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Return m_ClienteDAO.GetClienteByRfcClave(RFC, IDCliente)
         Catch ex As Exception
             Throw ex
@@ -528,7 +538,7 @@ Public Class CLS_ClienteBAL
 
     Public Function UpdateClientEmail(Id As Integer, Email As String) As Object
         Try
-            m_ClienteDAO = New CLS_ClienteDAO()
+            m_ClienteDAO = New CLS_ClienteDAO() With {.ConnectionString = Me.ConnectionString}
             Return m_ClienteDAO.UpdateClientEmail(Id, Email)
 
         Catch ex As Exception
