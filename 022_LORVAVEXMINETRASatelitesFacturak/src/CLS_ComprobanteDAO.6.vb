@@ -30,7 +30,9 @@ Partial Public Class CLS_ComprobanteDAO
                 End If
                 .Version = Row("version").ToString()
                 .FolioApprovalNumber = Row("FolioApprovalNumber")
-                .FolioApprovalYear = Row("FolioApprovalYear")
+                If Not IsDBNull(Row("FolioApprovalYear")) Then
+                    .FolioApprovalYear = Row("FolioApprovalYear")
+                End If
                 .FolioSeries = Row("FolioSeries").ToString()
                 If Not IsDBNull(Row("FolioNumber")) Then
                     .FolioNumber = Row("FolioNumber")
