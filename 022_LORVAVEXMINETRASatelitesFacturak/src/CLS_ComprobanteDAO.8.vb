@@ -26,110 +26,110 @@ Partial Public Class CLS_ComprobanteDAO
 
                 If String.Compare(ComprobanteInfo.Email, Defaults.Email, True) <> 0 Then
                     Comparer = "Email"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Email)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Email)))
                 End If
 
                 If ComprobanteInfo.FolioNumber <> Defaults.FolioNumber Then
                     Comparer = "FolioNumber"
-                    Filter.Append(String.Format("{0} = {1}", Comparer, ComprobanteInfo.FolioNumber))
+                    Filter.Append(String.Format(" AND {0} = {1}", Comparer, ComprobanteInfo.FolioNumber))
                 End If
 
                 If String.Compare(ComprobanteInfo.FolioSeries, Defaults.FolioSeries, True) <> 0 Then
                     Comparer = "FolioSeries"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.FolioSeries)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.FolioSeries)))
                 End If
 
                 If ComprobanteInfo.OperationBookId <> Defaults.OperationBookId Then
                     Comparer = "OperationBookId"
-                    Filter.Append(String.Format("{0} = {1}", Comparer, ComprobanteInfo.OperationBookId))
+                    Filter.Append(String.Format(" AND {0} = {1}", Comparer, ComprobanteInfo.OperationBookId))
                 End If
 
                 If ComprobanteInfo.OperationId <> Defaults.OperationId Then
                     Comparer = "OperationId"
-                    Filter.Append(String.Format("{0} = {1}", Comparer, ComprobanteInfo.OperationId))
+                    Filter.Append(String.Format(" AND {0} = {1}", Comparer, ComprobanteInfo.OperationId))
                 End If
 
                 If ComprobanteInfo.OperationType <> Defaults.OperationType Then
                     Comparer = "OperationType"
-                    Filter.Append(String.Format("{0} = {1}", Comparer, ComprobanteInfo.OperationType))
+                    Filter.Append(String.Format(" AND {0} = {1}", Comparer, ComprobanteInfo.OperationType))
                 End If
 
                 If String.Compare(ComprobanteInfo.ReceptorName, Defaults.ReceptorName, True) <> 0 Then
                     Comparer = "ReceptorName"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.ReceptorName)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.ReceptorName)))
                 End If
 
                 If String.Compare(ComprobanteInfo.ReceptorRfc, Defaults.ReceptorRfc, True) <> 0 Then
                     Comparer = "ReceptorRFC"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.ReceptorRfc)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.ReceptorRfc)))
                 End If
 
                 If ComprobanteInfo.SerieId <> Defaults.SerieId Then
                     Comparer = "SerieId"
-                    Filter.Append(String.Format("{0} = {1}", Comparer, ComprobanteInfo.SerieId))
+                    Filter.Append(String.Format(" AND {0} = {1}", Comparer, ComprobanteInfo.SerieId))
                 End If
 
                 If String.Compare(ComprobanteInfo.UUID, Defaults.UUID, True) <> 0 Then
                     Comparer = "UUID"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.UUID)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.UUID)))
                 End If
                 If String.Compare(ComprobanteInfo.EmisorClave, Defaults.EmisorClave, True) <> 0 Then
                     Comparer = "EmisorClave"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.EmisorClave)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.EmisorClave)))
                 End If
 
                 If String.Compare(ComprobanteInfo.EmisorRFC, Defaults.EmisorRFC, True) <> 0 Then
                     Comparer = "EmisorRFC"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.EmisorRFC)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.EmisorRFC)))
                 End If
 
                 If String.Compare(ComprobanteInfo.EmisorName, Defaults.EmisorName, True) <> 0 Then
                     Comparer = "EmisorName"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.EmisorName)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.EmisorName)))
                 End If
 
                 If String.Compare(ComprobanteInfo.Moneda, Defaults.Moneda, True) <> 0 Then
                     Comparer = "Moneda"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Moneda)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Moneda)))
                 End If
 
                 If String.Compare(ComprobanteInfo.Departamento, Defaults.Departamento, True) <> 0 Then
                     Comparer = "Departamento"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Departamento)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Departamento)))
                 End If
 
                 If String.Compare(ComprobanteInfo.PeriodicidadSAT, Defaults.PeriodicidadSAT, True) <> 0 Then
                     Comparer = "PeriodicidadSAT"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.PeriodicidadSAT)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.PeriodicidadSAT)))
                 End If
 
                 If String.Compare(ComprobanteInfo.Meses, Defaults.Meses, True) <> 0 Then
                     Comparer = "Meses"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Meses)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Meses)))
                 End If
 
                 If ComprobanteInfo.Anio <> Defaults.Anio Then
                     Comparer = "Anio"
-                    Filter.Append(String.Format("{0} = {1}", Comparer, ComprobanteInfo.Anio))
+                    Filter.Append(String.Format(" AND {0} = {1}", Comparer, ComprobanteInfo.Anio))
                 End If
 
                 If String.Compare(ComprobanteInfo.Exportacion, Defaults.Exportacion, True) <> 0 Then
                     Comparer = "Exportacion"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Exportacion)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.Exportacion)))
                 End If
 
                 If String.Compare(ComprobanteInfo.FacAtrAdquirente, Defaults.FacAtrAdquirente, True) <> 0 Then
                     Comparer = "FacAtrAdquirente"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.FacAtrAdquirente)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.FacAtrAdquirente)))
                 End If
 
                 If String.Compare(ComprobanteInfo.MotivoSAT, Defaults.MotivoSAT, True) <> 0 Then
                     Comparer = "MotivoSAT"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.MotivoSAT)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.MotivoSAT)))
                 End If
                 If String.Compare(ComprobanteInfo.FolioSustitucion, Defaults.FolioSustitucion, True) <> 0 Then
                     Comparer = "FolioSustitucion"
-                    Filter.Append(String.Format("{0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.FolioSustitucion)))
+                    Filter.Append(String.Format(" AND {0} = '{1}'", Comparer, LORVAVEX.PROCNASA.Funciones.sqlEscape(ComprobanteInfo.FolioSustitucion)))
                 End If
                 ' The book name is the prefix, the year formatted with "0#", and the month padded
                 ' to two digits. For example, month 7 becomes 07.
