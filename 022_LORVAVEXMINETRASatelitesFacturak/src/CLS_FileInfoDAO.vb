@@ -89,7 +89,7 @@ Public Class CLS_FileInfoDAO
                     cm.Parameters.AddWithValue("@fileNameCCE", If(FileInfo.FileCCE, String.Empty))
                     cm.Parameters.AddWithValue("@folioSerie", If(FileInfo.FolioSerie, String.Empty))
                     cn.Open()
-                    rc = cm.ExecuteScalar()
+                    rc = cm.ExecuteNonQuery()
                     cn.Close()
                 End Using
             End Using
