@@ -284,6 +284,7 @@ Partial Public Class CLS_OperacionDAO
             result = CInt(DataAccess.SqlHelper.ExecuteScalar(sql, [GLOBAL].CONFIG.SystemConnectionString))
             CheckFieldsHeader(BookName, result)
             CheckFieldsDetails(BookName, result)
+            Return result
         Catch ex As Exception
             Throw ex
         End Try
