@@ -204,9 +204,9 @@ Partial Public Class CLS_OperacionDAO
 
         Catch ex As Exception
 
-            ' Any failure in the lookup, including the table name step, comes out with this
-            ' message, whatever the real cause.
-            Throw New Exception("El comprobante ya se ha guardado previamente en la base de datos")
+            ' Any failure in the lookup, including the table name step, is passed on to the
+            ' caller with its real cause.
+            Throw
 
         End Try
         Return BResult
