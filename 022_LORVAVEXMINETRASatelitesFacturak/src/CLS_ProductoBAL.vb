@@ -99,7 +99,7 @@ Public Class CLS_ProductoBAL
                     NRES = m_ProductoDAO.Update(New eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo With {.AccountNumber = ProductoInfoActual.AccountNumber,
                                                 .Code = itemProducto.Identificacion, .MeasureUnit = itemProducto.Unidades, .Name = itemProducto.Descripcion,
                                                 .Price = itemProducto.ValorUnitario, .ClaveProdServ = itemProducto.ClaveProdServ, .ClaveUnidad = itemProducto.ClaveUnidad,
-                                                .Descuento = itemProducto.DescuentoImporte})
+                                                .Descuento = itemProducto.DescuentoImporte, .ObjetoImpuesto = itemProducto.ObjetoImp})
                 End If
             Next
             Return Productos
@@ -333,6 +333,9 @@ Public Class CLS_ProductoBAL
                     Dim proxy As New CLS_LicenseServiceProxy
                     proxy.LicenseServiceActive()
                     proyInfo = proxy.GetProject(IdProyectoCxc)
+                End If
+                If proyInfo Is Nothing Then
+                    Throw New Exception(String.Format("No se encontró el proyecto CxC {0}.", IdProyectoCxc))
                 End If
 
                 ' This sets the global gSinfConnectionString, so data access that runs after
