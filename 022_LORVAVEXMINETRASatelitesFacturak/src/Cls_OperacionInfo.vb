@@ -189,20 +189,125 @@ Public Class CLS_OperacionInfo
 
     'se agrego observaciones 11 al 25 inclusive en los documentos
     Public Property Observaciones11 As String
+        Get
+            Return m_Observaciones11
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones11 = value
+        End Set
+    End Property
     Public Property Observaciones12 As String
+        Get
+            Return m_Observaciones12
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones12 = value
+        End Set
+    End Property
     Public Property Observaciones13 As String
+        Get
+            Return m_Observaciones13
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones13 = value
+        End Set
+    End Property
     Public Property Observaciones14 As String
+        Get
+            Return m_Observaciones14
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones14 = value
+        End Set
+    End Property
     Public Property Observaciones15 As String
+        Get
+            Return m_Observaciones15
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones15 = value
+        End Set
+    End Property
     Public Property Observaciones16 As String
+        Get
+            Return m_Observaciones16
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones16 = value
+        End Set
+    End Property
     Public Property Observaciones17 As String
+        Get
+            Return m_Observaciones17
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones17 = value
+        End Set
+    End Property
     Public Property Observaciones18 As String
+        Get
+            Return m_Observaciones18
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones18 = value
+        End Set
+    End Property
     Public Property Observaciones19 As String
+        Get
+            Return m_Observaciones19
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones19 = value
+        End Set
+    End Property
     Public Property Observaciones20 As String
+        Get
+            Return m_Observaciones20
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones20 = value
+        End Set
+    End Property
     Public Property Observaciones21 As String
+        Get
+            Return m_Observaciones21
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones21 = value
+        End Set
+    End Property
     Public Property Observaciones22 As String
+        Get
+            Return m_Observaciones22
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones22 = value
+        End Set
+    End Property
     Public Property Observaciones23 As String
+        Get
+            Return m_Observaciones23
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones23 = value
+        End Set
+    End Property
     Public Property Observaciones24 As String
+        Get
+            Return m_Observaciones24
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones24 = value
+        End Set
+    End Property
     Public Property Observaciones25 As String
+        Get
+            Return m_Observaciones25
+        End Get
+        Set(ByVal value As String)
+            m_Observaciones25 = value
+        End Set
+    End Property
 
     ''' <summary>
     ''' Defaults to False. The constructor does not set it.
