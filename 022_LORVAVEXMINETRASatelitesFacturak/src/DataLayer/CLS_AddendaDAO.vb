@@ -298,7 +298,7 @@ Public Class CLS_AddendaDAO
                 ' decided on the server in a single round trip.
                 query.AppendLine(String.Format("IF exists (Select column_name From INFORMATION_SCHEMA.COLUMNS Where TABLE_NAME = '{0}' and COLUMN_NAME = '{1}') {2}", BookName, "OperacionBookId", vbCrLf))
                 query.AppendLine(String.Format("Begin {0}", vbCrLf))
-                query.AppendLine(String.Format("select * from {0} where {1} = {2} and {3} = {4} {5}", BookName, "OperacionId", OperationId, "OperacionBookId", OperationBookId, vbCrLf))
+                query.AppendLine(String.Format("exec('select * from {0} where {1} = {2} and {3} = {4}') {5}", BookName, "OperacionId", OperationId, "OperacionBookId", OperationBookId, vbCrLf))
                 query.AppendLine(String.Format("End {0}", vbCrLf))
                 query.AppendLine(String.Format("Else {0}", vbCrLf))
                 query.AppendLine(String.Format("select * from {0} where {1} = {2} {3}", BookName, "OperacionId", OperationId, vbCrLf))
