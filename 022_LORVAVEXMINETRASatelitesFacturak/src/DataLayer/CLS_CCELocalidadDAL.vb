@@ -31,8 +31,8 @@ Public Class CLS_CCELocalidadDAL
     End Function
 
     ''' <summary>
-    ''' Expects columns in the order key, Estado, Descripcion. A row whose Localidad already exists
-    ''' is skipped, not updated, so reruns add only new entries. Returns True whatever the batch
+    ''' Expects columns in the order key, Estado, Descripcion. A row whose Localidad and Estado
+    ''' already exist together is skipped, not updated, so reruns add only new entries. Returns True whatever the batch
     ''' changed.
     ''' </summary>
     Public Function VerifyData(ByVal TablaLocalidad As DataTable) As Boolean
@@ -41,7 +41,7 @@ Public Class CLS_CCELocalidadDAL
 
         If Not TablaLocalidad Is Nothing AndAlso TablaLocalidad.Rows.Count > 0 Then
             For Each row As DataRow In TablaLocalidad.Rows
-                sqlBuilder.AppendLine(String.Format("if not exists(select num_doc from {1} where Localidad = '{0}') ", SqlText(row(0)), m_BookName))
+                sqlBuilder.AppendLine(String.Format("if not exists(select num_doc from {1} where Localidad = '{0}' and Estado = '{2}') ", SqlText(row(0)), m_BookName, SqlText(row(1))))
                 sqlBuilder.AppendLine(String.Format("insert into {0}(Usuario, Localidad, Estado, Descripcion)", m_BookName))
                 sqlBuilder.AppendLine(String.Format("values('{0}', '{1}', '{2}','{3}')", SqlText(PROCNASA.GLOBAL.gUsuario.Iniciales), SqlText(row(0)), SqlText(row(1)), SqlText(row(2))))
             Next
