@@ -31,7 +31,7 @@ Public Class CLS_CCEMunicipioDAL
     End Function
 
     ''' <summary>
-    ''' Expects columns in the order key, Estado, Descripcion. A row whose Municipio already exists
+    ''' Expects columns in the order key, Estado, Descripcion. A row whose Municipio and Estado already exist
     ''' is skipped, not updated, so reruns add only new entries. Returns True whatever the batch
     ''' changed.
     ''' </summary>
@@ -41,7 +41,7 @@ Public Class CLS_CCEMunicipioDAL
 
         If Not TablaMunicipio Is Nothing AndAlso TablaMunicipio.Rows.Count > 0 Then
             For Each row As DataRow In TablaMunicipio.Rows
-                sqlBuilder.AppendLine(String.Format("if not exists(select num_doc from {1} where Municipio = '{0}') ", SqlText(row(0)), m_BookName))
+                sqlBuilder.AppendLine(String.Format("if not exists(select num_doc from {1} where Municipio = '{0}' and Estado = '{2}') ", SqlText(row(0)), m_BookName, SqlText(row(1))))
                 sqlBuilder.AppendLine(String.Format("insert into {0}(Usuario, Municipio, Estado, Descripcion)", m_BookName))
                 sqlBuilder.AppendLine(String.Format("values('{0}', '{1}', '{2}','{3}')", SqlText(PROCNASA.GLOBAL.gUsuario.Iniciales), SqlText(row(0)), SqlText(row(1)), SqlText(row(2))))
             Next
