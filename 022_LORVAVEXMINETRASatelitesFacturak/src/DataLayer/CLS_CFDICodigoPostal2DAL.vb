@@ -38,7 +38,7 @@ Public Class CLS_CFDICodigoPostal2DAL
             If (TablaCodigoPostal2.Rows.Count > 0) Then
                 ' Columns are read by position: 0 code, 1 Estado, 2 Municipio, 3 Localidad.
                 For Each r As DataRow In TablaCodigoPostal2.Rows
-                    SqlCommand.AppendLine(String.Format("if not exists(select num_doc from {1} where Clave = '{0}') ", SqlText(r(0)), m_BookName))
+                    SqlCommand.AppendLine(String.Format("if not exists(select num_doc from {1} where CodigoPostal = '{0}') ", SqlText(r(0)), m_BookName))
                     SqlCommand.AppendLine(String.Format("insert into {0}(Usuario, CodigoPostal, Estado, Municipio, Localidad)", m_BookName))
                     SqlCommand.AppendLine(String.Format("values('{0}', '{1}', '{2}', '{3}', '{4}')", SqlText(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales), SqlText(r(0)), SqlText(r(1)), SqlText(r(2)), SqlText(r(3))))
                 Next
