@@ -44,9 +44,9 @@ Public Class CLS_CFDITipoComprobanteDAL
             sql.AppendLine("declare @NextFolio int")
             sql.AppendLine(String.Format("select @NextFolio = Max(num_doc) from {0} ", m_BookName))
             sql.AppendLine(String.Format("update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{0}'", m_BookName))
-        End If
 
-        SqlHelper.ExecuteNonQuery(sql.ToString, Me.ConnectionString)
+            SqlHelper.ExecuteNonQuery(sql.ToString, Me.ConnectionString)
+        End If
         Return True
     End Function
 
