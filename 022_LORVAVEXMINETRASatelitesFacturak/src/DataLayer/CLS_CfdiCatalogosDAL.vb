@@ -462,9 +462,9 @@ Namespace DataLayer
                 For Each dr As DataRow In TablaFormaPago.Rows
                     strSQL.AppendLine(String.Format("if not exists(select num_doc from {1} where Clave = '{0}') ", dr(0).ToString().Replace("'", "''"), m_BookName))
                     strSQL.AppendLine(String.Format("insert into {0}(Usuario, Clave, Descripcion, Bancarizado, PatronCuentaOrdenante, PatronCuentaBeneficiaria)", m_BookName))
-                    ' Rows must have at least twelve columns, because indexes up to 11 are read
-                    ' while the arguments are built. Only indexes 0 to 5 reach the statement.
-                    strSQL.AppendLine(String.Format("values('{0}', '{1}', '{2}', '{3}', '{4}', '{5}')", LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales, dr(0).ToString().Replace("'", "''"), dr(1).ToString().Replace("'", "''"), dr(2).ToString().Replace("'", "''"), dr(3).ToString().Replace("'", "''"), dr(4).ToString().Replace("'", "''"), dr(5), dr(6), dr(7), dr(8), dr(9), dr(10), dr(11)))
+                    ' Rows must have at least five columns, because indexes 0 to 4 are read
+                    ' while the arguments are built.
+                    strSQL.AppendLine(String.Format("values('{0}', '{1}', '{2}', '{3}', '{4}', '{5}')", LORVAVEX.PROCNASA.GLOBAL.gUsuario.Iniciales, dr(0).ToString().Replace("'", "''"), dr(1).ToString().Replace("'", "''"), dr(2).ToString().Replace("'", "''"), dr(3).ToString().Replace("'", "''"), dr(4).ToString().Replace("'", "''")))
                 Next
                 strSQL.AppendLine(String.Format("update {0} set num_doc = cve_enc where num_doc is null", m_BookName))
                 strSQL.AppendLine("declare @NextFolio int")
