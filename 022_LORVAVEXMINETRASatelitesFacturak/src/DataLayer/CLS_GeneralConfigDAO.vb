@@ -228,9 +228,10 @@ Public Class CLS_GeneralConfigDAO
             ' running this again changes nothing.
             sb.AppendLine($"IF (SELECT CHARACTER_MAXIMUM_LENGTH FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = '{ldConfigTable}' AND COLUMN_NAME = '{"IdIntegrador"}') < 500 BEGIN")
             sb.AppendLine($"  ALTER TABLE {ldConfigTable} ALTER COLUMN {"IdIntegrador"} NVARCHAR(500)")
+            sb.AppendLine("  SELECT 1")
             sb.AppendLine("END;")
-            ' The result is True only when the helper reports a count above zero.
-            Return SqlHelper.ExecuteNonQuery(sb.ToString(), [GLOBAL].CONFIG.SystemConnectionString) > 0
+            ' The result is True only when the ALTER ran and the batch returned its marker row.
+            Return SqlHelper.ExecuteScalar(sb.ToString(), [GLOBAL].CONFIG.SystemConnectionString) IsNot Nothing
         Catch ex As Exception
             Throw New Exception($"UpdateConfigIdIntegradorColumn: {ex.Message}")
         End Try
