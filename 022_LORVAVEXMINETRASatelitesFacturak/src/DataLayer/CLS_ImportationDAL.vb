@@ -361,7 +361,7 @@ Public Class CLS_ImportationDAL
         Dim folio As Integer
         Dim nextFoio As Object
         Try
-            sQuery = "begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq where des_bloq = '" & Replace(BookName, "'", "''") & "' and estatus = 'A' 
+            sQuery = "begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq WITH (UPDLOCK, HOLDLOCK) where des_bloq = '" & Replace(BookName, "'", "''") & "' and estatus = 'A' 
                    update dbconf_bloq set fol_act = (fol_act + " & numdoc.ToString & ") where des_bloq = '" & Replace(BookName, "'", "''") & "' and estatus = 'A' select @fol commit tran"
             nextFoio = SqlHelper.ExecuteScalar(sQuery, transaction.Connection, transaction)
             ' When no active row exists, @fol is NULL and this cast throws. Unlike GetFolioOnly, a
