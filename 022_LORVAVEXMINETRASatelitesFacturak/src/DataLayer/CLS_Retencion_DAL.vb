@@ -101,8 +101,8 @@ Namespace DataLayer
         End Function
 
         ''' <summary>
-        ''' Sets only cancelledOn and isCancelled. Any exception is caught, and the function then
-        ''' returns 0.
+        ''' Sets only cancelledOn and isCancelled. Any exception is caught and rethrown to the
+        ''' caller.
         ''' </summary>
         Public Function UpdateEstatusCancelado(operationInfo As BaseRetencionEntity) As Integer
             Try
@@ -113,7 +113,7 @@ Namespace DataLayer
                 End With
                 Return Functions.UpdateinBook(operationInfo.BookId, RecFields, Nothing, operationInfo.Id, ConnectionString)
             Catch ex As Exception
-
+                Throw
             End Try
         End Function
 
