@@ -35,12 +35,14 @@ Public Class CLS_SATTipoDeduccionDAL
             If (TablaTipoDeduccion.Rows.Count > 0) Then
                 ' Widens Descripcion to nvarchar(500) so that longer descriptions fit.
                 SqlCommand.AppendLine(String.Format("alter table {0} alter column Descripcion nvarchar(500)", m_BookName))
-                SqlCommand.AppendLine(String.Format("truncate table {0}", m_BookName))
-                ' The alter and truncate run as their own batch, so the table is already empty
-                ' before any insert is sent.
+                ' The alter runs as its own batch; the truncate and inserts run together in one
+                ' transaction, so a failed row leaves the previous data in place.
                 LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(SqlCommand.ToString, Me.ConnectionString)
-                ' A fresh builder keeps the alter and truncate from being sent a second time.
+                ' A fresh builder keeps the alter from being sent a second time.
                 SqlCommand = New Text.StringBuilder()
+                SqlCommand.AppendLine("set xact_abort on")
+                SqlCommand.AppendLine("begin transaction")
+                SqlCommand.AppendLine(String.Format("truncate table {0}", m_BookName))
 
                 For Each r As DataRow In TablaTipoDeduccion.Rows
                     ' After the truncate, this check only skips keys repeated within the input,
@@ -54,6 +56,7 @@ Public Class CLS_SATTipoDeduccionDAL
                 SqlCommand.AppendLine("select @NextFolio = Max(num_doc) from SATTipoDeduccion ")
                 ' E.g. a highest num_doc of 25 sets fol_act to 26.
                 SqlCommand.AppendLine(String.Format("update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{0}'", m_BookName))
+                SqlCommand.AppendLine("commit transaction")
             End If
         End If
 
