@@ -839,7 +839,7 @@ Namespace DataLayer
                 Dim TableNC As String = ENC.GetHeaderTableName(SerieInfo.BookId)
                 Dim notasCreditoAcumulado As Double = 0
                 If Not String.IsNullOrEmpty(TableNC) Then
-                    Dim SqlQuery As String = String.Format("SELECT SUM(TotalAPagar) FROM {0} WHERE UUIDCFDIRelacionado = '{1}' AND NUM_DOC > 0 AND IsCancelled <> 0;", TableNC, EscapeSqlText(UUIDCFDIRelacional))
+                    Dim SqlQuery As String = String.Format("SELECT SUM(TotalAPagar) FROM {0} WHERE UUIDCFDIRelacionado = '{1}' AND NUM_DOC > 0 AND IsCancelled = 0;", TableNC, EscapeSqlText(UUIDCFDIRelacional))
                     Dim result As Object = SqlHelper.ExecuteScalar(SqlQuery, CONFIG.SystemConnectionString)
                     If Double.TryParse(result.ToString(), notasCreditoAcumulado) Then
                         Return Math.Round(notasCreditoAcumulado, 2)
