@@ -162,9 +162,9 @@ Namespace DataLayer
                 HeaderTable = BussinessObject.GetHeaderTableName(m_BookNamePrefix)
 
                 sSQL = String.Format("select * from {0} where (num_doc>0) and CFDType={1}", HeaderTable, Convert.ToInt32(CFDType))
-                ' Same lookup, issued through the caller's transaction object instead of a new
-                ' connection.
-                Dim dt As DataTable = Transaccion.ExecuteScalar(sSQL)
+                ' Same lookup, read as a table through the caller's transaction object instead of a
+                ' new connection.
+                Dim dt As DataTable = Transaccion.ExecuteDatable(sSQL)
                 If dt.Rows.Count > 0 Then
                     Return GetTipoOperacion(dt.Rows(0))
                 Else
