@@ -170,7 +170,7 @@ Namespace DataLayer
 
 
                 ' When nothing matches, this returns Nothing rather than throwing.
-                If ds Is Nothing Or ds.Rows.Count <= 0 Then
+                If ds Is Nothing OrElse ds.Rows.Count <= 0 Then
                     Return Nothing
                 End If
 
@@ -188,7 +188,7 @@ Namespace DataLayer
 
 
                 ' When nothing matches, this returns Nothing rather than throwing.
-                If ds Is Nothing Or ds.Rows.Count <= 0 Then
+                If ds Is Nothing OrElse ds.Rows.Count <= 0 Then
                     Return Nothing
                 End If
 
@@ -206,7 +206,7 @@ Namespace DataLayer
                 Dim SQL As String = String.Format("SELECT * FROM {0} WHERE NUM_DOC > 0;", HeaderTableName)
                 Dim ds As DataTable = SqlHelper.ExecuteDatatable(SQL, ConnectionString)
 
-                If ds Is Nothing Or ds.Rows.Count <= 0 Then
+                If ds Is Nothing OrElse ds.Rows.Count <= 0 Then
                     Return Nothing
                 End If
 
