@@ -34,7 +34,7 @@ Public Class CLS_UserSerieDAO
             End With
 
             dts = SqlHelper.ExecuteDatatable(m_qry, ConnectionString)
-            If Not dts Is Nothing And dts.Rows.Count > 0 Then
+            If Not dts Is Nothing AndAlso dts.Rows.Count > 0 Then
                 For Each dr As DataRow In dts.Rows
                     Dim item As New CLS_UserSerieInfo
                     With item
