@@ -163,7 +163,7 @@ Namespace DataLayer.Complementos
                     End If
                 End If
             Catch ex As Exception
-
+                Throw ex
             End Try
             Return result
         End Function
@@ -311,6 +311,7 @@ Namespace DataLayer.Complementos
                     Dim lSQL As New StringBuilder
 
                     With lSQL
+                        .AppendLine("SET XACT_ABORT ON; BEGIN TRAN;")
                         .AppendLine(String.Format("DECLARE @ComprobanteId AS int = (SELECT ComprobanteId FROM {0} WHERE NUM_DOC = {1})", BookPago, ID))
                         .AppendLine(String.Format("DECLARE @FolioNumber AS int = (SELECT top 1 FolioNumber FROM {0} M INNER JOIN {1} PA ON M.NUM_DOC = PA.ComprobanteId WHERE M.NUM_DOC = @ComprobanteId)", BookFactura, BookPago))
                         .AppendLine(String.Format("UPDATE {0} SET NUM_DOC = (NUM_DOC * -1) WHERE NUM_DOC = {1}", BookPago, ID))
@@ -318,6 +319,7 @@ Namespace DataLayer.Complementos
                         .AppendLine(String.Format("UPDATE M SET M.NUM_DOC = (M.NUM_DOC * -1) FROM {0} M INNER JOIN {1} PA ON M.NUM_DOC = PA.ComprobanteId WHERE M.NUM_DOC = @ComprobanteId", BookFactura, BookPago))
                         .AppendLine(String.Format("UPDATE PF SET PF.NUM_DOC = (PF.NUM_DOC * -1) FROM {0} PF INNER JOIN {1} M ON PF.FolioNumber = M.FolioNumber WHERE PF.FolioNumber = @FolioNumber", BookSPAG, BookFactura))
                         .AppendLine(String.Format("UPDATE EP SET EP.NUM_DOC = (EP.NUM_DOC * -1) FROM {0} EP INNER JOIN {1} PF ON EP.FolioPoliza = PF.cxcFolioPoliza WHERE PF.FolioNumber = @FolioNumber", BookPoliza, BookSPAG))
+                        .AppendLine("COMMIT TRAN;")
                     End With
                     SqlHelper.ExecuteNonQuery(lSQL.ToString, Me.ConnectionString)
                     _Result = 1
@@ -729,7 +731,7 @@ Namespace DataLayer.Complementos
 
                         For Each row As DataRow In dtDatos.Rows
                             If Not String.IsNullOrEmpty(row("ComprobanteBookId").ToString().Trim()) Then
-                                Dim dr() As DataRow = dtPAG.Select(String.Format("BookId = '{0}' and num_doc = '{1}'", row("ComprobanteBookId"), row("ComprobanteId")))
+                                Dim dr() As DataRow = If(dtPAG Is Nothing, Nothing, dtPAG.Select(String.Format("BookId = '{0}' and num_doc = '{1}'", row("ComprobanteBookId"), row("ComprobanteId"))))
                                 If dr IsNot Nothing AndAlso dr.Length > 0 Then
                                     Dim drPAG As DataRow = result.NewRow
                                     drPAG("UUID") = row("IdDocumento").ToString()
@@ -954,9 +956,9 @@ Namespace DataLayer.Complementos
                 result = New CLS_DoctoRelacionado
                 result.Id = row("NUM_DOC")
                 result.IdDocumento = row("IdDocumento")
-                result.Serie = row("Serie")
-                result.Folio = row("Folio")
-                result.MonedaDR = row("MonedaDR")
+                result.Serie = row("Serie").ToString
+                result.Folio = row("Folio").ToString
+                result.MonedaDR = row("MonedaDR").ToString
                 result.TipoCambioDR = IIf(Not IsDBNull(row("TipoCambioDR")), row("TipoCambioDR"), "")
                 result.MetodoDePagoDR = row("MetodoDePagoDR")
                 result.NumParcialidad = IIf(Not IsDBNull(row("NumParcialidad")), row("NumParcialidad"), "")
