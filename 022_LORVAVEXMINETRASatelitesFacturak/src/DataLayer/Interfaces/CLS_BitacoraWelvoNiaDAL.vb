@@ -20,7 +20,7 @@ Public Class CLS_BitacoraWelvoNiaDAL
     ''' </summary>
     Public Const m_BookName As String = "BitacoraWelvoNia"
     Private HeaderTableName As String = String.Empty
-    Private m_fieldNames = New CLS_BitacoraWelvoNiaInfo()
+    Private m_fieldNames As New CLS_BitacoraWelvoNiaInfo.FieldNames()
     Private m_ConnectionString As String
 
     ''' <summary>
