@@ -1053,11 +1053,11 @@ Namespace DataLayer.Interfaces
                                                     Dim OutPutBase As String = String.Format("{0}{1}", mod_path_(gSystemConfig.InputDirectory), Format(Now, "_yyyyMM"))
                                                     Dim OutPutCandidate As String = CStr(IIf(lines(1) = "3.3",
                                                         String.Format("{0}{1}\{2}", mod_path_(gSystemConfig.InputDirectory), Format(Now, "_yyyyMM"), lines(5).Trim),
-                                                        String.Format("{0}{1}\{2}", mod_path_(gSystemConfig.InputDirectory), Format(Now, "_yyyyMM"), lines(3).Trim)))
+                                                        String.Format("{0}{1}\{2}", mod_path_(gSystemConfig.InputDirectory), Format(Now, "_yyyyMM"), If(lines(1) = "4.0", lines(11), lines(3)).Trim)))
                                                     ' The output folder name comes from a raw header
                                                     ' field, so it is resolved and checked before
                                                     ' anything is created or moved. The field is 5 for a
-                                                    ' 3.3 layout and 3 otherwise, and it is not the
+                                                    ' 3.3 layout, 11 for 4.0 and 3 otherwise, and it is not the
                                                     ' Welrolor series lookup. A value such as "..\x"
                                                     ' resolves outside the month folder and sends the
                                                     ' file to the error path with the input files still
@@ -1852,39 +1852,39 @@ Namespace DataLayer.Interfaces
             Dim ListaRes As New List(Of String)
             Dim errCampos As String = ""
 
-            If String.IsNullOrEmpty(HeaderString(1)) Then
+            If String.IsNullOrEmpty(HeaderString(0)) Then
                 errCampos += "Header,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(2)) Then
+            If String.IsNullOrEmpty(HeaderString(1)) Then
                 errCampos += "Version,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(3)) Then
+            If String.IsNullOrEmpty(HeaderString(2)) Then
                 errCampos += "NoDeControl,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(6)) Then
+            If String.IsNullOrEmpty(HeaderString(5)) Then
                 errCampos += "RFC Cliente,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(7)) Then
+            If String.IsNullOrEmpty(HeaderString(6)) Then
                 errCampos += "Razon Social,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(9)) Then
+            If String.IsNullOrEmpty(HeaderString(8)) Then
                 errCampos += "FechaPago,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(10)) Then
+            If String.IsNullOrEmpty(HeaderString(9)) Then
                 errCampos += "FormaDePago,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(11)) Then
+            If String.IsNullOrEmpty(HeaderString(10)) Then
                 errCampos += "MonedaP,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(13)) Then
+            If String.IsNullOrEmpty(HeaderString(12)) Then
                 errCampos += "IdSucursal,"
             End If
 
