@@ -75,7 +75,7 @@ Namespace DataLayer.Interfaces
             Try
                 Dim StrSQL As String = String.Format("SELECT top 1 EDICPXML FROM EDICARTAPORTE WHERE EncabezadoID = {0}", EncabezadoId)
 
-                Return SqlHelper.ExecuteScalar(StrSQL.ToString(), Me.ConnectionString).ToString
+                Return Convert.ToString(SqlHelper.ExecuteScalar(StrSQL.ToString(), Me.ConnectionString))
             Catch ex As Exception
                 Dim StrMensaje As String = String.Format("CLS_GenericSQLInterfaseDAO.GetEdiCartaPorte: {0}", ex.Message)
 
