@@ -90,10 +90,10 @@ Namespace DataLayer.Interfaces
                                             With mercancia
                                                 .NoIdentificacion = r("NoIdentificacion").ToString().Trim()
                                                 .FraccionArancelaria = r("FraccionArancelaria").ToString().Trim()
-                                                .CantidadAduana = IIf(r("CantidadAduana").ToString().Trim() <> "", Convert.ToDecimal(r("CantidadAduana").ToString().Trim()), 0)
+                                                .CantidadAduana = If(r("CantidadAduana").ToString().Trim() <> "", Convert.ToDecimal(r("CantidadAduana").ToString().Trim()), 0D)
                                                 .UnidadAduana = r("UnidadAduana").ToString().Trim()
-                                                .ValorUnitarioAduana = IIf(r("ValorUnitarioAduana").ToString().Trim() <> "", Convert.ToDecimal(r("ValorUnitarioAduana").ToString().Trim()), 0)
-                                                .ValorDolares = IIf(r("ValorDolares").ToString().Trim() <> "", Convert.ToDecimal(r("ValorDolares").ToString().Trim()), 0)
+                                                .ValorUnitarioAduana = If(r("ValorUnitarioAduana").ToString().Trim() <> "", Convert.ToDecimal(r("ValorUnitarioAduana").ToString().Trim()), 0D)
+                                                .ValorDolares = If(r("ValorDolares").ToString().Trim() <> "", Convert.ToDecimal(r("ValorDolares").ToString().Trim()), 0D)
                                                 .DescripcionesEspecificas = New List(Of Complementos.CLS_DescripcionEspecifica)
                                                 .DescripcionesEspecificas.Add(desc)
                                             End With
@@ -120,8 +120,8 @@ Namespace DataLayer.Interfaces
                                             .Subdivision = Convert.ToInt32(dtResult.Rows(0)("Subdivision").ToString().Trim())
                                         End If
                                         .Observaciones = dtResult.Rows(0)("Observaciones").ToString().Trim()
-                                        .TipoCambioUSD = IIf(dtResult.Rows(0)("TipoCambioUSD").ToString().Trim() <> "", Convert.ToDecimal(dtResult.Rows(0)("TipoCambioUSD").ToString().Trim()), 0)
-                                        .TotalUSD = IIf(dtResult.Rows(0)("TotalUSD").ToString().Trim() <> "", Convert.ToDecimal(dtResult.Rows(0)("TotalUSD").ToString().Trim()), 0)
+                                        .TipoCambioUSD = If(dtResult.Rows(0)("TipoCambioUSD").ToString().Trim() <> "", Convert.ToDecimal(dtResult.Rows(0)("TipoCambioUSD").ToString().Trim()), 0D)
+                                        .TotalUSD = If(dtResult.Rows(0)("TotalUSD").ToString().Trim() <> "", Convert.ToDecimal(dtResult.Rows(0)("TotalUSD").ToString().Trim()), 0D)
                                         ' These assignments need Emisor, Propietario, Receptor,
                                         ' Destinatario and their Domicilio objects to exist on a
                                         ' new CLS_ComercioExteriorInfo. Otherwise the load fails
