@@ -198,7 +198,6 @@ Namespace DataLayer.Interfaces
                             .IvaRetenido *= .Paridad
                             .IsrRetenido *= .Paridad
                             .IepsImporte *= .Paridad
-                            .IepsPorciento *= .Paridad
                             .TotalIva *= .Paridad
                             .TotalImporte *= .Paridad
                             .ISHImporte *= .Paridad
