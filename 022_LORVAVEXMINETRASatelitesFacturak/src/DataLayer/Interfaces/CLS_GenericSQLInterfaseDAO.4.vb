@@ -291,7 +291,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 Dim objOperacionDetalleInfo As New CLS_OperacionDetalleInfo()
 
                 With objOperacionDetalleInfo
-                    .Cantidad = IIf(Not IsDBNull(Row("Cantidad")), Val(Row("Cantidad")), 0)
+                    .Cantidad = If(Not IsDBNull(Row("Cantidad")), Val(Row("Cantidad")), 0)
                     .Unidades = Row("Unidad").ToString().Trim()
                     .Identificacion = Row("NoIdentificacion").ToString().Trim()
                     .Codigo = Row("Codigo").ToString().Trim()
