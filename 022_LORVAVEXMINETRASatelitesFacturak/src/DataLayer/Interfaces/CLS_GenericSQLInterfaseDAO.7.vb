@@ -157,10 +157,10 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                         sb.Append(String.Format(",'{0}'", SqlLiteral(m.UnidadAduana)))
                         sb.Append(String.Format(",'{0}'", SqlLiteral(m.ValorUnitarioAduana)))
                         sb.Append(String.Format(",'{0}'", SqlLiteral(m.ValorDolares)))
-                        sb.Append(String.Format(",'{0}'", SqlLiteral(m.DescripcionesEspecificas.Item(0).Marca)))
-                        sb.Append(String.Format(",'{0}'", SqlLiteral(m.DescripcionesEspecificas.Item(0).Modelo)))
-                        sb.Append(String.Format(",'{0}'", SqlLiteral(m.DescripcionesEspecificas.Item(0).SubModelo)))
-                        sb.Append(String.Format(",'{0}'", SqlLiteral(m.DescripcionesEspecificas.Item(0).NumeroSerie)))
+                        sb.Append(String.Format(",'{0}'", SqlLiteral(If(m.DescripcionesEspecificas IsNot Nothing AndAlso m.DescripcionesEspecificas.Count > 0, m.DescripcionesEspecificas.Item(0).Marca, Nothing))))
+                        sb.Append(String.Format(",'{0}'", SqlLiteral(If(m.DescripcionesEspecificas IsNot Nothing AndAlso m.DescripcionesEspecificas.Count > 0, m.DescripcionesEspecificas.Item(0).Modelo, Nothing))))
+                        sb.Append(String.Format(",'{0}'", SqlLiteral(If(m.DescripcionesEspecificas IsNot Nothing AndAlso m.DescripcionesEspecificas.Count > 0, m.DescripcionesEspecificas.Item(0).SubModelo, Nothing))))
+                        sb.Append(String.Format(",'{0}'", SqlLiteral(If(m.DescripcionesEspecificas IsNot Nothing AndAlso m.DescripcionesEspecificas.Count > 0, m.DescripcionesEspecificas.Item(0).NumeroSerie, Nothing))))
                         sb.Append(",@IdEncabezado")
                         sb.Append(")")
                     Next
@@ -277,9 +277,9 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                     sb.Append(String.Format("{0} = '{1}', ", "ExtraNumerico8", .ExtraNumerico8))
                     sb.Append(String.Format("{0} = '{1}', ", "ExtraNumerico9", .ExtraNumerico9))
                     sb.Append(String.Format("{0} = '{1}', ", "ExtraNumerico10", .ExtraNumerico10))
-                    sb.Append(String.Format("{0} = '{1}', ", "NumCtaPago", .NumCtaPago))
-                    sb.Append(String.Format("{0} = '{1}', ", "SerieFolioFiscalOriginal", .SerieFolioFiscalOriginal))
-                    sb.Append(String.Format("{0} = '{1}', ", "FolioFiscalOriginal", .FolioFiscalOriginal))
+                    sb.Append(String.Format("{0} = '{1}', ", "NumCtaPago", SqlLiteral(.NumCtaPago)))
+                    sb.Append(String.Format("{0} = '{1}', ", "SerieFolioFiscalOriginal", SqlLiteral(.SerieFolioFiscalOriginal)))
+                    sb.Append(String.Format("{0} = '{1}', ", "FolioFiscalOriginal", SqlLiteral(.FolioFiscalOriginal)))
                     sb.Append(String.Format("{0} = '{1}', ", "MontoFolioFiscalOriginal", .MontoFolioFiscalOriginal))
                     sb.Append(String.Format("{0} = '{1}' ", "FechaFolioFiscalOriginal", .FechaFolioFiscalOriginal))
                     sb.Append(String.Format("where {0} = {1}", "id", SQLOperationInfo.Id))
@@ -304,6 +304,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 End If
                 Dim sb As New System.Text.StringBuilder()
 
+                sb.AppendLine("set xact_abort on;")
                 sb.AppendLine("begin tran;")
                 sb.AppendLine(GetInsertHeaderScript(SQLOperationInfo))
                 sb.AppendLine("if @@error > 0")
@@ -358,7 +359,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
 
         Dim DT As DataTable = SqlHelper.ExecuteDatatable(sql, Me.ConnectionString)
 
-        If DT IsNot Nothing Then
+        If DT IsNot Nothing AndAlso DT.Rows.Count > 0 Then
             total = CDbl(DT.Rows(0)("TotalAPagar"))
         End If
 
@@ -377,6 +378,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 Next
 
                 Dim sb As New System.Text.StringBuilder
+                sb.AppendLine("set xact_abort on;")
                 sb.AppendLine("begin tran;")
 
                 sb.AppendLine("declare @IDEncabezado bigint;")
