@@ -159,7 +159,8 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
 
             Dim query As String
             query = [String].Format("Select FolioNumber From dbENC194 WHERE UUID = '{0}' And Num_Doc > 0;", LORVAVEX.PROCNASA.Funciones.sqlEscape(FactUUIDRel))
-            SqlHelper.ExecuteNonQuery(query.ToString, ConnectionString)
+            Dim dt As System.Data.DataTable = SqlHelper.ExecuteDatatable(query.ToString, ConnectionString)
+            RelFactBool = dt IsNot Nothing AndAlso dt.Rows.Count > 0
         End If
 
         Return RelFactBool
