@@ -283,7 +283,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                         ' Detail columns from the blocks below are appended to the same list and
                         ' sent in the single FacturaDetalle ALTER.
                         If EstuderProductInfo.EstuderVersion <= "3.6.0.7" Then
-                            If m_EncabezadoSchema IsNot Nothing Then
+                            If m_DetalleSchema IsNot Nothing Then
 
                                 If Not (m_DetalleSchema.Columns.Contains("Observaciones6")) _
                                 Then
@@ -351,7 +351,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                         ' CuentaPredial is a detail column and goes to FacturaDetalle with the
                         ' rest of this list.
                         If EstuderProductInfo.EstuderVersion <= "3.6.3.6" Then
-                            If m_EncabezadoSchema IsNot Nothing Then
+                            If m_DetalleSchema IsNot Nothing Then
                                 If Not (m_DetalleSchema.Columns.Contains("CuentaPredial")) _
                                 Then
                                     'Version 3.6.3.7
@@ -375,6 +375,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                         strSql.AppendLine("if not exists (select * from dbo.sysobjects where id = object_id(N'[dbo].[dbInterfaseBitacora]') and OBJECTPROPERTY(id, N'IsUserTable') = 1)")
                         strSql.AppendLine("create table dbInterfaseBitacora (Fecha datetime, Hora datetime, Origen nvarchar(100), Mensaje nvarchar(4000));")
                         SqlHelper.ExecuteNonQuery(strSql.ToString, TempConnString)
+                        Return True
                     End If
                 End If
 
@@ -456,10 +457,10 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 SQLQuery.AppendLine(String.Format("select * from FacturaEncabezado where {0} = '{1}' ", "NoDeControl", EscapeSqlValue(GenericSQLOperation.NumeroControl)))
                 SQLQuery.AppendLine(String.Format("and {0} = '{1}' ", "Serie", EscapeSqlValue(GenericSQLOperation.Serie.Serie)))
                 ' dateadd/datediff cuts Fecha to midnight, so a header stored with any time on
-                ' that day matches. The MM/dd/yyyy literal is read under the server session's date
-                ' format. In Format, '/' is the current culture's date separator.
+                ' that day matches. The yyyyMMdd literal is read the same under any server session
+                ' date format, and has no culture-dependent separator.
                 SQLQuery.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "Fecha", _
-                                                  Format(GenericSQLOperation.FechaFactura, "MM/dd/yyyy")))
+                                                  CDate(GenericSQLOperation.FechaFactura).ToString("yyyyMMdd", System.Globalization.CultureInfo.InvariantCulture)))
 
                 Dim dtEncabezado As DataTable = SqlHelper.ExecuteDatatable(SQLQuery.ToString, ConnectionString)
                 If dtEncabezado IsNot Nothing AndAlso dtEncabezado.Rows.Count > 0 Then
