@@ -191,7 +191,7 @@ Public Class CLS_ContabilizaBAL
 
                 ClienteName = If(rowFactura.Table.Columns.Contains("ReceptorName") AndAlso Not IsDBNull(rowFactura("ReceptorName")), rowFactura("ReceptorName"),
                                             If(rowFactura.Table.Columns.Contains("ReferPoliza") AndAlso Not IsDBNull(rowFactura("ReferPoliza")), rowFactura("ReferPoliza"),
-                                            If(rowFactura.Table.Columns.Contains("NombreComercial") AndAlso Not IsDBNull(rowFactura("NombreComercial")), If(rowFactura.Table.Columns.Contains("NombreComercial") AndAlso Not IsDBNull(rowFactura("NombreComercial")), rowFactura("NombreComercial"), rowFactura("RazonSocial")), "")))
+                                            If(rowFactura.Table.Columns.Contains("NombreComercial") AndAlso Not IsDBNull(rowFactura("NombreComercial")), rowFactura("NombreComercial"), If(rowFactura.Table.Columns.Contains("RazonSocial") AndAlso Not IsDBNull(rowFactura("RazonSocial")), rowFactura("RazonSocial"), ""))))
 
             Else
                 'aun no es posible reactivar cuando se generaron desde documentos
@@ -253,8 +253,8 @@ Public Class CLS_ContabilizaBAL
                     SERVICIO = CveConceptoServicio
                     DEPTO = ObtenDepartamento_eProduct(CveConceptoServicio)
                     Dim eProductCarga As New eBook.BusinessLayer.CLS_BookDataset("eProduct", $"Clave = '{CveConceptoServicio.Replace("'", "''")}'")
-                    Dim CveCtaIngreso As String = eProductCarga.HeaderTable.Rows(0)("CveCtaContable").ToString()
-                    Dim CveDeptoeProduct As String = eProductCarga.HeaderTable.Rows(0)("CveDepto").ToString()
+                    Dim CveCtaIngreso As String = If(eProductCarga.HeaderTable IsNot Nothing AndAlso eProductCarga.HeaderTable.Rows.Count > 0, eProductCarga.HeaderTable.Rows(0)("CveCtaContable").ToString(), "")
+                    Dim CveDeptoeProduct As String = If(eProductCarga.HeaderTable IsNot Nothing AndAlso eProductCarga.HeaderTable.Rows.Count > 0, eProductCarga.HeaderTable.Rows(0)("CveDepto").ToString(), "")
 
                     Dim CuentaContableCliente As String = CveCtaIngreso
                     If DEPTO.ToString().Trim() = "" Then
