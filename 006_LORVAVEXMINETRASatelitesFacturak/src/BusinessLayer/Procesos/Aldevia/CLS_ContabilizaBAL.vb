@@ -56,12 +56,12 @@ Namespace BusinessLayer.Procesos.Aldevia
                                                             If(rowFactura.Table.Columns.Contains("TotalAPagar") AndAlso Not IsDBNull(rowFactura.Item("TotalAPagar")), rowFactura.Item("TotalAPagar"),
                                                             If(rowFactura.Table.Columns.Contains("Cargo") OrElse rowFactura.Table.Columns.Contains("Abono"), If(rowFactura.Table.Columns.Contains("Cargo") AndAlso Not IsDBNull(rowFactura.Item("Cargo")), rowFactura.Item("Cargo"), If(rowFactura.Table.Columns.Contains("Credito") AndAlso Not IsDBNull(rowFactura.Item("Credito")), rowFactura.Item("Credito"), If(rowFactura.Table.Columns.Contains("Abono") AndAlso Not IsDBNull(rowFactura.Item("Abono")), rowFactura.Item("Abono"), 0))), "")))
                     ' The receptor name is taken from ReceptorName, then ReferPoliza, then
-                    ' NombreComercial, and is "" otherwise.
+                    ' NombreComercial, then RazonSocial, and is "" otherwise.
                     ReceptorNames = If(rowFactura.Table.Columns.Contains("ReceptorName") AndAlso Not IsDBNull(rowFactura.Item("ReceptorName")), rowFactura.Item("ReceptorName"),
                                         If(rowFactura.Table.Columns.Contains("ReferPoliza") AndAlso Not IsDBNull(rowFactura.Item("ReferPoliza")), rowFactura.Item("ReferPoliza"),
-                                                                         If(rowFactura.Table.Columns.Contains("NombreComercial") AndAlso Not IsDBNull(rowFactura.Item("NombreComercial")),
-                                                                            If(rowFactura.Table.Columns.Contains("NombreComercial") AndAlso Not IsDBNull(rowFactura.Item("NombreComercial")),
-                                                                            rowFactura.Item("NombreComercial"), rowFactura.Item("RazonSocial")), "")))
+                                                                         If(rowFactura.Table.Columns.Contains("NombreComercial") AndAlso Not IsDBNull(rowFactura.Item("NombreComercial")), rowFactura.Item("NombreComercial"),
+                                                                            If(rowFactura.Table.Columns.Contains("RazonSocial") AndAlso Not IsDBNull(rowFactura.Item("RazonSocial")),
+                                                                            rowFactura.Item("RazonSocial"), ""))))
                 End If
 
                 ObtenInfoFACTURA(serieFact, id)
@@ -110,12 +110,11 @@ Namespace BusinessLayer.Procesos.Aldevia
                         ' nothing.
                         CveConceptoServicio = cveProd
                         CveDepartamentoContable = ObtenDepartamento_eProduct(cveProd)
-                        ' Quotes in the key are doubled so the filter literal stays valid. Rows(0)
-                        ' below requires the product to exist in eProduct; if it does not, an
-                        ' exception is raised.
+                        ' Quotes in the key are doubled so the filter literal stays valid. A product
+                        ' missing from eProduct gives a blank account, so the series default applies.
                         Dim book_eProduct = New CLS_BookDataset("eProduct", String.Format("Clave = '{0}'", cveProd.Replace("'", "''")))
-                        Dim CveCtaContable As String = book_eProduct.HeaderTable.Rows(0)("CveCtaContable").ToString
-                        Dim CveDepto As String = book_eProduct.HeaderTable.Rows(0)("CveDepto").ToString
+                        Dim CveCtaContable As String = If(book_eProduct.HeaderTable IsNot Nothing AndAlso book_eProduct.HeaderTable.Rows.Count > 0, book_eProduct.HeaderTable.Rows(0)("CveCtaContable").ToString, "")
+                        Dim CveDepto As String = If(book_eProduct.HeaderTable IsNot Nothing AndAlso book_eProduct.HeaderTable.Rows.Count > 0, book_eProduct.HeaderTable.Rows(0)("CveDepto").ToString, "")
                         Dim CveCtaIngresos As String = CveCtaContable
                         If CveDepartamentoContable.ToString.Trim = "" Then
                             CveDepartamentoContable = ObtenDeptoVacio(serieFact)
