@@ -214,6 +214,10 @@ Partial Public Class CLS_ContabilizaBAL
                 Dim ImporteFactura As Double = rowFactura("TotalAPagar")
                 Dim Moneda As String = If(IsDBNull(rowFactura("Moneda")), "", rowFactura("Moneda"))
                 Dim Paridad As Double = If(IsDBNull(rowFactura("Paridad")), 0, rowFactura("Paridad"))
+                Dim Propina As Double = If(IsDBNull(rowFactura("Propina")), 0, rowFactura("Propina"))
+                ' The tip is added before the currency adjustment below, so it is carried into
+                ' Cargo, Credito and MontoXML together with TotalAPagar.
+                ImporteFactura += Propina
 
                 If ConfigGralCxCInfo.FacturasAPolizasDolaresAsientoComplementaria = "S" Then
 
@@ -234,13 +238,6 @@ Partial Public Class CLS_ContabilizaBAL
 
                 .Moneda = Moneda
                 .Paridad = Paridad
-                Dim Propina As Double = If(IsDBNull(rowFactura("Propina")), 0, rowFactura("Propina"))
-                If Propina <> 0 Then
-                    ' This restarts from TotalAPagar, so when Propina is not zero the currency
-                    ' adjustment above is not carried into Cargo, Credito or MontoXML.
-                    ImporteFactura = rowFactura("TotalAPagar") + Propina
-
-                End If
 
                 If String.Compare(StatusFactura, "C", ignoreCase:=True) <> 0 Then
                     PolizaCargo.Credito = 0
@@ -347,9 +344,9 @@ Partial Public Class CLS_ContabilizaBAL
                 .Credito = rowFactura("IVACalculado")
                 .NumReferencia = 0
                 .ReferPoliza = ""
-                ' Only an uppercase "C" is a cancellation here; a cancellation reverses the IVA
+                ' The status check ignores case, as in InsertaCargo; a cancellation reverses the IVA
                 ' line, with a debit instead of a credit.
-                If StatusFactura = "C" Then
+                If String.Compare(StatusFactura, "C", ignoreCase:=True) = 0 Then
                     .CveBusqueda1 = "CAN"
                     .CveBusqueda2 = "CAN"
                     .ReferenciaMovto = Funciones.StringLimit("CANCELA FAC/" & rowFactura("FolioSerie").ToString.Trim & rowFactura("FolioNumber") & " " & "IVA", 150, Nothing)
