@@ -381,9 +381,9 @@ Namespace BusinessLayer.Procesos
                     .NumReferencia = 0
                     .ReferPoliza = ""
 
-                    ' Unlike InsertaCargo, this comparison is case-sensitive, so only an uppercase
-                    ' "C" is treated as cancelled.
-                    If StatusFactura = "C" Then
+                    ' As in InsertaCargo, the comparison ignores case, so "c" and "C" both mark a
+                    ' cancellation.
+                    If String.Compare(StatusFactura, "C", True) = 0 Then
                         .CveBusqueda1 = "CAN"
                         .CveBusqueda2 = "CAN"
                         .ReferenciaMovto = StringLimit("CANCELA FAC/" & rowFactura("FolioSerie").ToString.Trim() & rowFactura("FolioNumber") & " " & "IVA", 150)
