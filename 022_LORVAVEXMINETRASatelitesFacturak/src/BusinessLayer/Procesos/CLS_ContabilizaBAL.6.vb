@@ -101,14 +101,14 @@ Namespace BusinessLayer.Procesos
                         .EstatusDet = 0
                         Dim ctaBAL As New BusinessLayer.DefaultBooks.CLS_CuentaContableBAL
                         ' Reload the receivables configuration when it is missing or has Id zero
-                        ' or below, because CveCtaAjuste is read from it next.
+                        ' or below.
                         If ConfigGralCxCInfo Is Nothing Or (Not ConfigGralCxCInfo Is Nothing AndAlso ConfigGralCxCInfo.Id <= 0) Then
                             ConfigGralCxCInfo = CargaConfiguracionGeneralCxC()
                         End If
 
-                        ' The account key stays the parameter, but the description here comes from
-                        ' the adjustment account in the receivables configuration.
-                        Dim ctaregTotal = ctaBAL.GetCuentaInfo(ConfigGralCxCInfo.CveCtaAjuste)
+                        ' The account key stays the parameter, and the description comes from
+                        ' that same account.
+                        Dim ctaregTotal = ctaBAL.GetCuentaInfo(CveCtaContable)
                         .DescripCuenta = ctaregTotal.Descripcion
 
                         .ReferenciaMovto = StringLimit(String.Concat("NOTA/", rowFactura("FolioSerie"), rowFactura("FolioNumber"), " ", rowFactura("NombreComercial")), 150, Nothing)
