@@ -307,9 +307,9 @@ Namespace BusinessLayer.Procesos
                             ConfigGralCxCInfo = CargaConfiguracionGeneralCxC()
                         End If
 
-                        ' The description on this line comes from the configured CveCtaAjuste
-                        ' account, while CveCtaContable is the account posted.
-                        Dim cuenta As CLS_CuentaContableInfo = cuentaBAL.GetCuentaInfo(ConfigGralCxCInfo.CveCtaAjuste)
+                        ' The description on this line comes from CveCtaContable, the account
+                        ' posted.
+                        Dim cuenta As CLS_CuentaContableInfo = cuentaBAL.GetCuentaInfo(CveCtaContable)
                         .DescripCuenta = cuenta.Descripcion
                         .ReferenciaMovto = StringLimit("NOTA/" & rowFactura("FolioSerie") & rowFactura("FolioNumber") & " " & rowFactura("NombreComercial"), 150, Nothing)
                         If StatusNotaCredito = "C" Then
