@@ -215,7 +215,7 @@ Namespace BusinessLayer.Procesos
                     Dim Facturas2PolizasDolares As String = ""
                     If ConfigGral_Book.dtEnc.Rows(0)("FacturasAPolizasDolares") IsNot Nothing AndAlso ConfigGral_Book.dtEnc.Rows(0)("FacturasAPolizasDolares") IsNot DBNull.Value Then Facturas2PolizasDolares = ConfigGral_Book.dtEnc.Rows(0)("FacturasAPolizasDolares")
                     If Not String.IsNullOrWhiteSpace(Facturas2PolizasDolares) AndAlso String.Compare(Facturas2PolizasDolares, "S", True) = 0 Then
-                        If Not String.IsNullOrEmpty(Moneda2) AndAlso String.Compare(Moneda, "MXN", True) <> 0 Then
+                        If Not String.IsNullOrEmpty(Moneda2) AndAlso String.Compare(Moneda2, "MXN", True) <> 0 Then
 
                             ' Aquí se genera la Factura/Contrarecibo complementaria en Dólares en POLIZA1, con saldo principal en Dólares
                             Dim montoComplementaria_D As Double = MontoPagoTotal - CDbl(CreditoAplicado) - (CDbl(CreditoAplicado) * (Paridad - CDbl(MontoImpuestoTraslado)))
