@@ -183,7 +183,7 @@ Namespace BusinessLayer.Procesos
                     Dim FacturasAPolizasDolares As String = ""
                     If bkDoc.dtEnc.Rows(0).Item("FacturasAPolizasDolares") IsNot Nothing AndAlso bkDoc.dtEnc.Rows(0).Item("FacturasAPolizasDolares") IsNot DBNull.Value Then FacturasAPolizasDolares = bkDoc.dtEnc.Rows(0).Item("FacturasAPolizasDolares")
                     If Not String.IsNullOrWhiteSpace(FacturasAPolizasDolares) AndAlso String.Compare(FacturasAPolizasDolares, "S", True) = 0 Then
-                        If Not String.IsNullOrEmpty(MonedaRef_for) AndAlso String.Compare(Moneda, "MXN", True) Then
+                        If Not String.IsNullOrEmpty(MonedaRef_for) AndAlso String.Compare(MonedaRef_for, "MXN", True) Then
                             Dim perdCamb As Double = (MontoPagoTotal - AbonoRef_for) - (AbonoRef_for * (parid - paridadXML_Pago))
                             PolizaInfoList.Add(InsertaPagoFacturaCxC_ComplementariaDolares(bkDoc.dtEnc.Rows(0).Item("CveCtaDolaresComplem"), NumRef_for, perdCamb, Facturas, SerieRef_for, fechaPoliza, FolioPoliza, IdCapturaDePoliza, EsCancelacion))
 
