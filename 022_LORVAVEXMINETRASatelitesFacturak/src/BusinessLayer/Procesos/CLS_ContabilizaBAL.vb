@@ -334,8 +334,9 @@ Namespace BusinessLayer.Procesos
                 Dim polBll As New CLS_PolizaBAL("ePoliza") With {.ConnectionString = ConnectionString}
                 ' Save returns an empty string on success and error text otherwise.
                 Dim PolizaError As String = polBll.Save(PolizasColl, Nothing)
-                ' On success the stored value is the folio number; otherwise it is the error text
-                ' from Save, so the invoice field below receives that message instead of a folio.
+                If String.IsNullOrEmpty(PolizaError) = False Then Return PolizaError
+                ' On success the stored value is the folio number; an error from Save is returned
+                ' above, before the invoice field is written.
                 Dim PolizaImportada As String = IIf(String.IsNullOrEmpty(PolizaError), FolioNumber, PolizaError)
 
                 ' Issued and cancelled postings keep their folios in separate fields, so a
