@@ -402,9 +402,9 @@ Partial Public Class CLS_ContabilizaBAL
 
             Dim clsPolizaBAL = New CLS_PolizaBAL(nombre) With {.ConnectionString = Me.ConnectionString}
             Dim Msgs = clsPolizaBAL.Save(Polizalist, Nothing)
+            If Not String.IsNullOrEmpty(Msgs) Then Return Msgs
 
             ' An empty result from Save means the invoice FolioNumber is stored as the folio.
-            ' Otherwise the returned text is stored.
             folioPoliza = IIf(String.IsNullOrEmpty(Msgs), FolioNumber, Msgs)
 
             ' Issue and cancellation write to different columns, so posting a cancellation leaves
