@@ -146,8 +146,8 @@ Partial Public Class CLS_RecepcionPagosBAL
                         Dim cfds As New CFDLib.CFD40
                         csResult = cfds.GeneraFacturaEx(iCertificado, iFolios, TryCast(iCFD, Entities.Cfd40.Comprobante), rutaLlave, PathXML, iConfiguracion, MOD_General.gGeneralConfig.CFDIEnProduccion)
                 End Select
-                csResult.Fecha = iCFD.Fecha
                 If Not csResult Is Nothing Then
+                    csResult.Fecha = iCFD.Fecha
                     cfdiInfo = New CLS_ComprobanteInfo
                     cfdiInfo.CertificateSerialNumber = csResult.NoCertificado
                     cfdiInfo.CFDXML = csResult.CFDXML.Trim
