@@ -265,6 +265,7 @@ Partial Public Class CLS_OperacionDAO
             ' same BookId.
             Me.CheckFieldsHeader(BookName, BookId)
             Me.CheckFieldsDetails(BookName, BookId)
+            Return BookId
         Catch ex As Exception
             Throw ex
         End Try
