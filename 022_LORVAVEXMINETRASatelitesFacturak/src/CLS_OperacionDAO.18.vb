@@ -1759,7 +1759,7 @@ Partial Public Class CLS_OperacionDAO
                     .Nombre = fieldName
                     .O_Num = "0"
                     .Oculto = IIf(productCodeWasCreated, "No", "Si")
-                    .OrdenCalculo = 0
+                    .OrdenCalculo = 2
                     .Plantilla = TemplateId
                     .SoloLectura = "No"
                     .Tab_Bng = 0
@@ -1768,7 +1768,7 @@ Partial Public Class CLS_OperacionDAO
                     .Width = 112
                     .ActualizaChecka = True
                     ' IvaImporteDET is editable even though it has a formula, and its OrdenCalculo
-                    ' is 0.
+                    ' is 2, above the 1 given to Importe.
                     .Totalizable = True
                     .Insert()
                 End With
