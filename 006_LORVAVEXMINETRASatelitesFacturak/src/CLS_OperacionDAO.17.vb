@@ -1975,7 +1975,7 @@ Partial Public Class CLS_OperacionDAO
                 theCanField.O_Num = "0"
                 ' Same newFieldName rule as ClaveProdServ.
                 theCanField.Oculto = IIf(newFieldName, "No", "Si")
-                theCanField.OrdenCalculo = 0
+                theCanField.OrdenCalculo = 2
                 theCanField.Plantilla = TemplateId
                 theCanField.SoloLectura = "No"
                 theCanField.Tab_Bng = 0
