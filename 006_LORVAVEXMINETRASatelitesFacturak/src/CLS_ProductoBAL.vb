@@ -46,7 +46,7 @@ Public Class CLS_ProductoBAL
 
     ''' <summary>
     ''' Same matching as SaveOrUpdate, but returns the input list with each Id filled in: the new Id
-    ''' on insert, the stored Id on update. ObjetoImpuesto is not set in either branch here.
+    ''' on insert, the stored Id on update. ObjetoImpuesto is set on update only.
     ''' </summary>
     Public Function SaveOrUpdatev2(ByVal Productos As List(Of CLS_OperacionDetalleInfo)) As List(Of CLS_OperacionDetalleInfo)
         Try
@@ -60,7 +60,7 @@ Public Class CLS_ProductoBAL
                     Dim oPRod As eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo = m_ProductoDAO.GetProductoByClaveIdentificacion(Producto.Identificacion)
 
                     m_ProductoDAO.Update(New eBOOK.EntityObjects.DefaultBooks.CLS_ProductInfo() With {.AccountNumber = oPRod.AccountNumber, .Code = Producto.Identificacion, .MeasureUnit = Producto.Unidades,
-                                                .Name = Producto.Descripcion, .Price = Producto.ValorUnitario, .ClaveProdServ = Producto.ClaveProdServ, .ClaveUnidad = Producto.ClaveUnidad, .Descuento = CStr(Producto.DescuentoImporte)})
+                                                .Name = Producto.Descripcion, .Price = Producto.ValorUnitario, .ClaveProdServ = Producto.ClaveProdServ, .ClaveUnidad = Producto.ClaveUnidad, .Descuento = CStr(Producto.DescuentoImporte), .ObjetoImpuesto = Producto.ObjetoImp})
                 End If
             Next
             Return Productos
@@ -258,6 +258,7 @@ Public Class CLS_ProductoBAL
                     defaultService.LicenseServiceActive()
                     projectInfoSINF = defaultService.GetProject(idProyectoCxC)
                 End If
+                If projectInfoSINF Is Nothing Then Throw New Exception(String.Format("No se encontró el proyecto CxC {0}.", idProyectoCxC))
                 ' Overwrites the global gSinfConnectionString on every call with the project's
                 ' book database credentials.
                 gSinfConnectionString = PROCNASA.DataAccess.SqlHelper.BuildSQLConnectionString(projectInfoSINF.EbookServer, projectInfoSINF.EbookUser, projectInfoSINF.EbookPassword, projectInfoSINF.EbookDatabase)
