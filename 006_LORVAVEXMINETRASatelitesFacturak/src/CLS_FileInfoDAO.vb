@@ -88,9 +88,8 @@ Public Class CLS_FileInfoDAO
                     Comm.Parameters.AddWithValue("@FileCCE", If(FileInfo.FileCCE, ""))
                     Comm.Parameters.AddWithValue("@FolioSerie", If(FileInfo.FolioSerie, ""))
                     cnn.Open()
-                    ' The UPDATE returns no result set, so ExecuteScalar yields Nothing and
-                    ' the method returns 0 rather than a row count.
-                    nId = Comm.ExecuteScalar
+                    ' Returns the number of rows updated, 0 when no row has that ID.
+                    nId = Comm.ExecuteNonQuery
                     cnn.Close()
                 End Using
             End Using
