@@ -112,4 +112,11 @@ Public Class OperacionTests
         NewFacturakDatabase()
         Assert.Equal({"Matriz"}, bal.GetSucursales().Select(Function(b) b.Nombre))
     End Sub
+
+    ''' <summary>CheckFields of the operations book gives back the book's template, not 0.</summary>
+    <Fact>
+    Public Sub CheckFieldsReturnsTheOperationsTemplate()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Assert.True(New CLS_OperacionBAL With {.ConnectionString = cs}.CheckFields() > 0)
+    End Sub
 End Class
