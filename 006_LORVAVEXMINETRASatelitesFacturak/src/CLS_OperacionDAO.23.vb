@@ -190,7 +190,7 @@ Partial Public Class CLS_OperacionDAO
             ' saved yet. Any match returns False.
             If dt.Rows.Count = 0 Then result = True
         Catch ex As Exception
-            Throw New Exception("El comprobante ya se ha guardado previamente en la base de datos")
+            Throw
         End Try
         Return result
     End Function
