@@ -262,6 +262,7 @@ Public Class CLS_ClienteDAO
                 Throw New Exception("No recibí los parámetros completos para ejecutar esta función.")
             End If
         Catch ex As Exception
+            Throw ex
         End Try
 
     End Function
@@ -294,6 +295,7 @@ Public Class CLS_ClienteDAO
                 lstFields.Add(New CLS_FieldValues("fax", ClienteInfo.Fax, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                 lstFields.Add(New CLS_FieldValues("email", ClienteInfo.Email, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                 lstFields.Add(New CLS_FieldValues("web", ClienteInfo.Web, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
+                lstFields.Add(New CLS_FieldValues("Observaciones", ClienteInfo.Observaciones, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                 lstFields.Add(New CLS_FieldValues("ClaveProveedor", ClienteInfo.ClaveProveedor, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                 lstFields.Add(New CLS_FieldValues("RefCliente", ClienteInfo.ControlInterno, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
                 lstFields.Add(New CLS_FieldValues("ClaveCliente", ClienteInfo.ClaveCliente, eBOOK.DataLayer.ModEnums.FieldType.ALFANUMERICO))
