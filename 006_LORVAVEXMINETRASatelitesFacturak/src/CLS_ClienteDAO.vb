@@ -289,10 +289,8 @@ Public Class CLS_ClienteDAO
 
     End Function
     ''' <summary>
-    ''' Adds a contact to the eEndUser book, either locally or at remoteConnection. The Catch below
-    ''' stops every exception from reaching the caller, including the one raised for a Nothing
-    ''' Contact. In that case the function returns the Integer default 0, so 0 is what a caller gets
-    ''' on any failure.
+    ''' Adds a contact to the eEndUser book, either locally or at remoteConnection. Any exception,
+    ''' including the one raised for a Nothing Contact, is passed on to the caller.
     ''' </summary>
     Public Function InsertEndUser(ByVal Contact As LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ContactUserInfo, Optional ByVal remoteConnection As String = "") As Integer
         Dim BookName As String = "eEndUser"
@@ -329,7 +327,7 @@ Public Class CLS_ClienteDAO
                 Throw New Exception("No recibí los parámetros completos para ejecutar esta función.")
             End If
         Catch ex As Exception
-            'No hago nada en esta funcion..
+            Throw ex
         End Try
 
     End Function
@@ -341,10 +339,9 @@ Public Class CLS_ClienteDAO
     ''' <returns></returns>
     Public Function Update(ByVal ClienteInfo As CLS_ClienteInfo, Optional remoteConnection As String = "") As Integer
         ' Rewrites the client identified by ClienteInfo.Id with every field in the list, so load
-        ' the object in full first; a property left empty is sent as empty. Observaciones is not
-        ' in the list, so Update leaves it as stored, whereas Insert does write it. The column
-        ' mapping matches Insert: ControlInterno goes to RefCliente and ClaveCliente to
-        ' ClaveCliente.
+        ' the object in full first; a property left empty is sent as empty. Observaciones is
+        ' written as in Insert. The column mapping matches Insert: ControlInterno goes to
+        ' RefCliente and ClaveCliente to ClaveCliente.
         Try
             Dim filas As New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues)
 
@@ -365,6 +362,7 @@ Public Class CLS_ClienteDAO
             filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("fax", ClienteInfo.Fax, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("email", ClienteInfo.Email, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("web", ClienteInfo.Web, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
+            filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Observaciones", ClienteInfo.Observaciones, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("ClaveProveedor", ClienteInfo.ClaveProveedor, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("RefCliente", ClienteInfo.ControlInterno, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
             filas.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("ClaveCliente", ClienteInfo.ClaveCliente, LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Text))
