@@ -114,7 +114,7 @@ Public Class CLS_ClienteBAL
             m_ClienteDAO = NewClienteDAO()
             Dim lstCliente As CLS_ClienteInfo = m_ClienteDAO.GetClienteByClave(ClienteInfo.ClaveCliente)
             ' The record is inserted only when the key is not found. For an existing key the
-            ' function returns 0, not the existing Id.
+            ' function returns the existing Id.
             If lstCliente Is Nothing Then ' No Existe
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("No existe: " & ClienteInfo.Rfc.ToString, "Interfase", EventLogEntryType.Information, "Application")
                 ClienteInfo.NombreComercial = IIf(ClienteInfo.NombreComercial.Trim = String.Empty, ClienteInfo.RazonSocial, ClienteInfo.NombreComercial)
@@ -122,6 +122,8 @@ Public Class CLS_ClienteBAL
                 Dim Result = m_ClienteDAO.Insert(ClienteInfo, "")
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("Salgo Insert: " & ClienteInfo.Rfc.ToString & " NRES=" & Result, "Interfase", EventLogEntryType.Information, "Application")
                 Return Result
+            Else
+                Return lstCliente.Id
             End If
         Catch ex As Exception
             Throw ex
@@ -139,8 +141,8 @@ Public Class CLS_ClienteBAL
 
             m_ClienteDAO = NewClienteDAO()
             Dim lstCliente As List(Of CLS_ClienteInfo) = m_ClienteDAO.FindBy(oClientInfo)
-            ' An insert happens only when FindBy returns Nothing. Any returned list, even an
-            ' empty one, makes the function return 0 without inserting.
+            ' An insert happens only when FindBy returns Nothing (no match). A match returns the
+            ' first found Id.
             If lstCliente Is Nothing Then ' No Existe
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("No existe: " & ClienteInfo.Rfc.ToString, "Interfase", EventLogEntryType.Information, "Application")
                 ' Unlike the other fill methods, this insert applies no fallback for a blank
@@ -148,6 +150,8 @@ Public Class CLS_ClienteBAL
                 Dim Result = m_ClienteDAO.Insert(ClienteInfo, "")
                 LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog("Salgo Insert: " & ClienteInfo.Rfc.ToString & " NRES=" & Result, "Interfase", EventLogEntryType.Information, "Application")
                 Return Result
+            Else
+                Return lstCliente(0).Id
             End If
         Catch ex As Exception
             Throw ex
@@ -298,13 +302,13 @@ Public Class CLS_ClienteBAL
                 oContactUserInfo.UserName = ClienteInfo.Rfc
                 oContactUserInfo.Password = ClienteInfo.Rfc
                 ' The portal user is inserted only after the client row exists. If this call
-                ' throws, the client stays inserted and the function still returns 0.
+                ' throws, the client stays inserted and the exception reaches the caller.
                 m_ClienteDAO.InsertEndUser(oContactUserInfo, remoteConnection)
 
                 Return ClientId
             End If
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
     Public Function GetClienteByClave(ClaveCliente As String) As CLS_ClienteInfo
@@ -543,7 +547,9 @@ Public Class CLS_ClienteBAL
                 Case Else
                     Return ""
             End Select
-            GetImagen.Save(ImageResPath)
+            Using GetImagen
+                GetImagen.Save(ImageResPath)
+            End Using
             Return ImageResPath
         Catch ex As Exception
             Throw ex
