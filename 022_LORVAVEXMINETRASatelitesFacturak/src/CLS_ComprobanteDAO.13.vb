@@ -51,6 +51,7 @@ Partial Public Class CLS_ComprobanteDAO
                 SQL += IIf(Registros > iReg, String.Format("{0} {1} {0}", vbCrLf, Union), "")
                 iReg += 1
             Next
+            If SQL = "" Then Return New DataTable
             SQL += vbCrLf + Space(1) & "ORDER BY InvoiceDate DESC"
 
             Return ExecuteDatatable(SQL, Nothing, Nothing)
@@ -78,6 +79,7 @@ Partial Public Class CLS_ComprobanteDAO
                 SQL += IIf(Registros > iReg, String.Format("{0} {1} {0}", vbCrLf, Union), "")
                 iReg += 1
             Next
+            If SQL = "" Then Return New DataTable
 
             Return ExecuteDatatable(SQL, Nothing, Nothing)
         Catch ex As Exception
