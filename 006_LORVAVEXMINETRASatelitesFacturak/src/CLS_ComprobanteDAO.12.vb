@@ -64,6 +64,7 @@ Partial Public Class CLS_ComprobanteDAO
                 sqlQuery &= IIf(totalLibros > libro, String.Format("{0} {1} {0}", vbCrLf, sUnion), "")
                 libro += 1
             Next
+            If sqlQuery = "" Then Return New DataTable
             sqlQuery &= String.Concat(vbCrLf, Space(1), "ORDER BY InvoiceDate")
             Return ExecuteDatatable(sqlQuery, Nothing, Nothing)
         Catch ex As Exception
@@ -107,6 +108,7 @@ Partial Public Class CLS_ComprobanteDAO
                 sqlQuery &= IIf(totalLibros > libro, String.Format("{0} {1} {0}", vbCrLf, sUnion), "")
                 libro += 1
             Next
+            If sqlQuery = "" Then Return New DataTable
 
             sqlQuery &= String.Concat(vbCrLf, Space(1), "ORDER BY InvoiceDate DESC")
 
@@ -145,6 +147,7 @@ Partial Public Class CLS_ComprobanteDAO
                 sqlQuery &= IIf(totalLibros > libro, String.Format("{0} {1} {0}", vbCrLf, sUnion), "")
                 libro += 1
             Next
+            If sqlQuery = "" Then Return New DataTable
 
             sqlQuery &= String.Concat(vbCrLf, Space(1), "ORDER BY InvoiceDate DESC")
 
@@ -197,6 +200,7 @@ Partial Public Class CLS_ComprobanteDAO
                 sqlQuery &= IIf(totalLibros > libro, String.Format("{0} {1} {0}", vbCrLf, sUnion), "")
                 libro += 1
             Next
+            If sqlQuery = "" Then Return New DataTable
 
             sqlQuery &= String.Concat(vbCrLf, Space(1), "ORDER BY InvoiceDate DESC")
 
@@ -228,6 +232,7 @@ Partial Public Class CLS_ComprobanteDAO
                 sqlQuery &= IIf(totalLibros > libro, String.Format("{0} {1} {0}", vbCrLf, sUnion), "")
                 libro += 1
             Next
+            If sqlQuery = "" Then Return New DataTable
 
             Return ExecuteDatatable(sqlQuery, Nothing, Nothing)
 
