@@ -313,7 +313,7 @@ Partial Public Class CLS_ComprobanteDAO
                 If Not Template.Columns.Contains(colName) Then
                     ColumnsDefinitions &= IIf(ColumnsDefinitions.Trim = "", colDefinition, ", " & colDefinition)
                 End If
-                CheckFieldinTemplate(order, FieldType.Numero, colName, bookId, colDescription, 0)
+                CheckFieldinTemplate(order, FieldType.Texto, colName, bookId, colDescription, 250)
 
 
                 order += 1
@@ -696,7 +696,7 @@ Partial Public Class CLS_ComprobanteDAO
                 If Not Template.Columns.Contains(colName) Then
                     ColumnsDefinitions &= IIf(ColumnsDefinitions.Trim = "", colDefinition, ", " & colDefinition)
                 End If
-                CheckFieldinTemplate(order, FieldType.Numero, colName, bookId, colDescription, 50)
+                CheckFieldinTemplate(order, FieldType.Texto, colName, bookId, colDescription, 50)
 
                 order += 1
                 colName = "LugarExpedicion"
@@ -709,7 +709,7 @@ Partial Public Class CLS_ComprobanteDAO
                 If Not Template.Columns.Contains(colName) Then
                     ColumnsDefinitions &= IIf(ColumnsDefinitions.Trim = "", colDefinition, ", " & colDefinition)
                 End If
-                CheckFieldinTemplate(order, FieldType.Numero, colName, bookId, colDescription, 50)
+                CheckFieldinTemplate(order, FieldType.Texto, colName, bookId, colDescription, 50)
 
                 order += 1
                 colName = "EstadoPagado"
