@@ -313,7 +313,7 @@ Partial Public Class CLS_ComprobanteDAO
                 If (Not dtsch.Columns.Contains(fname)) Then
                     FieldDecls &= IIf(FieldDecls.Trim = "", fdecl, ", " & fdecl)
                 End If
-                CheckFieldinTemplate(i, FieldType.Numero, fname, idbook, fdesc, 0)
+                CheckFieldinTemplate(i, FieldType.Texto, fname, idbook, fdesc, 250)
 
                 i += 1
                 fname = "Pedimento"
@@ -684,7 +684,7 @@ Partial Public Class CLS_ComprobanteDAO
                     FieldDecls &= IIf(FieldDecls.Trim = "", fdecl, ", " & fdecl)
                 End If
 
-                CheckFieldinTemplate(i, FieldType.Numero, fname, idbook, fdesc, 50)
+                CheckFieldinTemplate(i, FieldType.Texto, fname, idbook, fdesc, 50)
 
                 i += 1
                 fname = "LugarExpedicion"
@@ -698,7 +698,7 @@ Partial Public Class CLS_ComprobanteDAO
                     FieldDecls &= IIf(FieldDecls.Trim = "", fdecl, ", " & fdecl)
                 End If
 
-                CheckFieldinTemplate(i, FieldType.Numero, fname, idbook, fdesc, 50)
+                CheckFieldinTemplate(i, FieldType.Texto, fname, idbook, fdesc, 50)
 
                 i += 1
                 fname = "EstadoPagado"
