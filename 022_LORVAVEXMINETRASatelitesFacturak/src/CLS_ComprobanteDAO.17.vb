@@ -28,10 +28,11 @@ Partial Public Class CLS_ComprobanteDAO
     Dim docnum_colls() As LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_Doc_Num03
 
     Dim x As New LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_Template
-    ' The template's last used letter is read once, before any insert below. Only
+    ' The letter after the template's last used letter is worked out once, before any insert
+    ' below. Only
     ' ExtraNumericoDET6 to ExtraNumericoDET10 take their letters from it. Every other numeric
     ' field gets a fixed letter.
-    Dim letra As String = x.GetLastLetter(TemplateId)
+    Dim letra As String = LORVAVEX.PROCNASA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(x.GetLastLetter(TemplateId))
 
     '--------------------------------------------------------
     ' Revisar si existen todos los campos necesarios
