@@ -18,10 +18,11 @@ Partial Public Class CLS_ComprobanteDAO
     ''' </summary>
     Public Function CheckFieldsEx(ByVal BookName As String, ByVal TemplateId As Integer) As Integer
         Dim iResult As Integer
-        ' The letter is read once, before any insert in this call. The fixed letters assigned
+        ' The letter after the template's last used letter is worked out once, before any insert
+        ' in this call. The fixed letters assigned
         ' below (B, C, D, P, Q, R, S, AA, AB, AH to AN) do not move it. Only the
         ' ExtraNumericoDET6..10 inserts advance it.
-        Dim oLastLetter As String = New CLS_Template().GetLastLetter(TemplateId)
+        Dim oLastLetter As String = LORVAVEX.PROCNASA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(New CLS_Template().GetLastLetter(TemplateId))
 
         Dim sScript As String
         Dim oDT As DataTable
