@@ -118,7 +118,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Return dt
         Catch ex As Exception
-            Return Nothing
+            Throw ex
         End Try
     End Function
 
@@ -180,7 +180,7 @@ Partial Public Class CLS_ComprobanteDAO
             sql = "select * from eEmployee where (num_doc > 0) and ((EstatusMigracionEspirit is null) or (EstatusMigracionEspirit = 0))"
             Return SqlHelper.ExecuteDatatable(sql, ConnectionString)
         Catch ex As Exception
-            Return Nothing
+            Throw ex
         End Try
     End Function
 
@@ -213,7 +213,7 @@ Partial Public Class CLS_ComprobanteDAO
             sql = String.Format("select Top {0} RazonSocial, RFCEmpresa, NumEmpleado, RegistroPatronal, Departamento, Puesto, Sindicalizado, TipoContrato, FechaInicioRelLaboral, PeriodicidadPago, Nombre, SalarioBaseCotApor, SalarioDiarioIntegrado, CuentaBancaria, NumSeguridadSocial, Rfc, Curp, CLAVE_EMPRESA, CLAVE_SUCURSAL, CLAVE_DEPARTAMENTO, CLAVE_PUESTO, CLAVE_CENTROC from eEmployee where (num_doc > 0) and ((EstatusMigracionEspirit is null) or (EstatusMigracionEspirit = 0)) ;", Registros)
             Return SqlHelper.ExecuteDatatable(sql, ConnectionString)
         Catch ex As Exception
-            Return Nothing
+            Throw ex
         End Try
     End Function
 
