@@ -111,7 +111,7 @@ Partial Public Class CLS_ComprobanteDAO
                 tblResultado = SqlHelper.ExecuteDatatable(strSqlCommand, Me.ConnectionString)
             End With
         Catch ex As Exception
-            tblResultado = Nothing
+            Throw ex
         End Try
         Return tblResultado
     End Function
@@ -197,7 +197,7 @@ Partial Public Class CLS_ComprobanteDAO
         Try
             Return SqlHelper.ExecuteDatatable("select * from eEmployee where (num_doc > 0) and ((EstatusMigracionEspirit is null) or (EstatusMigracionEspirit = 0))", Me.ConnectionString)
         Catch ex As Exception
-            Return Nothing
+            Throw ex
         End Try
     End Function
 
@@ -221,7 +221,7 @@ Partial Public Class CLS_ComprobanteDAO
         Try
             Return SqlHelper.ExecuteDatatable(String.Format("select Top {0} RazonSocial, RFCEmpresa, NumEmpleado, RegistroPatronal, Departamento, Puesto, Sindicalizado, TipoContrato, FechaInicioRelLaboral, PeriodicidadPago, Nombre, SalarioBaseCotApor, SalarioDiarioIntegrado, CuentaBancaria, NumSeguridadSocial, Rfc, Curp, CLAVE_EMPRESA, CLAVE_SUCURSAL, CLAVE_DEPARTAMENTO, CLAVE_PUESTO, CLAVE_CENTROC from eEmployee where (num_doc > 0) and ((EstatusMigracionEspirit is null) or (EstatusMigracionEspirit = 0)) ;", Registros), Me.ConnectionString)
         Catch ex As Exception
-            Return Nothing
+            Throw ex
         End Try
     End Function
 
