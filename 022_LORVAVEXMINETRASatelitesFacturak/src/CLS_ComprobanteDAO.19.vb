@@ -155,6 +155,7 @@ Partial Public Class CLS_ComprobanteDAO
             Query &= String.Format("EXEC(@QUERY)") & vbCrLf
             ' IdDocumento is renamed UUID so it matches the invoice UUID in the parent table.
             ' PUUID carries the receipt's own UUID.
+            Query &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionOperaciones_" & sTmpId & "') IS NOT NULL") & vbCrLf
             Query &= String.Format("select IdDocumento as [UUID], uuid as [PUUID], FechaPago as [PFecha],InvoiceDate as [TFecha], ImpPagado as [PImporte],FolioSeries, FolioNumber, IsCancelled, ComprobanteBookId as [PBookId],ComprobanteId as [PId],cxcFolioPoliza, cxcFolioPolizaCanc, Propina, GranTotal   from ##Temp_RelacionOperaciones_" & sTmpId) & vbCrLf
             Query &= String.Format("END") & vbCrLf
             Query &= String.Format("drop table #Temp_SeriesPagos") & vbCrLf
@@ -255,7 +256,8 @@ Partial Public Class CLS_ComprobanteDAO
             Dim relacion1 = New DataRelation("MovimientoPoliza", tblSaldos.Columns("FolioPoliza"), tblResult.Columns("cxcFolioPoliza"), False)
             DS.Relations.Add(relacion1)
             Return DS
-        Catch
+        Catch ex As Exception
+            Throw ex
         Finally
             connection.Close()
         End Try
