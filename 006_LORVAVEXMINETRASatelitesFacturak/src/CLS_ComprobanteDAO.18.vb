@@ -229,6 +229,7 @@ Partial Public Class CLS_ComprobanteDAO
             sSql &= String.Format("EXEC(@QUERY)") & vbCrLf
             ' This is the only statement in the batch that returns rows, so it becomes the Pag
             ' table. IdDocumento is renamed UUID so it lines up with Compr.UUID in the relation.
+            sSql &= String.Format("IF OBJECT_ID('tempdb..##Temp_RelacionOperaciones_" & sTmpId & "') IS NOT NULL") & vbCrLf
             sSql &= String.Format("select IdDocumento as [UUID], uuid as [PUUID], FechaPago as [PFecha],InvoiceDate as [TFecha], ImpPagado as [PImporte],FolioSeries, FolioNumber, IsCancelled, ComprobanteBookId as [PBookId],ComprobanteId as [PId],cxcFolioPoliza, cxcFolioPolizaCanc, Propina, GranTotal   from ##Temp_RelacionOperaciones_" & sTmpId) & vbCrLf
             sSql &= String.Format("END") & vbCrLf
             ' #Temp_Comprobantes is left out of these drops on purpose, because the following
