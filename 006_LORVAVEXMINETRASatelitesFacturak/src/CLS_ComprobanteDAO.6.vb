@@ -15,7 +15,9 @@ Partial Public Class CLS_ComprobanteDAO
             End If
             ComprobanteInfo.Version = Row("version").ToString()
             ComprobanteInfo.FolioApprovalNumber = CInt(Row("FolioApprovalNumber"))
-            ComprobanteInfo.FolioApprovalYear = CInt(Row("FolioApprovalYear"))
+            If Not IsDBNull(Row("FolioApprovalYear")) Then
+                ComprobanteInfo.FolioApprovalYear = CInt(Row("FolioApprovalYear"))
+            End If
             ComprobanteInfo.FolioSeries = Row("FolioSeries").ToString()
             If Not IsDBNull(Row("FolioNumber")) Then
                 ComprobanteInfo.FolioNumber = CType(Row("FolioNumber"), String)
