@@ -121,7 +121,8 @@ Partial Public Class CLS_ComprobanteDAO
             ResultInt = CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, FieldsList, Nothing, ComprobanteInfo.Id, ConnectionString)
 
             Return ResultInt
-        Catch
+        Catch ex As Exception
+            Throw ex
         End Try
     End Function
 
@@ -145,8 +146,8 @@ Partial Public Class CLS_ComprobanteDAO
 
             ResultInt = SqlHelper.ExecuteNonQuery(sql, ConnectionString)
             Return ResultInt
-        Catch
-
+        Catch ex As Exception
+            Throw ex
         End Try
 
     End Function
