@@ -117,8 +117,8 @@ Partial Public Class CLS_ComprobanteDAO
 
     ''' <summary>
     ''' Copies the current SAT check time and status into the initial-status columns, so it
-    ''' records the first status check. A Nothing argument returns 0. An exception is caught and
-    ''' the function ends without a Return, so the caller also gets the Integer default of 0.
+    ''' records the first status check. A Nothing argument returns 0. An exception is passed on
+    ''' to the caller.
     ''' </summary>
     Public Function UpdateStatusIni(ComprobanteInfo As CLS_ComprobanteInfo) As Integer
         If ComprobanteInfo Is Nothing Then Return 0
@@ -133,7 +133,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             Return CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, FieldsData, Nothing, ComprobanteInfo.Id, Me.ConnectionString)
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
@@ -147,11 +147,10 @@ Partial Public Class CLS_ComprobanteDAO
             ' Every value has its single quotes doubled, so an apostrophe inside a value
             ' cannot end the SQL string literal. All rows whose uuid matches are updated.
             Dim query = $"update {recchCFDTableName} set DocSAP = '{Replace(docsap, "'", "''")}', referencia = '{Replace(referencia, "'", "''")}' where uuid = '{Replace(uuid, "'", "''")}'"
-            ' Returns the count from ExecuteNonQuery. An exception is caught and the function
-            ' ends without a Return, giving 0.
+            ' Returns the count from ExecuteNonQuery. An exception is passed on to the caller.
             Return SqlHelper.ExecuteNonQuery(query, Me.ConnectionString)
         Catch ex As Exception
-
+            Throw ex
         End Try
     End Function
 
