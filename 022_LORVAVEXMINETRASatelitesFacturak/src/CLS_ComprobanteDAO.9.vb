@@ -327,8 +327,6 @@ Partial Public Class CLS_ComprobanteDAO
     Public Function GetComprobantesEmitidosTable(Anio As Integer, Mes As Integer) As DataTable
         Dim Query As String
         Dim TableName As String
-        Dim TotalBooksNo As Integer
-        Dim i As Integer
         Dim dt As DataTable
 
         Try
@@ -350,8 +348,6 @@ Partial Public Class CLS_ComprobanteDAO
             dt = ExecuteDatatable(Query, Nothing, Nothing)
 
             Query = ""
-            TotalBooksNo = dt.Rows.Count
-            i = 1
 
             Dim MasterId As Integer
             Dim PaymentsTable As String = oMaestra.GetHeaderTableName(m_BookNamePrefix)
@@ -361,13 +357,11 @@ Partial Public Class CLS_ComprobanteDAO
                 TableName = oMaestra.GetHeaderTableName(MasterId)
                 ' Books with no header table add no select and are skipped.
                 If Not String.IsNullOrEmpty(TableName) Then
-
-                    Query += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, isnull (UUID,'') as UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl,NoDeOrden,NoRemision,isCancelled,CancelledOn,isCancelledSAT,CancelledOnSAT,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento,IsInZalrevik,IsCancelledInZalrevik from {0} where (num_doc>0)and(year(InvoiceDate)={1} and month(InvoiceDate)={2}) {3}", TableName, Anio.ToString, Mes.ToString, ExtraWhere)
                     ' UNION ALL keeps duplicate rows, unlike the UNION used for pending
                     ' receipts.
-                    Query += IIf(TotalBooksNo > i, String.Format("{0} UNION ALL {0}", vbCrLf), String.Empty)
+                    If Not String.IsNullOrEmpty(Query) Then Query += String.Format("{0} UNION ALL {0}", vbCrLf)
+                    Query += String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, isnull (UUID,'') as UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl,NoDeOrden,NoRemision,isCancelled,CancelledOn,isCancelledSAT,CancelledOnSAT,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento,IsInZalrevik,IsCancelledInZalrevik from {0} where (num_doc>0)and(year(InvoiceDate)={1} and month(InvoiceDate)={2}) {3}", TableName, Anio.ToString, Mes.ToString, ExtraWhere)
                 End If
-                i += 1
             Next
 
             Return ExecuteDatatable(Query, Nothing, Nothing)
