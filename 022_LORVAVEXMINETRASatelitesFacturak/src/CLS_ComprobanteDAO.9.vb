@@ -246,6 +246,7 @@ Partial Public Class CLS_ComprobanteDAO
                     OperationBookIdFilter = String.Format(" {0} union select OperationBookId from {1} where operationbookid is not null group by OperationBookId ", OperationBookIdFilter, TableName)
                 End If
             Next
+            If String.IsNullOrEmpty(OperationBookIdTopFilter) Then Return Nothing
             If Not String.IsNullOrEmpty(OperationBookIdTopFilter) Then
                 ' When no book holds any non-null OperationBookId, the cursor would create no
                 ' #FE_Operation and the joins would fail. In that case the method returns
