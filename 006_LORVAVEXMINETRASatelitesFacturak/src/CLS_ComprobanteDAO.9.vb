@@ -423,21 +423,15 @@ Partial Public Class CLS_ComprobanteDAO
             Sql = String.Format("select cve_bloq,des_bloq from dbCONF_BLOQ {0}", BookName)
             dtBook = ExecuteDatatable(Sql, Nothing, Nothing)
             Sql = ""
-            Dim cp As Integer = dtBook.Rows.Count
-            Dim i As Integer = 1
             Dim uuidsRepetidosTableName = facmgr.GetHeaderTableName(m_BookNamePrefix)
             For Each row As DataRow In dtBook.Rows
                 BookTableName = facmgr.GetHeaderTableName(CInt(row("cve_bloq")))
                 If Not String.IsNullOrEmpty(BookTableName) Then
+                    ' UNION ALL keeps duplicate rows. It goes before every select but the first.
+                    If Not String.IsNullOrEmpty(Sql) Then Sql &= String.Format("{0} UNION ALL {0}", vbCrLf)
                     Sql &= String.Format("select CVE_BLOQ,NUM_DOC,USUARIO,ULTIMOUSR,Email,FolioSeries,FolioNumber, isnull (UUID,'') as UUID,InvoiceDate, FechaTimbrado,ReceptorRFC,ReceptorName,SubTotal,Descuento,IVA,Total,isSent, NoControl,NoDeOrden,NoRemision,isCancelled,CancelledOn,isCancelledSAT,CancelledOnSAT,IsProgramado,isPaid,PaidOn, CVE_BLOQ as BookId, OperationBookId, OperationId, Moneda, Paridad, Departamento,IsInZalrevik,IsCancelledInZalrevik from {0} where (num_doc>0)and(year(InvoiceDate)={1} and month(InvoiceDate)={2}) {3}",
                                          BookTableName, Anio.ToString, Mes.ToString, FiltroUserSeries)
-
-                    ' UNION ALL keeps duplicate rows. The counter i advances for every book,
-                    ' including books skipped for having no table.
-                    Sql &= IIf(cp > i, String.Format("{0} UNION ALL {0}", vbCrLf), String.Empty)
-
                 End If
-                i += 1
             Next
             dtResult = ExecuteDatatable(Sql, Nothing, Nothing)
             Return dtResult
