@@ -119,4 +119,15 @@ Public Class OperacionTests
         Dim cs As String = Server & NewFacturakDatabase()
         Assert.True(New CLS_OperacionBAL With {.ConnectionString = cs}.CheckFields() > 0)
     End Sub
+
+    ''' <summary>The import's fill of the clients' catalogue by key (CLS_SoldeniaInterfaseBAL's call), run twice for one client:
+    ''' the second run finds the client the first saved and gives its id.</summary>
+    <Fact>
+    Public Sub SaveToFillCatalogByClave_OfAKeyAlreadySaved_GivesTheSavedClientsId()
+        NewFacturakDatabase()
+        Dim client As New CLS_ClienteInfo With {.Rfc = "XEXX010101000", .RazonSocial = "CLIENTE UNO", .ClaveCliente = "C001"}
+        Dim id = New CLS_ClienteBAL().SaveToFillCatalogByClave(client)
+        Assert.True(id > 0)
+        Assert.Equal(id, New CLS_ClienteBAL().SaveToFillCatalogByClave(client))
+    End Sub
 End Class
