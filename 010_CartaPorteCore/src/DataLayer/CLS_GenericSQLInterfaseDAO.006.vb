@@ -510,9 +510,9 @@ Namespace DataLayer
                 If (Row IsNot Nothing) Then
                     Dim NewLine As New CLS_OperacionDetalleInfo
                     With NewLine
-                        ' IIf evaluates both branches. Val reads only the leading numeric part of
+                        ' If skips Val for a null value. Val reads only the leading numeric part of
                         ' the value's text.
-                        .Cantidad = IIf(Not IsDBNull(Row("Cantidad")), Val(Row("Cantidad")), 0)
+                        .Cantidad = If(Not IsDBNull(Row("Cantidad")), Val(Row("Cantidad")), 0)
                         .Unidades = Row("Unidad").ToString.Trim
                         .Identificacion = Row("NoIdentificacion").ToString.Trim
                         .Codigo = Row("Codigo").ToString.Trim
