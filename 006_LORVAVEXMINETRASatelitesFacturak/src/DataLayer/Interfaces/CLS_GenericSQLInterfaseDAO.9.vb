@@ -398,6 +398,7 @@ Namespace DataLayer.Interfaces
                     Next
 
                     Dim SBInsert As New System.Text.StringBuilder
+                    SBInsert.AppendLine("set xact_abort on;")
                     SBInsert.AppendLine("begin tran;")
                     SBInsert.AppendLine("declare @IDEncabezado bigint;")
 
