@@ -88,6 +88,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 Next
 
                 sbCommand = New StringBuilder
+                sbCommand.AppendLine("set xact_abort on;")
                 sbCommand.AppendLine("begin tran;")
                 sbCommand.AppendLine("declare @IDEncabezado bigint;")
 
