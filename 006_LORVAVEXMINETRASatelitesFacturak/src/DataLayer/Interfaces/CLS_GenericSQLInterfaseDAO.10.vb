@@ -141,7 +141,8 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
     'Function que busca el folio del cfd que se esta relacionando
     Public Function GetFolioNumberFactRel(ByVal FactUUIDRel As String) As Boolean
         If Not String.IsNullOrEmpty(FactUUIDRel) Then
-            PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(String.Format("Select FolioNumber From dbENC194 WHERE UUID = '{0}' And Num_Doc > 0;", PROCNASA.Funciones.sqlEscape(FactUUIDRel)).ToString, Connectionstring)
+            Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(String.Format("Select FolioNumber From dbENC194 WHERE UUID = '{0}' And Num_Doc > 0;", PROCNASA.Funciones.sqlEscape(FactUUIDRel)).ToString, Connectionstring)
+            Return dt IsNot Nothing AndAlso dt.Rows.Count > 0
         End If
     End Function
 
