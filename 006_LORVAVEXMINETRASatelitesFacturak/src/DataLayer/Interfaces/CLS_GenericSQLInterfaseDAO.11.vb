@@ -112,6 +112,7 @@ Namespace DataLayer.Interfaces
                             ' created only the first time.
                             ConsultaNew.AppendLine("if not exists (select * from dbo.sysobjects where id = object_id(N'[dbo].[dbInterfaseBitacora]') and OBJECTPROPERTY(id, N'IsUserTable') = 1)") : ConsultaNew.AppendLine("create table dbInterfaseBitacora (Fecha datetime, Hora datetime, Origen nvarchar(100), Mensaje nvarchar(4000));")
                             SqlHelper.ExecuteNonQuery(ConsultaNew.ToString(), ConnStr)
+                            Return True
                         End If
                     End If
                 End If
