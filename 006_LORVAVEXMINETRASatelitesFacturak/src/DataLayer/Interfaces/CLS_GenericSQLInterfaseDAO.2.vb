@@ -21,7 +21,7 @@ Namespace DataLayer.Interfaces
                         Dim strSQL = New Text.StringBuilder
                         strSQL.AppendLine(String.Format("select * from FacturaEncabezado where {0} = '{1}' ", "NoDeControl", Replace(.NumeroControl, "'", "''")))
                         strSQL.AppendLine(String.Format("and {0} = '{1}' ", "Serie", Replace(.Serie.Serie, "'", "''")))
-                        strSQL.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "Fecha", Format(.FechaFactura, "MM/dd/yyyy")))
+                        strSQL.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "Fecha", Format(.FechaFactura, "yyyyMMdd")))
                         strSQL.AppendLine("AND (FacturakProcesado = 0 OR FacturakProcesado is NULL)")
                         Dim dt = SqlHelper.ExecuteDatatable(strSQL.ToString, ConnectionString)
                         If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
@@ -192,7 +192,7 @@ Namespace DataLayer.Interfaces
                 If Not SQLOperation Is Nothing Then
                     Dim strSQL = New Text.StringBuilder
                     strSQL.AppendLine(String.Format("select * from PagoEncabezado where {0} = '{1}' ", "NUM_DOC", Replace(SQLOperation.Id, "'", "''")))
-                    strSQL.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "FechaPago", Format(Convert.ToDateTime(SQLOperation.FechaPago), "MM/dd/yyyy")))
+                    strSQL.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "FechaPago", Format(Convert.ToDateTime(SQLOperation.FechaPago), "yyyyMMdd")))
                     strSQL.AppendLine("AND (FacturakProcesado = 0 OR FacturakProcesado is NULL)")
                     Dim dt = SqlHelper.ExecuteDatatable(strSQL.ToString, ConnectionString)
                     If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
