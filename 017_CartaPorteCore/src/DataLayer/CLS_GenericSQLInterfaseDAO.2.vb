@@ -26,8 +26,8 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 stbQuery.AppendLine(String.Format("select * from FacturaEncabezado where {0} = '{1}' ", "NoDeControl", Replace(SQLOp.NumeroControl, "'", "''")))
                 stbQuery.AppendLine(String.Format("and {0} = '{1}' ", "Serie", Replace(SQLOp.Serie.Serie, "'", "''")))
                 ' Both sides are cut to midnight, so any time of day on the stored Fecha still
-                ' matches. The literal is written month first, for example 03/07/2024 for 7 March.
-                stbQuery.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "Fecha", Format(SQLOp.FechaFactura, "MM/dd/yyyy")))
+                ' matches. The literal is written yyyyMMdd, for example 20240307 for 7 March.
+                stbQuery.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "Fecha", Format(SQLOp.FechaFactura, "yyyyMMdd")))
                 ' A NULL in FacturakProcesado counts as not processed, the same as 0.
                 stbQuery.AppendLine("AND (FacturakProcesado = 0 OR FacturakProcesado is NULL)")
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(stbQuery.ToString(), Me.ConnectionString)
@@ -230,7 +230,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
                 stbQuery.AppendLine(String.Format("select * from PagoEncabezado where {0} = '{1}' ", "NUM_DOC", Replace(Convert.ToString(SQLOperation.Id), "'", "''")))
                 ' FechaPago must be convertible by Convert.ToDateTime. Only the calendar day is
                 ' compared.
-                stbQuery.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "FechaPago", Format(Convert.ToDateTime(SQLOperation.FechaPago), "MM/dd/yyyy")))
+                stbQuery.AppendLine(String.Format("and dateadd(dd, datediff(dd, 0, {0}), 0) = '{1}' ", "FechaPago", Format(Convert.ToDateTime(SQLOperation.FechaPago), "yyyyMMdd")))
                 stbQuery.AppendLine("AND (FacturakProcesado = 0 OR FacturakProcesado is NULL)")
                 Dim dt As DataTable = SqlHelper.ExecuteDatatable(stbQuery.ToString(), Me.ConnectionString)
                 If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
