@@ -165,6 +165,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                                 Dim bit As New BusinessLayer.Interfaces.CLS_BitacoraWelvoNiaBAL
                                                 bit.Save(FillBitacoraObject(Operacion, "Genera CtaContable a Producto", nProd))
                                             Catch ex As Exception
+                                                LORVAVEX.PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
                                             End Try
 
                                         End If
@@ -470,6 +471,9 @@ Salta:
                         Dim rnRecepPagos As New BusinessLayer.Complementos.CLS_RecepcionPagosBAL
                         Dim InfoOperacionPago As New CLS_OperacionInfo
                         Dim num_doc As Integer = 0
+                        FlagPREPAGO = False
+                        SeCancelo = False
+                        CancelNoControl = String.Empty
 
                         Try
                             If IsDBNull(drpagos("Estatus")) OrElse drpagos("Estatus") <> "C" Then
@@ -591,6 +595,8 @@ Salta:
                                         If Not ClientePago Is Nothing Then
                                             InterfaseGenericOperation.Receptor.Email = ClientePago.Email
                                             tmpRfcReceptor = InterfaseGenericOperation.Receptor.Email
+                                        Else
+                                            Throw New Exception(String.Format("No encontré al cliente {0} por clave", Pago.RFC))
                                         End If
                                     Else
                                         Throw New Exception(String.Format("No encontré al cliente {0} por clave", Pago.RFC))
@@ -650,6 +656,7 @@ Salta:
                                         Pago.Documentos(NoDocumento).ResidenciaFiscal = listaConceptos(5)  'Agregado para registros facturas en USD
                                         Pago.Documentos(NoDocumento).NumRegIdTrib = listaConceptos(6)
                                         If Not String.IsNullOrEmpty(listaConceptos(8)) Then InterfaseGenericOperation.NumeroOrden += IIf(String.IsNullOrEmpty(InterfaseGenericOperation.NumeroOrden), listaConceptos(8), "|" & listaConceptos(8))
+                                        NoDocumento += 1
                                     Else
                                         listaConceptos = GetOperationsByNoControl(objpago.NoControl, tmpSerie.BookId, tmpSerie.Serie, "")
                                         Pago.Documentos(NoDocumento).IdDocumento = listaConceptos(2)
@@ -783,6 +790,7 @@ Salta:
 
                                 SetNewMensaje(MensajeTrapingDeErrorConTrancision, 3, False, "Imprimiendo comprobante (6)")
 
+                                Dim EnvioPagoOK As Boolean = True
                                 If gSystemConfig.AutomaticSendToMailPagos OrElse gSystemConfig.AutomaticSendToPrinterPagos Then
                                     Try
                                         Dim rnRecepPagos_ As New BusinessLayer.Complementos.CLS_RecepcionPagosBAL
@@ -793,10 +801,12 @@ Salta:
                                         mailTO = If(String.Compare(mailTO, gSystemConfig.DefaultMail) <> 0, String.Format("{0}{1}", mailTO, If(Not String.IsNullOrEmpty(gSystemConfig.DefaultMail), If(Not String.IsNullOrEmpty(mailTO), String.Format(";{0}", gSystemConfig.DefaultMail), gSystemConfig.DefaultMail), String.Empty)), String.Empty)
                                         rnRecepPagos_.EnvioCorreoPago(ListaPagos(0).Id, mailTO, True, False, False, "", "")
                                     Catch ex_ As Exception
+                                        EnvioPagoOK = False
+                                        SetNewMensaje(MensajeTrapingDeErrorConTrancision, 999, True, ex_.Message)
                                     End Try
                                 End If
 
-                                SetNewMensaje(MensajeTrapingDeErrorConTrancision, 3, True, "Impresión/Envio de forma correcta(6)")
+                                If EnvioPagoOK Then SetNewMensaje(MensajeTrapingDeErrorConTrancision, 3, True, "Impresión/Envio de forma correcta(6)")
                                 ExecuteFeedBackProcess(InterfaseGenericOperation, Comprobante, Nothing)
 
                                 Try
@@ -861,7 +871,7 @@ Salta:
                                             Dim idCancelacion = 0
                                             SetNewMensaje(MensajeTrapingDeErrorConTrancision, 888, False, "Cancelando pago.")
                                             If Comprobante.IsCancelled Then
-                                                If Not (Comprobante.Version <> "3.2" AndAlso Comprobante.Version <> "3.0") OrElse Comprobante.Version = "3.3" Then
+                                                If Not (Comprobante.Version <> "3.2" AndAlso Comprobante.Version <> "3.0") OrElse Comprobante.Version = "3.3" OrElse Comprobante.Version = "4.0" Then
                                                     If Comprobante.isCancelledSAT Then
                                                         CLS_ComprobanteBAL.SetCanceloDocumento(True)
 
@@ -900,7 +910,7 @@ Salta:
 
                                             Pago = rODBCIA.GetGenericSQLOperationPago(Pago)
 
-                                            If InterfaseGenericOperation.IDCliente = 0 Then
+                                            If Pago.IDCliente = 0 Then
                                                 ClientePago_ = rnCliente.GetClienteByRfc(Pago.RFC)
                                                 If Not ClientePago_ Is Nothing Then idCliente_ = ClientePago_.Id
                                             Else
