@@ -220,6 +220,7 @@ Namespace BusinessLayer.Interfase
                                                     Dim _bitacoraBal As New CLS_BitacoraWelvoNiaBAL
                                                     _bitacoraBal.Save(FillBitacoraObject(theOperationInfo, "Genera CtaContable a Producto", count))
                                                 Catch ex As Exception
+                                                    CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
                                                 End Try
                                             End If
                                         Next
@@ -510,10 +511,8 @@ Namespace BusinessLayer.Interfase
                     If IsNothing(gGeneralConfig) Then
                         gGeneralConfig = New CLS_GeneralConfigBAL() With {.ConnectionString = GenericSQLConnectionString}.LoadGeneralConfiguracion()
                     End If
-                    ' These flags are declared once per cycle, not per row. Once a payment is
-                    ' stamped, PagoGenerado stays True and uuidCancel stays filled for every later
-                    ' row in the same cycle. The SavePrePago condition in the Catch below reads
-                    ' both flags.
+                    ' These flags are declared once per cycle and reset for every row. The
+                    ' SavePrePago condition in the Catch below reads them.
                     Dim FacturaCreada As Boolean = False
                     Dim PagoGenerado As Boolean = False
                     Dim uuidCancel As String = String.Empty
@@ -538,6 +537,9 @@ Namespace BusinessLayer.Interfase
                             Dim recepcionPagosBAL = New CLS_RecepcionPagosBAL
                             Dim theOperation = New CLS_OperacionInfo
                             Dim operacionID As Integer = 0
+                            FacturaCreada = False
+                            PagoGenerado = False
+                            uuidCancel = String.Empty
                             Try
                                 ' An empty Estatus or any value other than "C" stamps a payment
                                 ' complement. "C" cancels an existing one.
@@ -662,6 +664,8 @@ Namespace BusinessLayer.Interfase
                                                 If theClienteInfo IsNot Nothing Then
                                                     theInterfaseInfo.Receptor.Email = theClienteInfo.Email
                                                     EmailReceptor = theInterfaseInfo.Receptor.Email
+                                                Else
+                                                    Throw New Exception($"No encontré al cliente {theDocto.RFC} por clave")
                                                 End If
                                             Else
                                                 Throw New Exception($"No encontré al cliente {theDocto.RFC} por clave")
@@ -956,14 +960,14 @@ Namespace BusinessLayer.Interfase
                                             If Not theComprobanteInfo Is Nothing Then
                                                 Dim isOk = 0
                                                 SetNewMensaje(dr, 888, False, "Cancelando pago.")
-                                                ' For already-cancelled 3.0/3.2/3.3 comprobantes,
+                                                ' For already-cancelled 3.0/3.2/3.3/4.0 comprobantes,
                                                 ' nothing is sent if the SAT cancellation is
                                                 ' confirmed; otherwise the cancellation is retried
                                                 ' through the PAC. Other versions are reported as
                                                 ' already cancelled and the row fails.
                                                 If theComprobanteInfo.IsCancelled = True Then
 
-                                                    If theComprobanteInfo.Version = "3.2" OrElse theComprobanteInfo.Version = "3.0" OrElse theComprobanteInfo.Version = "3.3" Then
+                                                    If theComprobanteInfo.Version = "3.2" OrElse theComprobanteInfo.Version = "3.0" OrElse theComprobanteInfo.Version = "3.3" OrElse theComprobanteInfo.Version = "4.0" Then
 
                                                         If theComprobanteInfo.isCancelledSAT = True Then
                                                             CLS_ComprobanteBAL.SetCanceloDocumento(True)
@@ -1001,7 +1005,7 @@ Namespace BusinessLayer.Interfase
 
                                                 theDoctoRel = theInterfaseDAO.GetGenericSQLOperationPago(theDoctoRel)
 
-                                                If theInterfaseInfo.IDCliente = 0 Then
+                                                If theDoctoRel.IDCliente = 0 Then
                                                     theClienteInfo = theClienteBAL.GetClienteByRfc(theDoctoRel.RFC)
                                                     If Not theClienteInfo Is Nothing Then
                                                         clienteId = theClienteInfo.Id
@@ -1111,8 +1115,8 @@ Namespace BusinessLayer.Interfase
 
                             Catch ex As Exception 'Si hay un error entonces agregar un mensaje a la tabla de errores de importación
                                 ' A pre-payment is saved only when the configuration asks for it,
-                                ' the stamping branch was entered, and no payment has been stamped
-                                ' yet this cycle. FacturaCreada goes back to False right after a
+                                ' the stamping branch was entered, and this row's payment was not
+                                ' stamped. FacturaCreada goes back to False right after a
                                 ' successful stamp. operacionID is still 0 if the failure happened
                                 ' before the operation Save.
                                 If Not ConnectionInfo Is Nothing AndAlso ConnectionInfo.SavePrepago AndAlso FacturaCreada AndAlso Not PagoGenerado AndAlso String.IsNullOrEmpty(uuidCancel) Then
