@@ -345,6 +345,7 @@ Namespace BusinessLayer.Interfase
                                                     Dim bitacoraBAL As New Interfaces.CLS_BitacoraWelvoNiaBAL
                                                     bitacoraBAL.Save(FillBitacoraObject(Operaciones, "Genera CtaContable a Producto", indiceProducto))
                                                 Catch ex As Exception
+                                                    PROCNASA.BusinessLayer.CLS_EventLog.WriteToEventLog(ex.Message, "WelvoNia", EventLogEntryType.Error, "Application")
                                                 End Try
                                             End If
                                         End If
@@ -711,9 +712,8 @@ Namespace BusinessLayer.Interfase
                     Dim gSystemConfigInfoTemp As New CLS_ConfiguracionInfo
                     gSystemConfigInfoTemp = DbBal.LoadConfiguracionInterfase()
 
-                    ' These are declared once per pass, not per payment row, so each keeps the
-                    ' previous row's value until it is reassigned. For example, Timbrado stays
-                    ' True for the rest of the pass after the first stamped payment.
+                    ' These are declared once per pass; savePagCube, Timbrado and pagoUUID are reset
+                    ' for every payment row.
                     Dim savePagCube As Boolean = False
                     Dim Timbrado As Boolean = False
                     Dim pagoUUID As String = String.Empty
@@ -733,6 +733,8 @@ Namespace BusinessLayer.Interfase
                                 Dim OperacionBal As New CLS_OperacionBAL
                                 Dim Id As Integer = 0
                                 savePagCube = False
+                                Timbrado = False
+                                pagoUUID = String.Empty
                                 Try
                                     oInterfaseFile = New EntityObjects.CLS_InterfaseGenericOperationInfo
                                     If Not IsDBNull(row("NUM_DOC")) Then
@@ -1430,7 +1432,7 @@ Namespace BusinessLayer.Interfase
                                                         'y si el Sistema ya tiene Confirmado la CANCELACION en el SAT
                                                         If ComprobanteInfo.IsCancelled Then
                                                             'Comprobante previamente CANCELADO
-                                                            If ComprobanteInfo.Version = "3.2" OrElse ComprobanteInfo.Version = "3.0" OrElse ComprobanteInfo.Version = "3.3" Then
+                                                            If ComprobanteInfo.Version = "3.2" OrElse ComprobanteInfo.Version = "3.0" OrElse ComprobanteInfo.Version = "3.3" OrElse ComprobanteInfo.Version = "4.0" Then
                                                                 If ComprobanteInfo.isCancelledSAT Then
 
                                                                     CLS_ComprobanteBAL.SetCanceloDocumento(True)
