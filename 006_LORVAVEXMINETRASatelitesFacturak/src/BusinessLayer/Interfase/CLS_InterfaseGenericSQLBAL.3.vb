@@ -739,13 +739,13 @@ Namespace BusinessLayer.Interfase
                                                         SetNewMensaje(newMensaje, 888, False, "Cancelando pago.")
 
                                                         ' The document is already cancelled in the system.
-                                                        ' Versions 3.0, 3.2 and 3.3 are checked against the
+                                                        ' Versions 3.0, 3.2, 3.3 and 4.0 are checked against the
                                                         ' SAT status and, if still pending there, sent again
-                                                        ' for cancellation. Any other version, 4.0 included,
-                                                        ' ends in the exception below.
+                                                        ' for cancellation. Any other version ends in the
+                                                        ' exception below.
                                                         If comprobante2.IsCancelled Then       'Está Cancelado en el sistema
                                                             'Pero se le había fallado la cancelación en el SAT
-                                                            If comprobante2.Version = "3.2" OrElse comprobante2.Version = "3.0" OrElse comprobante2.Version = "3.3" Then
+                                                            If comprobante2.Version = "3.2" OrElse comprobante2.Version = "3.0" OrElse comprobante2.Version = "3.3" OrElse comprobante2.Version = "4.0" Then
                                                                 If (comprobante2.isCancelledSAT) Then 'Ya está Cancelado en el SAT
                                                                     CLS_ComprobanteBAL.SetCanceloDocumento(True)
                                                                     SetNewMensaje(newMensaje, 888, False, "El Comprobante CFDI, ya está Cancelado correctamente en el sistema y también en el SAT.")
