@@ -1314,14 +1314,14 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                                         LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 888, False, "Cancelando pago.")
 
                                                         ' A comprobante already cancelled locally with
-                                                        ' version 3.0, 3.2 or 3.3 is only sent to the PAC
+                                                        ' version 3.0, 3.2, 3.3 or 4.0 is only sent to the PAC
                                                         ' when the SAT side is not yet cancelled. Any other
                                                         ' version is rejected with 022. When SAT was already
                                                         ' cancelled, cancPago stays 0, so ValidaCancelacion
                                                         ' is 1 but the acuse e-mail further down is not
                                                         ' sent.
                                                         If lComprobanteCanc.IsCancelled Then
-                                                            If lComprobanteCanc.Version = "3.2" OrElse lComprobanteCanc.Version = "3.0" OrElse lComprobanteCanc.Version = "3.3" Then
+                                                            If lComprobanteCanc.Version = "3.2" OrElse lComprobanteCanc.Version = "3.0" OrElse lComprobanteCanc.Version = "3.3" OrElse lComprobanteCanc.Version = "4.0" Then
                                                                 If lComprobanteCanc.isCancelledSAT Then
                                                                     CLS_ComprobanteBAL.SetCanceloDocumento(True)
                                                                     LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 888, False, "El Comprobante CFDI, ya está Cancelado correctamente en el sistema y también en el SAT.")
