@@ -38,4 +38,17 @@ Public Class InvoiceControlTests
         Assert.Equal("AAA010101AAA", rows.Rows(0)("RFCEmisor").ToString())
         Assert.True(Convert.ToBoolean(rows.Rows(0)("IsProcessed")))
     End Sub
+
+    ''' <summary>
+    ''' The generic SQL interface finds a related invoice that is stored (dbENC194, by UUID with a document number).
+    ''' </summary>
+    <Fact>
+    Public Sub GenericSQLInterfase_FindsAStoredRelatedInvoiceByUUID()
+        Dim cs As String = NewDatabase()
+        DataAccess.SqlHelper.ExecuteNonQuery("create table dbENC194 (FolioNumber int, UUID nvarchar(40), Num_Doc int); insert into dbENC194 (FolioNumber, UUID, Num_Doc) values (7, 'uuid-rel-7', 1);", cs)
+        Dim dao As New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_GenericSQLInterfaseDAO(cs)
+
+        Assert.True(dao.GetFolioNumberFactRel("uuid-rel-7"))
+        Assert.False(dao.GetFolioNumberFactRel("uuid-otra"))
+    End Sub
 End Class
