@@ -335,7 +335,7 @@ Namespace DataLayer
                     ' the DataTable has a single result set.
                     sql.AppendLine($"IF exists (Select column_name From INFORMATION_SCHEMA.COLUMNS Where TABLE_NAME = '{HeaderTableName}' and COLUMN_NAME = 'OperacionBookId') {vbNewLine}")
                     sql.AppendLine($"Begin {vbNewLine}")
-                    sql.AppendLine($"select * from {HeaderTableName} where OperacionId = {OperationId} and OperacionBookId = {OperationBookId} {vbNewLine}")
+                    sql.AppendLine($"exec('select * from {HeaderTableName} where OperacionId = {OperationId} and OperacionBookId = {OperationBookId}') {vbNewLine}")
                     sql.AppendLine($"End {vbNewLine}")
                     sql.AppendLine($"Else {vbNewLine}")
                     sql.AppendLine($"select * from {HeaderTableName} where OperacionId = {OperationId} {vbNewLine}")
