@@ -55,10 +55,10 @@ Namespace DataLayer
                 ' rows go into one batch sent in a single call.
                 For Each fila As DataRow In TablaLocalidad.Rows
 
-                    ' Rows whose Localidad already exists are skipped. Statements run in order, so
-                    ' a key repeated inside the same table is also inserted only once.
-                    Statement.AppendLine(String.Format("if not exists(select num_doc from {1} where Localidad = '{0}') ",
-                                                      SqlText(fila.Item(0)), m_BookName))
+                    ' Rows whose Localidad and Estado already exist together are skipped. Statements
+                    ' run in order, so a pair repeated inside the same table is also inserted only once.
+                    Statement.AppendLine(String.Format("if not exists(select num_doc from {1} where Localidad = '{0}' and Estado = '{2}') ",
+                                                      SqlText(fila.Item(0)), m_BookName, SqlText(fila.Item(1))))
 
                     Statement.AppendLine(String.Format("insert into {0}(Usuario, Localidad, Estado, Descripcion)", m_BookName))
 
