@@ -37,8 +37,8 @@ Public Class CLS_CFDITipoComprobanteDAL
             Query.AppendLine("declare @NextFolio int")
             Query.AppendLine(String.Format("select @NextFolio = Max(num_doc) from {0} ", m_BookName))
             Query.AppendLine(String.Format("update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{0}'", m_BookName))
+            SqlHelper.ExecuteNonQuery(Query.ToString(), ConnectionString)
         End If
-        SqlHelper.ExecuteNonQuery(Query.ToString(), ConnectionString)
         Return True
     End Function
 
