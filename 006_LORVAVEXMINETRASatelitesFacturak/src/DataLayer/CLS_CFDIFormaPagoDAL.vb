@@ -61,8 +61,8 @@ Public Class CLS_CFDIFormaPagoDAL
                 ' patterns in the input are not applied.
                 sbq.AppendLine(String.Format("if not exists(select num_doc from {1} where Clave = '{0}') ", registro(0).ToString().Replace("'", "''"), m_BookName))
                 sbq.AppendLine(String.Format("insert into {0}(Usuario, Clave, Descripcion, Bancarizado, PatronCuentaOrdenante, PatronCuentaBeneficiaria)", m_BookName))
-                ' Each input row must have at least twelve columns, because registro(0) through
-                ' registro(11) are all read. The statement takes key, description, Bancarizado and
+                ' Each input row must have at least five columns, because registro(0) through
+                ' registro(4) are read. The statement takes key, description, Bancarizado and
                 ' the two account patterns from the first five, each written as quoted text.
                 sbq.AppendLine(String.Format("values('{0}', '{1}', '{2}', '{3}', '{4}', '{5}')", {
                                                                                                 [GLOBAL].gUsuario.Iniciales,
@@ -70,14 +70,7 @@ Public Class CLS_CFDIFormaPagoDAL
                                                                                                 registro(1).ToString().Replace("'", "''"),
                                                                                                 registro(2).ToString().Replace("'", "''"),
                                                                                                 registro(3).ToString().Replace("'", "''"),
-                                                                                                registro(4).ToString().Replace("'", "''"),
-                                                                                                registro(5),
-                                                                                                registro(6),
-                                                                                                registro(7),
-                                                                                                registro(8),
-                                                                                                registro(9),
-                                                                                                registro(10),
-                                                                                                registro(11)
+                                                                                                registro(4).ToString().Replace("'", "''")
                                                                                             }
                                                                                          ))
             Next
