@@ -246,11 +246,12 @@ Namespace DataLayer
 				sql.AppendLine(String.Format("IF (SELECT CHARACTER_MAXIMUM_LENGTH FROM INFORMATION_SCHEMA.COLUMNS WHERE TABLE_NAME = '{0}' AND COLUMN_NAME = '{1}') < 500 BEGIN",
 																		 tableName, "IdIntegrador"))
 				sql.AppendLine(String.Format("  ALTER TABLE {0} ALTER COLUMN {1} NVARCHAR(500)", tableName, "IdIntegrador"))
+				sql.AppendLine("  SELECT 1")
 				sql.AppendLine("END;")
-				' The result is True only when ExecuteNonQuery reports more than zero affected
-				' rows. Both the table-name lookup and the ALTER use
+				' The result is True only when the ALTER ran and the batch returned its marker
+				' row. Both the table-name lookup and the ALTER use
 				' CONFIG.SystemConnectionString.
-				Operation = (SqlHelper.ExecuteNonQuery(sql.ToString(), CONFIG.SystemConnectionString) > 0)
+				Operation = (SqlHelper.ExecuteScalar(sql.ToString(), CONFIG.SystemConnectionString) IsNot Nothing)
 			Catch ex As Exception
 				Throw New Exception(String.Format("UpdateConfigIdIntegradorColumn: {0}", ex.Message))
 			End Try
