@@ -294,7 +294,7 @@ Namespace DataLayer
                 ' This returns the counter as it was before the increment. With fol_act 100 and
                 ' numdoc 5 it returns 100 and stores 105. When no active row exists, @fol is NULL
                 ' and CInt of DBNull throws, which is reported as UpdateFolioNumber.
-                Return CInt(SqlHelper.ExecuteScalar("begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq where des_bloq = '" + EscapeSql(BookName) + "' and estatus = 'A' 
+                Return CInt(SqlHelper.ExecuteScalar("begin tran declare @fol as int SELECT TOP 1 @fol = fol_act FROM dbconf_bloq WITH (UPDLOCK, HOLDLOCK) where des_bloq = '" + EscapeSql(BookName) + "' and estatus = 'A' 
                    update dbconf_bloq set fol_act = (fol_act + " + numdoc.ToString + ") where des_bloq = '" + EscapeSql(BookName) + "' and estatus = 'A' select @fol commit tran", transaction.Connection, transaction))
             Catch ex As Exception
                 Throw New Exception($"UpdateFolioNumber: {ex.Message}")
