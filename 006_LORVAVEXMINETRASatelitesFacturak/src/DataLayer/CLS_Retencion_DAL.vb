@@ -108,7 +108,7 @@ Namespace DataLayer
         End Function
         ''' <summary>
         ''' Records the cancellation date and flag. Here the flag goes in as the raw Boolean with
-        ''' t_boolean. Any exception is caught and the function returns 0.
+        ''' t_boolean. Any exception is caught and rethrown to the caller.
         ''' </summary>
         Public Function UpdateEstatusCancelado(operationInfo As BaseRetencionEntity) As Integer
             Try
@@ -123,6 +123,7 @@ Namespace DataLayer
                                         operationInfo.Id,
                                         ConnectionString)
             Catch ex As Exception
+                Throw
             End Try
         End Function
         ''' <summary>
