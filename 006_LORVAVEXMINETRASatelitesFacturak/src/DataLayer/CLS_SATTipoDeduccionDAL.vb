@@ -25,13 +25,15 @@ Namespace DataLayer
         Public Function VerifyData(TablaTipoDeduccion As DataTable) As Boolean
             Dim SQL As New StringBuilder
             If TablaTipoDeduccion IsNot Nothing AndAlso TablaTipoDeduccion.Rows.Count > 0 Then
-                ' Widens Descripcion, then empties the table in its own call before any insert is
-                ' sent.
+                ' Widens Descripcion in its own call; the truncate and inserts run together in one
+                ' transaction, so a failed row leaves the previous data in place.
                 SQL.AppendLine($"alter table {m_BookName} alter column Descripcion nvarchar(500)")
-                SQL.AppendLine($"truncate table {m_BookName}")
                 SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
 
                 SQL = New StringBuilder
+                SQL.AppendLine("set xact_abort on")
+                SQL.AppendLine("begin transaction")
+                SQL.AppendLine($"truncate table {m_BookName}")
                 With TablaTipoDeduccion
                     For Each DRFila As DataRow In TablaTipoDeduccion.Rows
                         ' Columns 0-2 are Clave, Descripcion and AgrupadorSAT. A Clave repeated in
@@ -47,6 +49,7 @@ Namespace DataLayer
                 SQL.AppendLine("select @NextFolio = Max(num_doc) from SATTipoDeduccion ")
                 ' The next folio is one past the highest key, e.g. 41 after 40.
                 SQL.AppendLine($"update dbconf_bloq set fol_act = @NextFolio + 1 where des_bloq = '{m_BookName}'")
+                SQL.AppendLine("commit transaction")
             End If
             SqlHelper.ExecuteNonQuery(SQL.ToString, ConnectionString)
             Return True
