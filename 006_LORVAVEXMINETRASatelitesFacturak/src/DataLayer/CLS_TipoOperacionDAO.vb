@@ -167,8 +167,8 @@ Public Class CLS_TipoOperacionDAO
 
 
   ''' <summary>
-  ''' Same lookup inside the caller's transaction. Here the transaction's ExecuteScalar yields a
-  ''' DataTable.
+  ''' Same lookup inside the caller's transaction, read as a table through the transaction's
+  ''' ExecuteDatable.
   ''' </summary>
   Public Function GetTipoOperacionByTypeCFD(CFDType As TypeCFD, ByVal Transaccion As CLS_SqlCommandWithTransaction) As CLS_TipoOperacionInfo
     Dim dt As DataTable
@@ -178,7 +178,7 @@ Public Class CLS_TipoOperacionDAO
 
       Comando = String.Format("select * from {0} where (num_doc>0) and CFDType={1}", HeaderTable, Convert.ToInt32(CFDType))
 
-      dt = Transaccion.ExecuteScalar(Comando)
+      dt = Transaccion.ExecuteDatable(Comando)
       If dt.Rows.Count > 0 Then
         Return GetTipoOperacion(dt.Rows(0))
       Else
