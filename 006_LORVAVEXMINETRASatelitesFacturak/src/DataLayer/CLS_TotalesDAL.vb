@@ -149,7 +149,7 @@ Namespace DataLayer
         Public Function GetEntityObject(ByVal Id As Long) As CLS_TotalesPagoInfo
             Try
                 Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable($"SELECT TOP 1 * FROM {Me.HeaderTableName} WHERE NUM_DOC = {Id} AND NUM_DOC > 0;", Me.ConnectionString)
-                If dt Is Nothing Or dt.Rows.Count <= 0 Then
+                If dt Is Nothing OrElse dt.Rows.Count <= 0 Then
                     Return Nothing
                 End If
                 Return GetEntityObject(dt.Rows.Item(0))
@@ -165,7 +165,7 @@ Namespace DataLayer
         Public Function GetEntityObjectByOperationId(ByVal OperationId As Long) As CLS_TotalesPagoInfo
             Try
                 Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable($"SELECT TOP 1 * FROM {Me.HeaderTableName} WHERE {"OperacionId"} = {OperationId} AND NUM_DOC > 0;", Me.ConnectionString)
-                If dt Is Nothing Or dt.Rows.Count <= 0 Then
+                If dt Is Nothing OrElse dt.Rows.Count <= 0 Then
                     Return Nothing
                 End If
                 Return GetEntityObject(dt.Rows.Item(0))
@@ -181,7 +181,7 @@ Namespace DataLayer
         Public Function GetEntityObjects() As List(Of CLS_TotalesPagoInfo)
             Try
                 Dim dt As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable($"SELECT * FROM {Me.HeaderTableName} WHERE NUM_DOC > 0;", Me.ConnectionString)
-                If dt Is Nothing Or dt.Rows.Count <= 0 Then
+                If dt Is Nothing OrElse dt.Rows.Count <= 0 Then
                     Return Nothing
                 End If
                 Dim ret As New List(Of CLS_TotalesPagoInfo)
