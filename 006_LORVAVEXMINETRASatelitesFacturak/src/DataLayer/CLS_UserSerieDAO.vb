@@ -41,7 +41,7 @@ Namespace DataLayer
                                                             HeaderTableName, Filtro),
                                                         Me.ConnectionString)
 
-                If Not DataTable Is Nothing And DataTable.Rows.Count > 0 Then
+                If Not DataTable Is Nothing AndAlso DataTable.Rows.Count > 0 Then
                     For Each Row As DataRow In DataTable.Rows
                         Dim UserSerieInfo As New CLS_UserSerieInfo
                         With UserSerieInfo
