@@ -113,6 +113,7 @@ Namespace DataLayer
                         ' transaction. This keeps Num_doc values in step with fol_act.
                         .AppendLine("declare @NextFolio int;")
                         .AppendLine("declare @Cve_bloq int;")
+                        .AppendLine("set xact_abort on;")
                         .AppendLine("begin tran")
                         ' Only the active ('A') counter row of this book is read.
                         .AppendLine(String.Format("select @NextFolio = fol_act, @Cve_bloq = cve_bloq from dbconf_bloq with (updlock) where des_bloq = '{0}' and estatus = 'A';", BookName))
