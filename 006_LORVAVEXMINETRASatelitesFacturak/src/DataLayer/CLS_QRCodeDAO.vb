@@ -108,6 +108,7 @@ Public Class CLS_QRCodeDAO
                     ' Reading fol_act, inserting with it and advancing it happen in one
                     ' transaction, so the row gets the current counter value. For example, fol_act
                     ' 41 gives a row with Num_doc 41, leaves fol_act at 42, and returns 41.
+                    .AppendLine("set xact_abort on;")
                     .AppendLine("begin tran")
                     ' Only an active counter row (estatus 'A') for this book is read.
                     .AppendLine(String.Format("select @NextFolio = fol_act, @Cve_bloq = cve_bloq from dbconf_bloq with (updlock) where des_bloq = '{0}' and estatus = 'A';", BookName))
