@@ -130,4 +130,15 @@ Public Class OperacionTests
         Assert.True(id > 0)
         Assert.Equal(id, New CLS_ClienteBAL().SaveToFillCatalogByClave(client))
     End Sub
+
+    ''' <summary>The operation type of a CFD type looked up inside the caller's transaction: the same one the lookup without it finds.</summary>
+    <Fact>
+    Public Sub TipoOperacionByTypeCFD_InATransaction_FindsTheType()
+        Dim cs As String = Server & FacturakDatabase()
+        Dim dao As New DataLayer.CLS_TipoOperacionDAO With {.ConnectionString = cs}
+        Dim expected As CLS_TipoOperacionInfo = dao.GetTipoOperacionByTypeCFD(TypeCFD.Ingreso)
+        Using t As New DataAccess.CLS_SqlCommandWithTransaction(cs)
+            Assert.Equal(expected.Id, dao.GetTipoOperacionByTypeCFD(TypeCFD.Ingreso, t).Id)
+        End Using
+    End Sub
 End Class
