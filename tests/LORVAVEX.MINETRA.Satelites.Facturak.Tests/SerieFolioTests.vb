@@ -20,4 +20,15 @@ Public Class SerieFolioTests
         Assert.Equal(152L, bal.GetSerieFolio("B", "0").NextFolio)
         Assert.Null(bal.GetSerieFolio("Z", "0"))
     End Sub
+
+    ''' <summary>An active (not cancelled) credit note related to an invoice counts in the amount of notes against it.</summary>
+    <Fact>
+    Public Sub MontosNotas_ActiveCreditNote_IsSummed()
+        Dim cs As String = Server & FacturakDatabase()
+        Dim serie As CLS_SerieInfo = OperacionTests.NewSerie(cs, "NC")
+        Dim table As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.GetHeaderTableName(serie.BookId)
+        LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery("insert into " & table & " (NUM_DOC, UUIDCFDIRelacionado, TotalAPagar, IsCancelled) values (1, 'uuid-nc-1', 50.25, 0)", cs)
+
+        Assert.Equal(50.25D, New DataLayer.CLS_SerieDAO With {.ConnectionString = cs}.GetMontosNotasByUUIDCFDIRelacional(serie, "uuid-nc-1"))
+    End Sub
 End Class
