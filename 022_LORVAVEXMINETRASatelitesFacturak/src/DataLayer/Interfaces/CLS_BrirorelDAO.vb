@@ -16,7 +16,7 @@ Public Class CLS_BrirorelDAO
     End Sub
 
     ''' <summary>
-    ''' Every file in InputDirectory is handled. Files whose path contains "Addenda" are imported;
+    ''' Every file in InputDirectory is handled. Files whose name contains "Addenda" are imported;
     ''' all others are archived as they are, without importing.
     ''' </summary>
     Public Sub ImportDocuments()
@@ -30,16 +30,16 @@ Public Class CLS_BrirorelDAO
                         Dim mComprobante As cfdv3_2.Comprobante = Nothing
                         Dim mXmlFileName As String = ""
                         For Each mFile As String In mArchivosXML
-                            ' Contains looks at the full path and is case-sensitive, so a folder
-                            ' named with "Addenda" makes every file match.
-                            If mFile.Contains("Addenda") Then
+                            ' Only the file name is checked, case-sensitively, and "Addenda" must
+                            ' not be at its start.
+                            If Path.GetFileName(mFile).LastIndexOf("Addenda") > 0 Then
                                 Dim mFileInfo As New FileInfo(mFile)
                                 mXmlFileName = mFile
 
-                                ' Deserialization is outside the per-file Try. A malformed XML is
-                                ' rethrown by the outer handler and ends the whole run.
-                                mComprobante = cfdv3_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(mXmlFileName, ""))
+                                ' Deserialization is inside the per-file Try, so a malformed XML
+                                ' is sent to error and the remaining files are still handled.
                                 Try
+                                    mComprobante = cfdv3_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(mXmlFileName, ""))
                                     If mComprobante IsNot Nothing Then
                                         ' The key is the file name up to the character before
                                         ' "Addenda", e.g. "F100_Addenda.xml" gives "F100". A
