@@ -26,10 +26,10 @@ Partial Public Class CLS_BrirorelDAO
                     If vArchivos IsNot Nothing AndAlso vArchivos.Length > 0 Then
                         For Each vArchivo In vArchivos
 
-                            ' Contains runs on the full path, so this test also matches "Addenda"
-                            ' in a folder name. Only these files are parsed. Every other file is
-                            ' moved to the archive untouched.
-                            If vArchivo.Contains("Addenda") Then
+                            ' Only the file name is checked, and "Addenda" must not be at its
+                            ' start. Only these files are parsed. Every other file is moved to the
+                            ' archive untouched.
+                            If IO.Path.GetFileName(vArchivo).LastIndexOf("Addenda") > 0 Then
                                 'Procesa el xml
                                 vFileInfo = New IO.FileInfo(vArchivo)
                                 Dim archivoXML As String = vArchivo
@@ -37,11 +37,12 @@ Partial Public Class CLS_BrirorelDAO
                                 Dim sError As String = ""
                                 ' If deserialization returns Nothing, the file is not moved or
                                 ' reported, so it stays in the input folder for the next run.
-                                Dim oComprobante As cfdv3_2.Comprobante = cfdv3_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(archivoXML, sError))
+                                Dim oComprobante As cfdv3_2.Comprobante = Nothing
 
                                 ' Any error inside this block affects only this file. The loop
                                 ' goes on with the next file.
                                 Try
+                                    oComprobante = cfdv3_2.Comprobante.Deserialize(CLS_Xml.GetXMLString(archivoXML, sError))
                                     'Si se pudo deserializar la información del XML sigue procesando
                                     If (oComprobante IsNot Nothing) Then
 
