@@ -184,7 +184,7 @@ Namespace DataLayer.Complementos
 
         ''' <summary>
         ''' Returns the first active payment with this control number. It returns Nothing when none
-        ''' matches or when any error occurs. num_doc &gt; 0 hides payments removed by SuprimirPago.
+        ''' matches; errors are passed on. num_doc &gt; 0 hides payments removed by SuprimirPago.
         ''' Quotes are doubled so the value stays inside the SQL literal.
         ''' </summary>
         Public Function GetPagoByNoDeControl(NoDeControl As String) As CLS_Pago
@@ -207,7 +207,7 @@ Namespace DataLayer.Complementos
                     End If
                 End If
             Catch ex As Exception
-
+                Throw ex
             End Try
 
 
@@ -420,6 +420,7 @@ Namespace DataLayer.Complementos
 
                     Dim query As New StringBuilder
 
+                    query.AppendLine("SET XACT_ABORT ON; BEGIN TRAN;")
                     query.AppendLine(String.Format("DECLARE @ComprobanteId AS int = (SELECT ComprobanteId FROM {0} WHERE NUM_DOC = {1})", headerTableName, ID))
                     query.AppendLine(String.Format("DECLARE @FolioNumber AS int = (SELECT top 1 FolioNumber FROM {0} M INNER JOIN {1} PA ON M.NUM_DOC = PA.ComprobanteId WHERE M.NUM_DOC = @ComprobanteId)", tablename, headerTableName))
                     ' The two DECLAREs above must run before this update. Once a row's NUM_DOC is
@@ -436,6 +437,7 @@ Namespace DataLayer.Complementos
                     ' Accounting entries are reached through cxcFolioPoliza of the folio rows. The
                     ' filter on FolioNumber still works after PF.NUM_DOC was negated.
                     query.AppendLine(String.Format("UPDATE EP SET EP.NUM_DOC = (EP.NUM_DOC * -1) FROM {0} EP INNER JOIN {1} PF ON EP.FolioPoliza = PF.cxcFolioPoliza WHERE PF.FolioNumber = @FolioNumber", HeaaderTabPoliza, headerFolioPoliza))
+                    query.AppendLine("COMMIT TRAN;")
 
                     SqlHelper.ExecuteNonQuery(query.ToString, Me.ConnectionString)
                     ' 1 means the batch was sent. 0 is returned when the book lookup finds nothing
