@@ -199,9 +199,9 @@ Partial Public Class CLS_RecepcionPagosDAO
             '    'Informacion Basica
             objRetorno.Id = row("NUM_DOC")
             objRetorno.IdDocumento = row("IdDocumento")
-            objRetorno.Serie = row("Serie")
-            objRetorno.Folio = row("Folio")
-            objRetorno.MonedaDR = row("MonedaDR")
+            objRetorno.Serie = row("Serie").ToString
+            objRetorno.Folio = row("Folio").ToString
+            objRetorno.MonedaDR = row("MonedaDR").ToString
             objRetorno.TipoCambioDR = IIf(Not IsDBNull(row("TipoCambioDR")), row("TipoCambioDR"), "")
             objRetorno.MetodoDePagoDR = row("MetodoDePagoDR")
             objRetorno.NumParcialidad = IIf(Not IsDBNull(row("NumParcialidad")), row("NumParcialidad"), "")
