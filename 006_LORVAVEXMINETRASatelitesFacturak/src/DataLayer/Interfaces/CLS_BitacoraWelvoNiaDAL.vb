@@ -13,7 +13,7 @@ Namespace DataLayer.Interfaces
         ''' Declared as Object, so its conversion to FieldNames in the FieldName property is checked
         ''' only at run time.
         ''' </summary>
-        Private m_fieldNames As Object = New EntityObjects.Interfaces.CLS_BitacoraWelvoNiaInfo
+        Private m_fieldNames As Object = New EntityObjects.Interfaces.CLS_BitacoraWelvoNiaInfo.FieldNames
         Private m_ConnectionString As String
 
 
