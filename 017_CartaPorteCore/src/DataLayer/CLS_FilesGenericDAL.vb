@@ -2099,34 +2099,34 @@ Namespace DataLayer
             Dim Listerror As New List(Of String)
             Dim mensaje As String = ""
             'header
-            If String.IsNullOrEmpty(HeaderString(1)) Then
+            If String.IsNullOrEmpty(HeaderString(0)) Then
                 mensaje = mensaje & "Header,"
             End If
             'version
-            If String.IsNullOrEmpty(HeaderString(2)) Then
+            If String.IsNullOrEmpty(HeaderString(1)) Then
                 mensaje = mensaje & "Version,"
             End If
             'NoControl
-            If String.IsNullOrEmpty(HeaderString(3)) Then
+            If String.IsNullOrEmpty(HeaderString(2)) Then
                 mensaje = mensaje & "NoDeControl,"
             End If
 
-            If String.IsNullOrEmpty(HeaderString(6)) Then
+            If String.IsNullOrEmpty(HeaderString(5)) Then
                 mensaje = mensaje & "RFC Cliente,"
             End If
-            If String.IsNullOrEmpty(HeaderString(7)) Then
+            If String.IsNullOrEmpty(HeaderString(6)) Then
                 mensaje = mensaje & "Razon Social,"
             End If
-            If String.IsNullOrEmpty(HeaderString(9)) Then
+            If String.IsNullOrEmpty(HeaderString(8)) Then
                 mensaje = mensaje & "FechaPago,"
             End If
-            If String.IsNullOrEmpty(HeaderString(10)) Then
+            If String.IsNullOrEmpty(HeaderString(9)) Then
                 mensaje = mensaje & "FormaDePago,"
             End If
-            If String.IsNullOrEmpty(HeaderString(11)) Then
+            If String.IsNullOrEmpty(HeaderString(10)) Then
                 mensaje = mensaje & "MonedaP,"
             End If
-            If String.IsNullOrEmpty(HeaderString(13)) Then
+            If String.IsNullOrEmpty(HeaderString(12)) Then
                 mensaje = mensaje & "IdSucursal,"
             End If
 
