@@ -1297,12 +1297,12 @@ Namespace DataLayer.Interfaces
                                                     ' six digits, with one subfolder per series.
                                                     Dim CarpetaMensual As String = $"{PROCNASA.Funciones.mod_path_(gSystemConfig.InputDirectory)}{Format(Now, "_yyyyMM")}"
                                                     ' The subfolder name is the trimmed raw text at
-                                                    ' index 5 for 3.3 and at index 3 for every other
+                                                    ' index 5 for 3.3, 11 for 4.0 and 3 for every other
                                                     ' layout. It is not the series taken from the series
                                                     ' table.
                                                     Dim CarpetaSerie As String = IIf(FistHeaderString(1) = "3.3",
                                                                            $"{CarpetaMensual}\{FistHeaderString(5).Trim}",
-                                                                           $"{CarpetaMensual}\{FistHeaderString(3).Trim}")
+                                                                           $"{CarpetaMensual}\{If(FistHeaderString(1) = "4.0", FistHeaderString(11), FistHeaderString(3)).Trim}")
                                                     ' The series text becomes part of a path, and a
                                                     ' value such as "..\Otro" would resolve outside the
                                                     ' monthly folder; such values are rejected here. A
@@ -2195,35 +2195,35 @@ Namespace DataLayer.Interfaces
         Public Function VerificarCamposObligatoriosPagos(ByVal HeaderString As String()) As List(Of String)
 
             ' Follows the same three-entry contract as VerificarCamposObligatorios. Positions are
-            ' read directly up to 13, so the array needs at least 14 elements.
+            ' read directly up to 12, so the array needs at least 13 elements.
             Dim ListDescripcion = New List(Of String)
             Dim ListaCamposFaltantes As String = ""
 
-            If String.IsNullOrEmpty(HeaderString(1)) Then
+            If String.IsNullOrEmpty(HeaderString(0)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "Header,"
             End If
-            If String.IsNullOrEmpty(HeaderString(2)) Then
+            If String.IsNullOrEmpty(HeaderString(1)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "Version,"
             End If
-            If String.IsNullOrEmpty(HeaderString(3)) Then
+            If String.IsNullOrEmpty(HeaderString(2)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "NoDeControl,"
             End If
-            If String.IsNullOrEmpty(HeaderString(6)) Then
+            If String.IsNullOrEmpty(HeaderString(5)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "RFC Cliente,"
             End If
-            If String.IsNullOrEmpty(HeaderString(7)) Then
+            If String.IsNullOrEmpty(HeaderString(6)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "Razon Social,"
             End If
-            If String.IsNullOrEmpty(HeaderString(9)) Then
+            If String.IsNullOrEmpty(HeaderString(8)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "FechaPago,"
             End If
-            If String.IsNullOrEmpty(HeaderString(10)) Then
+            If String.IsNullOrEmpty(HeaderString(9)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "FormaDePago,"
             End If
-            If String.IsNullOrEmpty(HeaderString(11)) Then
+            If String.IsNullOrEmpty(HeaderString(10)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "MonedaP,"
             End If
-            If String.IsNullOrEmpty(HeaderString(13)) Then
+            If String.IsNullOrEmpty(HeaderString(12)) Then
                 ListaCamposFaltantes = ListaCamposFaltantes & "IdSucursal,"
             End If
 
