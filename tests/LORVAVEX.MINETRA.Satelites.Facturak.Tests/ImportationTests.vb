@@ -267,4 +267,18 @@ Public Class ImportationTests
         Assert.Equal(New String() {"Factura (ventas@proveedor.com).xml", "Pedido 12) compras@cliente.com (copia.xml"}, rows.Select(Function(r) CStr(r("FileName"))).ToArray())
         Assert.Equal("ventas@proveedor.com", rows(0)("EmisorEmail"))
     End Sub
+
+    ''' <summary>A payment layout whose client RFC (field 5 after the "H") is empty is reported for that field.</summary>
+    <Fact>
+    Public Sub VerificarCamposObligatoriosPagos_EmptyClientRfc_ReportsRfcCliente()
+        Dim fields As New List(Of String) From {"H", "2.0", "PAG1", "CTA", Company, "", "RECEPTORA", "a@b.mx", "2024-03-01", "03", "MXN", "1", "1", "OP1"}
+        Do While fields.Count < 49
+            fields.Add("x")
+        Loop
+
+        Dim res = New DataLayer.Interfaces.CLS_FilesGenericDAO(cs).VerificarCamposObligatoriosPagos(fields.ToArray())
+
+        Assert.Equal("006", res(0))
+        Assert.Contains("(RFC Cliente,)", res(2))
+    End Sub
 End Class
