@@ -39,6 +39,7 @@ Public Class CLS_BaseDataObject
         Dim result As Integer
         Dim conn As SqlConnection = Nothing
         Dim command As SqlCommand = Nothing
+        Dim ownsConn As Boolean = SqlHelper.CHKConnections Is Nothing
 
         ' On the shared path the command joins that connection's transaction. The connection is
         ' left open for whoever owns the transaction to commit or roll back.
@@ -47,6 +48,11 @@ Public Class CLS_BaseDataObject
             If cnt IsNot Nothing Then
                 conn = cnt.Item1
                 command = New SqlCommand(CommandText, cnt.Item1, cnt.Item2)
+            Else
+                conn = New SqlConnection(ConnectionString)
+                conn.Open()
+                ownsConn = True
+                command = New SqlCommand(CommandText, conn)
             End If
         Else
             conn = New SqlConnection(ConnectionString)
@@ -64,7 +70,7 @@ Public Class CLS_BaseDataObject
 
         Finally
         ' Only a connection opened by this call is closed. Shared connections stay open.
-        If SqlHelper.CHKConnections Is Nothing Then
+        If ownsConn Then
             conn.Close()
             If conn IsNot Nothing Then conn.Dispose()
         End If
@@ -79,6 +85,7 @@ Public Class CLS_BaseDataObject
         Dim result As Object
         Dim conn As SqlConnection = Nothing
         Dim command As SqlCommand = Nothing
+        Dim ownsConn As Boolean = SqlHelper.CHKConnections Is Nothing
 
         If SqlHelper.CHKConnections IsNot Nothing Then
             Dim cnx As Tuple(Of SqlConnection, SqlTransaction) = SqlHelper.GetCHKConnections(ConnectionString)
@@ -88,6 +95,7 @@ Public Class CLS_BaseDataObject
             Else
                 conn = New SqlConnection(ConnectionString)
                 conn.Open()
+                ownsConn = True
 
                 command = New SqlCommand(CommandText, conn)
 
@@ -107,7 +115,7 @@ Public Class CLS_BaseDataObject
         result = command.ExecuteScalar()
 
         Finally
-        If SqlHelper.CHKConnections Is Nothing Then
+        If ownsConn Then
             conn.Close()
             If conn IsNot Nothing Then conn.Dispose()
         End If
@@ -123,12 +131,18 @@ Public Class CLS_BaseDataObject
         Dim conn As SqlConnection = Nothing
         Dim command As SqlCommand = Nothing
         Dim DataAdapter As SqlDataAdapter
+        Dim ownsConn As Boolean = SqlHelper.CHKConnections Is Nothing
 
         If SqlHelper.CHKConnections IsNot Nothing Then
             Dim cnx As Tuple(Of SqlConnection, SqlTransaction) = SqlHelper.GetCHKConnections(ConnectionString)
             If cnx IsNot Nothing Then
                 conn = cnx.Item1
                 command = New SqlCommand(CommandText, cnx.Item1, cnx.Item2)
+            Else
+                conn = New SqlConnection(ConnectionString)
+                conn.Open()
+                ownsConn = True
+                command = New SqlCommand(CommandText, conn)
             End If
         Else
             conn = New SqlConnection(ConnectionString)
@@ -148,7 +162,7 @@ Public Class CLS_BaseDataObject
         DataAdapter.Fill(result)
 
         Finally
-        If SqlHelper.CHKConnections Is Nothing Then
+        If ownsConn Then
             conn.Close()
             If conn IsNot Nothing Then conn.Dispose()
         End If
