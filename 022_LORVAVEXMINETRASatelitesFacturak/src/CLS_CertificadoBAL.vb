@@ -108,7 +108,7 @@ Public Class CLS_CertificadoBAL
 
     Private Function ExisteCertificado(ByVal CertificadoInfo As CLS_CertificadoInfo) As Boolean
         Try
-            m_CertificadoDAO = New CLS_CertificadoDAO
+            m_CertificadoDAO = New CLS_CertificadoDAO With {.ConnectionString = Me.ConnectionString}
             'Definir si existe el certificado
             Dim RegGuardar As CLS_CertificadoInfo = m_CertificadoDAO.GetCertificadoBySerial(CertificadoInfo.SerialNumber)
             If Not RegGuardar Is Nothing Then
@@ -306,7 +306,7 @@ Public Class CLS_CertificadoBAL
                                 strResultado = "La fecha de certificado está fuera del rango de fechas autorizado por el SAT para este certificado."
                             End If
 
-                        Else
+                        ElseIf strResultado = "" Then
                             strResultado = "El número de certificado de este RFC no concuerda con el que está registrado en el sitio del SAT."
                         End If
                     Next intPos
