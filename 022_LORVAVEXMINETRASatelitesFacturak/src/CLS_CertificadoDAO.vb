@@ -95,7 +95,7 @@ Public Class CLS_CertificadoDAO
             Dim Bookbuilder As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
             Dim TableName As String = Bookbuilder.GetHeaderTableName(m_BookNamePrefix)
             Dim Stream As New System.IO.FileStream(CertificadoInfo.ResultKeyFile, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-            Dim ImageData(Stream.Length) As Byte
+            Dim ImageData(Stream.Length - 1) As Byte
             Dim lReturn As Integer
             lReturn = Stream.Read(ImageData, 0, ImageData.Length)
             Stream.Close()
