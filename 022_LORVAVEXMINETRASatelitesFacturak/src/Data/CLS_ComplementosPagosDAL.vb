@@ -1794,6 +1794,7 @@ Public Class CLS_ComplementosPagosDAL
             Dim strSQL As New System.Text.StringBuilder
             ' Only master rows with VERSION '3.3' feed the report. Rows of any other version
             ' produce nothing here.
+            strSQL.AppendLine("IF OBJECT_ID('tempdb..#TEMP_PAGOSTODOS') IS NOT NULL DROP TABLE #TEMP_PAGOSTODOS;")
             strSQL.AppendLine(String.Format("SELECT UUID AS {0} INTO #TEMPUUIDSPAGOS FROM #TEMP_MAESTRA WHERE VERSION='3.3'", FieldsMaestra.uuid))
             strSQL.AppendLine(String.Format("SELECT PAG.{0} AS [FechaPagoPago], MAESTRA.{1} AS [UUIDPago], ISNULL(MAESTRA.{2},'') AS [SeriePago], MAESTRA.{3} AS [FolioPago], CAST( ISNULL(PAG.{4},0) AS DECIMAL(19,2)) AS [ImportePago],",
                                             FieldsPago.FechaPago, FieldsMaestra.uuid, FieldsMaestra.Serie, FieldsMaestra.Folio, FieldsPago.Monto))
@@ -1803,8 +1804,8 @@ Public Class CLS_ComplementosPagosDAL
             strSQL.AppendLine(String.Format("ISNULL(PAG.{0},'') AS [MonedaPago],", FieldsPago.MonedaP))
             strSQL.AppendLine(String.Format("ISNULL(PAG.{0},1) AS [TipoCambioPago]", FieldsPago.TipoCambioP))
             ' Results are first stored in #TEMP_PAGOSTODOS. Only #TEMPUUIDSPAGOS is dropped at the
-            ' end, so #TEMP_PAGOSTODOS stays in the session. It must be dropped before this runs
-            ' again on the same connection, because SELECT INTO fails when the target table
+            ' end, so #TEMP_PAGOSTODOS stays in the session. A remaining #TEMP_PAGOSTODOS is
+            ' dropped at the start of the batch, because SELECT INTO fails when the target table
             ' exists.
             strSQL.AppendLine(String.Format("INTO #TEMP_PAGOSTODOS", FieldsPago.TipoCambioP))
             strSQL.AppendLine(String.Format("FROM #TEMPUUIDSPAGOS TMP "))
