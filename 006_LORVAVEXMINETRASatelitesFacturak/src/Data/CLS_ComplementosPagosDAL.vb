@@ -1337,10 +1337,12 @@ Public Class CLS_ComplementosPagosDAL
             Dim _tableNamePagoDoc = _maestra.GetHeaderTableName(BookName3)
 
             Dim _sql As New StringBuilder
-            ' SELECT INTO creates #TEMPUUIDSPAGOS here and #TEMP_PAGOSTODOS below, so neither may
-            ' already exist on this connection. Only #TEMPUUIDSPAGOS is dropped at the end.
-            ' #TEMP_PAGOSTODOS stays until the caller drops it or the session ends, so it must be
-            ' dropped before a second call on the same connection.
+            ' SELECT INTO creates #TEMPUUIDSPAGOS here and #TEMP_PAGOSTODOS below, so
+            ' #TEMPUUIDSPAGOS may not already exist on this connection. Only #TEMPUUIDSPAGOS is
+            ' dropped at the end.
+            ' #TEMP_PAGOSTODOS stays until the caller drops it or the session ends, so a remaining
+            ' one is dropped first, before a second call on the same connection creates it again.
+            _sql.AppendLine("IF OBJECT_ID('tempdb..#TEMP_PAGOSTODOS') IS NOT NULL DROP TABLE #TEMP_PAGOSTODOS;")
             _sql.AppendLine(String.Format("SELECT UUID AS {0} INTO #TEMPUUIDSPAGOS FROM #TEMP_MAESTRA WHERE VERSION='3.3'", FieldsMaestra.uuid))
             _sql.AppendLine(String.Format("SELECT PAG.{0} AS [FechaPagoPago], MAESTRA.{1} AS [UUIDPago], ISNULL(MAESTRA.{2},'') AS [SeriePago], MAESTRA.{3} AS [FolioPago], CAST( ISNULL(PAG.{4},0) AS DECIMAL(19,2)) AS [ImportePago],", FieldsPago.FechaPago, FieldsMaestra.uuid, FieldsMaestra.Serie, FieldsMaestra.Folio, FieldsPago.Monto))
             _sql.AppendLine(String.Format("ISNULL(DOCREL.{0},1) AS [ParcialidadPago], CASE WHEN DOCREL.{1} = '' THEN 0 ELSE CAST(ISNULL(DOCREL.{1},0) AS DECIMAL(19,2)) END AS [ImportePagado], CASE WHEN DOCREL.{2} = '' THEN 0 ELSE CAST( ISNULL(DOCREL.{2},0) AS DECIMAL(19,2)) END AS [SaldoAnterior], CASE WHEN DOCREL.{3} = '' THEN 0 ELSE CAST( ISNULL(DOCREL.{3},0) AS DECIMAL(19,2)) END AS [SaldoActual], DOCREL.{4} as [UUIDDoctoRel],", FieldsDocto.NumParcialidad, FieldsDocto.ImpPagado, FieldsDocto.ImpSaldoAnt, FieldsDocto.ImpSaldoInsoluto, FieldsDocto.IdDocumento))
