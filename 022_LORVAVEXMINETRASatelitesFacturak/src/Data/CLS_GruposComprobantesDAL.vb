@@ -118,9 +118,10 @@ Public Class CLS_GruposComprobantesDAL
                 With strSQL
                     .AppendLine(String.Format("SELECT {0}", FieldName.GruposNombreId))
                     .AppendLine("FROM " & HeaderTableName & "")
+                    .AppendLine("WHERE NUM_DOC > 0")
                     .AppendLine(String.Format("GROUP BY {0}", FieldName.GruposNombreId))
-                    ' Counts all rows of the group, including soft-deleted ones, because there is
-                    ' no NUM_DOC filter. Group 5 with rows 10 and -11 therefore qualifies.
+                    ' Counts only the live rows of the group, because soft-deleted ones are
+                    ' filtered out. Group 5 with rows 10 and -11 therefore does not qualify.
                     .AppendLine("HAVING count(*) > 1")
                 End With
 
