@@ -87,11 +87,15 @@ Namespace Data
             Try
 
                 'Crear filtro default de acuerdo a RFC
-                vFilter = String.Format(" WHERE ({0}='AAA010101AAA' OR {1}='AAA010101AAA') AND {3} >= '{4}' AND {3} < DATEADD(day, 1, '{5}')", "RFC_EMISOR", "RFC_RECEPTOR", RFC, FechaBusquedaField, vFechaInicial, vFechaFinal)
+                vFilter = String.Format(" WHERE ({0}=@RFC OR {1}=@RFC) AND {3} >= '{4}' AND {3} < DATEADD(day, 1, '{5}')", "RFC_EMISOR", "RFC_RECEPTOR", RFC, FechaBusquedaField, vFechaInicial, vFechaFinal)
 
                 Dim sql As String = String.Format("SELECT * FROM {0} {1}", Vista, vFilter)
 
-                Dim lResults As DataTable = SqlHelper.ExecuteDatatable(sql, ConnectionString)
+                Dim lResults As New DataTable
+                Using da As New SqlDataAdapter(sql, ConnectionString)
+                    da.SelectCommand.Parameters.AddWithValue("@RFC", If(RFC, String.Empty))
+                    da.Fill(lResults)
+                End Using
 
                 If lResults IsNot Nothing AndAlso lResults.Rows.Count > 0 Then Return lResults
                 Return Nothing
