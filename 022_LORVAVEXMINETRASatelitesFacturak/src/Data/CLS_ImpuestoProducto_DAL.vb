@@ -295,7 +295,17 @@ Public Class CLS_ImpuestoProducto_DAL
                                                                                   String.Compare(item.Tipo, "Retencion", True) = 0 AndAlso
                                                                                   String.Compare(item.TipoFactor, ImpuestoRetencion.TipoFactor.ToString(), True) = 0)
 
-                                            If (currPod IsNot Nothing) Then
+                                            If (currPod Is Nothing) Then
+                                                lstImpuesto.Add(New CLS_ImpuestoProducto_Info With {
+                                                                .Base = ImpuestoRetencion.Base,
+                                                                .IdDetalle = id,
+                                                                .Importe = ImpuestoRetencion.Importe,
+                                                                .Impuesto = ImpuestoRetencion.Impuesto.ToString(),
+                                                                .TasaOCuota = ImpuestoRetencion.TasaOCuota,
+                                                                .Tipo = "Retencion",
+                                                                .TipoFactor = ImpuestoRetencion.TipoFactor.ToString()
+                                                                })
+                                            Else
                                                 currPod.Importe += ImpuestoRetencion.Importe
                                             End If
 
@@ -314,10 +324,10 @@ Public Class CLS_ImpuestoProducto_DAL
                                             sb.AppendLine($"if not exists(select num_doc from {TableHeader} where IdDetalle = {ImpuestoPr.IdDetalle} and Tipo = '{EscapeSql(ImpuestoPr.Tipo)}' and Impuesto = '{EscapeSql(ImpuestoPr.Impuesto)}' and TipoFactor = '{EscapeSql(ImpuestoPr.TipoFactor)}')")
                                             sb.AppendLine("begin")
                                             sb.AppendLine($"   insert into {TableHeader}({"Num_Doc"}, {"IdDetalle"}, {"Tipo"}, {"Impuesto"}, {"TipoFactor"}, {"TasaOCuota"}, {"Base"}, {"Importe"})")
-                                            ' Decimals are written in the current culture's
-                                            ' format, so the script needs a culture whose decimal
-                                            ' separator is a period.
-                                            sb.AppendLine($"   values(@NextFolio, {ImpuestoPr.IdDetalle}, '{EscapeSql(ImpuestoPr.Tipo)}', '{EscapeSql(ImpuestoPr.Impuesto)}', '{EscapeSql(ImpuestoPr.TipoFactor)}', {ImpuestoPr.TasaOCuota}, {ImpuestoPr.Base}, {ImpuestoPr.Importe});")
+                                            ' Decimals are written in the invariant culture's
+                                            ' format, so the decimal separator is always a
+                                            ' period.
+                                            sb.AppendLine($"   values(@NextFolio, {ImpuestoPr.IdDetalle}, '{EscapeSql(ImpuestoPr.Tipo)}', '{EscapeSql(ImpuestoPr.Impuesto)}', '{EscapeSql(ImpuestoPr.TipoFactor)}', {ImpuestoPr.TasaOCuota.ToString(Globalization.CultureInfo.InvariantCulture)}, {ImpuestoPr.Base.ToString(Globalization.CultureInfo.InvariantCulture)}, {ImpuestoPr.Importe.ToString(Globalization.CultureInfo.InvariantCulture)});")
                                             sb.AppendLine("   set @NextFolio = @NextFolio + 1;")
                                             sb.AppendLine("end")
                                             InsertScript.AppendLine(sb.ToString())
