@@ -546,6 +546,7 @@ Namespace Data
                     ' The UPDATE runs before the INSERT, and the INSERT then adds only UUIDs not
                     ' yet present, so each source row is written once per run.
                     SQLscript &= String.Format("    {0} ", GetUpdateCamposDetino(ID_Conf, TablaDestino)) & vbCrLf
+                    SQLscript &= String.Format("    SELECT V.[{1}] AS UUID INTO #NUEVOS_GM FROM #IMP_V_GM V where V.[{1}] not in  (select UUID from {0})", TablaDestino, CampoUuid) & vbCrLf
                     ' The column list from GetCamposDetino must line up position by position with
                     ' the SELECT list from GetCamposOrigenInsertUpdate2. Both walk the detail rows
                     ' in the same order and then append Año, Mes, AgrupacionId and Cancelado in
@@ -558,10 +559,10 @@ Namespace Data
                     ' @@RowCount must be read right after the INSERT. Any statement in between
                     ' would reset it.
                     SQLscript &= "    SET @Actualizados = @@RowCount" & vbCrLf
-                    ' There is no WHERE, so NUM_DOC, CVE_BLOQ and USUARIO are set on every row of
-                    ' the destination table, not only the new ones. Quotes in the login are
-                    ' doubled so it stays inside the literal.
-                    SQLscript &= String.Format("    UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' ", TablaDestino, BookidDestino, Replace(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
+                    ' Only the rows inserted in this run get NUM_DOC, CVE_BLOQ and USUARIO set.
+                    ' Quotes in the login are doubled so it stays inside the literal.
+                    SQLscript &= String.Format("    UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}' WHERE UUID IN (SELECT UUID FROM #NUEVOS_GM) ", TablaDestino, BookidDestino, Replace(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
+                    SQLscript &= "    DROP TABLE #NUEVOS_GM" & vbCrLf
                     ' In this branch FOL_ACT grows by the number of inserted rows. Example:
                     ' FOL_ACT 120 with 15 new UUIDs gives 135.
                     SQLscript &= String.Format("    UPDATE dbCONF_BLOQ SET FOL_ACT = (FOL_ACT+ @Actualizados) WHERE CVE_BLOQ = {0}", BookidDestino) & vbCrLf
@@ -745,17 +746,18 @@ Namespace Data
                         ' The grouping is the first gAgrupaciones row whose ORIGEN and
                         ' TipoComprobante match and whose Nombre is 'Sin clasificar'. It is NULL
                         ' when no row matches.
+                        ArrayRows = dtDest.Select(String.Format("Destination_Field='{0}'", Maestra.Origen))
                         Campos += String.Format(" (SELECT TOP 1 NUM_DOC from {1} WHERE ORIGEN=CASE ", Maestra.AgrupacionId, BookAgrupacion)
-                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'PROVEEDOR' THEN 'Proveedores' ", Reg.Item("Origin_Field"))
-                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'CLIENTE'   THEN 'Clientes' ", Reg.Item("Origin_Field"))
-                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'ACREEDOR'  THEN 'Proveedores' ", Reg.Item("Origin_Field"))
+                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'PROVEEDOR' THEN 'Proveedores' ", ArrayRows(0).Item("Origin_Field"))
+                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'CLIENTE'   THEN 'Clientes' ", ArrayRows(0).Item("Origin_Field"))
+                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'ACREEDOR'  THEN 'Proveedores' ", ArrayRows(0).Item("Origin_Field"))
                         Campos += String.Format(" END ") & vbCrLf
                         Campos += String.Format(" AND TipoComprobante=CASE ")
                         ArrayRows = dtDest.Select(String.Format("Destination_Field='{0}'", Maestra.TipoComprobante))
-                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'I' THEN 'ingreso' ", Reg.Item("Origin_Field"))
-                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'E' THEN 'egreso' ", Reg.Item("Origin_Field"))
-                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'P' THEN 'pago' ", Reg.Item("Origin_Field"))
-                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'T' THEN 'traslado' ", Reg.Item("Origin_Field"))
+                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'I' THEN 'ingreso' ", ArrayRows(0).Item("Origin_Field"))
+                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'E' THEN 'egreso' ", ArrayRows(0).Item("Origin_Field"))
+                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'P' THEN 'pago' ", ArrayRows(0).Item("Origin_Field"))
+                        Campos += String.Format(vbTab & "WHEN V.[{0}] = 'T' THEN 'traslado' ", ArrayRows(0).Item("Origin_Field"))
                         Campos += String.Format(" END AND Nombre ='Sin clasificar'),")
                     ElseIf Reg.Item("Destination_Field").ToString() = Maestra.Cancelado Then
                         ' Only 'CANCELADO' gives 1; every other value, NULL included, gives 0.
@@ -969,19 +971,19 @@ Namespace Data
                         Campos = Campos & "[" & Reg.Item("Destination_Field").ToString() & "],"
                     End If
                 Next
-                ' Contains matches any substring of the bracketed list, while
+                ' Contains looks for the whole bracketed name in the list, and
                 ' GetCamposOrigenInsertUpdate2 tests for an exact Destination_Field. Both must
                 ' agree on whether the column is appended, or the INSERT column counts differ.
-                If Not Campos.Contains(Maestra.Año) Then
+                If Not Campos.Contains("[" & Maestra.Año & "]") Then
                     Campos = Campos & "[" & Maestra.Año & "],"
                 End If
-                If Not Campos.Contains(Maestra.Mes) Then
+                If Not Campos.Contains("[" & Maestra.Mes & "]") Then
                     Campos = Campos & "[" & Maestra.Mes & "],"
                 End If
-                If Not Campos.Contains(Maestra.AgrupacionId) Then
+                If Not Campos.Contains("[" & Maestra.AgrupacionId & "]") Then
                     Campos = Campos & "[" & Maestra.AgrupacionId & "],"
                 End If
-                If Not Campos.Contains(Maestra.Cancelado) Then
+                If Not Campos.Contains("[" & Maestra.Cancelado & "]") Then
                     Campos = Campos & "[" & Maestra.Cancelado & "],"
                 End If
                 Campos = Mid(Campos, 1, Campos.Length - 1)
