@@ -134,7 +134,7 @@ Public Class CLS_ImportTxtFileBAL
     ''' <summary>
     ''' Commas are stripped as thousands separators, so "1,234.50" becomes 1234.5. Val reads only
     ''' the leading numeric part with a period as the decimal point, whatever the culture: "12abc"
-    ''' gives 12 and "" gives 0.
+    ''' is rejected as non-numeric and "" gives 0.
     ''' </summary>
     Function GetDecimalValue(ByVal DataArray As String(), ByVal Position As Integer) As Decimal
         Try
@@ -150,7 +150,7 @@ Public Class CLS_ImportTxtFileBAL
                 v = v.Replace(",", "")
             End If
 
-            If Not IsNumeric(Val(v)) Then Throw New Exception(String.Format("El valor especificado en la posición [{0}] no es numérica.", Position))
+            If Not (String.IsNullOrWhiteSpace(v) OrElse IsNumeric(v)) Then Throw New Exception(String.Format("El valor especificado en la posición [{0}] no es numérica.", Position))
             Return Val(v.ToString().Trim())
 
         Catch ex As Exception
