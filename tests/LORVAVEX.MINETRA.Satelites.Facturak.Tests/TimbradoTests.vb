@@ -330,4 +330,22 @@ Public Class TimbradoTests
         Assert.Null(pago.NoBeneficiario)
         Assert.Equal("CONSULTORES DEL NORTE", pago.Beneficiario.NomDenRazSocB)
     End Sub
+
+    ' The key config file kept with a certificate is stored as it is on disk: its column holds the file's bytes, no more.
+    <Fact>
+    Public Sub Certificate_KeyConfigFile_IsStoredWithTheFilesLength()
+        Dim cs = Server & NewFacturakDatabase()
+        Dim keyconf = Path.GetTempFileName()
+        File.WriteAllBytes(keyconf, New Byte() {1, 2, 3, 4, 5})
+        Dim cert As New CLS_CertificadoInfo With {.SerialNumber = "30001000000500000099", .ValidFrom = Date.Today.AddYears(-1), .ValidTo = Date.Today.AddYears(3),
+            .Data = "", .Active = True, .ResultKeyFile = keyconf, .KeyFileBytes = New Byte() {1}, .CetificateFileBytes = New Byte() {1}}
+        Dim dao As New Global.LORVAVEX.MINETRA.Satelites.Facturak.CLS_CertificadoDAO With {.ConnectionString = cs}
+        dao.AlterTableCertificateTable()
+        Dim id = dao.Insert(cert)
+        File.Delete(keyconf)
+        Dim table = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.GetHeaderTableName(Global.LORVAVEX.MINETRA.Satelites.Facturak.CLS_CertificadoDAO.BookName)
+        Dim stored = CType(DataAccess.SqlHelper.ExecuteScalar("select KeyConfigFile from " & table & " where num_doc = " & id, cs), Byte())
+        Assert.Equal(New Byte() {1, 2, 3, 4, 5}, stored)
+    End Sub
+
 End Class
