@@ -348,4 +348,21 @@ Public Class TimbradoTests
         Assert.Equal(New Byte() {1, 2, 3, 4, 5}, stored)
     End Sub
 
+    ' A data object on another database than the one a shared unit of work holds open runs on a connection of its own.
+    <Fact>
+    Public Sub DataObject_OnAnotherDatabaseThanTheSharedOne_RunsOnItsOwnConnection()
+        Dim cs = Server & NewFacturakDatabase()
+        NewFacturakDatabase()
+        Dim chk As New Global.LORVAVEX.PROCNASA.Clases.CLS_CHKConnections
+        chk.StartConnectionsAndTransactions()
+        DataAccess.SqlHelper.CHKConnections = chk
+        Try
+            Dim dt = New Global.LORVAVEX.MINETRA.Satelites.Facturak.CLS_BaseDataObject With {.ConnectionString = cs}.ExecuteDatatable("select 1 as Uno", Nothing, Nothing)
+            Assert.Equal(1, dt.Rows.Count)
+        Finally
+            DataAccess.SqlHelper.CHKConnections = Nothing
+            chk.TransactionEbook.Rollback()
+            chk.ConnectionEbook.Dispose()
+        End Try
+    End Sub
 End Class
