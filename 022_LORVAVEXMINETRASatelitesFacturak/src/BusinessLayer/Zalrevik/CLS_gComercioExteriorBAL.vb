@@ -1605,12 +1605,12 @@ Namespace BusinessLayer.Zalrevik
                     ' Id is an Integer, so it is formatted as a plain number, and the table name
                     ' comes from the DAO rather than from the caller. The filter column matches
                     ' the hidden OperacionId field that every template here carries.
-                    SQLQuery = String.Format("DELETE FROM {0} WHERE OperacionId = {1}; SELECT @@ROWCOUNT",
+                    SQLQuery = String.Format("DELETE FROM {0} WHERE OperacionId = {1}",
                             TableName, Id)
 
-                    ' The count comes from SqlHelper.ExecuteScalar. The query runs on this class's
+                    ' The count comes from SqlHelper.ExecuteNonQuery. The query runs on this class's
                     ' ConnectionString, which is the DAO's own setting.
-                    RecordsAffected = SqlHelper.ExecuteScalar(SQLQuery, Me.ConnectionString)
+                    RecordsAffected = SqlHelper.ExecuteNonQuery(SQLQuery, Me.ConnectionString)
 
                 End If
 
