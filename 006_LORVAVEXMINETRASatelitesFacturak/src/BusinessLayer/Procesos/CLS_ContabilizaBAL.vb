@@ -405,7 +405,7 @@ Partial Public Class CLS_ContabilizaBAL
             If Not String.IsNullOrEmpty(Msgs) Then Return Msgs
 
             ' An empty result from Save means the invoice FolioNumber is stored as the folio.
-            folioPoliza = IIf(String.IsNullOrEmpty(Msgs), FolioNumber, Msgs)
+            folioPoliza = FolioNumber
 
             ' Issue and cancellation write to different columns, so posting a cancellation leaves
             ' the original entry's folio in place.
