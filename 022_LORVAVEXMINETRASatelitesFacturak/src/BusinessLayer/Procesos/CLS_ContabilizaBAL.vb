@@ -335,9 +335,8 @@ Namespace BusinessLayer.Procesos
                 ' Save returns an empty string on success and error text otherwise.
                 Dim PolizaError As String = polBll.Save(PolizasColl, Nothing)
                 If String.IsNullOrEmpty(PolizaError) = False Then Return PolizaError
-                ' On success the stored value is the folio number; an error from Save is returned
-                ' above, before the invoice field is written.
-                Dim PolizaImportada As String = IIf(String.IsNullOrEmpty(PolizaError), FolioNumber, PolizaError)
+                ' On success the stored value is the folio number.
+                Dim PolizaImportada As String = FolioNumber
 
                 ' Issued and cancelled postings keep their folios in separate fields, so a
                 ' cancellation does not overwrite the original folio.
