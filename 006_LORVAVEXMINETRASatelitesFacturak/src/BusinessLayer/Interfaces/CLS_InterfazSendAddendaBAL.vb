@@ -601,8 +601,8 @@ Namespace BusinessLayer.Interfaces
                                     ComprobanteBAL.Save(Comprobante, Date.MinValue)
 
                                     ' "//text" searches the whole response for the first text
-                                    ' element. If none is found, the exception carries an empty
-                                    ' message.
+                                    ' element. If none is found, the exception carries the message
+                                    ' above: empty, or the missing attribute.
                                     Dim NodoPadre As XmlNode = doc.DocumentElement.SelectSingleNode("//text")
                                     If NodoPadre IsNot Nothing AndAlso
                                        Not String.IsNullOrEmpty(NodoPadre.InnerText) Then
