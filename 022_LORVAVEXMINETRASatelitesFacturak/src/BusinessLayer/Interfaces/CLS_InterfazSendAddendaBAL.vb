@@ -525,7 +525,7 @@ Namespace BusinessLayer.Interfaces
                                 Comprobante.ReceptorResponse = ReceptorResponse.Trim
                                 BAL.Save(Comprobante)
                                 ' This finds the first element named "text" anywhere in the reply.
-                                ' If none has text, the exception message is empty.
+                                ' If none has text, the message is empty or names the missing attribute.
                                 Dim ErrorNode As Xml.XmlNode = objXMLDOM.DocumentElement.SelectSingleNode("//text")
                                 If ErrorNode IsNot Nothing AndAlso Not String.IsNullOrEmpty(ErrorNode.InnerText) Then
                                     ReceiverErrorText = ErrorNode.InnerText
