@@ -32,8 +32,8 @@ Public Class CLS_CCELocalidadDAL
 
     ''' <summary>
     ''' Expects columns in the order key, Estado, Descripcion. A row whose Localidad and Estado
-    ''' already exist together is skipped, not updated, so reruns add only new entries. Returns True whatever the batch
-    ''' changed.
+    ''' already exist together is skipped, not updated, so reruns add only new entries. Returns
+    ''' True whatever the batch changed.
     ''' </summary>
     Public Function VerifyData(ByVal TablaLocalidad As DataTable) As Boolean
 
