@@ -341,7 +341,6 @@ Partial Public Class CLS_ReciboBAL
 			ReportId = ReportId
 		End If
 
-		Dim bFileData As Byte() = Nothing
 		If ObjReportInfo.ActualizarPorChk = True Then
 			Dim ObjFileAttachBAL As New eBook.BusinessLayer.CLS_FileAttach
 			' The template record is keyed by the program section dbCONF_REPORTES and the report
@@ -354,7 +353,7 @@ Partial Public Class CLS_ReciboBAL
 
 			ObjFileAttachInfo.AttachDate = Now
 			ObjFileAttachInfo.FileName = "ReciboZalrevikRPT_V12_08.rpt"
-			If bFileData IsNot Nothing Then ObjFileAttachInfo.FileData = bFileData
+			' The file data, read with the attachment above, is kept.
 
 			ObjFileAttachBAL.Save(ObjFileAttachInfo)
 
