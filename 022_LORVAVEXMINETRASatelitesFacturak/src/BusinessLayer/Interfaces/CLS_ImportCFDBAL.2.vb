@@ -288,11 +288,11 @@ Namespace BusinessLayer.Interfaces
                                     sealAlgorithm = facturaHandler.ValidateData(certificatePath, CStr(originalString), Lines64(sello))
                                     If String.IsNullOrEmpty(sealAlgorithm) Then sealAlgorithm &= facturaHandler.ValidateData(certificatePath, ReplaceSpecialCharacters(CStr(originalString)), Lines64(sello))
                                     If String.IsNullOrEmpty(sealAlgorithm) Then sealAlgorithm &= facturaHandler.ValidateData(certificatePath, ReplaceSpecialCharacters2(CStr(originalString)), Lines64(sello))
+                                    If String.IsNullOrEmpty(sealAlgorithm) Then Throw New Exception("El sello digital no es válido.")
                                     ' For these listed emitter RFCs, once the seal has verified, the
                                     ' algorithm is set from the version alone.
                                     Dim exceptionRfcs As String() = New String() {"AAA010101AA1", "BBB020202BB2", "CCC030303CC3", "DDD040404DD4", "EEEE050505EE5"}
-                                    If exceptionRfcs.Contains(rfcEmisor) AndAlso Not String.IsNullOrEmpty(sealAlgorithm) Then sealAlgorithm = If(version = "3.3" OrElse version = "4.0", "SHA256", "SHA1")
-                                    If String.IsNullOrEmpty(sealAlgorithm) Then Throw New Exception("El sello digital no es válido.")
+                                    If exceptionRfcs.Contains(rfcEmisor) Then sealAlgorithm = If(version = "3.3" OrElse version = "4.0", "SHA256", "SHA1")
                                     ' Both cutoffs use a strict >, so a receipt dated exactly at
                                     ' the cutoff is not held to the required algorithm.
                                     If version = "3.3" OrElse version = "4.0" Then
