@@ -90,11 +90,9 @@ Namespace DataLayer
                 ' When the probe finds no rows the method returns Nothing rather than an empty
                 ' table, so callers must test for Nothing.
                 If String.IsNullOrEmpty(cursorf) Then Return Nothing
-                If Not String.IsNullOrEmpty(cursorf) Then
-                    dtCursor = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(cursorf, MyBase.ConnectionString)
-                    If dtCursor Is Nothing OrElse Not dtCursor.Rows.Count > 0 Then
-                        Return Nothing
-                    End If
+                dtCursor = LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteDatatable(cursorf, MyBase.ConnectionString)
+                If dtCursor Is Nothing OrElse Not dtCursor.Rows.Count > 0 Then
+                    Return Nothing
                 End If
 
                 ' Prelude of the batch. @sql starts empty, and the cursor walks every
