@@ -108,11 +108,9 @@ Namespace DataLayer
                 ' If no book table holds a row with an OperationBookId, the method returns Nothing
                 ' rather than an empty table, so callers must test for Nothing.
                 If String.IsNullOrEmpty(ConsultaDatosFechas) Then Return Nothing
-                If Not String.IsNullOrEmpty(ConsultaDatosFechas) Then
-                    Dim dtFechas As DataTable = SqlHelper.ExecuteDatatable(ConsultaDatosFechas, Me.ConnectionString)
-                    If (dtFechas Is Nothing OrElse dtFechas.Rows.Count <= 0) Then
-                        Return Nothing
-                    End If
+                Dim dtFechas As DataTable = SqlHelper.ExecuteDatatable(ConsultaDatosFechas, Me.ConnectionString)
+                If (dtFechas Is Nothing OrElse dtFechas.Rows.Count <= 0) Then
+                    Return Nothing
                 End If
 
                 ' The batch builds its select text in @sql and runs it with exec at the end. The
