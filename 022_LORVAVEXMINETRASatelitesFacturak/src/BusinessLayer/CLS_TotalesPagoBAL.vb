@@ -8,11 +8,18 @@ Namespace BusinessLayer
 Public Class CLS_TotalesPagoBAL
     Private TotalesDAL As CLS_TotalesDAL
     Public Property ConnectionString As String
+        Get
+            Return TotalesDAL.ConnectionString
+        End Get
+        Set(value As String)
+            TotalesDAL.ConnectionString = value
+        End Set
+    End Property
     Public Const TemplateVersion As String = "1.0.0.0"
     Public Const BookName As String = "eFact_TotalesPago"
 
     Public Sub New()
-        TotalesDAL = New CLS_TotalesDAL() With {.ConnectionString = ConnectionString}
+        TotalesDAL = New CLS_TotalesDAL()
     End Sub
 
     Public Function GetBookStructure(AssemblyName As String) As Lorvavex.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_BookStructure
@@ -240,7 +247,6 @@ Public Class CLS_TotalesPagoBAL
     Try
       ' Only a positive Id updates; zero and negative Ids are inserted. The result is whatever the
       ' data layer call returns.
-      TotalesDAL.ConnectionString = ConnectionString
       If TotalesInfo.Id > 0 Then
         Return TotalesDAL.Update(TotalesInfo)
       Else
@@ -254,7 +260,6 @@ Public Class CLS_TotalesPagoBAL
 
   Public Function GetEntityObject(Id As Long) As CLS_TotalesPagoInfo
     Try
-      TotalesDAL.ConnectionString = ConnectionString
       Return TotalesDAL.GetEntityObject(Id)
     Catch ex As Exception
       Throw New Exception(String.Format("GetEntityObject: {0}", ex.Message))
@@ -263,7 +268,6 @@ Public Class CLS_TotalesPagoBAL
 
   Public Function GetEntityObjectByOperationId(OperationId As Long) As CLS_TotalesPagoInfo
     Try
-      TotalesDAL.ConnectionString = ConnectionString
       Return TotalesDAL.GetEntityObjectByOperationId(OperationId)
     Catch ex As Exception
       Throw New Exception(String.Format("GetEntityObjectByOperationId: {0}", ex.Message))
@@ -272,7 +276,6 @@ Public Class CLS_TotalesPagoBAL
 
   Public Function GetEntityObjects() As List(Of CLS_TotalesPagoInfo)
     Try
-      TotalesDAL.ConnectionString = ConnectionString
       Return TotalesDAL.GetEntityObjects()
     Catch ex As Exception
       Throw New Exception(String.Format("GetEntityObjects: {0}", ex.Message))
