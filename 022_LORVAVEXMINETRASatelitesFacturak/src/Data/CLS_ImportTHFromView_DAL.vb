@@ -97,7 +97,7 @@ Namespace Data
                     da.Fill(lResults)
                 End Using
 
-                If lResults IsNot Nothing AndAlso lResults.Rows.Count > 0 Then Return lResults
+                If lResults.Rows.Count > 0 Then Return lResults
                 Return Nothing
             Catch ex As System.Exception
                 Dim lError As String = String.Format("GetEntityObjectsByFechasSQLSERVER.GetEntityObjectsByFechas: {0}", ex.Message)
