@@ -350,8 +350,8 @@ Namespace BusinessLayer.Complementos
                             End If
                             newBk.HeaderTable.Rows.Add(row)
                         Next
-                        ' Each posted entry is logged, and the result keeps the number of the last one
-                        ' posted.
+                        ' Each posted entry is logged, and the result keeps the number of the last
+                        ' one posted.
                         PolizaNo = contabiliza.ContabilizaPagoCxC(cveCtaContable, CDbl(pg.Monto), pg.MonedaP, pg.CuentaPago, CDate(pg.FechaPago), newBk, EsCancelacion, fechaTimbrado)
                         If PolizaNo > 0 Then
                             Dim b1 As New CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
