@@ -246,12 +246,13 @@ Partial Public Class CLS_ComprobanteDAO
             Next
             ' Returns Nothing when no book has any OperationBookId, since the cursor would then
             ' create no #FE_Operation for the later selects to join.
-            If String.IsNullOrEmpty(dtBookUnionTop) Then Return Nothing
             If Not String.IsNullOrEmpty(dtBookUnionTop) Then
                 Dim dte As DataTable = SqlHelper.ExecuteDatatable(dtBookUnionTop, ConnectionString)
                 If dte Is Nothing OrElse dte.Rows.Count <= 0 Then
                     Return Nothing
                 End If
+            Else
+                Return Nothing
             End If
 
             ' Mes and Anio are integers, so concatenating them straight into the month filter
