@@ -246,7 +246,6 @@ Partial Public Class CLS_ComprobanteDAO
                     OperationBookIdFilter = String.Format(" {0} union select OperationBookId from {1} where operationbookid is not null group by OperationBookId ", OperationBookIdFilter, TableName)
                 End If
             Next
-            If String.IsNullOrEmpty(OperationBookIdTopFilter) Then Return Nothing
             If Not String.IsNullOrEmpty(OperationBookIdTopFilter) Then
                 ' When no book holds any non-null OperationBookId, the cursor would create no
                 ' #FE_Operation and the joins would fail. In that case the method returns
@@ -255,6 +254,8 @@ Partial Public Class CLS_ComprobanteDAO
                 If dtTest Is Nothing OrElse Not dtTest.Rows.Count > 0 Then
                     Return Nothing
                 End If
+            Else
+                Return Nothing
             End If
             ' The month and year filter is applied to the operation rows copied into
             ' #FE_Operation, not to the invoice book itself.
