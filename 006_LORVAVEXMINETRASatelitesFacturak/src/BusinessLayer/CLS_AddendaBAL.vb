@@ -507,8 +507,7 @@ Namespace BusinessLayer
 
                 'Obtener los datos de la tabla de configuracion de addenda
                 If AddendaInfo.AddendaBookId > 0 Then
-                    Dim AddendaBAL As New CLS_AddendaBAL With {.ConnectionString = Me.ConnectionString}
-                    Dim AddendaDocId As Integer = AddendaBAL.GetAddendaDocumentId(AddendaInfo.AddendaBookId, OperacionInfo.Id, OperacionInfo.BookId)
+                    Dim AddendaDocId As Integer = GetAddendaDocumentId(AddendaInfo.AddendaBookId, OperacionInfo.Id, OperacionInfo.BookId)
                     If AddendaDocId > 0 Then
                         'Obtener la tabla de encabezado
                         strSQL = CPEDal.GetHeaderTableName(AddendaInfo.AddendaBookId)
