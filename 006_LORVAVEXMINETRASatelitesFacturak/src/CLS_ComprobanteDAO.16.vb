@@ -19,9 +19,8 @@ Partial Public Class CLS_ComprobanteDAO
     Public Function CheckFieldsEx(ByVal BookName As String, ByVal TemplateId As Integer) As Integer
         Dim iResult As Integer
         ' The letter after the template's last used letter is worked out once, before any insert
-        ' in this call. The fixed letters assigned
-        ' below (B, C, D, P, Q, R, S, AA, AB, AH to AN) do not move it. Only the
-        ' ExtraNumericoDET6..10 inserts advance it.
+        ' in this call. The fixed letters assigned below (B, C, D, P, Q, R, S, AA, AB, AH to AN)
+        ' do not move it. Only the ExtraNumericoDET6..10 inserts advance it.
         Dim oLastLetter As String = LORVAVEX.PROCNASA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(New CLS_Template().GetLastLetter(TemplateId))
 
         Dim sScript As String
