@@ -29,9 +29,8 @@ Partial Public Class CLS_ComprobanteDAO
 
     Dim x As New LORVAVEX.MINETRA.CoreFoundation.eBook.DataLayer.CLS_Template
     ' The letter after the template's last used letter is worked out once, before any insert
-    ' below. Only
-    ' ExtraNumericoDET6 to ExtraNumericoDET10 take their letters from it. Every other numeric
-    ' field gets a fixed letter.
+    ' below. Only ExtraNumericoDET6 to ExtraNumericoDET10 take their letters from it. Every
+    ' other numeric field gets a fixed letter.
     Dim letra As String = LORVAVEX.PROCNASA.BusinessLayer.CLS_AlphaNumericCodes.GetNextLetter(x.GetLastLetter(TemplateId))
 
     '--------------------------------------------------------
