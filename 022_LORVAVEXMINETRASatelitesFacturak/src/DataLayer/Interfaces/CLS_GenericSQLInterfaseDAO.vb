@@ -216,6 +216,7 @@ Namespace DataLayer.Interfaces
                         End If
 
                         Dim SerieBAL As New CLS_SerieBAL
+                        SerieBAL.ConnectionString = IIf(Not String.IsNullOrWhiteSpace(ConnString), ConnString, FacturakConnectionString)
                         Dim SerieInfoObj As CLS_SerieInfo = SerieBAL.GetSeriesBySerie(Serie)
 
                         If SerieInfoObj IsNot Nothing Then
