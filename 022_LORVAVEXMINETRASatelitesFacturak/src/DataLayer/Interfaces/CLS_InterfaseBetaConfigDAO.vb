@@ -41,7 +41,7 @@ Namespace DataLayer.Interfaces
                 ' The book is expected to hold a single settings row.
                 Dim query As String = String.Format("select top 1 * from {0} where (num_doc>0);", strEbTable)
                 Dim dtData As DataTable = PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(query, ConnectionString)
-                If dtData IsNot Nothing And dtData.Rows.Count > 0 Then
+                If dtData IsNot Nothing AndAlso dtData.Rows.Count > 0 Then
                     Dim dr As DataRow = dtData.Rows(0)
 
                     oInterfaseConfig = New CLS_InterfaseBetaConfigInfo()
