@@ -55,9 +55,9 @@ Namespace DataLayer.Interfaces
                 strSQL.AppendFormat("left join {0} s on a.EmisorRFC = s.RFC ", _eSupplier)
 
                 ' Dates are written as yyyy-MM-dd, so the literal does not depend on the current
-                ' culture. BETWEEN includes both ends, and only rows with num_doc > 0 are
+                ' culture. The range includes both end dates in full, and only rows with num_doc > 0 are
                 ' returned.
-                strSQL.AppendFormat("where (a.num_doc>0) and (a.[FHA_ALTA] between '{0}' and '{1}')", FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.ToString("yyyy-MM-dd"))
+                strSQL.AppendFormat("where (a.num_doc>0) and (a.[FHA_ALTA] >= '{0}' and a.[FHA_ALTA] < '{1}')", FechaInicial.ToString("yyyy-MM-dd"), FechaFinal.Date.AddDays(1).ToString("yyyy-MM-dd"))
 
                 Dim _sql As String = strSQL.ToString
 
