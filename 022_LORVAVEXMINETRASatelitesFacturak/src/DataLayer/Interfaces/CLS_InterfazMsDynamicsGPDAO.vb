@@ -69,6 +69,10 @@ Public Class CLS_InterfazMsDynamicsGPDAO
                 CONFIG.DbSystem = TemporalDB.Trim
             End Try
         Else
+            CONFIG.Server = TemporalServer.Trim
+            CONFIG.Username = TemporalUser.Trim
+            CONFIG.PassConnectionString = TemporalPass.Trim
+            CONFIG.DbSystem = TemporalDB.Trim
             Throw New Exception($"Error al conectar en Servidor Destino.")
         End If
 
@@ -112,6 +116,10 @@ Public Class CLS_InterfazMsDynamicsGPDAO
                 CONFIG.DbSystem = TemporalDB.Trim
             End Try
         Else
+            CONFIG.Server = TemporalServer.Trim
+            CONFIG.Username = TemporalUser.Trim
+            CONFIG.PassConnectionString = TemporalPass.Trim
+            CONFIG.DbSystem = TemporalDB.Trim
             Throw New Exception($"Error al conectar en Servidor Destino.")
         End If
 
