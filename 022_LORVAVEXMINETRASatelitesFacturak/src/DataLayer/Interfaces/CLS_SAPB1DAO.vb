@@ -87,7 +87,7 @@ Namespace DataLayer.Interfaces
                 Dim MarcaDeTiempoFolio As Object = SqlHelper.ExecuteScalar(selectSQLString, Me.InterfaseConnString)
 
                 'Cargar facturas del ERP.
-                selectSQLString = String.Format("Select Enc.*, Serie.SeriesName, FormaPago.PymntGroup, Contactos.E_MailL from oinv Enc left outer join nnm1 Serie on (Enc.Series = Serie.Series) left outer join octg FormaPago on (Enc.GroupNum = FormaPago.GroupNum) left outer join ocpr Contactos on (Enc.cntctcode = Contactos.cntctcode) {0}", IIf(MarcaDeTiempoFolio IsNot Nothing AndAlso Not IsDBNull(MarcaDeTiempoFolio) AndAlso IsNumeric(MarcaDeTiempoFolio), String.Format(" where Enc.docentry > {0}", MarcaDeTiempoFolio), ""))
+                selectSQLString = String.Format("Select Enc.*, Serie.SeriesName, FormaPago.PymntGroup, Contactos.E_MailL from oinv Enc left outer join nnm1 Serie on (Enc.Series = Serie.Series) left outer join octg FormaPago on (Enc.GroupNum = FormaPago.GroupNum) left outer join ocpr Contactos on (Enc.cntctcode = Contactos.cntctcode) {0} order by Enc.docentry", IIf(MarcaDeTiempoFolio IsNot Nothing AndAlso Not IsDBNull(MarcaDeTiempoFolio) AndAlso IsNumeric(MarcaDeTiempoFolio), String.Format(" where Enc.docentry > {0}", MarcaDeTiempoFolio), ""))
                 ' When no F row is staged yet, MAX yields NULL, the where clause is left out and
                 ' every ERP invoice is read.
                 Dim docs = SqlHelper.ExecuteDatatable(selectSQLString, SAPConnectionString)
@@ -98,6 +98,7 @@ Namespace DataLayer.Interfaces
 
                     'Ciclo para insertar cada factura en la interfase
                     For Each per As DataRow In docs.Rows
+                        Dim idCFD As Integer = 0
                         Try
                             Dim SQLString As New StringBuilder("")
 
@@ -116,7 +117,7 @@ Namespace DataLayer.Interfaces
                                 .Append(String.Format("'{0}','{1}','{2}',", SqlText(per.Item("PYMNTGROUP").ToString.Trim), SqlText(per.Item("PEYMETHOD")), SqlText(Mid(per.Item("COMMENTS").ToString.Trim, 1, 50))))
                                 ' Only MXP is mapped, to MXN. Every other currency is stored as an
                                 ' empty string.
-                                .Append(String.Format("'{0}','{1}','{2}',", IIf(per.Item("DOCCUR").ToString.Trim = "MXP", "MXN", ""), per.Item("DOCRATE"), per.Item("DOCNUM")))
+                                .Append(String.Format("'{0}','{1}','{2}',", IIf(per.Item("DOCCUR").ToString.Trim = "MXP", "MXN", ""), per.Item("DOCRATE"), per.Item("DOCENTRY")))
                                 .Append(String.Format("'{0}','{1}','{2}',", 0, 0, SqlText(per.Item("CARDCODE"))))
                                 .Append(String.Format("'{0}','{1}','{2}',", SqlText(per.Item("LICTRADNUM")), SqlText(per.Item("CARDNAME").ToString.Trim), SqlText(per.Item("CARDNAME"))))
                                 .Append(String.Format("'{0}',", SqlText(per.Item("ADDRESS").ToString.Trim)))
@@ -147,7 +148,7 @@ Namespace DataLayer.Interfaces
                             ' Header, lines and the header update run as separate calls with no
                             ' transaction in this method. A failure after this point leaves the
                             ' header staged without all of its lines.
-                            Dim idCFD As Integer = SqlHelper.ExecuteScalar(SQLString.ToString, InterfaseConnString)
+                            idCFD = SqlHelper.ExecuteScalar(SQLString.ToString, InterfaseConnString)
 
                             'Busca los detalles de la factura
                             selectSQLString = String.Format("select * from inv1 where DOCENTRY = {0}", per.Item("DOCENTRY"))
@@ -203,9 +204,14 @@ Namespace DataLayer.Interfaces
                             End If
 
                         Catch ex As Exception
-                            ' A failing document is logged and the loop moves on to the next one.
-                            ' Only failures outside the loop reach the outer handler.
+                            ' A failing document is logged, its partial rows are removed and the
+                            ' loop stops, so it is read again on the next run. Failures outside
+                            ' the loop reach the outer handler.
                             MOD_Interfase.SetNewMensaje(String.Format("Error en importación: {0}", ex.Message))
+                            If idCFD > 0 Then
+                                SqlHelper.ExecuteScalar(String.Format("delete from FacturaDetalle where IDEncabezado = {0}; delete from FacturaEncabezado where id = {0};", idCFD), InterfaseConnString)
+                            End If
+                            Exit For
                         End Try
                     Next
                 End If
@@ -229,7 +235,7 @@ Namespace DataLayer.Interfaces
                 Dim MarcaDeTiempoFolio As Object = SqlHelper.ExecuteScalar(selectSQLString, Me.InterfaseConnString)
 
                 'Cargar facturas del ERP.
-                selectSQLString = String.Format("Select Enc.*, Serie.SeriesName, FormaPago.PymntGroup from orin Enc left outer join nnm1 Serie on (Enc.Series = Serie.Series) left outer join octg FormaPago on (Enc.GroupNum = FormaPago.GroupNum) {0}", IIf(MarcaDeTiempoFolio IsNot Nothing AndAlso Not IsDBNull(MarcaDeTiempoFolio) AndAlso IsNumeric(MarcaDeTiempoFolio), String.Format(" where Enc.docentry > {0}", MarcaDeTiempoFolio), ""))
+                selectSQLString = String.Format("Select Enc.*, Serie.SeriesName, FormaPago.PymntGroup from orin Enc left outer join nnm1 Serie on (Enc.Series = Serie.Series) left outer join octg FormaPago on (Enc.GroupNum = FormaPago.GroupNum) {0} order by Enc.docentry", IIf(MarcaDeTiempoFolio IsNot Nothing AndAlso Not IsDBNull(MarcaDeTiempoFolio) AndAlso IsNumeric(MarcaDeTiempoFolio), String.Format(" where Enc.docentry > {0}", MarcaDeTiempoFolio), ""))
                 Dim docs = SqlHelper.ExecuteDatatable(selectSQLString, SAPConnectionString)
 
 
@@ -238,8 +244,8 @@ Namespace DataLayer.Interfaces
 
                     'Ciclo para insertar cada factura en la interfase
                     For Each per As DataRow In docs.Rows
-                        ' Same per-document handling as for invoices: a failure is logged and the
-                        ' next credit note is still imported.
+                        ' Same per-document handling as for invoices.
+                        Dim idCFD As Integer = 0
                         Try
                             Dim SQLString As New StringBuilder("")
 
@@ -252,7 +258,7 @@ Namespace DataLayer.Interfaces
                                 .Append(String.Format("'{0}','{1}','{2}',", "CR", 0, SqlText(per.Item("SERIESNAME"))))
                                 .Append(String.Format("'{0}','{1}','{2}',", 1, Format(per.Item("DOCDATE"), "MM/dd/yyyy"), "PAGO EN UNA SOLA EXHIBICIÓN"))
                                 .Append(String.Format("'{0}','{1}','{2}',", SqlText(per.Item("PYMNTGROUP").ToString.Trim), SqlText(per.Item("PEYMETHOD")), SqlText(Mid(per.Item("COMMENTS").ToString.Trim, 1, 50))))
-                                .Append(String.Format("'{0}','{1}','{2}',", IIf(per.Item("DOCCUR").ToString.Trim = "MXP", "MXN", ""), per.Item("DOCRATE"), per.Item("DOCNUM")))
+                                .Append(String.Format("'{0}','{1}','{2}',", IIf(per.Item("DOCCUR").ToString.Trim = "MXP", "MXN", ""), per.Item("DOCRATE"), per.Item("DOCENTRY")))
                                 .Append(String.Format("'{0}','{1}','{2}',", 0, 0, SqlText(per.Item("CARDCODE"))))
                                 .Append(String.Format("'{0}','{1}','{2}',", SqlText(per.Item("LICTRADNUM")), SqlText(per.Item("CARDNAME")), SqlText(per.Item("CARDNAME"))))
                                 .Append(String.Format("'{0}',", SqlText(per.Item("ADDRESS"))))
@@ -274,7 +280,7 @@ Namespace DataLayer.Interfaces
                                 .Append(");")
                                 .AppendLine("SELECT @@identity as Id;")
                             End With
-                            Dim idCFD As Integer = SqlHelper.ExecuteScalar(SQLString.ToString, InterfaseConnString)
+                            idCFD = SqlHelper.ExecuteScalar(SQLString.ToString, InterfaseConnString)
 
                             'Busca los detalles de la factura
                             selectSQLString = String.Format("select * from rin1 where DOCENTRY = {0}", per.Item("DOCENTRY"))
@@ -323,6 +329,10 @@ Namespace DataLayer.Interfaces
 
                         Catch ex As Exception
                             MOD_Interfase.SetNewMensaje(String.Format("Error en importación: {0}", ex.Message))
+                            If idCFD > 0 Then
+                                SqlHelper.ExecuteScalar(String.Format("delete from FacturaDetalle where IDEncabezado = {0}; delete from FacturaEncabezado where id = {0};", idCFD), InterfaseConnString)
+                            End If
+                            Exit For
                         End Try
                     Next
                 End If
