@@ -319,9 +319,9 @@ Public Class CLS_VelrazoDAO
                         ' "1234.50", which gives 1234.5.
                         mValue = mValue.Replace(",", "")
                     End If
-                    If IsNumeric(Val(mValue)) Then
+                    If String.IsNullOrWhiteSpace(mValue) OrElse IsNumeric(mValue) Then
                         ' Val reads only the leading numeric part, with "." as the decimal point
-                        ' in any culture. It gives 0 when there is none, so blank or text fields
+                        ' in any culture. It gives 0 when there is none, so blank fields
                         ' import as 0.
                         Return CDec(Val(mValue.ToString().Trim))
                     Else
