@@ -198,10 +198,10 @@ Partial Public Class CLS_XMLAlleTixDAO
                                                                 If System.IO.File.Exists(FullName) Then
                                                                     System.IO.File.Delete(FullName)
                                                                 End If
-                                                                ' Moved before Insert; once moved, later runs no
+                                                                ' Inserted before the move; once moved, later runs no
                                                                 ' longer see this file.
-                                                                System.IO.File.Move(oFile, String.Format("{0}{1}", mod_path_(FileToSendTo), xFile.Name))
                                                                 Insert(SqlNewOperation)
+                                                                System.IO.File.Move(oFile, String.Format("{0}{1}", mod_path_(FileToSendTo), xFile.Name))
                                                             End With
 
                                                         End If
@@ -246,7 +246,7 @@ Partial Public Class CLS_XMLAlleTixDAO
     Public Sub ImportDocumentsEx()
 
         Dim FileToSendTo As String = ""
-        Dim myFiles As String() = Directory.GetFiles(gSystemConfig.InputDirectory)
+        Dim myFiles As String() = Nothing
         Dim SucursalInfo As String = String.Empty
         Dim SerieInfo As String = String.Empty
         Dim xDocumento As New DataSet
@@ -414,10 +414,12 @@ Partial Public Class CLS_XMLAlleTixDAO
 
                                                             SqlNewOperation.NumCtaPago = IIf(SqlNewOperation.NumCtaPago.Trim <> String.Empty, SqlNewOperation.NumCtaPago.Trim, "NO IDENTIFICADO")
 
+                                                            ApplyFacturaExentoIncluidoProrateo(SqlNewOperation)
+
                                                             ' Sums only the lines kept in Detalle, using the net
-                                                            ' Importe and IvaImporte set by ExcluirDeCfdEx. It
-                                                            ' must stay after the detail loop and before the
-                                                            ' total.
+                                                            ' Importe and IvaImporte set by ExcluirDeCfdEx and the
+                                                            ' proration. It must stay after the detail loop and
+                                                            ' before the total.
                                                             For Each DetalleInfo As CLS_OperacionDetalleInfo In .Detalle
                                                                 SqlNewOperation.Subtotal += DetalleInfo.Importe
                                                                 SqlNewOperation.TotalIva += DetalleInfo.IvaImporte
@@ -458,8 +460,8 @@ Partial Public Class CLS_XMLAlleTixDAO
                                                             If System.IO.File.Exists(FullName) Then
                                                                 System.IO.File.Delete(FullName)
                                                             End If
-                                                            System.IO.File.Move(oFile, String.Format("{0}{1}", mod_path_(FileToSendTo), xFile.Name))
                                                             Insert(SqlNewOperation)
+                                                            System.IO.File.Move(oFile, String.Format("{0}{1}", mod_path_(FileToSendTo), xFile.Name))
                                                         End With
                                                     End If
                                                 End If
