@@ -245,6 +245,7 @@ Public Class CLS_gComercioExteriorDAO
             }
 
             m_OperationHeaderTable = Maestra.GetHeaderTableName(m_BookName)
+            If String.IsNullOrEmpty(m_OperationHeaderTable) Then Return Nothing
 
 
             ' Only rows with num_doc > 0 are read, which also guarantees the non-null NUM_DOC that
@@ -349,20 +350,20 @@ Public Class CLS_gComercioExteriorDAO
 
         retObj.Emisor.Domicilio = New CLS_Domicilio
 
-        retObj.Emisor.Domicilio.Calle = IIf(IsDBNull(row("CalleEmisor")) = False, row("CalleEmisor").ToString, "")
-        retObj.Emisor.Domicilio.NumeroExterior = IIf(IsDBNull(row("NumeroExteriorEmisor")) = False, row("NumeroExteriorEmisor").ToString, "")
-        retObj.Emisor.Domicilio.NumeroInterior = IIf(IsDBNull(row("NumeroInteriorEmisor")) = False, row("NumeroInteriorEmisor").ToString, "")
-        retObj.Emisor.Domicilio.Colonia = IIf(IsDBNull(row("ColoniaEmisor")) = False, row("ColoniaEmisor").ToString, "")
-        retObj.Emisor.Domicilio.Localidad = IIf(IsDBNull(row("LocalidadEmisor")) = False, row("LocalidadEmisor").ToString, "")
-        retObj.Emisor.Domicilio.Referencia = IIf(IsDBNull(row("ReferenciaEmisor")) = False, row("ReferenciaEmisor").ToString, "")
-        retObj.Emisor.Domicilio.Municipio = IIf(IsDBNull(row("MunicipioEmisor")) = False, row("MunicipioEmisor").ToString, "")
-        retObj.Emisor.Domicilio.Estado = IIf(IsDBNull(row("EstadoEmisor")) = False, row("EstadoEmisor").ToString, "")
-        retObj.Emisor.Domicilio.Pais = IIf(IsDBNull(row("PaisEmisor")) = False, row("PaisEmisor").ToString, "")
-        retObj.Emisor.Domicilio.CodigoPostal = IIf(IsDBNull(row("CodigoPostalEmisor")) = False, row("CodigoPostalEmisor").ToString, "")
+        retObj.Emisor.Domicilio.Calle = IIf(IsDBNull(row("EmisorCalle")) = False, row("EmisorCalle").ToString, "")
+        retObj.Emisor.Domicilio.NumeroExterior = IIf(IsDBNull(row("EmisorNumeroExterior")) = False, row("EmisorNumeroExterior").ToString, "")
+        retObj.Emisor.Domicilio.NumeroInterior = IIf(IsDBNull(row("EmisorNumeroInterior")) = False, row("EmisorNumeroInterior").ToString, "")
+        retObj.Emisor.Domicilio.Colonia = IIf(IsDBNull(row("EmisorColonia")) = False, row("EmisorColonia").ToString, "")
+        retObj.Emisor.Domicilio.Localidad = IIf(IsDBNull(row("EmisorLocalidad")) = False, row("EmisorLocalidad").ToString, "")
+        retObj.Emisor.Domicilio.Referencia = IIf(IsDBNull(row("EmisorReferencia")) = False, row("EmisorReferencia").ToString, "")
+        retObj.Emisor.Domicilio.Municipio = IIf(IsDBNull(row("EmisorMunicipio")) = False, row("EmisorMunicipio").ToString, "")
+        retObj.Emisor.Domicilio.Estado = IIf(IsDBNull(row("EmisorEstado")) = False, row("EmisorEstado").ToString, "")
+        retObj.Emisor.Domicilio.Pais = IIf(IsDBNull(row("EmisorPais")) = False, row("EmisorPais").ToString, "")
+        retObj.Emisor.Domicilio.CodigoPostal = IIf(IsDBNull(row("EmisorCodigoPostal")) = False, row("EmisorCodigoPostal").ToString, "")
 
         retObj.Propietario = New CLS_Propietario
         retObj.Propietario.NumRegIdTrib = IIf(IsDBNull(row("PropietarioNumRegIdTrib")) = False, row("PropietarioNumRegIdTrib"), "")
-        retObj.Propietario.ResidenciaFiscal = IIf(IsDBNull(row("ResidenciaFiscal")) = False, row("ResidenciaFiscal"), "")
+        retObj.Propietario.ResidenciaFiscal = IIf(IsDBNull(row("PropietarioResidenciaFiscal")) = False, row("PropietarioResidenciaFiscal"), "")
 
         retObj.Receptor = New CLS_Receptor
         retObj.Receptor.Curp = IIf(IsDBNull(row("ReceptorCurp")) = False, row("ReceptorCurp").ToString, "")
@@ -370,35 +371,35 @@ Public Class CLS_gComercioExteriorDAO
 
         retObj.Receptor.Domicilio = New CLS_Domicilio
 
-        retObj.Receptor.Domicilio.Calle = IIf(IsDBNull(row("CalleReceptor")) = False, row("CalleReceptor").ToString, "")
-        retObj.Receptor.Domicilio.NumeroExterior = IIf(IsDBNull(row("NumeroExteriorReceptor")) = False, row("NumeroExteriorReceptor").ToString, "")
-        retObj.Receptor.Domicilio.NumeroInterior = IIf(IsDBNull(row("NumeroInteriorReceptor")) = False, row("NumeroInteriorReceptor").ToString, "")
-        retObj.Receptor.Domicilio.Colonia = IIf(IsDBNull(row("ColoniaReceptor")) = False, row("ColoniaReceptor").ToString, "")
-        retObj.Receptor.Domicilio.Localidad = IIf(IsDBNull(row("LocalidadReceptor")) = False, row("LocalidadReceptor").ToString, "")
-        retObj.Receptor.Domicilio.Referencia = IIf(IsDBNull(row("ReferenciaReceptor")) = False, row("ReferenciaReceptor").ToString, "")
-        retObj.Receptor.Domicilio.Municipio = IIf(IsDBNull(row("MunicipioReceptor")) = False, row("MunicipioReceptor").ToString, "")
-        retObj.Receptor.Domicilio.Estado = IIf(IsDBNull(row("EstadoReceptor")) = False, row("EstadoReceptor").ToString, "")
-        retObj.Receptor.Domicilio.Pais = IIf(IsDBNull(row("PaisReceptor")) = False, row("PaisReceptor").ToString, "")
-        retObj.Receptor.Domicilio.CodigoPostal = IIf(IsDBNull(row("CodigoPostalReceptor")) = False, row("CodigoPostalReceptor").ToString, "")
+        retObj.Receptor.Domicilio.Calle = IIf(IsDBNull(row("ReceptorCalle")) = False, row("ReceptorCalle").ToString, "")
+        retObj.Receptor.Domicilio.NumeroExterior = IIf(IsDBNull(row("ReceptorNumeroExterior")) = False, row("ReceptorNumeroExterior").ToString, "")
+        retObj.Receptor.Domicilio.NumeroInterior = IIf(IsDBNull(row("ReceptorNumeroInterior")) = False, row("ReceptorNumeroInterior").ToString, "")
+        retObj.Receptor.Domicilio.Colonia = IIf(IsDBNull(row("ReceptorColonia")) = False, row("ReceptorColonia").ToString, "")
+        retObj.Receptor.Domicilio.Localidad = IIf(IsDBNull(row("ReceptorLocalidad")) = False, row("ReceptorLocalidad").ToString, "")
+        retObj.Receptor.Domicilio.Referencia = IIf(IsDBNull(row("ReceptorReferencia")) = False, row("ReceptorReferencia").ToString, "")
+        retObj.Receptor.Domicilio.Municipio = IIf(IsDBNull(row("ReceptorMunicipio")) = False, row("ReceptorMunicipio").ToString, "")
+        retObj.Receptor.Domicilio.Estado = IIf(IsDBNull(row("ReceptorEstado")) = False, row("ReceptorEstado").ToString, "")
+        retObj.Receptor.Domicilio.Pais = IIf(IsDBNull(row("ReceptorPais")) = False, row("ReceptorPais").ToString, "")
+        retObj.Receptor.Domicilio.CodigoPostal = IIf(IsDBNull(row("ReceptorCodigoPostal")) = False, row("ReceptorCodigoPostal").ToString, "")
 
 
         retObj.Destinatario = New CLS_Destinatario
         retObj.Destinatario.NumRegIdTrib = IIf(IsDBNull(row("DestinatarioNumRegIdTrib")) = False, row("DestinatarioNumRegIdTrib").ToString, "")
-        retObj.Destinatario.Rfc = IIf(IsDBNull(row("Rfc")) = False, row("Rfc").ToString, "")
+        retObj.Destinatario.Rfc = IIf(IsDBNull(row("DestinatarioRfc")) = False, row("DestinatarioRfc").ToString, "")
         retObj.Destinatario.Curp = IIf(IsDBNull(row("DestinatarioCurp")) = False, row("DestinatarioCurp").ToString, "")
-        retObj.Destinatario.Nombre = IIf(IsDBNull(row("Nombre")) = False, row("Nombre").ToString, "")
+        retObj.Destinatario.Nombre = IIf(IsDBNull(row("DestinatarioNombre")) = False, row("DestinatarioNombre").ToString, "")
 
         retObj.Destinatario.Domicilio = New CLS_Domicilio
-        retObj.Destinatario.Domicilio.Calle = IIf(IsDBNull(row("Calle")) = False, row("Calle").ToString, "")
-        retObj.Destinatario.Domicilio.NumeroExterior = IIf(IsDBNull(row("NumeroExterior")) = False, row("NumeroExterior").ToString, "")
-        retObj.Destinatario.Domicilio.NumeroInterior = IIf(IsDBNull(row("NumeroInterior")) = False, row("NumeroInterior").ToString, "")
-        retObj.Destinatario.Domicilio.Colonia = IIf(IsDBNull(row("Colonia")) = False, row("Colonia").ToString, "")
-        retObj.Destinatario.Domicilio.Localidad = IIf(IsDBNull(row("Localidad")) = False, row("Localidad").ToString, "")
-        retObj.Destinatario.Domicilio.Referencia = IIf(IsDBNull(row("Referencia")) = False, row("Referencia").ToString, "")
-        retObj.Destinatario.Domicilio.Municipio = IIf(IsDBNull(row("Municipio")) = False, row("Municipio").ToString, "")
-        retObj.Destinatario.Domicilio.Estado = IIf(IsDBNull(row("Estado")) = False, row("Estado").ToString, "")
-        retObj.Destinatario.Domicilio.Pais = IIf(IsDBNull(row("Pais")) = False, row("Pais").ToString, "")
-        retObj.Destinatario.Domicilio.CodigoPostal = IIf(IsDBNull(row("CodigoPostal")) = False, row("CodigoPostal").ToString, "")
+        retObj.Destinatario.Domicilio.Calle = IIf(IsDBNull(row("DestinatarioCalle")) = False, row("DestinatarioCalle").ToString, "")
+        retObj.Destinatario.Domicilio.NumeroExterior = IIf(IsDBNull(row("DestinatarioNumeroExterior")) = False, row("DestinatarioNumeroExterior").ToString, "")
+        retObj.Destinatario.Domicilio.NumeroInterior = IIf(IsDBNull(row("DestinatarioNumeroInterior")) = False, row("DestinatarioNumeroInterior").ToString, "")
+        retObj.Destinatario.Domicilio.Colonia = IIf(IsDBNull(row("DestinatarioColonia")) = False, row("DestinatarioColonia").ToString, "")
+        retObj.Destinatario.Domicilio.Localidad = IIf(IsDBNull(row("DestinatarioLocalidad")) = False, row("DestinatarioLocalidad").ToString, "")
+        retObj.Destinatario.Domicilio.Referencia = IIf(IsDBNull(row("DestinatarioReferencia")) = False, row("DestinatarioReferencia").ToString, "")
+        retObj.Destinatario.Domicilio.Municipio = IIf(IsDBNull(row("DestinatarioMunicipio")) = False, row("DestinatarioMunicipio").ToString, "")
+        retObj.Destinatario.Domicilio.Estado = IIf(IsDBNull(row("DestinatarioEstado")) = False, row("DestinatarioEstado").ToString, "")
+        retObj.Destinatario.Domicilio.Pais = IIf(IsDBNull(row("DestinatarioPais")) = False, row("DestinatarioPais").ToString, "")
+        retObj.Destinatario.Domicilio.CodigoPostal = IIf(IsDBNull(row("DestinatarioCodigoPostal")) = False, row("DestinatarioCodigoPostal").ToString, "")
 
         retObj.Mercancias = New List(Of CLS_Mercancia)
         ' "0" means no NoIdentificacion filter, so every good whose OperacionId equals this
@@ -434,8 +435,8 @@ Public Class CLS_gComercioExteriorDAO
                     LFV.Add(New CLS_FieldValues("NumeroExportadorConfiable", .NumeroExportadorConfiable, FieldType.STRING))
                     LFV.Add(New CLS_FieldValues("Incoterm", .Incoterm, FieldType.STRING))
                     LFV.Add(New CLS_FieldValues("MotivoTraslado", .MotivoTraslado, FieldType.STRING))
-                    LFV.Add(New CLS_FieldValues("CertificadoOrigen", CStr(.CertificadoOrigen.Value), FieldType.INTEGER))
-                    LFV.Add(New CLS_FieldValues("Subdivision", CStr(.Subdivision.Value), FieldType.INTEGER))
+                    If .CertificadoOrigen.HasValue Then LFV.Add(New CLS_FieldValues("CertificadoOrigen", CStr(.CertificadoOrigen.Value), FieldType.INTEGER))
+                    If .Subdivision.HasValue Then LFV.Add(New CLS_FieldValues("Subdivision", CStr(.Subdivision.Value), FieldType.INTEGER))
                     LFV.Add(New CLS_FieldValues("TipoCambioUSD", CStr(.TipoCambioUSD), FieldType.INTEGER))
                     LFV.Add(New CLS_FieldValues("TotalUSD", CStr(.TotalUSD), FieldType.INTEGER))
                     LFV.Add(New CLS_FieldValues("Observaciones", .Observaciones, FieldType.STRING))
@@ -482,6 +483,8 @@ Public Class CLS_gComercioExteriorDAO
                     LFV.Add(New CLS_FieldValues("DestinatarioCodigoPostal", .Destinatario.Domicilio.CodigoPostal, FieldType.STRING))
 
                     LFV.Add(New CLS_FieldValues("OperacionId", CStr(.OperacionId), FieldType.INTEGER))
+                    LFV.Add(New CLS_FieldValues("OperacionBookId", CStr(.OperacionBookId), FieldType.INTEGER))
+                    LFV.Add(New CLS_FieldValues("OperacionGenericId", CStr(.OperacionGenericId), FieldType.INTEGER))
 
                     ' The resolved name only gates the insert. InsertinBook receives the book
                     ' name, not this table name. The name is empty when CONFIG is Nothing or
