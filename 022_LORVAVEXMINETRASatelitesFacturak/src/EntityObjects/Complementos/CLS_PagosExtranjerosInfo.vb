@@ -74,7 +74,7 @@ Public Class CLS_PagosExtranjerosInfo
     Public Class CLS_Beneficiario
         'EsBenefEfectDelCobro Beneficiario
         Public Class Fields
-            Public Const Rfc As String = "ffc"
+            Public Const Rfc As String = "rfc"
             Public Const Curp As String = "curp"
             Public Const NomDenRazSocB As String = "NomDenRazSocB"
             Public Const ConceptoPago As String = "ConceptoPago2"
