@@ -57,7 +57,7 @@ Namespace EntityObjects.cfdv3_3
                 Dim xws As XmlWriterSettings = New XmlWriterSettings()
                 ' This encoding sets the bytes in the memory stream and the encoding named in the
                 ' XML declaration. The StreamReader below decodes those bytes from a byte order
-                ' mark if one is present, and as UTF-8 otherwise.
+                ' mark if one is present, and in this same encoding otherwise.
                 xws.Encoding = encoding
                 Dim writer As XmlWriter = XmlWriter.Create(ms, xws)
                 ' XmlSerializer.Serialize flushes the writer when it finishes, so the stream holds
@@ -66,7 +66,7 @@ Namespace EntityObjects.cfdv3_3
                 ' Rewinding is required. The writer leaves the position at the end, and ReadToEnd
                 ' from there returns an empty string.
                 ms.Seek(0, SeekOrigin.Begin)
-                sr = New System.IO.StreamReader(ms)
+                sr = New System.IO.StreamReader(ms, encoding)
                 Return sr.ReadToEnd()
             Finally
                 If sr IsNot Nothing Then sr.Dispose()
@@ -152,9 +152,9 @@ Namespace EntityObjects.cfdv3_3
                 ' Serializing before the file is opened means a serialization error leaves an
                 ' existing file as it was.
                 Dim xml As String = Serialize(encoding)
-                ' The file bytes are always UTF-8, whatever encoding was passed. False overwrites
+                ' The file bytes are in the encoding that was passed. False overwrites
                 ' an existing file, and WriteLine appends a line break.
-                sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xml)
                 sw.Close()
             Finally
