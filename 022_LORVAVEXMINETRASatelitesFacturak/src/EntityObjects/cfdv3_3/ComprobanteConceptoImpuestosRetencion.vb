@@ -133,7 +133,7 @@ Namespace EntityObjects.cfdv3_3
                 ' Back to the start, since reading from the writer's end position returns an empty
                 ' string.
                 ms.Seek(0, SeekOrigin.Begin)
-                sr = New System.IO.StreamReader(ms)
+                sr = New System.IO.StreamReader(ms, encoding)
                 Return sr.ReadToEnd()
             Finally
                 If sr IsNot Nothing Then sr.Dispose()
@@ -223,9 +223,9 @@ Namespace EntityObjects.cfdv3_3
                 ' Done before the file is opened, so a serialization error leaves an existing file
                 ' untouched.
                 Dim xml As String = Serialize(encoding)
-                ' Always UTF-8 whatever encoding was passed. An existing file is replaced, and
+                ' Written in the encoding that was passed. An existing file is replaced, and
                 ' WriteLine adds a line break.
-                sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xml)
                 sw.Close()
             Finally
