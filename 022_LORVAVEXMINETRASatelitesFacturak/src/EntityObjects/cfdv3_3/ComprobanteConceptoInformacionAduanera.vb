@@ -73,8 +73,8 @@ Namespace EntityObjects.cfdv3_3
                 ' would give an empty string.
                 ms.Seek(0, SeekOrigin.Begin)
                 ' Detects UTF-8 or UTF-16 from a byte order mark. Without one, the bytes are read
-                ' as UTF-8.
-                sr = New System.IO.StreamReader(ms)
+                ' in the writing encoding.
+                sr = New System.IO.StreamReader(ms, encoding)
                 Return sr.ReadToEnd()
             Finally
                 If sr IsNot Nothing Then sr.Dispose()
@@ -163,9 +163,9 @@ Namespace EntityObjects.cfdv3_3
                 ' Serialized before the StreamWriter opens the file, so an exception here leaves
                 ' any existing file intact.
                 Dim xml As String = Serialize(encoding)
-                ' Writes UTF-8 regardless of the encoding argument and replaces an existing file.
+                ' Writes in the encoding argument and replaces an existing file.
                 ' WriteLine adds a trailing line break.
-                sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+                sw = New System.IO.StreamWriter(fileName, False, encoding)
                 sw.WriteLine(xml)
                 sw.Close()
             Finally
