@@ -239,7 +239,7 @@ Namespace EntityObjects.cfdv3_3
         Serializer.Serialize(writer, Me)
         ' Rewinding is needed, or ReadToEnd would return an empty string.
         ms.Seek(0, SeekOrigin.Begin)
-        sr = New System.IO.StreamReader(ms)
+        sr = New System.IO.StreamReader(ms, encoding)
         Return sr.ReadToEnd()
       Finally
         If sr IsNot Nothing Then sr.Dispose()
@@ -327,8 +327,8 @@ Namespace EntityObjects.cfdv3_3
       Try
         ' Serialized first, so a failure here happens before the file is created or overwritten.
         Dim xml As String = Serialize(encoding)
-        ' The file is always UTF-8 and is overwritten, not appended to.
-        sw = New System.IO.StreamWriter(fileName, False, System.Text.Encoding.UTF8)
+        ' The file is in the encoding that was passed and is overwritten, not appended to.
+        sw = New System.IO.StreamWriter(fileName, False, encoding)
         sw.WriteLine(xml)
         sw.Close()
       Finally
