@@ -93,7 +93,7 @@ Public Module MOD_Interfase
                         Dim row As DataRow = dtMENSAJES.NewRow()
                         row("ID") = 0
                         row("Proceso") = Mensaje
-                        row("archivo") = FileInfo.FileName
+                        row("archivo") = FileInfo.FileName.Trim
                         row("Fecha") = FileInfo.Fecha
                         ' All three flags start with the same Status value.
                         row("Guardado") = Status
@@ -175,7 +175,7 @@ Public Module MOD_Interfase
                     row = dtMENSAJES.NewRow()
                     row("ID") = 0
                     row("Proceso") = Mensaje
-                    row("archivo") = String.Format("{0} - {1}", GenericSQLOperationInfo.Serie.Serie, GenericSQLOperationInfo.NumeroControl)
+                    row("archivo") = String.Format("{0} - {1}", GenericSQLOperationInfo.Serie.Serie, GenericSQLOperationInfo.NumeroControl.Trim)
                     row("Fecha") = GenericSQLOperationInfo.FechaFactura
                     row("Rfc") = GenericSQLOperationInfo.RfcEmisor
                     row("Guardado") = Status
