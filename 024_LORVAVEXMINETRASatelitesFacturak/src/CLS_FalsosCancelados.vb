@@ -45,6 +45,10 @@ Public Class CLS_FalsosCancelados
             End If
 
             '!Validamos el año que ingreso el usuario
+            If yearsConfigured Is Nothing OrElse yearsConfigured.Count = 0 Then
+                MessageBox.Show("No hay años configurados", "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return
+            End If
             If (year <> Nothing AndAlso year < 2018) OrElse year > CInt(yearsConfigured(yearsConfigured.Count - 1)) Then
                 ' Reached when a nonzero year is below 2018 or above the last entry of
                 ' yearsConfigured. Year 0 skips the lower bound because 0 means all years.
@@ -309,9 +313,9 @@ Public Class CLS_FalsosCancelados
             SbSQL.AppendLine("INSERT INTO @AllYears SELECT DISTINCT CAST(SUBSTRING( REPLACE( des_bloq,'eFact_Cfds',''), 0,5) AS INT) AS YEARS")
             SbSQL.AppendLine("FROM dbconf_bloq")
             SbSQL.AppendLine("WHERE des_bloq LIKE 'eFact_Cfds%' AND estatus = 'A' AND des_bloq <> 'eFact_Cfds'")
-            ' There is no ORDER BY, so the "last configured year" used as the upper bound is
-            ' whatever row the server returns last.
-            SbSQL.AppendLine("SELECT * FROM @AllYears WHERE [year] > 2017")
+            ' Ordered by year, so the "last configured year" used as the upper bound is the
+            ' highest one.
+            SbSQL.AppendLine("SELECT * FROM @AllYears WHERE [year] > 2017 ORDER BY [year]")
             Dim dtYears As DataTable = SqlHelper.ExecuteDatatable(SbSQL.ToString, CONFIG.SystemConnectionString)
             If dtYears IsNot Nothing AndAlso dtYears.Rows.Count > 0 Then
                 result = New ArrayList
@@ -338,14 +342,13 @@ Public Class CLS_FalsosCancelados
             SbSQL.AppendLine("SET @SQL = 'SELECT' +")
             If month <> 0 Then
                 book = $"{CLS_ComprobanteDAO.BookName}{year}{IIf(month < 10, "0" + month.ToString, month.ToString)}"
-                ' If the book has no active entry, the lookup is NULL and, under default T-SQL
-                ' settings, so is the whole @SQL string.
-                SbSQL.AppendLine($"'(SELECT COUNT(*) FROM '+(SELECT TAB_ENC FROM DBMAESTRA WHERE TAB_ENC = 'DBENC' + CAST((select CVE_BLOQ from dbCONF_BLOQ where (des_bloq='{book}')and(estatus='A')) AS NVARCHAR (50)))+')' + ")
+                ' If the book has no active entry, the lookup is NULL and that term counts as 0.
+                SbSQL.AppendLine($"ISNULL('(SELECT COUNT(*) FROM '+(SELECT TAB_ENC FROM DBMAESTRA WHERE TAB_ENC = 'DBENC' + CAST((select CVE_BLOQ from dbCONF_BLOQ where (des_bloq='{book}')and(estatus='A')) AS NVARCHAR (50)))+')', ' 0 ') + ")
             Else
                 For i As Integer = 1 To 12
                     book = $"{CLS_ComprobanteDAO.BookName}{year}{IIf(i < 10, "0" + i.ToString, i.ToString)}"
                     ' Terms are joined by "+" except after December.
-                    SbSQL.AppendLine($"'(SELECT COUNT(*) FROM '+(SELECT TAB_ENC FROM DBMAESTRA WHERE TAB_ENC = 'DBENC' + CAST((select CVE_BLOQ from dbCONF_BLOQ where (des_bloq='{book}')and(estatus='A')) AS NVARCHAR (50)))+') {IIf(i < 12, "+", "")} ' + ")
+                    SbSQL.AppendLine($"ISNULL('(SELECT COUNT(*) FROM '+(SELECT TAB_ENC FROM DBMAESTRA WHERE TAB_ENC = 'DBENC' + CAST((select CVE_BLOQ from dbCONF_BLOQ where (des_bloq='{book}')and(estatus='A')) AS NVARCHAR (50)))+')', ' 0 ') + ' {IIf(i < 12, "+", "")} ' + ")
                 Next
             End If
             SbSQL.AppendLine("'AS TOTAL'")
