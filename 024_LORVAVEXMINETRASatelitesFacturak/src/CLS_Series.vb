@@ -1,5 +1,6 @@
 Imports LORVAVEX.MINETRA.CoreFoundation.Common
 Imports LORVAVEX.MINETRA.WinForms
+Imports System.Collections.Generic
 
 Public Class CLS_Series
 
@@ -16,6 +17,7 @@ Public Class CLS_Series
                     Using oForm As New WinForms.EA300030
                         With oForm
                             .lblTitle.Text = "SELECCION DE SERIES"
+                            Dim addedRows As New List(Of DataRow)
                             For Each row As DataRow In dtSeries.Rows
                                 If Not IsDBNull(row("operationtype")) Then
                                     ' The first matching document type supplies the description.
@@ -23,15 +25,15 @@ Public Class CLS_Series
                                     Dim drSeries() As DataRow = dtTipoComprobante.Select($"{"num_doc"} = '{row("operationType")}'", "", DataViewRowState.CurrentRows)
                                     If drSeries IsNot Nothing AndAlso drSeries.Length > 0 Then
                                         .clbOptions.Items.Add($"{drSeries(0)("typedescription").ToString.Trim} - Serie: {row("series").ToString.Trim}")
+                                        addedRows.Add(row)
                                     End If
                                 End If
                             Next
 
                             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                                 For Each index As Integer In .clbOptions.CheckedIndices
-                                    ' A checked position is used as a row index of dtSeries, so
-                                    ' positions match only while every earlier row added an item.
-                                    dtClon.ImportRow(dtSeries.Rows(index))
+                                    ' A checked position maps to the series row that added that item.
+                                    dtClon.ImportRow(addedRows(index))
                                 Next
                             End If
                         End With
