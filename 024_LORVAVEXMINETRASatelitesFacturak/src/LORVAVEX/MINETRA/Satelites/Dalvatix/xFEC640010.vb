@@ -8,9 +8,11 @@ Public Class xFEC640010
             Me.bEnableEvents = False
             Me.Cursor = Cursors.WaitCursor
             Try
-                ' If the dialog is cancelled, EditValue keeps the previous path, so that file is
-                ' read again.
+                ' The path is cleared first, so a cancelled dialog leaves it empty and nothing is
+                ' read.
+                Me.ExcelFileNameBarEditItem.EditValue = Nothing
                 OpenFileDialog(Me.ExcelFileNameBarEditItem)
+                If String.IsNullOrEmpty(CStr(Me.ExcelFileNameBarEditItem.EditValue)) Then Return
                 Dim myds As DataSet = PROCNASA.BusinessLayer.CLS_Excel.GetExcelData(CStr(Me.ExcelFileNameBarEditItem.EditValue))
                 If myds IsNot Nothing Then
                     If myds.Tables.Count > 0 Then
@@ -46,7 +48,9 @@ Public Class xFEC640010
                                 .Descripcion = mytable.Rows(0)(12 + A).ToString.Trim
 
                             End With
-                            info.Detalle.Add(AM)
+                            If AM.Cantidad <> 0 OrElse AM.Descripcion <> "" Then
+                                info.Detalle.Add(AM)
+                            End If
                         Next
                         Dim nresult = New CLS_OperacionBAL().Save(info)
                     End If
