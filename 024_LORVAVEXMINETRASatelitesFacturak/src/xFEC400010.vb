@@ -27,8 +27,10 @@ Public Class xFEC400010
             ' Next stays off, so this page is left only by Generar, Back or Cancel.
             e.Page.AllowNext = False
             If RadioGroup1.SelectedIndex = 0 Then
-                LoadXmlFile(btneFile.Text)
+                ' Generar stays off when the request file cannot be read.
+                btnGenerar.Enabled = LoadXmlFile(btneFile.Text) IsNot Nothing
             Else
+                btnGenerar.Enabled = True
                 m_SerieInfo.Rfc = txtRfc.Text
                 m_SerieInfo.Serie = txtSerie.Text
                 ' Blank fields become 0 without any error.
@@ -103,8 +105,8 @@ Public Class xFEC400010
                     ApprovalYear = Val(node.ChildNodes.Item(3).InnerText)
                     FirstFolio = Val(node.ChildNodes.Item(4).InnerText)
                     ' Children are read by position, not by name, and index 5 is not read. A file
-                    ' with fewer than seven children under Folios throws here, and the catch only
-                    ' shows the message.
+                    ' with fewer than seven children under Folios throws here, and the catch shows
+                    ' the message, clears m_SerieInfo and returns Nothing.
                     LastFolio = Val(node.ChildNodes.Item(6).InnerText)
                     m_SerieInfo.Rfc = Rfc
                     m_SerieInfo.Serie = Serie
@@ -119,6 +121,7 @@ Public Class xFEC400010
             ' m_SerieInfo, not this result.
             Resp = m_SerieInfo
         Catch ex As Exception
+            m_SerieInfo = New CLS_SerieInfo
             MessageBox.Show(ex.Message & "")
         End Try
         Return Resp
