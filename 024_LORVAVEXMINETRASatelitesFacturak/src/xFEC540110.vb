@@ -209,6 +209,8 @@ Public Class xFEC540110
 
     Private Sub bbtnConsultar_ItemClick(ByVal sender As Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnConsultar.ItemClick
 
+        If Not bEnableEvents Then Exit Sub
+
         Try
 
             Dim ComprobanteBal As New CLS_ComprobanteBAL
@@ -475,6 +477,9 @@ Public Class xFEC540110
         Dim CorreoTo As String
         Dim HasPaid As Boolean = False
 
+        If Not bEnableEvents Then Exit Sub
+        bEnableEvents = False
+
         Try
 
             Dim ComprobanteBAL As New CLS_ComprobanteBAL
@@ -552,6 +557,7 @@ Public Class xFEC540110
             ' The selection is emptied after every run, whether it succeeded, failed or was
             ' declined.
             TempGridCheckMarksSelection.ClearSelection()
+            bEnableEvents = True
         End Try
 
     End Sub
