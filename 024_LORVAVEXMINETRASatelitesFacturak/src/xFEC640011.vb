@@ -43,7 +43,7 @@ Public Class xFEC640011
     End Sub
 
     Private Sub bbtnSalir_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnSalir.ItemClick
-        Me.Dispose(True)
+        Me.Close()
     End Sub
 
     Private Sub InitData()
@@ -153,7 +153,7 @@ Public Class xFEC640011
                 Next
             End If
         Catch ex As Exception
-            MessageBox.Show("SaveDataToPrefacturaMinetra : " & ex.Message)
+            Throw
         End Try
 
         Return NoBonificaciones
