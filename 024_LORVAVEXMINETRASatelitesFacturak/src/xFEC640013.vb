@@ -82,7 +82,7 @@ Public Class xFEC640013
                     MessageBox.Show("Información grabada correctamente como Pre-Facturas.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' Clearing the grid and disabling Save keeps the same file from being saved
                     ' twice from this screen.
-                    GridControl1.DataSource = Nothing
+                    Me.dtFILES.Clear()
                     Me.SaveBarButtonItem.Enabled = False
                 End If
             End If
@@ -127,8 +127,9 @@ Public Class xFEC640013
                 Dim filtro As String
                 For Each FileExcel As String In ofd.FileNames
                     filtro = String.Format("{0}='{1}'", "FileExcel", FileExcel.Replace("'", "''"))
-                    Me.dtFILES.Select(filtro)
-                    Call ReadFileData(FileExcel)
+                    If Me.dtFILES.Select(filtro).Length = 0 Then
+                        Call ReadFileData(FileExcel)
+                    End If
                 Next
 
             End If
@@ -162,7 +163,7 @@ Public Class xFEC640013
                             Dim info As CLS_ClienteInfo = semaforoCliente.GetClienteByRfc(row(7).ToString().Trim())
                             If Not info Is Nothing Then
                                 ' The row is added to the grid before the customer number check.
-                                ' On a mismatch it stays visible, but Save stays disabled.
+                                ' On a mismatch the file's rows are removed and Save stays disabled.
                                 dr = dtFILES.NewRow()
                                 dr.Item("FileExcel") = FileExcel
                                 dr.Item("Rfc") = verifyCell(row(7))
@@ -173,8 +174,8 @@ Public Class xFEC640013
                                 dr.Item("IVACalculado") = Val(verifyCell(row(13)))
                                 dr.Item("Total") = Val(verifyCell(row(14)))
                                 dr.Item("Folio") = verifyCell(row(0))
-                                dr.Item("Descripcion") = verifyCell(row(18))
-                                dr.Item("Importe") = Val(verifyCell(row(20)))
+                                dr.Item("Descripcion") = verifyCell(row(18).ToString())
+                                dr.Item("Importe") = Val(verifyCell(row(20).ToString()))
                                 dtFILES.Rows.Add(dr)
 
                                 ' The first lookup matches the RFC alone. This one requires RFC
@@ -182,11 +183,13 @@ Public Class xFEC640013
                                 info = New CLS_ClienteBAL().GetClienteByRfcNum_Doc(row(7), row(6))
                                 If info Is Nothing Then
                                     MessageBox.Show("Renglón: (" & indice_renglon & ") Mensaje: Num_doc del Cliente(" & row(6) & ") y RFC del Cliente(" & row(7) & ") no concuerdan con la información del Catálogo de Clientes, favor de verificar.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                    Call RemoveFileRows(FileExcel)
                                     Me.SaveBarButtonItem.Enabled = False
                                     Exit Sub
                                 End If
                             Else
                                 MessageBox.Show("Renglón: (" & indice_renglon & ") Mensaje: RFC del Cliente(" & row(7) & ") no existe en el Catálogo de Clientes, favor de verificar.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                                Call RemoveFileRows(FileExcel)
                                 Me.SaveBarButtonItem.Enabled = False
                                 Exit Sub
                             End If
@@ -200,7 +203,7 @@ Public Class xFEC640013
             ' disabled.
             Me.SaveBarButtonItem.Enabled = True
         Catch ex As Exception
-            MessageBox.Show("ReadFileData: Verifique la información del archivo de excel la columna " & Val(dr(0).ToString) + 1 & " correspondiente al RFC (" + dr(2).ToString + " - " + dr(3).ToString + ") se cerrará esta ventana para evitar cargar erróneas. " + ex.Message)
+            MessageBox.Show("ReadFileData: Verifique la información del archivo de excel el renglón " & indice_renglon & " se cerrará esta ventana para evitar cargar erróneas. " + ex.Message)
             ' The form is closed so a partly loaded file cannot be saved.
             Close()
         End Try
@@ -231,9 +234,9 @@ Public Class xFEC640013
             dt.Columns.Add(column)
             column = New DataColumn("Total", GetType(Double))
             dt.Columns.Add(column)
-            ' Folio is numeric. A folio cell that does not convert to a number fails when the row
-            ' is filled and ends in the catch that closes the form.
-            column = New DataColumn("Folio", GetType(Double))
+            ' Folio is text, as SaveDataToPrefacturaMinetra reads it, so a folio that is not a
+            ' number is shown as written.
+            column = New DataColumn("Folio", GetType(String))
             dt.Columns.Add(column)
             column = New DataColumn("Descripcion", GetType(String))
             dt.Columns.Add(column)
@@ -282,7 +285,7 @@ Public Class xFEC640013
                 ' saved once.
                 If rowTmp.Item("Procesado") = 0 Then
                     If IsNumeric(rowTmp("column6")) Then
-                        Dim NUm_doc As Integer = rowTmp.Item("ID")
+                        Dim NUm_doc As String = rowTmp.Item("ID").ToString()
                         Dim SelectDR() As DataRow = dt.Select(String.Format("Procesado = 0 and ID = '{0}'", NUm_doc))
                         Dim oOperacionBAL As New CLS_OperacionBAL
 
@@ -324,12 +327,12 @@ Public Class xFEC640013
 
                             For Each row As DataRow In SelectDR
                                 DetOperacionInfo = New CLS_OperacionDetalleInfo
-                                DetOperacionInfo.Cantidad = IIf(Not IsDBNull(SelectDR(0).Item(15)), SelectDR(0).Item(15).ToString, "0")
-                                DetOperacionInfo.Unidades = IIf(Not IsDBNull(SelectDR(0).Item(16)), SelectDR(0).Item(16).ToString, "0")
-                                DetOperacionInfo.Identificacion = IIf(Not IsDBNull(SelectDR(0).Item(17)), SelectDR(0).Item(17).ToString, "0")
-                                DetOperacionInfo.Descripcion = IIf(Not IsDBNull(SelectDR(0).Item(18)), SelectDR(0).Item(18).ToString, "SIN DESCRIPCION")
-                                DetOperacionInfo.ValorUnitario = IIf(Not IsDBNull(SelectDR(0).Item(19)), SelectDR(0).Item(19).ToString, "0")
-                                DetOperacionInfo.Importe = IIf(Not IsDBNull(SelectDR(0).Item(20)), SelectDR(0).Item(20).ToString, "0")
+                                DetOperacionInfo.Cantidad = IIf(Not IsDBNull(row.Item(15)), row.Item(15).ToString, "0")
+                                DetOperacionInfo.Unidades = IIf(Not IsDBNull(row.Item(16)), row.Item(16).ToString, "0")
+                                DetOperacionInfo.Identificacion = IIf(Not IsDBNull(row.Item(17)), row.Item(17).ToString, "0")
+                                DetOperacionInfo.Descripcion = IIf(Not IsDBNull(row.Item(18)), row.Item(18).ToString, "SIN DESCRIPCION")
+                                DetOperacionInfo.ValorUnitario = IIf(Not IsDBNull(row.Item(19)), row.Item(19).ToString, "0")
+                                DetOperacionInfo.Importe = IIf(Not IsDBNull(row.Item(20)), row.Item(20).ToString, "0")
 
                                 ' Lines with zero or negative quantity are left out, but the row
                                 ' is still marked processed below.
@@ -368,6 +371,12 @@ Public Class xFEC640013
             Throw ex
         End Try
     End Function
+
+    Private Sub RemoveFileRows(FileExcel As String)
+        For Each r As DataRow In Me.dtFILES.Select(String.Format("{0}='{1}'", "FileExcel", FileExcel.Replace("'", "''")))
+            Me.dtFILES.Rows.Remove(r)
+        Next
+    End Sub
 
     Private Function verifyCell([field] As String)
 
