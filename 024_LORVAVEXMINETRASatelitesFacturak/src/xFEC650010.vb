@@ -42,10 +42,15 @@ Public Class xFEC650010
             Dim dtDATA As DataTable = CType(GridControl1.DataSource, DataTable)
 
             If Not dtDATA Is Nothing AndAlso dtDATA.Rows.Count > 0 Then
-                Dim FileExcel = dtDATA.Rows(0)("FileExcel").ToString()
-                ' Only the file named in the first grid row is re-read and saved. Rows imported
-                ' from any other file are not saved by this click.
-                SaveDataToPrefacturaMinetra(FileExcel)
+                Dim savedFiles As New List(Of String)
+                For Each gridRow As DataRow In dtDATA.Rows
+                    Dim FileExcel = gridRow("FileExcel").ToString()
+                    ' Each file named in the grid is re-read and saved once.
+                    If Not savedFiles.Contains(FileExcel) Then
+                        savedFiles.Add(FileExcel)
+                        If SaveDataToPrefacturaMinetra(FileExcel) <> 0 Then Exit Sub
+                    End If
+                Next
                 MessageBox.Show("Informacion se guardo de forma correcta.", "Presione el botón para continuar", MessageBoxButtons.OK)
             End If
 
@@ -174,12 +179,12 @@ Public Class xFEC650010
             .DataType = GetType(System.Double)}
             dtOBJ.Columns.Add(dcCOL)
 
-            ' Iva, Total and Folio are Double. A non-numeric cell in columns 16, 14 or 13 makes
+            ' Iva and Total are Double. A non-numeric cell in columns 16 or 14 makes
             ' the row assignment throw, and ReadFileData then stops that file, keeping the rows
             ' already added.
             dcCOL = New DataColumn() With {
             .ColumnName = "Folio",
-            .DataType = GetType(System.Double)}
+            .DataType = GetType(System.String)}
             dtOBJ.Columns.Add(dcCOL)
 
             dtFILES = dtOBJ
@@ -218,6 +223,7 @@ Public Class xFEC650010
 
         Catch ex As Exception
             MessageBox.Show(String.Format("SaveDataToPrefacturaMinetra : {0}", ex.Message))
+            Return -1
         End Try
 
     End Function
