@@ -32,10 +32,12 @@ Public Class xFEC650011
             Dim dtTmp As DataTable = CType(GridControl1.DataSource, DataTable)
             Dim FileExcel As String
             If (dtTmp IsNot Nothing AndAlso dtTmp.Rows.Count > 0) Then
-                ' Every row of one file carries the same path, so the first row's path names the
+                ' Every row of one file carries the same path, so each distinct path names a
                 ' workbook to save.
-                FileExcel = dtTmp.Rows(0).Item("FileExcel").ToString
-                SaveDataToPrefacturaMinetra(FileExcel)
+                For Each fileRow As DataRow In dtTmp.DefaultView.ToTable(True, "FileExcel").Rows
+                    FileExcel = fileRow.Item("FileExcel").ToString
+                    SaveDataToPrefacturaMinetra(FileExcel)
+                Next
 
                 MessageBox.Show("Informacion se guardo de forma correcta.", "Presione el botón para continuar", MessageBoxButtons.OK)
             End If
@@ -46,7 +48,7 @@ Public Class xFEC650011
     End Sub
 
     Private Sub bbtnSalir_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnSalir.ItemClick
-        Dispose(True)
+        Me.Close()
     End Sub
 
     Private Sub InitData()
@@ -111,6 +113,9 @@ Public Class xFEC650011
             End If
 
         Catch ex As Exception
+            For Each added As DataRow In dtFILES.Select(String.Format("{0}='{1}'", "FileExcel", FileExcel.Replace("'", "''")))
+                dtFILES.Rows.Remove(added)
+            Next
             MessageBox.Show("ReadFileData : " & ex.Message)
         End Try
     End Sub
@@ -141,7 +146,7 @@ Public Class xFEC650011
             dt.Columns.Add(dc)
 
             ' Folio is typed Double, so a non-numeric value in column 19 fails when the row is
-            ' filled. Rows added before the failure remain in the grid.
+            ' filled. Rows added for that file before the failure are then removed.
             dc = New DataColumn("Folio", GetType(Double))
             dt.Columns.Add(dc)
 
@@ -175,7 +180,7 @@ Public Class xFEC650011
             End If
 
         Catch ex As Exception
-            MessageBox.Show(String.Format("SaveDataToPrefacturaMinetra : {0}", ex.Message))
+            Throw
         End Try
     End Function
     Private Function GetOperacionInfoFromRow(Row As DataRow) As CLS_OperacionInfo
