@@ -91,7 +91,7 @@ Public Class xFEC700010
                     For Each localRow As DataRow In tDatos.Rows
                         ruleField = New CLS_RuleInfo.CLS_RuleFieldsInfo()
                         ruleField.RuleFieldName = localRow("RuleFieldName")
-                        ruleField.RuleFieldValue = localRow("RuleFieldValue")
+                        ruleField.RuleFieldValue = localRow("RuleFieldValue").ToString()
                         m_RuleInfo.Rules.Add(ruleField)
                     Next
                 End If
@@ -226,7 +226,7 @@ Public Class xFEC700010
                                     ' text.
                                     Me.lupePlantilla.EditValue = Convert.ToDecimal(.TemplateId)
                                     Me.spinCopias.Value = .Copias
-                                    Me.cmbPrinterList.SelectedText = .PrinterName
+                                    Me.cmbPrinterList.SelectedIndex = Me.cmbPrinterList.Properties.Items.IndexOf(.PrinterName)
 
                                     If Not .Rules Is Nothing AndAlso .Rules.Count > 0 Then
                                         For Each ruleField As CLS_RuleInfo.CLS_RuleFieldsInfo In .Rules
