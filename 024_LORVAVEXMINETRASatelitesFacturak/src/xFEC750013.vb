@@ -76,14 +76,16 @@ Public Class xFEC750013
             If _dtFILES IsNot Nothing AndAlso _dtFILES.Rows.Count > 0 Then
                 Dim FileXls As String
 
-                FileXls = _dtFILES.Rows(0)("FileExcel").ToString
-                ' Saving reads the Excel file named in the first grid row again. Values edited in
+                ' Saving reads again each Excel file named in the grid rows. Values edited in
                 ' the grid's editable columns are not what gets saved.
-                SaveDataToPrefacturaMinetra(FileXls)
+                For Each fileRow As DataRow In _dtFILES.DefaultView.ToTable(True, "FileExcel").Rows
+                    FileXls = fileRow("FileExcel").ToString
+                    SaveDataToPrefacturaMinetra(FileXls)
+                Next
 
                 MessageBox.Show("Información grabada correctamente como Pre-Facturas.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-                GridControl1.DataSource = Nothing
+                dtFILES.Clear()
                 SaveBarButtonItem.Enabled = False
 
             End If
@@ -126,9 +128,9 @@ Public Class xFEC750013
                     ' DataTable expressions quote text with single quotes, so a quote inside the
                     ' path is doubled.
                     Criteria = String.Format("{0}='{1}'", CParametro, FileName.Replace("'", "''"))
-                    dtFILES.Select(Criteria)
-
-                    Call ReadFileData(FileName)
+                    If dtFILES.Select(Criteria).Length = 0 Then
+                        Call ReadFileData(FileName)
+                    End If
 
                 Next
 
@@ -173,22 +175,22 @@ Public Class xFEC750013
                         If oCliente IsNot Nothing Then
 
                             ' The row is added to the grid before the num_doc check. If that check
-                            ' fails, the rows read so far stay in dtFILES, but Save stays
-                            ' disabled.
+                            ' fails, the rows read so far from this file are removed again, so the
+                            ' file can be imported once it is corrected.
                             row = dtFILES.NewRow()
                             row("FileExcel") = FileExcel
-                            row("Rfc") = verifyCell(dr(7))
+                            row("Rfc") = verifyCell(dr(7).ToString)
                             row("Name") = oCliente.NombreComercial
                             ' Val reads the leading number and gives 0 for text with none:
                             ' "12.5abc" gives 12.5 and "abc" gives 0.
-                            row("Subtotal") = Val(verifyCell(dr(10)))
-                            row("IVACalculado") = Val(verifyCell(dr(13)))
-                            row("Total") = Val(verifyCell(dr(14)))
+                            row("Subtotal") = Val(verifyCell(dr(10).ToString))
+                            row("IVACalculado") = Val(verifyCell(dr(13).ToString))
+                            row("Total") = Val(verifyCell(dr(14).ToString))
                             ' Folio is a Double column, so a non-numeric folio makes the
                             ' assignment throw and the form closes.
-                            row("Folio") = verifyCell(dr(0))
-                            row("Descripcion") = verifyCell(dr(18))
-                            row("Importe") = Val(verifyCell(dr(20)))
+                            row("Folio") = verifyCell(dr(0).ToString)
+                            row("Descripcion") = verifyCell(dr(18).ToString)
+                            row("Importe") = Val(verifyCell(dr(20).ToString))
                             dtFILES.Rows.Add(row)
 
                             Dim bal_cliente As New CLS_ClienteBAL
@@ -200,12 +202,18 @@ Public Class xFEC750013
                                     "no concuerdan con la información del Catálogo de Clientes, favor de verificar.", "", _
                                     MessageBoxButtons.OK, MessageBoxIcon.Information)
 
+                                For Each fileRow As DataRow In dtFILES.Select(String.Format("FileExcel='{0}'", FileExcel.Replace("'", "''")))
+                                    dtFILES.Rows.Remove(fileRow)
+                                Next
                                 SaveBarButtonItem.Enabled = False
                                 Exit Sub
                             End If
                         Else
                             MessageBox.Show("Renglón: (" & NoRow & ") Mensaje: RFC del Cliente(" & dr(7) & ")" & " no existe en el Catálogo de Clientes, favor de verificar.",
                                             "", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                            For Each fileRow As DataRow In dtFILES.Select(String.Format("FileExcel='{0}'", FileExcel.Replace("'", "''")))
+                                dtFILES.Rows.Remove(fileRow)
+                            Next
                             SaveBarButtonItem.Enabled = False
                             Exit Sub
                         End If
@@ -219,8 +227,8 @@ Public Class xFEC750013
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("ReadFileData: " +
-                                                 "Verifique la información del archivo de excel la columna " & CStr(Val(row(0).ToString) + 1) &
-                                                 " correspondiente al RFC (" & row(2).ToString & " - " & row(3).ToString & ")" &
+                                                 "Verifique la información del archivo de excel el renglón " & CStr(NoRow) &
+                                                 " correspondiente al RFC (" & If(dr IsNot Nothing, dr(7).ToString, "") & ")" &
                                                  " se cerrará esta ventana para evitar cargar erróneas. " & ex.Message
                                                  )
             ' Any unexpected error while reading closes the whole form.
@@ -315,9 +323,9 @@ Public Class xFEC750013
                 ' lines) are never saved. Procesado turns to 1 for every row of a folio once its
                 ' operation is built, so later rows of the same folio are skipped.
                 If rowData("Procesado") = 0 AndAlso IsNumeric(rowData("column6")) Then
-                    ' The ID text must convert to Integer, otherwise the conversion throws and the
-                    ' whole save stops.
-                    Dim id As Integer = rowData("ID")
+                    ' The ID text is used as it is, so it matches the ID of every line of the
+                    ' same folio.
+                    Dim id As String = rowData("ID").ToString
                     ' This gathers every pending line of the same folio. The header fields come
                     ' from the first one, rowArray(0), and every row becomes a candidate detail
                     ' line. Three rows with ID 15 give one pre-invoice with up to three details.
