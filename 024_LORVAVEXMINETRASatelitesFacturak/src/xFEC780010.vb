@@ -78,15 +78,22 @@ Public Class xFEC780010
         Try
             Dim dt As DataTable = DirectCast(Me.GridControl1.DataSource, DataTable)
             If dt IsNot Nothing AndAlso dt.Rows.Count > 0 Then
-                ' Saving re-reads this workbook from disk. The file path is taken from the first
-                ' grid row.
-                Dim FileExcel As String = dt.Rows(0)("FileExcel").ToString
+                ' Saving re-reads each imported workbook from disk, once per distinct file path
+                ' in the grid. The pre-invoices are saved only after every workbook passes the
+                ' checks.
+                Dim Pendientes As New List(Of KeyValuePair(Of CLS_SerieInfo, CLS_OperacionInfo))
+                For Each drFile As DataRow In dt.DefaultView.ToTable(True, "FileExcel").Rows
+                    Dim FileExcel As String = drFile("FileExcel").ToString
 
-                Call SaveDataToPrefacturaMinetra(FileExcel)
+                    Call SaveDataToPrefacturaMinetra(FileExcel, Pendientes)
+                Next
+                For Each kv As KeyValuePair(Of CLS_SerieInfo, CLS_OperacionInfo) In Pendientes
+                    Call (New CLS_OperacionBAL).Save(kv.Key, kv.Value)
+                Next
 
                 System.Windows.Forms.MessageBox.Show("Información grabada correctamente como Pre-Facturas.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
 
-                Me.GridControl1.DataSource = Nothing
+                Me.dtFILES.Clear()
 
                 Me.SaveBarButtonItem.Enabled = False
             End If
@@ -197,12 +204,12 @@ Public Class xFEC780010
                                 drRow("FileExcel") = FileExcel
                                 drRow("Rfc") = verifyCell(drItem(7))
                                 drRow("Name") = ObjClienteInfo.NombreComercial
-                                drRow("Subtotal") = Val(verifyCell(drItem(10)))
-                                drRow("IVACalculado") = Val(verifyCell(drItem(13)))
-                                drRow("Total") = Val(verifyCell(drItem(14)))
+                                drRow("Subtotal") = Val(verifyCell(drItem(10).ToString))
+                                drRow("IVACalculado") = Val(verifyCell(drItem(13).ToString))
+                                drRow("Total") = Val(verifyCell(drItem(14).ToString))
                                 drRow("Folio") = verifyCell(drItem(0))
-                                drRow("Descripcion") = verifyCell(drItem(18))
-                                drRow("Importe") = Val(verifyCell(drItem(20)))
+                                drRow("Descripcion") = verifyCell(drItem(18).ToString)
+                                drRow("Importe") = Val(verifyCell(drItem(20).ToString))
                                 ' The row is added before the num_doc and RFC cross-check, so a
                                 ' mismatching row stays in the grid even though Save is disabled.
                                 Me.dtFILES.Rows.Add(drRow)
@@ -234,13 +241,17 @@ Public Class xFEC780010
             ' Save is enabled only when the whole file is read without a customer mismatch.
             Me.SaveBarButtonItem.Enabled = True
         Catch ex As Exception
-            MessageBox.Show("ReadFileData: Verifique la información del archivo de excel la columna " & (Val(drRow(0).ToString) + 1) & " correspondiente al RFC (" & drRow(2).ToString & " - " & drRow(3).ToString & ") se cerrará esta ventana para evitar cargar erróneas. " & ex.Message)
+            If drRow IsNot Nothing Then
+                MessageBox.Show("ReadFileData: Verifique la información del archivo de excel la columna " & (Val(drRow(0).ToString) + 1) & " correspondiente al RFC (" & drRow(2).ToString & " - " & drRow(3).ToString & ") se cerrará esta ventana para evitar cargar erróneas. " & ex.Message)
+            Else
+                MessageBox.Show("ReadFileData: Verifique la información del archivo de excel, se cerrará esta ventana para evitar cargar erróneas. " & ex.Message)
+            End If
             ' Any read error closes the screen, so a partly loaded file cannot be saved.
             Me.Close()
         End Try
     End Sub
 
-    Private Function SaveDataToPrefacturaMinetra(ByVal FileExcel As String) As Integer
+    Private Function SaveDataToPrefacturaMinetra(ByVal FileExcel As String, ByVal Pendientes As List(Of KeyValuePair(Of CLS_SerieInfo, CLS_OperacionInfo))) As Integer
         Dim ds As DataSet
         Dim dt As DataTable = Nothing
         Dim ObjOperacionInfo As CLS_OperacionInfo
@@ -271,7 +282,7 @@ Public Class xFEC780010
                 ' numeric, such as titles or blanks.
                 If dr("Procesado") = 0 AndAlso IsNumeric(dr("ID")) Then ' si el documento no se ha procesado
 
-                    Dim prefactura As Integer = dr("ID")
+                    Dim prefactura As String = dr("ID").ToString
                     Dim drw() As DataRow = dt.Select(String.Format("Procesado = 0 and ID = '{0}'", prefactura))
                     Dim ObjOperacionBAL As New CLS_OperacionBAL
 
@@ -362,12 +373,13 @@ Public Class xFEC780010
                     ObjSerieInfo = (New CLS_SerieBAL).GetSeriesBySerie(IIf(Not IsDBNull(drw(0)(1)), drw(0)(1).ToString, "A"))
                     If ObjSerieInfo Is Nothing Then
                         MessageBox.Show("Serie ( " & drw(0)(1) & " ) no existe en F@cturak, se interrumpió el Proceso.", "", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                        ' A missing serie stops the whole run. Pre-invoices from earlier IDs have
-                        ' already been passed to Save by this point.
+                        ' A missing serie stops the whole run. Nothing from any workbook has
+                        ' been passed to Save by this point.
                         Throw New Exception
                     End If
-                    ' Each ID group is saved as soon as it is built, one call per pre-invoice.
-                    Call (New CLS_OperacionBAL).Save(ObjSerieInfo, ObjOperacionInfo)
+                    ' Each ID group is queued once built. The caller saves the queue after all
+                    ' groups of all workbooks pass the checks, one call per pre-invoice.
+                    Pendientes.Add(New KeyValuePair(Of CLS_SerieInfo, CLS_OperacionInfo)(ObjSerieInfo, ObjOperacionInfo))
                 End If
             Next
         Catch ex As Exception
