@@ -61,9 +61,9 @@ Public Class xFEC790010
         ' Used only by the .xlsx branch.
         Dim options As New XlsxExportOptions(TextExportMode.Text)
         options.ExportMode = XlsxExportMode.SingleFile
-        ' The match is case-sensitive, so a name ending in ".PDF" or with no extension exports
-        ' nothing, and the check below only finds a file already at that path.
-        Select Case ext
+        ' The match ignores case, but a name with no extension exports nothing, and the
+        ' check below only finds a file already at that path.
+        Select Case ext.ToLowerInvariant()
             Case ".xls"
                 GridC.ExportToXls(FileName)
             Case ".xlsx"
@@ -80,9 +80,10 @@ Public Class xFEC790010
             End Try
         Else
             MessageBox.Show("El archivo no se pudo guardar." + Environment.NewLine + Environment.NewLine + "Path: " + FileName, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
         End If
 
-        ' This shows on every path, even after either error message above.
+        ' This shows whenever the file was written, also when it could not be opened.
         MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK)
     End Sub
 End Class
