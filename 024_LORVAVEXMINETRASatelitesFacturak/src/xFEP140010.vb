@@ -107,6 +107,7 @@ Public Class xFEP140010
                             ' element, Tables("Concepto") is Nothing and the resulting exception
                             ' ends the whole batch, leaving later selected invoices untouched.
                             For Each drw As DataRow In dstXML.Tables("Concepto").Rows
+                                smeca = ""
                                 If CBool(dstXML.Tables("Concepto").Columns.Contains("noIdentificacion").ToString()) Then
                                     smeca = drw("noIdentificacion").ToString()
                                 End If
@@ -114,10 +115,10 @@ Public Class xFEP140010
                                 If CBool(dstXML.Tables("Concepto").Columns.Contains("valorUnitario").ToString()) Then
                                     dValueCurrent = Convert.ToDecimal(drw("valorUnitario").ToString())
                                 End If
-                                ' smeca and dValueCurrent are declared outside both loops, so a
-                                ' Concepto table lacking either column reuses the value left by
-                                ' the previous line or invoice.
-                                If Not (String.IsNullOrEmpty(dValueCurrent)) And Not (String.IsNullOrEmpty(smeca)) Then
+                                ' smeca and dValueCurrent are declared outside both loops; smeca is
+                                ' cleared for each Concepto line, and dValueCurrent is used only
+                                ' when the line has its valorUnitario column.
+                                If dstXML.Tables("Concepto").Columns.Contains("valorUnitario") And Not (String.IsNullOrEmpty(smeca)) Then
 
                                     ' The count rises once per Concepto line whose rebuild returns
                                     ' 1, not once per invoice, so an invoice with three lines can
@@ -165,10 +166,9 @@ Public Class xFEP140010
                     Me.CheckMarkSelection = New LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection(Me.ReconstruirGridView)
                     ' Mostrar Valores default 
                     Me.YearBarEditItem.EditValue = Now.Year()
-                    ' MonthName follows the current culture, while GetMesNumber matches Spanish
-                    ' names only, so on an English culture the default "March" maps to 0 and
-                    ' Buscar warns until a month is picked from the list.
-                    Me.MonthBarEditItem.EditValue = MonthName(Now.Month, False) ' MesEnLetras
+                    ' The month name is taken in Spanish, because GetMesNumber matches Spanish
+                    ' names only.
+                    Me.MonthBarEditItem.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month) ' MesEnLetras
 
 
                 Catch ex As Exception
