@@ -112,7 +112,7 @@ Namespace DataLayer.Interfaces
 
                     ' Each document has its own Try. A failing document is reported through
                     ' SetNewMensaje. If its header was already inserted, the header and its lines
-                    ' are removed and the loop stops; otherwise it moves on to the next one.
+                    ' are removed. The loop stops, so the document is read again on the next run.
                     For Each DrInv As DataRow In DtByInv.Rows
 
                         Dim ID As Integer = 0
@@ -231,8 +231,8 @@ Namespace DataLayer.Interfaces
                             SetNewMensaje($"Error en importación: {ex.Message}")
                             If ID > 0 Then
                                 SqlHelper.ExecuteScalar($"delete from FacturaDetalle where IDEncabezado = {ID}; delete from FacturaEncabezado where id = {ID};", Me.InterfaseConnString)
-                                Exit For
                             End If
+                            Exit For
                         End Try
 
                     Next
@@ -363,8 +363,8 @@ Namespace DataLayer.Interfaces
                             SetNewMensaje($"Error en importación: {ex.Message}")
                             If ID > 0 Then
                                 SqlHelper.ExecuteScalar($"delete from FacturaDetalle where IDEncabezado = {ID}; delete from FacturaEncabezado where id = {ID};", Me.InterfaseConnString)
-                                Exit For
                             End If
+                            Exit For
                         End Try
 
                     Next
