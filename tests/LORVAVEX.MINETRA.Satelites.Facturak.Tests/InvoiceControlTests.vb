@@ -51,4 +51,26 @@ Public Class InvoiceControlTests
         Assert.True(dao.GetFolioNumberFactRel("uuid-rel-7"))
         Assert.False(dao.GetFolioNumberFactRel("uuid-otra"))
     End Sub
+
+    ''' <summary>
+    ''' MS Dynamics GP feedback to a target server that cannot be reached fails, and the shared connection settings are
+    ''' back on the system's database for what runs next.
+    ''' </summary>
+    <Fact>
+    Public Sub MsDynamicsGP_TargetServerDown_PutsBackTheSystemConnection()
+        Dim cs As String = NewDatabase()
+        DataAccess.SqlHelper.ExecuteNonQuery("create table dbCONF_BLOQ (CVE_BLOQ int, DES_BLOQ nvarchar(200)); create table dbMAESTRA (CVE_BLOQ int, TAB_ENC nvarchar(100), TAB_DET nvarchar(100));" &
+            " insert into dbCONF_BLOQ values (1, 'Conexion Servidor'); insert into dbMAESTRA values (1, 'dbENC901', 'dbDET901');" &
+            " create table dbENC901 (num_doc int, Servidorsql nvarchar(100), BasedeDatos nvarchar(100), UsuarioSql nvarchar(100), Contrasea nvarchar(100));" &
+            " insert into dbENC901 values (1, '127.0.0.1,1', 'GP', 'gp', 'gp');", cs)
+        [GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs, .Server = "127.0.0.1,1433", .Username = "sa", .PassConnectionString = cs, .DbSystem = "Facturak"}
+        Dim dao As New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_InterfazMsDynamicsGPDAO()
+
+        Assert.Throws(Of Exception)(Function() dao.Guardar_MsDynamicsGP_CLT(Nothing, Nothing))
+
+        Assert.Equal("127.0.0.1,1433", [GLOBAL].CONFIG.Server)
+        Assert.Equal("sa", [GLOBAL].CONFIG.Username)
+        Assert.Equal(cs, [GLOBAL].CONFIG.PassConnectionString)
+        Assert.Equal("Facturak", [GLOBAL].CONFIG.DbSystem)
+    End Sub
 End Class
