@@ -281,4 +281,13 @@ Public Class ImportationTests
         Assert.Equal("006", res(0))
         Assert.Contains("(RFC Cliente,)", res(2))
     End Sub
+
+    ''' <summary>A Velrazo amount field holding text that is not a number is refused, not imported as 0; a number still reads.</summary>
+    <Fact>
+    Public Sub VelrazoGetDecimalValue_TextThatIsNotANumber_IsRefused()
+        Dim dao As New DataLayer.Interfaces.CLS_VelrazoDAO(cs)
+
+        Assert.Throws(Of Exception)(Function() dao.GetDecimalValue("PENDIENTE |", 1, 10))
+        Assert.Equal(1234.5D, dao.GetDecimalValue("1,234.50  |", 1, 10))
+    End Sub
 End Class
