@@ -31,10 +31,10 @@ Public Class xFEC640011
         Try
             Dim dtItems As DataTable = CType(Me.GridControl1.DataSource, DataTable)
             If dtItems IsNot Nothing AndAlso dtItems.Rows.Count > 0 Then
-                Dim FileExcel As String = dtItems.Rows(0)("FileExcel").ToString
-                ' Only the file named in the first grid row is re-read and saved. Rows imported
-                ' from other files in the same session are not saved by this call.
-                Me.SaveDataToPrefacturaMinetra(FileExcel)
+                ' Each file named in the grid is re-read and saved once.
+                For Each FileRow As DataRow In dtItems.DefaultView.ToTable(True, "FileExcel").Rows
+                    Me.SaveDataToPrefacturaMinetra(FileRow("FileExcel").ToString)
+                Next
                 MessageBox.Show("Informacion se guardo de forma correcta.", "Presione el botón para continuar", MessageBoxButtons.OK)
             End If
         Catch ex As Exception
