@@ -101,6 +101,9 @@ Public Class xFEC640011
                 Next
             End If
         Catch ex As Exception
+            For Each Added As DataRow In Me.dtFILES.Select(String.Format("{0}='{1}'", "FileExcel", FileExcel.Replace("'", "''")))
+                Me.dtFILES.Rows.Remove(Added)
+            Next
             MessageBox.Show("ReadFileData : " & ex.Message)
         End Try
     End Sub
@@ -122,7 +125,7 @@ Public Class xFEC640011
             col = New DataColumn("Total", GetType(Double))
             tbl.Columns.Add(col)
             ' Folio is numeric. A non-numeric value in column 21 throws when it is assigned, and
-            ' rows already added from that file stay in the table.
+            ' rows already added from that file are then removed.
             col = New DataColumn("Folio", GetType(Double))
             tbl.Columns.Add(col)
             Me.dtFILES = tbl
