@@ -76,9 +76,10 @@ Public Class xFEC640013
             Dim dt As DataTable = Me.GridControl1.DataSource
             If Not (dt Is Nothing) Then
                 If dt.Rows.Count > 0 Then
-                    ' Only the file of the first grid row is saved.
-                    Dim NomFile As String = dt.Rows(0).Item("FileExcel").ToString
-                    Call SaveDataToPrefacturaMinetra(NomFile)
+                    ' Each file named in the grid is saved once.
+                    For Each FileRow As DataRow In dt.DefaultView.ToTable(True, "FileExcel").Rows
+                        Call SaveDataToPrefacturaMinetra(FileRow.Item("FileExcel").ToString)
+                    Next
                     MessageBox.Show("Información grabada correctamente como Pre-Facturas.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                     ' Clearing the grid and disabling Save keeps the same file from being saved
                     ' twice from this screen.
