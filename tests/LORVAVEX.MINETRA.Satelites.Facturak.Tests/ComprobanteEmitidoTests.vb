@@ -145,7 +145,7 @@ Public Class ComprobanteEmitidoTests
     End Function
 
     ''' <summary>Shows the screen, does act on it and answers its questions Yes; returns each box shown (caption|text).</summary>
-    Private Shared Function OnScreen(screen As Form, act As Action(Of Form)) As List(Of String)
+    Friend Shared Function OnScreen(screen As Form, act As Action(Of Form)) As List(Of String)
         Dim boxes As New List(Of String)
         Dim answer As EventHandler = Sub(s, e)
                                          For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -169,7 +169,7 @@ Public Class ComprobanteEmitidoTests
     End Function
 
     ''' <summary>A control or field of the screen, by name.</summary>
-    Private Shared Function Member(Of T)(o As Object, name As String) As T
+    Friend Shared Function Member(Of T)(o As Object, name As String) As T
         Const Flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance
         Dim p = o.GetType().GetProperty(name, Flags)
         Return CType(If(p IsNot Nothing, p.GetValue(o), o.GetType().GetField(name, Flags).GetValue(o)), T)

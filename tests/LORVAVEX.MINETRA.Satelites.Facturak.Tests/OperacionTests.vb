@@ -141,4 +141,38 @@ Public Class OperacionTests
             Assert.Equal(expected.Id, dao.GetTipoOperacionByTypeCFD(TypeCFD.Ingreso, t).Id)
         End Using
     End Sub
+
+    ''' <summary>xFEC640013's import as the program runs it (the workbook read, then Guardar): a folio of two lines in the workbook
+    ''' is saved as one pre-invoice holding both lines.</summary>
+    <Fact>
+    Public Sub WorkbookFolioOfTwoLinesIsSavedWithBothLines()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim serie As CLS_SerieInfo = NewSerie(cs, "W")
+        CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_SucursalBAL.BookName, New List(Of CLS_FieldValues) From {
+            New CLS_FieldValues("Nombre", "Matriz", CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto)}, Nothing, cs)
+        Dim branch = New CLS_SucursalBAL With {.ConnectionString = cs}.GetSucursales().Single().Id
+        Dim client = New CLS_ClienteBAL().SaveToFillCatalogByClave(New CLS_ClienteInfo With {.Rfc = "XEXX010101000", .RazonSocial = "CLIENTE UNO", .NombreComercial = "CLIENTE UNO", .ClaveCliente = "C001"})
+        ' The sheet's columns: folio, series, branch, payment form, terms, method, customer number, RFC, currency, rate,
+        ' subtotal, discount, VAT rate, VAT, total, then the line's quantity, unit, code, description, unit value, amount.
+        Dim sheet As New DataTable("Hoja1")
+        For c = 0 To 20
+            sheet.Columns.Add("column" & c)
+        Next
+        sheet.Rows.Add("7", "W", branch, "01", "CONTADO", "PUE", client, "XEXX010101000", "MXN", "1", "300", "0", "16", "48", "348", "1", "PZA", "P1", "Uno", "100", "100")
+        sheet.Rows.Add("7", "W", branch, "01", "CONTADO", "PUE", client, "XEXX010101000", "MXN", "1", "300", "0", "16", "48", "348", "2", "PZA", "P2", "Dos", "100", "200")
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xls")
+        LORVAVEX.PROCNASA.BusinessLayer.CLS_Excel.Save2ExcelFile(sheet, file)
+
+        Dim boxes = ComprobanteEmitidoTests.OnScreen(New xFEC640013, Sub(f)
+                                                                        f.GetType().GetMethod("ReadFileData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {file})
+                                                                        ComprobanteEmitidoTests.Member(Of DevExpress.XtraBars.BarButtonItem)(f, "SaveBarButtonItem").PerformClick()
+                                                                    End Sub)
+
+        Assert.Equal({"Presione el botón para continuar|Información grabada correctamente como Pre-Facturas."}, boxes)
+        Dim header = New CLS_Book(cs).GetBook(serie.BookId).HeaderTableName
+        Dim id = CInt(DataAccess.SqlHelper.ExecuteScalar("SELECT MAX(num_doc) FROM " & header, cs))
+        Dim back As CLS_OperacionInfo = New CLS_OperacionBAL With {.ConnectionString = cs}.GetOperacion(serie, id)
+        Assert.Equal({"Uno", "Dos"}, back.Detalle.Select(Function(d) d.Descripcion))
+        Assert.Equal({100D, 200D}, back.Detalle.Select(Function(d) d.Importe))
+    End Sub
 End Class
