@@ -49,7 +49,7 @@ Public Class CLS_TacticaDAO
         Dim OSql As New StringBuilder()
 
         ' Tipo 0, 1 and 2 map to 'F', 'CR' and 'CA'. Any other value gives NULL, stored as an
-        ' empty TipoDocumento. Only 'F' rows count toward the resume point.
+        ' empty TipoDocumento. Rows of all four stored types count toward the resume point.
         OSql.AppendFormat("select facturas.RECID, case facturas.Tipo when 0 then 'F' ")
         OSql.AppendFormat("when 1 then 'CR' when 2 then 'CA' end as TipoDocumento, -- TipoDocumento {0}", vbCrLf)
         OSql.AppendFormat("case Talonarios.NroSucursal when 1001 then 'B' when 1002 then 'H' when 1003 then 'O' ")
@@ -204,11 +204,11 @@ Public Class CLS_TacticaDAO
         Try
             VerifyTacticaConnectionString()
 
-            ' The resume point is the highest NoDeControl among 'F', 'CR' and 'CA' rows, the types
-            ' QueryEncabezado yields, as they share one ID sequence. isnull yields 0 on an empty
+            ' The resume point is the highest NoDeControl among 'F', 'CR', 'CA' and empty rows, the
+            ' types QueryEncabezado yields, as they share one ID sequence. isnull yields 0 on an empty
             ' table, so the first run takes every invoice. Every such row must hold an
             ' integer-convertible NoDeControl, or this query fails and the whole import throws.
-            Dim sSql As String = "Select isnull(max(convert(int, NoDeControl)),0) from FacturaEncabezado where TipoDocumento in ('F','CR','CA');"
+            Dim sSql As String = "Select isnull(max(convert(int, NoDeControl)),0) from FacturaEncabezado where TipoDocumento in ('F','CR','CA','');"
             Dim LastFolio = SqlHelper.ExecuteScalar(sSql, Me.InterfaseConnString)
 
             sSql = Me.QueryEncabezado(CInt(LastFolio))
@@ -303,13 +303,14 @@ Public Class CLS_TacticaDAO
                         End If
 
                     Catch ex As Exception
-                        ' A failing invoice is reported, and the loop goes on. A header inserted
-                        ' before the failure is deleted with any of its lines. Once a higher ID is
-                        ' stored, later runs start above the failed one.
+                        ' A failing invoice is reported, a header inserted before the failure is
+                        ' deleted with any of its lines, and the loop stops so the next run starts
+                        ' again from the failed one.
                         SetNewMensaje($"Error en importación: {ex.Message}")
                         If LastID > 0 Then
                             SqlHelper.ExecuteScalar(String.Format("DELETE FROM [FacturaDetalle] WHERE [IDEncabezado] = {0}; DELETE FROM [FacturaEncabezado] WHERE [Id] = {0};", LastID), Me.InterfaseConnString)
                         End If
+                        Exit For
                     End Try
                 Next
             End If
