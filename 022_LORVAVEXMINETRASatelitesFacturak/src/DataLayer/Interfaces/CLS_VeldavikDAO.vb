@@ -325,6 +325,7 @@ Public Class CLS_VeldavikDAO
                                 ' The error folder has no month level, only _ddMM\_<folio>, so the
                                 ' same day in different months shares a folder.
                                 Dim pathError = String.Format("{0}error\{1}\_{2}", mod_path_(gSystemConfig.InputDirectory), Format(Now, "_ddMM"), Folio)
+                                Try
                                 If Not Directory.Exists(pathError) Then Directory.CreateDirectory(pathError)
                                 Dim NombreXML As String = System.IO.Path.GetFileName(ArchivoTemp)
                                 ' If the file is still in the input folder, the failure came
@@ -333,9 +334,8 @@ Public Class CLS_VeldavikDAO
                                 ' to the archive folder.
                                 If File.Exists(String.Format("{0}{1}", mod_path_(gSystemConfig.InputDirectory), NombreXML)) Then Path = mod_path_(gSystemConfig.InputDirectory)
                                 If File.Exists(String.Format("{0}{1}", mod_path_(pathError), NombreXML)) Then File.Delete(String.Format("{0}{1}", mod_path_(pathError), NombreXML))
-                                ' An exception thrown inside this handler is not caught per file.
-                                ' It leaves the loop and is reported by the outer handler, so the
-                                ' remaining files wait for the next run.
+                                ' An exception thrown while moving files here is caught per file and
+                                ' added to the message, so the remaining files are still processed.
                                 File.Move(Path & NombreXML, String.Format("{0}{1}", mod_path_(pathError), NombreXML))
                                 ' An XML still in the input folder is moved from there, one already
                                 ' archived next to the text file from the archive folder.
@@ -348,6 +348,9 @@ Public Class CLS_VeldavikDAO
                                         File.Move(ArchivoXML, ArchivoError)
                                     End If
                                 End If
+                                Catch exMover As Exception
+                                    Mensaje &= ":" & exMover.Message
+                                End Try
                                 CoreException.CoreException_EnviarCorreoError("ErrorImportacion:" & fInfo.Name, "")
                                 SetNewMensaje(Mensaje)
                             End Try
