@@ -189,11 +189,11 @@ Public Class CLS_XMLQRDAO
                                                                     .ISHPorciento = CDec(Val(Mt1000Table.Rows(0)("ISHPorciento").ToString.Trim))
                                                                 Else
                                                                     ' A line is kept when the product is not in the
-                                                                    ' catalog, its ExcluirDelCFD is null, or it equals
+                                                                    ' catalog, its ExcluirDelCFD is null, or it is not
                                                                     ' 1. OrElse stops before Item is read on a missing
-                                                                    ' row. Catalog products with any other ExcluirDelCFD
-                                                                    ' value are dropped.
-                                                                    If productRow Is Nothing OrElse IsDBNull(productRow.Item("ExcluirDelCFD")) OrElse productRow.Item("ExcluirDelCFD") = 1 Then
+                                                                    ' row. Catalog products whose ExcluirDelCFD is 1
+                                                                    ' are dropped.
+                                                                    If productRow Is Nothing OrElse IsDBNull(productRow.Item("ExcluirDelCFD")) OrElse productRow.Item("ExcluirDelCFD") <> 1 Then
                                                                         Dim det As New CLS_OperacionDetalleInfo
                                                                         det.Identificacion = row("CODE").ToString.Trim
                                                                         det.Cantidad = Val(row("QUANTITY").ToString.Trim)
