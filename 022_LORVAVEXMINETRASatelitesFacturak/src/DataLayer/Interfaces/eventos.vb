@@ -89,7 +89,7 @@ Namespace DataLayer.Interfaces
                                     'Metodo de pago
                                     .MetodoPago = comprobante.metodoDePago
                                     'Moneda
-                                    .Moneda = "MXN"
+                                    .Moneda = IIf(String.IsNullOrEmpty(comprobante.Moneda), "MXN", comprobante.Moneda)
                                     'Paridad
                                     If comprobante.TipoCambio IsNot Nothing Then
                                         .Paridad = comprobante.TipoCambio
@@ -400,6 +400,8 @@ Namespace DataLayer.Interfaces
                                     End If
                                     'Subtotal
                                     .Subtotal = Val(comprobante.subTotal)
+                                    'Descuento
+                                    .DescuentoImporte = Val(comprobante.descuento)
                                     'Total
                                     .TotalImporte = comprobante.total
                                     'Es editable
