@@ -94,6 +94,7 @@ Public Class CLS_BrirorelDAO
                                             End If
 
                                             .Subtotal = CDec(Val(mComprobante.subTotal))
+                                            .DescuentoImporte = CDec(Val(mComprobante.descuento))
                                             ' The document total already excludes withholdings,
                                             ' so it is taken as is.
                                             .TotalImporte = mComprobante.total
