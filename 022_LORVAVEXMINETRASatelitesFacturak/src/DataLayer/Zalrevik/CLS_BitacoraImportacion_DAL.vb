@@ -169,6 +169,7 @@ Public Class CLS_BitacoraImportacion_DAL
                     .FechaEjecucion = CDate(IIf(row("FechaEjecucion") IsNot DBNull.Value, row("FechaEjecucion"), Nothing))
                     .FechaInicio = CDate(IIf(row("FechaInicio") IsNot DBNull.Value, row("FechaInicio"), Nothing))
                     .FechaFin = CDate(IIf(row("FechaFin") IsNot DBNull.Value, row("FechaFin"), Nothing))
+                    .FechaCreacion = CDate(IIf(row("FechaCreacion") IsNot DBNull.Value, row("FechaCreacion"), Nothing))
                     .Archivo = CStr(IIf(row("Archivo") IsNot DBNull.Value, row("Archivo"), String.Empty))
                     .RFCEmpresa = CStr(IIf(row("RFCEmpresa") IsNot DBNull.Value, row("RFCEmpresa"), String.Empty))
                     .Mensaje = CStr(IIf(row("Mensaje") IsNot DBNull.Value, row("Mensaje"), String.Empty))
