@@ -258,10 +258,10 @@ Partial Public Class CLS_SoldeniaInterfaseSalesDAO
         End While
 
         ' Registros del detalle
-        While Not HeaderFileStream.EndOfStream
+        While line IsNot Nothing AndAlso currentEntity = "concepto"
             ' On entry, line still holds the section line that ended the header loop, so the first
             ' pass creates the first detail item.
-            If Not line.StartsWith("[") AndAlso Not line.EndsWith("]") Then
+            If Not (line.StartsWith("[") AndAlso line.EndsWith("]")) Then
                 ' Leyendo el registro de datos
                 item = line.Split(";")
                 ' Field names match in any case, and unknown fields are ignored.
@@ -295,13 +295,6 @@ Partial Public Class CLS_SoldeniaInterfaseSalesDAO
             ' Siguiente línea del archivo
             line = HeaderFileStream.ReadLine()
         End While
-
-        ' The loop exits before handling the last line read, so that line's second field becomes
-        ' Importe of the last detail item. With no detail item this is skipped.
-        item = line.Split(";")
-        If detailModel IsNot Nothing Then
-            detailModel.Importe = GetDecimalValue(item, 1)
-        End If
 
     End Function
 
