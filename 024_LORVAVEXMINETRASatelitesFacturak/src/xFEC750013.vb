@@ -77,10 +77,22 @@ Public Class xFEC750013
                 Dim FileXls As String
 
                 ' Saving reads again each Excel file named in the grid rows. Values edited in
-                ' the grid's editable columns are not what gets saved.
+                ' the grid's editable columns are not what gets saved. The folios are saved only
+                ' after every folio of every file passes the checks.
+                Dim Pendientes As New List(Of KeyValuePair(Of CLS_SerieInfo, CLS_OperacionInfo))
                 For Each fileRow As DataRow In _dtFILES.DefaultView.ToTable(True, "FileExcel").Rows
                     FileXls = fileRow("FileExcel").ToString
-                    SaveDataToPrefacturaMinetra(FileXls)
+                    SaveDataToPrefacturaMinetra(FileXls, Pendientes)
+                Next
+                For Each kv As KeyValuePair(Of CLS_SerieInfo, CLS_OperacionInfo) In Pendientes
+                    ' Save must run before the update, because the num_doc it returns is the key
+                    ' of the header row that gets IsPaid = 0.
+                    Dim num_doc As Integer = New CLS_OperacionBAL().Save(kv.Key, kv.Value)
+                    Dim ebk_book_1 As CLS_Book = New CLS_Book
+                    ' The header table depends on the book of the chosen series, so the UPDATE
+                    ' target can differ per folio.
+                    Dim table_pay As String = ebk_book_1.GetBook(kv.Key.BookId).HeaderTableName
+                    SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET IsPaid ={1} WHERE (num_doc = {2});", table_pay, "0", num_doc), LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 Next
 
                 MessageBox.Show("Información grabada correctamente como Pre-Facturas.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -287,7 +299,7 @@ Public Class xFEC750013
         End Try
     End Sub
 
-    Private Function SaveDataToPrefacturaMinetra(FileExcel As String) As Integer
+    Private Function SaveDataToPrefacturaMinetra(FileExcel As String, Pendientes As List(Of KeyValuePair(Of CLS_SerieInfo, CLS_OperacionInfo))) As Integer
 
         Try
 
@@ -360,7 +372,7 @@ Public Class xFEC750013
                             MessageBox.Show("Sucursal ( " & rowArray(0)(2) & " ) no existe en F@cturak, se interrumpió el Proceso.", "",
                                             MessageBoxButtons.OK, MessageBoxIcon.Information)
                             ' The message is shown first, then the exception stops the loop.
-                            ' Folios earlier in the sheet have already gone through Save.
+                            ' No folio has gone through Save yet.
                             Throw New Exception
                         End If
 
@@ -421,14 +433,8 @@ Public Class xFEC750013
                         Throw New Exception
                     End If
 
-                    ' Save must run before the update, because the num_doc it returns is the key
-                    ' of the header row that gets IsPaid = 0.
-                    Dim num_doc As Integer = New CLS_OperacionBAL().Save(serieInfo_1, doc_operacion)
-                    Dim ebk_book_1 As CLS_Book = New CLS_Book
-                    ' The header table depends on the book of the chosen series, so the UPDATE
-                    ' target can differ per folio.
-                    Dim table_pay As String = ebk_book_1.GetBook(serieInfo_1.BookId).HeaderTableName
-                    SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET IsPaid ={1} WHERE (num_doc = {2});", table_pay, "0", num_doc), LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+                    ' The caller saves the folio once every folio of every file has passed.
+                    Pendientes.Add(New KeyValuePair(Of CLS_SerieInfo, CLS_OperacionInfo)(serieInfo_1, doc_operacion))
 
                 End If
             Next
