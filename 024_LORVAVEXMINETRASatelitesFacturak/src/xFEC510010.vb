@@ -114,6 +114,7 @@ Public Class xFEC510010
                         bookid = CType(SelectedRows(i).Item("BookId"), Integer)
                         serie = SelectedRows(i).Item("FolioSeries").ToString
                         email = SelectedRows(i).Item("Email").ToString
+                        emailstatus = $"{serie} {SelectedRows(i).Item("FolioNumber")}"
 
                         cinfo = New CLS_ComprobanteInfo With {.Id = numDoc, .ComprobanteBookId = bookid, .FolioSeries = serie}
                         ' The invoice is looked up by document id, book id and series together.
@@ -212,7 +213,7 @@ Public Class xFEC510010
 
                         numDoc = CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("num_doc"), Integer)
                         bookid = CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("BookId"), Integer)
-                        serie = CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("FolioSeries"), String)
+                        serie = TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("FolioSeries").ToString
                         ' A DBNull Email becomes an empty string before it is stored with the
                         ' status.
                         email = IIf(IsDBNull(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("Email")), "", TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView).Item("Email"))
