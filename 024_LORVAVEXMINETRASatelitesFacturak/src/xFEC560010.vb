@@ -19,9 +19,9 @@ Public Class xFEC560010
     Private Sub xFEC560010_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         CreateImageColumn()
         benumAnio.EditValue = Now.Year
-        ' MonthName follows the current culture, but GetMesNumber only recognises Spanish names.
-        ' Under another culture this default maps to 0, and Consultar refuses it.
-        becmbMes.EditValue = DateAndTime.MonthName(Now.Month)
+        ' The month name is taken in Spanish whatever the current culture is, because
+        ' GetMesNumber only recognises Spanish names.
+        becmbMes.EditValue = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
 
         sbpVersion.Caption = "v" & My.Application.Info.Version.ToString
         InvoiceFunctions = New CLS_Invoices
