@@ -175,4 +175,36 @@ Public Class OperacionTests
         Assert.Equal({"Uno", "Dos"}, back.Detalle.Select(Function(d) d.Descripcion))
         Assert.Equal({100D, 200D}, back.Detalle.Select(Function(d) d.Importe))
     End Sub
+
+    ''' <summary>xFEC780010's import as the program runs it (the workbook read as Importar reads the picked file) on a pre-invoice
+    ''' workbook whose line has a blank description: the line is read into the grid with an empty description, no error box, and Save is offered.</summary>
+    <Fact>
+    Public Sub PreInvoiceWorkbook_LineWithBlankDescription_IsRead()
+        NewFacturakDatabase()
+        Dim id = New CLS_ClienteBAL().SaveToFillCatalogByClave(New CLS_ClienteInfo With {.Rfc = "XEXX010101000", .RazonSocial = "CLIENTE UNO", .ClaveCliente = "C001"})
+        ' Folio, serie, sucursal, forma, condiciones, método, num_doc, RFC, moneda, paridad, subtotal, descuento, tasa, IVA, total,
+        ' cantidad, unidades, clave, descripción (blank), valor unitario, importe, cuenta predial.
+        Dim line = {"1", "A", "1", "01", "", "PUE", CStr(id), "XEXX010101000", "MXN", "1", "100", "0", "16", "16", "116", "1", "Pieza", "P1", "", "100", "100", ""}
+        Dim workbook = IO.Path.Combine(IO.Path.GetTempPath(), "prefacturas_" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".xls")
+        Dim sheet As New DataTable("Hoja1")
+        For c = 0 To line.Length - 1
+            sheet.Columns.Add("Columna" & c)
+        Next
+        sheet.Rows.Add(line.Select(Function(v) If(v = "", CObj(DBNull.Value), v)).ToArray())
+        LORVAVEX.PROCNASA.BusinessLayer.CLS_Excel.Save2ExcelFile(sheet, workbook)
+
+        Dim rows As DataRowCollection = Nothing
+        Dim saveEnabled As Boolean
+        Dim boxes = ComprobanteEmitidoTests.OnScreen(New xFEC780010, Sub(f)
+                                                                        f.GetType().GetMethod("ReadFileData", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {workbook})
+                                                                        rows = ComprobanteEmitidoTests.Member(Of DataTable)(f, "dtFILES").Rows
+                                                                        saveEnabled = ComprobanteEmitidoTests.Member(Of DevExpress.XtraBars.BarButtonItem)(f, "SaveBarButtonItem").Enabled
+                                                                    End Sub)
+
+        Assert.Empty(boxes)
+        Assert.Equal(1, rows.Count)
+        Assert.Equal("", rows(0)("Descripcion"))
+        Assert.Equal("XEXX010101000", rows(0)("Rfc"))
+        Assert.True(saveEnabled)
+    End Sub
 End Class
