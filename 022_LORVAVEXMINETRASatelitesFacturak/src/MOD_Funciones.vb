@@ -247,6 +247,30 @@ Public Module MOD_Funciones
                             Result = .Insert
                         End With
                     End If
+                Case FieldType.SINO
+                    Dim oField As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_DOC_GRL01
+                    oField.Nombre = FieldName
+                    oField.Cve_Doc = TemplateId
+                    Dim Fields = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_DOC_GRL01.SimpleHelp_FindBy(oField)
+                    If Fields Is Nothing OrElse Fields.Length = 0 Then
+                        With New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_DOC_GRL01
+                            .CmpBase = SearchField
+                            .Coord_Y = nField * 20
+                            .Cve_Doc = TemplateId
+                            .Dato_Gen = FieldDescription
+                            .Documentacion = Documentation
+                            .F_Obs = "3"
+                            .Idx_Tab = nField * 4
+                            .Longitud = Length
+                            .Nombre = FieldName
+                            .Plantilla = TemplateId
+                            .Tipo_Sec = "E"
+                            .Width = Width
+                            .O_Dato = IIf(Mandatory, "1", "0")
+                            .C_Dato = HelpId
+                            Result = .Insert
+                        End With
+                    End If
                 Case FieldType.Numero
                     Dim oField As New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_Doc_Num03
                     oField.Nombre = FieldName
@@ -411,6 +435,9 @@ Public Module MOD_Funciones
                 Else
                     auxHH = strTime.Substring(0, 2)
                     auxMM = strTime.Substring(3, 2)
+                    If Len(strTime) > 5 AndAlso (Len(strTime) <> 8 OrElse strTime.Substring(5, 1) <> sp OrElse Not Char.IsDigit(strTime(6)) OrElse Not Char.IsDigit(strTime(7)) OrElse strTime.Substring(6, 2) > "59") Then
+                        Return False
+                    End If
                     'Verifica que la hora sea numérica
                     If Not (IsNumeric(auxHH) And IsNumeric(auxMM)) Then
                         Return False
@@ -629,7 +656,6 @@ Public Module MOD_Funciones
                     gSinfConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                     SinfConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                 End If
-                gSinfConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                 SinfConnectionString = gSinfConnectionString
             End If
 
