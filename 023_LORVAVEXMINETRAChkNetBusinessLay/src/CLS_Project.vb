@@ -111,6 +111,7 @@ Public Class CLS_Project
         ' Number of guarded blocks below. It appears in the step messages and in the restart
         ' check, so it must change when blocks are added or removed.
         Dim nTotalSteps As Integer = 14
+        ProgressRow.Maximum = nTotalSteps * 10
 
         ' A Step of 14 or more is taken as a finished run and restarts at block 1. A smaller
         ' value is kept, so a later call skips every block whose number is below Step.
@@ -610,9 +611,9 @@ Public Class CLS_Project
 
             ProgressRow.Message = "Paso 12: Verificamos la estructura de los books internos...                "
             Application.DoEvents()
-            ' Unlike CreateProject, there is no fallback to the first user when this login is
-            ' missing.
+            ' As in CreateProject, the first user is used when this login is missing.
             gUsuario = CLS_USUARIO.GetUsuaurioByLogin_("LORVAVEX")
+            If gUsuario Is Nothing Then gUsuario = CLS_USUARIO.GetFirstUser()
             Dim nBookTableInstaller As New CLS_InternalBook_StructVerification
             nBookTableInstaller.ProgressTable = m_ProgressTable
             nBookTableInstaller.ExecuteBookVerification()
