@@ -163,7 +163,7 @@ namespace CFDLib
             var fileStream = new System.IO.FileStream(FileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read);
             // read entire file into buffer
             buffer = new byte[fileStream.Length];
-            fileStream.Read(buffer, 0, (int)buffer.Length);
+            fileStream.Read(buffer, 0, buffer.Length);
             // close file reader
             fileStream.Dispose();
             return buffer;
@@ -300,7 +300,7 @@ namespace CFDLib
                         if (Configuration.IsProxy)
                         {
                             var credentials = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                            var proxy = new WebProxy(Configuration.ProxyServer, (Int16)Convert.ToInt16(Configuration.ProxyPort));
+                            var proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
                             proxy.Credentials = credentials;
                             instance.Proxy = proxy;
                         }
@@ -311,7 +311,7 @@ namespace CFDLib
                         if (Configuration.IsProxy)
                         {
                             var credentials = new NetworkCredential(Configuration.ProxyUser, Configuration.ProxyPassword);
-                            var proxy = new WebProxy(Configuration.ProxyServer, (Int16)Convert.ToInt16(Configuration.ProxyPort));
+                            var proxy = new WebProxy(Configuration.ProxyServer, Convert.ToInt16(Configuration.ProxyPort));
                             proxy.Credentials = credentials;
                             instance.Proxy = proxy;
                         }
