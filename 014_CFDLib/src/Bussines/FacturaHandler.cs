@@ -2920,8 +2920,8 @@ namespace CFDLib.Bussines
                 Guid[] gUUIDs = new Guid[UUIDs.Length];
                 for (int i = 0; i < UUIDs.Length; i++)
                     Guid.TryParse(UUIDs[i], out gUUIDs[i]);
-                CFDIInvoiceOne.TimbreCFDI infomix = new CFDIInvoiceOne.TimbreCFDI();
-                CFDIInvoiceOne.IOAcuseCancelacion resp = infomix.cancelaCFDI(user, pass, rfcEmisor, gUUIDs, CFD3.EncodeTo64(pfxFile), passpfx);
+                CFDIInvoiceOne.TimbreCFDI ws = new CFDIInvoiceOne.TimbreCFDI();
+                CFDIInvoiceOne.IOAcuseCancelacion resp = ws.cancelaCFDI(user, pass, rfcEmisor, gUUIDs, CFD3.EncodeTo64(pfxFile), passpfx);
                 acusexml = resp.XmlAcuse;
                 for (int i = 0; i < resp.ComprobantesCancelado.Length; i++)
                 {
@@ -3742,8 +3742,8 @@ namespace CFDLib.Bussines
             try
             {
 
-                PAC.WsSmarter.ProcesoSmarter mama = new PAC.WsSmarter.ProcesoSmarter();
-                PAC.WsSmarter.Response.AuthResponse resToken = mama.GetToken(EnProduccion, PacCredentUser, PacCredentPassword);
+                PAC.WsSmarter.ProcesoSmarter wsSmarter = new PAC.WsSmarter.ProcesoSmarter();
+                PAC.WsSmarter.Response.AuthResponse resToken = wsSmarter.GetToken(EnProduccion, PacCredentUser, PacCredentPassword);
 
                 PAC.WsSmarter.Dto.CancelationRequest cr = new PAC.WsSmarter.Dto.CancelationRequest()
                 {
@@ -3758,7 +3758,7 @@ namespace CFDLib.Bussines
                     FolioSustitucion = FolioSustitucion
                 };
 
-                PAC.WsSmarter.Response.CancelationResponse respuesta = mama.CancellatioByCSD(cr);
+                PAC.WsSmarter.Response.CancelationResponse respuesta = wsSmarter.CancellatioByCSD(cr);
                 if (respuesta != null)
                 {
                     if (resToken.status != "success")
@@ -3796,8 +3796,8 @@ namespace CFDLib.Bussines
             try
             {
 
-                PAC.WsSmarter.ProcesoSmarter theBoss = new PAC.WsSmarter.ProcesoSmarter();
-                PAC.WsSmarter.Response.AuthResponse resToken = theBoss.GetToken(EnProduccion, PacCredentUser, PacCredentPassword);
+                PAC.WsSmarter.ProcesoSmarter wsSmarter = new PAC.WsSmarter.ProcesoSmarter();
+                PAC.WsSmarter.Response.AuthResponse resToken = wsSmarter.GetToken(EnProduccion, PacCredentUser, PacCredentPassword);
 
                 PAC.WsSmarter.Dto.RelationsRequest rr = new PAC.WsSmarter.Dto.RelationsRequest()
                 {
@@ -3810,7 +3810,7 @@ namespace CFDLib.Bussines
                     RfcEmisor = RfcEmisor
                 };
 
-                PAC.WsSmarter.Response.RelationsResponse respuesta = theBoss.ConsultCFDIRelacionadosCSD(rr);
+                PAC.WsSmarter.Response.RelationsResponse respuesta = wsSmarter.ConsultCFDIRelacionadosCSD(rr);
 
                 List<CfdiStatusInfo> _resultado = new List<CfdiStatusInfo>();
                 if (respuesta != null)
@@ -3842,8 +3842,8 @@ namespace CFDLib.Bussines
             try
             {
 
-                PAC.WsSmarter.ProcesoSmarter mama = new PAC.WsSmarter.ProcesoSmarter();
-                PAC.WsSmarter.Response.AuthResponse resToken = mama.GetToken(EnProduccion, PacCredentUser, PacCredentPassword);
+                PAC.WsSmarter.ProcesoSmarter wsSmarter = new PAC.WsSmarter.ProcesoSmarter();
+                PAC.WsSmarter.Response.AuthResponse resToken = wsSmarter.GetToken(EnProduccion, PacCredentUser, PacCredentPassword);
 
                 PAC.WsSmarter.Dto.AcceptRejectRequest cr = new PAC.WsSmarter.Dto.AcceptRejectRequest()
                 {
@@ -3856,7 +3856,7 @@ namespace CFDLib.Bussines
                     RfcReceptor = RfcReceptor
                 };
 
-                PAC.WsSmarter.Response.AcceptRejectResponse respuesta = mama.AcceptRejectCancellationReceptorCSD(cr);
+                PAC.WsSmarter.Response.AcceptRejectResponse respuesta = wsSmarter.AcceptRejectCancellationReceptorCSD(cr);
 
                 List<CfdiStatusInfo> _resultado = new List<CfdiStatusInfo>();
                 if (respuesta != null)
@@ -3888,8 +3888,8 @@ namespace CFDLib.Bussines
             try
             {
 
-                PAC.WsSmarter.ProcesoSmarter mama = new PAC.WsSmarter.ProcesoSmarter();
-                PAC.WsSmarter.Response.AuthResponse resToken = mama.GetToken(EnProduccion, PacCredentUser, PacCredentPassword);
+                PAC.WsSmarter.ProcesoSmarter wsSmarter = new PAC.WsSmarter.ProcesoSmarter();
+                PAC.WsSmarter.Response.AuthResponse resToken = wsSmarter.GetToken(EnProduccion, PacCredentUser, PacCredentPassword);
 
                 PAC.WsSmarter.Dto.PendingsRequest cr = new PAC.WsSmarter.Dto.PendingsRequest()
                 {
@@ -3898,7 +3898,7 @@ namespace CFDLib.Bussines
                     RfcReceptor = RfcReceptor
                 };
 
-                PAC.WsSmarter.Response.PendingsResponse respuesta = mama.ConsultPendingCancellation(cr);
+                PAC.WsSmarter.Response.PendingsResponse respuesta = wsSmarter.ConsultPendingCancellation(cr);
                 if (respuesta != null || respuesta.data.uuid != null || respuesta.data.uuid.Count > 0)
                 {
                     return respuesta.data.uuid;
