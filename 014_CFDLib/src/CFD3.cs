@@ -494,8 +494,7 @@ namespace CFDLib
                         var Resultado = FH.EmitirTimbrar(Configuration.UsuarioPAC, Configuration.PasswordPAC, idUsuario, cfd.Xml);
                         if (!Resultado.isError)
                         {
-                            byte[] bResultado = Resultado.XML;
-                            WriteFile(strOutPutXmlFile, bResultado);
+                            WriteFile(strOutPutXmlFile, Resultado.XML);
                             cfd.CFDXML = ReadTextFile(strOutPutXmlFile);
                         }
                         else

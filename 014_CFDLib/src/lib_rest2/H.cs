@@ -338,9 +338,7 @@ namespace lib_rest2
 
 
 
-			string respuesta = executePost ( body , address );
-
-			return respuesta;
+			return executePost ( body , address );
 		}
 
 
