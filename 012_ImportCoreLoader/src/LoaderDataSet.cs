@@ -85,58 +85,58 @@ namespace ImportCore.Loader
                                 // to any row that InsertGenericDOC creates later.
                                 lxTable["OperacionId"] = ldgMaestra;
 
-                                foreach (XmlAttribute lxRow in lxNode.Attributes)
+                                foreach (XmlAttribute lxAttr in lxNode.Attributes)
                                 {
                                     // Attribute names are lowercased, so matching ignores case.
                                     // Attributes with no matching case are dropped without notice.
-                                    string Row = lxRow.Name.ToLower();
-                                    switch (Row)
+                                    string Name = lxAttr.Name.ToLower();
+                                    switch (Name)
                                     {
                                         case "totalretencionesiva":
                                             // Attribute values are stored as raw strings; any
                                             // conversion is left to the column's DataType when the
                                             // value is assigned.
-                                            lxTable["TotalRetencionesIVA"] = lxRow.Value;
+                                            lxTable["TotalRetencionesIVA"] = lxAttr.Value;
                                             break;
 
                                         case "totalretencionesisr":
-                                            lxTable["TotalRetencionesISR"] = lxRow.Value;
+                                            lxTable["TotalRetencionesISR"] = lxAttr.Value;
                                             break;
 
                                         case "totalretencionesieps":
-                                            lxTable["TotalRetencionesIEPS"] = lxRow.Value;
+                                            lxTable["TotalRetencionesIEPS"] = lxAttr.Value;
                                             break;
 
                                         case "totaltrasladosbaseiva16":
-                                            lxTable["TotalTrasladosBaseIVA16"] = lxRow.Value;
+                                            lxTable["TotalTrasladosBaseIVA16"] = lxAttr.Value;
                                             break;
 
                                         case "totaltrasladosimpuestoiva16":
-                                            lxTable["TotalTrasladosImpuestoIVA16"] = lxRow.Value;
+                                            lxTable["TotalTrasladosImpuestoIVA16"] = lxAttr.Value;
                                             break;
 
                                         case "totaltrasladosbaseiva8":
-                                            lxTable["TotalTrasladosBaseIVA8"] = lxRow.Value;
+                                            lxTable["TotalTrasladosBaseIVA8"] = lxAttr.Value;
                                             break;
 
                                         case "totaltrasladosimpuestoiva8":
-                                            lxTable["TotalTrasladosImpuestoIVA8"] = lxRow.Value;
+                                            lxTable["TotalTrasladosImpuestoIVA8"] = lxAttr.Value;
                                             break;
 
                                         case "totaltrasladosbaseiva0":
-                                            lxTable["TotalTrasladosBaseIVA0"] = lxRow.Value;
+                                            lxTable["TotalTrasladosBaseIVA0"] = lxAttr.Value;
                                             break;
 
                                         case "totaltrasladosimpuestoiva0":
-                                            lxTable["TotalTrasladosImpuestoIVA0"] = lxRow.Value;
+                                            lxTable["TotalTrasladosImpuestoIVA0"] = lxAttr.Value;
                                             break;
 
                                         case "totaltrasladosbaseivaexento":
-                                            lxTable["TotalTrasladosBaseIVAExento"] = lxRow.Value;
+                                            lxTable["TotalTrasladosBaseIVAExento"] = lxAttr.Value;
                                             break;
 
                                         case "montototalpagos":
-                                            lxTable["MontoTotalPagos"] = lxRow.Value;
+                                            lxTable["MontoTotalPagos"] = lxAttr.Value;
                                             break;
                                     }
                                 }
@@ -176,69 +176,69 @@ namespace ImportCore.Loader
                                 // far.
                                 lxTable["Version"] = "2.0";
 
-                                foreach (XmlAttribute lxRow in lxNode.Attributes)
+                                foreach (XmlAttribute lxAttr in lxNode.Attributes)
                                 {
-                                    string Row = lxRow.Name.ToLower();
-                                    switch (Row)
+                                    string Name = lxAttr.Name.ToLower();
+                                    switch (Name)
                                     {
                                         case "fechapago":
-                                            lxTable["FechaPago"] = lxRow.Value;
+                                            lxTable["FechaPago"] = lxAttr.Value;
                                             break;
 
                                         case "formadepagop":
-                                            lxTable["FormaDePagoP"] = lxRow.Value;
+                                            lxTable["FormaDePagoP"] = lxAttr.Value;
                                             break;
 
                                         case "monedap":
-                                            lxTable["MonedaP"] = lxRow.Value;
+                                            lxTable["MonedaP"] = lxAttr.Value;
                                             break;
 
                                         case "tipocambiop":
-                                            lxTable["TipoCambioP"] = lxRow.Value;
+                                            lxTable["TipoCambioP"] = lxAttr.Value;
                                             break;
 
                                         case "monto":
-                                            lxTable["Monto"] = lxRow.Value;
+                                            lxTable["Monto"] = lxAttr.Value;
                                             break;
 
                                         case "numoperacion":
-                                            lxTable["NumOperacion"] = lxRow.Value;
+                                            lxTable["NumOperacion"] = lxAttr.Value;
                                             break;
 
                                         case "rfcemisorctaord":
-                                            lxTable["RfcEmisorCtaOrd"] = lxRow.Value;
+                                            lxTable["RfcEmisorCtaOrd"] = lxAttr.Value;
                                             break;
 
                                         case "nombancoordext":
-                                            lxTable["NomBancoOrdExt"] = lxRow.Value;
+                                            lxTable["NomBancoOrdExt"] = lxAttr.Value;
                                             break;
 
                                         case "ctaordenante":
-                                            lxTable["CtaOrdenante"] = lxRow.Value;
+                                            lxTable["CtaOrdenante"] = lxAttr.Value;
                                             break;
 
                                         case "rfcemisorctaben":
-                                            lxTable["RfcEmisorCtaBen"] = lxRow.Value;
+                                            lxTable["RfcEmisorCtaBen"] = lxAttr.Value;
                                             break;
 
                                         case "ctabeneficiario":
-                                            lxTable["CtaBeneficiario"] = lxRow.Value;
+                                            lxTable["CtaBeneficiario"] = lxAttr.Value;
                                             break;
 
                                         case "tipocadpago":
-                                            lxTable["TipoCadPago"] = lxRow.Value;
+                                            lxTable["TipoCadPago"] = lxAttr.Value;
                                             break;
 
                                         case "certpago":
-                                            lxTable["CertPago"] = lxRow.Value;
+                                            lxTable["CertPago"] = lxAttr.Value;
                                             break;
 
                                         case "cadpago":
-                                            lxTable["CadPago"] = lxRow.Value;
+                                            lxTable["CadPago"] = lxAttr.Value;
                                             break;
 
                                         case "sellopago":
-                                            lxTable["SelloPago"] = lxRow.Value;
+                                            lxTable["SelloPago"] = lxAttr.Value;
                                             break;
                                     }
                                 }
