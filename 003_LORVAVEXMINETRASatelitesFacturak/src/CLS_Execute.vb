@@ -636,7 +636,7 @@ Public Class CLS_Execute
         ' when it executes.
         Dim _Form
         ' CFDI 3.3 and 4.0 get xFEC240012. Every other version falls back to xFEC240011.
-        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then 'IAAD6-TICKET: 130
+        If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
             _Form = New xFEC240012
         Else
             _Form = New xFEC240011
@@ -808,7 +808,7 @@ Public Class CLS_Execute
                     MOD_General.gGeneralConfig = _GeneralConfigBal.LoadGeneralConfiguracion()
                 End If
 
-                If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then 'IAAD6-TICKET: 130
+                If MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or MOD_General.gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
                     Using _Form = New xFEC260010
                         _Form.ShowDialog()
                     End Using
