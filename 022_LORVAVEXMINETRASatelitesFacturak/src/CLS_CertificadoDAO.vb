@@ -260,8 +260,7 @@ Public Class CLS_CertificadoDAO
             Dim TableName As String = Bookbuilter.GetHeaderTableName(m_BookNamePrefix)
             ' Rows with num_doc zero or below are left out, the same filter the other lookups use.
             Dim sqlCmd As String = String.Format("select * from {0} where (num_doc>0);", TableName)
-            Dim dTable As DataTable = SqlHelper.ExecuteDatatable(sqlCmd, Me.ConnectionString)
-            Return dTable
+            Return SqlHelper.ExecuteDatatable(sqlCmd, Me.ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -432,8 +431,7 @@ Public Class CLS_CertificadoDAO
             Dim Bookbuilter As String = "SATsellos"
             ' Single quotes in the RFC are doubled so the value stays inside the string literal.
             Dim sqlCmd As String = String.Format("SELECT * FROM {0} WHERE rfc='{1}'", Bookbuilter, Replace(emisorRFC, "'", "''"))
-            Dim dTable As DataTable = ExecuteDatatable(sqlCmd, Nothing, Nothing)
-            Return dTable
+            Return ExecuteDatatable(sqlCmd, Nothing, Nothing)
         Catch ex As Exception
             Throw New Exception(String.Format("CLS_CertificadoDAO.GetCertificatesSATbyRFC: {0}", ex.Message))
         End Try
@@ -443,8 +441,7 @@ Public Class CLS_CertificadoDAO
         Try
             Dim Bookbuilter As String = "SATsellos"
             Dim sqlCmd As String = "SELECT * FROM " & Bookbuilter & ""
-            Dim dTable As DataTable = ExecuteDatatable(sqlCmd, Nothing, Nothing)
-            Return dTable
+            Return ExecuteDatatable(sqlCmd, Nothing, Nothing)
         Catch ex As Exception
             Throw New Exception(String.Format("CLS_CertificadoDAO.GetListadoCertificatesSAT: {0}", ex.Message))
         End Try

@@ -106,8 +106,7 @@ Public Class CLS_SucursalDAO
             Dim TableName As String = tmpMaestra.GetHeaderTableName(m_BookNamePrefix)
             Dim Qry As String = String.Format("select * from {0} where (num_doc>0)", _
                                               TableName)
-            Dim Data As DataTable = SqlHelper.ExecuteDatatable(Qry, ConnectionString)
-            Return Data
+            Return SqlHelper.ExecuteDatatable(Qry, ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try

@@ -811,8 +811,7 @@ Namespace Data
                     ' Rows come back in no guaranteed order, so match them to the request by the
                     ' UUID column.
                     sqlQuery = String.Format("select UUID, XML from {0} where UUID in ({1})", gMaestraTableName, UUIDList)
-                    Dim DT As DataTable = SqlHelper.ExecuteDatatable(sqlQuery, ConnectionString)
-                    Return DT
+                    Return SqlHelper.ExecuteDatatable(sqlQuery, ConnectionString)
                 Else
                     Return Nothing
                 End If
@@ -842,8 +841,7 @@ Namespace Data
                     Dim proxy As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
                     Dim gMaestraTableName As String = proxy.GetHeaderTableName("gMaestra")
                     sqlQuery = String.Format("select UUID, XML from {0} where UUID in ({1})", gMaestraTableName, UUIDList)
-                    Dim DT As DataTable = SqlHelper.ExecuteDatatable(sqlQuery, ConnectionString)
-                    Return DT
+                    Return SqlHelper.ExecuteDatatable(sqlQuery, ConnectionString)
                 Else
                     Return Nothing
                 End If
@@ -873,8 +871,7 @@ Namespace Data
                     ' The SAT table name is resolved without this instance's connection string.
                     Dim gMaestraTableName As String = (New CLS_MAESTRA).GetHeaderTableName("gMaestraSAT")
                     sqlQuery = String.Format("select UUIDSAT as [UUID], XMLSAT as [XML] from {0} where UUIDSAT in ({1})", gMaestraTableName, UUIDList)
-                    Dim DT As DataTable = SqlHelper.ExecuteDatatable(sqlQuery, ConnectionString)
-                    Return DT
+                    Return SqlHelper.ExecuteDatatable(sqlQuery, ConnectionString)
                 Else
                     Return Nothing
                 End If

@@ -290,8 +290,7 @@ Namespace DataLayer
 
                     Dim SQL = String.Format("select * from {0} where ComprobanteBookId = {1} and ComprobanteId = {2} and num_doc>0 {3}",
                                         TableName, ComprobanteBookId, ComprobanteId, Filtro)
-                    Dim Table As DataTable = SqlHelper.ExecuteDatatable(SQL, ConnectionString)
-                    Return Table
+                    Return SqlHelper.ExecuteDatatable(SQL, ConnectionString)
                 End With
             Catch ex As Exception
                 Throw ex

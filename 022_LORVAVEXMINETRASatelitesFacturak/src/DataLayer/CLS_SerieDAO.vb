@@ -429,8 +429,7 @@ Namespace DataLayer
                 Dim TableEnc As String = ENC.GetHeaderTableName(m_BookNamePrefix)
                 Dim Query As String
                 Query = String.Format("select * from {0} where (num_doc>0) and (Active=1)", TableEnc)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(Query, ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -779,8 +778,7 @@ Namespace DataLayer
                 Dim TableDet As String = ENC.GetDetailTableName(m_BookNamePrefix)
                 Dim Query As String
                 Query = String.Format("SELECT SERIALKEY FROM {0} where num_doc > 0", TableDet)
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(Query, ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio: {0}", ex.Message))
             End Try
@@ -791,8 +789,7 @@ Namespace DataLayer
                 Dim builder As New Text.StringBuilder
                 builder.AppendLine("select cve_doc as Id, desc_doc as BookName")
                 builder.AppendLine("from dbconf_doc where desc_doc like '%eFact_S%' and desc_doc <> 'eFact_Sucursales' and desc_doc <> 'eFact_SRecibidas09' and desc_doc <> 'efact_Supplier'")
-                Dim dt As DataTable = SqlHelper.ExecuteDatatable(builder.ToString, ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(builder.ToString, ConnectionString)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio: {0}", ex.Message))
             End Try

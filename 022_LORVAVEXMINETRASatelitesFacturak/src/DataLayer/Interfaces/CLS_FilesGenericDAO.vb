@@ -1792,8 +1792,7 @@ Namespace DataLayer.Interfaces
                 Dim nameTable As String = dbMaestra.GetHeaderTableName("Tab_CIAXTIPO_Welrolor")
                 If Not String.IsNullOrEmpty(nameTable) Then
                     Dim Query As String = $"SELECT * FROM {nameTable} WHERE NUM_DOC > 0"
-                    Dim dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(Query, CONFIG.CONN_STRING_BOOK)
-                    Return dt
+                    Return DataAccess.SqlHelper.ExecuteDatatable(Query, CONFIG.CONN_STRING_BOOK)
                 End If
                 Return Nothing
             Catch ex As Exception
