@@ -352,8 +352,7 @@ Namespace Business
                 ' as the second target.
                 Dim FieldUUID As String = FindBindingField(BindingFields, "UUID")
                 Dim FieldDateTime As String = FindBindingField(BindingFields, "Observaciones3")
-                Dim AffectedRows As Integer = m_InterfazSqlDal.UpdateExternalImportationStatus(TableName, FieldUUID, UUID, FieldDateTime, Status)
-                Return AffectedRows
+                Return m_InterfazSqlDal.UpdateExternalImportationStatus(TableName, FieldUUID, UUID, FieldDateTime, Status)
 
             Catch dt As Exception
                 Throw New Exception(String.Format("UpdateExternalImportationStatus: {0}", dt.Message))

@@ -91,8 +91,7 @@ Namespace DataLayer
                     End With
                     FieldsCollection.Add(DetFields)
                 Next
-                Dim NumRows As Integer = eBOOK.DataLayer.Functions.UpdateinBook(m_BookNamePrefix, Fields, FieldsCollection, SerieInfo.Id, ConnectionString)
-                Return NumRows
+                Return eBOOK.DataLayer.Functions.UpdateinBook(m_BookNamePrefix, Fields, FieldsCollection, SerieInfo.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try

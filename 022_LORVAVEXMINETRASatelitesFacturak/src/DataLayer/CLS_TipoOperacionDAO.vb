@@ -32,8 +32,7 @@ Namespace DataLayer
                 Fields.Add(New CoreFoundation.Common.DataLayer.CLS_FieldValues("CfdType", CStr(TipoInfo.CFDType), ModEnums.FieldType.Numero))
 
                 ' Returns the document number that InsertinBook assigns to the new row.
-                Dim DocNo As Integer = InsertinBook(m_BookNamePrefix, Fields, Nothing, ConnectionString)
-                Return DocNo
+                Return InsertinBook(m_BookNamePrefix, Fields, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try

@@ -31,8 +31,7 @@ Namespace DataLayer
             Try
                 Dim Fields As New List(Of CLS_FieldValues)
                 Fields.Add(New CLS_FieldValues("TipoPago", TipoInfo.TipoDePago, ModEnums.FieldType.eTexto))
-                Dim Result As Integer = Functions.InsertinBook(BookName, Fields, Nothing, ConnectionString)
-                Return Result
+                Return Functions.InsertinBook(BookName, Fields, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
