@@ -78,10 +78,10 @@ Namespace Business
                     FieldList = String.Format("Top {0} {1}", SqlTop, FieldList)
                 End If
                 Return m_InterfazSqlDal.GetComprobantes(TableName, FieldList, Filter)
-            Catch dt As Exception
+            Catch ex As Exception
                 ' Only the message carries over, prefixed with the method name. Nested calls show
                 ' a chain such as "CheckColumns: GetTableColumns: ...".
-                Throw New Exception(String.Format("GetComprobantes: {0}", dt.Message))
+                Throw New Exception(String.Format("GetComprobantes: {0}", ex.Message))
             End Try
         End Function
 
@@ -227,8 +227,8 @@ Namespace Business
         Public Function GetTableColumns(ByVal TableName As String, Optional ByVal vConnectionString As String = "") As List(Of String)
             Try
                 Return m_InterfazSqlDal.GetTableColumns(TableName, vConnectionString)
-            Catch dt As Exception
-                Throw New Exception(String.Format("GetTableColumns: {0}", dt.Message))
+            Catch ex As Exception
+                Throw New Exception(String.Format("GetTableColumns: {0}", ex.Message))
             End Try
         End Function
 
@@ -257,8 +257,8 @@ Namespace Business
                     Throw New Exception(String.Format("La tabla {0} no contiene las siguientes columnas: {1}.", TableName, MissingColumns))
                 End If
                 Return True
-            Catch dt As Exception
-                Throw New Exception(String.Format("CheckColumns: {0}", dt.Message))
+            Catch ex As Exception
+                Throw New Exception(String.Format("CheckColumns: {0}", ex.Message))
             End Try
         End Function
 
@@ -334,9 +334,9 @@ Namespace Business
                     End If
                 End If
                 Return True
-            Catch dt As Exception
+            Catch ex As Exception
                 ' ConfigId is added to the prefix so the failing configuration can be identified.
-                Throw New Exception(String.Format("LayoutCheckConfig({0}): {1}", ConfigId, dt.Message))
+                Throw New Exception(String.Format("LayoutCheckConfig({0}): {1}", ConfigId, ex.Message))
             End Try
         End Function
 
@@ -354,16 +354,16 @@ Namespace Business
                 Dim FieldDateTime As String = FindBindingField(BindingFields, "Observaciones3")
                 Return m_InterfazSqlDal.UpdateExternalImportationStatus(TableName, FieldUUID, UUID, FieldDateTime, Status)
 
-            Catch dt As Exception
-                Throw New Exception(String.Format("UpdateExternalImportationStatus: {0}", dt.Message))
+            Catch ex As Exception
+                Throw New Exception(String.Format("UpdateExternalImportationStatus: {0}", ex.Message))
             End Try
         End Function
 
         Public Function DeleteProcessed(ByVal TableName As String, ByVal FieldStatus As String) As Integer
             Try
                 Return m_InterfazSqlDal.DeleteProcessed(TableName, FieldStatus)
-            Catch dt As Exception
-                Throw New Exception(String.Format("DeleteProcessed: {0}", dt.Message))
+            Catch ex As Exception
+                Throw New Exception(String.Format("DeleteProcessed: {0}", ex.Message))
             End Try
         End Function
 
@@ -465,8 +465,8 @@ Namespace Business
                     ' bound".
                     Return Nothing
                 End If
-            Catch dt As Exception
-                Throw New Exception(String.Format("GetCfdFirstDate: {0}", dt.Message))
+            Catch ex As Exception
+                Throw New Exception(String.Format("GetCfdFirstDate: {0}", ex.Message))
             End Try
         End Function
 
@@ -481,8 +481,8 @@ Namespace Business
                 Else
                     Return 0
                 End If
-            Catch dt As Exception
-                Throw New Exception(String.Format("GetTotalRegisters: {0}", dt.Message))
+            Catch ex As Exception
+                Throw New Exception(String.Format("GetTotalRegisters: {0}", ex.Message))
             End Try
         End Function
 
