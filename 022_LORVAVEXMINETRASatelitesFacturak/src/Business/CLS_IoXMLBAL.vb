@@ -122,9 +122,9 @@ Partial Public Class CLS_IoXMLBAL
 
                             Else
 
-                                Dim rdggg As New cfdv2_2.Comprobante
+                                Dim Comprobante As New cfdv2_2.Comprobante
                                 Try
-                                    rdggg = cfdv2_2.Comprobante.LoadFromFile(FilePath)
+                                    Comprobante = cfdv2_2.Comprobante.LoadFromFile(FilePath)
 
                                 Catch ex As Exception
                                     Throw New Exception("La estructura del archivo XML no es correcta")
@@ -133,27 +133,27 @@ Partial Public Class CLS_IoXMLBAL
 
                                 ' An empty string is used in place of a missing series so the
                                 ' Serie column never receives Nothing.
-                                If rdggg.serie Is Nothing Then
-                                    rdggg.serie = String.Empty
+                                If Comprobante.serie Is Nothing Then
+                                    Comprobante.serie = String.Empty
                                 End If
 
                                 vRow("Origen") = GetComprobanteOrigen2_2(FilePath)
-                                vRow("TipoComprobante") = rdggg.tipoDeComprobante
-                                vRow("Serie") = rdggg.serie
-                                vRow("Folio") = IIf(IsNothing(rdggg.folio), "", rdggg.folio)
+                                vRow("TipoComprobante") = Comprobante.tipoDeComprobante
+                                vRow("Serie") = Comprobante.serie
+                                vRow("Folio") = IIf(IsNothing(Comprobante.folio), "", Comprobante.folio)
                                 vRow("FechaFacturacion") = ActualDataSet.Tables.Item("Comprobante").Rows(0)("fecha")
                                 ' 2.2 rows use the issue date as the stamp date, and TipoFecha is
                                 ' not consulted here, so Anio and Mes always come from the issue
                                 ' date.
                                 vRow("FechaTimbrado") = vRow("FechaFacturacion")
-                                vRow("RFCEmisor") = rdggg.Emisor.rfc
-                                vRow("RFCReceptor") = rdggg.Receptor.rfc
+                                vRow("RFCEmisor") = Comprobante.Emisor.rfc
+                                vRow("RFCReceptor") = Comprobante.Receptor.rfc
 
-                                vRow("Subtotal") = rdggg.subTotal
-                                vRow("Total") = rdggg.total
+                                vRow("Subtotal") = Comprobante.subTotal
+                                vRow("Total") = Comprobante.total
 
-                                If rdggg.Impuestos.Traslados.Count > 0 Then
-                                    vRow("Iva") = rdggg.Impuestos.Traslados.Item(0).importe
+                                If Comprobante.Impuestos.Traslados.Count > 0 Then
+                                    vRow("Iva") = Comprobante.Impuestos.Traslados.Item(0).importe
                                 Else
                                     vRow("Iva") = 0
                                 End If
@@ -166,14 +166,14 @@ Partial Public Class CLS_IoXMLBAL
                                 ' The row stores the file text as read, without the ü/Ü
                                 ' replacement and with addenda and complements still present.
                                 vRow("Xml") = ReadTextFile(FilePath, Nothing)
-                                vRow("RazonSocialEmisor") = rdggg.Emisor.nombre
-                                vRow("RazonSocialReceptor") = rdggg.Receptor.nombre
+                                vRow("RazonSocialEmisor") = Comprobante.Emisor.nombre
+                                vRow("RazonSocialReceptor") = Comprobante.Receptor.nombre
                                 vRow("Anio") = fechaEmision.Year
                                 vRow("Mes") = GetMonthName(fechaEmision)
-                                vRow("Moneda") = IIf(Not String.IsNullOrEmpty(rdggg.Moneda), rdggg.Moneda, "")
-                                vRow("TipoCambio") = rdggg.TipoCambio
-                                vRow("FormaDePago") = IIf(Not String.IsNullOrEmpty(rdggg.formaDePago), rdggg.formaDePago, "")
-                                vRow("MetodoDePago") = IIf(Not String.IsNullOrEmpty(rdggg.metodoDePago), rdggg.metodoDePago, "")
+                                vRow("Moneda") = IIf(Not String.IsNullOrEmpty(Comprobante.Moneda), Comprobante.Moneda, "")
+                                vRow("TipoCambio") = Comprobante.TipoCambio
+                                vRow("FormaDePago") = IIf(Not String.IsNullOrEmpty(Comprobante.formaDePago), Comprobante.formaDePago, "")
+                                vRow("MetodoDePago") = IIf(Not String.IsNullOrEmpty(Comprobante.metodoDePago), Comprobante.metodoDePago, "")
                                 vRow("IsValid") = 1
                                 ' This is a Double literal, so the column receives 2.2 as a
                                 ' number, not as text.
@@ -197,15 +197,15 @@ Partial Public Class CLS_IoXMLBAL
                                 vRow("Folio") = currentRetenciones.FolioInt
 
                             Else
-                                Dim rdggg As New cfdv3_2.Comprobante
+                                Dim Comprobante As New cfdv3_2.Comprobante
 
                                 Try
-                                    rdggg = cfdv3_2.Comprobante.LoadFromFile(FilePath)
+                                    Comprobante = cfdv3_2.Comprobante.LoadFromFile(FilePath)
                                     Dim CompAux = New cfdv3_3.Comprobante
                                     ' GetComercioExterior takes a 3.3 Comprobante, so the 3.2
                                     ' complement nodes are copied into one. A failure here is
                                     ' reported as a structure error, the same as a failed load.
-                                    CompAux.Complemento.Any = rdggg.Complemento.Any
+                                    CompAux.Complemento.Any = Comprobante.Complemento.Any
                                     Dim CompDao As New Data.CLS_gMaestraDAL
                                     ComplementoComercioExteriorInfoFile = CompDao.GetComercioExterior(CompAux)
 
@@ -213,13 +213,13 @@ Partial Public Class CLS_IoXMLBAL
                                     Throw New Exception("La estructura del archivo XML no es correcta")
 
                                 End Try
-                                If rdggg.serie Is Nothing Then
-                                    rdggg.serie = String.Empty
+                                If Comprobante.serie Is Nothing Then
+                                    Comprobante.serie = String.Empty
                                 End If
                                 vRow("Origen") = GetComprobanteOrigen(FilePath)
-                                vRow("TipoComprobante") = rdggg.tipoDeComprobante
-                                vRow("Serie") = rdggg.serie
-                                vRow("Folio") = IIf(IsNothing(rdggg.folio), "", rdggg.folio)
+                                vRow("TipoComprobante") = Comprobante.tipoDeComprobante
+                                vRow("Serie") = Comprobante.serie
+                                vRow("Folio") = IIf(IsNothing(Comprobante.folio), "", Comprobante.folio)
 
                                 ' Only the first TimbreFiscalDigital row is read. A 3.2 or 3.3
                                 ' document without one is rejected.
@@ -231,21 +231,21 @@ Partial Public Class CLS_IoXMLBAL
                                     Throw New Exception("El XML no tiene Timbre Fiscal Digital")
                                 End If
                                 vRow("FechaFacturacion") = ActualDataSet.Tables.Item("Comprobante").Rows(0)("fecha")
-                                vRow("RFCEmisor") = rdggg.Emisor.rfc
-                                vRow("RFCReceptor") = rdggg.Receptor.rfc
+                                vRow("RFCEmisor") = Comprobante.Emisor.rfc
+                                vRow("RFCReceptor") = Comprobante.Receptor.rfc
 
-                                vRow("Subtotal") = rdggg.subTotal
-                                vRow("Total") = rdggg.total
+                                vRow("Subtotal") = Comprobante.subTotal
+                                vRow("Total") = Comprobante.total
 
-                                If rdggg.Impuestos.Traslados.Count > 0 Then
-                                    vRow("Iva") = rdggg.Impuestos.Traslados.Item(0).importe
+                                If Comprobante.Impuestos.Traslados.Count > 0 Then
+                                    vRow("Iva") = Comprobante.Impuestos.Traslados.Item(0).importe
                                 Else
                                     vRow("Iva") = 0
                                 End If
                                 ' If the Retencion column is missing or the tax data cannot be
                                 ' read, the error is swallowed and Retencion stays DBNull.
                                 Try
-                                    vRow("Retencion") = rdggg.Impuestos.totalImpuestosRetenidos
+                                    vRow("Retencion") = Comprobante.Impuestos.totalImpuestosRetenidos
                                 Catch ex As Exception
 
                                 End Try
@@ -265,14 +265,14 @@ Partial Public Class CLS_IoXMLBAL
                                 End If
 
                                 vRow("Xml") = ReadTextFile(FilePath, Nothing)
-                                vRow("RazonSocialEmisor") = rdggg.Emisor.nombre
-                                vRow("RazonSocialReceptor") = rdggg.Receptor.nombre
+                                vRow("RazonSocialEmisor") = Comprobante.Emisor.nombre
+                                vRow("RazonSocialReceptor") = Comprobante.Receptor.nombre
                                 vRow("Anio") = fechaEmision.Year
                                 vRow("Mes") = GetMonthName(fechaEmision)
-                                vRow("Moneda") = IIf(Not String.IsNullOrEmpty(rdggg.Moneda), rdggg.Moneda, "")
-                                vRow("TipoCambio") = rdggg.TipoCambio
-                                vRow("FormaDePago") = IIf(Not String.IsNullOrEmpty(rdggg.formaDePago), rdggg.formaDePago, "")
-                                vRow("MetodoDePago") = IIf(Not String.IsNullOrEmpty(rdggg.metodoDePago), rdggg.metodoDePago, "")
+                                vRow("Moneda") = IIf(Not String.IsNullOrEmpty(Comprobante.Moneda), Comprobante.Moneda, "")
+                                vRow("TipoCambio") = Comprobante.TipoCambio
+                                vRow("FormaDePago") = IIf(Not String.IsNullOrEmpty(Comprobante.formaDePago), Comprobante.formaDePago, "")
+                                vRow("MetodoDePago") = IIf(Not String.IsNullOrEmpty(Comprobante.metodoDePago), Comprobante.metodoDePago, "")
                                 vRow("IsValid") = 1
                                 vRow("Version") = 3.2
                             End If
@@ -297,24 +297,24 @@ Partial Public Class CLS_IoXMLBAL
                                 vRow("Folio") = currentRetenciones.FolioInt
 
                             Else
-                                Dim rdggg As New cfdv3_3.Comprobante
+                                Dim Comprobante As New cfdv3_3.Comprobante
 
                                 Try
-                                    rdggg = cfdv3_3.Comprobante.LoadFromFile(FilePath)
+                                    Comprobante = cfdv3_3.Comprobante.LoadFromFile(FilePath)
                                     Dim CompDao As New Data.CLS_gMaestraDAL
-                                    ComplementoComercioExteriorInfoFile = CompDao.GetComercioExterior(rdggg)
+                                    ComplementoComercioExteriorInfoFile = CompDao.GetComercioExterior(Comprobante)
 
                                 Catch ex As Exception
                                     Throw New Exception("La estructura del archivo XML no es correcta")
 
                                 End Try
-                                If rdggg.Serie Is Nothing Then
-                                    rdggg.Serie = String.Empty
+                                If Comprobante.Serie Is Nothing Then
+                                    Comprobante.Serie = String.Empty
                                 End If
                                 vRow("Origen") = GetComprobanteOrigen3_3(FilePath)
-                                vRow("TipoComprobante") = rdggg.TipoDeComprobante
-                                vRow("Serie") = rdggg.Serie
-                                vRow("Folio") = IIf(IsNothing(rdggg.Folio), "", rdggg.Folio)
+                                vRow("TipoComprobante") = Comprobante.TipoDeComprobante
+                                vRow("Serie") = Comprobante.Serie
+                                vRow("Folio") = IIf(IsNothing(Comprobante.Folio), "", Comprobante.Folio)
 
                                 If ActualDataSet.Tables.Contains("TimbreFiscalDigital") Then
                                     vRow("FechaTimbrado") = ActualDataSet.Tables.Item("TimbreFiscalDigital").Rows(0)("FechaTimbrado")
@@ -324,19 +324,19 @@ Partial Public Class CLS_IoXMLBAL
                                     Throw New Exception("El XML no tiene Timbre Fiscal Digital")
                                 End If
                                 vRow("FechaFacturacion") = ActualDataSet.Tables.Item("Comprobante").Rows(0)("fecha")
-                                vRow("RFCEmisor") = rdggg.Emisor.Rfc
-                                vRow("RFCReceptor") = rdggg.Receptor.Rfc
+                                vRow("RFCEmisor") = Comprobante.Emisor.Rfc
+                                vRow("RFCReceptor") = Comprobante.Receptor.Rfc
 
-                                vRow("Subtotal") = rdggg.SubTotal
-                                vRow("Total") = rdggg.Total
+                                vRow("Subtotal") = Comprobante.SubTotal
+                                vRow("Total") = Comprobante.Total
 
                                 vRow("Iva") = 0
                                 ' Every transfer tax with code "002" is added to Iva, and other
                                 ' codes are ignored. For example, transfers of 16.00 and 8.00 with
                                 ' code "002" give an Iva of 24.00. The 3.2 and 2.2 blocks take
                                 ' only the first transfer, whatever its code.
-                                If rdggg.Impuestos IsNot Nothing AndAlso rdggg.Impuestos.Traslados IsNot Nothing AndAlso rdggg.Impuestos.Traslados.Count > 0 Then
-                                    For Each iva In rdggg.Impuestos.Traslados
+                                If Comprobante.Impuestos IsNot Nothing AndAlso Comprobante.Impuestos.Traslados IsNot Nothing AndAlso Comprobante.Impuestos.Traslados.Count > 0 Then
+                                    For Each iva In Comprobante.Impuestos.Traslados
                                         Select Case iva.Impuesto
                                             Case "002"
                                                 vRow("Iva") += iva.Importe
@@ -347,23 +347,23 @@ Partial Public Class CLS_IoXMLBAL
                                 End If
                                 ' Retencion is written only when the table has the column and the
                                 ' document has a taxes node, so tables without it still import.
-                                If vRow.Table.Columns.Contains("Retencion") AndAlso rdggg.Impuestos IsNot Nothing Then
-                                    vRow("Retencion") = rdggg.Impuestos.TotalImpuestosRetenidos
+                                If vRow.Table.Columns.Contains("Retencion") AndAlso Comprobante.Impuestos IsNot Nothing Then
+                                    vRow("Retencion") = Comprobante.Impuestos.TotalImpuestosRetenidos
                                 End If
 
                                 Try
-                                    rdggg = cfdv3_3.Comprobante.LoadFromFile(FilePath)
+                                    Comprobante = cfdv3_3.Comprobante.LoadFromFile(FilePath)
                                 Catch ex As Exception
                                     Throw New Exception("La estructura del archivo XML no es correcta")
 
                                 End Try
-                                If rdggg.Serie Is Nothing Then
-                                    rdggg.Serie = String.Empty
+                                If Comprobante.Serie Is Nothing Then
+                                    Comprobante.Serie = String.Empty
                                 End If
                                 vRow("Origen") = GetComprobanteOrigen3_3(FilePath)
-                                vRow("TipoComprobante") = rdggg.TipoDeComprobante
-                                vRow("Serie") = rdggg.Serie
-                                vRow("Folio") = IIf(IsNothing(rdggg.Folio), "", rdggg.Folio)
+                                vRow("TipoComprobante") = Comprobante.TipoDeComprobante
+                                vRow("Serie") = Comprobante.Serie
+                                vRow("Folio") = IIf(IsNothing(Comprobante.Folio), "", Comprobante.Folio)
 
                                 If ActualDataSet.Tables.Contains("TimbreFiscalDigital") Then
                                     vRow("FechaTimbrado") = ActualDataSet.Tables.Item("TimbreFiscalDigital").Rows(0)("FechaTimbrado")
@@ -373,11 +373,11 @@ Partial Public Class CLS_IoXMLBAL
                                     Throw New Exception("El XML no tiene Timbre Fiscal Digital")
                                 End If
                                 vRow("FechaFacturacion") = ActualDataSet.Tables.Item("Comprobante").Rows(0)("fecha")
-                                vRow("RFCEmisor") = rdggg.Emisor.Rfc
-                                vRow("RFCReceptor") = rdggg.Receptor.Rfc
+                                vRow("RFCEmisor") = Comprobante.Emisor.Rfc
+                                vRow("RFCReceptor") = Comprobante.Receptor.Rfc
 
-                                vRow("Subtotal") = rdggg.SubTotal
-                                vRow("Total") = rdggg.Total
+                                vRow("Subtotal") = Comprobante.SubTotal
+                                vRow("Total") = Comprobante.Total
 
 
                                 If String.Compare(TipoFecha, "Fecha de Timbrado") = 0 Then
@@ -393,14 +393,14 @@ Partial Public Class CLS_IoXMLBAL
 
                                 vRow("Xml") = ReadTextFile(FilePath, Nothing)
 
-                                vRow("RazonSocialEmisor") = rdggg.Emisor.Nombre
-                                vRow("RazonSocialReceptor") = rdggg.Receptor.Nombre
+                                vRow("RazonSocialEmisor") = Comprobante.Emisor.Nombre
+                                vRow("RazonSocialReceptor") = Comprobante.Receptor.Nombre
                                 vRow("Anio") = fechaEmision.Year
                                 vRow("Mes") = GetMonthName(fechaEmision)
-                                vRow("Moneda") = IIf(Not String.IsNullOrEmpty(rdggg.Moneda), rdggg.Moneda, "")
-                                vRow("TipoCambio") = rdggg.TipoCambio
-                                vRow("FormaDePago") = IIf(Not String.IsNullOrEmpty(rdggg.FormaPago), rdggg.FormaPago, "")
-                                vRow("MetodoDePago") = IIf(Not String.IsNullOrEmpty(rdggg.MetodoPago), rdggg.MetodoPago, "")
+                                vRow("Moneda") = IIf(Not String.IsNullOrEmpty(Comprobante.Moneda), Comprobante.Moneda, "")
+                                vRow("TipoCambio") = Comprobante.TipoCambio
+                                vRow("FormaDePago") = IIf(Not String.IsNullOrEmpty(Comprobante.FormaPago), Comprobante.FormaPago, "")
+                                vRow("MetodoDePago") = IIf(Not String.IsNullOrEmpty(Comprobante.MetodoPago), Comprobante.MetodoPago, "")
                                 vRow("IsValid") = 1
                                 vRow("Version") = 3.3
                             End If
