@@ -428,9 +428,9 @@ Public Class CLS_CertificadoDAO
 
     Public Function GetCertificatesSATbyRFC(emisorRFC As String) As DataTable
         Try
-            Dim Bookbuilter As String = "SATsellos"
+            Dim TableName As String = "SATsellos"
             ' Single quotes in the RFC are doubled so the value stays inside the string literal.
-            Dim sqlCmd As String = String.Format("SELECT * FROM {0} WHERE rfc='{1}'", Bookbuilter, Replace(emisorRFC, "'", "''"))
+            Dim sqlCmd As String = String.Format("SELECT * FROM {0} WHERE rfc='{1}'", TableName, Replace(emisorRFC, "'", "''"))
             Return ExecuteDatatable(sqlCmd, Nothing, Nothing)
         Catch ex As Exception
             Throw New Exception(String.Format("CLS_CertificadoDAO.GetCertificatesSATbyRFC: {0}", ex.Message))
@@ -439,8 +439,8 @@ Public Class CLS_CertificadoDAO
 
     Public Function GetListadoCertificatesSAT() As DataTable
         Try
-            Dim Bookbuilter As String = "SATsellos"
-            Dim sqlCmd As String = "SELECT * FROM " & Bookbuilter & ""
+            Dim TableName As String = "SATsellos"
+            Dim sqlCmd As String = "SELECT * FROM " & TableName & ""
             Return ExecuteDatatable(sqlCmd, Nothing, Nothing)
         Catch ex As Exception
             Throw New Exception(String.Format("CLS_CertificadoDAO.GetListadoCertificatesSAT: {0}", ex.Message))

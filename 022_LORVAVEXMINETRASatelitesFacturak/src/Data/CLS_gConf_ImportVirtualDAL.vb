@@ -1037,7 +1037,7 @@ Namespace Data
                 Dim CLS_bookObserv As New CLS_Book
                 CLS_BookinfoObserv = CLS_bookObserv.GetBook("gMaestraObservaciones")
                 ' This is the observations book id, used as its CVE_BLOQ.
-                Dim Dbmgm As Integer = CLS_BookinfoObserv.Id
+                Dim BookIdObserv As Integer = CLS_BookinfoObserv.Id
                 Dim SqlGetcamposOrigen As String = String.Format("SELECT * FROM {0} where num_doc={1}", Me.DetailTableName, ID)
                 Dim dtDest As DataTable = SqlHelper.ExecuteDatatable(SqlGetcamposOrigen, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 EscaparCamposDetalle(dtDest)
@@ -1055,9 +1055,9 @@ Namespace Data
                         SQLErrores += "SET @SegActualizados = @@RowCount" & vbCrLf
                         ' There is no WHERE, so every row of the observations table gets NUM_DOC,
                         ' CVE_BLOQ and USUARIO set.
-                        SQLErrores += String.Format("UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}'", TablaObservaciones, Dbmgm, Replace(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
+                        SQLErrores += String.Format("UPDATE {0} Set NUM_DOC = CVE_ENC, CVE_BLOQ ={1},USUARIO ='{2}'", TablaObservaciones, BookIdObserv, Replace(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login, "'", "''")) & vbCrLf
                         ' FOL_ACT for the observations book grows by this run's logged count.
-                        SQLErrores += String.Format("UPDATE dbCONF_BLOQ SET FOL_ACT = (FOL_ACT + @SegActualizados) WHERE CVE_BLOQ = {0}", Dbmgm) & vbCrLf
+                        SQLErrores += String.Format("UPDATE dbCONF_BLOQ SET FOL_ACT = (FOL_ACT + @SegActualizados) WHERE CVE_BLOQ = {0}", BookIdObserv) & vbCrLf
                     End If
                 Next
 

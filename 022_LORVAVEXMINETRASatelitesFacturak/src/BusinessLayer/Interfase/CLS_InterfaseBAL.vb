@@ -11,7 +11,7 @@ Public Class CLS_InterfaseBAL
     Private m_InterfaseDAO As CLS_InterfaseDAO
 
     Public Sub ProcessFacturas() Implements IFacturakFilesInterfase.ProcessFacturas
-        Dim strFiles As DataTable
+        Dim filesTable As DataTable
         Dim resultInsert As Integer
         Dim idOperacion As Integer
         Dim oOperacionBAL As CLS_OperacionBAL
@@ -32,8 +32,8 @@ Public Class CLS_InterfaseBAL
             While (True)
 
                 'Aqui se retorna archivos en estatus procesados = 0 (archivos que aun no se procesan)....
-                strFiles = m_InterfaseDAO.GetFilesToProcesses
-                For Each oFileRow In strFiles.Rows
+                filesTable = m_InterfaseDAO.GetFilesToProcesses
+                For Each oFileRow In filesTable.Rows
                     Try
                         filex = New CLS_FileInfo
                         infoOperacion = New CLS_OperacionInfo
