@@ -229,11 +229,10 @@ Public Class CLS_Configurar_Formulario_BAL
                 .Version = TemplateVersion
             End With
 
-            Dim _ConfigurarForm As New CLS_BookStructure(_AssemblyName, BookInfo, __BookDescription, template)
-            Return _ConfigurarForm
+            Return New CLS_BookStructure(_AssemblyName, BookInfo, __BookDescription, template)
 
         Catch err As Exception
-            Dim msg = CStr("eFact.GetConf_FormularioBookStructure(): " & err.Message)
+            Dim msg = "eFact.GetConf_FormularioBookStructure(): " & err.Message
             Console.WriteLine(msg)
             Throw New Exception(msg)
         End Try

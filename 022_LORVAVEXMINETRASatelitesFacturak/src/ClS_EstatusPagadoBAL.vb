@@ -132,11 +132,10 @@ Public Class ClS_EstatusPagadoBAL
                 .Version = TemplateVersion
             End With
 
-            Dim _EstatusPagadosForm As New CLS_BookStructure(_AssemblyName, BookInfo, __BookDescription, template)
-            Return _EstatusPagadosForm
+            Return New CLS_BookStructure(_AssemblyName, BookInfo, __BookDescription, template)
 
         Catch err As Exception
-            Dim msg = CStr("eFact.GetEstatusPagadoBookStructure(): " & err.Message)
+            Dim msg = "eFact.GetEstatusPagadoBookStructure(): " & err.Message
             Console.WriteLine(msg)
             Throw New Exception(msg)
         End Try

@@ -319,8 +319,7 @@ Namespace BusinessLayer
                     .Version = TemplateVersion
                 End With
 
-                Dim DeliveryBookStructure As New CoreFoundation.eBook.BusinessLayer.CLS_BookStructure(AssemblyName, bookInfo, DeliveryModuleDoc, wTemplate)
-                Return DeliveryBookStructure
+                Return New CoreFoundation.eBook.BusinessLayer.CLS_BookStructure(AssemblyName, bookInfo, DeliveryModuleDoc, wTemplate)
             Catch ex As Exception
                 Dim msg As String = String.Format("CLS_DeliveryBAL.GetBookStructure: {0}", ex.Message)
                 Console.WriteLine(msg)
