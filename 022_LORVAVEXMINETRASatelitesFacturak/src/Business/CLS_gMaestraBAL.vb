@@ -304,7 +304,7 @@ Namespace Business
             Return Me.gMaestraDAL.GetNCDtByUUIDsCalculado(Anio, Mes, FieldsMaestra, FieldsComprobante, Connection)
         End Function
         Public Function GetDtTotalesCalculado(ByRef Connection As SqlClient.SqlConnection) As DataTable
-            Return DirectCast(Me.gMaestraDAL.GetDtTotalesCalculado(Connection), DataTable)
+            Return Me.gMaestraDAL.GetDtTotalesCalculado(Connection)
         End Function
         ''' <summary>
         ''' Builds a file name from OutputFormat by replacing each "[COLUMN]" token with that
@@ -317,7 +317,7 @@ Namespace Business
             Else
                 Try
                     Dim OutPutFileName As String = gMaestraInfo.uuid
-                    Dim Dt As DataTable = DirectCast(Me.gMaestraDAL.GetDtMaestraById(gMaestraInfo.ID), DataTable)
+                    Dim Dt As DataTable = Me.gMaestraDAL.GetDtMaestraById(gMaestraInfo.ID)
                     OutPutFileName = OutputFormat
                     ' Tokens are matched in upper case and String.Replace is case-sensitive, so
                     ' the format must spell them like "[RFCEMISOR]". A token with no matching

@@ -320,7 +320,7 @@ Public Class CLS_ZenroZoDAO
 
                         ' The archive folder is named after the month of processing (suffix
                         ' "_yyyyMM" from Now), not AnioDoc/MesDoc, with an "A" subfolder.
-                        lDestinationPath = String.Format("{0}{1}\{2}", LORVAVEX.PROCNASA.Funciones.mod_path_(gSystemConfig.InputDirectory), Format(Now, "_yyyyMM"), CStr("A"))
+                        lDestinationPath = String.Format("{0}{1}\{2}", LORVAVEX.PROCNASA.Funciones.mod_path_(gSystemConfig.InputDirectory), Format(Now, "_yyyyMM"), "A")
                         If Not IO.Directory.Exists(lDestinationPath) Then IO.Directory.CreateDirectory(lDestinationPath)
 
                         Dim lDestinationFileName As String = Path.Combine(lDestinationPath, ofile.Name)
