@@ -451,7 +451,7 @@ Public Class CLS_FacturasCancelacion_DAL
                 ' compares it with RFCReceptor. A Nothing RFC is matched as an empty string, with
                 ' quotes doubled so the value stays a single SQL literal.
                 aliasRFC = $"{IIf(tipoComprobante = 0, "RFCEmisor", "RFCReceptor")}='{If(compaInfo.Rfc, String.Empty).Replace("'", "''")}'"
-                Dim sEstatus As Integer = 6
+                Dim sEstatus As Integer = CLS_ComprobanteInfo.eEstatusCancelacion.EnProceso
                 ' Both bounds go through dateadd(dd, datediff(dd, 0, x), 0), which truncates them
                 ' to midnight; the end bound is the midnight after dFinal. For dInicio on day 1
                 ' and dFinal on day 5, the range is day 1 00:00:00 up to, not including, day 6
