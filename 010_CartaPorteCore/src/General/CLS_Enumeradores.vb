@@ -9,7 +9,7 @@ Namespace General
     ''' </summary>
     Partial Public Class CLS_Enumeradores
 
-#If False Then ' repeats of CLS_Enumeradores.2.vb's enums (the members callers use)
+#If False Then ' repeats of CLS_Enumeradores.SeccionesCatalogos.vb's enums (the members callers use)
         ''' <summary>
         ''' This enum has no Ninguno member, so an unset field of this type reads as Internacional
         ''' (0). Its descriptions are lower case, unlike those of eTipoNavegacionTrafico.
