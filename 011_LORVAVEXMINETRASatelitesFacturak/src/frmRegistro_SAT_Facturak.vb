@@ -255,8 +255,7 @@ Public Class frmRegistro_SAT_Facturak
         ' Base64 output is 4 characters for every 3 input bytes, rounded up. A 12-character tax ID
         ' gives 16 characters and a 13-character one gives 20. ASCII encoding turns any non-ASCII
         ' character, such as Ñ, into "?" before encoding.
-        Dim EncodedData As String = System.Convert.ToBase64String(toEncodeAsBytes)
-        Return EncodedData
+        Return System.Convert.ToBase64String(toEncodeAsBytes)
     End Function
 
     Private Sub CloseClient(ByVal oClient As ICommunicationObject)

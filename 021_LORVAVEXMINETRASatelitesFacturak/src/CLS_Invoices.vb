@@ -759,8 +759,7 @@ Public Class CLS_Invoices
     ''' set with CLS_ComprobanteBAL.SetCanceloDocumento.
     ''' </summary>
     Public Function GetSeCancelo() As Boolean
-        Dim fiscancelled As Boolean = CType(New CLS_ComprobanteBAL().CanceloDocumento, Boolean)
-        Return fiscancelled
+        Return CType(New CLS_ComprobanteBAL().CanceloDocumento, Boolean)
     End Function
 
     ''' <summary>

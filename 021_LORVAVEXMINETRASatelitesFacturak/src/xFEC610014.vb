@@ -1511,8 +1511,7 @@ Public Class xFEC610014
     End Sub
 
     Private Function MessageBoxControler(ByVal MessageString As String) As String
-        Dim MessageBoxControlerItem As String = Nothing
-        Return MessageBoxControlerItem
+        Return Nothing
     End Function
 
     ''' <summary>

@@ -154,8 +154,7 @@ Namespace Classes
                 Dim databaseEstuder As Double = Convert.ToDouble(Regex.Match(SqlHelper.GetDataSetFromStoredProcedure("sp_spaceused", hash, CONFIG.EstuderConnectionString, 90).Tables(1).Rows(0)("reserved").ToString, "\d+").Value)
                 Dim databasePass As Double = Convert.ToDouble(Regex.Match(SqlHelper.GetDataSetFromStoredProcedure("sp_spaceused", hash, CONFIG.PassConnectionString, 90).Tables(1).Rows(0)("reserved").ToString, "\d+").Value)
                 ' KB to MB, for example (2048 + 1024 + 1024) / 1024 = 4.00.
-                Dim sizeDB As Double = Math.Round((databaseMinetra + databaseEstuder + databasePass) / 1024, 2)
-                Return sizeDB
+                Return Math.Round((databaseMinetra + databaseEstuder + databasePass) / 1024, 2)
             Catch ex As Exception
                 Throw New Exception(String.Format("CheckSizeBackupDB_InMB: {0}", ex.Message))
             End Try

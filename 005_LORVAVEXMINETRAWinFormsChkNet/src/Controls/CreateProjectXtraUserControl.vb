@@ -178,7 +178,6 @@ Public Class CreateProjectXtraUserControl
     End Function
 
     Public Function GetZalrevikConnectionInfo() As Boolean
-        Dim Result As Boolean
         Using serviceProxy = New ZalrevikService.ServiceClient
 
             Dim serverConnectionInfo = serviceProxy.GetZalrevikConnectionInfo()
@@ -188,8 +187,7 @@ Public Class CreateProjectXtraUserControl
             PasswordTextEdit.Text = CLS_Encryption.Decrypt(serverConnectionInfo.Password)
         End Using
 
-        Result = True
-        Return Result
+        Return True
     End Function
 
     Public Function GetSQLExpressConnectionInfo() As Boolean

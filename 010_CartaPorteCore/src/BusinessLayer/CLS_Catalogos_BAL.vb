@@ -559,9 +559,7 @@ Public Class CLS_Catalogos_BAL
 
             Dim wkb As SpreadsheetGear.IWorkbook = SpreadsheetGear.Factory.GetWorkbook(excel_local_path)
             Dim ws As SpreadsheetGear.IWorksheet = wkb.Worksheets(0)
-            Dim excel_table As DataTable = Nothing
-            excel_table = ws.UsedRange.GetDataTable(SpreadsheetGear.Data.GetDataFlags.FormattedText)
-            Return excel_table
+            Return ws.UsedRange.GetDataTable(SpreadsheetGear.Data.GetDataFlags.FormattedText)
         Catch ex As Exception
             ' Only the message is kept. The original exception is not attached as an inner
             ' exception.

@@ -103,8 +103,7 @@ Public Class CLS_CartaPorteTransporteAereo_DAL
                 ' Returns whatever id the book layer gives back for the new record. A Nothing
                 ' entity throws inside the Try and is wrapped again, so the caller sees "Insert:
                 ' No se recibió el parámetro correcto".
-                Dim id As Integer = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(Me.BookName, Me.GetHeaderFieldValues(EntityObject), Nothing, Me.ConnectionString)
-                Return id
+                Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(Me.BookName, Me.GetHeaderFieldValues(EntityObject), Nothing, Me.ConnectionString)
             Else
                 Throw New Exception("No se recibió el parámetro correcto")
             End If
@@ -122,8 +121,7 @@ Public Class CLS_CartaPorteTransporteAereo_DAL
             If EntityObject IsNot Nothing Then
                 ' The record is addressed by EntityObject.Id, passed separately because NUM_DOC is
                 ' not in the field list. The return value is the count reported by the book layer.
-                Dim records As Integer = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(Me.BookName, Me.GetHeaderFieldValues(EntityObject), Nothing, EntityObject.Id, Me.ConnectionString)
-                Return records
+                Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(Me.BookName, Me.GetHeaderFieldValues(EntityObject), Nothing, EntityObject.Id, Me.ConnectionString)
             Else
                 Throw New Exception("No se recibió el parámetro correcto")
             End If

@@ -382,8 +382,7 @@ String.Equals(x.ExecutablePath, executablePath, StringComparison.OrdinalIgnoreCa
                 xmlFile.Load(pathFile)
                 ' A file without this node makes SelectSingleNode return Nothing, and the access
                 ' throws instead of returning empty.
-                Dim xtitle As String = xmlFile.SelectSingleNode("CLS_Configuration_Info/InstallationPath").InnerText
-                Return xtitle
+                Return xmlFile.SelectSingleNode("CLS_Configuration_Info/InstallationPath").InnerText
             Catch ex As Exception
                 Throw New Exception(String.Format("GetInstallationPath: {0}", ex.Message), ex)
             End Try
