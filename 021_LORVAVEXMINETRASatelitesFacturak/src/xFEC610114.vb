@@ -1118,11 +1118,11 @@ Public Class xFEC610114
                                         Dim cFolio As String = FocusedRow("Folio").ToString.Trim
                                         Dim ObtenInfoFactura As LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document
                                         ObtenInfoFactura = CLS_Contabiliza.ObtenInfoFACTURA(SerieInfo.Serie, cFolio)
-                                        If (New CLS_TipoComprobanteBAL).GetTipoComprobante(SerieInfo.OperationType).TipoCfd = 1 Then
+                                        If (New CLS_TipoComprobanteBAL).GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                             documentoResult = CLS_Contabiliza.ContabilizaFactura("F", ObtenInfoFactura)
                                             If Not m_AutoProcess Then MessageBox.Show("CxC Contabilización Factura: " & documentoResult, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         End If  ' ------------ POLIZA DE FACTURA ------
-                                        If (New CLS_TipoComprobanteBAL).GetTipoComprobante(SerieInfo.OperationType).TipoCfd = 2 Then
+                                        If (New CLS_TipoComprobanteBAL).GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Egreso Then
                                             documentoResult = CLS_Contabiliza.ContabilizaNotaDeCredito("N", ObtenInfoFactura, Nothing, "")
                                             If Not m_AutoProcess Then MessageBox.Show("CxC Contabilización Nota de Crédito: " & documentoResult, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                         End If ' ------------ POLIZA DE NOTA DE CREDITO ------
@@ -1130,7 +1130,7 @@ Public Class xFEC610114
                                 Catch ex As Exception
                                     Throw New Exception("No fue posible contabilizar factura")
                                 End Try
-                                Dim VerificationStatus As Short = 7
+                                Dim VerificationStatus As Short = eImportStatusCFD.Importado
                                 ImportCFDBAL.SetVerificationStatus(FocusedRow, VerificationStatus, True, "Documento importado correctamente")
 
                                 If Not gGeneralConfig Is Nothing AndAlso gGeneralConfig.IdZalrevikProject > 0 AndAlso (gGeneralConfig.IsAutomaticSending2Zalrevik) Then
@@ -1276,7 +1276,7 @@ Public Class xFEC610114
                 Catch ex As Exception
                     ' A failure records status 7 with False and a message prefixed "Importación:".
                     ' The loop continues with the next row.
-                    ImportCFDBAL.SetVerificationStatus(FocusedRow, 7, False, String.Format("Importación: {0}", ex.Message))
+                    ImportCFDBAL.SetVerificationStatus(FocusedRow, eImportStatusCFD.Importado, False, String.Format("Importación: {0}", ex.Message))
                 Finally
                     ' The Finally block moves the grid forward for every row, whether it failed or
                     ' not. IsLastVisibleRow is read before MoveNext, so the last visible row is
