@@ -108,7 +108,7 @@ Public Class xFEC1100010
                 SetProgramMessage("Editando el registro actual...")
 
                 If Me.ComplementoGridView.GetFocusedDataRow IsNot Nothing Then
-                    Dim EditingRow As DataRow = DirectCast(Me.ComplementoGridView.GetFocusedDataRow, DataRow)
+                    Dim EditingRow As DataRow = Me.ComplementoGridView.GetFocusedDataRow
                     If EditingRow IsNot Nothing Then
                         Using form As New xFEC1110010()
                             form.EditingRow = EditingRow
@@ -140,7 +140,7 @@ Public Class xFEC1100010
             Try
                 SetProgramMessage("Borrando el registro seleccionado...")
                 If Me.ComplementoGridView.GetFocusedDataRow IsNot Nothing Then
-                    Dim SelectedRow As DataRow = DirectCast(Me.ComplementoGridView.GetFocusedDataRow, DataRow)
+                    Dim SelectedRow As DataRow = Me.ComplementoGridView.GetFocusedDataRow
                     If SelectedRow IsNot Nothing Then
                         If MessageBox.Show("¿Confirma que desea eliminar el registro seleccionado?", "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                             ' Delete only marks the row. Update sends the deletion to the book.

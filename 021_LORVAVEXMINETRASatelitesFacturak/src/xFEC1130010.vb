@@ -160,27 +160,27 @@ Public Class xFEC1130010
                     ' from the local project list, and otherwise the default query is used.
                     If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If Not ProjectSinfInfo Is Nothing AndAlso ProjectSinfInfo.Id > 0 Then
-                            dt = bl.GetComprobantesEmitidosTable33(CInt(year), CInt(month), ProjectSinfInfo.EbookDatabase)
+                            dt = bl.GetComprobantesEmitidosTable33(year, CInt(month), ProjectSinfInfo.EbookDatabase)
                         ElseIf Not String.IsNullOrWhiteSpace(SinfProjectDatabase) Then
-                            dt = bl.GetComprobantesEmitidosTable33(CInt(year), CInt(month), SinfProjectDatabase)
+                            dt = bl.GetComprobantesEmitidosTable33(year, CInt(month), SinfProjectDatabase)
                         Else
-                            dt = bl.GetComprobantesEmitidosTable(CInt(year), CInt(month))
+                            dt = bl.GetComprobantesEmitidosTable(year, CInt(month))
                         End If
                     Else
-                        dt = bl.GetComprobantesEmitidosTable(CInt(year), CInt(month))
+                        dt = bl.GetComprobantesEmitidosTable(year, CInt(month))
                     End If
 
                 Else
                     If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                         If Not ProjectSinfInfo Is Nothing AndAlso ProjectSinfInfo.Id > 0 Then
-                            dt = bl.GetComprobantesEmitidosWithOperationTable33(CInt(year), CInt(month), Campos, CamposSimples, ProjectSinfInfo.EbookDatabase)
+                            dt = bl.GetComprobantesEmitidosWithOperationTable33(year, CInt(month), Campos, CamposSimples, ProjectSinfInfo.EbookDatabase)
                         ElseIf Not String.IsNullOrWhiteSpace(SinfProjectDatabase) Then
-                            dt = bl.GetComprobantesEmitidosWithOperationTable33(CInt(year), CInt(month), Campos, CamposSimples, SinfProjectDatabase)
+                            dt = bl.GetComprobantesEmitidosWithOperationTable33(year, CInt(month), Campos, CamposSimples, SinfProjectDatabase)
                         Else
-                            dt = bl.GetComprobantesEmitidosWithOperationTable(CInt(year), CInt(month), Campos)
+                            dt = bl.GetComprobantesEmitidosWithOperationTable(year, CInt(month), Campos)
                         End If
                     Else
-                        dt = bl.GetComprobantesEmitidosWithOperationTable(CInt(year), CInt(month), Campos)
+                        dt = bl.GetComprobantesEmitidosWithOperationTable(year, CInt(month), Campos)
                     End If
                 End If
                 If Not dt Is Nothing Then

@@ -86,7 +86,7 @@ Public Class xFEC500213
                     PreFacturasPorUsuario = RenvovikOnQConfigInfo.PreFactPorUser
                     ' Only columns present at this point get the Contains auto-filter. The extra
                     ' columns are added later by VerifyExtraColumnsOfOperation.
-                    For i As Integer = 0 To CInt(GridView1.Columns.Count) - 1
+                    For i As Integer = 0 To GridView1.Columns.Count - 1
                         GridView1.Columns(i).OptionsFilter.AutoFilterCondition = DevExpress.XtraGrid.Columns.AutoFilterCondition.Contains
                     Next
                     If PreFacturasPorUsuario Then
@@ -510,7 +510,7 @@ Public Class xFEC500213
                     ' after the row is gone.
                     OperationInfo2 = OperationBAL.GetOperacion(serieinfo, num_doc)
 
-                    OperationBAL.Delete(serieinfo.BookId, CInt(num_doc))
+                    OperationBAL.Delete(serieinfo.BookId, num_doc)
 
                     'Inicio Facturacion Garberex
                     Dim oBookBal As New CoreFoundation.eBOOK.BusinessLayer.CLS_Book

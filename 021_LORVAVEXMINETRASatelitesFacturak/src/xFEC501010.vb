@@ -100,7 +100,7 @@ Public Class xFEC501010
         CenterControls()
 
         ' Covers the extra columns as well, because they were added at 76.
-        For index As Integer = 0 To CInt(Me.GridView1.Columns.Count) - 1
+        For index As Integer = 0 To Me.GridView1.Columns.Count - 1
 
             Me.GridView1.Columns(index).OptionsFilter.AutoFilterCondition = AutoFilterCondition.Contains
 

@@ -128,7 +128,7 @@ Public Class xFEC590111
 
         End If
 
-        Dim CFDType As TypeCFD = CType(TipoComprobanteInfo.TipoCfd, TypeCFD)
+        Dim CFDType As TypeCFD = TipoComprobanteInfo.TipoCfd
 
         TipoLabelControl_1.Text = CFDType.ToString
         SerieLabelControl_1.Text = SerieInfo.Serie

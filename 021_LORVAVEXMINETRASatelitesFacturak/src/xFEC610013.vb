@@ -608,7 +608,7 @@ Public Class xFEC610013
                 Dim blnLastRow As Boolean = False, i As Integer = 1
                 While blnLastRow = False
                     Dim SelectedRow As DataRow
-                    SelectedRow = CType(XtraImportCFDGrid1.ValidateFilesGridView.GetFocusedDataRow, DataRow)
+                    SelectedRow = XtraImportCFDGrid1.ValidateFilesGridView.GetFocusedDataRow
                     ' Group rows and rows from any other table are skipped. The counter i still
                     ' advances for them, so the caption can count past the number of invoices that
                     ' were actually validated.

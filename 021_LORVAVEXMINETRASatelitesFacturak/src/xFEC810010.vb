@@ -195,7 +195,7 @@ Public Class xFEC810010
 
         Dim DeCambio As DataColumn
 
-        Dim CurrencyValue As Object = CType(TipoCambioLookUpEdit.EditValue, Object)
+        Dim CurrencyValue As Object = TipoCambioLookUpEdit.EditValue
         DeCambio = New DataColumn("TipoDeCambio", GetType(Object))
         DeCambio.DefaultValue = CurrencyValue
         dt.Columns.Add(DeCambio)

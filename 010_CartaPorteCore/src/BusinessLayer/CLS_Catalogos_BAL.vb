@@ -509,7 +509,7 @@ Public Class CLS_Catalogos_BAL
                                             End If
                                         End If
                                     End If
-                                    row(strfield_name) = CType(valor, Object)
+                                    row(strfield_name) = valor
                                 Else
                                     Throw New Exception($"No existe el campo [{strfield_name}] en el book [{catalog_name}]")
                                 End If
