@@ -513,12 +513,12 @@ Public Class CLS_FacturaPreview
                     rptCRX.ExportOptions.ExportFormatType = ExportFormatType.PortableDocFormat
                     rptCRX.ExportOptions.DestinationOptions = dRP
                     rptCRX.Export()
-                    Dim aver1 = New CLS_GeneralConfigBAL
-                    Dim av11 As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = aver1.LoadGeneralConfiguracion()
+                    Dim BALConfig = New CLS_GeneralConfigBAL
+                    Dim EOConfig As CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = BALConfig.LoadGeneralConfiguracion()
                     ' The PDF is uploaded to the book only when the general configuration asks for
                     ' it and the comprobante has no PDF recorded yet. The upload uses the file
                     ' just exported.
-                    If av11.SavePDFInDB And ComprobanteInfo.PDFFile.Trim = "" Then
+                    If EOConfig.SavePDFInDB And ComprobanteInfo.PDFFile.Trim = "" Then
                         ComprobanteInfo.PDFFile = String.Format("{0}.pdf", sFileFla)
                         If Not String.IsNullOrEmpty(ComprobanteInfo.PDFFile) Then
                             If File.Exists(ComprobanteInfo.PDFFile) Then

@@ -490,10 +490,10 @@ Public Class CLS_InvoicesPagos
                     End If
                 End If
 
-                Dim EOComprobanteXX As CLS_Invoices = New CLS_Invoices()
+                Dim InvoiceFunctions As CLS_Invoices = New CLS_Invoices()
                 ' Posting depends on GetSeCancelo from a new CLS_Invoices, not on codig. In this
                 ' overload the configuration flag of the same name must also be True.
-                CxCContabilizaAutomatica = EOComprobanteXX.GetSeCancelo()
+                CxCContabilizaAutomatica = InvoiceFunctions.GetSeCancelo()
                 Dim BALConfig As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL
                 Dim EOConfig As LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo = BALConfig.LoadGeneralConfiguracion()
                 If CxCContabilizaAutomatica AndAlso EOConfig.CxCContabilizaAutomatica Then
@@ -1104,8 +1104,8 @@ Public Class CLS_InvoicesPagos
             If EOComprobante.IDCliente > 0 Then
                 under = EOComprobante.IDCliente
             End If
-            Dim EOComprobanteXX As CLS_Invoices = New CLS_Invoices()
-            Dim CxCContabilizaAutomatica As Boolean = EOComprobanteXX.GetSeCancelo()
+            Dim InvoiceFunctions As CLS_Invoices = New CLS_Invoices()
+            Dim CxCContabilizaAutomatica As Boolean = InvoiceFunctions.GetSeCancelo()
 
             '' Generar poliza
             Dim BALConfig As LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL

@@ -1284,8 +1284,8 @@ Public Class xFEC570010
 
         Try
             ' The UUID comes from the first checked row.
-            Dim XX = New xFER150010 With {.UUID = CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("UUID"), .RFC = _RFC}
-            XX.ShowDialog(Me)
+            Dim RelationForm = New xFER150010 With {.UUID = CType(TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView).Item("UUID"), .RFC = _RFC}
+            RelationForm.ShowDialog(Me)
 
         Catch ex As Exception
             MessageBox.Show($"No se pudo Cargar la ventan - {ex.Message}")

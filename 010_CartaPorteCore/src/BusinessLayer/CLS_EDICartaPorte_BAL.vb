@@ -1416,15 +1416,15 @@ Namespace BusinessLayer
 
                                 If mercUbic.CantiadAEntregarSpecified AndAlso Not mercUbic.CantiadAEntregar <= 0 Then
                                     Dim DestinoCarga As EDICartaPorteCore.EDICartaPorte30.EDICartaPorteRutaUbicacionParada = Array.Find(ocp.Ruta.UbicacionParada, Function(s) s.Secuencia = mercUbic.Secuencia)
-                                    Dim cccc As New CartaPorteCore.EntityObjects.CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info
-                                    cccc.CantidadTransporta = mercUbic.CantiadAEntregar
-                                    cccc.CveTransporte = ""
+                                    Dim oCantidadTransporta As New CartaPorteCore.EntityObjects.CLS_CartaPorteMercancia_Info.CLS_CantidadTransporta_Info
+                                    oCantidadTransporta.CantidadTransporta = mercUbic.CantiadAEntregar
+                                    oCantidadTransporta.CveTransporte = ""
                                     ' IDs were written with the two-letter "DE" and "OR" prefixes
                                     ' on export, and removing them gives back the stored location
                                     ' IDs for CantidadesTransportadas.
-                                    cccc.IDDestino = DestinoCarga.S_IDUbicacion.Replace("DE", "")
-                                    cccc.IDOrigen = Destinos.S_IDUbicacion.Replace("OR", "")
-                                    ListCCPmerUbic.Add(cccc)
+                                    oCantidadTransporta.IDDestino = DestinoCarga.S_IDUbicacion.Replace("DE", "")
+                                    oCantidadTransporta.IDOrigen = Destinos.S_IDUbicacion.Replace("OR", "")
+                                    ListCCPmerUbic.Add(oCantidadTransporta)
 
                                 End If
                             Next
