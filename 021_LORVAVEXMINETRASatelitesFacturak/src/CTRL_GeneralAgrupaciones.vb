@@ -142,7 +142,7 @@ Public Class CTRL_GeneralAgrupaciones
             If e IsNot Nothing Then
                 ' Fields are matched by caption. "Total" is case-sensitive and the other two are
                 ' not, so renaming a caption drops the red formatting.
-                If CType(e.DataField, DevExpress.XtraPivotGrid.PivotGridField).Caption = "Total" OrElse String.Compare(CType(e.DataField, DevExpress.XtraPivotGrid.PivotGridField).Caption, "Sub Total", True) = 0 OrElse String.Compare(CType(e.DataField, DevExpress.XtraPivotGrid.PivotGridField).Caption, "IVA", True) = 0 Then
+                If e.DataField.Caption = "Total" OrElse String.Compare(e.DataField.Caption, "Sub Total", True) = 0 OrElse String.Compare(e.DataField.Caption, "IVA", True) = 0 Then
 
                     If e.Value < 0 Then e.Appearance.ForeColor = Color.Red
                 End If

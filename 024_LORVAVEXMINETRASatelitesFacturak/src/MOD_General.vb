@@ -3523,10 +3523,10 @@ Module MOD_General
             ' Periodicidad "0" and "2" need a confirmation first; the message calls them monthly
             ' or single. Every other value generates the order directly.
             If FFBD.dtEnc.Rows(0)("Periodicidad").ToString <> "0" AndAlso FFBD.dtEnc.Rows(0)("Periodicidad").ToString <> "2" Then
-                FFBD.dtEnc.Rows(0)("Pedido") = CType(ffDAL.GeneratePedido(IDFacturaFija, PROCNASA.GLOBAL.CONFIG.SystemConnectionString), Integer)
+                FFBD.dtEnc.Rows(0)("Pedido") = ffDAL.GeneratePedido(IDFacturaFija, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
             Else
                 If MessageBox.Show("El periodo de la factura es mensual o unica, ¿Confirma que desea generar Pedido?", "Pregunta", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
-                    FFBD.dtEnc.Rows(0)("Pedido") = CType(ffDAL.GeneratePedido(IDFacturaFija, PROCNASA.GLOBAL.CONFIG.SystemConnectionString), Integer)
+                    FFBD.dtEnc.Rows(0)("Pedido") = ffDAL.GeneratePedido(IDFacturaFija, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 Else
                     Exit Sub
                 End If

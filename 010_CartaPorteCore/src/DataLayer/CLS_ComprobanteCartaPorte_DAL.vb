@@ -520,7 +520,7 @@ Namespace DataLayer
                     ' PSECFDICAN and FolioCancelacion are written only when set, so a zero or a
                     ' blank value keeps what the row already holds.
                     If .PSECFDICAN > 0 Then
-                        ListOfFields.Add(New CLS_FieldValues("PSECFDICAN", CInt(.PSECFDICAN), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
+                        ListOfFields.Add(New CLS_FieldValues("PSECFDICAN", .PSECFDICAN, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Boolean))
                     End If
                     If Not String.IsNullOrWhiteSpace(.FolioCancelacion) Then
                         ListOfFields.Add(New CLS_FieldValues("FolioCancelacion", .FolioCancelacion, CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.[String]))
