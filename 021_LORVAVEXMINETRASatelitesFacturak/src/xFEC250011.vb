@@ -105,14 +105,14 @@ Public Class xFEC250011
     End Sub
 
     Private Sub BarLargeButtonItemCampos_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles BarLargeButtonItemCampos.ItemClick
-        Dim xyz As New xFEC250012()
+        Dim frm As New xFEC250012()
         ' With an MDI parent the field list opens beside this form; otherwise it is modal.
         If Me.MdiParent IsNot Nothing Then
-            xyz.MdiParent = Me.MdiParent
-            xyz.Show()
+            frm.MdiParent = Me.MdiParent
+            frm.Show()
         Else
-            xyz.ShowDialog()
-            xyz.Dispose()
+            frm.ShowDialog()
+            frm.Dispose()
         End If
     End Sub
 

@@ -1410,8 +1410,8 @@ Public Class xFEC610014
                         Catch ex As Exception
                         End Try
                         Try
-                            Dim AACC As New CLS_ComprobanteBAL
-                            AACC.SetEstatusIni(Convert.ToInt32(Row!NUM_DOC))
+                            Dim oCLS_ComprobanteBAL As New CLS_ComprobanteBAL
+                            oCLS_ComprobanteBAL.SetEstatusIni(Convert.ToInt32(Row!NUM_DOC))
                         Catch ex As Exception
 
                         End Try

@@ -106,15 +106,15 @@ Namespace EntityObjects
         Public Function Clone() As Object Implements ICloneable.Clone
             ' MemberwiseClone leaves the copy sharing the Remolques list, so the list is replaced
             ' below.
-            Dim ogj = CType(Me.MemberwiseClone, CLS_eAutoTransporteFederal_Info)
-            If ogj.Remolques IsNot Nothing Then
-                With ogj
+            Dim obj = CType(Me.MemberwiseClone, CLS_eAutoTransporteFederal_Info)
+            If obj.Remolques IsNot Nothing Then
+                With obj
                     ' Each trailer is cloned into a new list. Cast is needed because Clone returns
                     ' Object. When Remolques is Nothing, the copy keeps Nothing.
                     .Remolques = .Remolques.Select(Function(x) x.Clone).Cast(Of CLS_eAutoTransporteFederal_Info.CLS_Remolque_Info).ToList
                 End With
             End If
-            Return ogj
+            Return obj
         End Function
 
 
