@@ -199,25 +199,25 @@ Public Class xFEC900011
 
         chkGuardado.PictureChecked = My.Resources.Check
         chkGuardado.CheckStyle = CheckStyles.Style16
-        Dim guardado As DevExpress.XtraGrid.Columns.GridColumn = TryCast(Me.GridView1.Columns("Guardado"), DevExpress.XtraGrid.Columns.GridColumn)
+        Dim guardado As DevExpress.XtraGrid.Columns.GridColumn = Me.GridView1.Columns("Guardado")
         guardado.ColumnEdit = chkGuardado
         guardado.Caption = guardado.Caption & ""
 
         chkGuardado.PictureChecked = My.Resources.Check
         chkGuardado.CheckStyle = CheckStyles.Style16
-        Dim cfd As DevExpress.XtraGrid.Columns.GridColumn = TryCast(Me.GridView1.Columns("CFD"), DevExpress.XtraGrid.Columns.GridColumn)
+        Dim cfd As DevExpress.XtraGrid.Columns.GridColumn = Me.GridView1.Columns("CFD")
         cfd.ColumnEdit = chkGuardado
         cfd.Caption = cfd.Caption & ""
 
         chkGuardado.PictureChecked = My.Resources.Check
         chkGuardado.CheckStyle = CheckStyles.Style16
-        Dim impreso As DevExpress.XtraGrid.Columns.GridColumn = TryCast(Me.GridView1.Columns("Impreso"), DevExpress.XtraGrid.Columns.GridColumn)
+        Dim impreso As DevExpress.XtraGrid.Columns.GridColumn = Me.GridView1.Columns("Impreso")
         impreso.ColumnEdit = chkGuardado
         impreso.Caption = impreso.Caption & ""
 
         chkError.PictureChecked = My.Resources.Warning
         chkError.CheckStyle = CheckStyles.Style16
-        Dim errorVAlue As DevExpress.XtraGrid.Columns.GridColumn = TryCast(Me.GridView1.Columns("Error"), DevExpress.XtraGrid.Columns.GridColumn)
+        Dim errorVAlue As DevExpress.XtraGrid.Columns.GridColumn = Me.GridView1.Columns("Error")
         errorVAlue.ColumnEdit = chkError
         errorVAlue.Caption = errorVAlue.Caption & ""
 

@@ -111,7 +111,7 @@ Public Class CLS_ImportCFD
                                                             Dim FileReportName = String.Format("AcuseValidacion_{0}.PDF", CFDTableRow("UUID").ToString())
                                                             Dim UNCFileReportName = String.Format("{0}\{1}", Directorypath, FileReportName)
                                                             Using rptDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(PathReportName, Parameters, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)
-                                                                rptDocument.ExportToDisk(CType(CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat, CrystalDecisions.[Shared].ExportFormatType), UNCFileReportName)
+                                                                rptDocument.ExportToDisk(CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat, UNCFileReportName)
                                                             End Using
                                                             ListReportFiles.Add(UNCFileReportName)
                                                         Catch ex As Exception
@@ -296,7 +296,7 @@ Public Class CLS_ImportCFD
                                                             Dim FileReportName = String.Format("AcuseValidacion_{0}.PDF", CFDTableRow("UUID").ToString())
                                                             Dim UNCFileReportName = String.Format("{0}\{1}", Directorypath, FileReportName)
                                                             Using rptDocument As CrystalDecisions.CrystalReports.Engine.ReportDocument = LORVAVEX.MINETRA.WinForms.eBook.CLS_Report.LoadRPT(PathReportName, Parameters, PROCNASA.[GLOBAL].CONFIG.SystemConnectionString)
-                                                                rptDocument.ExportToDisk(CType(CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat, CrystalDecisions.[Shared].ExportFormatType), UNCFileReportName)
+                                                                rptDocument.ExportToDisk(CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat, UNCFileReportName)
                                                             End Using
                                                             ListReportFiles.Add(UNCFileReportName)
                                                         Catch ex As Exception

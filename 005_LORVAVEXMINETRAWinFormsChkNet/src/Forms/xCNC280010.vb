@@ -430,7 +430,7 @@ Public Class xCNC280010
                                 ' message with its first 33 characters removed. A message with no
                                 ' comma, or a shorter second part, throws here, and the outer
                                 ' handler reports it.
-                                Dim currentName = CType(Verify.Message.Split(","c)(1).Remove(0, 33), String).Trim
+                                Dim currentName = Verify.Message.Split(","c)(1).Remove(0, 33).Trim
                                 Dim dependencyProcess As New CLS_SatelliteInstaller.CLS_Processes
 
                                 ' The wizard is hidden while the dependency installer runs and is

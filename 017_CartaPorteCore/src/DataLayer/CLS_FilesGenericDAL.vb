@@ -199,8 +199,8 @@ Namespace DataLayer
                                                                     ' no match, or with no series table, the series is
                                                                     ' empty.
                                                                     If rows.Count > 0 Then
-                                                                        mOperacionDigInfo.FolioSerie = CType(rows(0)("Serie").ToString, String)
-                                                                        serie = CType(rows(0)("Serie").ToString, String)
+                                                                        mOperacionDigInfo.FolioSerie = rows(0)("Serie").ToString
+                                                                        serie = rows(0)("Serie").ToString
                                                                     Else
                                                                         mOperacionDigInfo.FolioSerie = ""
                                                                         serie = ""

@@ -271,7 +271,7 @@ String.Equals(x.ExecutablePath, executablePath, StringComparison.OrdinalIgnoreCa
                 For Each w32Process In w32Processes
                     Dim foundProcess = netProcess.Find(Function(x) x.Id = w32Process.ProcessId)
                     If foundProcess IsNot Nothing Then
-                        processList.Add(DirectCast(foundProcess, Process))
+                        processList.Add(foundProcess)
                     End If
                 Next
 
