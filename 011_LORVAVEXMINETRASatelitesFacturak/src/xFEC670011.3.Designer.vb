@@ -1,4 +1,0 @@
-Partial Class xFEC670011
-    Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
-
-End Class
