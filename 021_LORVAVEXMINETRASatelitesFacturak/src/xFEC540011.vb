@@ -142,7 +142,7 @@ Partial Public Class xFEC540011
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-' ViewSeries is declared Public in xFEC540011.2.vb; built once there.
+' ViewSeries is declared Public in xFEC540011.Properties.vb; built once there.
 #If False Then
     Private Property ViewSeries As String
 #End If
@@ -153,7 +153,7 @@ Partial Public Class xFEC540011
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-' FieldOperation is declared Public in xFEC540011.2.vb; built once there.
+' FieldOperation is declared Public in xFEC540011.Properties.vb; built once there.
 #If False Then
     Private Property FieldOperation As String
 #End If
