@@ -35,7 +35,7 @@ Imports BlobStorage
 Partial Public Class xFEC540111
     Inherits LORVAVEX.MINETRA.WinForms.eBookGeneralRibbonForm
 
-' FieldOperation is declared in xFEC540111.2.vb; built once there.
+' FieldOperation is declared in xFEC540111.LoadAndViewers.vb; built once there.
 #If False Then
     Public Property FieldOperation As String
 #End If

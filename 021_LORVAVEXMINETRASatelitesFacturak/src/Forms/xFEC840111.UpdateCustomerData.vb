@@ -128,7 +128,7 @@ Namespace Forms
 
 
 #Region "Propiedades"
-' RFC is declared in xFEC840111.2.vb; built once there.
+' RFC is declared in xFEC840111.LoadNuevaEditarEliminar.vb; built once there.
 #If False Then
         Public Property RFC As String
 #End If
