@@ -11,7 +11,8 @@ Imports LORVAVEX.MINETRA.Satelites.Facturak.DataLayer
 
 Namespace DataLayer
     ' 017's fork of Facturak's interface DAO calls these members of Facturak's class, which the fork lacks: ported from
-    ' 006's CLS_GenericSQLInterfaseDAO.4/.5/.6/.11 (the copy the lib builds), unchanged.
+    ' 006's CLS_GenericSQLInterfaseDAO.SQLOperationHeader/HeaderPago/Detail and .InterfaseFieldsEditables (the copy the lib
+    ' builds), unchanged.
     Partial Public Class CLS_GenericSQLInterfaseDAO
         ''' <summary>
         ''' Builds one invoice header from an interface-table row. A null row throws. Any other
