@@ -418,9 +418,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
     ''' </summary>
     Public Function GetEntityObject() As DataTable
         Try
-            Dim DtConfigurations As DataTable
-            DtConfigurations = BitacoraMultiempresaDAL.GetEntityObjectEnc()
-            Return DtConfigurations
+            Return BitacoraMultiempresaDAL.GetEntityObjectEnc()
         Catch ex As Exception
             Throw New Exception($"GetEntityObject: {ex.Message}")
         End Try

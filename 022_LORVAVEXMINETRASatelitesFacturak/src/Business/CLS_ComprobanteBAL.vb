@@ -33,9 +33,7 @@ Namespace Business
         ''' </summary>
         Public Function GetEntityObjects(ByVal Row As DataRow) As Entity.CLS_gComprobanteInfo
             Try
-                Dim info As Entity.CLS_gComprobanteInfo
-                info = m_gComprobanteDAL.GetEntityObjects(Row)
-                Return info
+                Return m_gComprobanteDAL.GetEntityObjects(Row)
             Catch ex As Exception
                 ' Only the message is kept. Callers get a plain Exception, without the data
                 ' layer's exception type, inner exception or stack trace. The other overloads
@@ -58,9 +56,7 @@ Namespace Business
         End Function
         Public Function GetEntityObjects(ByVal Id As Integer) As Entity.CLS_gComprobanteInfo
             Try
-                Dim info As Entity.CLS_gComprobanteInfo
-                info = m_gComprobanteDAL.GetEntityObjects(Id)
-                Return info
+                Return m_gComprobanteDAL.GetEntityObjects(Id)
             Catch ex As Exception
                 Throw New Exception(ex.Message)
             End Try
@@ -71,9 +67,7 @@ Namespace Business
         ''' </summary>
         Public Function GetEntityObjects(ByVal Filtro As String, ByVal conn As String) As Entity.CLS_gComprobanteInfo
             Try
-                Dim info As Entity.CLS_gComprobanteInfo
-                info = m_gComprobanteDAL.GetEntityObjects(Filtro, conn)
-                Return info
+                Return m_gComprobanteDAL.GetEntityObjects(Filtro, conn)
             Catch ex As Exception
                 Throw New Exception(ex.Message)
             End Try

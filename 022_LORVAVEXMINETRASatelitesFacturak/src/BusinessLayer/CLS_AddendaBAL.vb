@@ -1298,22 +1298,15 @@ Public Class CLS_AddendaBAL
             ' Mid from position 2 drops the "@", and the name is compared in upper case.
             Select Case Mid(Params(0), 2).ToUpper
                 Case "MID"
-                    Dim ParseValue As String
-
                     ' Mid counts positions from 1.
-                    ParseValue = Mid(value, CInt(Params(1)), CInt(Params(2)))
-                    Return ParseValue
+                    Return Mid(value, CInt(Params(1)), CInt(Params(2)))
                 Case "PADR"
-                    Dim ParseValue As String
                     ' Quotes around the pad character are stripped; CChar keeps only its first
                     ' character.
-                    ParseValue = value.PadRight(CInt(Params(1)), CChar(Params(2).ToString.Replace("'", "")))
-                    Return ParseValue
+                    Return value.PadRight(CInt(Params(1)), CChar(Params(2).ToString.Replace("'", "")))
 
                 Case "PADL"
-                    Dim ParseValue As String
-                    ParseValue = value.PadLeft(CInt(Params(1)), CChar(Params(2).ToString.Replace("'", "")))
-                    Return ParseValue
+                    Return value.PadLeft(CInt(Params(1)), CChar(Params(2).ToString.Replace("'", "")))
                 Case Else
                     Return value
             End Select

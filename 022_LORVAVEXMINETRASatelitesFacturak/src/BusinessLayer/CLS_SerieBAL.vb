@@ -749,7 +749,6 @@ Namespace BusinessLayer
 
 
         Public Function GetPorcentajeFoliosConsumidos() As Hashtable
-            Dim _Result As Hashtable = Nothing
             Dim Table As New Hashtable
             If IsNothing(MOD_General.gGeneralConfig) Then
                 MOD_General.gGeneralConfig = (New CLS_GeneralConfigBAL).LoadGeneralConfiguracion
@@ -779,8 +778,7 @@ Namespace BusinessLayer
                 End If
             End If
 
-            _Result = Table
-            Return _Result
+            Return Table
         End Function
 
 #Region "eBOOK"
