@@ -124,15 +124,13 @@ Public Class CLS_AlmacenDAO
     Public Function GetAlmacenInfoAsTable() As DataTable
         Try
             Dim Sql As String
-            Dim dt As DataTable
             Dim MaestraDB As New CLS_MAESTRA
             MaestraDB.ConnectionString = Me.ConnectionString
             Dim HeaderTableName As String = MaestraDB.GetHeaderTableName(m_BookNamePrefix)
 
             Sql = String.Format("select * from {0} where (num_doc>0)", HeaderTableName)
 
-            dt = SqlHelper.ExecuteDatatable(Sql, ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(Sql, ConnectionString)
         Catch ex As Exception
             Throw New Exception(String.Format("CLS_AlmacenDAO.GetAlmacenesAsTable: {0}", ex.Message))
         End Try
@@ -142,15 +140,13 @@ Public Class CLS_AlmacenDAO
     Public Function GetAlmacenInfoAsTable(filtro As String) As DataTable
         Try
             Dim Sql As String
-            Dim dt As DataTable
             Dim MaestraDB As New CLS_MAESTRA
             MaestraDB.ConnectionString = Me.ConnectionString
             Dim HeaderTableName As String = MaestraDB.GetHeaderTableName(m_BookNamePrefix)
 
             Sql = String.Format("select * from {0} where (num_doc>0) and {1}", HeaderTableName, filtro)
 
-            dt = SqlHelper.ExecuteDatatable(Sql, ConnectionString)
-            Return dt
+            Return SqlHelper.ExecuteDatatable(Sql, ConnectionString)
         Catch ex As Exception
             Throw New Exception(String.Format("CLS_AlmacenDAO.GetAlmacenesAsTable: {0}", ex.Message))
         End Try

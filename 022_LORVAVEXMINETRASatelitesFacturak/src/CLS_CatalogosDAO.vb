@@ -18,15 +18,13 @@ Public Class CLS_CatalogosDAO
     Public Function GetFormasPagoTable() As DataTable
         Try
             Dim Sql As String
-            Dim dt As DataTable
             Dim MaestraDB As New CLS_MAESTRA
             MaestraDB.ConnectionString = Me.ConnectionString
             Dim HeaderTableName As String = MaestraDB.GetHeaderTableName(m_BookNamePrefixFormaPago)
 
             Sql = String.Format("select * from {0} where (num_doc>0)", HeaderTableName)
 
-            dt = ExecuteDatatable(Sql, Nothing, Nothing)
-            Return dt
+            Return ExecuteDatatable(Sql, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try
@@ -36,15 +34,13 @@ Public Class CLS_CatalogosDAO
     Public Function GetMetodosPagoTable() As DataTable
         Try
             Dim Sql As String
-            Dim dt As DataTable
             Dim MaestraDB As New CLS_MAESTRA
             MaestraDB.ConnectionString = Me.ConnectionString
             Dim HeaderTableName As String = MaestraDB.GetHeaderTableName(m_BookNamePrefixMetodoPago)
 
             Sql = String.Format("select * from {0} where (num_doc>0)", HeaderTableName)
 
-            dt = ExecuteDatatable(Sql, Nothing, Nothing)
-            Return dt
+            Return ExecuteDatatable(Sql, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try

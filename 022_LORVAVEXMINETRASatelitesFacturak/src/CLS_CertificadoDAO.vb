@@ -66,7 +66,6 @@ Public Class CLS_CertificadoDAO
 
     Public Function Update(CertificadoInfo As CLS_CertificadoInfo) As Integer
         Try
-            Dim iDoc As Integer
             Dim Header As New List(Of CLS_FieldValues)
             With CertificadoInfo
                 Header.Add(New CLS_FieldValues("num_doc", .Id, FieldType.Numero))
@@ -81,8 +80,7 @@ Public Class CLS_CertificadoDAO
             ' Update rewrites only the header fields listed here. Password and all the file
             ' columns (KeyConfigFile, PfxFile, KeyFileBytes, CetificateFileBytes) keep their
             ' stored values.
-            iDoc = UpdateinBook(m_BookNamePrefix, Header, Nothing, CertificadoInfo.Id)
-            Return iDoc
+            Return UpdateinBook(m_BookNamePrefix, Header, Nothing, CertificadoInfo.Id)
         Catch ex As Exception
             Throw ex
         End Try

@@ -83,7 +83,6 @@ Public Class CLS_CompaniaDAO
     Public Function GetCompaniaInfoAsTable() As System.Data.DataTable
         Try
             Dim sqlStm As String
-            Dim Tab As System.Data.DataTable
             Dim TableName As String
             Dim MAestra_BL As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
 
@@ -94,8 +93,7 @@ Public Class CLS_CompaniaDAO
             ' as the company record.
             sqlStm = String.Format("select * from {0} where (num_doc>0);", TableName)
 
-            Tab = SqlHelper.ExecuteDatatable(sqlStm, Me.ConnectionString)
-            Return Tab
+            Return SqlHelper.ExecuteDatatable(sqlStm, Me.ConnectionString)
 
         Catch ex As Exception
             Throw ex

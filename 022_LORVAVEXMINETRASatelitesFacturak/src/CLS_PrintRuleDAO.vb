@@ -166,7 +166,6 @@ Public Class CLS_PrintRuleDAO
     ''' Returns header rows only, without details. Headers with num_doc of 0 or less are left out.
     ''' </summary>
     Public Function GetPrintRuleTable() As DataTable
-        Dim rc As DataTable
         Dim strFrom As String
         Dim whereClause As String
 
@@ -184,9 +183,7 @@ Public Class CLS_PrintRuleDAO
             strFrom = $"select * from {headerTableName} " &
                     $"where {whereClause}"
 
-            rc = ExecuteDatatable(strFrom, Nothing, Nothing)
-
-            Return rc
+            Return ExecuteDatatable(strFrom, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try

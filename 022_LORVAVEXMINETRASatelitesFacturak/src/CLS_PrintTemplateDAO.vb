@@ -139,7 +139,6 @@ Public Class CLS_PrintTemplateDAO
     Public Function GetPrintTemplatesTable() As DataTable
         Try
             Dim sQuery As String
-            Dim Dt As DataTable
             Dim oBook As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim sTableName As String
 
@@ -147,8 +146,7 @@ Public Class CLS_PrintTemplateDAO
             ' Rows with num_doc of zero or less are excluded here and in the name and FindBy
             ' lookups.
             sQuery = String.Format("select * from {0} where (num_doc>0);", sTableName)
-            Dt = ExecuteDatatable(sQuery, Nothing, Nothing)
-            Return Dt
+            Return ExecuteDatatable(sQuery, Nothing, Nothing)
 
         Catch ex As Exception
             Throw ex
@@ -159,7 +157,6 @@ Public Class CLS_PrintTemplateDAO
     Public Function GetTiposComprobanteTableWhitReport() As DataTable
         Try
             Dim sQuery As String
-            Dim Dt As DataTable
             Dim oBook As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim sTableName As String
 
@@ -167,8 +164,7 @@ Public Class CLS_PrintTemplateDAO
             ' The left join keeps templates without an attachment, with NULL fa columns. A
             ' template with several matching attachment rows appears once per row.
             sQuery = "select e.*, fa.* from " & sTableName & " e left join dbFilesAttach fa on (e.num_doc=fa.IdSec)and(fa.ProgramSec='PrintTemplate') where (num_doc>0)"
-            Dt = SqlHelper.ExecuteDatatable(sQuery, ConnectionString)
-            Return Dt
+            Return SqlHelper.ExecuteDatatable(sQuery, ConnectionString)
 
         Catch ex As Exception
             Throw ex
@@ -182,7 +178,6 @@ Public Class CLS_PrintTemplateDAO
     ''' </summary>
     Public Function InsertReportLayout(TemplateInfo As CLS_PrintTemplateInfo, StreamReport As String) As Integer
         Try
-            Dim intReaded As Integer
             Dim oMaestra As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
             Dim sTableName, sQuery As String
             Dim Params() As String
@@ -192,9 +187,7 @@ Public Class CLS_PrintTemplateDAO
             sQuery = String.Format("update {0} set ReportName=@ReportName,Report=@Report,ReportType=@ReportType where(num_doc=@num_doc)", sTableName)
             Params = {"@ReportName", "@Report", "@ReportType", "@num_doc"}
             Values = {TemplateInfo.ReportName, StreamReport, TemplateInfo.ReportType, TemplateInfo.Id}
-            intReaded = ExecuteNonQuery(sQuery, Params, Values)
-
-            Return intReaded
+            Return ExecuteNonQuery(sQuery, Params, Values)
 
         Catch ex As Exception
             Throw ex
