@@ -338,15 +338,13 @@ Namespace Data
         ''' <param name="Id">Identificador del registro</param>
         ''' <returns>Regresa un valor entero</returns>
         Public Function Delete(ByVal Id As Integer) As Integer
-            Dim Result As Integer
             ' Soft delete: negating NUM_DOC hides the row from every NUM_DOC > 0 filter. Example:
             ' 7 becomes -7, so a second call with 7 matches nothing and returns 0. Detail rows are
             ' not touched.
             Dim SqlText As String = String.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {1}; SELECT @@RowCount ", Me.HeaderTableName, Id)
 
             'Borramos en la tabla principal:
-            Result = CInt(SqlHelper.ExecuteScalar(SqlText, Me.ConnectionString))
-            Return Result
+            Return CInt(SqlHelper.ExecuteScalar(SqlText, Me.ConnectionString))
         End Function
 #End Region
 
@@ -995,14 +993,12 @@ Namespace Data
             End Try
         End Function
         Public Function DeleteDET(ByVal Id As Integer, ByVal IdDET As Integer) As Integer
-            Dim Result As Integer
             ' Soft-deletes one detail row by negating NUM_DOC, so lookups by num_doc = Id skip it.
             ' Returns the number of rows changed.
             Dim SqlText As String = String.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {1} and idDet={2}; SELECT @@RowCount ", Me.DetailTableName, Id, IdDET)
 
             'Borramos en la tabla de detalle:
-            Result = CInt(SqlHelper.ExecuteScalar(SqlText, Me.ConnectionString))
-            Return Result
+            Return CInt(SqlHelper.ExecuteScalar(SqlText, Me.ConnectionString))
         End Function
         Public Function GetEntityObjectDET(ByVal Id As Integer, ByVal CampoOrigen As String) As CLS_gConf_ImportVirtualDETInfo
             Try

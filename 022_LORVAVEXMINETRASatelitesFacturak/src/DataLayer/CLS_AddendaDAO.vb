@@ -104,7 +104,6 @@ Public Class CLS_AddendaDAO
     Public Function GetAddendasTable() As DataTable
         Try
             Dim query As String
-            Dim result As DataTable
             Dim TableName As String
             Dim Maestra As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
             TableName = Maestra.GetHeaderTableName(CLS_AddendaDAO.BookName)
@@ -112,8 +111,7 @@ Public Class CLS_AddendaDAO
                                   TableName)
             ' Uses the base class ExecuteDatatable, while GetAddenda and FindBy call SqlHelper
             ' directly with the connection string.
-            result = Me.ExecuteDatatable(query, Nothing, Nothing)
-            Return result
+            Return Me.ExecuteDatatable(query, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try

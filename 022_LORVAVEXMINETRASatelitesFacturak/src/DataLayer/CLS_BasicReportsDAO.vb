@@ -10,9 +10,7 @@ Namespace DataLayer
 	Public Class CLS_BasicReportsDAO
 
 		Public Shared Function GetReportRetencionScript() As String
-			Dim script As String
-			script = ""
-			Return script
+			Return ""
 		End Function
 
 		''' <summary>

@@ -54,8 +54,6 @@ Namespace DataLayer
                 m_FieldValues.Add(New CLS_FieldValues("TipoRelacion", TipoInfo.TipoRelacion, ModEnums.FieldType.Text))
                 m_FieldValues.Add(New CLS_FieldValues("Monto", TipoInfo.Monto, ModEnums.FieldType.Numeric))
 
-                Dim NewId As Integer
-
 
                 Try
                     Dim NumeroFactura As Decimal
@@ -72,9 +70,8 @@ Namespace DataLayer
                 Catch ex As Exception
 
                 End Try
-                NewId = Functions.InsertinBook(m_BookNamePrefix, m_FieldValues, Nothing,
+                Return Functions.InsertinBook(m_BookNamePrefix, m_FieldValues, Nothing,
                                                ConnectionString)
-                Return NewId
             Catch ex As Exception
                 Throw ex
             End Try
@@ -104,10 +101,8 @@ Namespace DataLayer
                 m_FieldValues.Add(New CLS_FieldValues("Monto", TipoInfo.Monto, ModEnums.FieldType.Numeric))
                 m_FieldValues.Add(New CLS_FieldValues("IsGenerated", TipoInfo.IsGenerated, ModEnums.FieldType.Numeric))
 
-                Dim NewId As Integer
-                NewId = Functions.UpdateinBook(m_BookNamePrefix, m_FieldValues, Nothing, TipoInfo.Id,
+                Return Functions.UpdateinBook(m_BookNamePrefix, m_FieldValues, Nothing, TipoInfo.Id,
                                                ConnectionString)
-                Return NewId
             Catch ex As Exception
                 Throw ex
             End Try

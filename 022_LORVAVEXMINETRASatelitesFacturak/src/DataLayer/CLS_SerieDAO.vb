@@ -462,13 +462,11 @@ Namespace DataLayer
         Public Function GetSeriesDetailsTable() As DataTable
             Try
                 Dim Query As String
-                Dim dt As DataTable
                 Dim TableDet As String
                 Dim ENC As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
                 TableDet = ENC.GetDetailTableName(m_BookNamePrefix)
                 Query = String.Format("select * from {0} where (num_doc>0)", TableDet)
-                dt = SqlHelper.ExecuteDatatable(Query, ConnectionString)
-                Return dt
+                Return SqlHelper.ExecuteDatatable(Query, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -625,13 +623,11 @@ Namespace DataLayer
 
         Public Function SetNextFolio(ByVal SerieInfo As CLS_SerieInfo, ByVal CLS_SQLCommandWithTransaction As CLS_SqlCommandWithTransaction) As Integer
             Try
-                Dim NumRows As Integer
                 Dim Query As String
                 Dim ENC As New CLS_MAESTRA With {.ConnectionString = ConnectionString}
                 Dim TableEnc As String = ENC.GetHeaderTableName(m_BookNamePrefix)
                 Query = String.Format("update {0} set NextFolio=NextFolio+1 where(num_doc={1});", TableEnc, SerieInfo.Id.ToString)
-                NumRows = CLS_SQLCommandWithTransaction.ExecuteNonQuery(Query)
-                Return NumRows
+                Return CLS_SQLCommandWithTransaction.ExecuteNonQuery(Query)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.SetNextFolio: {0}", ex.Message))
             End Try
@@ -682,11 +678,9 @@ Namespace DataLayer
         Public Function GetFoliosSATbyRFC(ByVal emisorRFC As String) As DataTable
             Dim query As String
             Dim TableName As String = SatFoliosTableName
-            Dim Folios As DataTable
             Try
                 query = "SELECT * FROM " & TableName & " WHERE rfc='" & EscapeSqlText(emisorRFC) & "'"
-                Folios = ExecuteDatatable(query, Nothing, Nothing)
-                Return Folios
+                Return ExecuteDatatable(query, Nothing, Nothing)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.GetFoliosSATbyRFC: {0}", ex.Message))
             End Try
@@ -695,11 +689,9 @@ Namespace DataLayer
         Public Function GetFoliosListadoSAT() As DataTable
             Dim query As String
             Dim TableName As String = SatFoliosTableName
-            Dim Listado As DataTable
             Try
                 query = "SELECT * FROM " & TableName
-                Listado = ExecuteDatatable(query, Nothing, Nothing)
-                Return Listado
+                Return ExecuteDatatable(query, Nothing, Nothing)
             Catch ex As Exception
                 Throw New Exception(String.Format("CLS_SerieDAO.GetFoliosListadoSAT: {0}", ex.Message))
             End Try

@@ -69,14 +69,12 @@ Namespace DataLayer
         ''' </summary>
         Public Function InsertReportLayout(TipoInfo As CLS_TipoComprobanteInfo, StreamReport As String) As Integer
             Try
-                Dim result As Integer
                 Dim book As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}
                 Dim tableName As String = book.GetHeaderTableName(m_BookNamePrefix)
                 Dim SQL As String = String.Format("update {0} set ReportName=@ReportName,Report=@Report,ReportType=@ReportType where(num_doc=@num_doc)", tableName)
                 Dim params() As String = New String() {"@ReportName", "@Report", "@ReportType", "@num_doc"}
                 Dim values() As Object = New Object() {TipoInfo.ReportName, StreamReport, TipoInfo.ReportType, TipoInfo.Id}
-                result = ExecuteNonQuery(SQL, params, values)
-                Return result
+                Return ExecuteNonQuery(SQL, params, values)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -268,9 +266,7 @@ Namespace DataLayer
                 ' The num_doc>0 filter leaves out rows with zero or negative num_doc from every
                 ' listing built on this table.
                 sql = String.Format("select * from {0} where (num_doc>0)", tableName)
-                Dim tbl As DataTable
-                tbl = SqlHelper.ExecuteDatatable(sql, ConnectionString)
-                Return tbl
+                Return SqlHelper.ExecuteDatatable(sql, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -285,9 +281,7 @@ Namespace DataLayer
                 ' ProgramSec 'eFact' and IdSec = num_doc are the keys VerifyDefaultCFDTypes uses
                 ' when it saves the payment layout.
                 sql = "select e.*, fa.* from " & tableName & " e left join dbFilesAttach fa on (e.num_doc=fa.IdSec)and(fa.ProgramSec='eFact') where (num_doc>0)"
-                Dim tbl As DataTable
-                tbl = SqlHelper.ExecuteDatatable(sql, ConnectionString)
-                Return tbl
+                Return SqlHelper.ExecuteDatatable(sql, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
