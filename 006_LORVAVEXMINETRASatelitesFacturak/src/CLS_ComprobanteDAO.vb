@@ -81,11 +81,7 @@ Partial Public Class CLS_ComprobanteDAO
 
         Dim sqlQuery As String = String.Format("select * from {0} where num_doc>0 and {1} ", tableNV, filtro)
 
-        Dim dt As DataTable
-
-        dt = SqlHelper.ExecuteDatatable(sqlQuery, ConnectionString)
-
-        Return dt
+        Return SqlHelper.ExecuteDatatable(sqlQuery, ConnectionString)
     End Function
 
     Public Overloads Function InsertaNota(ByVal ComprobanteInfo As CLS_ComprobanteInfo,

@@ -105,7 +105,6 @@ Partial Public Class CLS_ConcentradorDAO
   Public Function ConcentradorConfigurationDetailsTable() As DataTable
     Dim strSQL As String = ""
     Try
-      Dim Dtb As DataTable
       Dim HelperBAL As New eBOOK.DataLayer.CLS_MAESTRA() With {.ConnectionString = Me.ConnectionString}
       Dim dtlTableName As String = HelperBAL.GetDetailTableName(BookName)
       If String.IsNullOrEmpty(dtlTableName) Then
@@ -115,8 +114,7 @@ Partial Public Class CLS_ConcentradorDAO
       ' Only the detail rows of document 1 are returned, unlike ConcentradorDetails, which reads
       ' every document with num_doc greater than zero.
       strSQL = String.Format("Select * from {0} where (num_doc = 1);", dtlTableName)
-      Dtb = ExecuteDatatable(strSQL, Nothing, Nothing)
-      Return Dtb
+      Return ExecuteDatatable(strSQL, Nothing, Nothing)
     Catch ex As Exception
       Throw ex
     End Try
@@ -433,13 +431,11 @@ Partial Public Class CLS_ConcentradorDAO
   ''' </summary>
   Public Function UpdateSendToHub(bookName As String, num_doc As Integer, connectionStringLocal As String) As Integer
     Try
-      Dim res As Integer
       Dim sQuery As String
       Dim headerName As String = MOD_Funciones.GetHeaderTableNameConcentrador(bookName, connectionStringLocal)
 
       sQuery = String.Format("update {0} set {1} = 1 where num_doc = {2};", headerName, "SendToHub", num_doc)
-      res = PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(sQuery, connectionStringLocal)
-      Return res
+      Return PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery(sQuery, connectionStringLocal)
     Catch ex As Exception
       Throw New Exception(String.Format("CLS_COncentradorDAO.UpdateSendToHub: {0}", ex.Message))
     End Try

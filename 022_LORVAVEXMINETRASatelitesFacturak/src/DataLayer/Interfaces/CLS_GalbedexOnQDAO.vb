@@ -199,7 +199,6 @@ Namespace DataLayer.Interfaces
         ''' </summary>
         Public Function GalbedexOnQConfigurationDetailsTable() As DataTable
             Dim data As String = ""
-            Dim Table As DataTable
 
             Try
                 Dim oMAESTRA As New CLS_MAESTRA With {.ConnectionString = Me.ConnectionString}
@@ -209,9 +208,7 @@ Namespace DataLayer.Interfaces
                 End If
                 data = String.Format("select * from {0} where (num_doc>0);", TableName)
 
-                Table = ExecuteDatatable(data, Nothing, Nothing)
-
-                Return Table
+                Return ExecuteDatatable(data, Nothing, Nothing)
             Catch ex As Exception
                 Throw ex
             End Try

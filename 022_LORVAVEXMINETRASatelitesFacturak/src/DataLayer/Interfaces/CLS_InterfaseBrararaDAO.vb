@@ -343,7 +343,6 @@ Namespace DataLayer.Interfaces
         ''' that property at the object's own default.
         ''' </summary>
         Public Function GetEntityObject(ByVal Row As DataRow) As CLS_InterfaseBrararaInfo
-            Dim m_Value As CLS_InterfaseBrararaInfo = Nothing
             Dim m_InterfaseBrararaInfo As New CLS_InterfaseBrararaInfo
             With m_InterfaseBrararaInfo
                 If Not IsDBNull(Row("num_doc")) Then
@@ -366,8 +365,7 @@ Namespace DataLayer.Interfaces
                     .BrararaMode = CType(CInt(Row("BrararaMode")), CLS_InterfaseBrararaInfo.eBrararaMode)
                 End If
             End With
-            m_Value = m_InterfaseBrararaInfo
-            Return m_Value
+            Return m_InterfaseBrararaInfo
         End Function
 
 #End Region

@@ -25,7 +25,6 @@ Public Class CLS_InterfazMsDynamicsGPDAO
 
     Public Function Guardar_MsDynamicsGP_CLT(ByVal GenericSQLOperation As EntityObjects.CLS_InterfaseGenericOperationInfo, ComprobanteInfo As CLS_ComprobanteInfo) As Integer
         Dim pCommand As String
-        Dim Retorno As Integer
         ' Reads the first configuration row. An empty table makes Rows(0) throw before CONFIG is
         ' changed.
         Dim DtConfig As DataTable = GetRegistroConfiguracion()
@@ -52,9 +51,7 @@ Public Class CLS_InterfazMsDynamicsGPDAO
                 ' two columns are empty, the fifth is series plus number ("A" and "123" give
                 ' "A123"), and the last is today's date. Both dates use MM/dd/yyyy.
                 pCommand = $"INSERT INTO IBC_CE_CLIENTES_TEMP VALUES ('','','{SqlText(ComprobanteInfo.FolioNumber)}','{SqlText(ComprobanteInfo.FolioSeries)}','{SqlText(ComprobanteInfo.FolioSeries.Trim & ComprobanteInfo.FolioNumber.Trim)}','{Format(ComprobanteInfo.FechaTimbrado.Date, "MM/dd/yyyy")}','{SqlText(ComprobanteInfo.UUID)}','" & SqlText(ComprobanteInfo.EmisorRFC) & "'," & "'" & SqlText(ComprobanteInfo.EmisorName) & "'," & "'" & SqlText(ComprobanteInfo.ReceptorRfc) & "'," & "'" & SqlText(ComprobanteInfo.ReceptorName) & "'," & "'" & ComprobanteInfo.Total.ToString & "'," & "'" & SqlText(ComprobanteInfo.Moneda) & "'," & "'" & SqlText(GenericSQLOperation.MetodoPago) & "'," & "'" & SqlText(GenericSQLOperation.FormaPago) & "'," & "'" & Format(Now.Date, "MM/dd/yyyy") & "')"
-                Retorno = SqlHelper.ExecuteNonQuery(pCommand.ToString, CONFIG.SystemConnectionString)
-
-                Return Retorno
+                Return SqlHelper.ExecuteNonQuery(pCommand.ToString, CONFIG.SystemConnectionString)
             Catch ex As Exception
                 ' The caller gets only this message, prefixed with the method name.
                 Dim ErrMsg = $"Guardar_MsDynamicsGP_CLT : {ex.Message}"
@@ -80,7 +77,6 @@ Public Class CLS_InterfazMsDynamicsGPDAO
 
     Public Function Guardar_MsDynamicsGP_PRO(ByVal GenericSQLOperation As CLS_OperacionInfo, ComprobanteInfo As CLS_ComprobanteInfo) As Integer
         Dim pCommand As String
-        Dim Retorno As Integer
         Dim DtConfig As DataTable = GetRegistroConfiguracion()
         Dim TemporalServer As String = CONFIG.Server
         Dim TemporalUser As String = CONFIG.Username
@@ -102,9 +98,7 @@ Public Class CLS_InterfazMsDynamicsGPDAO
                 ' Same layout as the customer insert, but two extra empty columns come before
                 ' today's date. The supplier table needs two more values.
                 pCommand = $"INSERT INTO IBC_CE_PROVEEDORES_TEMP VALUES ('','','{SqlText(ComprobanteInfo.FolioNumber)}','{SqlText(ComprobanteInfo.FolioSeries)}','{SqlText(ComprobanteInfo.FolioSeries.Trim & ComprobanteInfo.FolioNumber.Trim)}','{Format(ComprobanteInfo.FechaTimbrado.Date, "MM/dd/yyyy")}','{SqlText(ComprobanteInfo.UUID)}','" & SqlText(ComprobanteInfo.EmisorRFC) & "'," & "'" & SqlText(ComprobanteInfo.EmisorName) & "'," & "'" & SqlText(ComprobanteInfo.ReceptorRfc) & "'," & "'" & SqlText(ComprobanteInfo.ReceptorName) & "'," & "'" & ComprobanteInfo.Total.ToString & "'," & "'" & SqlText(ComprobanteInfo.Moneda) & "'," & "'" & SqlText(GenericSQLOperation.MetodoPago) & "'," & "'" & SqlText(GenericSQLOperation.FormaPago) & "'," & "''," & "''," & "'" & Format(Now.Date, "MM/dd/yyyy") & "')"
-                Retorno = SqlHelper.ExecuteNonQuery(pCommand.ToString, CONFIG.SystemConnectionString)
-
-                Return Retorno
+                Return SqlHelper.ExecuteNonQuery(pCommand.ToString, CONFIG.SystemConnectionString)
             Catch ex As Exception
                 Dim ErrMsg = $"Guardar_MsDynamicsGP_PRO : {ex.Message}"
                 Console.WriteLine(ErrMsg)

@@ -453,9 +453,7 @@ Namespace DataLayer.Interfaces
         ''' </summary>
         Public Function UpdateOnly() As Integer
             Try
-                Dim i As Integer
-                i = Me.daImportCFDXML.Update(Me.ImportCFDXMLTable)
-                Return i
+                Return Me.daImportCFDXML.Update(Me.ImportCFDXMLTable)
 
             Catch ex As Exception
                 Dim Msg As String = String.Format("CLS_ImportCFDXMLDAO.UpdateOnly: {0}", ex.Message)
