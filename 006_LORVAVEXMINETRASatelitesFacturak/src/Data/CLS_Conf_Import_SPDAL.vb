@@ -115,7 +115,7 @@ Public Class CLS_Conf_Import_SPDAL
 
         Dim ErrMsg As String
         Try
-            Dim Dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE NUM_DOC > 0 and isnull(MultiEmpresa,0)={1} and isnull(TipoAccion,0)=0", HeaderTableName, CInt(MultiEmpresa)), ConnectionString)
+            Dim Dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE NUM_DOC > 0 and isnull(MultiEmpresa,0)={1} and isnull(TipoAccion,0)=0", HeaderTableName, MultiEmpresa), ConnectionString)
             If Dt Is Nothing OrElse Dt.Rows.Count = 0 Then Return Nothing
             Return Dt
         Catch ex As Exception
@@ -236,7 +236,7 @@ Public Class CLS_Conf_Import_SPDAL
 
         Dim ErrMsg As String
         Try
-            Dim Dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE NUM_DOC > 0 and isnull(MultiEmpresa,0)={1} and isnull(TipoAccion,0)=1", HeaderTableName, CInt(MultiEmpresa)), ConnectionString)
+            Dim Dt As DataTable = DataAccess.SqlHelper.ExecuteDatatable(String.Format("SELECT * FROM {0} WHERE NUM_DOC > 0 and isnull(MultiEmpresa,0)={1} and isnull(TipoAccion,0)=1", HeaderTableName, MultiEmpresa), ConnectionString)
             If Dt Is Nothing OrElse Dt.Rows.Count = 0 Then Return Nothing
             Return Dt
         Catch ex As Exception

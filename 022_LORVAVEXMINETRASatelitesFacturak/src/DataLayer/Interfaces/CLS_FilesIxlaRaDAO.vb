@@ -637,20 +637,20 @@ Namespace DataLayer.Interfaces
                         NewVehiculoUsado = New CLS_VehiculoUsadoInfo
                         With NewVehiculoUsado
                             'Inicia lectura de archivo
-                            .NumeroSerie = Funciones.sqlEscape(CStr(CurrentRow(1)).Trim)
-                            .Marca = Funciones.sqlEscape(CStr(CurrentRow(2)).Trim)
-                            .Tipo = Funciones.sqlEscape(CStr(CurrentRow(3)).Trim)
-                            .NumeroMotor = If(Funciones.sqlEscape(CStr(CurrentRow(4)).Trim).Length <= 17, Funciones.sqlEscape(CStr(CurrentRow(4)).Trim), Funciones.sqlEscape(CStr(CurrentRow(4)).Trim).Substring(0, 17))
-                            .ClaveVehicular = Funciones.sqlEscape(CStr(CurrentRow(5)).Trim)
-                            .Modelo = Funciones.sqlEscape(CStr(CurrentRow(6)).Trim)
+                            .NumeroSerie = Funciones.sqlEscape(CurrentRow(1).Trim)
+                            .Marca = Funciones.sqlEscape(CurrentRow(2).Trim)
+                            .Tipo = Funciones.sqlEscape(CurrentRow(3).Trim)
+                            .NumeroMotor = If(Funciones.sqlEscape(CurrentRow(4).Trim).Length <= 17, Funciones.sqlEscape(CurrentRow(4).Trim), Funciones.sqlEscape(CurrentRow(4).Trim).Substring(0, 17))
+                            .ClaveVehicular = Funciones.sqlEscape(CurrentRow(5).Trim)
+                            .Modelo = Funciones.sqlEscape(CurrentRow(6).Trim)
                             ' The NIV is not supplied by the file and is stored empty.
                             .NIV = String.Empty
-                            .AduanaNumero = Funciones.sqlEscape(CStr(CurrentRow(7)).Trim)
+                            .AduanaNumero = Funciones.sqlEscape(CurrentRow(7).Trim)
                             .AduanaFecha = CurrentRow(8).ToString().Trim
-                            .Aduana = Funciones.sqlEscape(CStr(CurrentRow(9)).Trim)
-                            .MontoAdquisicion = Val(CStr(CurrentRow(10)).Trim)
-                            .Valor = Val(CStr(CurrentRow(11)).Trim)
-                            .MontoEnajenacion = Val(CStr(CurrentRow(12)).Trim)
+                            .Aduana = Funciones.sqlEscape(CurrentRow(9).Trim)
+                            .MontoAdquisicion = Val(CurrentRow(10).Trim)
+                            .Valor = Val(CurrentRow(11).Trim)
+                            .MontoEnajenacion = Val(CurrentRow(12).Trim)
                             ' Links the complement to the invoice header inserted by
                             ' ImportDocuments.
                             .OperacionGenericId = EncabezadoId
