@@ -5,10 +5,7 @@ Public Class CLS_CapturaCambioV33BAL
     ''' </summary>
     Public Function SendInfo(ByVal CapturaInfo As CLS_CapturaCambioV33INFO) As Boolean
         Dim cap As New CLS_CapturaCambioV33DAO
-        Dim success As Boolean = cap.SendInfo(CapturaInfo)
-
-
-        Return success
+        Return cap.SendInfo(CapturaInfo)
 
     End Function
 End Class

@@ -26,9 +26,7 @@ Public Class CLS_InterfaseDAO
             Qry &= "values('" & PROCNASA.Funciones.sqlEscape(If(FileInfo.FileName, "")) & "','" & PROCNASA.Funciones.sqlEscape(If(FileInfo.FileEncabezado, "")) & "','" & PROCNASA.Funciones.sqlEscape(If(FileInfo.FileDetalle, "")) & "','" & PROCNASA.Funciones.sqlEscape(If(FileInfo.FileCCE, "")) & "'," & IIf(FileInfo.IsProcessed, 1, 0) & "," & IIf(FileInfo.IsGenerated, 1, 0) & "," & FileInfo.OperationID.ToString & "," & FileInfo.ComprobanteID.ToString & "," & IIf(FileInfo.IsError, 1, 0) & ",'" & Format(FileInfo.Fecha, "MM/dd/yyyy") & "','" & PROCNASA.Funciones.sqlEscape(If(FileInfo.FolioSerie, "")) & "'," & FileInfo.FolioNumber.ToString & ",'" & PROCNASA.Funciones.sqlEscape(If(FileInfo.Estatus, "")) & "')"
             ' The new row's ID is read back in the same batch and returned by Insert.
             Qry &= " select @@IDENTITY"
-            Dim Resultado As Integer = CInt(ExecuteScalar(Qry, Nothing, Nothing))
-
-            Return Resultado
+            Return CInt(ExecuteScalar(Qry, Nothing, Nothing))
         Catch ex As System.Exception
             Throw (ex)
         End Try
@@ -56,9 +54,7 @@ Public Class CLS_InterfaseDAO
             Qry &= "iva=" & FileInfo.TotalIva.ToString & ","
             Qry &= "total=" & FileInfo.Total.ToString & " "
             Qry &= "where (ID=" & FileInfo.ID.ToString & ")"
-            Dim Resultado As Integer = ExecuteNonQuery(Qry, Nothing, Nothing)
-
-            Return Resultado
+            Return ExecuteNonQuery(Qry, Nothing, Nothing)
         Catch ex As System.Exception
             Throw (ex)
         End Try
@@ -80,9 +76,7 @@ Public Class CLS_InterfaseDAO
             Qry &= "ID_COMPROBANTE=" & FileInfo.ComprobanteID.ToString & ","
             Qry &= "Error=" & IIf(FileInfo.IsError, 1, 0) & " "
             Qry &= "where ID=" & FileInfo.ID & ";"
-            Dim Resultado As Integer = ExecuteNonQuery(Qry, Nothing, Nothing)
-
-            Return Resultado
+            Return ExecuteNonQuery(Qry, Nothing, Nothing)
         Catch ex As System.Exception
             Throw (ex)
         End Try

@@ -661,9 +661,7 @@ Public Class CachedConsecutivodeFacturas_04 : Inherits System.ComponentModel.Com
     ''' </summary>
     Public Overridable Function GetCustomizedCacheKey(ByVal request As CrystalDecisions.Shared.RequestContext) As String Implements ICachedReport.GetCustomizedCacheKey
 
-        Dim key As String = Nothing
-
-        Return key
+        Return Nothing
 
     End Function
 

@@ -223,8 +223,7 @@ Public Class CLS_Conf_Import_SPDAL
     End Function
     Public Function Delete(ByVal Id As Integer) As Integer
 
-        Dim qNumReg As Integer = CInt(DataAccess.SqlHelper.ExecuteScalar(String.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {1}; SELECT @@RowCount ", HeaderTableName, Id), ConnectionString))
-        Return qNumReg
+        Return CInt(DataAccess.SqlHelper.ExecuteScalar(String.Format("UPDATE {0} SET NUM_DOC = NUM_DOC * -1 WHERE NUM_DOC = {1}; SELECT @@RowCount ", HeaderTableName, Id), ConnectionString))
 
     End Function
 

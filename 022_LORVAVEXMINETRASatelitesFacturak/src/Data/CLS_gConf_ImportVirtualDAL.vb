@@ -405,9 +405,7 @@ Namespace Data
                         End If
                     Next
                     ' Runs on the system database; the linked server performs the remote read.
-                    Dim dtOrigen As DataTable = LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Sql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
-
-                    Return dtOrigen
+                    Return LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteDatatable(Sql, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
                 End If
 
                 Return Nothing

@@ -277,8 +277,7 @@ Public Class CLS_GeneralConfigDAO
             Dim cartaPorteConfig = loBase.GetHeaderTableName("CP_GralConfig")
             If Not String.IsNullOrWhiteSpace(cartaPorteConfig) Then
                 Dim sb As String = String.Format("select top 1 * from {0} where NUM_DOC > 0;", cartaPorteConfig)
-                Dim dtCartaPorteConfig As DataTable = SqlHelper.ExecuteDatatable(sb, ConnectionString)
-                Return dtCartaPorteConfig
+                Return SqlHelper.ExecuteDatatable(sb, ConnectionString)
             End If
             Return Nothing
         Catch ex As Exception

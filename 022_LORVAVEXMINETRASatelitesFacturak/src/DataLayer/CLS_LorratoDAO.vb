@@ -164,8 +164,7 @@ Public Class CLS_LorratoDAO
             ' FHA_ALTA and USUARIO are stored in the table but left out of the returned columns.
             mdStringBuilder.AppendFormat("select [CVE_BLOQ],[NUM_DOC],[Mes],[Anio],[Carpeta],[Area],[NoProveedor],[RazonSocial],[RFC],[Referencia],[TipoCompra],[LiquidacionFactura],[Divisa],[FechaEmision],[FechaRecepcion],[Concepto],[ReferenciaFiscal],[Importe],[MetodoPago],[FechaVencimiento],[CuentaBancaria],[CuentaMayor1],[CuentaAuxiliar1],[Importe1],[CuentaMayor2],[CuentaAuxiliar2],[Importe2],[CuentaMayor3],[CuentaAuxiliar3],[Importe3],[Operacion],[Naturaleza1],[Base1],[Tipo1],[Cuota1],[Naturaleza2],[Base2],[Tipo2],[Cuota2],[Naturaleza3],[Base3],[Tipo3],[Cuota3] from {0}", strLayoutETS)
             Dim strSQL As String = mdStringBuilder.ToString()
-            Dim mdDataTable As DataTable = ExecuteDatatable(strSQL, Nothing, Nothing)
-            Return mdDataTable
+            Return ExecuteDatatable(strSQL, Nothing, Nothing)
         Catch ex As Exception
             Throw New Exception(String.Format("GetLayoutFromReceived: {0}", ex.Message))
         End Try

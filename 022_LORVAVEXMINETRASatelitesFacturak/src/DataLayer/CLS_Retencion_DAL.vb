@@ -95,9 +95,7 @@ Namespace DataLayer
                 RecFields.Add(New CLS_FieldValues("SelloSAT", .SelloSAT, ModEnums.FieldType.eTexto))
                 RecFields.Add(New CLS_FieldValues("CertSAT", .CertificadoSAT, ModEnums.FieldType.eTexto))
             End With
-            Dim Res As Integer = Functions.UpdateinBook(operationInfo.BookId, RecFields, Nothing, operationInfo.Id, ConnectionString)
-
-            Return Res
+            Return Functions.UpdateinBook(operationInfo.BookId, RecFields, Nothing, operationInfo.Id, ConnectionString)
         End Function
 
         ''' <summary>

@@ -817,8 +817,7 @@ Namespace DataLayer
             Dim TableEnc As String = ENC.GetHeaderTableName(CLS_SerieDAO.BookName())
             Dim OperTypeTable As String = ENC.GetHeaderTableName("eFact_OperType")
             Dim SqlQuery As String = String.Format("SELECT Series,BookId FROM {0} WHERE Active=1 AND num_doc > 0 AND OperationType=(select NUM_DOC from {1} where TypeDescription = 'PAGOS')", TableEnc, OperTypeTable)
-            Dim Series As DataTable = SqlHelper.ExecuteDatatable(SqlQuery, ConnectionString)
-            Return Series
+            Return SqlHelper.ExecuteDatatable(SqlQuery, ConnectionString)
         End Function
 
         Public Function GetMontosNotasByUUIDCFDIRelacional(ByVal SerieInfo As CLS_SerieInfo, ByVal UUIDCFDIRelacional As String) As Decimal

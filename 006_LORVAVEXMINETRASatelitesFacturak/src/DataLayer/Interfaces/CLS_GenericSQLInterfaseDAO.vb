@@ -239,9 +239,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
             ' are pending.
             Consulta.AppendLine(String.Format("from FacturaEncabezado where isnull({0},0) = 0;", "FacturakProcesado"))
 
-            Dim InvoicesToProcess As DataTable = SqlHelper.ExecuteDatatable(Consulta.ToString, ConnectionString)
-
-            Return InvoicesToProcess
+            Return SqlHelper.ExecuteDatatable(Consulta.ToString, ConnectionString)
 
         Catch ex As Exception
 
@@ -267,9 +265,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
             Consulta.AppendLine(String.Format("{0}, Estatus,MotivoCancelacion, FolioSustitucion, EsEditable, FacturakFileNameTXT, NoDeControl ", "ReceptorEmail"))
             ' Pending payments use the same NULL-or-0 rule on FacturakProcesado as invoices.
             Consulta.AppendLine(String.Format("from PagoEncabezado where isnull({0},0) = 0;", "FacturakProcesado"))
-            Dim InvoicesToProcess As DataTable = SqlHelper.ExecuteDatatable(Consulta.ToString, ConnectionString)
-
-            Return InvoicesToProcess
+            Return SqlHelper.ExecuteDatatable(Consulta.ToString, ConnectionString)
 
         Catch ex As Exception
 
@@ -494,9 +490,7 @@ Partial Public Class CLS_GenericSQLInterfaseDAO
             ' several issuers share the table.
             Consulta.AppendLine(String.Format("from FacturaEncabezado where isnull({0},0) = 0;", "FacturakProcesado"))
 
-            Dim InvoicesToProcess As DataTable = SqlHelper.ExecuteDatatable(Consulta.ToString, ConnectionString)
-
-            Return InvoicesToProcess
+            Return SqlHelper.ExecuteDatatable(Consulta.ToString, ConnectionString)
 
         Catch ex As Exception
 

@@ -578,8 +578,7 @@ Partial Public Class CLS_ConcentradorDAO
         MatrizDatosDetail.Add(LineaDetail)
       Next
 
-      Dim OperationId_dento As Integer = eBOOK.DataLayer.Functions.InsertinBook(bookId_SerieHub, CamposEncabezado, MatrizDatosDetail, remoteConnection)
-      Return OperationId_dento
+      Return eBOOK.DataLayer.Functions.InsertinBook(bookId_SerieHub, CamposEncabezado, MatrizDatosDetail, remoteConnection)
     Catch ex As Exception
       Throw ex
     End Try
