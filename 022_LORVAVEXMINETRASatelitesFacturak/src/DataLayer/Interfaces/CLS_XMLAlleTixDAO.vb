@@ -319,7 +319,7 @@ Partial Public Class CLS_XMLAlleTixDAO
                                                             ' stops at the first character it cannot read.
                                                             ' "1,234.50" would give 1, while "1234.50" gives
                                                             ' 1234.5. Text that is not a number gives 0.
-                                                            .ExtraNumerico1 = Decimal.Parse(Val(CStr(dtEncabezado.Rows(0)("Exento").ToString.Replace(",", ""))))
+                                                            .ExtraNumerico1 = Decimal.Parse(Val(dtEncabezado.Rows(0)("Exento").ToString.Replace(",", "")))
                                                             ' Subtotal, TotalIva, ISHImporte and the tip total
                                                             ' ExtraNumerico2 start at zero because the detail
                                                             ' loop and the sum below add into them. A returned
