@@ -179,7 +179,7 @@ Partial Public Class xFEC1120010gsm
 
             ' When the first document's currency matches the payment currency, the document
             ' exchange rate and currency cannot be edited.
-            If DirectCast(DocumentosGridView.GetDataRow(0), System.Data.DataRow).Item("MonedaDR").ToString.Trim = MonedaButtonEdit.Text.ToString.Trim Then
+            If DocumentosGridView.GetDataRow(0).Item("MonedaDR").ToString.Trim = MonedaButtonEdit.Text.ToString.Trim Then
                 TipoCambioDRGridColumn.OptionsColumn.AllowEdit = False
                 TipoCambioDRGridColumn.OptionsColumn.AllowFocus = False
                 TipoCambioDRGridColumn.OptionsColumn.ReadOnly = True

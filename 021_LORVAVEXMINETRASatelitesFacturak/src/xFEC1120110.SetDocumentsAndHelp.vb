@@ -160,7 +160,7 @@ Partial Public Class xFEC1120110
     Public Function Decimales(Moneda As String) As Integer
         Dim dec As Integer = 2
         Dim Mon As New CLS_CFDIMonedaInfo
-        Mon = CType(Me.Monedas.Where(Function(x) x.Clave = Moneda).FirstOrDefault(), CLS_CFDIMonedaInfo)
+        Mon = Me.Monedas.Where(Function(x) x.Clave = Moneda).FirstOrDefault()
         If Mon IsNot Nothing Then
             dec = Mon.Decimales
         End If

@@ -314,13 +314,13 @@ Partial Public Class xFEC1130012
                   ElseIf dr("ID") = ID AndAlso dr("IdDocumento") = doc.IdDocumento Then
                     importe = CDbl(dr("ImpPagado"))
                     listremove.Add(dr)
-                    For inum As Integer = 0 To PagoList(CInt(ID - 1)).Documentos.Count
-                      If PagoList(CInt(ID - 1)).Documentos(inum).IdDocumento = doc.IdDocumento Then
+                    For inum As Integer = 0 To PagoList(ID - 1).Documentos.Count
+                      If PagoList(ID - 1).Documentos(inum).IdDocumento = doc.IdDocumento Then
 
                         ' The complement's total drops by the removed document's paid amount.
-                        PagoList(CInt(ID - 1)).Monto -= importe
+                        PagoList(ID - 1).Monto -= importe
 
-                        pareja.Add(PagoList(CInt(ID - 1)).Documentos(inum))
+                        pareja.Add(PagoList(ID - 1).Documentos(inum))
                         Exit For
                       End If
                     Next

@@ -87,7 +87,7 @@ Partial Public Class xFEC1130012
                                                 ' With no operations passed in, they are rebuilt
                                                 ' from every related document's UUID. Documents
                                                 ' whose operation is not found are skipped.
-                                                If DirectCast(OperacionList, List(Of CLS_OperacionInfo)) Is Nothing OrElse DirectCast(OperacionList, List(Of CLS_OperacionInfo)).Count <= 0 Then
+                                                If OperacionList Is Nothing OrElse OperacionList.Count <= 0 Then
                                                     If OperacionList Is Nothing Then OperacionList = New List(Of CLS_OperacionInfo)
                                                     For Each Pago As CLS_Pago In PagoList
                                                         For Each Doc As CLS_DoctoRelacionado In Pago.Documentos

@@ -32,7 +32,7 @@ Partial Public Class xFEC500210
                 End If
             Next
             For ind = 0 To TempGridCheckMarksSelection.SelectedCount - 1
-                Dim Referencia As String = CType(TryCast(TempGridCheckMarksSelection.GetSelectedRow(ind), DataRowView).Item("Referencia").ToString(), String)
+                Dim Referencia As String = TryCast(TempGridCheckMarksSelection.GetSelectedRow(ind), DataRowView).Item("Referencia").ToString()
                 ' The check ignores letter case and looks at the first five characters only. Mid
                 ' returns fewer characters for shorter references, so those never match.
                 If Mid(Referencia, 1, 5).ToUpper = "GRUPO" Then

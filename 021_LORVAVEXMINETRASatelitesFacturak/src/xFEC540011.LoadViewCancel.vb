@@ -42,7 +42,7 @@ Partial Public Class xFEC540011
                     MonthComboBoxEdit.Text = LORVAVEX.PROCNASA.BusinessLayer.CLS_DateTime.GetMonthName_ESMX(Now.Month)
                     ' The Contains auto-filter is set on every column before the saved layout is
                     ' restored.
-                    For iCont As Integer = 0 To CType(InvoicesGridView.Columns.Count - 1, Integer)
+                    For iCont As Integer = 0 To InvoicesGridView.Columns.Count - 1
                         InvoicesGridView.Columns.Item(iCont).OptionsFilter.AutoFilterCondition = DevExpress.XtraGrid.Columns.AutoFilterCondition.Contains
                     Next
                     ' InvoiceFunctions is created only here. Every action handler calls it, so they
@@ -280,7 +280,7 @@ Partial Public Class xFEC540011
 
                 ' The status query is made with the emitter RFC, the receptor RFC, the total and
                 ' the UUID of the stored document.
-                Dim cancelable As EntityObjects.CLS_CfdiStatusInfo = BusinessLayer.CLS_ComprobanteBAL.GetCfdiStatus(CType(ComprobanteInfo.EmisorRFC, String), CType(ComprobanteInfo.ReceptorRfc, String), Convert.ToDouble(ComprobanteInfo.Total), ComprobanteInfo.UUID)
+                Dim cancelable As EntityObjects.CLS_CfdiStatusInfo = BusinessLayer.CLS_ComprobanteBAL.GetCfdiStatus(CType(ComprobanteInfo.EmisorRFC, String), ComprobanteInfo.ReceptorRfc, Convert.ToDouble(ComprobanteInfo.Total), ComprobanteInfo.UUID)
 
                 ' Any status other than No_Cancelable proceeds. A Nothing result from the status
                 ' query falls through to the "No Cancelable" message.

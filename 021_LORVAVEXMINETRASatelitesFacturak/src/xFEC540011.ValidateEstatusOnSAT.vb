@@ -99,7 +99,7 @@ Partial Public Class xFEC540011
                                 AddHandler ArgXtraInputBox.Showing, AddressOf Args_Showing
                                 Dim DateEdit1 As New DateEdit : DateEdit1.Properties.Mask.EditMask = "MMMM d, yyyy"
                                 ArgXtraInputBox.Editor = DateEdit1
-                                ArgXtraInputBox.DefaultResponse = CDate(Date.Now)
+                                ArgXtraInputBox.DefaultResponse = Date.Now
                                 Dim Flag As Boolean = False
                                 Dim fecha As Date
                                 ' Runs until a date inside the process month is chosen (Flag =

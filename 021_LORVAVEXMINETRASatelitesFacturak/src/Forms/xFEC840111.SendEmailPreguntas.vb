@@ -213,10 +213,10 @@ Partial Public Class xFEC840111
 
             strbHtml.AppendLine("</tbody>")
             strbHtml.AppendLine("<tfoot style='border-top: solid black;'>")
-            strbHtml.AppendLine($"<tr> <td colspan='8'></td> <td  style='font-weight: bold;'>SubTotal:</td> <td  style='text-align: right;'>$ {CType(m_OperacionInfo.Subtotal, Decimal).ToString("#,##0.00")}</td> </tr>")
-            strbHtml.AppendLine($"<tr> <td colspan='8'></td> <td  style='font-weight: bold;'>Retención IVA:</td> <td  style='text-align: right;'>$ {CType(m_OperacionInfo.IvaRetenido, Decimal).ToString("#,##0.00")}</td> </tr>")
-            strbHtml.AppendLine($"<tr> <td colspan='8'></td> <td  style='font-weight: bold;'>IVA:</td> <td  style='text-align: right;'>$ {CType(m_OperacionInfo.TotalIva, Decimal).ToString("#,##0.00")}</td> </tr>")
-            strbHtml.AppendLine($"<tr> <td colspan='8'></td> <td  style='font-weight: bold;'>TOTAL:</td> <td  style='text-align: right;'>$ {CType(m_OperacionInfo.TotalImporte, Decimal).ToString("#,##0.00")}</td> </tr>")
+            strbHtml.AppendLine($"<tr> <td colspan='8'></td> <td  style='font-weight: bold;'>SubTotal:</td> <td  style='text-align: right;'>$ {m_OperacionInfo.Subtotal.ToString("#,##0.00")}</td> </tr>")
+            strbHtml.AppendLine($"<tr> <td colspan='8'></td> <td  style='font-weight: bold;'>Retención IVA:</td> <td  style='text-align: right;'>$ {m_OperacionInfo.IvaRetenido.ToString("#,##0.00")}</td> </tr>")
+            strbHtml.AppendLine($"<tr> <td colspan='8'></td> <td  style='font-weight: bold;'>IVA:</td> <td  style='text-align: right;'>$ {m_OperacionInfo.TotalIva.ToString("#,##0.00")}</td> </tr>")
+            strbHtml.AppendLine($"<tr> <td colspan='8'></td> <td  style='font-weight: bold;'>TOTAL:</td> <td  style='text-align: right;'>$ {m_OperacionInfo.TotalImporte.ToString("#,##0.00")}</td> </tr>")
             strbHtml.AppendLine("</tfoot>")
 
             strbHtml.AppendLine("</table><br><br>")
