@@ -418,11 +418,11 @@ Partial Public Class xFEC1130011
           Dim CLS_ComprobanteInfo As CLS_ComprobanteInfo
 
           Try
-            If gGeneralConfig.CFDVersion = 4 Then
+            If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
               CLS_ComprobanteInfo = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago(PagoList), Nothing, Nothing)
             End If
 
-            If gGeneralConfig.CFDVersion = 5 Then
+            If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
               CLS_ComprobanteInfo = RecepcionPagosBAL.CreateCfdWithLorvavexLibrary2(OperacionPago, RecepcionPagosBAL.ConvertPagotoCFDPago40(PagoList), Nothing, Nothing)
             End If
 

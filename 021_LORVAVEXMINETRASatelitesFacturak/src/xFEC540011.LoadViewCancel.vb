@@ -391,11 +391,11 @@ Partial Public Class xFEC540011
                                     Dim InfoDoc As CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = Contabiliza.ObtenInfoFACTURA(SerieInfo.Serie, NumDoc)
                                     ' TipoCfd 1 posts the invoice cancellation and TipoCfd 2 posts
                                     ' the credit-note cancellation. Any other type posts nothing.
-                                    If New CLS_TipoComprobanteBAL().GetTipoComprobante(SerieInfo.OperationType).TipoCfd = 1 Then
+                                    If New CLS_TipoComprobanteBAL().GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                         UltimoNumPol = Contabiliza.ContabilizaFactura("C", InfoDoc)
                                         MessageBox.Show("CxC Contabilización Cancelación Factura: " & UltimoNumPol, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     End If
-                                    If New CLS_TipoComprobanteBAL().GetTipoComprobante(SerieInfo.OperationType).TipoCfd = 2 Then
+                                    If New CLS_TipoComprobanteBAL().GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Egreso Then
                                         UltimoNumPol = Contabiliza.ContabilizaNotaDeCredito("C", InfoDoc, Nothing, "")
                                         MessageBox.Show("CxC Contabilización Cancelación Nota: " & UltimoNumPol, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                     End If
@@ -411,7 +411,7 @@ Partial Public Class xFEC540011
                                             Dim NumDoc As Integer = CInt(numfolio)
 
                                             Dim InfoDoc As CoreFoundation.eBook.BusinessLayer.CLS_Book_Document = Contabiliza.ObtenInfoFACTURA(SerieInfo.Serie, NumDoc)
-                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(SerieInfo.OperationType).TipoCfd = 1 Then
+                                            If New CLS_TipoComprobanteBAL().GetTipoComprobante(SerieInfo.OperationType).TipoCfd = TypeCFD.Ingreso Then
                                                 UltimoNumPol = Contabiliza.ContabilizaFactura("C", InfoDoc)
                                                 MessageBox.Show("CxC Contabilización Cancelación Factura: " & UltimoNumPol, "", MessageBoxButtons.OK, MessageBoxIcon.Information)
                                             End If

@@ -142,7 +142,7 @@ Partial Public Class xFEC540011
                             End If
                             If ComprobanteManager.SetComprobanteEmitidoVigente(ComprobanteInfo) > 0 Then UpdateInZalrevik(ComprobanteManager, ComprobanteInfo)
                             ' Runs only when the status is not the enum's zero value.
-                            If ComprobanteInfo.EstatusCancelacion <> 0 Then UpdateInCancelaNET(ComprobanteInfo)
+                            If ComprobanteInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.Ninguno Then UpdateInCancelaNET(ComprobanteInfo)
                             ' Posts the cancellation only with automatic CxC accounting on and a
                             ' SAT cancellation date present.
                             If gGeneralConfig.CxCContabilizaAutomatica AndAlso ComprobanteInfo.isCancelledSAT AndAlso ComprobanteInfo.CancelledOnSAT <> Nothing Then
@@ -158,7 +158,7 @@ Partial Public Class xFEC540011
                                 ComprobanteInfo.IsCancelled = False
                             End If
                             If ComprobanteManager.SetComprobanteEmitidoVigente(ComprobanteInfo) > 0 Then UpdateInZalrevik(ComprobanteManager, ComprobanteInfo)
-                            If ComprobanteInfo.EstatusCancelacion <> 0 Then UpdateInCancelaNET(ComprobanteInfo)
+                            If ComprobanteInfo.EstatusCancelacion <> CLS_ComprobanteInfo.eEstatusCancelacion.Ninguno Then UpdateInCancelaNET(ComprobanteInfo)
                         Else
                             TotalNoEncontradoSAT += 1
                         End If

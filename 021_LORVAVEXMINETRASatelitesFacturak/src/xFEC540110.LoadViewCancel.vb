@@ -255,7 +255,7 @@ Partial Public Class xFEC540110
                 ' version 4, and only when Total differs from Saldo. A Saldo equal to
                 ' VariantType.Empty (zero) is taken as 0. Example: Total 1160 and Saldo 1160 skips
                 ' the check; Total 1160 and Saldo 400 looks for a payment.
-                If gGeneralConfig.CFDVersion = 4 And cComprobanteInfo.Version = "3.3" AndAlso CDec(CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not IsDBNull(CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")) AndAlso Not CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty, CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0)) Then
+                If gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 And cComprobanteInfo.Version = "3.3" AndAlso CDec(CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Total").ToString()) <> CDec(IIf(Not IsDBNull(CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo")) AndAlso Not CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo") = VariantType.Empty, CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("Saldo").ToString(), 0)) Then
                     Dim pagosInfo As DataTable = New BusinessLayer.Complementos.CLS_RecepcionPagosBAL().GetComprobantesByUUID(CType(Me.TempGridCheckMarksSelection.GetSelectedRow(0), DataRowView)("UUID").ToString())
                     ' Only the first payment row returned for the UUID is considered, and only if
                     ' it is not already cancelled.

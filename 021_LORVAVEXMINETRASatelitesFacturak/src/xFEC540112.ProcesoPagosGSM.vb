@@ -75,7 +75,7 @@ Partial Public Class xFEC540112
 
                         ' An empty MXN account is rejected only when CFDVersion is 4.
                         If lOperacionesList(i).Moneda = "MXN" Then
-                            If String.IsNullOrEmpty(lclientInfoSM.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = 4 Then
+                            If String.IsNullOrEmpty(lclientInfoSM.CveCtaContable) AndAlso gGeneralConfig.CFDVersion = CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                 Throw New Exception("El Cliente " & lclientInfoSM.RFC & " no Tiene una CveCtaContable. Prefactura: " & lOperacionesList(i).FolioSerie & lOperacionesList(i).FolioNumber)
                             End If
 
