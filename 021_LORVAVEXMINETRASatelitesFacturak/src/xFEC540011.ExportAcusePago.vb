@@ -230,8 +230,8 @@ Partial Public Class xFEC540011
 
                 Dim bal As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_AddendaBAL
 
-                Dim DvAddendashwkky As New DataTable
-                DvAddendashwkky = bal.GetAddendaDocumentIdTable(AddendaInfo.AddendaBookId, Operacionlineinfo.Id, Operacionlineinfo.BookId)
+                Dim dt As New DataTable
+                dt = bal.GetAddendaDocumentIdTable(AddendaInfo.AddendaBookId, Operacionlineinfo.Id, Operacionlineinfo.BookId)
 
             End If
 

@@ -316,7 +316,7 @@ Partial Public Class xFEC540011
 
                                 End If
                                 Dim zalrevikFunctions As New Business.CLS_IoXMLBAL.CLS_Interface2ZalrevikCore
-                                Dim factura2GuardtaFunctions As New CLS_Interface2Zalrevik
+                                Dim Interface2Zalrevik As New CLS_Interface2Zalrevik
                                 Dim NumeroDeDocumentosFallidos As Integer = 0
                                 Dim documentosFallidos As Object = 0
                                 ' Rows with a blank UUID are not sent. They are counted in
@@ -326,7 +326,7 @@ Partial Public Class xFEC540011
                                         Dim resultadoDocumentosFalla As Hashtable
                                         Try
                                             'aqui mandamos "SplashScreenManager1" por que es el spashscreen donde se mostrará el progreso del envio
-                                            resultadoDocumentosFalla = factura2GuardtaFunctions.StartCancelacion(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("UUID"), gdConnectionString, SplashScreenManager1, "Clientes", NumeroDeDocumentosFallidos)
+                                            resultadoDocumentosFalla = Interface2Zalrevik.StartCancelacion(TryCast(TempGridCheckMarksSelection.GetSelectedRow(i), DataRowView)("UUID"), gdConnectionString, SplashScreenManager1, "Clientes", NumeroDeDocumentosFallidos)
                                             ' Any returned entry becomes an exception. Because the
                                             ' throw leaves the For Each, only the first failure
                                             ' message is shown, and that row is not marked as

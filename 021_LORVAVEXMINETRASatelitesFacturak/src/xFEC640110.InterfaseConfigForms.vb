@@ -14,10 +14,10 @@ Private Sub PerformDradaLinConfigForm()
     Try
         Dim oInterfazDradaLinBal = New CLS_InterfazDradaLinBAL
         Dim oCLS_Book = New CLS_Book()
-        Dim Buildert As Boolean
+        Dim bValidating As Boolean
         ' The book structure is verified before GetId runs, so the id lookup sees the verified
-        ' structure. The Buildert flag is not read afterwards.
-        oCLS_Book.VerifyBookStruct(CLS_InterfazDradaLinBAL.GetBookStructure(My.Resources.AssemblyName), Buildert)
+        ' structure. The bValidating flag is not read afterwards.
+        oCLS_Book.VerifyBookStruct(CLS_InterfazDradaLinBAL.GetBookStructure(My.Resources.AssemblyName), bValidating)
         Using oForm = New WinForms.eBook.xEBC110014()
             oForm.BookId = oCLS_Book.GetId("InterfazDradaLinCfg")
             oForm.DocumentNumber = oInterfazDradaLinBal.GetDocumentId()
@@ -41,8 +41,8 @@ Private Sub PerformStoreProcedureConfigForm()
     Try
         Dim oInterfazStoreProcedureBal = New CLS_InterfazStoreProcedureBAL()
         Dim oCLS_Book = New CLS_Book()
-        Dim Buildert As Boolean
-        oCLS_Book.VerifyBookStruct(CLS_InterfazStoreProcedureBAL.GetBookStructure(My.Resources.AssemblyName), Buildert)
+        Dim bValidating As Boolean
+        oCLS_Book.VerifyBookStruct(CLS_InterfazStoreProcedureBAL.GetBookStructure(My.Resources.AssemblyName), bValidating)
         Using oForm = New WinForms.eBook.xEBC110014()
             oForm.BookId = oCLS_Book.GetId("InterfazStoreProcCfg")
             oForm.DocumentNumber = oInterfazStoreProcedureBal.GetDocumentId()
@@ -60,8 +60,8 @@ Private Sub PerformMsDynamicsGPConnectionConfigForm()
     Try
         Dim oInterfazMsDynamicsGPBAL = New CLS_InterfazMsDynamicsGPBAL()
         Dim oCLS_Book = New CLS_Book()
-        Dim Buildert As Boolean
-        oCLS_Book.VerifyBookStruct(CLS_InterfazMsDynamicsGPBAL.GetBookStructure(My.Resources.AssemblyName), Buildert)
+        Dim bValidating As Boolean
+        oCLS_Book.VerifyBookStruct(CLS_InterfazMsDynamicsGPBAL.GetBookStructure(My.Resources.AssemblyName), bValidating)
         Using oForm = New WinForms.eBook.xEBC110014()
             oForm.BookId = oCLS_Book.GetId("Conexion Servidor")
             oForm.DocumentNumber = oInterfazMsDynamicsGPBAL.GetDocumentId()

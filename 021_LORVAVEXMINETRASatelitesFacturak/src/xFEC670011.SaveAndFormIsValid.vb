@@ -693,9 +693,9 @@ Partial Public Class xFEC670011
                 ' GetCuentaInfo rejects it.
                 If Not String.IsNullOrEmpty(CStr(Me.CuentaPagoButtonEdit.EditValue)) Then
 
-                    Dim cuentabitmp_bal As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CuentaContableBAL()
+                    Dim cuentaBAL As New CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CuentaContableBAL()
 
-                    If CType(cuentabitmp_bal.GetCuentaInfo(Me.CuentaPagoButtonEdit.EditValue), CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CuentaContableInfo) Is Nothing Then
+                    If CType(cuentaBAL.GetCuentaInfo(Me.CuentaPagoButtonEdit.EditValue), CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_CuentaContableInfo) Is Nothing Then
 
                         Me.XtraTabControl.SelectedTabPage = Me.XtraTabPageGeneral
 
