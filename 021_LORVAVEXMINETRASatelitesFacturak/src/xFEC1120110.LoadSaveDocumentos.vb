@@ -303,7 +303,7 @@ Partial Public Class xFEC1120110
             ' amount, so the comparison and the difference use one precision.
             DocumentosGridView.SetFocusedRowCellValue(ImpSaldoAntGridColumn, Math.Round(Convert.ToDouble(DocumentosGridView.GetFocusedRowCellValue(ImpSaldoAntGridColumn)), iDec))
 
-            Dim dSeparacion As Double = Convert.ToDouble(DocumentosGridView.GetFocusedRowCellValue(ImpSaldoAntGridColumn)) - e.Value
+            Dim dSaldoInsoluto As Double = Convert.ToDouble(DocumentosGridView.GetFocusedRowCellValue(ImpSaldoAntGridColumn)) - e.Value
 
             If gGeneralConfig.TipoPagoClientes <> CLS_GeneralConfigInfo.eTipoClientePago.NoDefinido Then
                 dTotalPagos = Convert.ToDouble(DocumentosGridView.GetFocusedRowCellValue(PropinaPagada)) + e.Value
@@ -314,7 +314,7 @@ Partial Public Class xFEC1120110
                 e.ErrorText = "El importe pagado no puede ser mayor al saldo anterior"
                 ErrorMessage = e.ErrorText
                 Return
-            ElseIf String.Compare(Convert.ToString(DocumentosGridView.GetFocusedRowCellValue(MetodoDePagoDRGridColumn)), "PUE", True) = 0 AndAlso Math.Abs(dSeparacion) > 0.6 Then
+            ElseIf String.Compare(Convert.ToString(DocumentosGridView.GetFocusedRowCellValue(MetodoDePagoDRGridColumn)), "PUE", True) = 0 AndAlso Math.Abs(dSaldoInsoluto) > 0.6 Then
                 e.Valid = False
                 e.ErrorText = "El importe pagado no puede ser mayor al Saldo anterior"
                 ErrorMessage = e.ErrorText
@@ -322,7 +322,7 @@ Partial Public Class xFEC1120110
             End If
 
             ' The unpaid balance is written only after every check has passed.
-            DocumentosGridView.SetFocusedRowCellValue(ImpSaldoInsolutoGridColumn, Math.Round(dSeparacion, iDec))
+            DocumentosGridView.SetFocusedRowCellValue(ImpSaldoInsolutoGridColumn, Math.Round(dSaldoInsoluto, iDec))
         End If
 
 
@@ -342,7 +342,7 @@ Partial Public Class xFEC1120110
                 e.Value = Math.Round(Convert.ToDouble(e.Value), iDec)
                 DocumentosGridView.SetFocusedRowCellValue(PropinaAnt, Math.Round(Convert.ToDouble(DocumentosGridView.GetFocusedRowCellValue(PropinaAnt)), iDec))
 
-                Dim dSeparacion As Double = Convert.ToDouble(DocumentosGridView.GetFocusedRowCellValue(PropinaAnt)) - e.Value
+                Dim dSaldoInsoluto As Double = Convert.ToDouble(DocumentosGridView.GetFocusedRowCellValue(PropinaAnt)) - e.Value
 
                 ' The row's grand total is the paid amount plus the tip, taken from whichever of
                 ' the two is being edited.
@@ -353,13 +353,13 @@ Partial Public Class xFEC1120110
                     e.ErrorText = "El importe pagado no puede ser mayor al saldo anterior"
                     ErrorMessage = e.ErrorText
                     Return
-                ElseIf String.Compare(Convert.ToString(DocumentosGridView.GetFocusedRowCellValue(MetodoDePagoDRGridColumn)), "PUE", True) = 0 AndAlso Math.Abs(dSeparacion) > 0.6 Then
+                ElseIf String.Compare(Convert.ToString(DocumentosGridView.GetFocusedRowCellValue(MetodoDePagoDRGridColumn)), "PUE", True) = 0 AndAlso Math.Abs(dSaldoInsoluto) > 0.6 Then
                     e.Valid = False
                     e.ErrorText = "La Propina pagada no puede ser mayor al Saldo anterior"
                     ErrorMessage = e.ErrorText
                     Return
                 End If
-                DocumentosGridView.SetFocusedRowCellValue(PropinaInsoluto, Math.Round(dSeparacion, iDec))
+                DocumentosGridView.SetFocusedRowCellValue(PropinaInsoluto, Math.Round(dSaldoInsoluto, iDec))
             End If
         End If
 
