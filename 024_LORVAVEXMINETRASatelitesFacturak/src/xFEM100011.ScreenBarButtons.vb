@@ -693,13 +693,13 @@ Partial Public Class xFEM100011
 #Region " NOMI-50021 Pendientes por Emitir - Variante Galbedex"
     Private Sub PendientesEmitirGalbedexBButtonItm_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles PendientesEmitirGalbedexBButtonItm.ItemClick
 
-        Dim _factPEmitBelsarel As New eFacturasWinForms.xFEC500210
+        Dim form As New eFacturasWinForms.xFEC500210
         ' Both properties are set before ShowDialog so they are in place before the dialog is
         ' shown.
-        _factPEmitBelsarel.ViewOperation = Operation
-        _factPEmitBelsarel.ViewSeries = Series
+        form.ViewOperation = Operation
+        form.ViewSeries = Series
 
-        _factPEmitBelsarel.ShowDialog()
+        form.ShowDialog()
 
     End Sub
 
