@@ -195,7 +195,6 @@ Partial Public Class CLS_ComprobanteDAO
 
     Function GetComprobantesEmitidosTable33(Anio As Integer, Mes As Integer, BaseDatos As String) As DataTable
         Try
-            Dim dtResult As DataTable
             Dim dtBook As DataTable
             Dim Sql As String
             Dim BookTableName As String
@@ -318,9 +317,7 @@ Partial Public Class CLS_ComprobanteDAO
             Next
             Sql &= " set @sql = @sql + ' Drop Table #FE_Operation' "
             Sql += " exec(@sql)"
-            dtResult = ExecuteDatatable(Sql, Nothing, Nothing)
-
-            Return dtResult
+            Return ExecuteDatatable(Sql, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try
@@ -403,7 +400,6 @@ Partial Public Class CLS_ComprobanteDAO
 
     Public Overloads Function GetComprobantesEmitidosTable(Anio As Integer, Mes As Integer) As DataTable
         Try
-            Dim dtResult As DataTable
             Dim dtBook As DataTable
             Dim Sql As String
             Dim BookTableName As String
@@ -435,8 +431,7 @@ Partial Public Class CLS_ComprobanteDAO
                                          BookTableName, Anio.ToString, Mes.ToString, FiltroUserSeries)
                 End If
             Next
-            dtResult = ExecuteDatatable(Sql, Nothing, Nothing)
-            Return dtResult
+            Return ExecuteDatatable(Sql, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try

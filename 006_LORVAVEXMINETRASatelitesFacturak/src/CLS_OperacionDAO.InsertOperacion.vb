@@ -206,13 +206,11 @@ Partial Public Class CLS_OperacionDAO
             Detalle.Add(Registro)
 
         Next
-        Dim BookId As Integer
 
         ' This is the only call that writes. It runs after every header and detail field has been
         ' collected, so an exception while building the lists means InsertinBook is never reached.
         ' SerieInfo is only read here, and it must not be Nothing.
-        BookId = Functions.InsertinBook(SerieInfo.BookId, Encabezado, Detalle)
-        Return BookId
+        Return Functions.InsertinBook(SerieInfo.BookId, Encabezado, Detalle)
 
 
     End Function

@@ -20,7 +20,6 @@ Namespace DataLayer.Complementos
         ''' </summary>
         Public Function Update3(ByVal Doc As CLS_DoctoRelacionado) As Integer
             Try
-                Dim _Out As Integer
                 Dim _Entity As New List(Of Common.DataLayer.CLS_FieldValues)
                 With Doc
                     ' Doc.Id appears twice: here as the NUM_DOC key field and again as the record
@@ -43,9 +42,7 @@ Namespace DataLayer.Complementos
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("ObjetoImpDR", .ObjetoImpDR))
                 End With
                 ' The UpdateinBook result is returned unchanged.
-                _Out = eBOOK.DataLayer.Functions.UpdateinBook(m_BookName3, _Entity, Nothing, Doc.Id, ConnectionString)
-
-                Return _Out
+                Return eBOOK.DataLayer.Functions.UpdateinBook(m_BookName3, _Entity, Nothing, Doc.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -58,7 +55,6 @@ Namespace DataLayer.Complementos
         ''' </summary>
         Public Function Insert4(ByVal Impuestos As CLS_Impuestos) As Integer
             Try
-                Dim _Out As Integer
                 Dim _Entity As New List(Of Common.DataLayer.CLS_FieldValues)
                 With Impuestos
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("TotalImpuestosRetenidos", .TotalImpuestosRetenidos))
@@ -66,9 +62,7 @@ Namespace DataLayer.Complementos
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("OperacionId", .OperacionId, eBOOK.DataLayer.ModEnums.FieldType.NumberKeyField))
                 End With
                 ' The InsertinBook result is returned unchanged.
-                _Out = eBOOK.DataLayer.Functions.InsertinBook(m_BookName4, _Entity, Nothing, ConnectionString)
-
-                Return _Out
+                Return eBOOK.DataLayer.Functions.InsertinBook(m_BookName4, _Entity, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -80,16 +74,13 @@ Namespace DataLayer.Complementos
         ''' </summary>
         Public Function Update4(ByVal Impuestos As CLS_Impuestos) As Integer
             Try
-                Dim _Out As Integer
                 Dim _Entity As New List(Of Common.DataLayer.CLS_FieldValues)
                 With Impuestos
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("NUM_DOC", .Id, eBOOK.DataLayer.ModEnums.FieldType.NumberKeyField))
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("TotalImpuestosRetenidos", .TotalImpuestosRetenidos))
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("TotalImpuestosTrasladados", .TotalImpuestosTrasladados))
                 End With
-                _Out = eBOOK.DataLayer.Functions.UpdateinBook(m_BookName4, _Entity, Nothing, Impuestos.Id, ConnectionString)
-
-                Return _Out
+                Return eBOOK.DataLayer.Functions.UpdateinBook(m_BookName4, _Entity, Nothing, Impuestos.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -100,7 +91,6 @@ Namespace DataLayer.Complementos
         ''' </summary>
         Public Function Insert5(ByVal Retencion As CLS_Retencion) As Integer
             Try
-                Dim _Out As Integer
                 Dim _Entity As New List(Of Common.DataLayer.CLS_FieldValues)
                 With Retencion
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("Impuesto", .Impuesto))
@@ -114,9 +104,7 @@ Namespace DataLayer.Complementos
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("TasaOCuota", .TasaOCuota.ToString, eBOOK.DataLayer.ModEnums.FieldType.NumberKeyField))
 
                 End With
-                _Out = eBOOK.DataLayer.Functions.InsertinBook(m_BookName5, _Entity, Nothing, ConnectionString)
-
-                Return _Out
+                Return eBOOK.DataLayer.Functions.InsertinBook(m_BookName5, _Entity, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -124,7 +112,6 @@ Namespace DataLayer.Complementos
 
         Public Function Update5(ByVal Retencion As CLS_Retencion) As Integer
             Try
-                Dim _Out As Integer
                 Dim _Entity As New List(Of Common.DataLayer.CLS_FieldValues)
                 With Retencion
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("NUM_DOC", .Id, eBOOK.DataLayer.ModEnums.FieldType.NumberKeyField))
@@ -137,9 +124,7 @@ Namespace DataLayer.Complementos
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("TasaOCuota", .TasaOCuota.ToString, eBOOK.DataLayer.ModEnums.FieldType.NumberKeyField))
 
                 End With
-                _Out = eBOOK.DataLayer.Functions.UpdateinBook(m_BookName5, _Entity, Nothing, Retencion.Id, ConnectionString)
-
-                Return _Out
+                Return eBOOK.DataLayer.Functions.UpdateinBook(m_BookName5, _Entity, Nothing, Retencion.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -150,7 +135,6 @@ Namespace DataLayer.Complementos
         ''' </summary>
         Public Function Insert6(ByVal Traslado As CLS_Traslado) As Integer
             Try
-                Dim _Out As Integer
                 Dim _Entity As New List(Of Common.DataLayer.CLS_FieldValues)
                 With Traslado
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("Impuesto", .Impuesto))
@@ -163,9 +147,7 @@ Namespace DataLayer.Complementos
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("Base", .Base.ToString, eBOOK.DataLayer.ModEnums.FieldType.NumberKeyField))
 
                 End With
-                _Out = eBOOK.DataLayer.Functions.InsertinBook(m_BookName6, _Entity, Nothing, ConnectionString)
-
-                Return _Out
+                Return eBOOK.DataLayer.Functions.InsertinBook(m_BookName6, _Entity, Nothing, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try
@@ -173,7 +155,6 @@ Namespace DataLayer.Complementos
 
         Public Function Update6(ByVal Traslado As CLS_Traslado) As Integer
             Try
-                Dim _Out As Integer
                 Dim _Entity As New List(Of Common.DataLayer.CLS_FieldValues)
                 With Traslado
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("NUM_DOC", .Id, eBOOK.DataLayer.ModEnums.FieldType.NumberKeyField))
@@ -186,9 +167,7 @@ Namespace DataLayer.Complementos
                     _Entity.Add(New Common.DataLayer.CLS_FieldValues("Base", .Base.ToString, eBOOK.DataLayer.ModEnums.FieldType.NumberKeyField))
 
                 End With
-                _Out = eBOOK.DataLayer.Functions.UpdateinBook(m_BookName6, _Entity, Nothing, Traslado.Id, ConnectionString)
-
-                Return _Out
+                Return eBOOK.DataLayer.Functions.UpdateinBook(m_BookName6, _Entity, Nothing, Traslado.Id, ConnectionString)
             Catch ex As Exception
                 Throw ex
             End Try

@@ -90,9 +90,7 @@ Namespace DataLayer.Complementos
                 End If
                 Params.Add("@UUID", UUIDs)
                 Dim Qry As String = String.Format("exec usp_RPT_VALIDANET_PAGOSRECIBIDAS {0}", UUIDs)
-                Dim dtpago As DataTable = ExecuteDatatable(Qry, Nothing, Nothing)
-
-                Return dtpago
+                Return ExecuteDatatable(Qry, Nothing, Nothing)
             Catch ex As Exception
                 Throw ex
             End Try
