@@ -279,9 +279,8 @@ Partial Public Class CLS_ComprobanteDAO
                 index += 1
             Next
 
-            Dim dt = Me.ExecuteDatatable(sql, Nothing, Nothing)
 
-            Return dt
+            Return Me.ExecuteDatatable(sql, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
         End Try

@@ -192,10 +192,9 @@ Partial Public Class CLS_ComprobanteDAO
                 lista.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Email", .Email))
             End With
 
-            Dim resultado As Integer = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, lista, Nothing, ComprobanteInfo.Id, Me.ConnectionString)
             ' Unlike the ValInterna and Listanegra updates, this passes on UpdateinBook's own
             ' result.
-            Return resultado
+            Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, lista, Nothing, ComprobanteInfo.Id, Me.ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try
@@ -215,9 +214,8 @@ Partial Public Class CLS_ComprobanteDAO
                 lista.Add(New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("PDFFile", .PDFFile))
             End With
 
-            Dim resultado As Integer = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, lista, Nothing, ComprobanteInfo.Id, Me.ConnectionString)
             ' Passes on UpdateinBook's own result unchanged.
-            Return resultado
+            Return LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(ComprobanteInfo.ComprobanteBookId, lista, Nothing, ComprobanteInfo.Id, Me.ConnectionString)
         Catch ex As Exception
             Throw ex
         End Try

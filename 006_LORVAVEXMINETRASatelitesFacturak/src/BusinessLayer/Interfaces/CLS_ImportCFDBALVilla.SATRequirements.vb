@@ -26,7 +26,6 @@ Partial Public Class CLS_ImportCFDBALVilla
     ''' </summary>
     Public Function ValidateSATRequirements() As Boolean
         Try
-            Dim result As Boolean
 
             If ImportCFDXMLTable IsNot Nothing AndAlso ImportCFDXMLTable.Rows.Count > 0 AndAlso ImportCFDXMLTable.Columns.Contains("CfdFileName") Then
 
@@ -533,8 +532,7 @@ OriginalSkipped:
 
             End If
 
-            result = True
-            Return result
+            Return True
         Catch ex As Exception
             Dim mensaje As String = String.Format("CLS_ImportCFDBALVilla.ValidateSATRequirements: {0}", ex.Message)
             Console.WriteLine(mensaje)

@@ -116,8 +116,7 @@ Namespace DataLayer.Interfaces
         Public Function GetTableEdiCartaPorte(ByVal EncabezadoId As Integer) As DataTable
             Try
                 Dim sql As String = String.Format("SELECT top 1 * FROM EDICARTAPORTE WHERE EncabezadoID = {0}", EncabezadoId).ToString
-                Dim result = SqlHelper.ExecuteDatatable(sql, Me.ConnectionString)
-                Return result
+                Return SqlHelper.ExecuteDatatable(sql, Me.ConnectionString)
             Catch ex As Exception
 
                 Dim rMsg As String = String.Format("CLS_GenericSQLInterfaseDAO.GetEdiCartaPorte: {0}", ex.Message)
