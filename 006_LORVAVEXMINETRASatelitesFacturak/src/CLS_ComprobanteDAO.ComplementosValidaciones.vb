@@ -243,7 +243,7 @@ Partial Public Class CLS_ComprobanteDAO
 
             ' The string is compared as a number, so non-numeric text throws and is reported
             ' through the catch below.
-            If CStr(Num_Doc) > 0 Then
+            If Num_Doc > 0 Then
                 ' The book name is the prefix, the four-digit year and the month padded to two
                 ' digits, e.g. month 3 becomes "03".
                 Dim FechaYYYY As String = Format(FechaAlta.Year, "0#")

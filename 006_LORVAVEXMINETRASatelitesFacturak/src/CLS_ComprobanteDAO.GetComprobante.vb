@@ -144,7 +144,7 @@ Partial Public Class CLS_ComprobanteDAO
                                                            CLS_ComprobanteInfo.eEstatusCancelacion)
             End If
             If Not IsDBNull(Row("PSECFDICAN")) Then
-                ComprobanteInfo.PSECFDICAN = CType(CInt(Row("PSECFDICAN")), Integer)
+                ComprobanteInfo.PSECFDICAN = CInt(Row("PSECFDICAN"))
             End If
             If Not IsDBNull(Row("FolioCancelacion")) Then
                 ComprobanteInfo.FolioCancelacion = CType(Row("FolioCancelacion"), String)

@@ -127,7 +127,7 @@ Partial Public Class CLS_ComprobanteDAO
                 fvComprobante.Add(New CLS_FieldValues("Sucursal", .Sucursal))
                 fvComprobante.Add(New CLS_FieldValues("TotalEnLetras", .TotalEnLetras))
                 fvComprobante.Add(New CLS_FieldValues("CertificadoSAT", .CertificadoSAT))
-                fvComprobante.Add(New CLS_FieldValues("TimbreDigital", CStr(.TimbreDigital)))
+                fvComprobante.Add(New CLS_FieldValues("TimbreDigital", .TimbreDigital))
                 fvComprobante.Add(New CLS_FieldValues("LugarExpedicion", .LugarExpedicion))
                 fvComprobante.Add(New CLS_FieldValues("EstadoPagado", CStr(.EstadoPagado), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))
                 fvComprobante.Add(New CLS_FieldValues("EstatusCancelacion", CStr(.EstatusCancelacion), CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numeric))

@@ -155,9 +155,9 @@ Partial Public Class CLS_ImportCFDBALVilla
                                                     Dim vReportInfo = rptBAL.GetReport("GetResultFileValidation")
 
                                                     Dim vParameters = New System.Collections.Hashtable
-                                                    vParameters.Add("@RFCEMISOR", CStr(vRFCEmisor))
-                                                    vParameters.Add("@UUID", CStr(dr2("UUID").ToString()))
-                                                    vParameters.Add("@CERTIFICADO", CStr(vXMLData.Rows(0)("Certificado").ToString()))
+                                                    vParameters.Add("@RFCEMISOR", vRFCEmisor)
+                                                    vParameters.Add("@UUID", dr2("UUID").ToString())
+                                                    vParameters.Add("@CERTIFICADO", vXMLData.Rows(0)("Certificado").ToString())
                                                     vParameters.Add("@SUBTOTAL", vXMLData.Rows(0)("Subtotal"))
                                                     vParameters.Add("@IVA", vXMLData.Rows(0)("IVA"))
 
@@ -170,13 +170,13 @@ Partial Public Class CLS_ImportCFDBALVilla
 
                                                     'Cargar archivo del reporte
                                                     Dim myList As String = rptBAL.GetRPTFilePath(vRPTPath, vReportInfo.Id)
-                                                    Dim pdfFileName As String = String.Format("AcuseValidacion_{0}.PDF", CStr(dr2("UUID").ToString()))
+                                                    Dim pdfFileName As String = String.Format("AcuseValidacion_{0}.PDF", dr2("UUID").ToString())
 
                                                     'guardar en disco
                                                     Dim vPDFFilePath As String = String.Format("{0}\{1}", vRPTPath, pdfFileName)
 
                                                     Using exportRep As CrystalDecisions.CrystalReports.Engine.ReportDocument = _
-                                                              CLS_ReportBAL.LoadRPT(CStr(myList), vParameters, CONFIG.SystemConnectionString)
+                                                              CLS_ReportBAL.LoadRPT(myList, vParameters, CONFIG.SystemConnectionString)
 
                                                         exportRep.ExportToDisk(ExportFormatType.PortableDocFormat, vPDFFilePath)
                                                     End Using

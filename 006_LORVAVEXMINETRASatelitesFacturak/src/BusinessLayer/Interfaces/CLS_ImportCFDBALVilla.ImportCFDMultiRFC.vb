@@ -46,7 +46,7 @@ Namespace BusinessLayer.Interfaces
                     If ds.Tables.Contains("ImportacionVillaCeroValidaNet") Then
                         ' Single quotes are doubled so the tax ID stays one string literal inside
                         ' the Select filter; a Nothing tax ID becomes an empty string.
-                        Dim rfcFilter As String = If(CStr(TrxI.Rfc), "").Replace("'", "''")
+                        Dim rfcFilter As String = If(TrxI.Rfc, "").Replace("'", "''")
                         Dim dr As System.Data.DataRow() = ds.Tables("ImportacionVillaCeroValidaNet").Select($"RFC ='{rfcFilter}'")
                         If dr.Count > 0 Then
                             ' Only the first matching row is used. For example, RutaFolder

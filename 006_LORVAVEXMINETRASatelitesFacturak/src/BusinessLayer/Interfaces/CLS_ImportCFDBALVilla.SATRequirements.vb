@@ -101,7 +101,7 @@ Partial Public Class CLS_ImportCFDBALVilla
                         End If
 
                         '// Cargar archivo en Objeto XmlDocument
-                        doc.LoadXml(CType(dr("CFDXMLString").ToString, String))
+                        doc.LoadXml(dr("CFDXMLString").ToString)
 
                         If doc IsNot Nothing Then
 

@@ -176,7 +176,7 @@ Partial Public Class CLS_ContabilizaBAL
 
             ' Only dates before the first day of the process month are rejected. With process
             ' month 5, an invoice from month 4 of the same year fails, while later months pass.
-            If CDate(FechaTimbrado) < New Date(AnioProceso, MesProceso, 1) Then
+            If FechaTimbrado < New Date(AnioProceso, MesProceso, 1) Then
 
                 Mensaje = $"Fecha de la Factura es de otro periodo a Mes y Anio Proceso del Sistema ( Mes:{MesProceso} y Anio: {AnioProceso} )"
                 Return Mensaje
@@ -249,7 +249,7 @@ Partial Public Class CLS_ContabilizaBAL
             Dim MesPeriodo As Integer = Month(FechaTimbrado)
             Dim AnioFactura As Integer = Year(FechaTimbrado)
 
-            If CDate(FechaTimbrado) < New Date(AnioProceso, MesProceso, 1) Then
+            If FechaTimbrado < New Date(AnioProceso, MesProceso, 1) Then
                 Mensaje = $"Fecha de la Cancelación es de otro periodo a Mes y Anio Proceso del Sistema ( Mes:{MesProceso} y Anio: {AnioProceso} )"
                 Return Mensaje
             End If
