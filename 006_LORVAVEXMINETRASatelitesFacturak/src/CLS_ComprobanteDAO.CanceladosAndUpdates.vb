@@ -14,10 +14,10 @@ Partial Public Class CLS_ComprobanteDAO
         Try
 
             '-- Obtener mapeo de tablas 
-            Dim GntrBiz As New eBOOK.DataLayer.CLS_MAESTRA With {
+            Dim MaestraDAO As New eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
             }
-            Dim header As String = GntrBiz.GetHeaderTableName(Book_Name)
+            Dim header As String = MaestraDAO.GetHeaderTableName(Book_Name)
 
             ' TipoDeComprobante is cut from the raw XML text. 'TipoDeComprobante="' is 19
             ' characters, so dropping the PATINDEX position plus 18 from the left leaves the text
@@ -46,10 +46,10 @@ Partial Public Class CLS_ComprobanteDAO
     Public Function UpdateValInterna(ByVal Book_Name As String, ByVal Id As Integer) As Boolean
         Try
             '-- Obtener mapeo de tablas 
-            Dim GntrBiz As New eBOOK.DataLayer.CLS_MAESTRA With {
+            Dim MaestraDAO As New eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
             }
-            Dim header As String = GntrBiz.GetHeaderTableName(Book_Name)
+            Dim header As String = MaestraDAO.GetHeaderTableName(Book_Name)
 
             SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET ValInterna = (CASE WHEN ValInterna = 1 THEN 0 ELSE 1 END) where num_doc={1}", header, Id),
                   ConnectionString
@@ -68,10 +68,10 @@ Partial Public Class CLS_ComprobanteDAO
     Public Function UpdateSAP(ByVal Book_Name As String, ByVal UUID As String, ByVal DocSAP As String, ByVal MonSAP As String, ByVal ImporteSAP As String) As Boolean
         Try
             '-- Obtener mapeo de tablas 
-            Dim GntrBiz As New eBOOK.DataLayer.CLS_MAESTRA With {
+            Dim MaestraDAO As New eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
             }
-            Dim header As String = GntrBiz.GetHeaderTableName(Book_Name)
+            Dim header As String = MaestraDAO.GetHeaderTableName(Book_Name)
 
             SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET DocSAP = '{2}', MonSAP = '{3}', ImporteSAP = '{4}' where UUID='{1}'", header, Replace(UUID, "'", "''"), Replace(DocSAP, "'", "''"), Replace(MonSAP, "'", "''"), Replace(ImporteSAP, "'", "''")),
                   ConnectionString
@@ -90,10 +90,10 @@ Partial Public Class CLS_ComprobanteDAO
     Public Function UpdateComentario(ByVal Book_Name As String, ByVal Id As Integer, ByVal Comment As String) As Boolean
         Try
             '-- Obtener mapeo de tablas 
-            Dim GntrBiz As New eBOOK.DataLayer.CLS_MAESTRA With {
+            Dim MaestraDAO As New eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
             }
-            Dim header As String = GntrBiz.GetHeaderTableName(Book_Name)
+            Dim header As String = MaestraDAO.GetHeaderTableName(Book_Name)
 
             SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET Observaciones = '{1}' where num_doc={2}", header, Replace(Comment, "'", "''"), Id),
                   ConnectionString
@@ -111,10 +111,10 @@ Partial Public Class CLS_ComprobanteDAO
     Public Function UpdateReferencia(ByVal Book_Name As String, ByVal Id As Integer, ByVal Comment As String) As Boolean
         Try
             '-- Obtener mapeo de tablas 
-            Dim GntrBiz As New eBOOK.DataLayer.CLS_MAESTRA With {
+            Dim MaestraDAO As New eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
             }
-            Dim header As String = GntrBiz.GetHeaderTableName(Book_Name)
+            Dim header As String = MaestraDAO.GetHeaderTableName(Book_Name)
 
             SqlHelper.ExecuteNonQuery(String.Format("UPDATE {0} SET Referencia = '{1}' where num_doc={2}", header, Replace(Comment, "'", "''"), Id),
                   ConnectionString
@@ -134,14 +134,14 @@ Partial Public Class CLS_ComprobanteDAO
     ''' year and month in that order.
     ''' </summary>
     Public Function GetComprobantesTableEx(ByVal Book_Name As String, ByVal Anio As Integer, ByVal Mes As Integer) As DataTable
-        Dim GntrBiz As New eBOOK.DataLayer.CLS_MAESTRA With {
+        Dim MaestraDAO As New eBOOK.DataLayer.CLS_MAESTRA With {
             .ConnectionString = ConnectionString
         }
         Try
 
 
-            Dim header As String = GntrBiz.GetHeaderTableName(Book_Name)
-            Dim dheader As String = GntrBiz.GetHeaderTableName("Digital_Documentos")
+            Dim header As String = MaestraDAO.GetHeaderTableName(Book_Name)
+            Dim dheader As String = MaestraDAO.GetHeaderTableName("Digital_Documentos")
 
 
             Dim sqlstr As String
@@ -162,12 +162,12 @@ Partial Public Class CLS_ComprobanteDAO
 
     Public Function GetComprobantesEmitidosByMesTable(ByVal Anio As Integer, ByVal Mes As Integer) As DataTable
         Try
-            Dim GntrBiz As New eBOOK.DataLayer.CLS_MAESTRA With {
+            Dim MaestraDAO As New eBOOK.DataLayer.CLS_MAESTRA With {
                 .ConnectionString = ConnectionString
             }
             ' The monthly book name is the prefix, then the year digits, then a two-digit month.
             ' Mes 3 becomes "03".
-            Dim header As String = GntrBiz.GetHeaderTableName(m_BookNamePrefix & Format(Anio, "####") & Format(Mes, "0#"))
+            Dim header As String = MaestraDAO.GetHeaderTableName(m_BookNamePrefix & Format(Anio, "####") & Format(Mes, "0#"))
 
             Return SqlHelper.ExecuteDatatable(
                 String.Format("select *,CVE_BLOQ as BookId from {0} where (num_doc>0);", header),

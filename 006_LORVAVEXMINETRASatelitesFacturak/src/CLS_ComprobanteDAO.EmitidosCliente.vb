@@ -53,9 +53,9 @@ Partial Public Class CLS_ComprobanteDAO
             ' The series filter applies only when the user-series table is configured and holds at
             ' least one row. Otherwise invoices of every series are returned.
             If Not String.IsNullOrEmpty(relacionSerieUsuario) Then
-                Dim FktSVR As New CLS_UserSerieBAL
+                Dim userSerieBAL As New CLS_UserSerieBAL
                 '30Nov2017: Se afectaba contabilidad que no efecturaba facturas, solo timbrados para otros sistemas
-                If FktSVR.GetUserSerie("0=0").Count > 0 Then
+                If userSerieBAL.GetUserSerie("0=0").Count > 0 Then
                     ' The login's quotes become '''' because the value sits two literal levels
                     ' deep, like the '''' in joinEpoliza.
                     whereClauseSeries = String.Format(" and tbl.FolioSeries in (select us.serie from {0} us where us.asignadoausuario=''{1}'')", relacionSerieUsuario, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))

@@ -402,8 +402,8 @@ Partial Public Class CLS_ComprobanteDAO
             strSQL1exceptacions += " set @sql = @sql + ' Drop Table #FE_Operation' "
             strSQL1exceptacions += " exec(@sql)"
 
-            Dim cojonudo = "select * from " & strSqlRawEnc & ""
-            Dim resu = ExecuteDatatable(cojonudo, Nothing, Nothing)
+            Dim queryRawEnc = "select * from " & strSqlRawEnc & ""
+            Dim resu = ExecuteDatatable(queryRawEnc, Nothing, Nothing)
             If resu.Rows.Count > 0 Then
                 dtResultado = ExecuteDatatable(strSQL1exceptacions, Nothing, Nothing)
             End If

@@ -211,12 +211,12 @@ Partial Public Class CLS_ComprobanteDAO
         Dim Result As CLS_ComprobanteInfo = Nothing
         Try
             If SerieName IsNot Nothing AndAlso OperationId > 0 Then
-                Dim cviBookTable As DataTable = SqlHelper.ExecuteDatatable("select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc", ConnectionString, 90)
+                Dim dtBooks As DataTable = SqlHelper.ExecuteDatatable("select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc", ConnectionString, 90)
                 Dim sbQuery As New StringBuilder
-                If Not cviBookTable Is Nothing AndAlso cviBookTable.Rows.Count > 0 Then
+                If Not dtBooks Is Nothing AndAlso dtBooks.Rows.Count > 0 Then
                     Const fieldIdSerieName As String = "FolioSeries"
                     Const fieldIdOperationId As String = "OperationId"
-                    For Each row As DataRow In cviBookTable.Rows
+                    For Each row As DataRow In dtBooks.Rows
                         If Not String.IsNullOrEmpty(row("tab_enc").ToString()) Then
                             If Not String.IsNullOrEmpty(sbQuery.ToString().Trim()) Then
                                 sbQuery.AppendLine("union all ")
@@ -276,15 +276,15 @@ Partial Public Class CLS_ComprobanteDAO
             If SerieName IsNot Nothing AndAlso OperationId > 0 Then
                 Dim cveBloq As String = String.Format("eFact_Cfds{0}{1}", Now.Year.ToString("0000"),
                                                 Now.Month.ToString("00"))
-                Dim cviBookTable As DataTable =
+                Dim dtBooks As DataTable =
                         SqlHelper.ExecuteDatatable(
                             String.Format("select top({0}) b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq <= '{1}' and b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc", _
                                           MesesConsulta, cveBloq), ConnectionString, 90)
                 Dim sbQuery As New StringBuilder
-                If Not cviBookTable Is Nothing AndAlso cviBookTable.Rows.Count > 0 Then
+                If Not dtBooks Is Nothing AndAlso dtBooks.Rows.Count > 0 Then
                     Const fieldIdSerieName As String = "FolioSeries"
                     Const fieldIdOperationId As String = "OperationId"
-                    For Each row As DataRow In cviBookTable.Rows
+                    For Each row As DataRow In dtBooks.Rows
                         If Not String.IsNullOrEmpty(row("tab_enc").ToString()) Then
                             If Not String.IsNullOrEmpty(sbQuery.ToString().Trim()) Then
                                 sbQuery.AppendLine("union all ")
@@ -316,12 +316,12 @@ Partial Public Class CLS_ComprobanteDAO
         Dim Result As CLS_ComprobanteInfo = Nothing
         Try
             If SerieName IsNot Nothing Then
-                Dim cviBookTable As DataTable = SqlHelper.ExecuteDatatable("select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc", ConnectionString)
+                Dim dtBooks As DataTable = SqlHelper.ExecuteDatatable("select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc", ConnectionString)
                 Dim sbQuery As New StringBuilder
-                If Not cviBookTable Is Nothing AndAlso cviBookTable.Rows.Count > 0 Then
+                If Not dtBooks Is Nothing AndAlso dtBooks.Rows.Count > 0 Then
                     Const fieldIdSerieName As String = "FolioSeries"
                     Const fieldIdFolioNumber As String = "FolioNumber"
-                    For Each row As DataRow In cviBookTable.Rows
+                    For Each row As DataRow In dtBooks.Rows
                         If Not String.IsNullOrEmpty(row("tab_enc").ToString()) Then
                             If Not String.IsNullOrEmpty(sbQuery.ToString().Trim()) Then
                                 sbQuery.AppendLine("union all ")
@@ -355,12 +355,12 @@ Partial Public Class CLS_ComprobanteDAO
         Dim Result As CLS_ComprobanteInfo = Nothing
         Try
             If UUID IsNot Nothing Then
-                Dim cviBookTable As DataTable = SqlHelper.ExecuteDatatable(
+                Dim dtBooks As DataTable = SqlHelper.ExecuteDatatable(
                     "select b.des_bloq, m.tab_enc from dbconf_bloq b left outer join dbmaestra m on (b.cve_bloq = m.cve_bloq) where b.des_bloq like 'eFact_Cfds%' and b.estatus = 'A' order by b.cve_bloq desc",
                     ConnectionString)
                 Dim sbQuery As New StringBuilder
-                If Not cviBookTable Is Nothing AndAlso cviBookTable.Rows.Count > 0 Then
-                    For Each row As DataRow In cviBookTable.Rows
+                If Not dtBooks Is Nothing AndAlso dtBooks.Rows.Count > 0 Then
+                    For Each row As DataRow In dtBooks.Rows
                         If Not String.IsNullOrEmpty(row("tab_enc").ToString()) Then
                             If Not String.IsNullOrEmpty(sbQuery.ToString().Trim()) Then
                                 sbQuery.AppendLine("union all ")
