@@ -67,9 +67,9 @@ Partial Public Class CLS_ImportCFDBAL
                 ' the error folder.
                 ComprobanteInfo.CFDXML = ReadTextFile(CurFileName)
 
-                Dim ciba As New CLS_AddendaBAL()
+                Dim addendaBAL As New CLS_AddendaBAL()
 
-                ciba.RemoveAddendaNode(ComprobanteInfo)
+                addendaBAL.RemoveAddendaNode(ComprobanteInfo)
                 RemoveComplementosNode(ComprobanteInfo)
 
                 ComprobanteInfo = bal.GetComprobante(row("UUID").ToString(), "eFact_ReceivedCFD")

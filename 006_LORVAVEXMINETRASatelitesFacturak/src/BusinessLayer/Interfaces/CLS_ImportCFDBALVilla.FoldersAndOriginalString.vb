@@ -152,7 +152,7 @@ Partial Public Class CLS_ImportCFDBALVilla
 
     Private Function MoveToProcessedFolderEx(ByVal FullSourceFileName As String, ByVal TargetFileName As String, ByVal TargetPath As String) As String
         Dim ProcFilePathTMP As String = String.Empty
-        Dim TMPLBito As New CLS_Bitacora
+        Dim bitacora As New CLS_Bitacora
         Try
             If System.IO.File.Exists(FullSourceFileName) Then
                 If Not IO.Directory.Exists(TargetPath) Then IO.Directory.CreateDirectory(TargetPath)
@@ -170,12 +170,12 @@ Partial Public Class CLS_ImportCFDBALVilla
                     System.IO.Directory.Delete(ProcFilePathTMP, True)
                 End If
 
-                TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToProcessedFolderEx: Orig: " & FullSourceFileName)
-                TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToProcessedFolderEx: Dest: " & TargetPath)
-                TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToProcessedFolderEx: NameDest: " & TargetFileName)
+                bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToProcessedFolderEx: Orig: " & FullSourceFileName)
+                bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToProcessedFolderEx: Dest: " & TargetPath)
+                bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToProcessedFolderEx: NameDest: " & TargetFileName)
                 CLS_FileAccess.MoveToDirectory(FullSourceFileName, TargetPath, TargetFileName)
 
-                TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToProcessedFolderEx: OKK TERMINA")
+                bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToProcessedFolderEx: OKK TERMINA")
 
             End If
 
@@ -208,9 +208,9 @@ Partial Public Class CLS_ImportCFDBALVilla
         End Try
     End Function
     Private Function MoveToErrorFolder2(ByVal XMLPath As String, ByVal anio As String) As Boolean
-        Dim TMPLBito As New CLS_Bitacora
+        Dim bitacora As New CLS_Bitacora
         Try
-            TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToErrorFolder2:")
+            bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToErrorFolder2:")
             If Not String.IsNullOrEmpty(ProcessedDirectory) Then
                 ' anio is appended to "Error" with no separator, giving a folder such as "Error"
                 ' followed by the year text, under the direction name.
@@ -218,19 +218,19 @@ Partial Public Class CLS_ImportCFDBALVilla
 
                 If Not IO.Directory.Exists(ErrorFolder) Then IO.Directory.CreateDirectory(ErrorFolder)
 
-                TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToErrorFolder2:" & XMLPath)
-                TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToErrorFolder2:" & ErrorFolder)
+                bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToErrorFolder2:" & XMLPath)
+                bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToErrorFolder2:" & ErrorFolder)
 
                 CLS_FileAccess.MoveToDirectory(XMLPath, ErrorFolder)
 
-                TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToErrorFolder2: Termina")
+                bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, "MoveToErrorFolder2: Termina")
             End If
 
             Return True
         Catch ex As Exception
             Dim ErorMsg = String.Format("CLS_ImportCFDBALVilla.MoveToErrorFolder2: {0}", ex.Message)
             Console.WriteLine(ErorMsg)
-            TMPLBito.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, ErorMsg)
+            bitacora.PushBitacora(99, CLS_BitacoraInfo.eType.Zilla, ErorMsg)
             Return False
         End Try
     End Function

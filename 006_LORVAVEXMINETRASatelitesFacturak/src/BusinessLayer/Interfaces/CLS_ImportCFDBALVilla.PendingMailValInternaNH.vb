@@ -52,11 +52,11 @@ Partial Public Class CLS_ImportCFDBALVilla
                     ' A non-numeric id throws, and the Catch stops processing the remaining ids.
                     Dim idComprobante As Integer = CInt(arrComprobantesRecibidos(index))
                     Dim bkID As Integer = New eBook.BusinessLayer.CLS_Book().GetId("eFact_ReceivedCFD")
-                    Dim um As New CLS_ComprobanteBAL
+                    Dim comprobanteBAL As New CLS_ComprobanteBAL
                     Dim m_ComprobanteInfo As New CLS_ComprobanteInfo()
                     m_ComprobanteInfo.Id = idComprobante
                     m_ComprobanteInfo.ComprobanteBookId = bkID
-                    m_ComprobanteInfo = um.GetComprobanteRecibido(idComprobante)
+                    m_ComprobanteInfo = comprobanteBAL.GetComprobanteRecibido(idComprobante)
                     If m_ComprobanteInfo IsNot Nothing AndAlso m_ComprobanteInfo.Id > 0 Then
                         canceladosEnsistema = m_ComprobanteInfo.IsCancelled
                         If m_ComprobanteInfo.IsCancelled = True Then
@@ -72,7 +72,7 @@ Partial Public Class CLS_ImportCFDBALVilla
                         ' Cuts at the closing quote. For ` Total="1160.50" Moneda=...`, total2
                         ' starts with `1160.50"` and total3 becomes 1160.50.
                         Dim total3 As Decimal = CDec(total2.Substring(0, total2.IndexOf("""")))
-                        Dim Estatus As String = um.EstatusAnteSAT(m_ComprobanteInfo.EmisorRFC.ToString, m_ComprobanteInfo.ReceptorRfc.ToString, Convert.ToDouble(total3), m_ComprobanteInfo.UUID)
+                        Dim Estatus As String = comprobanteBAL.EstatusAnteSAT(m_ComprobanteInfo.EmisorRFC.ToString, m_ComprobanteInfo.ReceptorRfc.ToString, Convert.ToDouble(total3), m_ComprobanteInfo.UUID)
                         ' Any other answer, including an empty one, is set as NO ENCONTRADO and
                         ' res = 0, so the invoice is counted as not found and left unsaved.
                         If Estatus = "VIGENTE" Or Estatus = "CANCELADO" Then
@@ -108,10 +108,10 @@ Partial Public Class CLS_ImportCFDBALVilla
 
                             ' Reloaded by UUID after a successful save, so the Zalrevik status is
                             ' set from the stored record.
-                            If um.SetComprobanteVigente(m_ComprobanteInfo) > 0 Then
-                                m_ComprobanteInfo = um.GetComprobante(m_ComprobanteInfo.UUID, "eFact_ReceivedCFD")
+                            If comprobanteBAL.SetComprobanteVigente(m_ComprobanteInfo) > 0 Then
+                                m_ComprobanteInfo = comprobanteBAL.GetComprobante(m_ComprobanteInfo.UUID, "eFact_ReceivedCFD")
                                 canceladosEnsistemaput = m_ComprobanteInfo.IsCancelled
-                                um.SetEstatusDeComprobanteRespectoAZalrevik(m_ComprobanteInfo)
+                                comprobanteBAL.SetEstatusDeComprobanteRespectoAZalrevik(m_ComprobanteInfo)
                             End If
                         Else
                             ComprobantesVigentesRecuperados = ComprobantesVigentesRecuperados + 1
@@ -637,16 +637,16 @@ Partial Public Class CLS_ImportCFDBALVilla
             If (Not String.IsNullOrWhiteSpace(CfdRow("ResultMessage").ToString) AndAlso
                 Not OcurrioErrorFiles) Then
                 If ValidarFiles Then
-                    Dim ValRestuRTF As String = CfdRow("ResultMessage").ToString.Trim
+                    Dim resultmessage As String = CfdRow("ResultMessage").ToString.Trim
                     If (Not String.IsNullOrWhiteSpace(CfdRow("IsValid").ToString) AndAlso
                         CBool(CfdRow("IsValid"))) Then
-                        If ValRestuRTF.Contains("CANCELADO EN SAT") Then
+                        If resultmessage.Contains("CANCELADO EN SAT") Then
                             FileMesageError = "CANCELADO"
                         End If
                         Dim Reg As New System.Text.RegularExpressions.Regex("SHA\d+")
                         ' Checked after the cancellation test, so a message that holds both
                         ' "CANCELADO EN SAT" and a SHA digest pattern ends as VALIDO.
-                        If Reg.IsMatch(ValRestuRTF.Trim) Then
+                        If Reg.IsMatch(resultmessage.Trim) Then
                             FileMesageError = "VALIDO"
                         End If
                     Else

@@ -87,8 +87,8 @@ Namespace BusinessLayer.Interfaces
                         ' A missing or unreadable XML throws here, and the Catch sends the row's
                         ' files to the error folder.
                         ComprobanteInfo.CFDXML = ReadTextFile(XMLFile)
-                        Dim A As New CLS_AddendaBAL
-                        A.RemoveAddendaNode(ComprobanteInfo)
+                        Dim addendaBAL As New CLS_AddendaBAL
+                        addendaBAL.RemoveAddendaNode(ComprobanteInfo)
                         RemoveComplementosNode(ComprobanteInfo)
 
                         ComprobanteInfo = ComprobanteBAL.GetComprobante(Row("UUID").ToString, "eFact_ReceivedCFD")
