@@ -316,23 +316,23 @@ Namespace BusinessLayer.Procesos
         ''' </summary>
         Private Function GetIdZalrevikComprobante(UUID As String) As Integer
             Try
-                Dim IdGud As Integer = 0
+                Dim IdZalrevikProject As Integer = 0
                 Dim Cstr_Zalrevik As String = ""
 
                 Dim ContabilidadElectronicaSINFbal As New DefaultBooks.CLS_ContabilidadElectronicaSINFbal
 
 
                 'Id de Zalrevik
-                If IdGud = 0 Then
-                    IdGud = ContabilidadElectronicaSINFbal.GetIdZalrevikProject()
+                If IdZalrevikProject = 0 Then
+                    IdZalrevikProject = ContabilidadElectronicaSINFbal.GetIdZalrevikProject()
                 End If
 
                 'Cadena de conexión de Zalrevik
                 If Cstr_Zalrevik = "" Then
-                    Cstr_Zalrevik = ContabilidadElectronicaSINFbal.GetStringConexionZalrevik(IdGud)
+                    Cstr_Zalrevik = ContabilidadElectronicaSINFbal.GetStringConexionZalrevik(IdZalrevikProject)
                 End If
 
-                If IdGud = 0 Then
+                If IdZalrevikProject = 0 Then
                     Return 0
                 End If
 

@@ -221,10 +221,10 @@ Namespace BusinessLayer.Procesos
                     polizaCollection.Add(InsertaPagoFacturaCxC_CreditoIVAtrasladado(CveCtaCliente, NumFactura, CantidadIvaTrasladado, CveCtaIvaTra, seriefactura, FechaPoliza, nextPolizaFolio, idCaptura, "", False))
 
                 End If
-                Dim bukSrvPolizas = New CLS_PolizaBAL("ePoliza")
+                Dim balPoliza = New CLS_PolizaBAL("ePoliza")
                 ' All entries are built before this call, so a failure while building any of them
                 ' saves none.
-                bukSrvPolizas.Save(polizaCollection, Nothing)
+                balPoliza.Save(polizaCollection, Nothing)
 
                 Return nextPolizaFolio
 
