@@ -185,7 +185,7 @@ Namespace BusinessLayer.Interfaces
                         SerieInfo = New CLS_SerieInfo
                         ' Direction value 0 takes the series from the invoice's own folio series.
                         ' Every other direction uses the "Recibidas" series.
-                        If CfdDirection = 0 Then
+                        If CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                             SerieInfo = SerieBAL.GetSeriesBySerie(m_ComprobanteInfo.FolioSeries)
                         Else
                             SerieInfo = SerieBAL.GetSeriesBySerie("Recibidas")
@@ -233,7 +233,7 @@ Namespace BusinessLayer.Interfaces
                             End If
 
                             'Verificamos si existen algunos valores nulos (Series y Folio), si es la misma empresa y no es importación
-                            If ComprobanteBAL.FaltanValoresEnComprobante(m_ComprobanteInfo) AndAlso CfdDirection = 0 Then
+                            If ComprobanteBAL.FaltanValoresEnComprobante(m_ComprobanteInfo) AndAlso CfdDirection = CLS_ComprobanteInfo.eCFDDirection.FacturasEmitidas Then
                                 ComprobanteBAL.Save(m_ComprobanteInfo, DateTime.MinValue)
                             End If
 
