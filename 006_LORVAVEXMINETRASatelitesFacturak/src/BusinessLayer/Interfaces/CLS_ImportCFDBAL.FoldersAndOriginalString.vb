@@ -182,9 +182,9 @@ Namespace BusinessLayer.Interfaces
             End Try
         End Function
         Private Function MoveToErrorFolder2(ByVal XMLPath As String, ByVal anio As String) As Boolean
-            Dim BIt As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
+            Dim bitacora As New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_Bitacora
             Try
-                BIt.PushBitacora(99, 6, "MoveToErrorFolder2:")
+                bitacora.PushBitacora(99, 6, "MoveToErrorFolder2:")
                 If String.IsNullOrEmpty(ProcessedDirectory) = False Then
                     ' The year goes into the folder name itself, giving "Error" followed by anio,
                     ' not a subfolder.
@@ -193,19 +193,19 @@ Namespace BusinessLayer.Interfaces
                         Directory.CreateDirectory(ProcessedPath)
                     End If
 
-                    BIt.PushBitacora(99, 6, "MoveToErrorFolder2:" & XMLPath)
-                    BIt.PushBitacora(99, 6, "MoveToErrorFolder2:" & ProcessedPath)
+                    bitacora.PushBitacora(99, 6, "MoveToErrorFolder2:" & XMLPath)
+                    bitacora.PushBitacora(99, 6, "MoveToErrorFolder2:" & ProcessedPath)
 
                     CLS_FileAccess.MoveToDirectory(XMLPath, ProcessedPath)
 
-                    BIt.PushBitacora(99, 6, "MoveToErrorFolder2: Termina")
+                    bitacora.PushBitacora(99, 6, "MoveToErrorFolder2: Termina")
 
                 End If
                 Return True
             Catch ex As Exception
                 Dim aMessage As String = String.Format("CLS_ImportCFDBAL.MoveToErrorFolder2: {0}", ex.Message)
                 Console.WriteLine(aMessage)
-                BIt.PushBitacora(99, 6, aMessage)
+                bitacora.PushBitacora(99, 6, aMessage)
                 Return False
             End Try
         End Function
