@@ -178,7 +178,7 @@ Namespace DataLayer.Interfaces
                 If SQLOperation IsNot Nothing Then
                     With SQLOperation
                         Dim Consulta = New StringBuilder
-                        Consulta.AppendLine(String.Format("select * from FacturaEncabezado where {0} = '{1}' ", "NoDeControl", Replace(CStr(.NumeroControl), "'", "''")))
+                        Consulta.AppendLine(String.Format("select * from FacturaEncabezado where {0} = '{1}' ", "NoDeControl", Replace(.NumeroControl, "'", "''")))
                         Consulta.AppendLine(String.Format("and {0} = '{1}' ", "Serie", Replace(CStr(.Serie.Serie), "'", "''")))
                         ' dateadd/datediff truncates Fecha to midnight, so a row stored at 14:30
                         ' matches the literal for that same day.

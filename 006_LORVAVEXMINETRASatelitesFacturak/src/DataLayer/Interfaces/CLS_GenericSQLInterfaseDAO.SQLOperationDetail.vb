@@ -179,10 +179,10 @@ Namespace DataLayer.Interfaces
                             ' percentages and the ExtraNumerico values stay as read. For example,
                             ' ValorUnitario 10.50 at paridad 18.20 becomes 191.10. A Decimal times
                             ' a Double is a Double in VB, so CDec converts the product back.
-                            .ValorUnitario = CDec(CDec(.ValorUnitario) * paridad)
-                            .DescuentoImporte = CDec(CDec(.DescuentoImporte) * paridad)
-                            .IvaImporte = CDec(CDec(.IvaImporte) * paridad)
-                            .Importe = CDec(CDec(.Importe) * paridad)
+                            .ValorUnitario = CDec(.ValorUnitario * paridad)
+                            .DescuentoImporte = CDec(.DescuentoImporte * paridad)
+                            .IvaImporte = CDec(.IvaImporte * paridad)
+                            .Importe = CDec(.Importe * paridad)
                             .IepsImporte = CDec(.IepsImporte * paridad)
                             .IVARetImporte = CDec(.IVARetImporte * paridad)
                             .ISRRetImporte = CDec(.ISRRetImporte * paridad)
