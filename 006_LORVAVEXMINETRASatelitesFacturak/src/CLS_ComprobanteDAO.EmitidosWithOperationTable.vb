@@ -41,8 +41,8 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSucursal As String = Bloq.GetHeaderTableName("eFact_UserSucursal")
             If (Not String.IsNullOrEmpty(_bookOperationUserSucursal)) Then
                 Dim _UserSucursalBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalBAL()
-                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
-                If (USS.Count > 0) Then
+                Dim l_oUserSucursal As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
+                If (l_oUserSucursal.Count > 0) Then
                     filtroSerieMult = String.Format(" and (isNull(REPLACE(ExpedidoEn, ''SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR isNull(REPLACE(ExpedidoEn, '', SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR ExpedidoEn is null OR ExpedidoEn = '''') ", _bookOperationUserSucursal, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
             End If
@@ -157,8 +157,8 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSucursal As String = Bloq.GetHeaderTableName("eFact_UserSucursal")
             If (Not String.IsNullOrEmpty(_bookOperationUserSucursal)) Then
                 Dim _UserSucursalBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalBAL()
-                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
-                If (USS.Count > 0) Then
+                Dim l_oUserSucursal As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
+                If (l_oUserSucursal.Count > 0) Then
                     filtroSerieMult = String.Format(" and (isNull(REPLACE(ExpedidoEn, ''SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR isNull(REPLACE(ExpedidoEn, '', SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR ExpedidoEn is null OR ExpedidoEn = '''') ", _bookOperationUserSucursal, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
             End If
@@ -302,8 +302,8 @@ Partial Public Class CLS_ComprobanteDAO
             Dim _bookOperationUserSucursal As String = Bloq.GetHeaderTableName("eFact_UserSucursal")
             If (Not String.IsNullOrEmpty(_bookOperationUserSucursal)) Then
                 Dim _UserSucursalBAL As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_UserSucursalBAL()
-                Dim USS As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
-                If (USS.Count > 0) Then
+                Dim l_oUserSucursal As List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.CLS_UserSucursalInfo) = _UserSucursalBAL.GetUserSucursal("0=0")
+                If (l_oUserSucursal.Count > 0) Then
                     filtroSerieMult = String.Format(" and (isNull(REPLACE(ExpedidoEn, ''SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR isNull(REPLACE(ExpedidoEn, '', SA DE CV'',''''),'''') in (select sucursal from {0} where AsignadoAUsuario=''{1}'') OR ExpedidoEn is null OR ExpedidoEn = '''') ", _bookOperationUserSucursal, Replace(LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Login, "'", "''''"))
                 End If
             End If
