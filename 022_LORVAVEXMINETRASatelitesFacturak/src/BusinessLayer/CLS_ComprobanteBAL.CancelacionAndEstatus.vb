@@ -107,7 +107,7 @@ Partial Public Class CLS_ComprobanteBAL
     ''' lookup to the folio number.
     ''' </summary>
     Public Function GetOperationIdByPoliza(ByVal FolioNumber As String, ByVal UUID As String, ByVal m_serieInfo As CLS_SerieInfo, ByVal m_operacionDAO As CLS_OperacionDAO) As Integer
-        'eFACTURAS-351 Facturas canceladas no se actualiza su poliza cuando esta timbrada.
+        'Facturas canceladas no se actualiza su poliza cuando esta timbrada.
         Dim operationIdXPoliza As Integer
         Try
             Dim OpXPoliza As CLS_OperacionInfo
