@@ -264,7 +264,7 @@ Namespace BusinessLayer
                                 rptReport = CoreFoundation.eBook.BusinessLayer.CLS_ReportBAL.LoadRPT(sRptFilePath, htParams)
 
                                 'Defino el archivo temporal donde se va a guardar el reporte generado
-                                Dim olddfdo As New CrystalDecisions.Shared.DiskFileDestinationOptions() With {
+                                Dim DiskOpts As New CrystalDecisions.Shared.DiskFileDestinationOptions() With {
                                 .DiskFileName = strNombreArchivoEdoCuenta
                             }
 
@@ -275,13 +275,13 @@ Namespace BusinessLayer
                                         .ExportOptions.ExportFormatType = ExportFormatType.WordForWindows
                                         .ExportOptions.ExportFormatOptions = New CrystalDecisions.Shared.PdfRtfWordFormatOptions
                                         .ExportOptions.ExportFormatType = ExportFormatType.PortableDocFormat
-                                        .ExportOptions.DestinationOptions = olddfdo
+                                        .ExportOptions.DestinationOptions = DiskOpts
                                         .Export()
                                     Finally
                                         .Close()
                                         .Dispose()
                                     End Try
-                                    olddfdo = Nothing
+                                    DiskOpts = Nothing
                                 End With
                             End If
                         End If

@@ -211,10 +211,10 @@ Namespace BusinessLayer
                             Dim addresses As New List(Of String)
                             ' Addresses are separated by ";" and any entry that fails validation
                             ' is dropped without notice.
-                            Dim asses As String() = ComprobanteInfo.Email.Split(";"c)
+                            Dim Emails As String() = ComprobanteInfo.Email.Split(";"c)
 
-                            If asses IsNot Nothing AndAlso asses.Length > 0 Then
-                                For Each s As String In asses
+                            If Emails IsNot Nothing AndAlso Emails.Length > 0 Then
+                                For Each s As String In Emails
                                     If CLS_Email.IsValidEmailAddress(s.Trim) Then
                                         addresses.Add(s.Trim)
                                     End If
