@@ -1300,13 +1300,13 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                             Throw New Exception("Este pago podría no existir.")
                                         Else
                                             LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 1, True, "Obteniendo Comprobante.")
-                                            Dim mcLc As CLS_Pago = lNumOperacionBAL.GetComplementoByNumDoc(IIf(Not IsDBNull(mcIdComprob), mcIdComprob, 0))
+                                            Dim ObjComplementoInfo As CLS_Pago = lNumOperacionBAL.GetComplementoByNumDoc(IIf(Not IsDBNull(mcIdComprob), mcIdComprob, 0))
 
-                                            If Not IsNothing(mcLc) Then
-                                                If mcLc.Id > 0 Then
+                                            If Not IsNothing(ObjComplementoInfo) Then
+                                                If ObjComplementoInfo.Id > 0 Then
                                                     Dim lObjGetComprobanteBal As New CLS_ComprobanteBAL
-                                                    lComprobanteCanc.Id = CInt(mcLc.ComprobanteId)
-                                                    lComprobanteCanc.ComprobanteBookId = CInt(mcLc.ComprobanteBookId)
+                                                    lComprobanteCanc.Id = CInt(ObjComplementoInfo.ComprobanteId)
+                                                    lComprobanteCanc.ComprobanteBookId = CInt(ObjComplementoInfo.ComprobanteBookId)
                                                     lComprobanteCanc = lObjGetComprobanteBal.GetComprobante(lComprobanteCanc)
 
                                                     If Not IsNothing(lComprobanteCanc) Then
@@ -1419,7 +1419,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                                                 ' row fails with 021 instead of booking a second
                                                                 ' time.
                                                                 If String.IsNullOrEmpty(oOperacionPoliza.cxcFolioPolizaCanc) OrElse oOperacionPoliza.cxcFolioPolizaCanc = "0" Then
-                                                                    Dim olioo As String = lNumOperacionBAL.GenerarPolizaPago(mcLc, True, IDPAGO, Nothing, Date.MinValue)
+                                                                    Dim olioo As String = lNumOperacionBAL.GenerarPolizaPago(ObjComplementoInfo, True, IDPAGO, Nothing, Date.MinValue)
                                                                     oOperacionPoliza.cxcFolioPolizaCanc = olioo
                                                                     ooOperacionBAL.UpdateFolioPolizaCXC(oOperacionPoliza, True)
                                                                     LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 888, False, "Pago cancelado Contabilizado.")
