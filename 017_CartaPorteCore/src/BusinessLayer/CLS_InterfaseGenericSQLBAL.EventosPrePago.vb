@@ -246,10 +246,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
         Try
             Dim RecepcionPagosDAO As New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Complementos.CLS_RecepcionPagosDAO
             Dim lPagos As New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado)
-            Dim lDoctorelacionado As String = ""
-            lDoctorelacionado = RecepcionPagosDAO.GetValidaCantidadesPagadas(UUID, ImpPagado, ImpSaldoAnt, ImpSaldoInsoluto, Parcialidad)
-
-            Return lDoctorelacionado
+            Return RecepcionPagosDAO.GetValidaCantidadesPagadas(UUID, ImpPagado, ImpSaldoAnt, ImpSaldoInsoluto, Parcialidad)
 
         Catch ex As Exception
             ' Callers receive a plain Exception that carries only the original message text.

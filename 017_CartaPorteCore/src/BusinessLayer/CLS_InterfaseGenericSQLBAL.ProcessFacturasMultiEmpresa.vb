@@ -1419,8 +1419,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                                                                 ' row fails with 021 instead of booking a second
                                                                 ' time.
                                                                 If String.IsNullOrEmpty(oOperacionPoliza.cxcFolioPolizaCanc) OrElse oOperacionPoliza.cxcFolioPolizaCanc = "0" Then
-                                                                    Dim olioo As String = lNumOperacionBAL.GenerarPolizaPago(ObjComplementoInfo, True, IDPAGO, Nothing, Date.MinValue)
-                                                                    oOperacionPoliza.cxcFolioPolizaCanc = olioo
+                                                                    oOperacionPoliza.cxcFolioPolizaCanc = lNumOperacionBAL.GenerarPolizaPago(ObjComplementoInfo, True, IDPAGO, Nothing, Date.MinValue)
                                                                     ooOperacionBAL.UpdateFolioPolizaCXC(oOperacionPoliza, True)
                                                                     LORVAVEX.MINETRA.Satelites.Facturak.MOD_Interfase.SetNewMensaje(vDatarow, 888, False, "Pago cancelado Contabilizado.")
                                                                 Else
