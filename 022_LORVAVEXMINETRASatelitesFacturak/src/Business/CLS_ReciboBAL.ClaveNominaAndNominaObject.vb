@@ -33,8 +33,7 @@ Namespace Business
             ' A null RFC or NumEmpleado is formatted as an empty string. A null UUID throws
             ' NullReferenceException at Replace. Example: a UUID of 36 characters with four dashes
             ' adds 32 characters.
-            Dim ClaveNomina = String.Format("{0}{1}{2}{3}{4}{5}", RFC, NumEmpleado, FechaInicial.ToString("yyyyMMdd"), FechaFin.ToString("yyyyMMdd"), UUID.Replace("-", String.Empty), TipoNomina)
-            Return ClaveNomina
+            Return String.Format("{0}{1}{2}{3}{4}{5}", RFC, NumEmpleado, FechaInicial.ToString("yyyyMMdd"), FechaFin.ToString("yyyyMMdd"), UUID.Replace("-", String.Empty), TipoNomina)
         End Function
 
         ''' <summary>
@@ -48,8 +47,7 @@ Namespace Business
             Else
                 TipoNomina = String.Empty
             End If
-            Dim ClaveNomina = String.Format("{0}{1}{2}{3}{4}{5}", RFC, NumEmpleado, FechaInicial.ToString("yyyyMMdd"), FechaFin.ToString("yyyyMMdd"), UUID.Replace("-", String.Empty), TipoNomina)
-            Return ClaveNomina
+            Return String.Format("{0}{1}{2}{3}{4}{5}", RFC, NumEmpleado, FechaInicial.ToString("yyyyMMdd"), FechaFin.ToString("yyyyMMdd"), UUID.Replace("-", String.Empty), TipoNomina)
         End Function
         ''' <summary>
         ''' Same output as the other two builders. Replace with "" and with String.Empty give
@@ -61,8 +59,7 @@ Namespace Business
             Else
                 TipoNomina = String.Empty
             End If
-            Dim ClaveNomina = String.Format("{0}{1}{2}{3}{4}{5}", RFC, NumEmpleado, FechaInicial.ToString("yyyyMMdd"), FechaFin.ToString("yyyyMMdd"), UUID.Replace("-", ""), TipoNomina)
-            Return ClaveNomina
+            Return String.Format("{0}{1}{2}{3}{4}{5}", RFC, NumEmpleado, FechaInicial.ToString("yyyyMMdd"), FechaFin.ToString("yyyyMMdd"), UUID.Replace("-", ""), TipoNomina)
         End Function
         ''' <summary>
         ''' Loads the payroll complement from an XML file into a NominaEntity. Any failure,
