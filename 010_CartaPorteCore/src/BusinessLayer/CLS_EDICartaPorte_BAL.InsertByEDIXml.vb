@@ -14,9 +14,7 @@ Namespace BusinessLayer
                 Dim EDICPXML As New XmlDocument
                 EDICPXML.Load(EDICPXMLPath)
 
-                Dim EntityEDICartaPorte As CLS_EDICartaPorte_Info = InsertCCartaPorteByEDI(EDICPXML)
-
-                Return EntityEDICartaPorte
+                Return InsertCCartaPorteByEDI(EDICPXML)
             Catch ex As Exception
                 Throw New Exception(String.Format("InsertCCartaPorteByEDI: {0}", ex.Message), ex)
             End Try
