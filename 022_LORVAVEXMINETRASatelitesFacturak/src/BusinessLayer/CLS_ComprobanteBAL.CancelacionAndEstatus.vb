@@ -446,14 +446,11 @@ Partial Public Class CLS_ComprobanteBAL
             If ComprobanteInfo IsNot Nothing Then
                 m_ComprobanteDAO = New CLS_ComprobanteDAO
                 m_ComprobanteDAO.ConnectionString = Me.ConnectionString
-                Dim Cancelado As Integer
                 Dim generalConfigBal As New CLS_GeneralConfigBAL() With {.ConnectionString = Me.ConnectionString}
                 Dim generalConfig = generalConfigBal.LoadGeneralConfiguracion()
                 ComprobanteInfo.PDFFile = IIf(generalConfig.SavePDFInDB, "", ComprobanteInfo.PDFFile)
 
-                Cancelado = m_ComprobanteDAO.UpdateStatusComprobante(ComprobanteInfo)
-
-                Return Cancelado
+                Return m_ComprobanteDAO.UpdateStatusComprobante(ComprobanteInfo)
             Else
                 Throw New Exception("No se encontró la factura que intenta cancelar.")
             End If
