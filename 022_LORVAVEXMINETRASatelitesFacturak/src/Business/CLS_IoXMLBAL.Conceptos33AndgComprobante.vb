@@ -42,7 +42,7 @@ Namespace Business
                         If CBool(ds.Tables("Concepto").Columns.Contains("ClaveProdServ").ToString) Then objDetalle.ClaveProdServ = c.Item("ClaveProdServ").ToString
                         If CBool(ds.Tables("Concepto").Columns.Contains("ClaveUnidad").ToString) Then objDetalle.ClaveUnidad = c.Item("ClaveUnidad").ToString
                         ' An empty Descuento becomes 0 instead of failing the conversion.
-                        If CBool(ds.Tables("Concepto").Columns.Contains("Descuento").ToString) Then objDetalle.DescuentoC = CType(IIf(CStr(c.Item("Descuento").ToString) = "", 0, c.Item("Descuento").ToString), Decimal)
+                        If CBool(ds.Tables("Concepto").Columns.Contains("Descuento").ToString) Then objDetalle.DescuentoC = CType(IIf(c.Item("Descuento").ToString = "", 0, c.Item("Descuento").ToString), Decimal)
 
                         ' ReadXml turns each nested element into its own table and links child to
                         ' parent through generated _Id columns: Concepto to Impuestos by
@@ -79,12 +79,12 @@ Namespace Business
                                                             For Each trasRow In rowsTraslado
                                                                 ' An empty Base, TasaOCuota or Importe is taken as
                                                                 ' 0, here and in the Retencion block.
-                                                                If ds.Tables("Traslado").Columns.Contains("Base") Then objDetalle.Tras_Base = CDec(If(CStr(trasRow.Item("Base").ToString) = "", 0, trasRow.Item("Base").ToString))
-                                                                If CBool(ds.Tables("Traslado").Columns.Contains("Impuesto").ToString()) Then objDetalle.Tras_Impuesto = CStr(trasRow("Impuesto").ToString)
-                                                                If CBool(ds.Tables("Traslado").Columns.Contains("TipoFactor").ToString()) Then objDetalle.Tras_TipoFactor = CStr(trasRow("TipoFactor").ToString)
-                                                                If CBool(ds.Tables("Traslado").Columns.Contains("TasaOCuota").ToString()) Then objDetalle.Tras_TasaoCuota = CType(If(CStr(trasRow.Item("TasaOCuota").ToString) = "", 0, trasRow.Item("TasaOCuota").ToString), Decimal)
+                                                                If ds.Tables("Traslado").Columns.Contains("Base") Then objDetalle.Tras_Base = CDec(If(trasRow.Item("Base").ToString = "", 0, trasRow.Item("Base").ToString))
+                                                                If CBool(ds.Tables("Traslado").Columns.Contains("Impuesto").ToString()) Then objDetalle.Tras_Impuesto = trasRow("Impuesto").ToString
+                                                                If CBool(ds.Tables("Traslado").Columns.Contains("TipoFactor").ToString()) Then objDetalle.Tras_TipoFactor = trasRow("TipoFactor").ToString
+                                                                If CBool(ds.Tables("Traslado").Columns.Contains("TasaOCuota").ToString()) Then objDetalle.Tras_TasaoCuota = CType(If(trasRow.Item("TasaOCuota").ToString = "", 0, trasRow.Item("TasaOCuota").ToString), Decimal)
                                                                 If CBool(ds.Tables("Traslado").Columns.Contains("Importe").ToString()) Then
-                                                                    objDetalle.Tras_Importe = CType(If(CStr(trasRow.Item("Importe").ToString) = "", 0, trasRow.Item("Importe").ToString), Decimal)
+                                                                    objDetalle.Tras_Importe = CType(If(trasRow.Item("Importe").ToString = "", 0, trasRow.Item("Importe").ToString), Decimal)
                                                                     ' A transfer without Impuesto is kept in the Tras_
                                                                     ' fields but counted neither as IVA nor as IEPS.
                                                                     If Not trasRow("Impuesto") Is DBNull.Value Then
@@ -122,11 +122,11 @@ Namespace Business
                                                             ' item overwrites the Ret_ fields. Withholdings have
                                                             ' no per-tax split like Tras_Iva and Tras_IEPS.
                                                             For Each retRow In rowsRetencion
-                                                                If CBool(ds.Tables("Retencion").Columns.Contains("Base").ToString()) Then objDetalle.Ret_Base = CType(If(CStr(retRow.Item("Base").ToString) = "", 0, retRow.Item("Base").ToString), Decimal)
-                                                                If CBool(ds.Tables("Retencion").Columns.Contains("Impuesto").ToString()) Then objDetalle.Ret_Impuesto = CStr(retRow("Impuesto").ToString)
-                                                                If CBool(ds.Tables("Retencion").Columns.Contains("TipoFactor").ToString()) Then objDetalle.Ret_TipoFactor = CStr(retRow("TipoFactor").ToString)
-                                                                If CBool(ds.Tables("Retencion").Columns.Contains("TasaoCuota").ToString()) Then objDetalle.Ret_TasaoCuota = CType(If(CStr(retRow.Item("TasaoCuota").ToString) = "", 0, retRow.Item("TasaoCuota").ToString), Decimal)
-                                                                If CBool(ds.Tables("Retencion").Columns.Contains("Importe").ToString()) Then objDetalle.Ret_Importe = CType(If(CStr(retRow.Item("Importe").ToString) = "", 0, retRow.Item("Importe").ToString), Decimal)
+                                                                If CBool(ds.Tables("Retencion").Columns.Contains("Base").ToString()) Then objDetalle.Ret_Base = CType(If(retRow.Item("Base").ToString = "", 0, retRow.Item("Base").ToString), Decimal)
+                                                                If CBool(ds.Tables("Retencion").Columns.Contains("Impuesto").ToString()) Then objDetalle.Ret_Impuesto = retRow("Impuesto").ToString
+                                                                If CBool(ds.Tables("Retencion").Columns.Contains("TipoFactor").ToString()) Then objDetalle.Ret_TipoFactor = retRow("TipoFactor").ToString
+                                                                If CBool(ds.Tables("Retencion").Columns.Contains("TasaoCuota").ToString()) Then objDetalle.Ret_TasaoCuota = CType(If(retRow.Item("TasaoCuota").ToString = "", 0, retRow.Item("TasaoCuota").ToString), Decimal)
+                                                                If CBool(ds.Tables("Retencion").Columns.Contains("Importe").ToString()) Then objDetalle.Ret_Importe = CType(If(retRow.Item("Importe").ToString = "", 0, retRow.Item("Importe").ToString), Decimal)
                                                             Next
                                                         End If
                                                     Next

@@ -243,7 +243,7 @@ Namespace Business
                                         Dim CLS_Impuestos As New CLS_Impuestos
                                         For Each drI As DataRow In ds.Tables("Impuestos").Rows
 
-                                            If CStr(drI("Pago_Id").ToString) = CStr(dr("Pago_Id").ToString) Then
+                                            If drI("Pago_Id").ToString = dr("Pago_Id").ToString Then
 
                                                 If (ds.Tables("Impuestos").Columns.Contains("TotalImpuestosRetenidos").ToString) Then
                                                     CLS_Impuestos.TotalImpuestosRetenidos = IIf(drI("TotalImpuestosRetenidos").ToString = "", 0, drI("TotalImpuestosRetenidos").ToString)
