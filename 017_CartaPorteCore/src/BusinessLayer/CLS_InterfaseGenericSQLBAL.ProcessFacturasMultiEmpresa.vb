@@ -278,7 +278,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                             ' An accounting account is created only for a client without
                             ' CveCtaContable, and only when CFDVersion is 4. A failure goes to the
                             ' Windows event log and does not stop stamping.
-                            If (String.IsNullOrEmpty(lCliente.CveCtaContable) AndAlso CP_gGeneralConfig.CFDVersion = 4) Then ' CFDI 3.3
+                            If (String.IsNullOrEmpty(lCliente.CveCtaContable) AndAlso CP_gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Then ' CFDI 3.3
                                 ' si no se le ha creado cuenta contable entonces se la creo '
                                 Dim idclie As Integer = lCliente.Id
                                 Dim tipoclienteproducto = "C"
@@ -311,7 +311,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                         ' product repeated in two lines is sent twice. Any error here is logged,
                         ' and `it` is logged as the line index.
                         If lOperacion.Detalle.Count > 0 Then
-                            If CP_gGeneralConfig.CFDVersion = 4 Then ' CFDI 3.3
+                            If CP_gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then ' CFDI 3.3
                                 productosDT = CLS_ProductoBAL.cxc_ObtenProductosSinCuenta()
                                 For it As Integer = 0 To (lOperacion.Detalle.Count - 1)
                                     Dim rows As DataRow() = productosDT.Select("Clave='" + lOperacion.Detalle(it).Identificacion.ToString.Replace("'", "''") + "'")
@@ -696,7 +696,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
 
                                 ' Payments are only processed when CFDVersion is 4; otherwise the
                                 ' row fails before anything is saved.
-                                If Not CP_gGeneralConfig.CFDVersion = 4 Then
+                                If Not CP_gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
                                     Throw New Exception(String.Format("El proyecto de Facturak para la empresa {0} no tiene CFDI versión 3.3", itemRow("EmisorRFC")))
                                 End If
 
