@@ -201,7 +201,7 @@ Namespace Business
                             If ds_cfd IsNot Nothing Then
                                 If ds_cfd.Tables.Contains("DoctoRelacionado") Then
                                     If ds_cfd.Tables("DoctoRelacionado").Rows.Count > 0 Then
-                                        For Each drBao As DataRow In ds_cfd.Tables("DoctoRelacionado").Rows
+                                        For Each drDR As DataRow In ds_cfd.Tables("DoctoRelacionado").Rows
                                             ' DataSet.ReadXml infers a Pago_Id column on both
                                             ' tables when DoctoRelacionado is nested inside Pago,
                                             ' and it numbers the parent rows from 0. With two
@@ -210,39 +210,39 @@ Namespace Business
                                             ' each document with its own payment. If
                                             ' DoctoRelacionado has no Pago_Id column, this line
                                             ' throws.
-                                            If drBao("Pago_Id").ToString() = oRow("Pago_Id").ToString() Then
+                                            If drDR("Pago_Id").ToString() = oRow("Pago_Id").ToString() Then
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("IdDocumento").ToString Then
-                                                    docRela.IdDocumento = drBao("IdDocumento").ToString()
+                                                    docRela.IdDocumento = drDR("IdDocumento").ToString()
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("Serie").ToString Then
-                                                    docRela.Serie = drBao("Serie").ToString()
+                                                    docRela.Serie = drDR("Serie").ToString()
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("Folio").ToString Then
-                                                    docRela.Folio = drBao("Folio").ToString()
+                                                    docRela.Folio = drDR("Folio").ToString()
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("MonedaDR").ToString Then
-                                                    docRela.MonedaDR = drBao("MonedaDR").ToString()
+                                                    docRela.MonedaDR = drDR("MonedaDR").ToString()
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("NumParcialidad").ToString Then
-                                                    docRela.NumParcialidad = drBao("NumParcialidad").ToString()
+                                                    docRela.NumParcialidad = drDR("NumParcialidad").ToString()
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("ImpSaldoAnt").ToString Then
-                                                    docRela.ImpSaldoAnt = IIf(drBao("ImpSaldoAnt").ToString() = "", 0, drBao("ImpSaldoAnt").ToString())
+                                                    docRela.ImpSaldoAnt = IIf(drDR("ImpSaldoAnt").ToString() = "", 0, drDR("ImpSaldoAnt").ToString())
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("ImpPagado").ToString Then
-                                                    docRela.ImpPagado = IIf(drBao("ImpPagado").ToString() = "", 0, drBao("ImpPagado").ToString())
+                                                    docRela.ImpPagado = IIf(drDR("ImpPagado").ToString() = "", 0, drDR("ImpPagado").ToString())
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("ImpSaldoInsoluto").ToString Then
-                                                    docRela.ImpSaldoInsoluto = IIf(drBao("ImpSaldoInsoluto").ToString() = "", 0, drBao("ImpSaldoInsoluto").ToString())
+                                                    docRela.ImpSaldoInsoluto = IIf(drDR("ImpSaldoInsoluto").ToString() = "", 0, drDR("ImpSaldoInsoluto").ToString())
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("ObjetoImpDR").ToString Then
                                                     ' When the cell is not empty, ObjetoImpDR and
                                                     ' EquivalenciaDR are given the raw cell value rather
                                                     ' than its string. An empty cell becomes 0.
-                                                    docRela.ObjetoImpDR = IIf(drBao("ObjetoImpDR").ToString() = "", 0, drBao("ObjetoImpDR"))
+                                                    docRela.ObjetoImpDR = IIf(drDR("ObjetoImpDR").ToString() = "", 0, drDR("ObjetoImpDR"))
                                                 End If
                                                 If ds_cfd.Tables("DoctoRelacionado").Columns.Contains("EquivalenciaDR").ToString Then
-                                                    docRela.EquivalenciaDR = IIf(drBao("EquivalenciaDR").ToString() = "", 0, drBao("EquivalenciaDR"))
+                                                    docRela.EquivalenciaDR = IIf(drDR("EquivalenciaDR").ToString() = "", 0, drDR("EquivalenciaDR"))
                                                 End If
 
                                                 ' The related document hangs off the payment id just
