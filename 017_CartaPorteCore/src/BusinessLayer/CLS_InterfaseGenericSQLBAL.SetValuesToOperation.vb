@@ -134,10 +134,10 @@ Namespace BusinessLayer
             OperationInfo.TipoRelacionCFDIRelacionado = SQLOperacionInfo.TipoRelacionCFDIRelacionado
             If Not String.IsNullOrEmpty(OperationInfo.TipoRelacionCFDIRelacionado) AndAlso Not String.IsNullOrEmpty(SQLOperacionInfo.UUIDCFDIRelacionado) Then
                 If SQLOperacionInfo.UUIDCFDIRelacionado IsNot Nothing Then
-                    Dim ddt As New List(Of String)
-                    ddt = SQLOperacionInfo.UUIDCFDIRelacionado.Split(",").ToList
+                    Dim listOfCFDIRelacionados As New List(Of String)
+                    listOfCFDIRelacionados = SQLOperacionInfo.UUIDCFDIRelacionado.Split(",").ToList
                     Dim uuidRelacionado = ""
-                    For Each uuid In ddt
+                    For Each uuid In listOfCFDIRelacionados
                         ' Entries shorter than 36 characters (the length of a hyphenated UUID) are
                         ' treated as control numbers and resolved to a UUID across the series
                         ' books. Entries that resolve to nothing are dropped without error.
