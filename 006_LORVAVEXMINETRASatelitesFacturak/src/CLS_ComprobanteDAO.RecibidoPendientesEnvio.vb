@@ -279,7 +279,6 @@ Partial Public Class CLS_ComprobanteDAO
                 index += 1
             Next
 
-
             Return Me.ExecuteDatatable(sql, Nothing, Nothing)
         Catch ex As Exception
             Throw ex
