@@ -226,7 +226,7 @@ Partial Public Class CLS_OperacionDAO
                         If Not IsDBNull(.Item("Observaciones12")) Then _OperacionInfo.Observaciones12 = .Item("Observaciones12")
                         If Not IsDBNull(.Item("Observaciones13")) Then _OperacionInfo.Observaciones13 = .Item("Observaciones13")
                         If Not IsDBNull(.Item("Observaciones14")) Then _OperacionInfo.Observaciones14 = .Item("Observaciones14")
-                        If Not IsDBNull(.Item("Observaciones15")) Then _OperacionInfo.Observaciones14 = .Item("Observaciones15")
+                        If Not IsDBNull(.Item("Observaciones15")) Then _OperacionInfo.Observaciones15 = .Item("Observaciones15")
 
                         ' Only a value equal to 1 marks the document as cancelled. Any other
                         ' non-null value gives False.

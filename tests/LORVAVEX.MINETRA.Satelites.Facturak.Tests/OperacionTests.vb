@@ -102,6 +102,22 @@ Public Class OperacionTests
         Assert.Equal("REM-7", CStr(back.NumeroRemision))
     End Sub
 
+    ''' <summary>A pre-invoice saved with its 14th and 15th remarks reads each back in its own field.</summary>
+    <Fact>
+    Public Sub RemarksFourteenAndFifteenAreReadBackEachInItsField()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim serie As CLS_SerieInfo = NewSerie(cs, "O")
+        Dim op As New CLS_OperacionInfo With {.FormaPago = "01", .MetodoPago = "PUE", .Moneda = "MXN", .Subtotal = 100D, .TotalIva = 16D, .TotalImporte = 116D,
+            .Observaciones14 = "Catorce", .Observaciones15 = "Quince"}
+        op.Receptor.Rfc = "XAXX010101000"
+        op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Uno", .Cantidad = 1D, .ValorUnitario = 100D, .Importe = 100D})
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+
+        Dim back As CLS_OperacionInfo = bal.GetOperacion(serie, bal.Save(serie, op))
+        Assert.Equal("Catorce", back.Observaciones14)
+        Assert.Equal("Quince", back.Observaciones15)
+    End Sub
+
     ''' <summary>The branches are read from the database the object is given, also when the framework's configuration points at another.</summary>
     <Fact>
     Public Sub BranchesAreReadFromTheGivenDatabase()
