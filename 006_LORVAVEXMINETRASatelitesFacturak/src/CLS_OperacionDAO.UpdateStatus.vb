@@ -63,8 +63,8 @@ Partial Public Class CLS_OperacionDAO
 
 
        ''' <summary>
-       ''' Writes the same fields as the overload above except Version, and runs on the class
-       ''' connection string.
+       ''' Writes the same fields as the overload above except Version, and runs on the caller's
+       ''' transaction, so its commit or rollback covers this update.
        ''' </summary>
        Public Function UpdateStatusGenerado(ByVal OperacionInfo As CLS_OperacionInfo, ByVal Transaction As CLS_SqlCommandWithTransaction) As Integer 'Si necesito manda mi transaccion
            Try
@@ -83,7 +83,12 @@ Partial Public Class CLS_OperacionDAO
                ListOfValues.Add(New CLS_FieldValues("IsPaid", IIf(OperacionInfo.IsPaid, 1, 0), FieldType.Numerico))
                ListOfValues.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), FieldType.Numerico))
                ListOfValues.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), FieldType.Numerico))
-               UpdateStatusGenerado = UpdateinBook(OperacionInfo.BookId, ListOfValues, , OperacionInfo.Id)
+               Dim HeaderTableName As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(OperacionInfo.BookId)
+               Using Command As New SqlClient.SqlCommand(String.Format("update {0} set {1} where NUM_DOC = @Id", HeaderTableName, String.Join(", ", ListOfValues.Select(Function(Field, Index) String.Format("[{0}] = @p{1}", Field.FieldName, Index)))), Transaction.Connection, Transaction.Transaction)
+                   ListOfValues.ForEach(Sub(Field) Command.Parameters.AddWithValue("@p" & Command.Parameters.Count, If(Field.Value, DBNull.Value)))
+                   Command.Parameters.AddWithValue("@Id", OperacionInfo.Id)
+                   UpdateStatusGenerado = Command.ExecuteNonQuery()
+               End Using
            Catch ex As Exception
                Throw ex
            End Try

@@ -69,7 +69,8 @@ Partial Public Class CLS_OperacionDAO
 
 
     ''' <summary>
-    ''' Writes the same fields as the other overload except Version, which is left untouched here.
+    ''' Writes the same fields as the other overload except Version, which is left untouched here,
+    ''' on the caller's transaction, so its commit or rollback covers this update.
     ''' </summary>
     Public Function UpdateStatusGenerado(ByVal OperacionInfo As CLS_OperacionInfo, ByVal Transaction As PROCNASA.DataAccess.CLS_SqlCommandWithTransaction) As Integer
 
@@ -94,8 +95,12 @@ Partial Public Class CLS_OperacionDAO
             NewList.Add(New CLS_FieldValues("IsCancelled", IIf(OperacionInfo.IsCancelled, 1, 0), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
             NewList.Add(New CLS_FieldValues("IsCancelledonSAT", IIf(OperacionInfo.IsCancelledonSAT, 1, 0), LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Numerico))
 
-            Dim Response = CoreFoundation.eBOOK.DataLayer.Functions.UpdateinBook(OperacionInfo.BookId, NewList, Nothing, OperacionInfo.Id)
-            Return Response
+            Dim HeaderTableName As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = ConnectionString}.GetHeaderTableName(OperacionInfo.BookId)
+            Using Command As New SqlClient.SqlCommand(String.Format("update {0} set {1} where NUM_DOC = @Id", HeaderTableName, String.Join(", ", NewList.Select(Function(Field, Index) String.Format("[{0}] = @p{1}", Field.FieldName, Index)))), Transaction.Connection, Transaction.Transaction)
+                NewList.ForEach(Sub(Field) Command.Parameters.AddWithValue("@p" & Command.Parameters.Count, If(Field.Value, DBNull.Value)))
+                Command.Parameters.AddWithValue("@Id", OperacionInfo.Id)
+                Return Command.ExecuteNonQuery()
+            End Using
 
         Catch ex As Exception
             Throw ex

@@ -118,6 +118,33 @@ Public Class OperacionTests
         Assert.Equal("Quince", back.Observaciones15)
     End Sub
 
+    ''' <summary>A pre-invoice's status written with the caller's transaction: the transaction sees it, and its rollback undoes it.</summary>
+    <Fact>
+    Public Sub StatusWrittenInATransaction_IsUndoneByItsRollback()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim serie As CLS_SerieInfo = NewSerie(cs, "T")
+        Dim op As New CLS_OperacionInfo With {.FormaPago = "01", .MetodoPago = "PUE", .Moneda = "MXN", .Subtotal = 100D, .TotalIva = 16D, .TotalImporte = 116D}
+        op.Receptor.Rfc = "XAXX010101000"
+        op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "P1", .Descripcion = "Uno", .Cantidad = 1D, .ValorUnitario = 100D, .Importe = 100D})
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim id As Integer = bal.Save(serie, op)
+        Dim header = New CLS_Book(cs).GetBook(serie.BookId).HeaderTableName
+
+        Dim edit As CLS_OperacionInfo = bal.GetOperacion(serie, id)
+        edit.InvoiceDate = New Date(2026, 1, 15)
+        edit.UUID = "6F9619FF-8B86-D011-B42D-00C04FC964FF"
+        edit.IsGenerated = True
+        Using t As New DataAccess.CLS_SqlCommandWithTransaction(cs)
+            Assert.Equal(1, New CLS_OperacionDAO With {.ConnectionString = cs}.UpdateStatusGenerado(edit, t))
+            Assert.Equal(edit.UUID, CStr(t.ExecuteScalar("SELECT UUID FROM " & header & " WHERE NUM_DOC = " & id)))
+            t.RollBackTransaction()
+        End Using
+
+        Dim back As CLS_OperacionInfo = bal.GetOperacion(serie, id)
+        Assert.Equal("", back.UUID)
+        Assert.False(back.IsGenerated)
+    End Sub
+
     ''' <summary>The branches are read from the database the object is given, also when the framework's configuration points at another.</summary>
     <Fact>
     Public Sub BranchesAreReadFromTheGivenDatabase()
