@@ -88,7 +88,7 @@ Public Class CLS_PolizasDAL
             Dim TableProdClientHeaderName As String = oMaestra.GetHeaderTableName("ProductosClientes")
 
             Dim Poliza As String
-            Poliza = My.Resources.PolizaFacturasProveedores
+            Poliza = My.Resources.PolizaNotaDeCredito
             Poliza = Poliza.Replace("DBENC47", TableName)
             Poliza = Poliza.Replace("DBDET47", TablePartidasName)
             Poliza = Poliza.Replace("DBENC49", TableMaeHeadertName)

@@ -79,7 +79,7 @@ Namespace Data
                 Dim gMaestraTable As String = DL.GetHeaderTableName("gMaestra")
                 Dim ClientesTable As String = DL.GetHeaderTableName("Clientes")
                 Dim ProductosClientesTable As String = DL.GetHeaderTableName("ProductosClientes")
-                Dim poliza As String = My.Resources.PolizaFacturasProveedores
+                Dim poliza As String = My.Resources.PolizaNotaDeCredito
 
                 Dim rs2 As String = poliza.Replace("DBENC47", gComprobanteENCTable)
                 Dim rs3 As String = rs2.Replace("DBDET47", gComprobanteDETTable)
