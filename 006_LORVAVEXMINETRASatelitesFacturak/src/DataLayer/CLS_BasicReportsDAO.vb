@@ -234,9 +234,8 @@ Public Class CLS_BasicReportsDAO
         Dim STR_SQL As New StringBuilder
         STR_SQL.AppendLine("-- DECLARACION DE VARIABLES")
         STR_SQL.AppendLine("DECLARE @QUERY NVARCHAR(4000),")
-        ' Every series adds one SELECT block, and text beyond 4000 characters is cut without
-        ' error. The number of series therefore bounds what fits.
-        STR_SQL.AppendLine("@QUERYCONSULTA NVARCHAR(4000),")
+        ' Every series adds one SELECT block, so the text has no fixed bound.
+        STR_SQL.AppendLine("@QUERYCONSULTA NVARCHAR(MAX),")
         STR_SQL.AppendLine("@PRODENC NVARCHAR(20),")
         STR_SQL.AppendLine("@PREFENC NVARCHAR(20),")
         STR_SQL.AppendLine("@PREFDET NVARCHAR(20),")

@@ -249,10 +249,8 @@ Namespace DataLayer
 			Dim strQuery As New StringBuilder
 
 			strQuery.AppendLine("-- DECLARACION DE VARIABLES")
-			' The whole UNION query must fit in 4000 characters, which bounds how many series
-			' parts can be joined.
 			strQuery.AppendLine("DECLARE @QUERY NVARCHAR(4000),")
-			strQuery.AppendLine("@QUERYCONSULTA NVARCHAR(4000),")
+			strQuery.AppendLine("@QUERYCONSULTA NVARCHAR(MAX),")
 			strQuery.AppendLine("@PRODENC NVARCHAR(20),")
 			strQuery.AppendLine("@PREFENC NVARCHAR(20),")
 			strQuery.AppendLine("@PREFDET NVARCHAR(20),")
