@@ -378,9 +378,10 @@ Public Class CLS_MailTemplateDAO
                 If oTemp Is Nothing Then
                     oDAO.Insert(oInstance)
                 Else
-                    ' Existing templates get their body replaced by the default on every run,
-                    ' which discards any edited body. The other fields are written back unchanged.
-                    If oTemp.Id > 0 Then
+                    ' An existing template gets the default body only where its body is empty or
+                    ' still the old default, so an edited body is kept. The other fields are
+                    ' written back unchanged.
+                    If oTemp.Id > 0 AndAlso (oTemp.Body.Trim() = "" OrElse String.Compare(oTemp.Body.Trim(), oTemp.GetDefaultEmailBody(), True) = 0) Then
                         oTemp.Body = CType(oTemp.GetDefaultEmailBody2022(), String)
                         oDAO.Update(oTemp)
                     End If
