@@ -83,6 +83,41 @@ Public Class ComplementosTests
         Assert.Null(nomina.OtrosPagos(1).SubsidioAlEmpleo)
     End Sub
 
+    ''' <summary>The receipts' book (gRecibos) as the Zalrevik setup makes it, in a database of the test's own.</summary>
+    Private Shared Function NewRecibosBook() As Satelites.Facturak.Business.CLS_ReciboBAL
+        Dim cs As String = NewDatabase()
+        Dim recibos As New Satelites.Facturak.Business.CLS_ReciboBAL
+        Call New CLS_Book(cs).CreateBook(recibos.GetBookStructure("Facturak"))
+        Return recibos
+    End Function
+
+    ''' <summary>A payroll 1.2 complement of two perceptions and a retirement paid in one exhibition, as the 3.3 and 4.0 imports
+    ''' build it.</summary>
+    Private Shared Function NominaConJubilacionEntity() As CFDLib.Entities.Complementos.Nomina12.NominaEntity
+        Return New CFDLib.Entities.Complementos.Nomina12.NominaEntity With {
+            .Receptor = New CFDLib.Entities.Complementos.Nomina12.ReceptorEntity With {.NumEmpleado = "7"},
+            .Percepciones = New CFDLib.Entities.Complementos.Nomina12.PercepcionesEntity With {
+                .Percepciones = New List(Of CFDLib.Entities.Complementos.Nomina12.PercepcionEntity) From {
+                    New CFDLib.Entities.Complementos.Nomina12.PercepcionEntity With {.TipoPercepcion = "001", .Clave = "P1", .Concepto = "Sueldo", .ImporteGravado = 2000D},
+                    New CFDLib.Entities.Complementos.Nomina12.PercepcionEntity With {.TipoPercepcion = "039", .Clave = "P2", .Concepto = "Jubilacion", .ImporteGravado = 1500D}},
+                .JubilacionPensionRetiro = New CFDLib.Entities.Complementos.Nomina12.JubilacionPensionRetiroEntity With {.TotalUnaExhibicion = 1500D}}}
+    End Function
+
+    ''' <summary>A CFDI 4.0 payroll receipt with two perceptions and a retirement node: one retirement (J) row, after both
+    ''' perception rows.</summary>
+    <Fact>
+    Public Sub Payroll40WithTwoPerceptionsGivesOneRetirementRow()
+        Dim recibos = NewRecibosBook()
+        Dim comprobante As New CFDlibSerializer.Entities.Cfd40.Comprobante With {.Serie = "N", .Folio = "1", .Moneda = "MXN",
+            .Receptor = New CFDlibSerializer.Entities.Cfd40.ComprobanteReceptor With {.Rfc = "XEXX010101000", .Nombre = "Ana"},
+            .Conceptos = {New CFDlibSerializer.Entities.Cfd40.ComprobanteConcepto With {.Descripcion = "Pago de nomina"}}}
+
+        Dim tipos = recibos.GetNomina12BookDataSet4_0_List("", NominaConJubilacionEntity(), comprobante, "UUID-1").HeaderTable.Rows.
+            Cast(Of DataRow)().Select(Function(r) r("TipoMovimiento").ToString()).ToArray()
+
+        Assert.Equal({"P", "P", "J"}, tipos)
+    End Sub
+
     ''' <summary>An invoice with a stamped credit note in each of two credit-note series (each series its own book): the payment
     ''' complement finds both notes.</summary>
     <Fact>

@@ -14,7 +14,7 @@ Namespace Business
         ''' Builds one report row per movement of a 4.0 receipt with a payroll 1.2 complement. Every
         ''' row starts from FillRowInfoNomina12_4_0, so each one repeats the receipt's common data.
         ''' Rows are added in this order: subcontracts, then deductions, then each perception
-        ''' followed by its H, J and S rows, then other payments, then disabilities.
+        ''' followed by its H rows, then the J and S rows, then other payments, then disabilities.
         ''' </summary>
         Public Function GetNomina12BookDataSet4_0_List(FileName As String, Nomina As CFDLib.Entities.Complementos.Nomina12.NominaEntity, Comprobante As CFDlibSerializer.Entities.Cfd40.Comprobante, UUID As String) As CLS_BookDataset
             Try
@@ -114,43 +114,41 @@ Namespace Business
 
                             Next
                         End If
-
-
-                        ' This block sits inside the perception loop, so one J row is added per
-                        ' perception, all with the same values. Three perceptions yield three
-                        ' identical J rows.
-                        If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
-                            Dim nRowPercJubilac As DataRow = myDataset.HeaderTable.NewRow
-                            nRowPercJubilac = FillRowInfoNomina12_4_0(Comprobante, Nomina, myDataset.HeaderTable.NewRow, UUID)
-                            nRowPercJubilac(FieldName.TipoMovimiento) = "J"
-                            ' A zero amount is stored as DBNull so the report shows a blank: a
-                            ' TotalUnaExhibicion of 0 gives DBNull, and 1500.00 gives 1500.00. IIf
-                            ' evaluates both branches, so neither branch may have side effects.
-                            nRowPercJubilac(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                            nRowPercJubilac(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                            nRowPercJubilac(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                            nRowPercJubilac(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                            nRowPercJubilac(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-                            myDataset.HeaderTable.Rows.Add(nRowPercJubilac)
-                        End If
-
-
-                        ' Like the J rows, this adds one S row per perception, not one per
-                        ' receipt.
-                        If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
-                            Dim nRowPerSalida As DataRow = myDataset.HeaderTable.NewRow
-                            nRowPerSalida = FillRowInfoNomina12_4_0(Comprobante, Nomina, myDataset.HeaderTable.NewRow, UUID)
-                            nRowPerSalida(FieldName.TipoMovimiento) = "S"
-                            nRowPerSalida(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                            ' A zero NumAñosServicio is also written as DBNull, so a value of zero
-                            ' years cannot be told apart from an absent one.
-                            nRowPerSalida(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                            nRowPerSalida(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                            nRowPerSalida(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                            nRowPerSalida(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-                            myDataset.HeaderTable.Rows.Add(nRowPerSalida)
-                        End If
                     Next
+
+
+                    ' After the perception loop, so one J row is added per receipt, whatever the
+                    ' number of perceptions.
+                    If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
+                        Dim nRowPercJubilac As DataRow = myDataset.HeaderTable.NewRow
+                        nRowPercJubilac = FillRowInfoNomina12_4_0(Comprobante, Nomina, myDataset.HeaderTable.NewRow, UUID)
+                        nRowPercJubilac(FieldName.TipoMovimiento) = "J"
+                        ' A zero amount is stored as DBNull so the report shows a blank: a
+                        ' TotalUnaExhibicion of 0 gives DBNull, and 1500.00 gives 1500.00. IIf
+                        ' evaluates both branches, so neither branch may have side effects.
+                        nRowPercJubilac(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+                        nRowPercJubilac(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+                        nRowPercJubilac(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
+                        nRowPercJubilac(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+                        nRowPercJubilac(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+                        myDataset.HeaderTable.Rows.Add(nRowPercJubilac)
+                    End If
+
+
+                    ' Like the J row, this adds one S row per receipt.
+                    If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
+                        Dim nRowPerSalida As DataRow = myDataset.HeaderTable.NewRow
+                        nRowPerSalida = FillRowInfoNomina12_4_0(Comprobante, Nomina, myDataset.HeaderTable.NewRow, UUID)
+                        nRowPerSalida(FieldName.TipoMovimiento) = "S"
+                        nRowPerSalida(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
+                        ' A zero NumAñosServicio is also written as DBNull, so a value of zero
+                        ' years cannot be told apart from an absent one.
+                        nRowPerSalida(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+                        nRowPerSalida(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+                        nRowPerSalida(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+                        nRowPerSalida(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+                        myDataset.HeaderTable.Rows.Add(nRowPerSalida)
+                    End If
                 End If
 
                 If Nomina.OtrosPagos IsNot Nothing AndAlso Nomina.OtrosPagos.Count > 0 Then

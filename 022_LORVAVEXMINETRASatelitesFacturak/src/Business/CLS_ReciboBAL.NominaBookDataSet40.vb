@@ -88,44 +88,43 @@ Partial Public Class CLS_ReciboBAL
                             oBookDataSet.HeaderTable.Rows.Add(NewRow1)
                         Next
                     End If
-
-                    ' This block sits inside the perception loop, so it adds one identical J row
-                    ' per perception: a receipt with three perceptions and a retirement node
-                    ' yields three J rows. J and S rows never set Procesado.
-                    If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
-                        Dim oNewRow2 As DataRow = oBookDataSet.HeaderTable.NewRow()
-
-                        oNewRow2 = FillRowInfoNomina12_4_0(Comprobante, Nomina, oBookDataSet.HeaderTable.NewRow(), UUID)
-                        oNewRow2(FieldName.TipoMovimiento) = "J"
-                        ' A zero amount is stored as DBNull so the report shows a blank rather
-                        ' than 0.00. A real zero payment therefore reads the same as an absent
-                        ' value. IIf evaluates both branches, which is harmless here because both
-                        ' are plain property reads.
-                        oNewRow2(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                        oNewRow2(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                        oNewRow2(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                        oNewRow2(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                        oNewRow2(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-
-                        oBookDataSet.HeaderTable.Rows.Add(oNewRow2)
-                    End If
-
-                    ' Like the J block, this runs once per perception, so the same S row is
-                    ' repeated for each perception on the receipt.
-                    If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
-                        Dim oNewRow3 As DataRow = oBookDataSet.HeaderTable.NewRow()
-
-                        oNewRow3 = FillRowInfoNomina12_4_0(Comprobante, Nomina, oBookDataSet.HeaderTable.NewRow(), UUID)
-                        oNewRow3(FieldName.TipoMovimiento) = "S"
-                        oNewRow3(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                        oNewRow3(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                        oNewRow3(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                        oNewRow3(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                        oNewRow3(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-
-                        oBookDataSet.HeaderTable.Rows.Add(oNewRow3)
-                    End If
                 Next
+
+                ' This block sits after the perception loop, so it adds one J row per
+                ' receipt, whatever the number of perceptions. J and S rows never set
+                ' Procesado.
+                If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
+                    Dim oNewRow2 As DataRow = oBookDataSet.HeaderTable.NewRow()
+
+                    oNewRow2 = FillRowInfoNomina12_4_0(Comprobante, Nomina, oBookDataSet.HeaderTable.NewRow(), UUID)
+                    oNewRow2(FieldName.TipoMovimiento) = "J"
+                    ' A zero amount is stored as DBNull so the report shows a blank rather
+                    ' than 0.00. A real zero payment therefore reads the same as an absent
+                    ' value. IIf evaluates both branches, which is harmless here because both
+                    ' are plain property reads.
+                    oNewRow2(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+                    oNewRow2(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+                    oNewRow2(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
+                    oNewRow2(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+                    oNewRow2(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+
+                    oBookDataSet.HeaderTable.Rows.Add(oNewRow2)
+                End If
+
+                ' Like the J block, this adds one S row per receipt.
+                If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
+                    Dim oNewRow3 As DataRow = oBookDataSet.HeaderTable.NewRow()
+
+                    oNewRow3 = FillRowInfoNomina12_4_0(Comprobante, Nomina, oBookDataSet.HeaderTable.NewRow(), UUID)
+                    oNewRow3(FieldName.TipoMovimiento) = "S"
+                    oNewRow3(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
+                    oNewRow3(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+                    oNewRow3(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+                    oNewRow3(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+                    oNewRow3(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+
+                    oBookDataSet.HeaderTable.Rows.Add(oNewRow3)
+                End If
             End If
 
             ' Other payments are added after all perception-derived rows, including the J and S
