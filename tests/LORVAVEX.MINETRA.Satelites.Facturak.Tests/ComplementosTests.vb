@@ -103,6 +103,16 @@ Public Class ComplementosTests
                 .JubilacionPensionRetiro = New CFDLib.Entities.Complementos.Nomina12.JubilacionPensionRetiroEntity With {.TotalUnaExhibicion = 1500D}}}
     End Function
 
+    ''' <summary>The same complement as the XML of a 3.2 receipt holds it.</summary>
+    Private Const NominaConJubilacion As String = "<nomina12:Nomina xmlns:nomina12=""http://www.sat.gob.mx/nomina12"" Version=""1.2"" TipoNomina=""O"" " &
+        "FechaPago=""2024-01-15"" FechaInicialPago=""2024-01-01"" FechaFinalPago=""2024-01-15"" NumDiasPagados=""15"" TotalPercepciones=""3500"">" &
+        "<nomina12:Receptor Curp=""XEXX010101HNEXXXA4"" NumEmpleado=""7"" TipoContrato=""01"" TipoRegimen=""02"" PeriodicidadPago=""04"" ClaveEntFed=""JAL""/>" &
+        "<nomina12:Percepciones TotalJubilacionPensionRetiro=""1500"" TotalGravado=""3500"" TotalExento=""0"">" &
+        "<nomina12:Percepcion TipoPercepcion=""001"" Clave=""P1"" Concepto=""Sueldo"" ImporteGravado=""2000"" ImporteExento=""0""/>" &
+        "<nomina12:Percepcion TipoPercepcion=""039"" Clave=""P2"" Concepto=""Jubilacion"" ImporteGravado=""1500"" ImporteExento=""0""/>" &
+        "<nomina12:JubilacionPensionRetiro TotalUnaExhibicion=""1500"" IngresoAcumulable=""1500"" IngresoNoAcumulable=""0""/>" &
+        "</nomina12:Percepciones></nomina12:Nomina>"
+
     ''' <summary>A CFDI 4.0 payroll receipt with two perceptions and a retirement node: one retirement (J) row, after both
     ''' perception rows.</summary>
     <Fact>
@@ -116,6 +126,29 @@ Public Class ComplementosTests
             Cast(Of DataRow)().Select(Function(r) r("TipoMovimiento").ToString()).ToArray()
 
         Assert.Equal({"P", "P", "J"}, tipos)
+    End Sub
+
+    ''' <summary>A CFDI 3.2 payroll receipt (file and complement) with two perceptions and a retirement node: one retirement
+    ''' (J) row of 1500.</summary>
+    <Fact>
+    Public Sub Payroll32WithTwoPerceptionsGivesOneRetirementRow()
+        Dim recibos = NewRecibosBook()
+        Dim file As String = IO.Path.GetTempFileName()
+        Try
+            IO.File.WriteAllText(file, NominaConJubilacion)
+            Dim complemento As New Xml.XmlDocument
+            complemento.LoadXml(NominaConJubilacion)
+            Dim comprobante As New Satelites.Facturak.EntityObjects.cfdv3_2.Comprobante With {.serie = "N", .folio = "1", .Moneda = "MXN",
+                .Receptor = New Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteReceptor With {.rfc = "XEXX010101000", .nombre = "Ana"},
+                .Conceptos = New List(Of Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto) From {New Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteConcepto With {.descripcion = "Pago de nomina"}},
+                .Complemento = New Satelites.Facturak.EntityObjects.cfdv3_2.ComprobanteComplemento With {.Any = New List(Of Xml.XmlElement) From {complemento.DocumentElement}}}
+
+            Dim rows = recibos.GetNomina12BookDataSet(file, comprobante, "UUID-1").HeaderTable.Rows.Cast(Of DataRow)()
+
+            Assert.Equal(1500D, CDec(Assert.Single(rows, Function(r) r("TipoMovimiento").ToString() = "J")("JubTotalPagado")))
+        Finally
+            IO.File.Delete(file)
+        End Try
     End Sub
 
     ''' <summary>An invoice with a stamped credit note in each of two credit-note series (each series its own book): the payment

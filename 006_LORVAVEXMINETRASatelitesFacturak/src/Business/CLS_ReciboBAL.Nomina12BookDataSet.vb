@@ -9,9 +9,9 @@ Namespace Business
   Partial Public Class CLS_ReciboBAL
     ''' <summary>
     ''' Builds one dataset for the payroll complement in the receipt. Row order is subcontracting,
-    ''' deductions, perceptions (each followed by its overtime, retirement and severance rows),
-    ''' other payments, then disabilities. Returns Nothing instead of an empty dataset, so callers
-    ''' must check for Nothing.
+    ''' deductions, perceptions (each followed by its overtime rows), the retirement and severance
+    ''' rows, other payments, then disabilities. Returns Nothing instead of an empty dataset, so
+    ''' callers must check for Nothing.
     ''' </summary>
     Public Function GetNomina12BookDataSet(ByVal FileName As String, ByVal Comprobante As EntityObjects.cfdv3_2.Comprobante, ByVal UUID As String) As CLS_BookDataset
       Try
@@ -107,39 +107,39 @@ Namespace Business
                 Answer.HeaderTable.Rows.Add(drbd2)
               Next
             End If
-
-
-            If Not nomina.Percepciones.JubilacionPensionRetiro Is Nothing Then
-              Dim drbdJ As DataRow = Answer.HeaderTable.NewRow
-              drbdJ = FillRowInfoNomina12(Comprobante, nomina, Answer.HeaderTable.NewRow, UUID)
-              drbdJ.Item(Me.FieldName.TipoMovimiento) = "J"
-              ' A zero amount is stored as DBNull, so these columns never hold 0. IIf evaluates
-              ' both branches and returns Object, so the cast happens on assignment.
-              drbdJ.Item(Me.FieldName.JubilacionTotalPagado) = IIf(nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-              drbdJ.Item(Me.FieldName.JubilacionTotalPacialidad) = IIf(nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-              drbdJ.Item(Me.FieldName.JubilacionMontoDiario) = IIf(nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
-              drbdJ.Item(Me.FieldName.JubilacionIngresoAcumulable) = IIf(nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-              drbdJ.Item(Me.FieldName.JubilacionIngresoNoAcumulable) = IIf(nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-
-              Answer.HeaderTable.Rows.Add(drbdJ)
-            End If
-
-            If Not nomina.Percepciones.SeparacionIndemnizacion Is Nothing Then
-              Dim drbdS As DataRow = Answer.HeaderTable.NewRow
-              drbdS = FillRowInfoNomina12(Comprobante, nomina, Answer.HeaderTable.NewRow, UUID)
-              drbdS.Item(Me.FieldName.TipoMovimiento) = "S"
-              ' Zero amounts and zero years of service become DBNull, the same as on the
-              ' retirement row.
-              drbdS.Item(Me.FieldName.SeparacionTotalPagado) = IIf(nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
-              drbdS.Item(Me.FieldName.SeparacionNumAniosServicio) = IIf(nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-              drbdS.Item(Me.FieldName.SeparacionUltimoSueldoMensOrd) = IIf(nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-              drbdS.Item(Me.FieldName.SeparacionIngresoAcumulable) = IIf(nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-              drbdS.Item(Me.FieldName.SeparacionIngresoNoAcumulable) = IIf(nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-
-              Answer.HeaderTable.Rows.Add(drbdS)
-            End If
-
           Next
+
+
+          If Not nomina.Percepciones.JubilacionPensionRetiro Is Nothing Then
+            Dim drbdJ As DataRow = Answer.HeaderTable.NewRow
+            drbdJ = FillRowInfoNomina12(Comprobante, nomina, Answer.HeaderTable.NewRow, UUID)
+            drbdJ.Item(Me.FieldName.TipoMovimiento) = "J"
+            ' A zero amount is stored as DBNull, so these columns never hold 0. IIf evaluates
+            ' both branches and returns Object, so the cast happens on assignment.
+            drbdJ.Item(Me.FieldName.JubilacionTotalPagado) = IIf(nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+            drbdJ.Item(Me.FieldName.JubilacionTotalPacialidad) = IIf(nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+            drbdJ.Item(Me.FieldName.JubilacionMontoDiario) = IIf(nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
+            drbdJ.Item(Me.FieldName.JubilacionIngresoAcumulable) = IIf(nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+            drbdJ.Item(Me.FieldName.JubilacionIngresoNoAcumulable) = IIf(nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+
+            Answer.HeaderTable.Rows.Add(drbdJ)
+          End If
+
+          If Not nomina.Percepciones.SeparacionIndemnizacion Is Nothing Then
+            Dim drbdS As DataRow = Answer.HeaderTable.NewRow
+            drbdS = FillRowInfoNomina12(Comprobante, nomina, Answer.HeaderTable.NewRow, UUID)
+            drbdS.Item(Me.FieldName.TipoMovimiento) = "S"
+            ' Zero amounts and zero years of service become DBNull, the same as on the
+            ' retirement row.
+            drbdS.Item(Me.FieldName.SeparacionTotalPagado) = IIf(nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
+            drbdS.Item(Me.FieldName.SeparacionNumAniosServicio) = IIf(nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+            drbdS.Item(Me.FieldName.SeparacionUltimoSueldoMensOrd) = IIf(nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+            drbdS.Item(Me.FieldName.SeparacionIngresoAcumulable) = IIf(nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+            drbdS.Item(Me.FieldName.SeparacionIngresoNoAcumulable) = IIf(nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+
+            Answer.HeaderTable.Rows.Add(drbdS)
+          End If
+
         End If
 
         If Not nomina.OtrosPagos Is Nothing AndAlso
@@ -298,37 +298,37 @@ Namespace Business
                   AnswerI.HeaderTable.Rows.Add(drbd2)
                 Next
               End If
-
-
-              If Not item3.Percepciones.JubilacionPensionRetiro Is Nothing Then
-                Dim drbdJ As DataRow = AnswerI.HeaderTable.NewRow
-                drbdJ = FillRowInfoNomina12(Comprobante, item3, AnswerI.HeaderTable.NewRow, UUID)
-                drbdJ.Item(Me.FieldName.TipoMovimiento) = "J"
-                ' Zero becomes DBNull, so a stored 0 never appears in these columns.
-                drbdJ.Item(Me.FieldName.JubilacionTotalPagado) = IIf(item3.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                drbdJ.Item(Me.FieldName.JubilacionTotalPacialidad) = IIf(item3.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                drbdJ.Item(Me.FieldName.JubilacionMontoDiario) = IIf(item3.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                drbdJ.Item(Me.FieldName.JubilacionIngresoAcumulable) = IIf(item3.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                drbdJ.Item(Me.FieldName.JubilacionIngresoNoAcumulable) = IIf(item3.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-
-                AnswerI.HeaderTable.Rows.Add(drbdJ)
-              End If
-
-              If Not item3.Percepciones.SeparacionIndemnizacion Is Nothing Then
-                Dim drbdS As DataRow = AnswerI.HeaderTable.NewRow
-                drbdS = FillRowInfoNomina12(Comprobante, item3, AnswerI.HeaderTable.NewRow, UUID)
-                drbdS.Item(Me.FieldName.TipoMovimiento) = "S"
-                ' Zero amounts and zero years of service become DBNull.
-                drbdS.Item(Me.FieldName.SeparacionTotalPagado) = IIf(item3.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                drbdS.Item(Me.FieldName.SeparacionNumAniosServicio) = IIf(item3.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                drbdS.Item(Me.FieldName.SeparacionUltimoSueldoMensOrd) = IIf(item3.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                drbdS.Item(Me.FieldName.SeparacionIngresoAcumulable) = IIf(item3.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                drbdS.Item(Me.FieldName.SeparacionIngresoNoAcumulable) = IIf(item3.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-
-                AnswerI.HeaderTable.Rows.Add(drbdS)
-              End If
-
             Next
+
+
+            If Not item3.Percepciones.JubilacionPensionRetiro Is Nothing Then
+              Dim drbdJ As DataRow = AnswerI.HeaderTable.NewRow
+              drbdJ = FillRowInfoNomina12(Comprobante, item3, AnswerI.HeaderTable.NewRow, UUID)
+              drbdJ.Item(Me.FieldName.TipoMovimiento) = "J"
+              ' Zero becomes DBNull, so a stored 0 never appears in these columns.
+              drbdJ.Item(Me.FieldName.JubilacionTotalPagado) = IIf(item3.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+              drbdJ.Item(Me.FieldName.JubilacionTotalPacialidad) = IIf(item3.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+              drbdJ.Item(Me.FieldName.JubilacionMontoDiario) = IIf(item3.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.MontoDiario)
+              drbdJ.Item(Me.FieldName.JubilacionIngresoAcumulable) = IIf(item3.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+              drbdJ.Item(Me.FieldName.JubilacionIngresoNoAcumulable) = IIf(item3.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, item3.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+
+              AnswerI.HeaderTable.Rows.Add(drbdJ)
+            End If
+
+            If Not item3.Percepciones.SeparacionIndemnizacion Is Nothing Then
+              Dim drbdS As DataRow = AnswerI.HeaderTable.NewRow
+              drbdS = FillRowInfoNomina12(Comprobante, item3, AnswerI.HeaderTable.NewRow, UUID)
+              drbdS.Item(Me.FieldName.TipoMovimiento) = "S"
+              ' Zero amounts and zero years of service become DBNull.
+              drbdS.Item(Me.FieldName.SeparacionTotalPagado) = IIf(item3.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.TotalPagado)
+              drbdS.Item(Me.FieldName.SeparacionNumAniosServicio) = IIf(item3.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+              drbdS.Item(Me.FieldName.SeparacionUltimoSueldoMensOrd) = IIf(item3.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+              drbdS.Item(Me.FieldName.SeparacionIngresoAcumulable) = IIf(item3.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+              drbdS.Item(Me.FieldName.SeparacionIngresoNoAcumulable) = IIf(item3.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, item3.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+
+              AnswerI.HeaderTable.Rows.Add(drbdS)
+            End If
+
           End If
 
           If Not item3.OtrosPagos Is Nothing AndAlso

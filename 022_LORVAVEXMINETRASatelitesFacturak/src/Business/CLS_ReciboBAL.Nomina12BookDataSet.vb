@@ -64,8 +64,9 @@ Namespace Business
                     Next
                 End If
 
-                ' Retirement and severance rows are written only from inside this loop. A receipt
-                ' with no perceptions therefore writes no J or S row, even if those nodes exist.
+                ' Retirement and severance rows are written only inside this block, after the
+                ' perception loop. A receipt with no perceptions therefore writes no J or S row,
+                ' even if those nodes exist.
                 If Not mNominaEntity.Percepciones Is Nothing AndAlso
                     mNominaEntity.Percepciones.Percepciones.Count > 0 Then
                     For Each mPercepcionEntity As CFDLib.Entities.Complementos.Nomina12.PercepcionEntity In mNominaEntity.Percepciones.Percepciones
@@ -110,45 +111,45 @@ Namespace Business
                                 m_Dataset.HeaderTable.Rows.Add(m_HeaderHoras)
                             Next
                         End If
-
-                        ' This block sits inside the perception loop, so a receipt with three
-                        ' perceptions and one retirement node gets three identical J rows, one
-                        ' after each P row. The same holds for the S rows below.
-                        If Not mNominaEntity.Percepciones.JubilacionPensionRetiro Is Nothing Then
-                            Dim m_HeaderJubilacion As DataRow = m_Dataset.HeaderTable.NewRow()
-                            m_HeaderJubilacion = FillRowInfoNomina12(Comprobante, mNominaEntity, m_Dataset.HeaderTable.NewRow(), UUID)
-
-                            m_HeaderJubilacion(FieldName.TipoMovimiento) = "J"
-                            ' A zero amount is stored as DBNull, so a real zero and a missing
-                            ' amount read back the same. IIf evaluates both branches before
-                            ' choosing, so every property here is read even when the result is
-                            ' DBNull.
-                            m_HeaderJubilacion(FieldName.JubilacionTotalPagado) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                            m_HeaderJubilacion(FieldName.JubilacionTotalPacialidad) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                            m_HeaderJubilacion(FieldName.JubilacionMontoDiario) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                            m_HeaderJubilacion(FieldName.JubilacionIngresoAcumulable) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                            m_HeaderJubilacion(FieldName.JubilacionIngresoNoAcumulable) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-
-                            m_Dataset.HeaderTable.Rows.Add(m_HeaderJubilacion)
-                        End If
-
-                        ' Severance zero amounts, including zero years of service, are stored as
-                        ' DBNull.
-                        If Not mNominaEntity.Percepciones.SeparacionIndemnizacion Is Nothing Then
-                            Dim m_HeaderSeparacion As DataRow = m_Dataset.HeaderTable.NewRow()
-                            m_HeaderSeparacion = FillRowInfoNomina12(Comprobante, mNominaEntity, m_Dataset.HeaderTable.NewRow(), UUID)
-
-                            m_HeaderSeparacion(FieldName.TipoMovimiento) = "S"
-                            m_HeaderSeparacion(FieldName.SeparacionTotalPagado) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                            m_HeaderSeparacion(FieldName.SeparacionNumAniosServicio) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                            m_HeaderSeparacion(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                            m_HeaderSeparacion(FieldName.SeparacionIngresoAcumulable) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                            m_HeaderSeparacion(FieldName.SeparacionIngresoNoAcumulable) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-
-                            m_Dataset.HeaderTable.Rows.Add(m_HeaderSeparacion)
-                        End If
-
                     Next
+
+                    ' This block sits after the perception loop, so a receipt with a retirement
+                    ' node gets one J row, after all the P and H rows. The same holds for the S
+                    ' row below.
+                    If Not mNominaEntity.Percepciones.JubilacionPensionRetiro Is Nothing Then
+                        Dim m_HeaderJubilacion As DataRow = m_Dataset.HeaderTable.NewRow()
+                        m_HeaderJubilacion = FillRowInfoNomina12(Comprobante, mNominaEntity, m_Dataset.HeaderTable.NewRow(), UUID)
+
+                        m_HeaderJubilacion(FieldName.TipoMovimiento) = "J"
+                        ' A zero amount is stored as DBNull, so a real zero and a missing
+                        ' amount read back the same. IIf evaluates both branches before
+                        ' choosing, so every property here is read even when the result is
+                        ' DBNull.
+                        m_HeaderJubilacion(FieldName.JubilacionTotalPagado) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+                        m_HeaderJubilacion(FieldName.JubilacionTotalPacialidad) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+                        m_HeaderJubilacion(FieldName.JubilacionMontoDiario) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario)
+                        m_HeaderJubilacion(FieldName.JubilacionIngresoAcumulable) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+                        m_HeaderJubilacion(FieldName.JubilacionIngresoNoAcumulable) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+
+                        m_Dataset.HeaderTable.Rows.Add(m_HeaderJubilacion)
+                    End If
+
+                    ' Severance zero amounts, including zero years of service, are stored as
+                    ' DBNull.
+                    If Not mNominaEntity.Percepciones.SeparacionIndemnizacion Is Nothing Then
+                        Dim m_HeaderSeparacion As DataRow = m_Dataset.HeaderTable.NewRow()
+                        m_HeaderSeparacion = FillRowInfoNomina12(Comprobante, mNominaEntity, m_Dataset.HeaderTable.NewRow(), UUID)
+
+                        m_HeaderSeparacion(FieldName.TipoMovimiento) = "S"
+                        m_HeaderSeparacion(FieldName.SeparacionTotalPagado) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado)
+                        m_HeaderSeparacion(FieldName.SeparacionNumAniosServicio) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+                        m_HeaderSeparacion(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+                        m_HeaderSeparacion(FieldName.SeparacionIngresoAcumulable) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+                        m_HeaderSeparacion(FieldName.SeparacionIngresoNoAcumulable) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+
+                        m_Dataset.HeaderTable.Rows.Add(m_HeaderSeparacion)
+                    End If
+
                 End If
 
 
@@ -316,41 +317,39 @@ Namespace Business
                                     m_Dataset.HeaderTable.Rows.Add(m_HeaderHoras)
                                 Next
                             End If
-
-                            ' Inside the perception loop, so one J row is added per perception,
-                            ' not one per receipt. Zero amounts become DBNull, as in the
-                            ' single-receipt version.
-                            If Not mNominaEntity.Percepciones.JubilacionPensionRetiro Is Nothing Then
-                                Dim m_HeaderJubilacion As DataRow = m_Dataset.HeaderTable.NewRow()
-                                m_HeaderJubilacion = FillRowInfoNomina12(Comprobante, mNominaEntity, m_Dataset.HeaderTable.NewRow(), UUID)
-
-                                m_HeaderJubilacion(FieldName.TipoMovimiento) = "J"
-                                m_HeaderJubilacion(FieldName.JubilacionTotalPagado) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                                m_HeaderJubilacion(FieldName.JubilacionTotalPacialidad) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                                m_HeaderJubilacion(FieldName.JubilacionMontoDiario) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                                m_HeaderJubilacion(FieldName.JubilacionIngresoAcumulable) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                                m_HeaderJubilacion(FieldName.JubilacionIngresoNoAcumulable) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-
-                                m_Dataset.HeaderTable.Rows.Add(m_HeaderJubilacion)
-                            End If
-
-                            ' Zero severance amounts become DBNull. The block is repeated once per
-                            ' perception.
-                            If Not mNominaEntity.Percepciones.SeparacionIndemnizacion Is Nothing Then
-                                Dim m_HeaderSeparacion As DataRow = m_Dataset.HeaderTable.NewRow()
-                                m_HeaderSeparacion = FillRowInfoNomina12(Comprobante, mNominaEntity, m_Dataset.HeaderTable.NewRow(), UUID)
-
-                                m_HeaderSeparacion(FieldName.TipoMovimiento) = "S"
-                                m_HeaderSeparacion(FieldName.SeparacionTotalPagado) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                                m_HeaderSeparacion(FieldName.SeparacionNumAniosServicio) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                                m_HeaderSeparacion(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                                m_HeaderSeparacion(FieldName.SeparacionIngresoAcumulable) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                                m_HeaderSeparacion(FieldName.SeparacionIngresoNoAcumulable) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-
-                                m_Dataset.HeaderTable.Rows.Add(m_HeaderSeparacion)
-                            End If
-
                         Next
+
+                        ' After the perception loop, so one J row is added per receipt. Zero
+                        ' amounts become DBNull, as in the single-receipt version.
+                        If Not mNominaEntity.Percepciones.JubilacionPensionRetiro Is Nothing Then
+                            Dim m_HeaderJubilacion As DataRow = m_Dataset.HeaderTable.NewRow()
+                            m_HeaderJubilacion = FillRowInfoNomina12(Comprobante, mNominaEntity, m_Dataset.HeaderTable.NewRow(), UUID)
+
+                            m_HeaderJubilacion(FieldName.TipoMovimiento) = "J"
+                            m_HeaderJubilacion(FieldName.JubilacionTotalPagado) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+                            m_HeaderJubilacion(FieldName.JubilacionTotalPacialidad) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+                            m_HeaderJubilacion(FieldName.JubilacionMontoDiario) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.MontoDiario)
+                            m_HeaderJubilacion(FieldName.JubilacionIngresoAcumulable) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+                            m_HeaderJubilacion(FieldName.JubilacionIngresoNoAcumulable) = IIf(mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+
+                            m_Dataset.HeaderTable.Rows.Add(m_HeaderJubilacion)
+                        End If
+
+                        ' Zero severance amounts become DBNull. One S row is added per receipt.
+                        If Not mNominaEntity.Percepciones.SeparacionIndemnizacion Is Nothing Then
+                            Dim m_HeaderSeparacion As DataRow = m_Dataset.HeaderTable.NewRow()
+                            m_HeaderSeparacion = FillRowInfoNomina12(Comprobante, mNominaEntity, m_Dataset.HeaderTable.NewRow(), UUID)
+
+                            m_HeaderSeparacion(FieldName.TipoMovimiento) = "S"
+                            m_HeaderSeparacion(FieldName.SeparacionTotalPagado) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.TotalPagado)
+                            m_HeaderSeparacion(FieldName.SeparacionNumAniosServicio) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+                            m_HeaderSeparacion(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+                            m_HeaderSeparacion(FieldName.SeparacionIngresoAcumulable) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+                            m_HeaderSeparacion(FieldName.SeparacionIngresoNoAcumulable) = IIf(mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, mNominaEntity.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+
+                            m_Dataset.HeaderTable.Rows.Add(m_HeaderSeparacion)
+                        End If
+
                     End If
 
 
