@@ -151,6 +151,21 @@ Public Class ComplementosTests
         End Try
     End Sub
 
+    ''' <summary>A CFDI 3.3 payroll receipt with two perceptions and a retirement node: one retirement (J) row, after both
+    ''' perception rows.</summary>
+    <Fact>
+    Public Sub Payroll33WithTwoPerceptionsGivesOneRetirementRow()
+        Dim recibos = NewRecibosBook()
+        Dim comprobante As New Satelites.Facturak.EntityObjects.cfdv3_3.Comprobante With {.Serie = "N", .Folio = "1", .Moneda = "MXN",
+            .Receptor = New Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteReceptor With {.Rfc = "XEXX010101000", .Nombre = "Ana"},
+            .Conceptos = New List(Of Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto) From {New Satelites.Facturak.EntityObjects.cfdv3_3.ComprobanteConcepto With {.Descripcion = "Pago de nomina"}}}
+
+        Dim tipos = recibos.GetNomina12BookDataSet3_3_List("", NominaConJubilacionEntity(), comprobante, "UUID-1").HeaderTable.Rows.
+            Cast(Of DataRow)().Select(Function(r) r("TipoMovimiento").ToString()).ToArray()
+
+        Assert.Equal({"P", "P", "J"}, tipos)
+    End Sub
+
     ''' <summary>An invoice with a stamped credit note in each of two credit-note series (each series its own book): the payment
     ''' complement finds both notes.</summary>
     <Fact>

@@ -13,9 +13,9 @@ Namespace Business
 
         ''' <summary>
         ''' Builds one unsaved row per payroll entry from the complement of the given file. The row
-        ''' order is subcontracting, deductions, then each perception followed by its overtime,
-        ''' retirement and severance rows, then other payments, then disabilities. Returns Nothing
-        ''' when no row was built.
+        ''' order is subcontracting, deductions, then each perception followed by its overtime
+        ''' rows, then the retirement and severance rows, then other payments, then disabilities.
+        ''' Returns Nothing when no row was built.
         ''' </summary>
         Public Function GetNomina12BookDataSet3_3(ByVal FileName As String, Comprobante As Comprobante, UUID As String) As CLS_BookDataset
             Try
@@ -91,38 +91,36 @@ Namespace Business
                                 ObjBookDs.HeaderTable.Rows.Add(RRRow)
                             Next
                         End If
-                        ' This block is inside the perception loop, so one J row is added for
-                        ' every perception, not once per payroll. For example, three perceptions
-                        ' with a retirement node give three identical J rows.
-                        If objNomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
-                            Dim RRRow As DataRow = ObjBookDs.HeaderTable.NewRow()
-                            RRRow = FillRowInfoNomina12_3_3(Comprobante, objNomina, ObjBookDs.HeaderTable.NewRow(), UUID)
-                            RRRow(FieldName.TipoMovimiento) = "J"
-                            ' A zero amount is stored as NULL, so a database reader cannot tell a
-                            ' paid zero from a missing value. IIf evaluates both branches and
-                            ' returns Object. That is harmless here because both branches are
-                            ' plain property reads.
-                            RRRow(FieldName.JubilacionTotalPagado) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                            RRRow(FieldName.JubilacionTotalPacialidad) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                            RRRow(FieldName.JubilacionMontoDiario) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                            RRRow(FieldName.JubilacionIngresoAcumulable) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                            RRRow(FieldName.JubilacionIngresoNoAcumulable) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-                            ObjBookDs.HeaderTable.Rows.Add(RRRow)
-                        End If
-                        ' Same placement as the J block: one S row is added per perception, so two
-                        ' perceptions give two S rows with the same severance figures.
-                        If objNomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
-                            Dim RRRow As DataRow = ObjBookDs.HeaderTable.NewRow()
-                            RRRow = FillRowInfoNomina12_3_3(Comprobante, objNomina, ObjBookDs.HeaderTable.NewRow(), UUID)
-                            RRRow(FieldName.TipoMovimiento) = "S"
-                            RRRow(FieldName.SeparacionTotalPagado) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                            RRRow(FieldName.SeparacionNumAniosServicio) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                            RRRow(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                            RRRow(FieldName.SeparacionIngresoAcumulable) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                            RRRow(FieldName.SeparacionIngresoNoAcumulable) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-                            ObjBookDs.HeaderTable.Rows.Add(RRRow)
-                        End If
                     Next
+                    ' This block is after the perception loop, so one J row is added per
+                    ' payroll, whatever the number of perceptions.
+                    If objNomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
+                        Dim RRRow As DataRow = ObjBookDs.HeaderTable.NewRow()
+                        RRRow = FillRowInfoNomina12_3_3(Comprobante, objNomina, ObjBookDs.HeaderTable.NewRow(), UUID)
+                        RRRow(FieldName.TipoMovimiento) = "J"
+                        ' A zero amount is stored as NULL, so a database reader cannot tell a
+                        ' paid zero from a missing value. IIf evaluates both branches and
+                        ' returns Object. That is harmless here because both branches are
+                        ' plain property reads.
+                        RRRow(FieldName.JubilacionTotalPagado) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+                        RRRow(FieldName.JubilacionTotalPacialidad) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+                        RRRow(FieldName.JubilacionMontoDiario) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
+                        RRRow(FieldName.JubilacionIngresoAcumulable) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+                        RRRow(FieldName.JubilacionIngresoNoAcumulable) = IIf(objNomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, objNomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+                        ObjBookDs.HeaderTable.Rows.Add(RRRow)
+                    End If
+                    ' Same placement as the J block: one S row is added per payroll.
+                    If objNomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
+                        Dim RRRow As DataRow = ObjBookDs.HeaderTable.NewRow()
+                        RRRow = FillRowInfoNomina12_3_3(Comprobante, objNomina, ObjBookDs.HeaderTable.NewRow(), UUID)
+                        RRRow(FieldName.TipoMovimiento) = "S"
+                        RRRow(FieldName.SeparacionTotalPagado) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
+                        RRRow(FieldName.SeparacionNumAniosServicio) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+                        RRRow(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+                        RRRow(FieldName.SeparacionIngresoAcumulable) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+                        RRRow(FieldName.SeparacionIngresoNoAcumulable) = IIf(objNomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, objNomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+                        ObjBookDs.HeaderTable.Rows.Add(RRRow)
+                    End If
                 End If
                 If objNomina.OtrosPagos IsNot Nothing AndAlso objNomina.OtrosPagos.Count > 0 Then
                     'Nuevos atributos 
@@ -293,35 +291,34 @@ Namespace Business
                                 ObjBookDs.HeaderTable.Rows.Add(RRRow)
                             Next
                         End If
-                        ' As in the file-based method, this block runs once per perception, so N
-                        ' perceptions give N J rows.
-                        If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
-                            Dim RRRow As DataRow = ObjBookDs.HeaderTable.NewRow()
-                            RRRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, ObjBookDs.HeaderTable.NewRow(), UUID)
-                            RRRow(FieldName.TipoMovimiento) = "J"
-                            ' Zero is stored as NULL here as well, so a zero amount cannot be told
-                            ' apart from a missing one.
-                            RRRow(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                            RRRow(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                            RRRow(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                            RRRow(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                            RRRow(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-                            ObjBookDs.HeaderTable.Rows.Add(RRRow)
-                        End If
-                        ' Runs once per perception, so the S row repeats the same way the J row
-                        ' does.
-                        If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
-                            Dim RRRow As DataRow = ObjBookDs.HeaderTable.NewRow()
-                            RRRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, ObjBookDs.HeaderTable.NewRow(), UUID)
-                            RRRow(FieldName.TipoMovimiento) = "S"
-                            RRRow(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                            RRRow(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                            RRRow(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                            RRRow(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                            RRRow(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-                            ObjBookDs.HeaderTable.Rows.Add(RRRow)
-                        End If
                     Next
+                    ' As in the file-based method, this block runs once per payroll, after the
+                    ' perception loop.
+                    If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
+                        Dim RRRow As DataRow = ObjBookDs.HeaderTable.NewRow()
+                        RRRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, ObjBookDs.HeaderTable.NewRow(), UUID)
+                        RRRow(FieldName.TipoMovimiento) = "J"
+                        ' Zero is stored as NULL here as well, so a zero amount cannot be told
+                        ' apart from a missing one.
+                        RRRow(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+                        RRRow(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+                        RRRow(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
+                        RRRow(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+                        RRRow(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+                        ObjBookDs.HeaderTable.Rows.Add(RRRow)
+                    End If
+                    ' Runs once per payroll, as the J block does.
+                    If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
+                        Dim RRRow As DataRow = ObjBookDs.HeaderTable.NewRow()
+                        RRRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, ObjBookDs.HeaderTable.NewRow(), UUID)
+                        RRRow(FieldName.TipoMovimiento) = "S"
+                        RRRow(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
+                        RRRow(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+                        RRRow(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+                        RRRow(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+                        RRRow(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+                        ObjBookDs.HeaderTable.Rows.Add(RRRow)
+                    End If
                 End If
                 If Nomina.OtrosPagos IsNot Nothing AndAlso Nomina.OtrosPagos.Count > 0 Then
                     'Nuevos atributos 

@@ -55,7 +55,7 @@ Partial Public Class CLS_ReciboBAL
             If Nomina.Percepciones IsNot Nothing Then
                 ' When Percepciones is present, its inner list must be non-null. An empty list
                 ' also skips the retirement and severance rows, because those are added inside
-                ' this loop.
+                ' this If, after the perception loop.
                 If Nomina.Percepciones.Percepciones.Count > 0 Then
                     For Each Percepcion As CFDLib.Entities.Complementos.Nomina12.PercepcionEntity In Nomina.Percepciones.Percepciones
                         NewRow = BookDS.HeaderTable.NewRow
@@ -99,40 +99,40 @@ Partial Public Class CLS_ReciboBAL
                                 BookDS.HeaderTable.Rows.Add(NewRow)
                             Next
                         End If
-                        If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
-                            NewRow = BookDS.HeaderTable.NewRow
-                            NewRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, BookDS.HeaderTable.NewRow, UUID)
-                            NewRow.Item(FieldName.TipoMovimiento) = "J"
-
-
-                            ' A zero amount is stored as DBNull rather than 0, so a zero and an
-                            ' absent amount look the same in the book. For example,
-                            ' TotalUnaExhibicion = 0 gives a null column, while 1500.50 is stored
-                            ' as 1500.50. IIf evaluates both branches before choosing, so both are
-                            ' always read.
-                            NewRow.Item(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                            NewRow.Item(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                            NewRow.Item(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                            NewRow.Item(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                            NewRow.Item(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-                            BookDS.HeaderTable.Rows.Add(NewRow)
-                        End If
-                        If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
-                            NewRow = BookDS.HeaderTable.NewRow
-                            NewRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, BookDS.HeaderTable.NewRow, UUID)
-                            NewRow.Item(FieldName.TipoMovimiento) = "S"
-
-
-                            ' The same zero-to-null rule applies here, including NumAñosServicio:
-                            ' 0 years of service is stored as null, not 0.
-                            NewRow.Item(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                            NewRow.Item(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                            NewRow.Item(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                            NewRow.Item(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                            NewRow.Item(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-                            BookDS.HeaderTable.Rows.Add(NewRow)
-                        End If
                     Next
+                    If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
+                        NewRow = BookDS.HeaderTable.NewRow
+                        NewRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, BookDS.HeaderTable.NewRow, UUID)
+                        NewRow.Item(FieldName.TipoMovimiento) = "J"
+
+
+                        ' A zero amount is stored as DBNull rather than 0, so a zero and an
+                        ' absent amount look the same in the book. For example,
+                        ' TotalUnaExhibicion = 0 gives a null column, while 1500.50 is stored
+                        ' as 1500.50. IIf evaluates both branches before choosing, so both are
+                        ' always read.
+                        NewRow.Item(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+                        NewRow.Item(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+                        NewRow.Item(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
+                        NewRow.Item(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+                        NewRow.Item(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+                        BookDS.HeaderTable.Rows.Add(NewRow)
+                    End If
+                    If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
+                        NewRow = BookDS.HeaderTable.NewRow
+                        NewRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, BookDS.HeaderTable.NewRow, UUID)
+                        NewRow.Item(FieldName.TipoMovimiento) = "S"
+
+
+                        ' The same zero-to-null rule applies here, including NumAñosServicio:
+                        ' 0 years of service is stored as null, not 0.
+                        NewRow.Item(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
+                        NewRow.Item(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+                        NewRow.Item(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+                        NewRow.Item(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+                        NewRow.Item(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+                        BookDS.HeaderTable.Rows.Add(NewRow)
+                    End If
                 End If
             End If
 
@@ -323,37 +323,37 @@ Partial Public Class CLS_ReciboBAL
                                 BookDS.HeaderTable.Rows.Add(NewRow)
                             Next
                         End If
-                        If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
-                            NewRow = BookDS.HeaderTable.NewRow
-                            NewRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, BookDS.HeaderTable.NewRow, UUID)
-                            NewRow.Item(FieldName.TipoMovimiento) = "J"
-
-
-                            ' The same zero-to-null rule as the 1.2 file path: any retirement
-                            ' amount equal to 0 becomes DBNull.
-                            NewRow.Item(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
-                            NewRow.Item(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
-                            NewRow.Item(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
-                            NewRow.Item(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
-                            NewRow.Item(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
-                            BookDS.HeaderTable.Rows.Add(NewRow)
-                        End If
-                        If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
-                            NewRow = BookDS.HeaderTable.NewRow
-                            NewRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, BookDS.HeaderTable.NewRow, UUID)
-                            NewRow.Item(FieldName.TipoMovimiento) = "S"
-
-
-                            ' The same zero-to-null rule applies to the severance amounts and the
-                            ' years of service.
-                            NewRow.Item(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
-                            NewRow.Item(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
-                            NewRow.Item(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
-                            NewRow.Item(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
-                            NewRow.Item(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
-                            BookDS.HeaderTable.Rows.Add(NewRow)
-                        End If
                     Next
+                    If Nomina.Percepciones.JubilacionPensionRetiro IsNot Nothing Then
+                        NewRow = BookDS.HeaderTable.NewRow
+                        NewRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, BookDS.HeaderTable.NewRow, UUID)
+                        NewRow.Item(FieldName.TipoMovimiento) = "J"
+
+
+                        ' The same zero-to-null rule as the 1.2 file path: any retirement
+                        ' amount equal to 0 becomes DBNull.
+                        NewRow.Item(FieldName.JubilacionTotalPagado) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalUnaExhibicion)
+                        NewRow.Item(FieldName.JubilacionTotalPacialidad) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.TotalParcialidad)
+                        NewRow.Item(FieldName.JubilacionMontoDiario) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.MontoDiario)
+                        NewRow.Item(FieldName.JubilacionIngresoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoAcumulable)
+                        NewRow.Item(FieldName.JubilacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.JubilacionPensionRetiro.IngresoNoAcumulable)
+                        BookDS.HeaderTable.Rows.Add(NewRow)
+                    End If
+                    If Nomina.Percepciones.SeparacionIndemnizacion IsNot Nothing Then
+                        NewRow = BookDS.HeaderTable.NewRow
+                        NewRow = FillRowInfoNomina12_3_3(Comprobante, Nomina, BookDS.HeaderTable.NewRow, UUID)
+                        NewRow.Item(FieldName.TipoMovimiento) = "S"
+
+
+                        ' The same zero-to-null rule applies to the severance amounts and the
+                        ' years of service.
+                        NewRow.Item(FieldName.SeparacionTotalPagado) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.TotalPagado)
+                        NewRow.Item(FieldName.SeparacionNumAniosServicio) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.NumAñosServicio)
+                        NewRow.Item(FieldName.SeparacionUltimoSueldoMensOrd) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.UltimoSueldoMensOrd)
+                        NewRow.Item(FieldName.SeparacionIngresoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoAcumulable)
+                        NewRow.Item(FieldName.SeparacionIngresoNoAcumulable) = IIf(Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable = 0, DBNull.Value, Nomina.Percepciones.SeparacionIndemnizacion.IngresoNoAcumulable)
+                        BookDS.HeaderTable.Rows.Add(NewRow)
+                    End If
                 End If
             End If
 
