@@ -213,6 +213,27 @@ Public Class ComplementosTests
         Assert.Equal(0D, CDec(docto.ImpSaldoInsoluto))
     End Sub
 
+    ''' <summary>An immediate payment (CLS_ComplementosPagosBAL) of invoice 7 of the CFDI book 300: its payment row points at invoice 7 of
+    ''' book 300.</summary>
+    <Fact>
+    Public Sub PagoInmediatoPointsAtTheInvoiceAndItsBook()
+        Dim cs As String = NewDatabase()
+        Dim bal As New Satelites.Facturak.Business.CLS_ComplementosPagosBAL
+        For Each s In {bal.GetBookStructure2("Facturak"), bal.GetBookStructure3("Facturak")}
+            Call New CLS_Book(cs).CreateBook(s)
+        Next
+        Dim op As New CLS_OperacionInfo With {.CfdId = 7, .CfdBookId = 300, .FormaPago = "03", .MetodoPago = "PUE", .Moneda = "MXN", .TotalImporte = 116D,
+            .FechaFactura = Date.Today, .UUID = "UUID-FACTURA-7"}
+        op.Receptor.Rfc = "XAXX010101000"
+
+        Dim id As Integer = bal.InsPagoInmediato(op)
+
+        Dim pago As DataRow = DataAccess.SqlHelper.ExecuteDatatable("select * from " &
+            New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.GetHeaderTableName("ComplementosPagosPago") & " where NUM_DOC = " & id, cs).Rows(0)
+        Assert.Equal("7", pago("ComprobanteId").ToString())
+        Assert.Equal("300", pago("ComprobanteBookId").ToString())
+    End Sub
+
     ''' <summary>A foreign-trade (CCE) file of the flat-file interface, one goods block, its line ending in a pipe, without exchange
     ''' rate or USD total: both read as 0 and the one good is read.</summary>
     <Fact>

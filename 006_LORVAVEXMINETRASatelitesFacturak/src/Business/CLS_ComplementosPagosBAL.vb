@@ -365,8 +365,8 @@ Namespace Business
             dato.Monto = Operation.TotalImporte
             dato.IsGenerated = 0
             dato.RFC = Operation.Receptor.Rfc
-            dato.ComprobanteId = Operation.CfdBookId
-            dato.ComprobanteBookId = Operation.CfdId
+            dato.ComprobanteId = Operation.CfdId
+            dato.ComprobanteBookId = Operation.CfdBookId
             PagoId = Insert2(dato, False)
 
             'DoctoRelacionado

@@ -260,8 +260,8 @@ Public Class CLS_ComplementosPagosBAL
         Pago.Monto = Operation.TotalImporte
         Pago.IsGenerated = 0
         Pago.RFC = Operation.Receptor.Rfc
-        Pago.ComprobanteId = Operation.CfdBookId
-        Pago.ComprobanteBookId = Operation.CfdId
+        Pago.ComprobanteId = Operation.CfdId
+        Pago.ComprobanteBookId = Operation.CfdBookId
         OperacionId = Me.Insert2(Pago)
 
 
