@@ -234,6 +234,30 @@ Public Class ComplementosTests
         Assert.Equal("300", pago("ComprobanteBookId").ToString())
     End Sub
 
+    ''' <summary>A 4.0 payment of an invoice whose related document carries a transferred VAT of 16.00: the CFDI's related document is
+    ''' taxable (02) and carries that VAT.</summary>
+    <Fact>
+    Public Sub RelatedDocumentWithTaxesKeepsThemInTheCfdiPayment()
+        Dim config = Satelites.Facturak.MOD_General.gGeneralConfig
+        Satelites.Facturak.MOD_General.gGeneralConfig = New CLS_GeneralConfigInfo With {.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40}
+        Try
+            Dim docto As New CLS_DoctoRelacionado With {.IdDocumento = "UUID-FACTURA-1", .MonedaDR = "MXN", .MetodoDePagoDR = "PPD", .NumParcialidad = "1",
+                .ImpSaldoAnt = "116", .ImpPagado = "116", .ImpSaldoInsoluto = "0"}
+            docto.ImpuestosDR.TotalImpuestosTraslados = 16D
+            docto.ImpuestosDR.Traslados = New CFDLib.Entities.Cfd40.Traslados With {.Traslado = New List(Of CFDLib.Entities.Cfd40.Traslado) From {
+                New CFDLib.Entities.Cfd40.Traslado With {.Base = 100D, .Impuesto = "002", .TipoFactor = "Tasa", .TasaOCuota = 0.16D, .Importe = 16D}}}
+            Dim pago As New CLS_Pago With {.FormaDePagoP = "03", .MonedaP = "MXN", .Monto = "116"}
+            pago.Documentos.Add(docto)
+
+            Dim cfdDocto = New CLS_RecepcionPagosBAL().ConvertPagotoCFDPago(New List(Of CLS_Pago) From {pago})(0).Documentos(0)
+
+            Assert.Equal("02", cfdDocto.ObjetoImpDR)
+            Assert.Equal(16D, Assert.Single(cfdDocto.ImpuestosDR.Traslados.Traslado).Importe)
+        Finally
+            Satelites.Facturak.MOD_General.gGeneralConfig = config
+        End Try
+    End Sub
+
     ''' <summary>A foreign-trade (CCE) file of the flat-file interface, one goods block, its line ending in a pipe, without exchange
     ''' rate or USD total: both read as 0 and the one good is read.</summary>
     <Fact>

@@ -202,6 +202,7 @@ Namespace BusinessLayer.Complementos
 
                     Else
                         CfdDoctoRel.ObjetoImpDR = "02"
+                        CfdDoctoRel.ImpuestosDR = pDoctoRelacionado.ImpuestosDR
                     End If
                     CfdDoctoRel.MetodoDePagoDR = pDoctoRelacionado.MetodoDePagoDR
                     CfdDoctoRel.NumParcialidad = pDoctoRelacionado.NumParcialidad
