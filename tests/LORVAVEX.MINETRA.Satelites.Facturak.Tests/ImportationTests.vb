@@ -171,6 +171,28 @@ Public Class ImportationTests
         Assert.Equal("4500123456", bal.FindOCNHByKeyWord("OC" & vbCrLf & "4500123456", "OC"))
     End Sub
 
+    ''' <summary>The internal NH check enabled (TorlaTia.xml) and an invoice given: revalidating a row that the SAT found not valid ends
+    ''' without error, and the row keeps its own number.</summary>
+    <Fact>
+    Public Sub NH_Revalidate_EnabledAndCompleted_EndsWithoutError()
+        Dim before As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = dir
+        Try
+            EntityObjects.Clientes.ValroNor.CLS_TorlaTia_Info.SaveConfig(New EntityObjects.Clientes.ValroNor.CLS_TorlaTia_Info.GeneralConfig With {.EnableValInterna = True})
+            Dim t As New DataTable
+            For Each c In {"NUM_DOC", "IsValid", "ResultMessage"}
+                t.Columns.Add(c)
+            Next
+            Dim row As DataRow = t.Rows.Add("3", "False", "")
+
+            Call New BusinessLayer.Interfaces.CLS_ImportCFDBAL().NH_Revalidate(New CLS_ComprobanteInfo With {.Id = 41}, row)
+
+            Assert.Equal("3", row("NUM_DOC").ToString())
+        Finally
+            Environment.CurrentDirectory = before
+        End Try
+    End Sub
+
     ''' <summary>The administrators' result table of an import lists a row whose total is unknown with a total of 0.</summary>
     <Fact>
     Public Sub CreateHTMLResultBodyAdmin_RowWithoutTotal_ShowsZero()

@@ -550,7 +550,6 @@ Partial Public Class CLS_ImportCFDBAL
     ''' Does anything only when internal NH validation is enabled and ComprobanteInfo is given.
     ''' </summary>
     Public Sub NH_Revalidate(ComprobanteInfo As CLS_ComprobanteInfo, ByRef CfdRow As DataRow)
-        Dim Revalidated As Boolean = False
         Try
             If IsEnabledValInternaNH() AndAlso
                ComprobanteInfo IsNot Nothing Then
@@ -583,14 +582,9 @@ Partial Public Class CLS_ImportCFDBAL
                 Finally
                     CfdRow("NUM_DOC") = PrevNumDoc
                 End Try
-                Revalidated = True
             End If
         Catch
             Throw
-        Finally
-            If Revalidated Then
-                Throw New Exception(String.Empty)
-            End If
         End Try
     End Sub
 

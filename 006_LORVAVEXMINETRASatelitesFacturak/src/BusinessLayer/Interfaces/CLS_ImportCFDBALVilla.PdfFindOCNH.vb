@@ -441,7 +441,6 @@ Partial Public Class CLS_ImportCFDBALVilla
 
 #Region "Revalidate"
     Public Sub NH_Revalidate(ComprobanteInfo As CLS_ComprobanteInfo, ByRef CfdRow As DataRow)
-        Dim HasChanges As Boolean = False
         Try
             'Revalidar es necesario cuando el campo NH puede cambiar cuando:
             '1. Se hace la importación de un GR
@@ -473,13 +472,9 @@ Partial Public Class CLS_ImportCFDBALVilla
                 Finally
                     CfdRow("NUM_DOC") = OldNumDoc
                 End Try
-
-                HasChanges = True
             End If
         Catch
             Throw
-        Finally
-            If HasChanges Then Throw New Exception("")
         End Try
     End Sub
 
