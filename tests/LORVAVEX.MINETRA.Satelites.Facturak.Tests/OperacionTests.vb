@@ -57,6 +57,23 @@ Public Class OperacionTests
         Assert.Equal(1, bal.GetOperacion(serie, id).Detalle.Count)
     End Sub
 
+    ''' <summary>The setup (DC) of a new project started from a folder without OpenSSL (C:\OpenSSL\bin\openssl.exe) and without its
+    ''' installers: it ends without error and its books are kept.</summary>
+    <Fact>
+    Public Sub SetupWithoutOpenSSLKeepsItsBooks()
+        Dim name As String = NewProjectDatabase("Facturak")
+        Use(name)
+        Dim before As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "facturak-" & Guid.NewGuid().ToString("N"))).FullName
+        Try
+            Call New AssemblyStructures.CLS_eFacturacion().ExecuteAssemblyBookStructure()
+        Finally
+            Environment.CurrentDirectory = before
+        End Try
+
+        Assert.True(New CLS_Book(Server & name).ChkifBookExists("eFact_Doc"))
+    End Sub
+
     ''' <summary>A saved pre-invoice edited and saved again: the same document, its header changed and its lines replaced.</summary>
     <Fact>
     Public Sub SavingAgainUpdatesTheSamePreInvoice()

@@ -1066,10 +1066,9 @@ Namespace BusinessLayer.AssemblyStructures
                 End If
 
             Catch ex As Exception
+                ' Written only: the setup goes on and commits, and the next start tries again.
                 Dim msg As String = String.Format("CLS_eFacturacion.InstallOpenSSLLibrary: {0}", ex.Message)
                 Console.WriteLine(msg)
-
-                Throw New Exception(msg)
             End Try
         End Sub
 
@@ -1188,7 +1187,7 @@ Namespace BusinessLayer.AssemblyStructures
                 End If
             Catch ex As Exception
                 ' Ribbon errors are shown to the user and not rethrown. The setup goes on and can
-                ' still commit, unlike failures in VerifyFacturakMenu or InstallOpenSSLLibrary.
+                ' still commit, unlike failures in VerifyFacturakMenu.
                 MessageBox.Show(ex.Message, "Informacion", MessageBoxButtons.OK, MessageBoxIcon.Information)
             End Try
         End Sub

@@ -1069,9 +1069,9 @@ Public Class CLS_eFacturacion
 
 
         Catch ex As Exception
+            ' Written only: the setup goes on and commits, and the next start tries again.
             Dim msg = String.Format("CLS_eFacturacion.InstallOpenSSLLibrary: {0}", ex.Message)
             Console.WriteLine(msg)
-            Throw New Exception(msg)
         End Try
     End Sub
 
