@@ -199,9 +199,10 @@ Namespace BusinessLayer
 
         Dim _Data As String
         ' Versions 3.2 and 3.3 get the full verification URL with id first and the fe parameter;
-        ' every other version gets only a query string that starts with "?".
-        If _GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse _
-           _GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Then
+        ' every other version, or a missing configuration, gets only a query string that starts
+        ' with "?".
+        If _GeneralConfigInfo IsNot Nothing AndAlso (_GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32 OrElse _
+           _GeneralConfigInfo.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33) Then
           ' tt is rounded to the configured decimals, then always printed with six decimals and at
           ' least one integer digit. For example, 1234.5678 with two decimals becomes
           ' "1234.570000". fe is the last eight characters of DigitalSeal, so a seal shorter than

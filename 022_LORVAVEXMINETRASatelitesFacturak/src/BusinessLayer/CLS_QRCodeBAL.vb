@@ -198,7 +198,7 @@ Namespace BusinessLayer
                     If INFO.NoDecimalesCFD >= 0 AndAlso INFO.NoDecimalesCFD < 10 Then IntGralDecimales = INFO.NoDecimalesCFD
                 End If
 
-                If INFO.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse INFO.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
+                If INFO IsNot Nothing AndAlso (INFO.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 OrElse INFO.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                     Text = String.Format("{0}?id={1}&re={2}&rr={3}&tt={4}&fe={5}",
                                  urlfacturaElectronica,
                                  ComprobanteInfo.UUID,
