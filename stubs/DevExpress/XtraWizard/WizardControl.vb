@@ -20,6 +20,7 @@ Namespace DevExpress.XtraWizard
         Public Property Image As Image
         Public Property HeaderImage As Image
         Public Property TitleImage As Image
+        ' Whether Esc clicks Cancel (DevExpress); the Cancel button shows either way.
         Public Property UseCancelButton As Boolean = True
         Public Property ImageLayout As ImageLayout
         Public Property ShowHeaderImage As Boolean
@@ -44,8 +45,10 @@ Namespace DevExpress.XtraWizard
             AddHandler NextButton.Click, Sub() MoveNext()
             AddHandler BackButton.Click, Sub() MovePrev()
             AddHandler CancelButton.Click, Sub()
-                                               RaiseEvent CancelClick(Me, New System.ComponentModel.CancelEventArgs())
-                                               If CancelClickEvent Is Nothing Then CloseModal()
+                                               Dim e As New System.ComponentModel.CancelEventArgs()
+                                               RaiseEvent CancelClick(Me, e)
+                                               ' With UseCancelButton off, the handler's e.Cancel decides whether the modal form closes.
+                                               If CancelClickEvent Is Nothing OrElse Not (UseCancelButton OrElse e.Cancel) Then CloseModal()
                                            End Sub
         End Sub
 
@@ -109,7 +112,6 @@ Namespace DevExpress.XtraWizard
             BackButton.Enabled = i > 0 AndAlso (p Is Nothing OrElse p.AllowBack)
             NextButton.Enabled = p Is Nothing OrElse If(i = s.Count - 1, p.AllowFinish, p.AllowNext)
             CancelButton.Enabled = p Is Nothing OrElse p.AllowCancel
-            CancelButton.Visible = UseCancelButton
         End Sub
 
         Private Function Leave(direction As Direction) As Boolean
