@@ -35,6 +35,10 @@ Public Class xCNC300010
 
     Private _LicenseInfo As CoreFoundation.CHK_NET.EntityObjects.CLS_LicenseInfo
     Private _OpenAdminProjects As Boolean
+    ''' <summary>
+    ''' Set when the user confirms the wizard's Cancel, so FormClosing lets that close through.
+    ''' </summary>
+    Private CancelConfirmed As Boolean
     Private m_LicenseServiceProxy As LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_LicenseServiceProxy
 
 
@@ -195,7 +199,8 @@ Public Class xCNC300010
             Try
                 If MessageBox.Show("El asistente unicamente se cerrara los cambios no seran revertidos" + Environment.NewLine + "¿Desea cerrar el asistente?",
                                    "Información", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
-                    e.Cancel = True
+                    CancelConfirmed = True
+                    e.Cancel = False
                 Else
                     e.Cancel = True
                 End If
@@ -241,7 +246,7 @@ Public Class xCNC300010
     ''' <summary>
     ''' The indices follow the order of WizardControl.Pages: 0 is the welcome page and 5 is the
     ''' completion page. Reordering the pages changes which ones may close. On every page in
-    ''' between, closing is refused.
+    ''' between, closing is refused unless it comes from a confirmed Cancel.
     ''' </summary>
     Private Sub xCNC300010_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Select Case WizardControl.SelectedPageIndex
@@ -255,9 +260,10 @@ Public Class xCNC300010
 
             Case Else
 
-                e.Cancel = True
+                e.Cancel = Not CancelConfirmed
 
         End Select
+        CancelConfirmed = False
     End Sub
 
     ''' <summary>
