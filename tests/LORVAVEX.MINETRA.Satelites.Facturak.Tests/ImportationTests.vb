@@ -312,4 +312,22 @@ Public Class ImportationTests
         Assert.Throws(Of Exception)(Function() dao.GetDecimalValue("PENDIENTE |", 1, 10))
         Assert.Equal(1234.5D, dao.GetDecimalValue("1,234.50  |", 1, 10))
     End Sub
+
+    ''' <summary>An imported file whose name has an apostrophe is marked processed in BDVELLETOR; another file is not.</summary>
+    <Fact>
+    Public Sub BitacoraMultiempresaUpdateStatuImport_NameWithApostrophe_MarksThatFile()
+        Using cn As New SqlConnection(cs), cmd As New SqlCommand("CREATE TABLE BDVELLETOR (StrNombreDocumentoXml_Historico varchar(260), Procesado int); " &
+                                                                  "INSERT INTO BDVELLETOR VALUES ('Factura d''Ana.xml', 0), ('b.xml', 0)", cn)
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+
+        Call New CLS_BitacoraMultiempresa_BAL().UpdateStatuImport("Factura d'Ana.xml")
+
+        Dim t As New DataTable
+        Using a As New SqlDataAdapter("SELECT StrNombreDocumentoXml_Historico FROM BDVELLETOR WHERE Procesado = 1", cs)
+            a.Fill(t)
+        End Using
+        Assert.Equal(New String() {"Factura d'Ana.xml"}, t.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray())
+    End Sub
 End Class

@@ -319,7 +319,7 @@ Namespace Business
         ''' the other actions, exceptions from the data layer reach the caller without a prefixed
         ''' message.
         ''' </summary>
-        Public Function UpdateStatuImport(ByVal FileNames As String)
+        Public Function UpdateStatuImport(ByVal ParamArray FileNames As String())
             BitacoraMultiempresaDAL.UpdateStatuImport(FileNames)
         End Function
 

@@ -381,7 +381,7 @@ Public Class CLS_BitacoraMultiempresa_BAL
     ''' <summary>
     ''' Forwards the file names unchanged to the data layer.
     ''' </summary>
-    Function UpdateStatuImport(ByVal FileNames As String)
+    Function UpdateStatuImport(ByVal ParamArray FileNames As String())
         BitacoraMultiempresaDAL.UpdateStatuImport(FileNames)
     End Function
 #End Region

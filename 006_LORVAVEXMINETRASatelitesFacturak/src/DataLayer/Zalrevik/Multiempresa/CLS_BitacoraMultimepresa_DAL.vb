@@ -246,12 +246,14 @@ Namespace DataLayer.Zalrevik.Multiempresa
 
 #Region "Funciones Extras"
 
-        Public Sub UpdateStatuImport(ByVal FileNames As String)
+        Public Sub UpdateStatuImport(ByVal ParamArray FileNames As String())
             Try
-                If Not String.IsNullOrEmpty(FileNames) Then
+                If FileNames IsNot Nothing AndAlso FileNames.Length > 0 Then
                     Dim Sql As New StringBuilder
-                    Sql.AppendFormat("UPDATE BDVELLETOR SET Procesado = 1 WHERE StrNombreDocumentoXml_Historico IN({0})", FileNames)
-                    PROCNASA.DataAccess.SqlHelper.ExecuteScalar(Sql.ToString(), ConnectionString)
+                    Dim ParamNames As String() = FileNames.Select(Function(f, i) "@Archivo" & i).ToArray()
+                    Sql.AppendFormat("UPDATE BDVELLETOR SET Procesado = 1 WHERE StrNombreDocumentoXml_Historico IN({0})", String.Join(", ", ParamNames))
+                    Dim DataObject As New CLS_BaseDataObject With {.ConnectionString = ConnectionString}
+                    DataObject.ExecuteScalar(Sql.ToString(), ParamNames, FileNames)
                 End If
             Catch ex As Exception
                 Throw New Exception($"UpdateStatuImport: {ex.Message}")

@@ -246,15 +246,17 @@ Public Class CLS_BitacoraMultimepresa_DAL
         End Try
     End Function
 
-    Public Sub UpdateStatuImport(FileNames As String)
+    Public Sub UpdateStatuImport(ParamArray FileNames As String())
         Try
 
-            If Not String.IsNullOrEmpty(FileNames) Then
+            If FileNames IsNot Nothing AndAlso FileNames.Length > 0 Then
                 Dim sb As New System.Text.StringBuilder
+                Dim ParamNames As String() = FileNames.Select(Function(f, i) "@Archivo" & i).ToArray()
 
-                sb.AppendFormat("UPDATE BDVELLETOR SET Procesado = 1 WHERE StrNombreDocumentoXml_Historico IN({0})", FileNames)
+                sb.AppendFormat("UPDATE BDVELLETOR SET Procesado = 1 WHERE StrNombreDocumentoXml_Historico IN({0})", String.Join(", ", ParamNames))
 
-                SqlHelper.ExecuteScalar(sb.ToString(), Me.ConnectionString)
+                Dim DataObject As New CLS_BaseDataObject With {.ConnectionString = Me.ConnectionString}
+                DataObject.ExecuteScalar(sb.ToString(), ParamNames, FileNames)
             End If
 
         Catch ex As Exception
