@@ -202,6 +202,17 @@ Public Class OperacionTests
         End Using
     End Sub
 
+    ''' <summary>A document type looked up inside the caller's transaction: the same one the lookup without it finds.</summary>
+    <Fact>
+    Public Sub TipoComprobante_InATransaction_FindsTheType()
+        Dim cs As String = Server & FacturakDatabase()
+        Dim bal As New CLS_TipoComprobanteBAL With {.ConnectionString = cs}
+        Dim expected As CLS_TipoComprobanteInfo = bal.GetTiposComprobante()(0)
+        Using t As New DataAccess.CLS_SqlCommandWithTransaction(cs)
+            Assert.Equal(expected.Descripcion, bal.GetTipoComprobante(expected.Id, t).Descripcion)
+        End Using
+    End Sub
+
     ''' <summary>xFEC640013's import as the program runs it (the workbook read, then Guardar): a folio of two lines in the workbook
     ''' is saved as one pre-invoice holding both lines.</summary>
     <Fact>

@@ -127,7 +127,7 @@ Public Class CLS_TipoComprobanteDAO
 
             ' DirectCast requires the transaction call to return a DataTable; any other object
             ' raises InvalidCastException.
-            Dim TiposTable = DirectCast(Transaction.ExecuteScalar(sqlstat), DataTable)
+            Dim TiposTable = DirectCast(Transaction.ExecuteDatable(sqlstat), DataTable)
             If IsNothing(TiposTable) OrElse TiposTable.Rows.Count <= 0 Then Return Nothing
             Return GetTipoComprobante(TiposTable.Rows(0))
         Catch ex As Exception

@@ -119,7 +119,7 @@ Namespace DataLayer
                 Dim sql As String
                 sql = String.Format("select * from {0} where (num_doc>0)and(num_doc={1})", tableName, tipoId)
                 Dim tbl As DataTable
-                tbl = Transaction.ExecuteScalar(sql)
+                tbl = Transaction.ExecuteDatable(sql)
                 If Not tbl Is Nothing AndAlso tbl.Rows.Count > 0 Then
                     Dim row As DataRow
                     row = tbl.Rows(0)
