@@ -213,6 +213,22 @@ Public Class OperacionTests
         End Using
     End Sub
 
+    ''' <summary>The retentions' nationality catalogue in a book whose header table has a name of its own, as the framework names
+    ''' them: its default rows are made and read back.</summary>
+    <Fact>
+    Public Sub NationalityCatalogue_InABookWithItsOwnTable_IsMadeAndRead()
+        Dim name As String = NewProjectDatabase("Nacion")
+        Use(name)
+        Dim struct As CLS_BookStructure = New CLS_TipoNacionalidad_BAL().GetBookStructure("Facturak")
+        struct.Book.HeaderTableName = ""
+        Call New CLS_Book(Server & name).VerifyBookStruct(struct)
+        Dim dal As New DataLayer.CLS_TipoNacionalidad_DAL
+
+        dal.verifyDefaultRegisters()
+
+        Assert.Equal({"Nacional", "Extranjero"}, dal.getTiposNacionalidad().Select(Function(n) n.Nacionalidad).ToArray())
+    End Sub
+
     ''' <summary>xFEC640013's import as the program runs it (the workbook read, then Guardar): a folio of two lines in the workbook
     ''' is saved as one pre-invoice holding both lines.</summary>
     <Fact>

@@ -50,7 +50,7 @@ Namespace DataLayer
                 oBook.ConnectionString = Me.ConnectionString
 
                 Return SqlHelper.ExecuteDatatable(String.Format("select * from {0} where (num_doc>0)",
-                                                            BookName),
+                                                            oBook.GetHeaderTableName(BookName)),
                                                         Me.ConnectionString)
             Catch ex As Exception
                 Throw ex

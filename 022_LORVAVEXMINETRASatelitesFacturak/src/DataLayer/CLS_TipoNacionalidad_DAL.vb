@@ -37,7 +37,7 @@ Public Class CLS_TipoNacionalidad_DAL
     Public Function getTiposNacionalidadTable()
         Try
             Dim m_maestra = New CLS_MAESTRA() With {.ConnectionString = ConnectionString}
-            Dim m_qry As String = String.Format("select * from {0} where (num_doc>0)", BookName)
+            Dim m_qry As String = String.Format("select * from {0} where (num_doc>0)", m_maestra.GetHeaderTableName(BookName))
             Return SqlHelper.ExecuteDatatable(m_qry, ConnectionString)
 
         Catch ex As Exception
