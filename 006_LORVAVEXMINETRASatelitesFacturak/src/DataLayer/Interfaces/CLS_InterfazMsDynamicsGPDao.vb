@@ -26,9 +26,9 @@ Namespace DataLayer.Interfaces
             Dim UsuarioSql As String = dtRegistroConfiguracion.Rows(0)("UsuarioSql").ToString.Trim()
             Dim Contraseña As String = dtRegistroConfiguracion.Rows(0)("Contrasea").ToString.Trim()
             Dim rows_affected As Integer
-            ' From here until the Finally block, CONFIG points at the destination database, so
-            ' EjecutarInsert, which builds its connection from CONFIG.SystemConnectionString,
-            ' writes there instead of the system database.
+            ' From here until the Finally block (or the Else branch) restores it, CONFIG points at
+            ' the destination database, so EjecutarInsert, which builds its connection from
+            ' CONFIG.SystemConnectionString, writes there instead of the system database.
             CONFIG.Server = Servidorsql.Trim()
             CONFIG.Username = UsuarioSql.Trim()
             CONFIG.PassConnectionString = Contraseña.Trim()
@@ -58,6 +58,10 @@ Namespace DataLayer.Interfaces
                     CONFIG.DbSystem = SysDBname.Trim()
                 End Try
             Else
+                CONFIG.Server = SysSrv.Trim()
+                CONFIG.Username = SysUser.Trim()
+                CONFIG.PassConnectionString = SysPass.Trim()
+                CONFIG.DbSystem = SysDBname.Trim()
                 Throw New Exception("Error al conectar en Servidor Destino.")
             End If
             Return rows_affected
@@ -99,6 +103,10 @@ Namespace DataLayer.Interfaces
                     CONFIG.DbSystem = SysDBname.Trim()
                 End Try
             Else
+                CONFIG.Server = SysSrv.Trim()
+                CONFIG.Username = SysUser.Trim()
+                CONFIG.PassConnectionString = SysPass.Trim()
+                CONFIG.DbSystem = SysDBname.Trim()
                 Throw New Exception("Error al conectar en Servidor Destino.")
             End If
             Return rows_affected
