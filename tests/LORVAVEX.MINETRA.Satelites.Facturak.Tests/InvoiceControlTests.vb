@@ -73,4 +73,28 @@ Public Class InvoiceControlTests
         Assert.Equal(cs, [GLOBAL].CONFIG.PassConnectionString)
         Assert.Equal("Facturak", [GLOBAL].CONFIG.DbSystem)
     End Sub
+
+    ''' <summary>
+    ''' A TordeLix file set whose second serial line names no line of the invoice: the first serial line's customs entry and
+    ''' note stay on the line it names, and the second's are not added to that line.
+    ''' </summary>
+    <Fact>
+    Public Sub TordeLix_SerialLineOfNoInvoiceLine_IsNotAddedToThePreviousOnesLine()
+        Call FacturakDatabase()
+        Dim interfase As String = NewDatabase()
+        Assert.True(LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_GenericSQLInterfaseDAO.CreateDatabaseTables(interfase))
+        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "tordelix-" & Guid.NewGuid().ToString("N"))).FullName
+        Dim line = Function(n As Integer, values As Dictionary(Of Integer, String)) String.Join(",", Enumerable.Range(0, n).Select(Function(i) If(values.ContainsKey(i), values(i), "")))
+        IO.File.WriteAllText(IO.Path.Combine(folder, "Header1.csv"), line(44, New Dictionary(Of Integer, String) From {{1, "R1"}, {2, "7"}, {4, "100"}, {6, "0.16"}, {7, "16"}, {20, "116"}, {21, "XAXX010101000"}, {22, "CLIENTE"}, {33, "MXN"}, {43, "1"}}))
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "Detail1.csv"), {"10", "20"}.Select(Function(key) line(17, New Dictionary(Of Integer, String) From {{1, "7"}, {3, key}, {4, "1"}, {5, "H87"}, {7, "P" & key}, {8, "Pieza"}, {10, "50"}, {11, "50"}, {12, "7"}, {14, "01010101"}, {15, "0.16"}, {16, "8"}})))
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "SerialNumbers1.csv"), {line(7, New Dictionary(Of Integer, String) From {{2, "7"}, {4, "20"}, {5, "S1"}, {6, "24  47  3807  4000001"}}),
+                                                                             line(7, New Dictionary(Of Integer, String) From {{2, "7"}, {4, "99"}, {5, "S2"}, {6, "24  47  3807  4000002"}})})
+        LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gSystemConfig = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ConfiguracionInfo With {.InputDirectory = folder}
+
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.Interfaces.CLS_TordeLixDAO(interfase).ImportDocuments()
+
+        Dim rows As DataTable = DataAccess.SqlHelper.ExecuteDatatable("select Observacion, Pedimento from FacturaDetalle order by NoPartida", interfase)
+        Assert.Equal(2, rows.Rows.Count)
+        Assert.Equal(New Object() {"S1", "24  47  3807  4000001"}, New Object() {rows.Rows(1)("Observacion"), rows.Rows(1)("Pedimento")})
+    End Sub
 End Class

@@ -279,6 +279,7 @@ Public Class CLS_TordeLixDAO
                                                         ' header column 2.
                                                         If interOp.NumeroControl = GetStringValue(serieArray, 2) Then
                                                             Dim pedimservIndex As Integer = 0
+                                                            pedimento = 0
                                                             For Each pedims In interOp.Detalle
 
                                                                 ' Picks the first detail line whose column 3 value

@@ -249,7 +249,7 @@ Namespace DataLayer.Interfaces
                                                             ' column 2 even after FolioNumber is replaced.
                                                             If Not SNDataDetails Is Nothing AndAlso SNDataDetails.Count() > 0 AndAlso CfdiData.NumeroControl = GetStringValue(SNDataDetails, 2) Then
                                                                 'Buscar la partida de la serie.
-                                                                Dim PartidaIndice As Decimal
+                                                                Dim PartidaIndice As Decimal = 0
                                                                 ' The serial data goes to the first detail whose
                                                                 ' column 3 (ExtraNumerico1) equals serial column 4.
                                                                 ' If none match, PartidaIndice keeps its default of
