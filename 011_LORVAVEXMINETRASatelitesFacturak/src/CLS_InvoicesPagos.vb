@@ -517,11 +517,11 @@ Public Class CLS_InvoicesPagos
                     ' is retried. A receipt not yet cancelled locally goes through the full
                     ' cancellation.
                     If cmp.IsCancelled Then
-                        ' True only for Version "3.0", "3.2" or "3.3". "3.0" and "3.2" pass the
-                        ' first test and "3.3" passes the second. Any other value, "4.0" included,
-                        ' takes the CFD branch below, which neither calls SetCanceloDocumento nor
-                        ' contacts the PAC and leaves pagoResp at 0.
-                        If Not (cmp.Version <> "3.2" AndAlso cmp.Version <> "3.0") OrElse cmp.Version = "3.3" Then
+                        ' True only for Version "3.0", "3.2", "3.3" or "4.0". "3.0" and "3.2" pass
+                        ' the first test, "3.3" and "4.0" the others. Any other value takes the CFD
+                        ' branch below, which neither calls SetCanceloDocumento nor contacts the
+                        ' PAC and leaves pagoResp at 0.
+                        If Not (cmp.Version <> "3.2" AndAlso cmp.Version <> "3.0") OrElse cmp.Version = "3.3" OrElse cmp.Version = "4.0" Then
                             If cmp.isCancelledSAT Then
                                 If Pregunta Then
                                     MessageBox.Show("El Comprobante CFDI, Serie: " & cmp.FolioSeries & " Folio: " & cmp.FolioNumber & " ya está Cancelado correctamente en el sistema y también en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1272,10 +1272,10 @@ Public Class CLS_InvoicesPagos
 
                             If cmp.IsCancelled Then
                                 ' Same version rule as in the other CancelarPago: only "3.0",
-                                ' "3.2" and "3.3" reach the CFDI branch. Every other Version,
-                                ' "4.0" included, ends at the CFD message with pagoResp still 0,
-                                ' so the acuse mail further down is not sent.
-                                If Not (cmp.Version <> "3.2" AndAlso cmp.Version <> "3.0") OrElse cmp.Version = "3.3" Then
+                                ' "3.2", "3.3" and "4.0" reach the CFDI branch. Every other
+                                ' Version ends at the CFD message with pagoResp still 0, so the
+                                ' acuse mail further down is not sent.
+                                If Not (cmp.Version <> "3.2" AndAlso cmp.Version <> "3.0") OrElse cmp.Version = "3.3" OrElse cmp.Version = "4.0" Then
                                     If cmp.isCancelledSAT Then
                                         If Pregunta Then
                                             MessageBox.Show("El Comprobante CFDI, Serie: " & cmp.FolioSeries & " Folio: " & cmp.FolioNumber & " ya está Cancelado correctamente en el sistema y también en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -439,9 +439,9 @@ Public Class CLS_InvoicesPagos
                 ' again. For CFDI versions it goes to CancelaCFDIRetry only while isCancelledSAT
                 ' is still False.
                 If EOComprobante.IsCancelled Then
-                    ' Only versions 3.0, 3.2 and 3.3 take the CFDI path. Any other Version string
-                    ' falls into the CFD message branch and is not sent to the PAC here.
-                    If EOComprobante.Version = "3.2" OrElse EOComprobante.Version = "3.0" OrElse EOComprobante.Version = "3.3" Then
+                    ' Only versions 3.0, 3.2, 3.3 and 4.0 take the CFDI path. Any other Version
+                    ' string falls into the CFD message branch and is not sent to the PAC here.
+                    If EOComprobante.Version = "3.2" OrElse EOComprobante.Version = "3.0" OrElse EOComprobante.Version = "3.3" OrElse EOComprobante.Version = "4.0" Then
                         If EOComprobante.isCancelledSAT Then
                             If Pregunta Then
                                 MessageBox.Show("El Comprobante CFDI, Serie: " & EOComprobante.FolioSeries & " Folio: " & EOComprobante.FolioNumber & " ya está Cancelado correctamente en el sistema y también en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -1057,7 +1057,7 @@ Public Class CLS_InvoicesPagos
                 End If
             End Using
             If EOComprobante.IsCancelled Then
-                If EOComprobante.Version = "3.2" OrElse EOComprobante.Version = "3.0" OrElse EOComprobante.Version = "3.3" Then
+                If EOComprobante.Version = "3.2" OrElse EOComprobante.Version = "3.0" OrElse EOComprobante.Version = "3.3" OrElse EOComprobante.Version = "4.0" Then
                     If EOComprobante.isCancelledSAT Then
                         If Pregunta Then
                             MessageBox.Show("El Comprobante CFDI, Serie: " & EOComprobante.FolioSeries & " Folio: " & EOComprobante.FolioNumber & " ya está Cancelado correctamente en el sistema y también en el SAT.", "Aviso", MessageBoxButtons.OK, MessageBoxIcon.Information)
