@@ -273,8 +273,9 @@ Public Class xFEC1000110
 
 
 
-            ' OperacionList is filled only while it is empty and is never cleared, so once the
-            ' first re-stamp fills it, every later call on this form reuses the same entries.
+            ' OperacionList is cleared first, so each payment takes the operations of its own
+            ' related documents.
+            OperacionList.Clear()
             If OperacionList Is Nothing OrElse OperacionList.Count <= 0 Then
 
                 For Each DocMyPago As CLS_Pago In ListaPagos

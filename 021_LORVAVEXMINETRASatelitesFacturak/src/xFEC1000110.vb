@@ -29,8 +29,8 @@ Public Class xFEC1000110
     Private RecepcionPagosBAL As New CLS_RecepcionPagosBAL
     Private PagosList As New List(Of CLS_Pago)
     ''' <summary>
-    ''' When this list already holds items, GenerarPago does not rebuild it, so the first operation
-    ''' in it supplies the header data for every re-stamp on this form.
+    ''' GenerarPago rebuilds this list for each re-stamped receipt; its first operation supplies
+    ''' that receipt's header data.
     ''' </summary>
     Public OperacionList As New List(Of CLS_OperacionInfo)
     Private Sub xFEC1000110_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -249,6 +249,8 @@ Public Class xFEC1000110
             Dim serieBAL As New CLS_SerieBAL
             Dim operacionBAL As New CLS_OperacionBAL
             Dim comprobanteBAL As New CLS_ComprobanteBAL
+            ' Each receipt takes the operations of its own related documents.
+            OperacionList.Clear()
             If OperacionList Is Nothing OrElse OperacionList.Count <= 0 Then
                 ' Each related document's IdDocumento is looked up to reach its operation.
                 ' Documents with no operation are skipped.

@@ -541,4 +541,48 @@ Public Class ScreenJobsTests
             Assert.False(serie().IsRetencion)
         End Using
     End Sub
+    ' xFEC1000110 (re-stamping payments): each payment's operation header (here its fiscal residence) comes from its own
+    ' related invoice, not from the one re-stamped before it on the same form.
+    <Fact>
+    Public Sub PaymentRestamp_EachPaymentTakesItsOwnOperation()
+        NewFacturakDatabase()
+        Dim serie As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = LORVAVEX.MINETRA.Satelites.Facturak.TypeCFD.Ingreso,
+            .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.CLS_FoliosInfo) From {New LORVAVEX.MINETRA.Satelites.Facturak.CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL().Save(serie, True)
+        serie = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL().GetSeriesBySerie("A")
+        Dim payments As New List(Of List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Pago))
+        For Each residence In {"USA", "CAN"}
+            Dim op As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo With {.Moneda = "MXN", .TotalImporte = 116D, .ResidenciaFiscal = residence}
+            op.Receptor.Rfc = "XEXX010101000"
+            Dim opId = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_OperacionBAL().Save(serie, op)
+            Dim uuid = Guid.NewGuid().ToString().ToUpper()
+            Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL().Save(New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo With {
+                .FolioSeries = "A", .FolioNumber = CStr(payments.Count + 1), .InvoiceDate = Date.Today, .SerieId = serie.Id, .OperationBookId = serie.BookId, .OperationId = opId, .ReceptorRfc = "XEXX010101000", .UUID = uuid})
+            payments.Add(New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Pago) From {New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_Pago With {
+                .Documentos = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado) From {New LORVAVEX.MINETRA.Satelites.Facturak.EntityObjects.Complementos.CLS_DoctoRelacionado With {.IdDocumento = uuid, .Serie = "A"}}}})
+        Next
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Dim residences As New List(Of String)
+        Try
+            Using screen As New xFEC1000110()
+                For Each payment In payments
+                    Try
+                        GetType(xFEC1000110).GetMethod("GenerarPago", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, {payment, New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo With {.FolioSeries = "PAG", .ReceptorRfc = "XEXX010101000"}})
+                    Catch ex As TargetInvocationException
+                        ' Stamping the payment is not the point here; its operation header is made before it.
+                    End Try
+                    residences.Add(screen.OperacionPago.ResidenciaFiscal)
+                Next
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Assert.Equal({"USA", "CAN"}, residences)
+    End Sub
 End Class
