@@ -109,7 +109,7 @@ Partial Class xFEC540011
                     ' it stays as initialised and is passed unchanged to the balance query.
                     If lOperationList(i).Moneda = "MXN" Then
 
-                        If ((String.IsNullOrEmpty(oClientInfo.CveCtaContable)) And (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33)) Or gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
+                        If (String.IsNullOrEmpty(oClientInfo.CveCtaContable)) And (gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33 Or gGeneralConfig.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI40) Then
                             Throw New Exception("El Cliente " & oClientInfo.RFC & " no Tiene una CveCtaContable. Prefactura: " & lOperationList(i).FolioSerie & lOperationList(i).FolioNumber)
                         End If
 

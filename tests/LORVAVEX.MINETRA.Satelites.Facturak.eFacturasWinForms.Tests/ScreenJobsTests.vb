@@ -585,4 +585,55 @@ Public Class ScreenJobsTests
         End Try
         Assert.Equal({"USA", "CAN"}, residences)
     End Sub
+
+    ' xFEC540011 (issued invoices, payments through accounting process 2) under CFDI 4.0: a peso invoice whose client has
+    ' its account gets past the missing-account check.
+    <Fact>
+    Public Sub IssuedInvoices_GsmPayment_ClientWithAccountPassesTheAccountCheck()
+        Dim db = NewFacturakDatabase()
+        Dim general = LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gGeneralConfig, sinf = LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gSinfConnectionString
+        LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gGeneralConfig.idCxCProcesoDeContabilizacion = CType(2, LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCxCProcesoDeContabilizacion)
+        LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gSinfConnectionString = Server & db
+        Dim serie As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = LORVAVEX.MINETRA.Satelites.Facturak.TypeCFD.Ingreso,
+            .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.CLS_FoliosInfo) From {New LORVAVEX.MINETRA.Satelites.Facturak.CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL().Save(serie, True)
+        serie = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL().GetSeriesBySerie("A")
+        Dim op As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo With {.Moneda = "MXN", .TotalImporte = 116D}
+        op.Receptor.Rfc = "CUN010101AB1" : op.Receptor.NombreComercial = "Cliente Uno"
+        Dim opId = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_OperacionBAL().Save(serie, op)
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL().Save(New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo With {.FolioSeries = "A", .FolioNumber = "1", .InvoiceDate = Date.Today,
+            .SerieId = serie.Id, .OperationBookId = serie.BookId, .OperationId = opId, .ReceptorRfc = "CUN010101AB1", .UUID = "6F1B2C3D-0000-4000-8000-0000000000C1"})
+        Dim invoice = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL().GetComprobanteByUUID("6F1B2C3D-0000-4000-8000-0000000000C1")
+        Dim invoices As New DataTable()
+        For Each name In {"num_doc", "BookId", "FolioSeries"}
+            invoices.Columns.Add(name)
+        Next
+        invoices.Rows.Add(invoice.Id, invoice.ComprobanteBookId, "A")
+        Call New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL().Insert(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo With {.RFC = "CUN010101AB1", .RazonSocial = "Cliente Uno", .NombreComercial = "Cliente Uno", .CveCtaContable = "1105"})
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             boxes.Add(Convert.ToString(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC540011()
+                screen.Show()
+                Control(Of DevExpress.XtraGrid.GridControl)(screen, "InvoicesGridControl").DataSource = invoices
+                Dim selection = CType(GetType(xFEC540011).GetField("TempGridCheckMarksSelection", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(screen), LORVAVEX.MINETRA.WinForms.Common.GridCheckMarksSelection)
+                selection.SelectAll()
+                Assert.Equal(1, selection.SelectedCount)
+                boxes.Clear()
+                GetType(xFEC540011).GetMethod("ProcesoPagosGSMfrm_ItemClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, Nothing)
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+            LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gGeneralConfig = general
+            LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gSinfConnectionString = sinf
+        End Try
+        Assert.NotEmpty(boxes)
+        Assert.DoesNotContain(boxes, Function(b) b.Contains("no Tiene una CveCtaContable"))
+    End Sub
 End Class
