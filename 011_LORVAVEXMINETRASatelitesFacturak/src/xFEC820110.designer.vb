@@ -327,10 +327,11 @@ Partial Class xFEC820110
         Me.GridColumnDescuento.Caption = "Descuento"
         Me.GridColumnDescuento.DisplayFormat.FormatString = "c2"
         Me.GridColumnDescuento.DisplayFormat.FormatType = DevExpress.Utils.FormatType.Custom
+        Me.GridColumnDescuento.FieldName = "Descuento"
         Me.GridColumnDescuento.Name = "GridColumnDescuento"
         Me.GridColumnDescuento.OptionsColumn.AllowEdit = False
         Me.GridColumnDescuento.OptionsColumn.ReadOnly = True
-        Me.GridColumnDescuento.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "", "{0:c2}")})
+        Me.GridColumnDescuento.Summary.AddRange(New DevExpress.XtraGrid.GridSummaryItem() {New DevExpress.XtraGrid.GridColumnSummaryItem(DevExpress.Data.SummaryItemType.Sum, "Descuento", "{0:c2}")})
         Me.GridColumnDescuento.Visible = True
         Me.GridColumnDescuento.VisibleIndex = 7
         '

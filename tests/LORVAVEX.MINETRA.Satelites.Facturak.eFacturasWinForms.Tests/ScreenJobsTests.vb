@@ -636,4 +636,22 @@ Public Class ScreenJobsTests
         Assert.NotEmpty(boxes)
         Assert.DoesNotContain(boxes, Function(b) b.Contains("no Tiene una CveCtaContable"))
     End Sub
+
+    ' xFEC820110 (the period's invoices for ALBEDOR), Consultar: a received invoice of today with a discount shows it in the
+    ' discount column.
+    <Fact>
+    Public Sub AlbedorInvoices_ShowTheDiscount()
+        Dim db = NewFacturakDatabase()
+        Dim table = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Server & db}.GetHeaderTableName("eFact_ReceivedCFD")
+        Using cn As New SqlClient.SqlConnection(Server & db), cmd As New SqlClient.SqlCommand("INSERT INTO " & table & " (num_doc, InvoiceDate, FechaTimbrado, SubTotal, Descuento, Total) VALUES (1, @fecha, @fecha, 100, 10, 104.4)", cn)
+            cmd.Parameters.AddWithValue("@fecha", Today.ToString("yyyy-MM-dd HH:mm:ss"))
+            cn.Open() : cmd.ExecuteNonQuery()
+        End Using
+        Using screen As New xFEC820110()
+            screen.Show()
+            Control(Of SimpleButton)(screen, "bbtnConsultar").PerformClick()
+            Dim view = Control(Of DevExpress.XtraGrid.Views.Grid.GridView)(screen, "GridView1")
+            Assert.Equal(10D, Convert.ToDecimal(view.GetRowCellValue(0, Control(Of DevExpress.XtraGrid.Columns.GridColumn)(screen, "GridColumnDescuento"))))
+        End Using
+    End Sub
 End Class
