@@ -116,7 +116,11 @@ Public Class xFEC650010
 
                 mVarFlag = "Flag 0x0003"
                 Dim FileInfoBAL As New CLS_FileInfoBAL
-                Dim return_ As Integer = FileInfoBAL.Save(FileInfo)
+                ' The watcher raises each event on a thread of its own, so both events of a pair
+                ' copied quickly find both files; one at a time, the second finds the pair saved.
+                SyncLock mWATCHER
+                    Dim return_ As Integer = FileInfoBAL.Save(FileInfo)
+                End SyncLock
 
                 mVarFlag = "Flag 0x0004"
             End If

@@ -133,9 +133,9 @@ Public Class xFEC650010
             '//// Identifica el numero de control inicial.
             lstrFlagError = "Flag 0x0001"
 
-            ' Runs for whichever file of the pair arrives, so only the second arrival finds both
-            ' present. For example, "INV01.cpo" gives strFile "INV01", then checks "INV01.dig" and
-            ' "INV01.cpo".
+            ' Runs for whichever file of the pair arrives, so the second arrival finds both present,
+            ' and so does the first when both are copied quickly. For example, "INV01.cpo" gives
+            ' strFile "INV01", then checks "INV01.dig" and "INV01.cpo".
             strPath = PROCNASA.Funciones.mod_path_(Path.GetDirectoryName(e.FullPath))
             strFile = Path.GetFileNameWithoutExtension(e.Name)
 
@@ -163,9 +163,13 @@ Public Class xFEC650010
 
                 lstrFlagError = "Flag 0x0003"
 
-                With New CLS_FileInfoBAL
-                    .Save(objFile)
-                End With
+                ' The watcher raises each event on a thread of its own, so both events of a pair
+                ' copied quickly find both files; one at a time, the second finds the pair saved.
+                SyncLock mWATCHER
+                    With New CLS_FileInfoBAL
+                        .Save(objFile)
+                    End With
+                End SyncLock
 
                 lstrFlagError = "Flag 0x0004"
 
