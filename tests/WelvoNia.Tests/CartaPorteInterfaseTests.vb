@@ -143,6 +143,35 @@ Public Class CartaPorteInterfaseTests
         Assert.Equal("ABC123", waybill.Transporte.AutotransporteFederal.PlacaVM)
     End Sub
 
+    ''' <summary>The multi-company worker of the Carta Porte module with Welrolor feedback: a row whose issuer RFC is no
+    ''' configured company's (CompanyInfo.xml names only another) is answered with the 007 response file.</summary>
+    <Fact>
+    Public Sub MultiEmpresa_UnknownIssuerIsAnsweredWith007()
+        Dim interfase = PrepareDatabases()
+        gSystemConfig.ImportProcess = CType(30, CLS_ConfiguracionInfo.eImportProcess)
+        gSystemConfig.FeedBackProcess = CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor
+        gSystemConfig.OutputDirectory = Path.Combine(gSystemConfig.InputDirectory, "out")
+        Directory.CreateDirectory(gSystemConfig.OutputDirectory)
+        DataAccess.SqlHelper.ExecuteNonQuery("insert into FacturaEncabezado (RFC, TipoDocumento, Serie, NoDeControl, FacturakFileNameTXT, NoFacturaFolio) " &
+                                             "values ('ZZZ010101ZZZ', 'F', 'A', 'CP002', 'EMP_F_0001.dig', 7)", interfase)
+        Dim respuesta = Path.Combine(gSystemConfig.InputDirectory, "EMP_F_0001.RES")
+        Dim companias = Path.Combine(Application.StartupPath, "CompanyInfo.xml")
+        File.WriteAllText(companias, "<CompanyInfo><Company><Rfc>AAA010101AAA</Rfc><FacturakDb>" & [GLOBAL].CONFIG.DbSystem & "</FacturakDb></Company></CompanyInfo>")
+
+        Dim worker As New Thread(AddressOf New CP.CLS_InterfaseGenericSQLBAL().ProcessFacturasMultiEmpresa)
+        worker.Start()
+        Dim limit = Date.Now.AddSeconds(30)
+        While Not File.Exists(respuesta) AndAlso Date.Now < limit
+            Thread.Sleep(100)
+        End While
+        worker.Abort()
+        worker.Join(5000)
+        File.Delete(companias)
+
+        Assert.True(File.Exists(respuesta))
+        Assert.Contains("|007|", File.ReadAllText(respuesta))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         MOD_General.InterfaseModule = CLS_ConfiguracionInfo.eInterfaseModule.DEFAULT
     End Sub

@@ -45,6 +45,8 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                 gGeneralConfig = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
             End If
             If IsNothing(CP_gGeneralConfig) = True Then CP_gGeneralConfig = (New CLS_GeneralConfig_BAL).GetGeneralConfig
+            ' The interface's own configuration, kept for the rows whose issuer RFC matches no company.
+            Dim interfaseConfig = gSystemConfig
             Do
                 ''''Verifica conexion de Cartas Porte
                 VerifyInterfaseConnection()
@@ -104,6 +106,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                             gSystemConnectionStringByCompany = LORVAVEX.PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                             Me.m_InterfaseDAO.FacturakConnectionString = gSystemConnectionStringByCompany
                         Else
+                            gSystemConfig = interfaseConfig
                             If gSystemConfig.ImportProcess = 30 Then
                                 Dim lData As New List(Of String)
                                 lData.Add(itemRow("FacturakFileNameTXT").ToString)

@@ -45,6 +45,8 @@ Namespace BusinessLayer.Interfase
                 If IsNothing(gGeneralConfig) Then
                     gGeneralConfig = (New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL).LoadGeneralConfiguracion
                 End If
+                ' The interface's own configuration, kept for the rows whose issuer RFC matches no company.
+                Dim interfaseConfig = gSystemConfig
 
                 ' This loop has no exit condition. It ends only when an exception reaches the
                 ' handler at the end of the method, which writes it to the event log and returns.
@@ -105,6 +107,7 @@ Namespace BusinessLayer.Interfase
                                 SystemConnectionStrin = PROCNASA.[GLOBAL].CONFIG.SystemConnectionString
                                 m_InterfaseDAO.FacturakConnectionString = SystemConnectionStrin
                             Else
+                                gSystemConfig = interfaseConfig
                                 If gSystemConfig IsNot Nothing AndAlso gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
                                     Dim lstFeedBack As New List(Of String)
                                     lstFeedBack.Add(row("FacturakFileNameTXT").ToString())
@@ -117,9 +120,8 @@ Namespace BusinessLayer.Interfase
                                     ExecuteFeedBackProcess(Nothing, Nothing, lstFeedBack)
                                 End If
 
-                                ' gSystemConfig is Nothing at this point, which is why the row
-                                ' handler tests it before reading ImportProcess. No
-                                ' DraroTro_To_Facturak feedback is sent for this failure.
+                                ' The row's company is unknown, so the 007 feedback above goes
+                                ' out through the interface's own configuration.
                                 Throw New Exception(String.Format("No fue posible cargar la configuracion general de Facturak de este RFC Emisor [{0}]. Favor de revisar el campo RFC de FacturaEncabezado.", row("RFC").ToString()))
                             End If
 

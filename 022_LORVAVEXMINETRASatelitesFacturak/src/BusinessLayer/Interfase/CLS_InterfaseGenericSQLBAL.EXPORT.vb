@@ -36,6 +36,8 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
             If IsNothing(gGeneralConfig) Then
                 gGeneralConfig = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.Facturak.CLS_GeneralConfigBAL().LoadGeneralConfiguracion
             End If
+            ' The interface's own configuration, kept for the rows whose issuer RFC matches no company.
+            Dim oConfigInterfase = gSystemConfig
             Do While (True)
 
                 VerifyInterfaseConnection()
@@ -94,6 +96,7 @@ Partial Public Class CLS_InterfaseGenericSQLBAL
                             sCadenaConexion = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
                             m_InterfaseDAO.FacturakConnectionString = sCadenaConexion
                         Else
+                            gSystemConfig = oConfigInterfase
                             ' Enviar mensaje de retroalimentación.
                             If gSystemConfig.ImportProcess = CLS_ConfiguracionInfo.eImportProcess.DraroTro_To_Facturak Then
                                 Dim oListError As New List(Of String)
