@@ -1193,6 +1193,7 @@ Namespace DataLayer
                                                         End If
 
                                                         File.Move(mFullFileNameDIG, FileNameExcahnged_digNew)
+                                                        mFileName = FileNameExcahnged_digNew
 
                                                         File.Move(mFullFileNamePAG, FileNameExcahnged_pagNew)
 
@@ -1245,8 +1246,8 @@ Namespace DataLayer
                                             Dim Codigo = ""
                                             Dim Descripcion = ""
                                             ' The error response reads the header again from the
-                                            ' .dig path saved earlier and splits the whole text,
-                                            ' as the import does.
+                                            ' .dig path saved earlier (its archive path once it was
+                                            ' moved) and splits the whole text, as the import does.
                                             mStreamReaderDig = New StreamReader(mFileName, GetEncodingType(MOD_General.gSystemConfig.Encoding))
                                             HeaderFile = mStreamReaderDig.ReadToEnd.Split("|")
                                             Cont = HeaderFile.Length

@@ -1342,6 +1342,7 @@ Namespace DataLayer.Interfaces
                                                         File.Delete(NewArchivoComplemento)
                                                     End If
                                                     File.Move(ArchivoEncabezado, NewArchivoEncabezado)
+                                                    strError = NewArchivoEncabezado
                                                     File.Move(ArchivoConceptos, NewArchivoConceptos)
 
                                                     ' The complement is moved only when it exists; its

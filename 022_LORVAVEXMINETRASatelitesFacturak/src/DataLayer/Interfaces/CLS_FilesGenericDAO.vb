@@ -1095,6 +1095,7 @@ Namespace DataLayer.Interfaces
 
                                                     'Moviendo los Archivos a el directorio OUTPUT
                                                     File.Move(FileNameDetail, FileNameDesti)
+                                                    FileNameEncab = FileNameDesti
                                                     File.Move(FileNameAddit, FileNameDestiCpo)
                                                     If File.Exists(FileNameComplem) Then
                                                         File.Move(FileNameComplem, FileNameDestiCom)
