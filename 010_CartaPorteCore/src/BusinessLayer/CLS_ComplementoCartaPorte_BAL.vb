@@ -445,9 +445,10 @@ Public Class CLS_ComplementoCartaPorte_BAL
                     field.Read_Only = True
                     field.Coord_X = 5
                     field.Coord_Y = 5
-                    ' The same NACIONAL default applies here as in the national view. Only the
-                    ' EntradaSalidaMercancia default differs between the two international views.
-                    field.DefaultValue = CLS_Enumeradores.eTipoTransporte.NACIONAL
+                    ' An international view records federal motor transport, not the NACIONAL
+                    ' default of the national view. Only the EntradaSalidaMercancia default
+                    ' differs between the two international views.
+                    field.DefaultValue = CLS_Enumeradores.eTipoTransporte.AUTOTRANSPORTE_FEDERAL
                 Case "TransporteInternacional"
                     field.Hide = True
                     ' Kept as the text "True", the same form as the base default "False" on this
