@@ -1833,8 +1833,8 @@ namespace CFDLib
                             writer.WriteString(notarios.Version.Trim());
                             writer.WriteEndAttribute();
 
-                            // DescInmuebles is opened before the list check. The matching
-                            // WriteEndElement at 1735 sits inside that check.
+                            // DescInmuebles is opened before the list check and closed after it,
+                            // so it is an empty element when there are no properties.
                             writer.WriteStartElement("notariospublicos:DescInmuebles");
 
                             if (notarios.DescInmuebles != null && notarios.DescInmuebles.Count > 0)
@@ -1924,9 +1924,9 @@ namespace CFDLib
 
                                     writer.WriteEndElement();
                                 }
-
-                                writer.WriteEndElement();
                             }
+
+                            writer.WriteEndElement();
 
                             // DatosOeracion is the property's name as declared on the entity.
                             if (notarios.DatosOeracion != null)

@@ -1776,10 +1776,8 @@ namespace CFDLib
                             textWritter.WriteString(np.Version.Trim());
                             textWritter.WriteEndAttribute();
 
-                            // DescInmuebles is opened unconditionally, but it is closed only
-                            // inside the non-empty branch at 1708. When there are no inmuebles,
-                            // the elements that follow nest inside it, and the closing calls end
-                            // up one level off.
+                            // DescInmuebles is opened unconditionally and closed after the list
+                            // check, so with no inmuebles it is an empty element.
                             textWritter.WriteStartElement("notariospublicos:DescInmuebles");
                             if (np.DescInmuebles != null && np.DescInmuebles.Count > 0)
                             {
@@ -1854,8 +1852,8 @@ namespace CFDLib
                                     }
                                     textWritter.WriteEndElement();
                                 }
-                                textWritter.WriteEndElement();
                             }
+                            textWritter.WriteEndElement();
                             if (np.DatosOeracion != null)
                             {
                                 var doe = np.DatosOeracion;

@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Text;
+using System.Xml.Linq;
 using CFDLib;
 using CFDLib.Entities;
 using CFDLib.Entities.Cfd33;
@@ -75,6 +77,25 @@ public class CartaPorte20Cfd33Tests
 
         Assert.Contains("<cartaporte20:GuiasIdentificacion NumeroGuiaIdentificacion=\"GUIA000001\" DescripGuiaIdentificacion=\"Caja 1\" PesoGuiaIdentificacion=\"4\" />", xml);
         Assert.Contains("<cartaporte20:GuiasIdentificacion NumeroGuiaIdentificacion=\"GUIA000002\" DescripGuiaIdentificacion=\"Caja 2\" PesoGuiaIdentificacion=\"6\" />", xml);
+    }
+
+    // A notary complement with no properties still closes DescInmuebles before DatosOperacion.
+    [Fact]
+    public void DatosOperacion_of_a_notary_complement_without_properties_is_not_inside_DescInmuebles()
+    {
+        Comprobante c = Traslado();
+        c.Complemento = new Complemento
+        {
+            NotariosPublicos = new CFDLib.Entities.NotariosPublicosEntity.NotariosPublicosEntity
+            {
+                Version = "1.0", DescInmuebles = new List<CFDLib.Entities.NotariosPublicosEntity.DescInmueble>(),
+                DatosOeracion = new CFDLib.Entities.NotariosPublicosEntity.DatosOperacion { NumInstrumentoNotarial = 5, FechaInstNotarial = new DateTime(2022, 5, 10), MontoOperacion = 100m, Subtotal = 100m, IVA = 16m }
+            }
+        };
+        XDocument xml = XDocument.Parse(Encoding.UTF8.GetString(new CFD33().GeneraArchivoXml(c, 2, new ConfiguracionEntity())).TrimStart('\uFEFF'));
+
+        XElement datos = xml.Descendants().Single(e => e.Name.LocalName == "DatosOperacion");
+        Assert.Equal("NotariosPublicos", datos.Parent.Name.LocalName);
     }
 
     // GeneraFacturaEx checks the mandatory fields before it seals, so Sello is still unset there.
