@@ -1632,10 +1632,10 @@ namespace CFDLib
 
                                     if (nomina.Receptor.SubContrataciones != null && nomina.Receptor.SubContrataciones.Count > 0)
                                     {
-                                        xmlWriter.WriteStartElement("nomina12:SubContratacion");
-
                                         foreach (SubContratacionEntity subContratacion in nomina.Receptor.SubContrataciones)
                                         {
+                                            xmlWriter.WriteStartElement("nomina12:SubContratacion");
+
                                             xmlWriter.WriteStartAttribute("RfcLabora");
                                             xmlWriter.WriteString(subContratacion.RfcLabora.Trim());
                                             xmlWriter.WriteEndAttribute();
@@ -1643,9 +1643,9 @@ namespace CFDLib
                                             xmlWriter.WriteStartAttribute("PorcentajeTiempo");
                                             xmlWriter.WriteString(subContratacion.PorcentajeTiempo.ToString(formatoDosDecimalesConcepto).Replace(",", ""));
                                             xmlWriter.WriteEndAttribute();
-                                        }
 
-                                        xmlWriter.WriteEndElement();
+                                            xmlWriter.WriteEndElement();
+                                        }
                                     }
 
                                     xmlWriter.WriteEndElement();

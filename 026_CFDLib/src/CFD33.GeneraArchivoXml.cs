@@ -1435,12 +1435,11 @@ namespace CFDLib
 
                                 if (nomina.Receptor.SubContrataciones != null && nomina.Receptor.SubContrataciones.Count > 0)
                                 {
-                                    // All subcontracting entries write their attributes into this
-                                    // one element.
-                                    w.WriteStartElement("nomina12:SubContratacion");
-
+                                    // Each subcontracting entry is an element of its own.
                                     foreach (var subContratacion in nomina.Receptor.SubContrataciones)
                                     {
+                                        w.WriteStartElement("nomina12:SubContratacion");
+
                                         w.WriteStartAttribute("RfcLabora");
                                         w.WriteString(subContratacion.RfcLabora.Trim());
                                         w.WriteEndAttribute();
@@ -1448,9 +1447,9 @@ namespace CFDLib
                                         w.WriteStartAttribute("PorcentajeTiempo");
                                         w.WriteString(subContratacion.PorcentajeTiempo.ToString(n_decimales).Replace(",", ""));
                                         w.WriteEndAttribute();
-                                    }
 
-                                    w.WriteEndElement();
+                                        w.WriteEndElement();
+                                    }
                                 }
 
                                 w.WriteEndElement();

@@ -1432,14 +1432,10 @@ namespace CFDLib
 
                                     if (n.Receptor.SubContrataciones != null && n.Receptor.SubContrataciones.Count > 0)
                                     {
-                                        // Every subcontratación writes its attributes onto one
-                                        // shared SubContratacion element. With two or more entries
-                                        // the writer is asked to repeat an attribute name, which
-                                        // XmlTextWriter may reject or which makes malformed XML,
-                                        // so only one entry is supported.
-                                        textWritter.WriteStartElement("nomina12:SubContratacion");
+                                        // Each subcontratación is a SubContratacion element of its own.
                                         foreach (var sc in n.Receptor.SubContrataciones)
                                         {
+                                            textWritter.WriteStartElement("nomina12:SubContratacion");
                                             textWritter.WriteStartAttribute("RfcLabora");
                                             textWritter.WriteString(sc.RfcLabora.Trim());
                                             textWritter.WriteEndAttribute();
@@ -1447,8 +1443,8 @@ namespace CFDLib
                                             textWritter.WriteStartAttribute("PorcentajeTiempo");
                                             textWritter.WriteString(sc.PorcentajeTiempo.ToString(formatDecimales).Replace(",", ""));
                                             textWritter.WriteEndAttribute();
+                                            textWritter.WriteEndElement();
                                         }
-                                        textWritter.WriteEndElement();
                                     }
 
                                     textWritter.WriteEndElement();

@@ -115,6 +115,38 @@ public class Cfdi40Tests : IDisposable
         Assert.Equal("Faltan Campos mandatorios: NoCertificado, Certificado, Emisor, Receptor.Rfc", ex.Message);
     }
 
+    // Each subcontracting entry of a payroll receiver is a SubContratacion element of its own.
+    [Fact]
+    public void Two_subcontracting_entries_of_a_payroll_receiver_make_two_elements()
+    {
+        Comprobante c = Invoice(new DateTime(2024, 5, 10, 12, 30, 0));
+        c.NoCertificado = Serial; c.Certificado = "MIIB"; c.Sello = "abc";
+        c.Complemento = new Complemento
+        {
+            NominaEntity12 = new List<CFDLib.Entities.Complementos.Nomina12.NominaEntity>
+            {
+                new CFDLib.Entities.Complementos.Nomina12.NominaEntity
+                {
+                    TipoNomina = "O", FechaPago = new DateTime(2024, 5, 10), FechaInicialPago = new DateTime(2024, 5, 1), FechaFinalPago = new DateTime(2024, 5, 10), NumDiasPagados = 10m,
+                    Receptor = new CFDLib.Entities.Complementos.Nomina12.ReceptorEntity
+                    {
+                        Curp = "XEXX010101HNEXXXA4", TipoContrato = "01", TipoRegimen = "02", NumEmpleado = "1", PeriodicidadPago = "04", ClaveEntFed = "JAL",
+                        SubContrataciones = new List<CFDLib.Entities.Complementos.Nomina12.SubContratacionEntity>
+                        {
+                            new CFDLib.Entities.Complementos.Nomina12.SubContratacionEntity { RfcLabora = "EKU9003173C9", PorcentajeTiempo = 60m },
+                            new CFDLib.Entities.Complementos.Nomina12.SubContratacionEntity { RfcLabora = "URE180429TM6", PorcentajeTiempo = 40m }
+                        }
+                    }
+                }
+            }
+        };
+        XDocument xml = XDocument.Parse(Encoding.UTF8.GetString(new CFD40().GeneraArchivoXml(c, new ConfiguracionEntity())).TrimStart('\uFEFF'));
+
+        var rfcs = new List<string>();
+        foreach (XElement e in xml.Descendants()) if (e.Name.LocalName == "SubContratacion") rfcs.Add((string)e.Attribute("RfcLabora"));
+        Assert.Equal(new[] { "EKU9003173C9", "URE180429TM6" }, rfcs);
+    }
+
     [Fact]
     public void GeneraFacturaEx20_builds_and_seals_a_Retenciones20()
     {
