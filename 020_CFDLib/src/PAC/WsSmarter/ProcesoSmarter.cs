@@ -76,8 +76,8 @@ namespace CFDLib.PAC.WsSmarter
                     Request.Headers = Headers;
                 }
 
-                // The body is written before ContentType is set below. Keep any change to the body
-                // handling consistent with that order.
+                // ContentType is set before the body is written, while the headers can still change.
+                Request.ContentType = "application/json";
                 if (Content != null)
                 {
                     using (StreamWriter stream = new StreamWriter(Request.GetRequestStream()))
@@ -91,9 +91,6 @@ namespace CFDLib.PAC.WsSmarter
                     // Content-Length header.
                     Request.ContentLength = 0;
                 }
-
-                Request.ContentType = "application/json";
-                
 
                 return Request.GetResponse() as HttpWebResponse;
             }
