@@ -586,6 +586,52 @@ Public Class ScreenJobsTests
         Assert.Equal({"USA", "CAN"}, residences)
     End Sub
 
+    ' CLS_InvoicesPagos.CancelarPago of a CFDI 4.0 payment cancelled in the system but not yet at the SAT, reason 02 chosen:
+    ' it goes to the SAT cancellation (in test mode it is marked cancelled there), not to the CFD branch that skips the PAC.
+    ' The configuration says CFDI 3.3 because CancelaCFDIRetry takes no CFDI 4.0 configuration.
+    <Fact>
+    Public Sub CancelPayment_Cfdi40CancelledOnlyInTheSystem_GoesToTheSatCancellation()
+        Dim db = NewFacturakDatabase()
+        Dim config = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        config.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_GeneralConfigDAO().Update(config)
+        ' The SAT status service (asked whether the payment is cancellable) is the stand-in's, as Facturak.exe.config has it.
+        CType(GetType(LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL).Assembly.GetType("LORVAVEX.MINETRA.Satelites.Facturak.My.MySettings").GetProperty("Default").GetValue(Nothing),
+            Configuration.ApplicationSettingsBase)("ConsultaCFDI_ConsultaCFDIService") = "http://127.0.0.1:8080/ConsultaCFDIService.svc"
+        Dim serie As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo With {.Serie = "P", .Rfc = "AAA010101AAA", .OperationType = LORVAVEX.MINETRA.Satelites.Facturak.TypeCFD.Ingreso,
+            .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.CLS_FoliosInfo) From {New LORVAVEX.MINETRA.Satelites.Facturak.CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL().Save(serie, True)
+        serie = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL().GetSeriesBySerie("P")
+        Dim comprobantes As New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL()
+        Call comprobantes.Save(New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo With {.FolioSeries = "P", .FolioNumber = "1", .InvoiceDate = Date.Today, .SerieId = serie.Id,
+            .Version = "4.0", .EmisorRFC = "AAA010101AAA", .ReceptorRfc = "XAXX010101000", .Total = 116D, .UUID = "6F1B2C3D-0000-4000-8000-0000000000D1", .IsCancelled = True})
+        Dim payment = comprobantes.GetComprobanteByUUID("6F1B2C3D-0000-4000-8000-0000000000D1")
+        Dim table = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Server & db}.GetHeaderTableName("RecepcionPagosPago")
+        Using cn As New SqlClient.SqlConnection(Server & db), cmd As New SqlClient.SqlCommand("INSERT INTO " & table & " (NUM_DOC, ComprobanteId, ComprobanteBookId) VALUES (1, @id, @book)", cn)
+            cmd.Parameters.AddWithValue("@id", payment.Id) : cmd.Parameters.AddWithValue("@book", payment.ComprobanteBookId)
+            cn.Open() : cmd.ExecuteNonQuery()
+        End Using
+        Dim boxes As New List(Of String)
+        Dim answer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             boxes.Add(Convert.ToString(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                         Next
+                                         For Each f In Application.OpenForms.OfType(Of Forms.xFEC830010)().Where(Function(x) x.Visible AndAlso x.DialogResult = DialogResult.None).ToList()
+                                             Control(Of ButtonEdit)(f, "MotivoCancelacionButtonEdit").Tag = "02"
+                                             Control(Of BarButtonItem)(f, "AceptarButtonItem").PerformClick()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, answer
+        Try
+            Call New CLS_InvoicesPagos().CancelarPago("1", False)
+        Finally
+            RemoveHandler Application.Idle, answer
+        End Try
+        Assert.Empty(boxes)
+        Assert.Equal(LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo.eEstatusCancelacion.Cancelado, comprobantes.GetComprobanteByUUID(payment.UUID).EstatusCancelacion)
+    End Sub
+
     ' xFEC540011 (issued invoices, payments through accounting process 2) under CFDI 4.0: a peso invoice whose client has
     ' its account gets past the missing-account check.
     <Fact>
