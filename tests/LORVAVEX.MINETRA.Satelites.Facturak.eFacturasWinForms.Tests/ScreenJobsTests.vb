@@ -586,15 +586,12 @@ Public Class ScreenJobsTests
         Assert.Equal({"USA", "CAN"}, residences)
     End Sub
 
-    ' CLS_InvoicesPagos.CancelarPago of a CFDI 4.0 payment cancelled in the system but not yet at the SAT, reason 02 chosen:
+    ' CLS_InvoicesPagos.CancelarPago of a CFDI 4.0 payment cancelled in the system but not yet at the SAT, reason 02 chosen,
+    ' under the CFDI 4.0 configuration:
     ' it goes to the SAT cancellation (in test mode it is marked cancelled there), not to the CFD branch that skips the PAC.
-    ' The configuration says CFDI 3.3 because CancelaCFDIRetry takes no CFDI 4.0 configuration.
     <Fact>
     Public Sub CancelPayment_Cfdi40CancelledOnlyInTheSystem_GoesToTheSatCancellation()
         Dim db = NewFacturakDatabase()
-        Dim config = New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-        config.CFDVersion = LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.Facturak.CLS_GeneralConfigInfo.eCFDVersion.CFDI33
-        Call New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_GeneralConfigDAO().Update(config)
         ' The SAT status service (asked whether the payment is cancellable) is the stand-in's, as Facturak.exe.config has it.
         CType(GetType(LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL).Assembly.GetType("LORVAVEX.MINETRA.Satelites.Facturak.My.MySettings").GetProperty("Default").GetValue(Nothing),
             Configuration.ApplicationSettingsBase)("ConsultaCFDI_ConsultaCFDIService") = "http://127.0.0.1:8080/ConsultaCFDIService.svc"

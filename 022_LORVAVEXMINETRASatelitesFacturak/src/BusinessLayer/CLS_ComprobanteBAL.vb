@@ -397,8 +397,8 @@ Partial Public Class CLS_ComprobanteBAL
     End Function
 
     ''' <summary>
-    ''' Only CFDI, CFDI33 and RVOE proceed. Any other version, CFDI40 included, throws the message
-    ''' at the end.
+    ''' Only CFDI, CFDI32, CFDI33 and CFDI40 proceed. Any other version throws the message at the
+    ''' end.
     ''' </summary>
     Public Function CancelaCFDIRetry(ComprobanteInfo As CLS_ComprobanteInfo, motive As String, Optional substitutionUUID As String = "", Optional EsPago As Boolean = False) As Integer
 
@@ -408,7 +408,7 @@ Partial Public Class CLS_ComprobanteBAL
         Dim inInfo = inBal.LoadGeneralConfiguracion()
 
         Select Case inInfo.CFDVersion
-            Case CLS_GeneralConfigInfo.eCFDVersion.CFDI, CLS_GeneralConfigInfo.eCFDVersion.CFDI33, CLS_GeneralConfigInfo.eCFDVersion.CFDI32
+            Case CLS_GeneralConfigInfo.eCFDVersion.CFDI, CLS_GeneralConfigInfo.eCFDVersion.CFDI33, CLS_GeneralConfigInfo.eCFDVersion.CFDI32, CLS_GeneralConfigInfo.eCFDVersion.CFDI40
 
                 Dim wasCancelledInSAT As Boolean = False
                 Try
