@@ -228,6 +228,17 @@ Public Class TimbradoTests
         Assert.Equal(1D, CDec(New CLS_FoliosControlBAL().GetEntityObject().FolioConsumidos))
     End Sub
 
+    ' Stamped without being kept (SaveComprobante False): the shared transaction the stamping opened is closed, not left
+    ' open for later commands to join.
+    <Fact>
+    Public Sub Retention_StampedWithoutSaving_ClosesItsTransaction()
+        Dim cs As String = Nothing
+        Dim id = NewRetention(cs)
+        Dim bal As New CLS_RetencionesBAL With {.ConnectionString = cs}
+        Assert.NotNull(bal.CreateCfdWithLorvavexLibrary2(bal.GetRetencion20(id), False))
+        Assert.Null(DataAccess.SqlHelper.CHKConnections)
+    End Sub
+
     ' The provider answers without a stamped XML: the retention is not issued, the user sees the error and its row holds no
     ' UUID. The provider here is the test's own listener, which answers the stamping call with an empty result.
     <Fact>

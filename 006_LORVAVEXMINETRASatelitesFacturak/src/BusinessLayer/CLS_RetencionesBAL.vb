@@ -288,6 +288,8 @@ Namespace BusinessLayer
                                 foliosControlBAL.NotifyCantidadFolios(foliosControlInfo, EstuderConfigInfo)
                             End If
 
+                        Else
+                            chkconns.CloseWithCommit()
                         End If
 
                         NewComprobanteInfo = New CLS_ComprobanteInfo
@@ -295,6 +297,8 @@ Namespace BusinessLayer
 
                         Return NewComprobanteInfo
 
+                    Else
+                        chkconns.CloseWithRollBack()
                     End If
 
                 Catch ex As Exception

@@ -215,10 +215,14 @@ Namespace BusinessLayer
                             Else
                                 FoliosBal.NotifyCantidadFolios(FoliosInfo, clientConfigInfo)
                             End If
+                        Else
+                            drConn.CloseWithCommit()
                         End If
                         result = New CLS_ComprobanteInfo()
                         Exit Try
 
+                    Else
+                        drConn.CloseWithRollBack()
                     End If
                 Catch ex As Exception
                     If drConn IsNot Nothing AndAlso drConn.TransactionEbook.Connection IsNot Nothing Then
