@@ -190,6 +190,7 @@ Public Class xFEP150010
             Try
                 m_ImportCFDXMLBAL.ImportCFDs()
             Catch ex As Exception
+                Throw
             End Try
 
             Try

@@ -235,7 +235,7 @@ Public Class xFEP150010
             Try
                 m_ImportCFDXMLBAL.ImportCFDs()
             Catch ex As Exception
-
+                Throw
             End Try
 
             '...enviar acuse a proveedores
