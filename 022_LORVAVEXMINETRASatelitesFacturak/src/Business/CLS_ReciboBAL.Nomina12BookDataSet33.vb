@@ -221,9 +221,10 @@ Partial Public Class CLS_ReciboBAL
                                 NominaBookDS.Update(Transaction)
                             End If
                             ' Rows(0) is the first row added, in the builder's order:
-                            ' subcontracting rows, then deductions, then perceptions with their H,
-                            ' J and S rows, then other payments, then disabilities. The key is
-                            ' read from whichever of these kinds comes first on this receipt.
+                            ' subcontracting rows, then deductions, then perceptions with their H
+                            ' rows, then the J and S rows, then other payments, then disabilities.
+                            ' The key is read from whichever of these kinds comes first on this
+                            ' receipt.
                             Return NominaBookDS.HeaderTable.Rows(0).Item(FieldName.ClaveNomina)
                         End If
 
