@@ -162,6 +162,14 @@ Public Class ImportationTests
         Assert.Equal("UUID-S", Rows("gMaestra").Rows(0)("UUID"))
     End Sub
 
+    ''' <summary>The batch import over a stored master record ends without error.</summary>
+    <Fact>
+    Public Sub FillMissingInformation_StoredRecord_EndsWithoutError()
+        Call New CLS_gMaestraBAL().Save(New Entity.CLS_gMaestraInfo With {.uuid = "UUID-M"}, Nothing, Nothing, cs)
+
+        Call New CLS_AdditionalComponentsBAL().FillMissingInformation()
+    End Sub
+
     ''' <summary>The order number in an invoice's text is found after a keyword of several words, and after a Windows line break.</summary>
     <Fact>
     Public Sub FindOCNHByKeyWord_MultiWordKeywordOrCrLf_FindsTheOrderNumber()

@@ -77,8 +77,7 @@ Namespace Business
 
 #Region "Class Methods"
         ''' <summary>
-        ''' Walks every master record, imports the parties and products referenced by its XML, and
-        ''' then signals completion by throwing, as described below.
+        ''' Walks every master record and imports the parties and products referenced by its XML.
         ''' </summary>
         Public Sub FillMissingInformation()
             Try
@@ -107,17 +106,11 @@ Namespace Business
                             End Try
                         End If
                     Next
-                    ' Completion is reported by throwing. Once every record with XML has been
-                    ' handled, this exception carries the message "Proceso terminado.", so callers
-                    ' must catch it and compare the message to tell a finished run from a failed
-                    ' one. It is raised only when GetEntityObjects returned at least one record. A
-                    ' missing or empty collection returns normally without it.
-                    Throw New Exception("Proceso terminado.")
                 End If
             Catch ex As Exception
-                ' Every failure, including the completion message above, is rethrown as a plain
-                ' Exception that holds only the original message. Callers cannot filter by
-                ' exception type, and the inner stack trace is not kept.
+                ' Every failure is rethrown as a plain Exception that holds only the original
+                ' message. Callers cannot filter by exception type, and the inner stack trace is
+                ' not kept.
                 Throw New Exception(ex.Message)
             End Try
         End Sub

@@ -57,7 +57,6 @@ Public Class CLS_AdditionalComponentsBAL
                         End Try
                     End If
                 Next
-                Throw New Exception("Proceso terminado.")
 
             End If
 
