@@ -322,6 +322,38 @@ Public Class TimbradoTests
         Assert.Contains("No se pudo generar [CFD] en este momento", refused.Message)
     End Sub
 
+    ' A payment complement of CLS_ComplementosPagosBAL under a CFDI 3.3 configuration: the CFDI it seals (its factura.xml,
+    ' kept before the stamping stand-in, which stamps only 4.0, refuses it) carries the payment given.
+    <Fact>
+    Public Sub PaymentComplement33_OfComplementosPagos_CarriesThePaymentsGiven()
+        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+        NewPreInvoice(cs, serie)
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        Call New CLS_FoliosControlBAL().AddFolios(10)
+        Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        config.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33
+        Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
+        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        Dim payment As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "P01", .FechaFactura = Date.Today}
+        payment.ExpedidoEn.CodigoPostal = "42501"
+        payment.Receptor.Rfc = "XAXX010101000"
+        payment.Receptor.RazonSocial = "PUBLICO EN GENERAL"
+        payment.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago"})
+        Dim pago As New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
+            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .Monto = "1508.00",
+            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
+                .IdDocumento = "5FB2822E-396D-4725-8521-CDC4BDD20CCF", .Serie = "A", .Folio = "1", .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00",
+                .ImpPagado = "1508.00", .ImpSaldoInsoluto = "0.00"}}}}
+        Dim sealed = Environment.CurrentDirectory & "\factura.xml"
+        File.Delete(sealed)
+
+        Assert.ThrowsAny(Of Exception)(Function() New Business.CLS_ComplementosPagosBAL With {.ConnectionString = cs}.CreateCfdWithLorvavexLibrary2(payment, pago))
+
+        Dim pagos = XDocument.Load(sealed).Descendants().Where(Function(e) e.Name.LocalName = "Pago").Select(Function(e) CStr(e.Attribute("Monto")))
+        Assert.Equal({"1508"}, pagos)
+    End Sub
+
     ' A payment abroad to its effective beneficiary (the flag set) whose country of residence is stored as well: the retention
     ' is read with the payment's beneficiary, not as a payment to a non-beneficiary.
     <Fact>

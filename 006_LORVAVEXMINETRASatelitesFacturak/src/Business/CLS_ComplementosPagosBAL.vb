@@ -527,7 +527,7 @@ Namespace Business
                 If gGeneralConfig.CFDVersion <> gGeneralConfig.eCFDVersion.CFDI40 Then
                     comprobante = Convert2Comprobante33(OperacionInfo, oCompaniaInfo)
                     If comprobante.Complemento Is Nothing Then comprobante.Complemento = New CFDLib.Entities.Cfd33.Complemento
-                    comprobante.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "1.0"}
+                    comprobante.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "1.0", .Pagos = Pagos}
                 End If
 
                 Try

@@ -424,7 +424,7 @@ Public Class CLS_ComplementosPagosBAL
             Else
                 sourceCfd = Convert2Comprobante33(OperacionInfo, company)
                 If sourceCfd.Complemento Is Nothing Then sourceCfd.Complemento = New CFDLib.Entities.Cfd33.Complemento()
-                sourceCfd.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "1.0"}
+                sourceCfd.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "1.0", .Pagos = Pagos}
             End If
 
             'Se genera el CFD con CFDLib
