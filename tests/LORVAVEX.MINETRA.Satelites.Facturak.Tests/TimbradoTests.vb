@@ -171,6 +171,39 @@ Public Class TimbradoTests
         Assert.Equal(issued.DigitalSeal, CStr(tfd.Attribute("SelloCFD")))
     End Sub
 
+    ' A payment complement issued through CLS_ComplementosPagosBAL under the CFDI 4.0 configuration (provider Minetra, which
+    ' it stamps through Edicom's service): stamped, with its payment's related document.
+    <Fact>
+    Public Sub PaymentComplement40_OfComplementosPagos_IsStampedWithItsPayment()
+        Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
+        NewPreInvoice(cs, serie)
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        Call New CLS_FoliosControlBAL().AddFolios(10)
+        Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        config.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Minetra
+        Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
+        MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
+        Dim payment As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "CP01", .ExportacionSAT = "01", .FechaFactura = Date.Today}
+        payment.ExpedidoEn.CodigoPostal = "42501"
+        payment.Receptor.Rfc = "XAXX010101000"
+        payment.Receptor.RazonSocial = "PUBLICO EN GENERAL"
+        payment.Receptor.DomicilioFical.CodigoPostal = "42501"
+        payment.Receptor.RegimenFiscalReceptor = "616"
+        payment.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago", .ObjetoImp = "01"})
+        Dim pago As New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
+            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .TipoCambioP = "1", .Monto = "1508.00",
+            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
+                .IdDocumento = "5FB2822E-396D-4725-8521-CDC4BDD20CCF", .Serie = "A", .Folio = "1", .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00", .ImpPagado = "1508.00",
+                .ImpSaldoInsoluto = "0.00", .ObjetoImpDR = "01"}}}}
+
+        Dim issued = New Business.CLS_ComplementosPagosBAL With {.ConnectionString = cs}.CreateCfdWithLorvavexLibrary2(payment, pago)
+
+        Dim cfdi = XDocument.Parse(issued.CFDXML)
+        Assert.Equal(issued.UUID, CStr(cfdi.Descendants(XNamespace.Get("http://www.sat.gob.mx/TimbreFiscalDigital") + "TimbreFiscalDigital").Single().Attribute("UUID")))
+        Assert.Equal({"5FB2822E-396D-4725-8521-CDC4BDD20CCF"}, cfdi.Descendants().Where(Function(e) e.Name.LocalName = "DoctoRelacionado").Select(Function(e) CStr(e.Attribute("IdDocumento"))))
+    End Sub
+
     ' A retention of serie R with two withheld taxes (ISR, IVA), kept in its books as the retentions' integrator keeps it,
     ' with the provider that stamps retentions (InvoiceOne) configured and a folio purchased.
     Private Shared Function NewRetention(ByRef cs As String) As Integer

@@ -528,6 +528,11 @@ Namespace Business
                     comprobante = Convert2Comprobante33(OperacionInfo, oCompaniaInfo)
                     If comprobante.Complemento Is Nothing Then comprobante.Complemento = New CFDLib.Entities.Cfd33.Complemento
                     comprobante.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "1.0", .Pagos = Pagos}
+                Else
+                    Dim pagosBAL As New BusinessLayer.Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = ConnectionString}
+                    comprobante = pagosBAL.Convert2Comprobante40(OperacionInfo, oCompaniaInfo)
+                    If comprobante.Complemento Is Nothing Then comprobante.Complemento = New CFDLib.Entities.Cfd40.Complemento
+                    comprobante.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "2.0", .Totales = pagosBAL.CalcularTotalesImpuestos(Pagos), .Pagos = Pagos}
                 End If
 
                 Try

@@ -420,7 +420,10 @@ Public Class CLS_ComplementosPagosBAL
             Dim sourceCfd = Nothing
 
             If gGeneralConfig.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI40 Then
-
+                Dim pagosBAL As New BusinessLayer.Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = Me.ConnectionString}
+                sourceCfd = pagosBAL.Convert2Comprobante40(OperacionInfo, company)
+                If sourceCfd.Complemento Is Nothing Then sourceCfd.Complemento = New CFDLib.Entities.Cfd40.Complemento()
+                sourceCfd.Complemento.RecepcionPagos = New CFDLib.Entities.Complementos.RecepcionPagos.CLS_RecepcionPagos() With {.Version = "2.0", .Totales = pagosBAL.CalcularTotalesImpuestos(Pagos), .Pagos = Pagos}
             Else
                 sourceCfd = Convert2Comprobante33(OperacionInfo, company)
                 If sourceCfd.Complemento Is Nothing Then sourceCfd.Complemento = New CFDLib.Entities.Cfd33.Complemento()
