@@ -166,11 +166,11 @@ Partial Public Class CLS_OperacionDAO
                             _CamposElemento.Add(New CLS_FieldValues("NumeroSerie", .NumeroSerie))
 
                         End With
-                        ' Descriptions are written only when the header or the good was inserted in this call.
-                        ' For a good that already existed, its descriptions are neither updated
-                        ' nor added. Calling this again for the
+                        ' Descriptions are written when the header or the good was inserted in this call.
+                        ' For a good that already existed, only a description not yet stored under it is
+                        ' added; stored ones are not updated. Calling this again for the
                         ' same operation therefore does not duplicate descriptions.
-                        If ComplementoId <= 0 OrElse MercanciaOriginal.Count = 0 Then
+                        If ComplementoId <= 0 OrElse MercanciaOriginal.Count = 0 OrElse Not MercanciaOriginal(0).DescripcionesEspecificas.Exists(Function(d) d.Marca = oDescripcion.Marca AndAlso d.Modelo = oDescripcion.Modelo AndAlso d.SubModelo = oDescripcion.SubModelo AndAlso d.NumeroSerie = oDescripcion.NumeroSerie) Then
                             CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(BusinessLayer.Complementos.CLS_DescripcionEspecificaBAL.BookName, _CamposElemento)
                         End If
                     End If

@@ -229,7 +229,7 @@ Partial Public Class CLS_OperacionDAO
                             End With
 
 
-                            If ComplementoId > 0 AndAlso ListMerc.Count > 0 Then
+                            If ComplementoId > 0 AndAlso ListMerc.Count > 0 AndAlso ListMerc.Item(0).DescripcionesEspecificas.Exists(Function(d) d.Marca = item.Marca AndAlso d.Modelo = item.Modelo AndAlso d.SubModelo = item.SubModelo AndAlso d.NumeroSerie = item.NumeroSerie) Then
                             Else
                                 Functions.InsertinBook(CLS_DescripcionEspecificaBAL.BookName, Values, Nothing)
                             End If

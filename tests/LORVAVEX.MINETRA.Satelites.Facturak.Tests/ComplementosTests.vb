@@ -279,4 +279,29 @@ Public Class ComplementosTests
             IO.File.Delete(file)
         End Try
     End Sub
+
+    ''' <summary>A foreign-trade complement saved again for its operation with a second specific description on its stored
+    ''' good: the new description is stored beside the first, and the first is not stored twice.</summary>
+    <Fact>
+    Public Sub CceSavedAgainStoresANewDescriptionOfAStoredGood()
+        Dim cs As String = NewDatabase()
+        For Each s In {New CLS_ComercioExteriorBAL().GetBookStructure("Facturak"), New CLS_MercanciaBAL().GetBookStructure("Facturak"), New CLS_DescripcionEspecificaBAL().GetBookStructure("Facturak")}
+            Call New CLS_Book(cs).CreateBook(s)
+        Next
+        Dim good As New Satelites.Facturak.Entity.CLS_Mercancia With {.NoIdentificacion = "P1", .FraccionArancelaria = "84713001", .CantidadAduana = 1D}
+        good.DescripcionesEspecificas.Add(New Satelites.Facturak.Entity.CLS_DescripcionEspecifica With {.Marca = "ACME", .Modelo = "M1"})
+        Dim op As New CLS_OperacionInfo With {.Id = 9, .BookId = 5,
+            .CCE = New List(Of CLS_ComercioExteriorInfo) From {New CLS_ComercioExteriorInfo With {.CertificadoOrigen = 0, .Subdivision = 0}}}
+        op.CCE(0).Receptor.Domicilio = New CLS_Domicilio
+        op.CCE(0).Destinatario.Domicilio = New CLS_Domicilio
+        op.CCE(0).Mercancias.Add(good)
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        bal.SaveTo(CLS_ComercioExteriorBAL.BookName, op)
+        good.DescripcionesEspecificas.Add(New Satelites.Facturak.Entity.CLS_DescripcionEspecifica With {.Marca = "ACME", .Modelo = "M2"})
+        bal.SaveTo(CLS_ComercioExteriorBAL.BookName, op)
+
+        Dim stored = DataAccess.SqlHelper.ExecuteDatatable("select Modelo from " & New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.
+            GetHeaderTableName(CLS_DescripcionEspecificaBAL.BookName) & " where NUM_DOC > 0 order by NUM_DOC", cs)
+        Assert.Equal({"M1", "M2"}, stored.Rows.Cast(Of DataRow)().Select(Function(r) r("Modelo").ToString()).ToArray())
+    End Sub
 End Class
