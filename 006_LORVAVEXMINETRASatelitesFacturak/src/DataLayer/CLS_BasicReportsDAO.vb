@@ -76,9 +76,9 @@ Public Class CLS_BasicReportsDAO
         STR_SQL.AppendLine("-- GET CFD HEADER TABLE NAME...")
         ' Month 3 gives 'EFACT_CFDS' followed by the four-digit year and '03'.
         STR_SQL.AppendLine("SET @BOOKNAME = 'EFACT_CFDS' + @YEAR + @MONTH")
-        ' A SELECT assignment that finds no row leaves the variable unchanged. A month with no
-        ' registered table keeps the name found for the previous month, and on the first month the
-        ' variable stays NULL.
+        ' A SELECT assignment that finds no row leaves the variable unchanged, so it is set to NULL
+        ' first: a month with no registered table leaves it NULL, as on the first month.
+        STR_SQL.AppendLine("SET @INVOICETABLENAME = NULL")
         STR_SQL.AppendLine("SELECT @INVOICETABLENAME = M.TAB_ENC ")
         STR_SQL.AppendLine("FROM DBMAESTRA M")
         STR_SQL.AppendLine("LEFT OUTER JOIN DBCONF_BLOQ B ON (M.CVE_BLOQ = B.CVE_BLOQ)")
@@ -190,6 +190,7 @@ Public Class CLS_BasicReportsDAO
         STR_SQL.AppendLine("")
         STR_SQL.AppendLine("-- GET CFD HEADER TABLE NAME...")
         STR_SQL.AppendLine("SET @BOOKNAME = 'EFACT_CFDS' + @YEAR + @MONTH")
+        STR_SQL.AppendLine("SET @INVOICETABLENAME = NULL")
         STR_SQL.AppendLine("SELECT @INVOICETABLENAME = M.TAB_ENC ")
         STR_SQL.AppendLine("FROM DBMAESTRA M")
         STR_SQL.AppendLine("LEFT OUTER JOIN DBCONF_BLOQ B ON (M.CVE_BLOQ = B.CVE_BLOQ)")
@@ -375,6 +376,7 @@ Public Class CLS_BasicReportsDAO
         STR_SQL.AppendLine("")
         STR_SQL.AppendLine("-- GET CFD HEADER TABLE NAME...")
         STR_SQL.AppendLine("SET @BOOKNAME = 'EFACT_CFDS' + @YEAR + @MONTH")
+        STR_SQL.AppendLine("SET @INVOICETABLENAME = NULL")
         STR_SQL.AppendLine("SELECT @INVOICETABLENAME = M.TAB_ENC ")
         STR_SQL.AppendLine("FROM DBMAESTRA M")
         STR_SQL.AppendLine("LEFT OUTER JOIN DBCONF_BLOQ B ON (M.CVE_BLOQ = B.CVE_BLOQ)")

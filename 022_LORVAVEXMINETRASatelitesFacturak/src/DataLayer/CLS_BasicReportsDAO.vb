@@ -89,7 +89,9 @@ Namespace DataLayer
 			' 'EFACT_CFDS200803'.
 			strScript.AppendLine("SET @BOOKNAME = 'EFACT_CFDS' + @YEAR + @MONTH")
 			' If no block matches, SELECT assignment leaves @INVOICETABLENAME holding its previous
-			' value.
+			' value, so it is set to NULL first: a month without a table then makes @SQL NULL, which
+			' SP_EXECUTESQL runs as nothing.
+			strScript.AppendLine("SET @INVOICETABLENAME = NULL")
 			strScript.AppendLine("SELECT @INVOICETABLENAME = M.TAB_ENC ")
 			strScript.AppendLine("FROM DBMAESTRA M")
 			strScript.AppendLine("LEFT OUTER JOIN DBCONF_BLOQ B ON (M.CVE_BLOQ = B.CVE_BLOQ)")
@@ -199,6 +201,7 @@ Namespace DataLayer
 			strScript.AppendLine("")
 			strScript.AppendLine("-- GET CFD HEADER TABLE NAME...")
 			strScript.AppendLine("SET @BOOKNAME = 'EFACT_CFDS' + @YEAR + @MONTH")
+			strScript.AppendLine("SET @INVOICETABLENAME = NULL")
 			strScript.AppendLine("SELECT @INVOICETABLENAME = M.TAB_ENC ")
 			strScript.AppendLine("FROM DBMAESTRA M")
 			strScript.AppendLine("LEFT OUTER JOIN DBCONF_BLOQ B ON (M.CVE_BLOQ = B.CVE_BLOQ)")
@@ -391,6 +394,7 @@ Namespace DataLayer
 			strScript.AppendLine("")
 			strScript.AppendLine("-- GET CFD HEADER TABLE NAME...")
 			strScript.AppendLine("SET @BOOKNAME = 'EFACT_CFDS' + @YEAR + @MONTH")
+			strScript.AppendLine("SET @INVOICETABLENAME = NULL")
 			strScript.AppendLine("SELECT @INVOICETABLENAME = M.TAB_ENC ")
 			strScript.AppendLine("FROM DBMAESTRA M")
 			strScript.AppendLine("LEFT OUTER JOIN DBCONF_BLOQ B ON (M.CVE_BLOQ = B.CVE_BLOQ)")
