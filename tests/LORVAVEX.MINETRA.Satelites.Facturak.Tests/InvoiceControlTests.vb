@@ -39,6 +39,19 @@ Public Class InvoiceControlTests
         Assert.True(Convert.ToBoolean(rows.Rows(0)("IsProcessed")))
     End Sub
 
+    ''' <summary>A received invoice's row added to the import table and saved without reloading (UpdateOnly) takes its new key.</summary>
+    <Fact>
+    Public Sub ImportTable_RowSavedWithUpdateOnly_TakesItsKey()
+        NewFacturakDatabase()
+        Dim import As New CLS_ImportCFDBAL(CLS_ComprobanteInfo.eCFDDirection.FacturasRecibidas, IO.Path.GetTempPath(), eImportStatusCFD.Pendientes)
+        Dim row = import.ImportCFDXMLTable.NewRow()
+        row("CFDFileName") = "a.xml" : row("FileName") = "a.xml"
+        import.ImportCFDXMLTable.Rows.Add(row)
+
+        Assert.Equal(1, import.UpdateOnly())
+        Assert.False(IsDBNull(row("NUM_DOC")))
+    End Sub
+
     ''' <summary>
     ''' The generic SQL interface finds a related invoice that is stored (dbENC194, by UUID with a document number).
     ''' </summary>

@@ -338,6 +338,7 @@ Namespace DataLayer.Interfaces
                 Dim CFDIdPar As New SqlClient.SqlParameter("@Identity", SqlDbType.Int, 0, "NUM_DOC")
                 CFDIdPar.Direction = ParameterDirection.Output
                 Me.daImportCFDXML.InsertCommand.Parameters.Add(CFDIdPar)
+                Me.daImportCFDXML.InsertCommand.UpdatedRowSource = UpdateRowSource.OutputParameters
 
                 ' The builder can only generate update and delete commands if "select *" returns
                 ' the table's primary key. Both commands match rows on their original values.
@@ -403,6 +404,7 @@ Namespace DataLayer.Interfaces
                 Dim CFDIdPar As New SqlClient.SqlParameter("@Identity", SqlDbType.Int, 0, "NUM_DOC")
                 CFDIdPar.Direction = ParameterDirection.Output
                 Me.daImportCFDXML.InsertCommand.Parameters.Add(CFDIdPar)
+                Me.daImportCFDXML.InsertCommand.UpdatedRowSource = UpdateRowSource.OutputParameters
 
                 Me.daImportCFDXML.DeleteCommand = Me.sqlCMDB.GetDeleteCommand(True)
                 Me.daImportCFDXML.UpdateCommand = Me.sqlCMDB.GetUpdateCommand(True)
