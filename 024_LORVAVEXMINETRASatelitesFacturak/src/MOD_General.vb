@@ -2114,6 +2114,7 @@ Module MOD_General
                                         Using FBook As New WinForms.eBook.xEBC110014
                                             FBook.BookId = Form.OperationBook
                                             FBook.OnlyOneDocument = True
+                                            FBook.DocumentNumber = FormP.OperationId
                                             Return FBook.ShowDialog
                                         End Using
                                     End If

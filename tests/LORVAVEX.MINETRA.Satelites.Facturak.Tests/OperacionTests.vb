@@ -294,4 +294,48 @@ Public Class OperacionTests
         Assert.Equal("XEXX010101000", rows(0)("Rfc"))
         Assert.True(saveEnabled)
     End Sub
+
+    ''' <summary>The expenses import (PerformOpenLantaRelImportForm): series G chosen, an expenses file imported, and the book
+    ''' editor opens the pre-invoice it created.</summary>
+    <Fact>
+    Public Sub ExpensesImport_OpensTheCreatedPreInvoice()
+        Dim cs As String = Server & NewFacturakDatabase()
+        NewSerie(cs, "G")
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+        IO.File.WriteAllText(file, "Hotel".PadRight(49) & "100.00")
+        Dim created = -1, opened = -1
+        Dim drive As EventHandler = Sub(s, e)
+                                        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                            If Not f.Visible OrElse f.DialogResult <> DialogResult.None Then Continue For
+                                            Select Case f.GetType().Name
+                                                Case "FC210010"
+                                                    Dim series = ComprobanteEmitidoTests.Member(Of ComboBox)(f, "cboSerie")
+                                                    ' Under Xvfb no window manager activates the dialog, which loads its lists when activated.
+                                                    If series.DataSource Is Nothing Then GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {EventArgs.Empty})
+                                                    ComprobanteEmitidoTests.Member(Of ComboBox)(f, "cboOperationType").SelectedValue = CInt(CType(series.DataSource, DataTable).Select("Series = 'G'")(0)("operationtype"))
+                                                    series.SelectedIndex = series.FindStringExact("G")
+                                                    ComprobanteEmitidoTests.Member(Of DevExpress.XtraEditors.SimpleButton)(f, "btnContinue").PerformClick()
+                                                Case "xFEC130110"
+                                                    ComprobanteEmitidoTests.Member(Of DevExpress.XtraEditors.ButtonEdit)(f, "ExpensesFileButtonEdit").Text = file
+                                                    ComprobanteEmitidoTests.Member(Of DevExpress.XtraEditors.SpinEdit)(f, "UtilityFactorSpinEdit").EditValue = 0.1D
+                                                    ComprobanteEmitidoTests.Member(Of DevExpress.XtraEditors.SimpleButton)(f, "ImportSimpleButton").PerformClick()
+                                                    created = ComprobanteEmitidoTests.Member(Of Integer)(f, "OperationId")
+                                                Case "xEBC110014"
+                                                    opened = ComprobanteEmitidoTests.Member(Of Integer)(f, "DocumentNumber")
+                                                    f.Close()
+                                                Case Else
+                                                    f.Close()
+                                            End Select
+                                        Next
+                                    End Sub
+        AddHandler Application.Idle, drive
+        Try
+            Type.GetType("LORVAVEX.MINETRA.Satelites.Facturak.MOD_General, Facturak").GetMethod("PerformOpenLantaRelImportForm").Invoke(Nothing, {Nothing})
+        Finally
+            RemoveHandler Application.Idle, drive
+        End Try
+
+        Assert.True(created > 0)
+        Assert.Equal(created, opened)
+    End Sub
 End Class
