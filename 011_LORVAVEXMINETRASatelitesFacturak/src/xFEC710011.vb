@@ -89,8 +89,12 @@ Public Class xFEC710011
     End Sub
 
     Private Sub bbtnGuardar_ItemClick(sender As Object, e As ItemClickEventArgs) Handles SaveBarButtonItem.ItemClick, bbtnGuardar.ItemClick
-        ' This closes the form. Layouts are saved through the designer's save event in
-        ' SaveReportClicked.
+        ' Saves the rows added or changed in the grid, then closes the form. Layouts are saved
+        ' through the designer's save event in SaveReportClicked.
+        GridView1.UpdateCurrentRow()
+        For Each row As DataRow In CType(GridControl1.DataSource, DataView).Table.Select("", "", DataViewRowState.Added Or DataViewRowState.ModifiedCurrent)
+            Call New CLS_PrintTemplateBAL().Save(New CLS_PrintTemplateInfo With {.Id = If(IsDBNull(row("NUM_DOC")), 0, CInt(row("NUM_DOC"))), .Descripcion = row("TemplateName").ToString, .ReportType = row("ReportType").ToString, .ReportName = row("ReportName").ToString, .Report = row("Report").ToString})
+        Next
         Me.Dispose(True)
     End Sub
 

@@ -81,7 +81,12 @@ Public Class xFEC710011
     End Sub
 
     Private Sub bbtnGuardar_ItemClick(ByVal sender As System.Object, ByVal e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnGuardar.ItemClick, SaveBarButtonItem.ItemClick
-        ' Closes the form. Layouts are saved from the designer's own save event, not from here.
+        ' Saves the rows added or changed in the grid, then closes the form. Layouts are saved from
+        ' the designer's own save event.
+        GridView1.UpdateCurrentRow()
+        For Each row As DataRow In CType(GridControl1.DataSource, DataView).Table.Select("", "", DataViewRowState.Added Or DataViewRowState.ModifiedCurrent)
+            Call New CLS_PrintTemplateBAL().Save(New CLS_PrintTemplateInfo With {.Id = If(IsDBNull(row("NUM_DOC")), 0, CInt(row("NUM_DOC"))), .Descripcion = row("TemplateName").ToString, .ReportType = row("ReportType").ToString, .ReportName = row("ReportName").ToString, .Report = row("Report").ToString})
+        Next
         Dispose(True)
     End Sub
 #End Region

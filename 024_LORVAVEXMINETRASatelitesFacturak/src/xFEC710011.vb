@@ -90,6 +90,11 @@ Public Class xFEC710011
 #Region "Save"
 
   Private Sub bbtnGuardar_ItemClick(sender As System.Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbtnGuardar.ItemClick
+    ' Saves the rows added or changed in the grid, then closes the form.
+    Me.GridView1.UpdateCurrentRow()
+    For Each row As DataRow In CType(Me.GridControl1.DataSource, DataView).Table.Select("", "", DataViewRowState.Added Or DataViewRowState.ModifiedCurrent)
+      Call New CFDLib.CLS_PrintTemplateBAL().Save(New CFDLib.CLS_PrintTemplateInfo With {.Id = If(IsDBNull(row("NUM_DOC")), 0, CInt(row("NUM_DOC"))), .Descripcion = row("TemplateName").ToString(), .ReportType = row("ReportType").ToString(), .ReportName = row("ReportName").ToString(), .Report = row("Report").ToString()})
+    Next
     Me.Dispose(True)
   End Sub
 

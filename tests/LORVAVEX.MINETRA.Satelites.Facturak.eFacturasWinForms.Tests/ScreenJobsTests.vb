@@ -697,4 +697,18 @@ Public Class ScreenJobsTests
             Assert.Equal(10D, Convert.ToDecimal(view.GetRowCellValue(0, Control(Of DevExpress.XtraGrid.Columns.GridColumn)(screen, "GridColumnDescuento"))))
         End Using
     End Sub
+    ' xFEC710011 (print templates): a template added in the grid is kept when Guardar is clicked.
+    <Fact>
+    Public Sub PrintTemplates_SaveKeepsTheAddedTemplate()
+        NewFacturakDatabase()
+        Using screen As New xFEC710011()
+            screen.Show()
+            Dim view = Control(Of DevExpress.XtraGrid.Views.Grid.GridView)(screen, "GridView1")
+            Control(Of BarButtonItem)(screen, "NewBarButtonItem").PerformClick()
+            Dim row = CType(view.GetRow(view.FocusedRowHandle), DataRowView)
+            row("TemplateName") = "Plantilla1" : row("ReportType") = "Rptx"
+            Control(Of BarButtonItem)(screen, "SaveBarButtonItem").PerformClick()
+        End Using
+        Assert.NotNull(New CLS_PrintTemplateBAL().FindBy(New CLS_PrintTemplateInfo With {.Descripcion = "Plantilla1"}))
+    End Sub
 End Class
