@@ -134,37 +134,46 @@ Public Class TimbradoTests
         Assert.Null(New CLS_ComprobanteBAL With {.ConnectionString = cs}.GetComprobante("A", op.Id, 12))
     End Sub
 
+    ' Serie P of payments, in a book of its own (the series screen's answer to its template question).
+    Private Shared Sub NewPaymentSerie(cs As String)
+        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
+            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+    End Sub
+
+    ' A payment to the general public, with its one concept.
+    Private Shared Function NewPayment() As CLS_OperacionInfo
+        Dim p As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "CP01", .ExportacionSAT = "01", .FechaFactura = Date.Today}
+        p.ExpedidoEn.CodigoPostal = "42501"
+        p.Receptor.Rfc = "XAXX010101000"
+        p.Receptor.RazonSocial = "PUBLICO EN GENERAL"
+        p.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago", .ObjetoImp = "01"})
+        Return p
+    End Function
+
+    ' One transfer of 1508.00 that pays the invoice (serie A) given in full.
+    Private Shared Function NewPago(uuid As String, folio As String) As List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago)
+        Return New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
+            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .TipoCambioP = "1", .Monto = "1508.00",
+            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
+                .IdDocumento = uuid, .Serie = "A", .Folio = folio, .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00", .ImpPagado = "1508.00",
+                .ImpSaldoInsoluto = "0.00", .ObjetoImpDR = "01"}}}}
+    End Function
+
     ' The payment complement of the stamped invoice (serie P): refused while the folios are used up, stamped after another
     ' purchase (its voucher holds the UUID, its TFD the voucher's seal).
     <Fact>
     Public Sub PaymentComplement_IsRefusedWithoutFoliosAndStampedAfterAPurchase()
         Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
         Dim op = NewPreInvoice(cs, serie)
-        ' Serie P of payments, in a book of its own (the series screen's answer to its template question).
-        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
-            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        NewPaymentSerie(cs)
         Call New CLS_FoliosControlBAL().AddFolios(1)
         Dim invoice = New CLS_OperacionBAL With {.ConnectionString = cs}.CreateCfdWithLorvavexLibrary2(New CLS_OperacionBAL With {.ConnectionString = cs}.GetOperacion(serie, op.Id))
         Dim pagos As New BusinessLayer.Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = cs}
-        Dim payment = Function()
-                          Dim p As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "CP01", .ExportacionSAT = "01", .FechaFactura = Date.Today}
-                          p.ExpedidoEn.CodigoPostal = "42501"
-                          p.Receptor.Rfc = "XAXX010101000"
-                          p.Receptor.RazonSocial = "PUBLICO EN GENERAL"
-                          p.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago", .ObjetoImp = "01"})
-                          Return p
-                      End Function
-        Dim pago = Function() New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
-            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .TipoCambioP = "1", .Monto = "1508.00",
-            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
-                .IdDocumento = invoice.UUID, .Serie = "A", .Folio = invoice.FolioNumber, .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00", .ImpPagado = "1508.00",
-                .ImpSaldoInsoluto = "0.00", .ObjetoImpDR = "01"}}}}
-
-        Dim refused = Assert.ThrowsAny(Of Exception)(Function() pagos.CreateCfdWithLorvavexLibrary2(payment(), pago()))
+        Dim refused = Assert.ThrowsAny(Of Exception)(Function() pagos.CreateCfdWithLorvavexLibrary2(NewPayment(), NewPago(invoice.UUID, invoice.FolioNumber)))
         Assert.Contains("No hay folios disponibles. Favor de verificar", refused.Message)
 
         Call New CLS_FoliosControlBAL().AddFolios(10)
-        Dim issued = pagos.CreateCfdWithLorvavexLibrary2(payment(), pago())
+        Dim issued = pagos.CreateCfdWithLorvavexLibrary2(NewPayment(), NewPago(invoice.UUID, invoice.FolioNumber))
         Assert.Matches("^[0-9A-F]{8}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{4}-[0-9A-F]{12}$", issued.UUID)
         Dim tfd = XDocument.Parse(issued.CFDXML).Descendants(XNamespace.Get("http://www.sat.gob.mx/TimbreFiscalDigital") + "TimbreFiscalDigital").Single()
         Assert.Equal(issued.UUID, CStr(tfd.Attribute("UUID")))
@@ -177,25 +186,16 @@ Public Class TimbradoTests
     Public Sub PaymentComplement40_OfComplementosPagos_IsStampedWithItsPayment()
         Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
         NewPreInvoice(cs, serie)
-        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
-            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        NewPaymentSerie(cs)
         Call New CLS_FoliosControlBAL().AddFolios(10)
         Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
         config.PSECFDI = CLS_GeneralConfigInfo.ePSECFDI.Minetra
         Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
         MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-        Dim payment As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "CP01", .ExportacionSAT = "01", .FechaFactura = Date.Today}
-        payment.ExpedidoEn.CodigoPostal = "42501"
-        payment.Receptor.Rfc = "XAXX010101000"
-        payment.Receptor.RazonSocial = "PUBLICO EN GENERAL"
+        Dim payment = NewPayment()
         payment.Receptor.DomicilioFical.CodigoPostal = "42501"
         payment.Receptor.RegimenFiscalReceptor = "616"
-        payment.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago", .ObjetoImp = "01"})
-        Dim pago As New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
-            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .TipoCambioP = "1", .Monto = "1508.00",
-            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
-                .IdDocumento = "5FB2822E-396D-4725-8521-CDC4BDD20CCF", .Serie = "A", .Folio = "1", .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00", .ImpPagado = "1508.00",
-                .ImpSaldoInsoluto = "0.00", .ObjetoImpDR = "01"}}}}
+        Dim pago = NewPago("5FB2822E-396D-4725-8521-CDC4BDD20CCF", "1")
 
         Dim issued = New Business.CLS_ComplementosPagosBAL With {.ConnectionString = cs}.CreateCfdWithLorvavexLibrary2(payment, pago)
 
@@ -332,23 +332,15 @@ Public Class TimbradoTests
     Public Sub PaymentComplement_UnderAnotherCfdVersion_IsRefusedWithItsMessage()
         Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
         NewPreInvoice(cs, serie)
-        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
-            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        NewPaymentSerie(cs)
         Call New CLS_FoliosControlBAL().AddFolios(10)
         Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
         config.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI32
         Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
         MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-        Dim payment As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "P01", .FechaFactura = Date.Today}
-        payment.ExpedidoEn.CodigoPostal = "42501"
-        payment.Receptor.Rfc = "XAXX010101000"
-        payment.Receptor.RazonSocial = "PUBLICO EN GENERAL"
-        payment.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago"})
-        Dim pago As New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
-            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .Monto = "1508.00",
-            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
-                .IdDocumento = "5FB2822E-396D-4725-8521-CDC4BDD20CCF", .Serie = "A", .Folio = "1", .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00",
-                .ImpPagado = "1508.00", .ImpSaldoInsoluto = "0.00"}}}}
+        Dim payment = NewPayment()
+        payment.UsoCFDI = "P01"
+        Dim pago = NewPago("5FB2822E-396D-4725-8521-CDC4BDD20CCF", "1")
 
         Dim refused = Assert.ThrowsAny(Of Exception)(Function() New BusinessLayer.Complementos.CLS_RecepcionPagosBAL With {.ConnectionString = cs}.CreateCfdWithLorvavexLibrary2(payment, pago))
 
@@ -361,23 +353,15 @@ Public Class TimbradoTests
     Public Sub PaymentComplement33_OfComplementosPagos_CarriesThePaymentsGiven()
         Dim cs As String = Nothing, serie As CLS_SerieInfo = Nothing
         NewPreInvoice(cs, serie)
-        Call New CLS_SerieBAL With {.ConnectionString = cs}.Save(New CLS_SerieInfo With {.Serie = "P", .Rfc = Rfc, .OperationType = TypeCFD.Pago, .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .TimbraFactura = "1",
-            .Folios = New List(Of CLS_FoliosInfo) From {New CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, CreateNewBook:=True)
+        NewPaymentSerie(cs)
         Call New CLS_FoliosControlBAL().AddFolios(10)
         Dim config = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
         config.CFDVersion = CLS_GeneralConfigInfo.eCFDVersion.CFDI33
         Call New DataLayer.CLS_GeneralConfigDAO().Update(config)
         MOD_General.gGeneralConfig = New CLS_GeneralConfigBAL().LoadGeneralConfiguracion()
-        Dim payment As New CLS_OperacionInfo With {.FolioSerie = "P", .Moneda = "XXX", .UsoCFDI = "P01", .FechaFactura = Date.Today}
-        payment.ExpedidoEn.CodigoPostal = "42501"
-        payment.Receptor.Rfc = "XAXX010101000"
-        payment.Receptor.RazonSocial = "PUBLICO EN GENERAL"
-        payment.Detalle.Add(New CLS_OperacionDetalleInfo With {.ClaveProdServ = "84111506", .Cantidad = 1D, .ClaveUnidad = "ACT", .Descripcion = "Pago"})
-        Dim pago As New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_Pago With {
-            .FechaPago = Date.Now.ToString("yyyy-MM-ddTHH:mm:ss"), .FormaDePagoP = "03", .MonedaP = "MXN", .Monto = "1508.00",
-            .Documentos = New List(Of CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado) From {New CFDLib.Entities.Complementos.RecepcionPagos.CLS_DoctoRelacionado With {
-                .IdDocumento = "5FB2822E-396D-4725-8521-CDC4BDD20CCF", .Serie = "A", .Folio = "1", .MonedaDR = "MXN", .NumParcialidad = "1", .ImpSaldoAnt = "1508.00",
-                .ImpPagado = "1508.00", .ImpSaldoInsoluto = "0.00"}}}}
+        Dim payment = NewPayment()
+        payment.UsoCFDI = "P01"
+        Dim pago = NewPago("5FB2822E-396D-4725-8521-CDC4BDD20CCF", "1")
         Dim sealed = Environment.CurrentDirectory & "\factura.xml"
         File.Delete(sealed)
 
