@@ -439,9 +439,8 @@ Public Class CLS_SucursalDAO
             filter.FilterDescription = "Solo Sucursales Para Usuario: " & User & " Book: " & TemplateId.ToString
             filters = CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_TemplateFilters.FindBy(filter)
             If Not filters Is Nothing AndAlso filters.Count > 0 Then
-                For iTemp As Integer = 0 To filters.Count - 1
-                    filters(iTemp).FilterCollection.RemoveAt(iTemp)
-                Next
+                ' The user's saved filter keeps its id, so Save below replaces it.
+                filter.FilterId = filters(0).FilterId
             End If
 
             ' An empty list leaves the selection text empty and adds no detail rows.

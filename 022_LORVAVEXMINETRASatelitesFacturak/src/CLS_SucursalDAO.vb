@@ -378,7 +378,7 @@ Public Class CLS_SucursalDAO
 
     ''' <summary>
     ''' Builds a lookup restricted to one user. Every earlier lookup with this user's description is
-    ''' deleted first, so each call leaves exactly one, with a new id and a new filter.
+    ''' deleted first, so each call leaves exactly one, with a new id and the user's filter saved again.
     ''' </summary>
     Public Function GetSucursalByUserHelp(ByVal User As String, ByVal SucursalesList As List(Of String)) As Integer
         Try
@@ -410,8 +410,8 @@ Public Class CLS_SucursalDAO
                     .Header2 = "Municipio"
                     .Header3 = "Estado"
                     .TableName = tmpMaestra.GetHeaderTableName(m_BookNamePrefix)
-                    ' GetFilterByUser saves a filter on every call, so each rebuilt lookup points
-                    ' at a newly saved filter.
+                    ' GetFilterByUser saves the user's filter again on every call, so each rebuilt
+                    ' lookup points at that filter with the current branch names.
                     .FilterId = GetFilterByUser(User, SucursalesList)
                 End With
                 Return tmpHelp.Insert(fHelp)
@@ -438,10 +438,8 @@ Public Class CLS_SucursalDAO
             Dim tmpList As List(Of CLS_TemplateFilters) = CLS_TemplateFilters.FindBy(tmpFilter)
 
             If Not tmpList Is Nothing AndAlso tmpList.Count > 0 Then
-                For i As Integer = 0 To tmpList.Count - 1
-                    Dim tmpITEM As CLS_TemplateFilters = tmpList(i)
-                    tmpITEM.FilterCollection.RemoveAt(i)
-                Next
+                ' The user's saved filter keeps its id, so Save below replaces it.
+                tmpFilter.FilterId = tmpList(0).FilterId
             End If
 
             Dim tmpSelection As String = ""

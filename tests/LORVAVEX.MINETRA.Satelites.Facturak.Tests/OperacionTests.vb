@@ -173,6 +173,17 @@ Public Class OperacionTests
         Assert.Equal({"Matriz"}, bal.GetSucursales().Select(Function(b) b.Nombre))
     End Sub
 
+    ''' <summary>A user's branch filter saved again with other branches: the user keeps one filter, of the same id.</summary>
+    <Fact>
+    Public Sub UsersBranchFilterSavedAgainReplacesTheFirst()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim dao As New CLS_SucursalDAO With {.ConnectionString = cs}
+        Dim first As Integer = dao.GetFilterByUser("ana", New List(Of String) From {"Centro", "Norte"})
+
+        Assert.Equal(first, dao.GetFilterByUser("ana", New List(Of String) From {"Sur"}))
+        Assert.Equal(1, CInt(DataAccess.SqlHelper.ExecuteScalar("select count(*) from dbTEMPLATE_FILTERS where DESCRIPCION like 'Solo Sucursales%'", cs)))
+    End Sub
+
     ''' <summary>CheckFields of the operations book gives back the book's template, not 0.</summary>
     <Fact>
     Public Sub CheckFieldsReturnsTheOperationsTemplate()
