@@ -234,6 +234,28 @@ Public Class ComplementosTests
         Assert.Equal("300", pago("ComprobanteBookId").ToString())
     End Sub
 
+    ''' <summary>The receipts of invoice UUID-FACTURA-7 looked up in another database (Zalrevik's call): the receipt its payment points
+    ''' at (invoice 7 of book 300) is read from that database, not from the object's own.</summary>
+    <Fact>
+    Public Sub ReceiptOfAPaymentInAnotherDatabaseIsReadThere()
+        Dim own As String = NewDatabase()
+        Dim other As String = NewDatabase()
+        Dim bal As New Satelites.Facturak.Business.CLS_ComplementosPagosBAL
+        For Each s In {bal.GetBookStructure2("Facturak"), bal.GetBookStructure3("Facturak")}
+            Call New CLS_Book(other).CreateBook(s)
+        Next
+        Dim op As New CLS_OperacionInfo With {.CfdId = 7, .CfdBookId = 300, .FormaPago = "03", .MetodoPago = "PUE", .Moneda = "MXN", .TotalImporte = 116D,
+            .FechaFactura = Date.Today, .UUID = "UUID-FACTURA-7"}
+        bal.InsPagoInmediato(op)
+        For Each db In {own, other}
+            DataAccess.SqlHelper.ExecuteNonQuery("create table dbENC300 (num_doc int, UUID varchar(40)); insert into dbENC300 values (7, '" & If(db = other, "UUID-RECIBO-7", "UUID-OTRO") & "')", db)
+        Next
+
+        Dim dt As DataTable = New Satelites.Facturak.Data.CLS_ComplementosPagosDAL With {.ConnectionString = own}.GetComprobantesByUUID("UUID-FACTURA-7", other)
+
+        Assert.Equal("UUID-RECIBO-7", Assert.Single(dt.Rows.Cast(Of DataRow)())("PUUID"))
+    End Sub
+
     ''' <summary>A 4.0 payment of an invoice whose related document carries a transferred VAT of 16.00: the CFDI's related document is
     ''' taxable (02) and carries that VAT.</summary>
     <Fact>

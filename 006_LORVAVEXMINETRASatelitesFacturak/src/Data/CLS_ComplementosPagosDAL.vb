@@ -269,10 +269,9 @@ Public Class CLS_ComplementosPagosDAL
                             ' UUID from dbENC12 where num_doc =345". UpdatePagoGen stores both
                             ' values as text.
                             _sql = "select UUID from dbENC" + row("ComprobanteBookId") + " where num_doc =" + row("ComprobanteId")
-                            ' This lookup runs on this object's ConnectionString through
-                            ' ExecuteDatatable, not on base, even when connectionStringZalrevik
-                            ' was given.
-                            _dtUUIDPago = ExecuteDatatable(_sql, Nothing, Nothing)
+                            ' This lookup runs on base, so on connectionStringZalrevik when
+                            ' it was given, like the payment query above.
+                            _dtUUIDPago = base.ExecuteDatatable(_sql, Nothing, Nothing)
                             If Not _dtUUIDPago Is Nothing AndAlso _dtUUIDPago.Rows.Count > 0 Then
                                 Dim _rowNew As DataRow = _dt2.NewRow
                                 _rowNew("UUID") = UUID

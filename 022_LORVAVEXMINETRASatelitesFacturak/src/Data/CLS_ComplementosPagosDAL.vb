@@ -330,8 +330,8 @@ Public Class CLS_ComplementosPagosDAL
             baseDAL.ConnectionString = ConnectionString
 
             ' A second connection string that is non-empty and different from ConnectionString
-            ' replaces both the table-name lookup and the payment query. When it is empty or equal
-            ' to ConnectionString, everything runs on ConnectionString.
+            ' replaces the table-name lookup, the payment query and the receipt lookup. When it is
+            ' empty or equal to ConnectionString, everything runs on ConnectionString.
             If connectionStringZalrevik <> "" And ConnectionString <> connectionStringZalrevik Then
                 libDal = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
                 libDal.ConnectionString = connectionStringZalrevik
@@ -366,11 +366,10 @@ Public Class CLS_ComplementosPagosDAL
                                 Dim DT2 As New DataTable
                                 ' Receipt tables are named dbENC followed by the book id. For
                                 ' example, ComprobanteBookId 12 and ComprobanteId 345 query
-                                ' dbENC12 for num_doc = 345. This call goes through this
-                                ' instance's ExecuteDatatable, not through baseDAL, so it does not
-                                ' switch to connectionStringZalrevik.
+                                ' dbENC12 for num_doc = 345. This call goes through baseDAL, so it
+                                ' runs on connectionStringZalrevik when that was given.
                                 strWhere = "select UUID from dbENC" + row("ComprobanteBookId") + " where num_doc =" + row("ComprobanteId")
-                                DT2 = ExecuteDatatable(strWhere, Nothing, Nothing)
+                                DT2 = baseDAL.ExecuteDatatable(strWhere, Nothing, Nothing)
                                 ' A linked payment whose receipt row is not found adds no row at
                                 ' all. This differs from the unlinked case, which adds a row with
                                 ' an empty PUUID.
