@@ -224,6 +224,25 @@ Public Class OperacionTests
         End Using
     End Sub
 
+    ''' <summary>A catalogue saved again (CLS_CFDIMaster.SaveCatalogo) with a row that cannot be copied into its book (a column
+    ''' the book lacks) fails and leaves the book the rows it held.</summary>
+    <Fact>
+    Public Sub SaveCatalogo_OfARowThatCannotBeCopied_KeepsTheBooksRows()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim header As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.GetHeaderTableName("MotivoCancelacion")
+        Dim count = Function() CInt(DataAccess.SqlHelper.ExecuteScalar("select count(*) from " & header, cs))
+        Dim master As New Business.CLS_CFDIMaster()
+        Dim tb As New DataTable()
+        tb.Columns.Add("Clave") : tb.Columns.Add("Descripcion")
+        tb.Rows.Add("01", "Comprobante emitido con errores con relación")
+        master.SaveCatalogo("MotivoCancelacion", tb)
+        tb.Columns.Add("SinColumna")
+
+        Assert.ThrowsAny(Of Exception)(Function() master.SaveCatalogo("MotivoCancelacion", tb))
+
+        Assert.Equal(1, count())
+    End Sub
+
     ''' <summary>The retentions' nationality catalogue in a book whose header table has a name of its own, as the framework names
     ''' them: its default rows are made and read back.</summary>
     <Fact>

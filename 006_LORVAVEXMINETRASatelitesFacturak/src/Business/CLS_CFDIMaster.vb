@@ -539,6 +539,7 @@ Public Class CLS_CFDIMaster
     ''' before its own columns are copied in.
     ''' </summary>
     Public Function SaveCatalogo(BookName As String, tb As DataTable) As Integer
+        Dim mConnection As New SqlConnection(Procnasa.GLOBAL.CONFIG.SystemConnectionString)
         Try
             Dim mHeaderTableName As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString}.GetHeaderTableName(BookName)
             Dim mSql As String = String.Format("select * from {0} where num_doc >= 0", mHeaderTableName)
@@ -549,9 +550,11 @@ Public Class CLS_CFDIMaster
 
             ' The catalog is replaced as a whole, not merged. All existing rows go before the
             ' load, and any identity column restarts at its seed.
-            TruncateLista(BookName)
+            mConnection.Open()
+            Dim mTransaction As SqlTransaction = mConnection.BeginTransaction()
+            TruncateLista(BookName, mTransaction)
 
-            Dim mDataAdapter As SqlDataAdapter = New SqlDataAdapter(mSql, Procnasa.GLOBAL.CONFIG.SystemConnectionString)
+            Dim mDataAdapter As SqlDataAdapter = New SqlDataAdapter(New SqlCommand(mSql, mConnection, mTransaction))
             Using mCommand As SqlCommandBuilder = New SqlCommandBuilder(mDataAdapter)
 
                 mCommand.QuotePrefix = "["
@@ -583,9 +586,10 @@ Public Class CLS_CFDIMaster
                 Next
 
                 ' The order matters. UpdateBulk numbers the rows and moves the folio, so it must
-                ' run after the insert has committed.
-                BulkIns(BookName, mSearch)
-                UpdateBulk(BookName)
+                ' run after the insert, in the same transaction.
+                BulkIns(BookName, mSearch, mTransaction)
+                UpdateBulk(BookName, mTransaction)
+                mTransaction.Commit()
             End Using
 
             Return 1
@@ -593,6 +597,10 @@ Public Class CLS_CFDIMaster
             Dim mMessage As String = String.Format("Catalogos.Save {0}: {1}", BookName, ex.Message)
             Console.WriteLine(mMessage)
             Throw New Exception(mMessage)
+        Finally
+            ' Closing the connection rolls back a transaction that was not committed, so a
+            ' failed save leaves the catalog's old rows in place.
+            mConnection.Dispose()
         End Try
     End Function
 
@@ -600,23 +608,18 @@ Public Class CLS_CFDIMaster
     ''' This deletes every row of the book's header table. The book name is resolved to its table
     ''' name, which is placed directly into the statement.
     ''' </summary>
-    Public Sub TruncateLista(BookName As String)
+    Public Sub TruncateLista(BookName As String, mTransaction As SqlTransaction)
         Dim mm As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString}.GetHeaderTableName(BookName)
-        Using sb As New SqlConnection
-            sb.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString
-            sb.Open()
-            Dim sm As New SqlCommand("Truncate table " + mm, sb)
-            sm.ExecuteNonQuery()
-            sb.Close()
-        End Using
+        Dim sm As New SqlCommand("Truncate table " + mm, mTransaction.Connection, mTransaction)
+        sm.ExecuteNonQuery()
     End Sub
 
     ''' <summary>
     ''' This writes every row of dt into the book's header table in a single bulk copy.
     ''' </summary>
-    Public Sub BulkIns(BookName As String, dt As DataTable)
+    Public Sub BulkIns(BookName As String, dt As DataTable, mTransaction As SqlTransaction)
         Dim mm As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString}.GetHeaderTableName(BookName)
-        Using mBulk As New SqlBulkCopy(Procnasa.GLOBAL.CONFIG.SystemConnectionString)
+        Using mBulk As New SqlBulkCopy(mTransaction.Connection, SqlBulkCopyOptions.Default, mTransaction)
             mBulk.DestinationTableName = mm
             ' No ColumnMappings are set, so SqlBulkCopy matches columns by position. This relies
             ' on dt having been filled from "select *" on the same table, which keeps its column
@@ -630,22 +633,17 @@ Public Class CLS_CFDIMaster
     ''' This gives the loaded rows their document numbers and updates the book's next folio in
     ''' dbCONF_BLOQ.
     ''' </summary>
-    Public Sub UpdateBulk(BookName As String)
+    Public Sub UpdateBulk(BookName As String, mTransaction As SqlTransaction)
         Dim mm As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString}.GetHeaderTableName(BookName)
         Dim cve_bloq As String = CStr(New CoreFoundation.eBOOK.BusinessLayer.CLS_Book().GetBook(BookName).Id)
-        Using sb As New SqlConnection
-        sb.ConnectionString = Procnasa.GLOBAL.CONFIG.SystemConnectionString
-        sb.Open()
         ' Both statements run in one batch. Every row is inserted with NUM_DOC 0, so the first
         ' UPDATE gives each row its CVE_ENC value as its document number. The second points the
         ' book's FOL_ACT counter one past the highest number, so new documents continue after the
         ' loaded rows. With 250 rows numbered 1 to 250, FOL_ACT becomes 251. If the table is
         ' empty, MAX returns NULL and FOL_ACT is set to NULL.
-        Dim sd As New SqlCommand("UPDATE " + mm + " SET NUM_DOC = CVE_ENC UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " + mm + ") WHERE CVE_BLOQ = @CveBloq", sb)
+        Dim sd As New SqlCommand("UPDATE " + mm + " SET NUM_DOC = CVE_ENC UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " + mm + ") WHERE CVE_BLOQ = @CveBloq", mTransaction.Connection, mTransaction)
         sd.Parameters.AddWithValue("@CveBloq", cve_bloq)
         sd.ExecuteNonQuery()
-        sb.Close()
-        End Using
     End Sub
 
     ''' <summary>

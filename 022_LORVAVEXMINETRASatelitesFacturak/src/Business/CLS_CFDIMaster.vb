@@ -452,6 +452,7 @@ Public Class CLS_CFDIMaster
     ''' message, so the caller stops at that catalog.
     ''' </summary>
     Public Function SaveCatalogo(ByVal BookName As String, tb As DataTable) As Integer
+        Dim cn As New SqlConnection(PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
         Try
             Dim mgr = New eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
             Dim TableName = mgr.GetHeaderTableName(BookName)
@@ -463,9 +464,11 @@ Public Class CLS_CFDIMaster
             Dim CurrDate As String = Date.ParseExact(Date.Now.ToString("dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo), "dd/MM/yyyy", System.Globalization.DateTimeFormatInfo.InvariantInfo)
 
             'TRUNCAMOS LA TABLA DE DATOS ACTUAL
-            TruncateLista(BookName)
+            cn.Open()
+            Dim tx = cn.BeginTransaction()
+            TruncateLista(BookName, tx)
 
-            Dim adp As New SqlDataAdapter(SqlSelect, PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+            Dim adp As New SqlDataAdapter(New SqlCommand(SqlSelect, cn, tx))
             Using cmd As New SqlCommandBuilder(adp)
                 cmd.QuotePrefix = "["
                 cmd.QuoteSuffix = "]"
@@ -499,8 +502,9 @@ Public Class CLS_CFDIMaster
                 Next
 
                 'CREAMOS LAS INSERCIONES DE UPDATE AL VUELO
-                BulkIns(BookName, tbSave)
-                UpdateBulk(BookName)
+                BulkIns(BookName, tbSave, tx)
+                UpdateBulk(BookName, tx)
+                tx.Commit()
 
                 Return 1
             End Using
@@ -510,6 +514,10 @@ Public Class CLS_CFDIMaster
             Dim msg = $"Catalogos.Save {BookName}: {ex.Message}"
             Console.WriteLine(msg)
             Throw New Exception(msg)
+        Finally
+            ' Closing the connection rolls back a transaction that was not committed, so a
+            ' failed save leaves the catalog's old rows in place.
+            cn.Dispose()
         End Try
     End Function
 
@@ -517,29 +525,23 @@ Public Class CLS_CFDIMaster
     ''' Deletes every row of the book's header table with TRUNCATE. TRUNCATE cannot be filtered and
     ''' also reseeds any identity column the table has.
     ''' </summary>
-    Public Sub TruncateLista(ByVal BookName As String)
+    Public Sub TruncateLista(ByVal BookName As String, tx As SqlTransaction)
         Dim mgr = New eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
         Dim TableName = mgr.GetHeaderTableName(BookName)
-        Using cp = New SqlConnection
-            cp.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
-
-            cp.Open()
-            Dim sqlTruncate As String = "Truncate table " + TableName
-            Dim cmd As New SqlCommand(sqlTruncate, cp)
-            cmd.ExecuteNonQuery()
-            cp.Close()
-        End Using
+        Dim sqlTruncate As String = "Truncate table " + TableName
+        Dim cmd As New SqlCommand(sqlTruncate, tx.Connection, tx)
+        cmd.ExecuteNonQuery()
     End Sub
 
     ''' <summary>
     ''' Writes all rows of dt to the book's header table. No column mappings are given, so dt must
     ''' have the same column order as the table.
     ''' </summary>
-    Public Sub BulkIns(ByVal BookName As String, dt As DataTable)
+    Public Sub BulkIns(ByVal BookName As String, dt As DataTable, tx As SqlTransaction)
         Dim mgr = New eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
         Dim TableName = mgr.GetHeaderTableName(BookName)
 
-        Using ins As New SqlBulkCopy(PROCNASA.GLOBAL.CONFIG.SystemConnectionString)
+        Using ins As New SqlBulkCopy(tx.Connection, SqlBulkCopyOptions.Default, tx)
             ins.DestinationTableName = TableName
             ins.WriteToServer(dt)
             ins.Close()
@@ -550,24 +552,18 @@ Public Class CLS_CFDIMaster
     ''' Must run after BulkIns, because both the NUM_DOC copy and the folio counter read the rows
     ''' that were just inserted.
     ''' </summary>
-    Public Sub UpdateBulk(ByVal BookName As String)
+    Public Sub UpdateBulk(ByVal BookName As String, tx As SqlTransaction)
         Dim mgr = New eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString}
         Dim TableName = mgr.GetHeaderTableName(BookName)
         Dim BookId As String = New eBOOK.BusinessLayer.CLS_Book().GetBook(BookName).Id
 
-        Using cp = New SqlConnection
-            cp.ConnectionString = PROCNASA.GLOBAL.CONFIG.SystemConnectionString
-
-            cp.Open()
-            ' Runs two statements in one batch. First NUM_DOC is copied from CVE_ENC. Then the book's
-            ' folio counter in dbCONF_BLOQ is set one past the highest NUM_DOC, so rows with CVE_ENC 1
-            ' to 250 give FOL_ACT 251. On an empty table MAX returns NULL, so FOL_ACT becomes NULL.
-            Dim sqlUpdate As String = "UPDATE " + TableName + " SET NUM_DOC = CVE_ENC UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " + TableName + ") WHERE CVE_BLOQ = @BookId"
-            Dim cmd2 As New SqlCommand(sqlUpdate, cp)
-            cmd2.Parameters.AddWithValue("@BookId", BookId)
-            cmd2.ExecuteNonQuery()
-            cp.Close()
-        End Using
+        ' Runs two statements in one batch. First NUM_DOC is copied from CVE_ENC. Then the book's
+        ' folio counter in dbCONF_BLOQ is set one past the highest NUM_DOC, so rows with CVE_ENC 1
+        ' to 250 give FOL_ACT 251. On an empty table MAX returns NULL, so FOL_ACT becomes NULL.
+        Dim sqlUpdate As String = "UPDATE " + TableName + " SET NUM_DOC = CVE_ENC UPDATE dbCONF_BLOQ SET FOL_ACT = (select MAX(num_doc)+1 from " + TableName + ") WHERE CVE_BLOQ = @BookId"
+        Dim cmd2 As New SqlCommand(sqlUpdate, tx.Connection, tx)
+        cmd2.Parameters.AddWithValue("@BookId", BookId)
+        cmd2.ExecuteNonQuery()
     End Sub
 
     ''' <summary>
