@@ -1646,12 +1646,14 @@ Public Class CLS_Invoices
 
                         Dim _vigente As Boolean = True
                         Dim op_found_sat As Boolean = False
-                        ' Reads the amount from the stored XML text. It finds the first exact,
-                        ' case-sensitive 'total="', skips its 7 characters, takes the next 50 and
-                        ' then cuts at the next quote. Example: '...total="1160.00" Moneda=...'
-                        ' gives "1160.00". If fewer than 50 characters follow that point,
-                        ' Substring throws, and the Catch below ends the whole loop.
-                        Dim _cadenacomp As String = _ComprobanteInfo.CFDXML.Substring(_ComprobanteInfo.CFDXML.IndexOf("total=""") + 7, 50)
+                        ' Reads the amount from the stored XML text, lowercased with CR/LF pairs
+                        ' made spaces, so 'total="' (CFD 2/3.2) and 'Total="' (CFDI 3.3/4.0) are
+                        ' both found. The leading space skips 'subtotal="' and + 8 steps over the
+                        ' space, the word and the quote; the next 50 characters are cut at the
+                        ' next quote. Example: '... Total="1160.00" Moneda=...' gives "1160.00".
+                        ' If fewer than 50 characters follow that point, Substring throws, and the
+                        ' Catch below ends the whole loop.
+                        Dim _cadenacomp As String = _ComprobanteInfo.CFDXML.ToLower().Replace(vbCrLf, " ").Substring(_ComprobanteInfo.CFDXML.ToLower().Replace(vbCrLf, " ").IndexOf(" total=""") + 8, 50)
                         Dim _total As String = _cadenacomp.Substring(0, _cadenacomp.IndexOf(""""))
                         ' CType from String to Decimal follows the current culture, so the amount
                         ' parses as written only where "." is the decimal separator.

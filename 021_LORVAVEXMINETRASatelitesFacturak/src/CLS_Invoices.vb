@@ -2085,14 +2085,14 @@ Public Class CLS_Invoices
                             Dim validationFlag As Boolean = True
                             Dim validationFlagOK As Boolean = False
                             ' The amount is taken from the raw XML text, not from a parsed
-                            ' document. The search finds the first occurrence of total="
-                            ' (case-sensitive, with no space required before it), skips its 7
-                            ' characters, reads up to 50 more and cuts at the next quote. For
-                            ' example, total="1160.00" gives 1160.00. An earlier attribute whose
-                            ' name ends in lower-case total would be read instead. If fewer than
-                            ' 50 characters follow the marker, Substring throws and the Catch
-                            ' below ends the whole run.
-                            Dim total As String = TempComprobanteInfo.CFDXML.Substring(TempComprobanteInfo.CFDXML.IndexOf("total=""") + 7, 50)
+                            ' document. The text is lowercased and its CR/LF pairs made spaces,
+                            ' so the search for ' total="' finds total= (CFD 2/3.2) and Total=
+                            ' (CFDI 3.3/4.0) alike and, by its leading space, skips subtotal=.
+                            ' It skips those 8 characters, reads up to 50 more and cuts at the
+                            ' next quote. For example, Total="1160.00" gives 1160.00. If fewer
+                            ' than 50 characters follow the marker, Substring throws and the
+                            ' Catch below ends the whole run.
+                            Dim total As String = TempComprobanteInfo.CFDXML.ToLower.Replace(vbNewLine, " ").Substring(TempComprobanteInfo.CFDXML.ToLower.Replace(vbNewLine, " ").IndexOf(" total=""") + 8, 50)
                             Dim l_total As Decimal = CDec(total.Substring(0, total.IndexOf("""")))
 
                             ResultadoValidacionAnterior = TempComprobanteBAL.EstatusAnteSAT(TempComprobanteInfo.EmisorRFC, TempComprobanteInfo.ReceptorRfc, CDbl(l_total), TempComprobanteInfo.UUID)

@@ -697,6 +697,33 @@ Public Class ScreenJobsTests
             Assert.Equal(10D, Convert.ToDecimal(view.GetRowCellValue(0, Control(Of DevExpress.XtraGrid.Columns.GridColumn)(screen, "GridColumnDescuento"))))
         End Using
     End Sub
+    ' CLS_Invoices.ValidarContraElSAT on a received CFDI 4.0, whose amount is written Total="...": the amount is read, the SAT
+    ' (the stand-in) asked, and the run ends with its summary.
+    <Fact>
+    Public Sub ReceivedCfdi40_ValidatesAgainstTheSat()
+        Dim db = NewFacturakDatabase()
+        Dim settings = CType(GetType(LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL).Assembly.GetType("LORVAVEX.MINETRA.Satelites.Facturak.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings("ConsultaCFDI_ConsultaCFDIService") = "http://127.0.0.1:8080/ConsultaCFDIService.svc"
+        Dim table = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Server & db}.GetHeaderTableName("eFact_ReceivedCFD")
+        Using cn As New SqlClient.SqlConnection(Server & db), cmd As New SqlClient.SqlCommand("INSERT INTO " & table & " (num_doc, FolioApprovalNumber, InvoiceDate, fha_alta, OperationType, SerieId, OperationId, IsCancelled, SubTotal, IVA, Total, EmisorRFC, ReceptorRfc, UUID, CFDXML) VALUES (1, 0, @fecha, @fecha, 1, 0, 0, 0, 100, 16, 116, 'AAA010101AAA', 'XAXX010101000', '6F1B2C3D-0000-4000-8000-000000000069', @xml)", cn)
+            cmd.Parameters.AddWithValue("@fecha", Today.ToString("yyyy-MM-dd HH:mm:ss"))
+            cmd.Parameters.AddWithValue("@xml", "<cfdi:Comprobante Version=""4.0"" SubTotal=""100.00"" Moneda=""MXN"" Total=""116.00"" TipoDeComprobante=""I"" Exportacion=""01"" MetodoPago=""PUE"" LugarExpedicion=""01000""/>")
+            cn.Open() : cmd.ExecuteNonQuery()
+        End Using
+        Dim boxes As New List(Of String)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired Then boxes.Add(Convert.ToString(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))) : f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Call New CLS_Invoices().ValidarContraElSAT("1")
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Assert.Contains(boxes, Function(b) b.StartsWith("El proceso de validación ha finalizado"))
+    End Sub
     ' xFEC710011 (print templates): a template added in the grid is kept when Guardar is clicked.
     <Fact>
     Public Sub PrintTemplates_SaveKeepsTheAddedTemplate()
