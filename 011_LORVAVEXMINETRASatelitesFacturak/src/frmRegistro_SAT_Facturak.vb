@@ -179,6 +179,8 @@ Public Class frmRegistro_SAT_Facturak
 
             If oResponse IsNot Nothing Then
                 If oResponse.Estatus = 0 Then
+                    ' The issuer data and the registered flag are stored in the PAC book.
+                    Call New LORVAVEX.MINETRA.Satelites.Facturak.DataLayer.CLS_ConfiguracionPacDAO().Insert(oConfiguracion)
                     MessageBox.Show("Registro realizado correctamente.", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
 
