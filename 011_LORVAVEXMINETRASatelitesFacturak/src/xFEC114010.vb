@@ -685,9 +685,13 @@ Public Class xFEC114010
     ''' <summary>
     ''' Records Num_Doc under Cuenta in CollCuentaMayor. The first time an account is seen it also
     ''' creates its session object. Returns True only when a new entry was created and False when
-    ''' the account was already present. Both branches store the client.
+    ''' the account was already present. Both branches store the client, after clearing it from
+    ''' the account it was recorded under before, so a reassigned client opens one account only.
     ''' </summary>
     Private Function ExistCM(Cuenta As String, Num_Doc As String) As Boolean
+        For Each cm As CLS_SESS_VARS In Me.CollCuentaMayor
+            If cm.getVar(Num_Doc) <> "" Then cm.putVar(Num_Doc, "")
+        Next
         If Me.CollCuentaMayor.Count = 0 Then
             Dim sessvar As New CLS_SESS_VARS()
             Me.CollCuentaMayor.Add(sessvar, Cuenta)

@@ -735,10 +735,15 @@ Public Class xFEC114010
 #Region "Ayuda de cuentas"
     ''' <summary>
     ''' Returns True when a new session is opened for Cuenta, and False when Num_Doc is added to an
-    ''' existing one. The Count = 0 branch does the same as the Not Contains branch.
+    ''' existing one. The Count = 0 branch does the same as the Not Contains branch. Num_Doc is
+    ''' first cleared from the account it was recorded under before, so a reassigned client opens
+    ''' one account only.
     ''' </summary>
     Private Function ExistCM(ByVal Cuenta As String, ByVal Num_Doc As String) As Boolean
         Dim CollSessVars As CoreFoundation.eBook.CLS_SESS_VARS
+        For Each CollSessVars In CollCuentaMayor
+            If CollSessVars.getVar(Num_Doc) <> "" Then CollSessVars.putVar(Num_Doc, "")
+        Next
         If CollCuentaMayor.Count = 0 Then
             CollSessVars = New CoreFoundation.eBook.CLS_SESS_VARS
             CollCuentaMayor.Add(CollSessVars, Cuenta)

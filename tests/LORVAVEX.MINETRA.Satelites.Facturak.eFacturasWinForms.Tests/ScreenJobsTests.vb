@@ -724,6 +724,19 @@ Public Class ScreenJobsTests
         End Try
         Assert.Contains(boxes, Function(b) b.StartsWith("El proceso de validación ha finalizado"))
     End Sub
+    ' xFEC114010 (the migration wizard): a client assigned to one account and then to another is left under the second
+    ' only, so the migration opens its account there alone.
+    <Fact>
+    Public Sub MigrationWizard_ReassignedClientOnlyUnderTheLastAccount()
+        FacturakDatabase()
+        Using screen As New xFEC114010()
+            Dim record = Sub(cuenta As String) GetType(xFEC114010).GetMethod("ExistCM", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(screen, {cuenta, "7"})
+            record("1050") : record("1060")
+            Dim accounts = CType(GetType(xFEC114010).GetField("CollCuentaMayor", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(screen), Microsoft.VisualBasic.Collection)
+            Assert.Equal("", CType(accounts("1050"), LORVAVEX.MINETRA.CoreFoundation.eBook.CLS_SESS_VARS).getVar("7"))
+            Assert.Equal("1060", CType(accounts("1060"), LORVAVEX.MINETRA.CoreFoundation.eBook.CLS_SESS_VARS).getVar("7"))
+        End Using
+    End Sub
     ' xFEC710011 (print templates): a template added in the grid is kept when Guardar is clicked.
     <Fact>
     Public Sub PrintTemplates_SaveKeepsTheAddedTemplate()
