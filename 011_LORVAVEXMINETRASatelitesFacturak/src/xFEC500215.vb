@@ -116,8 +116,10 @@ Public Class xFEC500215
         Dim lbal As New CLS_OperacionBAL
 
         For Each dr As DataRow In dt.Rows
-            lOperacion = New CLS_OperacionInfo
-            lOperacion = m_OperationInfo
+            ' Each part is a new operation read afresh from the original, which stays as it was.
+            lOperacion = lbal.GetOperacion(m_OperationInfo.Serie, operId)
+            lOperacion.Serie = m_OperationInfo.Serie
+            lOperacion.Id = 0
             lOperacion.Detalle.Clear()
             lDetaOperacion = New CLS_OperacionDetalleInfo
             lDetaOperacion.Cantidad = 1

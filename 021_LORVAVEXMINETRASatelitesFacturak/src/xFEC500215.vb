@@ -119,10 +119,10 @@ Public Class xFEC500215
 
 
         For Each dr As DataRow In dt.Rows
-            Dim nfc As New CLS_OperacionInfo
-            ' nfc refers to the same object as m_OperationInfo, so every change below also changes
-            ' m_OperationInfo.
-            nfc = m_OperationInfo
+            ' Each part is a new operation read afresh from the original, which stays as it was.
+            Dim nfc As CLS_OperacionInfo = bll.GetOperacion(m_OperationInfo.Serie, OperationId)
+            nfc.Serie = m_OperationInfo.Serie
+            nfc.Id = 0
             nfc.Detalle.Clear()
             Dim det As New CLS_OperacionDetalleInfo
             det.Cantidad = 1

@@ -407,4 +407,42 @@ Public Class HostJobTests
             LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
         End Try
     End Sub
+
+    ' xFEC500215 (splitting a lodging pre-invoice in two), Guardar: each part is a new pre-invoice whose line carries the
+    ' original's lodging tax (ISH), and the original is deleted.
+    <Fact>
+    Public Sub SplitPreInvoice_EachPartIsNewAndKeepsTheLodgingTax()
+        Dim folder = NewFolder(1)
+        Dim cs = Server & Path.GetFileName(folder)
+        LORVAVEX.EVRERA.[GLOBAL].CONFIG = New LORVAVEX.PROCNASA.BusinessLayer.CLS_Config99 With {.SystemConnectionString = cs}
+        LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook(CLS_SucursalBAL.BookName, New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("Nombre", "Matriz")}, Nothing, cs)
+        Call New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_ProductBAL With {.ConnectionString = cs}.Save(New LORVAVEX.MINETRA.CoreFoundation.eBook.EntityObjects.DefaultBooks.CLS_ProductInfo With {.Code = "HAB", .ClaveProdServ = "90111800", .ClaveUnidad = "E48"})
+        Dim serie = New CLS_SerieBAL().GetSeriesBySerie("A")
+        Dim bal As New CLS_OperacionBAL With {.ConnectionString = cs}
+        Dim op As New CLS_OperacionInfo With {.Moneda = "MXN", .NumeroControl = "A100", .Observaciones9 = "HAB", .TasaIva = 16, .ISHImporte = 6D, .SubTotal = 200D, .TotalImporte = 232D}
+        op.Detalle.Add(New CLS_OperacionDetalleInfo With {.Codigo = "HAB", .Descripcion = "Hospedaje", .Cantidad = 1D, .ValorUnitario = 200D, .Importe = 200D})
+        bal.Save(serie, op)
+        Dim original = bal.GetOperacion(serie, op.Id)
+        original.Serie = serie
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                             If f.Visible AndAlso Not f.InvokeRequired AndAlso Not TypeOf f Is xFEC500215 Then f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEC500215 With {.OperationInfo = original}
+                screen.Show()
+                CType(Member(screen, "GuardarBarButtonItem"), DevExpress.XtraBars.BarButtonItem).PerformClick()
+            End Using
+            Assert.Null(bal.GetOperacion(serie, op.Id))
+            For Each part In {op.Id + 1, op.Id + 2}
+                Assert.Equal(6D, bal.GetOperacion(serie, part).Detalle.Single().ExtraNumerico3)
+            Next
+        Finally
+            RemoveHandler Application.Idle, closer
+            LORVAVEX.EVRERA.[GLOBAL].CONFIG = Nothing
+        End Try
+    End Sub
 End Class
