@@ -244,6 +244,46 @@ Public Class ScreenJobsTests
         Assert.Equal({"Debe seleccionar los documentos que desea aplicar."}, boxes)
     End Sub
 
+    ' xFEC840111 (fixed pre-invoices), Actualizar datos del cliente on a pre-invoice whose RFC is null in the book: the
+    ' client's data is written to it, and the run does not stop on the comparison.
+    <Fact>
+    Public Sub FixedInvoices_UpdateCustomerData_NullRfcTakesTheClients()
+        Dim db = NewFacturakDatabase()
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_SerieBAL().Save(New LORVAVEX.MINETRA.Satelites.Facturak.CLS_SerieInfo With {.Serie = "A", .Rfc = "AAA010101AAA", .OperationType = LORVAVEX.MINETRA.Satelites.Facturak.TypeCFD.Ingreso,
+            .FirstFolio = 1, .LastFolio = 1000, .NextFolio = 1, .Active = True, .Folios = New List(Of LORVAVEX.MINETRA.Satelites.Facturak.CLS_FoliosInfo) From {New LORVAVEX.MINETRA.Satelites.Facturak.CLS_FoliosInfo With {.FirstFolio = 1, .LastFolio = 1000, .ApprovalYear = 2026}}}, True)
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_FacturasFijasBAL().VerifyFacturasFijas()
+        Dim client = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.DefaultBooks.CLS_ClientDAL().Insert(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.EntityObjects.DefaultBooks.CLS_ClientInfo With {.RFC = "CUN010101AB1", .RazonSocial = "Cliente Uno", .NombreComercial = "Cliente Uno"})
+        Dim id = LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.Functions.InsertinBook("eFact_FacturasFijas", New List(Of LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues) From {
+            New LORVAVEX.MINETRA.CoreFoundation.Common.DataLayer.CLS_FieldValues("RazonSocial", "Anterior", LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.ModEnums.FieldType.Texto)}, Nothing, Server & db)
+        Dim invoices As New DataTable()
+        For Each name In {"NUM_DOC", "IDCliente", "RFC"}
+            invoices.Columns.Add(name)
+        Next
+        invoices.Rows.Add(id, client, DBNull.Value)
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New LORVAVEX.MINETRA.Satelites.Facturak.eFacturasWinForms.Forms.xFEC840111()
+                screen.Show()
+                Control(Of DevExpress.XtraGrid.GridControl)(screen, "PrefacturasGridControl").DataSource = invoices
+                ' The stand-in does not run the screen's own list query, so the selection is made over these rows.
+                Dim selection As New LORVAVEX.MINETRA.WinForms.Common.GridBandedCheckMarksSelection(Control(Of DevExpress.XtraGrid.Views.BandedGrid.BandedGridView)(screen, "FacturasFijasBandedGridView"))
+                screen.GetType().GetField("CheckMarkGridSelection", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(screen, selection)
+                selection.SelectAll()
+                Control(Of BarButtonItem)(screen, "UpdateCustomerDataBarButtonItem").PerformClick()
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Dim document As New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.CLS_Book_Document(New LORVAVEX.MINETRA.CoreFoundation.eBOOK.BusinessLayer.CLS_Book().GetBook("eFact_FacturasFijas"))
+        document.SetNumDocto(id)
+        Assert.Equal("CUN010101AB1", document.dtEnc.Rows(0)("RFC").ToString())
+    End Sub
+
     ' CLS_ImportCFD (the import screens' replies to suppliers) with the reply template removed: a file without RFC is passed
     ' over and the next supplier's invoice is still marked as not answered.
     <Fact>
