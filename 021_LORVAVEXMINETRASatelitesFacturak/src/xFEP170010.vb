@@ -110,6 +110,7 @@ Public Class xFEP170010
         If bEnableEvents Then
             bEnableEvents = False
             Cursor = Cursors.WaitCursor
+            Dim chkconns As LORVAVEX.PROCNASA.Clases.CLS_CHKConnections = Nothing
             Try
                 Dim ComprobanteBAL As BusinessLayer.CLS_ComprobanteBAL = New BusinessLayer.CLS_ComprobanteBAL
                 Dim Year As Integer = Convert.ToInt32(Me.YearSpinEdit.Value)
@@ -134,8 +135,11 @@ Public Class xFEP170010
                 ' With no invoices for the period, nothing is deleted or saved.
                 If dtComprobantes.Rows.Count > 0 Then
                     Dim List As String = getOperationId(dtComprobantes)
-                    ' Deletion runs before any XML is read, so an invoice whose XML later fails to
-                    ' parse has lost its earlier records and gets no new ones.
+                    ' Deletion and rebuild share one transaction, which GetXML commits only when every
+                    ' invoice was saved, so an invoice whose XML fails to parse keeps its earlier records.
+                    chkconns = New LORVAVEX.PROCNASA.Clases.CLS_CHKConnections
+                    chkconns.StartConnectionsAndTransactions()
+                    LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections = chkconns
                     ComprobanteBAL.DeleteComprobantes(Year, Month, List)
                     GetXML(dtComprobantes)
                 Else
@@ -145,6 +149,8 @@ Public Class xFEP170010
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
             Finally
+                ' Rolls back what GetXML did not commit; after the commit it does nothing.
+                If chkconns IsNot Nothing Then chkconns.CloseWithRollBack()
                 bEnableEvents = True
                 Cursor = Cursors.Default
             End Try
@@ -170,11 +176,11 @@ Public Class xFEP170010
                 ProgresBar.SetWaitFormCaption("Relación de pagos")
                 ' Shows the 1-based position, e.g. "3 de 10...".
                 ProgresBar.SetWaitFormDescription(String.Format("{0} de {1}...", count, comprobantes.Rows.Count))
-                ' SavePagos catches its own errors, so a bad invoice shows a message and the loop
-                ' goes on with the next row.
+                ' An error in SavePagos stops the loop, and nothing of the period is committed.
                 SavePagos(XML, OperationiId, ComprobanteId, RFC)
                 count += 1
             Next
+            LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections.CloseWithCommit()
             completed = True
         Catch ex As Exception
             MessageBox.Show(String.Format("GetXML: {0}", ex.Message))
@@ -363,7 +369,7 @@ Public Class xFEP170010
             End If
 
         Catch ex As Exception
-            MessageBox.Show(String.Format("SavePagos: {0}", ex.Message))
+            Throw New Exception(String.Format("SavePagos: {0}", ex.Message), ex)
         End Try
     End Function
 

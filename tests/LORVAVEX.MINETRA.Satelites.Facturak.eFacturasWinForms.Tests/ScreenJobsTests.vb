@@ -791,4 +791,35 @@ Public Class ScreenJobsTests
         End Using
         Assert.NotNull(New CLS_PrintTemplateBAL().FindBy(New CLS_PrintTemplateInfo With {.Descripcion = "Plantilla1"}))
     End Sub
+
+    ' xFEP170010 (the period's payment records rebuilt from its payment invoices) with an invoice whose XML does not parse:
+    ' its earlier payment record is kept, not voided with nothing rebuilt.
+    <Fact>
+    Public Sub PaymentRelation_UnreadableXml_KeepsTheEarlierPayments()
+        Dim db = NewFacturakDatabase()
+        Call New LORVAVEX.MINETRA.Satelites.Facturak.BusinessLayer.CLS_ComprobanteBAL().Save(New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ComprobanteInfo With {.FolioSeries = "P", .FolioNumber = "1", .InvoiceDate = Date.Today, .UUID = "6F1B2C3D-0000-4000-8000-0000000000E1"})
+        Dim tables = New LORVAVEX.MINETRA.CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = Server & db}
+        Using cn As New SqlClient.SqlConnection(Server & db), cmd As New SqlClient.SqlCommand(String.Format("UPDATE {0} SET OperationID = 5, CFDXML = '<Pagos', OperationType = (SELECT NUM_DOC FROM {1} WHERE TypeDescription = 'PAGOS'); INSERT INTO {2} (NUM_DOC, OperacionID) VALUES (1, 5)",
+                                                                                                   tables.GetHeaderTableName("eFact_Cfds" & Date.Today.ToString("yyyyMM")), tables.GetHeaderTableName("eFact_OperType"), tables.GetHeaderTableName("RecepcionPagosPago")), cn)
+            cn.Open() : cmd.ExecuteNonQuery()
+        End Using
+        Dim closer As EventHandler = Sub(s, e)
+                                         For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name = "MessageBoxForm").ToList()
+                                             f.Close()
+                                         Next
+                                     End Sub
+        AddHandler Application.Idle, closer
+        Try
+            Using screen As New xFEP170010()
+                screen.Show()
+                Control(Of SimpleButton)(screen, "GenerarRelacionPagosSimpleButton").PerformClick()
+            End Using
+        Finally
+            RemoveHandler Application.Idle, closer
+        End Try
+        Using cn As New SqlClient.SqlConnection(Server & db), cmd As New SqlClient.SqlCommand("SELECT NUM_DOC FROM " & tables.GetHeaderTableName("RecepcionPagosPago") & " WHERE OperacionID = 5", cn)
+            cn.Open()
+            Assert.Equal(1, Convert.ToInt32(cmd.ExecuteScalar()))
+        End Using
+    End Sub
 End Class
