@@ -243,6 +243,24 @@ Public Class OperacionTests
         Assert.Equal(1, count())
     End Sub
 
+    ''' <summary>The same for the CFDI 4.0 catalogue save (CLS_CFDIMaster40.SaveCatalogo) called with no shared transaction, as the
+    ''' catalogue downloads call it: the book keeps the rows it held.</summary>
+    <Fact>
+    Public Sub SaveCatalogo40_OfARowThatCannotBeCopied_KeepsTheBooksRows()
+        Dim cs As String = Server & NewFacturakDatabase()
+        Dim header As String = New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = cs}.GetHeaderTableName("MotivoCancelacion")
+        Dim master As New Business.CLS_CFDIMaster40()
+        Dim tb As New DataTable()
+        tb.Columns.Add("Clave") : tb.Columns.Add("Descripcion")
+        tb.Rows.Add("01", "Comprobante emitido con errores con relación")
+        master.SaveCatalogo("MotivoCancelacion", tb)
+        tb.Columns.Add("SinColumna")
+
+        Assert.ThrowsAny(Of Exception)(Function() master.SaveCatalogo("MotivoCancelacion", tb))
+
+        Assert.Equal(1, CInt(DataAccess.SqlHelper.ExecuteScalar("select count(*) from " & header, cs)))
+    End Sub
+
     ''' <summary>The retentions' nationality catalogue in a book whose header table has a name of its own, as the framework names
     ''' them: its default rows are made and read back.</summary>
     <Fact>

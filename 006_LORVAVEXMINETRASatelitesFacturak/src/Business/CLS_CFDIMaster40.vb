@@ -1052,7 +1052,15 @@ Public Class CLS_CFDIMaster40
     ''' first.
     ''' </summary>
     Public Function SaveCatalogo(BookName As String, tb As DataTable) As Integer
+        ' Without a caller's shared eBook connection, the save opens its own, so a failure after
+        ' the truncate rolls it back and the book keeps its old rows.
+        Dim ownConnections As Clases.CLS_CHKConnections = Nothing
         Try
+            If SqlHelper.CHKConnections Is Nothing OrElse SqlHelper.CHKConnections.ConnectionEbook Is Nothing Then
+                ownConnections = New Clases.CLS_CHKConnections
+                ownConnections.StartConnectionsAndTransactions()
+                SqlHelper.CHKConnections = ownConnections
+            End If
 
             Dim headerName As String = (New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA With {.ConnectionString = [GLOBAL].CONFIG.SystemConnectionString}).GetHeaderTableName(BookName)
             Dim sqltext As String = String.Format("select * from {0} where num_doc >= 0", headerName)
@@ -1066,10 +1074,9 @@ Public Class CLS_CFDIMaster40
             TruncateBookTable(BookName)
 
             Dim daSource As SqlDataAdapter
-            ' When a shared eBook connection exists, the read, truncate, inserts and update all
-            ' run on it and its transaction, so they commit or roll back with the caller's work.
-            ' Without it, each step opens its own connection and commits on its own. An error
-            ' midway then leaves the table truncated or partly loaded.
+            ' The read, truncate, inserts and update all run on the shared eBook connection and its
+            ' transaction, the caller's or the one opened above, so they commit or roll back
+            ' together.
             If SqlHelper.CHKConnections Is Nothing OrElse SqlHelper.CHKConnections.ConnectionEbook Is Nothing Then
                 daSource = New SqlDataAdapter(sqltext, [GLOBAL].CONFIG.SystemConnectionString)
             Else
@@ -1122,8 +1129,10 @@ Public Class CLS_CFDIMaster40
                 ' Must run after all inserts so the folio counter covers every loaded row.
                 UpdateBulk(BookName)
             End Using
+            If ownConnections IsNot Nothing Then ownConnections.CloseWithCommit()
             Return 1
         Catch ex As Exception
+            If ownConnections IsNot Nothing Then ownConnections.CloseWithRollBack()
             Dim Message As String = String.Format("Save {0}: {1}", BookName, ex.Message)
             Console.WriteLine(Message)
             Throw New Exception(Message)

@@ -970,7 +970,15 @@ Namespace Business
         ''' failure.
         ''' </summary>
         Public Function SaveCatalogo(BookName As String, tb As DataTable) As Integer
+            ' Without a caller's shared eBook connection, the save opens its own, so a failure
+            ' after the truncate rolls it back and the book keeps its old rows.
+            Dim ownConnections As LORVAVEX.PROCNASA.Clases.CLS_CHKConnections = Nothing
             Try
+                If SqlHelper.CHKConnections Is Nothing OrElse SqlHelper.CHKConnections.ConnectionEbook Is Nothing Then
+                    ownConnections = New LORVAVEX.PROCNASA.Clases.CLS_CHKConnections
+                    ownConnections.StartConnectionsAndTransactions()
+                    SqlHelper.CHKConnections = ownConnections
+                End If
                 Dim db As New CoreFoundation.eBOOK.DataLayer.CLS_MAESTRA
                 db.ConnectionString = CONFIG.SystemConnectionString
                 Dim tableName = db.GetHeaderTableName(BookName)
@@ -1039,8 +1047,10 @@ Namespace Business
                 InsertBulk(BookName, dt)
                 UpdateBulk(BookName)
 
+                If ownConnections IsNot Nothing Then ownConnections.CloseWithCommit()
                 Return 1
             Catch ex As Exception
+                If ownConnections IsNot Nothing Then ownConnections.CloseWithRollBack()
                 Dim msg = String.Format("Save {0}: {1}", BookName, ex.Message)
                 Console.WriteLine(msg)
                 Throw New Exception(msg)
