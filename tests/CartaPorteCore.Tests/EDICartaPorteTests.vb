@@ -74,6 +74,22 @@ Public Class EDICartaPorteTests
     End Sub
 
     <Fact>
+    Public Sub SaveComplementoCartaPorte_FailingPartWay_KeepsTheEarlierComplement()
+        NewCartaPorteDatabase()
+        Dim bal As New CLS_EDICartaPorte_BAL
+        Dim operacion As New LORVAVEX.MINETRA.Satelites.Facturak.CLS_OperacionInfo()
+        Dim registro As CLS_EDICartaPorte_Info = bal.InsertCCartaPorteByEDI(XDocument.Parse(Xml), operacion)
+
+        ' Exported again, the save fails after the delete and the first children (a Nothing list of notified parties).
+        Dim otro = bal.CreateCCPByEDIXMLFile(XDocument.Parse(Xml))
+        otro.FiguraTransporte.Notificados = Nothing
+        Assert.ThrowsAny(Of Exception)(Function() bal.SaveComplementoCartaPorte(otro, Nothing, operacion))
+
+        Dim complemento = bal.GetCartaPorteById(CInt(registro.CartaPorteId))
+        Assert.Equal("ABC123", complemento.Transporte?.AutotransporteFederal?.PlacaVM)
+    End Sub
+
+    <Fact>
     Public Sub CreateCCPByEDIXMLFile_KeepsEachLotsPedimento()
         NewCartaPorteDatabase()
         Dim bal As New CLS_EDICartaPorte_BAL

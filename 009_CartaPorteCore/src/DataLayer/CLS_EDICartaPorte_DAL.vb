@@ -238,6 +238,11 @@ Namespace DataLayer
                 ' callers must not treat 0 as a saved record.
                 If operacion_info.IsGenerated Then Return 0 ' Evitar duplicidad
 
+                ' The delete of the earlier complement and every save below run in one transaction,
+                ' so a failure part way rolls back to the earlier complement.
+                LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections = New LORVAVEX.PROCNASA.Clases.CLS_CHKConnections()
+                LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections.StartConnectionsAndTransactions()
+
                 Dim Negocios_CartaPorte As New BusinessLayer.CLS_ComplementoCartaPorte_BAL
                 Dim CartaPorteId As Integer = 0
                 Dim ComplementoCartaPorte_Info As New EntityObjects.CLS_ComplementoCartaPorte_Info
@@ -340,10 +345,13 @@ Namespace DataLayer
                     Me.Insert(EDICP)
                 End If
 
+                LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections.CloseWithCommit()
+
                 'done
                 Return CartaPorteId
 
             Catch ex As Exception
+                If LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections IsNot Nothing Then LORVAVEX.PROCNASA.DataAccess.SqlHelper.CHKConnections.CloseWithRollBack()
                 Throw New Exception(String.Format("SaveComplementoCartaPorte: {0}", ex.Message))
             End Try
         End Function

@@ -226,6 +226,11 @@ Public Class CLS_EDICartaPorte_DAL
             ' caller cannot tell this case from a failed lookup by the result alone.
             If operacion_info.IsGenerated Then Return 0
 
+            ' The delete of the earlier complement and every save below run in one transaction,
+            ' so a failure part way rolls back to the earlier complement.
+            SqlHelper.CHKConnections = New LORVAVEX.PROCNASA.Clases.CLS_CHKConnections()
+            SqlHelper.CHKConnections.StartConnectionsAndTransactions()
+
             Dim CCartaPorteBAL As New CartaPorteCore.BusinessLayer.CLS_ComplementoCartaPorte_BAL
             Dim CartaPorteId As Integer = 0
             Dim info As CLS_ComplementoCartaPorte_Info = New EntityObjects.CLS_ComplementoCartaPorte_Info()
@@ -335,9 +340,12 @@ Public Class CLS_EDICartaPorte_DAL
                 Insert(EDICP)
             End If
 
+            SqlHelper.CHKConnections.CloseWithCommit()
+
             Return CartaPorteId
 
         Catch ex As Exception
+            If SqlHelper.CHKConnections IsNot Nothing Then SqlHelper.CHKConnections.CloseWithRollBack()
             Throw New Exception(String.Format("SaveComplementoCartaPorte: {0}", ex.Message))
         End Try
     End Function
