@@ -90,6 +90,27 @@ Public Class EDICartaPorteTests
     End Sub
 
     <Fact>
+    Public Sub ImportDocuments_PaymentRefusedAfterItsArchive_IsAnsweredWithItsResponseFile()
+        Dim cs = NewCartaPorteDatabase()
+        Call New CLS_Book().VerifyBookStruct(New CLS_ConfiguracionBAL().GetBookStructure("CartaPorte"))
+        LORVAVEX.PROCNASA.DataAccess.SqlHelper.ExecuteNonQuery("create table PagoEncabezado (NoDeControl nvarchar(50), FacturakProcesado int, FacturakError int)", cs)
+        Dim folder = Path.Combine(Path.GetTempPath(), "CPPag_" & Guid.NewGuid().ToString("N")) & "\"
+        Directory.CreateDirectory(folder)
+        ' A payment (49 fields) without related documents: InsertPago refuses it once the file is in the archive folder.
+        Dim campos = Enumerable.Repeat("", 49).ToArray()
+        campos(0) = "H" : campos(2) = "P001" : campos(10) = "MXN"
+        File.WriteAllText(Path.Combine(folder, "EMP_P_0001.pag"), String.Join("|", campos))
+        LORVAVEX.MINETRA.Satelites.Facturak.MOD_General.gSystemConfig = New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ConfiguracionInfo With {
+            .InputDirectory = folder, .OutputDirectory = folder & "out", .FeedBackProcess = LORVAVEX.MINETRA.Satelites.Facturak.CLS_ConfiguracionInfo.eFeedBackProcess.Facturak_To_Welrolor}
+        Dim compania = New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.DefaultBooks.CLS_CompaniaBAL With {.ConnectionString = cs}.GetCompaniaInfo()
+
+        Call New CartaPorteCore.DataLayer.CLS_FilesGenericDAL(cs).ImportDocuments(New List(Of LORVAVEX.MINETRA.Satelites.Facturak.CLS_ConfiguracionInfo) From {
+            New LORVAVEX.MINETRA.Satelites.Facturak.CLS_ConfiguracionInfo With {.RfcCompany = If(compania?.Rfc, "")}})
+        Assert.False(File.Exists(Path.Combine(folder, "EMP_P_0001.pag")))
+        Assert.True(File.Exists(Path.Combine(folder, "EMP_P_0001.RES")))
+    End Sub
+
+    <Fact>
     Public Sub CreateCCPByEDIXMLFile_KeepsEachLotsPedimento()
         NewCartaPorteDatabase()
         Dim bal As New CLS_EDICartaPorte_BAL

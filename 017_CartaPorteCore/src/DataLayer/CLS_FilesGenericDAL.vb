@@ -1669,8 +1669,9 @@ Namespace DataLayer
 
                                                 ' Moved before InsertPago, so a failed insert leaves
                                                 ' the file archived, and the error handler gets this
-                                                ' folder.
+                                                ' folder and reads the file from its archive path.
                                                 File.Move(mFullFileNamePAG, FileNameExcahnged)
+                                                mFileName = FileNameExcahnged
 
                                                 '' Grabamos el Documento creado en base de datos
                                                 InsertPago(mListInterphasePago)

@@ -1793,6 +1793,7 @@ Namespace DataLayer.Interfaces
                                                 End If
 
                                                 File.Move(ArchivoPago, NewArchivoPago)
+                                                strError = NewArchivoPago
 
 
                                                 ' InsertPago runs after the move, so when it fails
@@ -1816,8 +1817,9 @@ Namespace DataLayer.Interfaces
 
 
                                             ' The reader was disposed above, so the file is
-                                            ' reopened by the path kept in strError. strError is
-                                            ' set only after the first reader opened.
+                                            ' reopened by the path kept in strError (its archive
+                                            ' path once moved). strError is set only after the
+                                            ' first reader opened.
                                             pagoReader = New StreamReader(strError, GetEncodingType(gSystemConfig.Encoding))
                                             ' Splitting the whole file joins the last field of one
                                             ' line with the first field of the next. For example,

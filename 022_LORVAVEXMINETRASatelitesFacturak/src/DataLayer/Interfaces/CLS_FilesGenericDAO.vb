@@ -1496,6 +1496,7 @@ Namespace DataLayer.Interfaces
 
                                                 'Moviendo los Archivos a el directorio OUTPUT
                                                 File.Move(FileNameDetail, Fullname)
+                                                FileNameE = Fullname
                                                 InsertPago(InterfasePagosList)
                                             End If
                                         End If
